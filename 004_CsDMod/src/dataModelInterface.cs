@@ -1,0 +1,11 @@
+namespace CsDMod
+{
+    /// <summary>
+    /// Empty marker interface that dataModel implements; it declares no members.
+    /// </summary>
+    interface dataModelInterface
+    {
+    }
+
+
+}

@@ -1,0 +1,7 @@
+namespace DataModel.G5.Mimic
+{
+    /// <inheritdoc />
+    public class MimicButton:Component
+    {
+    }
+}

@@ -1,0 +1,9 @@
+namespace DataModel.G5.UpdateLanguage
+{
+    public enum ConfigurationType
+    {
+        Unknown,
+        Firmware,
+        Language
+    }
+}

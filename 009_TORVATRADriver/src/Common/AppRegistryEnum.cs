@@ -1,0 +1,11 @@
+namespace TORVATRA.Driver.Common
+{
+    /// <summary>
+    /// Registry roots that a setting can be read from.
+    /// </summary>
+    enum AppRegistryEnum
+    {
+        LocalMachine,
+        CurrentUser
+    }
+}

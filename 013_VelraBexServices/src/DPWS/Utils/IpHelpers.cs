@@ -1,0 +1,50 @@
+using System.Collections.Generic;
+using System.Linq;
+using System.Net;
+using System.Net.NetworkInformation;
+using System.Net.Sockets;
+
+namespace VelraBex.Services.DPWS.Utils
+{
+    internal static class IpHelpers
+    {
+        public static IEnumerable<IPAddress> ExtractIpAddresses(NetworkInterface networkInterface)
+        {
+            // Drops IPv6 loopback addresses only; IPv4 loopback and all other addresses are kept.
+            return networkInterface.GetIPProperties().UnicastAddresses.Select(address => address.Address).Where(address => !IPAddress.IsLoopback(address) || address.AddressFamily != AddressFamily.InterNetworkV6);
+        }
+
+        /// <summary>
+        /// IPv4 addresses use the multicast group 239.255.255.250. Any other family uses the
+        /// site-local IPv6 group FF05::C.
+        /// </summary>
+        public static IPAddress GetMulticastAddressFromLocalIpAddress(IPAddress localIpAddress)
+        {
+            if (localIpAddress.AddressFamily != AddressFamily.InterNetwork)
+            {
+                return IPAddress.Parse("[FF05::C]");
+            }
+
+            return IPAddress.Parse("239.255.255.250");
+        }
+
+        public static IEnumerable<NetworkInterface> GetNetworkInterfaces()
+        {
+            return RetrieveInterfaces().Where(ShouldUse);
+        }
+
+        private static IEnumerable<NetworkInterface> RetrieveInterfaces()
+        {
+            return NetworkInterface.GetAllNetworkInterfaces();
+        }
+
+        /// <summary>
+        /// An interface is used only if it is up, supports multicast, has multicast addresses, and
+        /// has IPv4 or IPv6 properties.
+        /// </summary>
+        private static bool ShouldUse(NetworkInterface networkInterface)
+        {
+            return networkInterface.SupportsMulticast && networkInterface.GetIPProperties().MulticastAddresses.Any() && networkInterface.OperationalStatus == OperationalStatus.Up && (networkInterface.GetIPProperties().GetIPv4Properties() != null || networkInterface.GetIPProperties().GetIPv6Properties() != null);
+        }
+    }
+}

@@ -1,0 +1,68 @@
+using System;
+
+namespace Studio.Data.Driver;
+
+
+#nullable disable
+/// <summary>
+/// Holds an error list filled from one of the sources in ErrorListSource; subclasses set it up and
+/// fill it.
+/// </summary>
+public abstract class AErrorListWrapper : IErrorListWrapper, IDisposable
+{
+  protected AErrorList m_ErrorsList;
+  protected AErrorListWrapper.ErrorListSource mErrorListSource;
+
+  public abstract void InitErrorList();
+
+  public abstract void FillErrorList();
+
+  /// <summary>
+  /// Recreates an empty list on demand, so reading Errors after Dispose gives an empty list rather
+  /// than null.
+  /// </summary>
+  public virtual AErrorList Errors
+  {
+    get
+    {
+      if (this.m_ErrorsList == null)
+        this.m_ErrorsList = new AErrorList();
+      return this.m_ErrorsList;
+    }
+  }
+
+  protected AErrorListWrapper(AErrorListWrapper.ErrorListSource eSource)
+  {
+    this.mErrorListSource = eSource;
+    this.m_ErrorsList = new AErrorList();
+  }
+
+  private void ReleaseErrorList()
+  {
+    if (this.m_ErrorsList == null)
+      return;
+    (this.m_ErrorsList as IDisposable)?.Dispose();
+    this.m_ErrorsList = (AErrorList) null;
+  }
+
+  protected virtual void Dispose(bool disposing)
+  {
+    if (disposing)
+      this.ReleaseErrorList();
+  }
+
+  public void Dispose()
+  {
+    this.Dispose(true);
+    GC.SuppressFinalize((object) this);
+  }
+
+  public enum ErrorListSource
+  {
+    ErrorListFromBridge,
+    ErrorListFromBridgeFileLog,
+    ErrorListFromFile,
+    ErrorListFromDnp3,
+    ErrorListFromStudio,
+  }
+}

@@ -1,0 +1,70 @@
+namespace Studio.Data.Driver
+{
+    using System.Diagnostics.CodeAnalysis;
+
+    /// <summary>
+    /// Interface that describes Result of 61850 device operation.
+    /// </summary>
+    public enum IEC61850OperationResult : int
+    {
+        /// <summary>
+        /// Operation successfully passed with no errors.
+        /// </summary>
+        Success = 0,
+
+        /// <summary>
+        /// Unspecified error has happened during this operation.
+        /// </summary>
+        OtherError = 1,
+
+        /// <summary>
+        /// Communications initialising failed.
+        /// </summary>
+        CommsInitialisationFailed = 2,
+
+        /// <summary>
+        /// Cannot create a binary file.
+        /// </summary>
+        CannotCreateBinaryFile = 3,
+
+        /// <summary>
+        /// Cannot create a CID file.
+        /// </summary>
+        CannotCreateCidFile = 4,
+
+        /// <summary>
+        /// Device is not ready.
+        /// </summary>
+        DeviceIsNotReady = 5,
+
+        /// <summary>
+        /// No response from device.
+        /// </summary>
+        NoResponseFromDevice = 6,
+
+        /// <summary>
+        /// Unable to switch banks.
+        /// </summary>
+        UnableToSwitchBanks = 7,
+
+        /// <summary>
+        /// Upload failure.
+        /// </summary>
+        UploadFailure = 8,
+
+        /// <summary>
+        /// Device is not compatible.
+        /// </summary>
+        DeviceNotCompatible = 9,
+
+        /// <summary>
+        /// Input parameter is invalid.
+        /// </summary>
+        InvalidParameter = 10,
+
+        /// <summary>
+        /// Connection error.
+        /// </summary>
+        ConnectionError = 11,
+    }
+}

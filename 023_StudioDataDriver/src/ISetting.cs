@@ -1,0 +1,212 @@
+using System;
+using System.Collections.ObjectModel;
+using System.Runtime.InteropServices;
+
+namespace Studio.Data.Driver
+{
+	/// <summary>
+	/// A single configurable setting whose value, limits, default and initial value are all held as
+	/// strings, typed by the Type enum.
+	/// </summary>
+	public interface ISetting : ISettingElement
+	{
+		#region Methods
+
+		void ResetInitialValue();
+
+		#endregion
+
+		#region Properties
+
+		string DefaultValue
+		{
+			get;
+			set;
+		}
+
+		bool Enabled
+		{
+			// U1 marshals the bool as a single byte, matching a one-byte boolean across the
+			// interop boundary rather than the four-byte default.
+			[return:
+				MarshalAs(UnmanagedType.U1)]
+			get;
+		}
+
+		bool EnabledFPC
+		{
+			[return:
+				MarshalAs(UnmanagedType.U1)]
+			get;
+		}
+
+		string GUID
+		{
+			get;
+		}
+
+		string InitialValue
+		{
+			get;
+		}
+
+		ReadOnlyCollection<string> IndexStrings
+		{
+			get;
+		}
+
+		bool IsUnitSymbol
+		{
+			[return:
+				MarshalAs(UnmanagedType.U1)]
+			get;
+		}
+
+		string MaxValue
+		{
+			get;
+		}
+
+		string MinValue
+		{
+			get;
+		}
+
+		bool Modified
+		{
+			[return:
+				MarshalAs(UnmanagedType.U1)]
+			get;
+		}
+
+		string StepSize
+		{
+			get;
+		}
+
+		string Unit
+		{
+			get;
+		}
+
+		bool CapeExportable
+		{
+			[return:
+				MarshalAs(UnmanagedType.U1)]
+			get;
+		}
+
+		string CapeType
+		{
+			get;
+		}
+
+		/// <summary>
+		/// Value stays a string for every data type, so callers parse it according to Type.
+		/// </summary>
+		string Value
+		{
+			get;
+			set;
+		}
+
+		string ValuePresentation
+		{
+			get;
+		}
+
+		ReadOnlyCollection<ISetting> DependentSettings
+		{
+			get;
+		}
+
+		ISetting.tagDataType Type
+		{
+			get;
+		}
+
+		int Row
+		{
+			get;
+		}
+
+		int Column
+		{
+			get;
+		}
+
+		#endregion
+
+		#region Nested types
+
+		/// <summary>
+		/// Members after eInvalidType take implicit sequential values, so inserting or reordering
+		/// entries shifts every later number.
+		/// </summary>
+		public enum tagDataType
+		{
+			/// <summary>
+			/// Zero is the default of an uninitialised field, so an unset Type reads as invalid.
+			/// </summary>
+			eInvalidType = 0,
+			eCommand,
+			eAsciiText,
+			eAsciiPassword,
+			eBinaryFlags,
+			eUnsignedInt,
+			eSignedInt,
+			eNumeric,
+			eExtNumeric,
+			eIeeeFloat,
+			eMillisecTc,
+			eIec870Td,
+			eMenuLoc,
+			eReplayCode,
+			eStringIndex,
+			eNumericIndex,
+			eBlockXfer,
+			eForeignData,
+			eModemString,
+			eComplexMagnitude,
+			eComplexAngle,
+			eMeasurementValue,
+			eModbusText,
+			eModbusReal,
+			eModbusSignedInt,
+			eModbusUnsignedInt,
+			eModbusBits,
+			eModbusCorrespondance,
+			eModbusDecBinary,
+			eModbusMeasure,
+			eIec103MPDate,
+			eIec103MPTime,
+			eIec103MPIpAddr,
+			eIec103DPAnalog,
+			eIec103DPSelectionTab,
+			eIec103DPConfigTab,
+			eIec103DPLogic,
+			eIec103DPLogicOred,
+			eIec103DPLogicDNP,
+			eIec103DPReset,
+			eIec103DPBitStream,
+			eIec103DPText,
+			eCourierDNP3Invalid,
+			eCourierDNP3Node,
+			eCourierDNP3BinaryInput,
+			eCourierDNP3BinaryOutput,
+			eCourierDNP3Counter,
+			eCourierDNP3AnalogInput,
+			eCourierDNP3IntegerScaling,
+			eCourierDNP3DefaultVariations,
+			eCourierDNP3NodeBinaryInputs,
+			eCourierDNP3NodeBinaryOutputs,
+			eCourierDNP3NodeCounters,
+			eCourierDNP3NodeAnalogInputs,
+			eCourierDNP3EthIpAddress,
+			eCourierDNP3EthUnsignedInt,
+			eCourierDNP3EthStringIndex
+		}
+
+		#endregion
+	}
+}

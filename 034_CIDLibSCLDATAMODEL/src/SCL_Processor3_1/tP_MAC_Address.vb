@@ -1,0 +1,29 @@
+Imports System.Xml.Serialization
+
+Namespace SCL_Processor3_1
+    
+    ''' <summary>
+    ''' TypeName gives the schema spelling tP_MAC-Address, because hyphens cannot appear in a class
+    ''' name. Direct subtype of tP.
+    ''' </summary>
+    <System.Xml.Serialization.XmlTypeAttribute(TypeName:="tP_MAC-Address",  _
+        Namespace:="http://www.iec.ch/61850/2003/SCL")>  _
+    Public Class tP_MAC_Address
+        Inherits tP
+        
+        <XmlAttributeAttribute("type", Namespace:="http://www.iec.ch/61850/2003/SCL")>  _
+        Public Property Type() As String
+            Get
+                Return Me.p_attribute_type
+            End Get
+            Set
+                Me.p_attribute_type = value
+            End Set
+        End Property
+        
+        Private p_attribute_type As String
+        
+    End Class
+    
+    
+End Namespace

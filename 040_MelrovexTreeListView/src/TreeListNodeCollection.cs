@@ -1,0 +1,68 @@
+using System;
+using System.Collections.ObjectModel;
+
+namespace Melrovex.TreeListView {
+    [Serializable]
+    public class TreeListNodeCollection : Collection<TreeListNode> {
+        private TreeListView mTreeListView;
+        private TreeListNode mParent;
+
+        public TreeListNode Parent {
+            get { return mParent; }
+            internal set { mParent = value; }
+        }
+
+        public TreeListView TreeListView {
+            get { return mTreeListView; }
+            internal set {
+                mTreeListView = value;
+                for (var i = 0; i < Count; i++) {
+                    this[i].TreeListView = value;
+                }
+            }
+        }
+
+        public TreeListNodeCollection(TreeListView tlv, TreeListNode parent) {
+            mParent = parent;
+            mTreeListView = tlv;
+        }
+
+        protected override void InsertItem(int index, TreeListNode item) {
+            // Each added node takes this collection's view and parent. Setting Parent also gives
+            // the node its indent and may show it.
+            InitializeItem(item);
+            base.InsertItem(index, item);
+        }
+
+        protected override void RemoveItem(int index) {
+            // A removed node is detached first, so it no longer points to this tree.
+            ReleaseItem(this[index]);
+            base.RemoveItem(index);
+        }
+
+        protected override void SetItem(int index, TreeListNode item) {
+            ReleaseItem(this[index]);
+            InitializeItem(item);
+            base.SetItem(index, item);
+        }
+
+        internal void InitializeItem(TreeListNode item) {
+            item.TreeListView = TreeListView;
+            item.Parent = Parent;
+        }
+
+        internal static void ReleaseItem(TreeListNode item) {
+            item.TreeListView = null;
+            item.Parent = null;
+        }
+
+        protected override void ClearItems() {
+            if (TreeListView != null) {
+                // Clearing any collection empties the whole list control, not only this
+                // collection's rows.
+                TreeListView.Items.Clear();
+            }
+            base.ClearItems();
+        }
+    }
+}

@@ -1,0 +1,11 @@
+namespace Lorvenia.Data.Enums
+{
+	/// <summary>
+	/// Input is the default value.
+	/// </summary>
+	public enum DeviceType
+	{
+		Input,
+		P5
+	}
+}

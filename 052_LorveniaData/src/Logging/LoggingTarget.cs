@@ -1,0 +1,12 @@
+namespace Lorvenia.Data.Logging
+{
+	/// <summary>
+	/// Both is the default value.
+	/// </summary>
+	public enum LoggingTarget
+	{
+		Both,
+		OnlyUI,
+		OnlyDefaultTarget
+	}
+}

@@ -1,0 +1,74 @@
+using System.Runtime.CompilerServices;
+using System.Runtime.ExceptionServices;
+using System.Runtime.InteropServices;
+
+using Studio.Data.Library.Device.Connection;
+
+namespace Studio.Data.Driver.Command.Courier
+{
+    /// <summary>
+    /// This SCL command carries a cell address and a value, both 0 until the caller sets them.
+    /// </summary>
+    public class ACourierDeviceCommandScl : ADeviceCommandScl
+    {
+        private int mCellAddress;
+
+        private int mCellValue;
+
+        public ACourierDeviceCommandScl(ACourierCommandControl pParent, string strName, IConnectionProxy pConnection)
+        : base(pParent, strName, pConnection)
+        {
+            // Zero means no cell and no value have been assigned yet.
+            mCellAddress = 0;
+            mCellValue = 0;
+        }
+        
+		[HandleProcessCorruptedStateExceptions]
+        protected override void Dispose([MarshalAs(UnmanagedType.U1)] bool bDispose)
+        {
+            if (bDispose)
+            {
+                try
+                {
+                    Managed();
+                }
+                finally
+                {
+                    base.Dispose(true);
+                }
+            }
+            else
+            {
+                base.Dispose(false);
+            }
+        }
+        
+		private void Managed()
+        {
+        }
+        
+		public int CellAddress
+        {
+            get
+            {
+                return mCellAddress;
+            }
+            set
+            {
+                mCellAddress = value;
+            }
+        }
+        
+		public int CellValue
+        {
+            get
+            {
+                return mCellValue;
+            }
+            set
+            {
+                mCellValue = value;
+            }
+        }
+    }
+}

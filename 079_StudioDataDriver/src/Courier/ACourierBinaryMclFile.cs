@@ -1,0 +1,118 @@
+using System.Runtime.ExceptionServices;
+using Studio.Data.Driver.File;
+using Studio.Data.Driver.Settings;
+using Studio.Data.Model;
+using Studio.Data.Driver.Logging;
+using Studio.Data.Library;
+using System.Threading;
+
+namespace Studio.Data.Driver.Courier
+{
+    /// <summary>
+    /// Courier MCL file that also maps switch-active-bank result codes onto IEC 61850 operation
+    /// results.
+    /// </summary>
+    public class ACourierBinaryMclFile : ACourierBinaryFile, IIEC61850OperationResultTranslator
+    {
+        /// <summary>
+        /// Active settings subdomain for Mcl
+        /// </summary>
+        public static int MclActiveBankSubdomain = 0;
+
+        /// <summary>
+        /// Inactive settings subdomain for Mcl
+        /// </summary>
+        public static int MclInactiveBankSubdomain = 1;
+
+        /// <summary>
+        /// active logic bank cell value
+        /// </summary>
+        public static int MclSwitchActiveBankCell = 6405;
+
+        /// <summary>
+        /// active logic bank cell index
+        /// </summary>
+        public static int MclSwitchActiveBankIndex = 1;
+
+        Thread mProgressThread;
+
+        //---------------Construction-------------------
+
+        /// <summary>
+        /// Default constructor
+        /// </summary>
+        public ACourierBinaryMclFile ()
+		{
+            mProgressThread = null;
+		}
+
+        /// <summary>
+        /// User denial, general failure, write-confirm errors and unknown codes all fall through to
+        /// IEC61850_FAILURE. Only Done and CommandOK count as success, and they map to two
+        /// different success values.
+        /// </summary>
+        public virtual IEC61850OperationResult TranslateResultCode(int code)
+        {
+            switch ((eCourierSwitchActiveBankErr)code)
+            {
+                case eCourierSwitchActiveBankErr.eCourierSwitchABErrDone:
+                    return IEC61850OperationResult.IEC61850_OP_RESULT_OK;
+
+                case eCourierSwitchActiveBankErr.eCourierSwitchABErrUserDenied:
+                    break;
+
+                case eCourierSwitchActiveBankErr.eCourierSwitchABErrDialogBoxesOff:
+                    return IEC61850OperationResult.IEC61850_NOT_AUTHORIZED;
+
+                case eCourierSwitchActiveBankErr.eCourierSwitchABGeneralFailure:
+                    break;
+
+                case eCourierSwitchActiveBankErr.eCourierSwitchABErrChangeValue:
+                    return IEC61850OperationResult.IEC61850_DEVICE_FAILURE;
+
+                case eCourierSwitchActiveBankErr.eCourierSwitchABErrWriteConfirm:
+                    break;
+
+                case eCourierSwitchActiveBankErr.eCourierSwitchABErrCommandOK:
+                    return IEC61850OperationResult.IEC61850_OP_RESULT_SUCCESS;
+            }
+
+            return IEC61850OperationResult.IEC61850_FAILURE;
+        }
+
+        #region File operations
+
+        /// <summary>
+        /// Nothing of its own to free; it only forwards to the base under corrupted-state handling.
+        /// </summary>
+        [HandleProcessCorruptedStateExceptions]
+        protected override void Dispose(bool disposing)
+        {
+			if (disposing)
+			{
+				//Managed resources will be released automacticaly :-)
+				try
+				{
+					;
+				}
+				finally
+				{
+					base.Dispose(disposing);
+				} 
+			}
+			else
+			{
+				//Unmanaged resources only :-)
+				try
+				{
+					;
+				}
+				finally
+				{
+					base.Dispose(disposing); 
+				} 
+			}
+        }
+        #endregion
+    }
+}

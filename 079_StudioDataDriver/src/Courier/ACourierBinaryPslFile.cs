@@ -1,0 +1,81 @@
+using System.Runtime.ExceptionServices;
+using Studio.Data.Driver.File;
+using Studio.Data.Driver.Settings;
+using Studio.Data.Model;
+using Studio.Data.Driver.Logging;
+
+namespace Studio.Data.Driver.Courier
+{
+    /// <summary>
+    /// Courier PSL logic file. The version thresholds below are static and shared by every
+    /// instance.
+    /// </summary>
+    public class ACourierBinaryPslFile : ACourierBinaryFile
+    {
+        public static IPSLEdFileOpsEx2 mPSLEdFileOpsEx2 = null;
+        /// <summary>
+        /// Version at or above which a reference is expected in the file.
+        /// </summary>
+        public static int MinVersionForReference = 512;
+        /// <summary>
+        /// Version at or above which the logic-only CRC variant applies.
+        /// </summary>
+        public static int MinVersionForEnhLogicOnlyCRC = 768;
+     
+        private int mCrcType;
+
+        System.Threading.Thread mProgressThread;
+
+        //---------------Construction-------------------
+
+        /// <summary>
+        /// Default constructor
+        /// </summary>
+        public ACourierBinaryPslFile()
+        {
+            mProgressThread = null;
+        }
+        
+        #region File operations
+
+        [HandleProcessCorruptedStateExceptions]
+        protected override void Dispose(bool disposing)
+        {
+			if (disposing)
+			{
+				//Managed resources will be released automacticaly :-)
+				try
+				{
+					;
+				}
+				finally
+				{
+					base.Dispose(disposing);
+				} 
+			}
+			else
+			{
+				//Unmanaged resources only :-)
+				try
+				{
+					;
+				}
+				finally
+				{
+					base.Dispose(disposing); 
+				} 
+			}
+        }
+        #endregion
+
+        #region Properties
+
+        public int CrcType
+        {
+            get { return mCrcType; }
+            set { mCrcType = value; }
+        }
+
+        #endregion
+    }
+}

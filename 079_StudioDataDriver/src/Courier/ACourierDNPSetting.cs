@@ -1,0 +1,398 @@
+using System;
+using System.Collections.Generic;
+using System.Runtime.InteropServices;
+using System.Runtime.ExceptionServices;
+using Studio.Data.Driver.File;
+using System.Diagnostics;
+using System.Collections.ObjectModel;
+using Melrovex.Globalization;
+
+namespace Studio.Data.Driver.Courier
+{
+	/// <summary>
+	/// Setting backed by the native DNP library, addressed by a file id and an item id; most
+	/// ISetting members return fixed values.
+	/// </summary>
+	public class ACourierDNPSetting : ASettingElement, ISetting
+	{   
+		int mlFileId;
+		int mlItemId;
+		Dnp3Version mFileVersion;
+		string m_InitialValue;
+
+		#region public implementation
+
+		public ACourierDNPSetting(String sName, int lFileId, int lItemId, Dnp3Version fileVersion)
+		{
+			mlFileId = lFileId;
+			mlItemId = lItemId;
+			mFileVersion = fileVersion;
+			// If setting Name throws, the base is disposed before the exception leaves the
+			// constructor, so a half-built object holds nothing.
+			bool InitSucceeded = false;
+			try {
+				Name = sName;
+				InitSucceeded = true;
+			} finally {
+				if(!InitSucceeded) base.Dispose(true);
+			}
+		}
+
+		/// <summary>
+		/// Ids of -1 and an unknown version mark a setting that is tied to no native item.
+		/// </summary>
+		public ACourierDNPSetting()
+		{
+			mlFileId = -1;
+			mlItemId = -1;
+			mFileVersion = Dnp3Version.Dnp3Unknown;
+		}
+
+		public override string Name
+		{
+			// Name setter ignores its value, so the constructor's assignment keeps nothing.
+			set { /* no implementation */ }
+		}
+
+		public virtual string Value
+		{
+			get { return this.GetValueString(false); }		
+		}
+
+		public virtual string InitialValue
+		{
+			get { return m_InitialValue; }		
+		}
+
+		public virtual void ResetInitialValue()
+		{
+			// Snapshot of the current value; compare InitialValue with Value later to detect an
+			// edit.
+			m_InitialValue = this.Value;
+		}
+
+		public virtual string ValuePresentation
+		{
+			get { return this.GetValueString(true); }		
+		}
+
+		public virtual string MaxValue
+		{
+			set { /* no implementation */ }
+		}
+
+		public virtual string MinValue
+		{
+			set { /* no implementation */ }
+		}
+
+		public virtual string StepSize
+		{
+			set { /* no implementation */ }
+		}
+
+        public override bool Visible
+        {
+			[return: MarshalAs(UnmanagedType.U1)]
+			get
+			{
+				// Visibility depends on the file's protocol version: V1 hides the newer prompt
+				// types and V3 hides the slave address, stack id and last-level prompts. Every
+				// other version shows all settings.
+				switch(mFileVersion) 
+				{   
+					case Dnp3Version.Dnp3V1:
+						switch(Type)
+						{	
+							case ISetting.tagDataType.PROMPT_IEC870TIME:
+							case ISetting.tagDataType.PROMPT_ENUMERATED:
+							case ISetting.tagDataType.PROMPT_BINARYFLAGS:
+							case ISetting.tagDataType.PROMPT_IEC870CLASS:
+							case ISetting.tagDataType.PROMPT_DNPXFORM:
+							case ISetting.tagDataType.PROMPT_DNPFROZENTYPE:
+								return false;
+
+							default:
+								return true;
+						}
+					case Dnp3Version.Dnp3V3:
+						switch(Type)
+						{	
+							case ISetting.tagDataType.PROMPT_DNPSLAVEADDR:
+							case ISetting.tagDataType.PROMPT_DNPSTACKID:
+							case ISetting.tagDataType.PROMPT_DNPLASTRBELEVEL: 
+								return false;
+
+							default:
+								return true;
+						}    
+					case Dnp3Version.Dnp3SubstationTime:
+					case Dnp3Version.Dnp3Version31x :
+						{
+							return true;
+						}
+
+					case Dnp3Version.Dnp3IEC104:
+						{
+							return true;
+						}
+
+					default: return true;
+				}
+			}
+        }
+
+        public override bool Enabled
+        {
+            [return: MarshalAs(UnmanagedType.U1)]
+            get
+            {
+                return true;
+            }
+        }
+
+        public virtual bool EnabledFPC //ISetting Members
+        {
+            [return: MarshalAs(UnmanagedType.U1)]
+            get
+            {
+                return true;
+            }
+        }
+
+        public virtual bool Modified//ISetting members
+        {
+            [return: MarshalAs(UnmanagedType.U1)]
+            get
+            {
+                return true;
+            }
+        }
+
+        public override bool IsGroup//ISetting members
+        {
+			[return: MarshalAs(UnmanagedType.U1)]
+			get { return false; }
+        }
+
+        public virtual int Row //ISetting members
+        {
+            get { return -1; }
+        }
+
+        public virtual int Column //ISetting members
+        {
+            get { return -1; }
+        }
+
+        public virtual bool CapeExportable//ISetting Members
+        {
+			[return: MarshalAs(UnmanagedType.U1)]
+            get {  return false; }
+        }
+
+        public virtual string CapeType//ISetting Members
+        {
+            get { return String.Empty; }
+        }
+
+		public Dnp3Version Version
+		{
+			get { return mFileVersion; }
+		}
+
+		#endregion
+
+		#region public point interface
+
+		/// <summary>
+		/// Every Restore method first clears all children of this item in the native file, then
+		/// appends each point at the end (-1), so the list order becomes the native order.
+		/// </summary>
+		public void RestoreBinaryInputPointsList( List<Dnp3PointBinaryInput> list )
+		{   
+			RemoveAllPoints();
+
+			int count = list.Count;
+			for(int i = 0; i < count; i++)
+			{
+				Dnp3PointConfigured p = (Dnp3PointConfigured)list[i];
+				this.InsertPoint( p, -1 );
+			}
+		}
+
+		public void RestoreBinaryOutputPointsList( List<Dnp3PointBinaryOutput> list )
+		{   
+			RemoveAllPoints();
+
+			int count = list.Count;
+			for(int i = 0; i < count; i++)
+			{
+				Dnp3PointConfigured p = (Dnp3PointConfigured)list[i];
+				this.InsertPoint( p, -1 );
+			}
+		}
+
+		public void RestoreCounterPointsList( List<Dnp3PointCounter> list )
+		{   
+			RemoveAllPoints();
+
+			int count = list.Count;
+			for(int i = 0; i < count; i++)
+			{
+				Dnp3PointConfigured p = (Dnp3PointConfigured)list[i];
+				this.InsertPoint( p, -1 );
+			}
+		}
+
+		public void RestoreAnalogInputPointsList( List<Dnp3PointAnalogInput> list )
+		{   
+			RemoveAllPoints();
+
+			int count = list.Count;
+			for(int i = 0; i < count; i++)
+			{
+				Dnp3PointConfigured p = (Dnp3PointConfigured)list[i];
+				this.InsertPoint( p, -1 );
+			}
+		}
+
+		public void UpdatePoint( Dnp3PointConfigured point )
+		{   
+			// Writes the point to the native side and then reads it back, so the object reflects
+			// what the library actually stored.
+			SetPoint(point);
+			GetPoint(point);
+		}
+
+		public void MovePointUp( Dnp3PointConfigured point )
+		{   
+			// Points are addressed by their Cpi within this file; a failed native call is only
+			// checked by Debug.Assert, so release builds ignore it.
+			Boolean result = ACourierDNPDll.CourierDnpMoveItemUp(point.Cpi, mlFileId) != 0;
+			Debug.Assert(result);
+		}
+
+		public void MovePointDown( Dnp3PointConfigured point )
+		{   
+			Boolean result = ACourierDNPDll.CourierDnpMoveItemDown(point.Cpi, mlFileId) != 0;
+			Debug.Assert(result);
+		}
+
+		public void RemovePoint( Dnp3PointConfigured point )
+		{   
+			Boolean result = ACourierDNPDll.CourierDnpRemoveItem(point.Cpi, mlFileId) != 0;
+			Debug.Assert(result);
+		}
+
+		public void RemoveAllPoints()
+		{
+			// Removes children of this item only, not the whole file.
+			Boolean result = ACourierDNPDll.CourierDnpRemoveAllChildren(mlItemId, mlFileId) != 0;
+			Debug.Assert(result);
+		}
+
+		#endregion
+
+		#region ISetting Members
+
+		public virtual ReadOnlyCollection<ISetting> DependentSettings //ISetting members
+		{
+			// no implementation
+			get { return new ReadOnlyCollection<ISetting>(new List<ISetting>()); }
+		}
+
+		public virtual string DefaultValue //ISetting members
+		{
+			get { return string.Empty; }
+			set {  /* no implementation */ }
+		}
+
+		#endregion
+
+		#region private implementation
+
+		/// <summary>
+		/// Parses with "." as decimal separator whatever the current culture; bad or out-of-range
+		/// text yields 0 rather than an exception. Example: "1.5" gives 1.5, "1,5" gives 0.
+		/// </summary>
+		private float GetFloatFromString(string sValue)
+		{
+			System.Globalization.NumberFormatInfo numberFormatInfo;
+			float fValue;
+
+			numberFormatInfo = new System.Globalization.NumberFormatInfo();
+			numberFormatInfo.NumberDecimalSeparator = ".";
+
+			fValue = 0.0f;
+			try
+			{
+				fValue = System.Convert.ToSingle(sValue, numberFormatInfo);
+			}
+			catch(System.FormatException) 
+			{
+				Debug.WriteLine(" * GetSingleFromString() ERROR : Format Exception");
+			}
+			catch(System.OverflowException)       
+			{
+				Debug.WriteLine(" * GetSingleFromString() ERROR : Overflow Exception");
+			}
+
+			return fValue;
+		}
+
+		private double GetDoubleFromString(string sValue)
+		{
+			System.Globalization.NumberFormatInfo numberFormatInfo;
+			double dblValue;
+
+			numberFormatInfo = new System.Globalization.NumberFormatInfo();
+			numberFormatInfo.NumberDecimalSeparator = ".";
+
+			dblValue = 0.0f;
+			try
+			{
+				dblValue = System.Convert.ToDouble(sValue, numberFormatInfo);
+			}
+			catch(System.FormatException) 
+			{
+				Debug.WriteLine(" * GetDoubleFromString() ERROR : Format Exception");
+			}
+			catch(System.OverflowException)       
+			{
+				Debug.WriteLine(" * GetDoubleFromString() ERROR : Overflow Exception");
+			}
+
+			return dblValue;
+		}
+
+		#endregion
+
+		#region IDisposable Members
+
+		/// <summary>
+		/// Empty try blocks with base.Dispose in finally ensure the base is disposed even if
+		/// cleanup added later throws.
+		/// </summary>
+		[HandleProcessCorruptedStateExceptions]
+		protected override void Dispose([MarshalAs(UnmanagedType.U1)] bool bDisposing)
+		{
+			if (bDisposing)
+			{
+				try {
+				} finally {
+					base.Dispose(true);
+				}
+			}
+			else
+			{
+				try {
+				} finally {
+					base.Dispose(false);
+				}
+			}
+		}
+
+		#endregion
+	}
+}

@@ -1,0 +1,50 @@
+using System;
+using System.Text;
+
+using Studio.Data.Library;
+using Studio.Data.Model.Configuration;
+using Studio.Data.Model.ConfigFileMetaData;
+
+namespace Studio.Data.Driver.Courier
+{
+    /// <summary>
+    /// PSL file folder proxy for Courier protocol.
+    /// </summary>
+    public class CourierPSLFolderProxy : AbstractFileFolderProxy
+    {
+        /// <summary>
+        /// Folder proxy for PSL files; its name comes from the language resources and it supports
+        /// no operation.
+        /// </summary>
+        public CourierPSLFolderProxy(DataFileFolder element)
+            : base(element)
+        {
+        }
+
+        #region IElementProxy Members
+
+        /// <summary>
+        /// Gets the name
+        /// </summary>
+        public override System.String Name
+        {
+            get
+            {
+                return Melrovex.Globalization.LanguageResources.GetString("PSL");
+            }
+        }
+
+        #endregion
+
+        /// <summary>
+        /// Determine if certain operations are to be supported.
+        /// </summary>
+        /// <param name="operation"></param>
+        /// <returns></returns>
+        public override bool IsOperationSupported(int operation)
+        {
+            // Always false, so no folder operation is offered for this folder.
+            return false;
+        }
+    }
+}

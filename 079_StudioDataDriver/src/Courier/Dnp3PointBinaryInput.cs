@@ -1,0 +1,19 @@
+using Melrovex.Globalization;
+
+namespace Studio.Data.Driver.Courier
+{
+	/// <summary>
+	/// Binary input point; Source has no setter here, so it is only read.
+	/// </summary>
+	public class Dnp3PointBinaryInput: Dnp3PointConfiguredWithClass
+	{
+		private static int defClassId = 2;
+
+		private string mSource;
+
+		public string Source
+		{ 
+			get { return mSource; }
+		}
+	}
+}

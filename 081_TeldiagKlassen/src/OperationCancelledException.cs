@@ -1,0 +1,11 @@
+using System;
+
+/// <summary>
+/// Has no message; signals that an operation was stopped.
+/// </summary>
+public class OperationCancelledException : Exception
+{
+	public OperationCancelledException()
+	{
+	}
+}

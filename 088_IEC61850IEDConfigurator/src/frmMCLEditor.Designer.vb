@@ -1,0 +1,49 @@
+Partial Class frmMCLEditor
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents imgTabs As System.Windows.Forms.ImageList
+    Friend WithEvents mnuMain As System.Windows.Forms.MenuStrip
+    Friend WithEvents mnuMain_Edit As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuMain_Edit_Copy As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuMain_Edit_Paste As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuMain_Configuration As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuMain_Device_Download As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuMain_File As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents FileMain_Save_Seperator As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuMain_File_Save As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tbrToolBar As System.Windows.Forms.ToolStrip
+    Friend WithEvents tbrToolBar_Save As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tbrToolBar_Cut As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tbrToolBar_Copy As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tbrToolBar_Paste As System.Windows.Forms.ToolStripButton
+    Friend WithEvents mnuMain_File_SaveAs As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tbrToolBar_Download As System.Windows.Forms.ToolStripButton
+    Friend WithEvents mnuMain_View As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuMain_Device_Validate As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tbrToolBar_Validate As System.Windows.Forms.ToolStripButton
+    Friend WithEvents lblEthernetDBLockTimeoutUnits As System.Windows.Forms.Label
+    Friend WithEvents radEthernetCopper As RadioButton
+    Friend WithEvents radEthernetFibre As RadioButton
+    Friend WithEvents lblEthernetDBLockTimeout As Label
+    Friend WithEvents chkVLANEnabled As CheckBox
+    Friend WithEvents tltpVLANs As ToolTip
+    Friend WithEvents chkPortAssignmentEnabled As CheckBox
+    Friend WithEvents lblEthernetDefaultMedia As Label
+    Friend WithEvents pnlEthernetVLANAndPortAssgignmentsCheckboxes As FlowLayoutPanel
+    Friend WithEvents pnlEthernetFieldsLabels As TableLayoutPanel
+    Friend WithEvents lblEthernetGatewayAddress As Label
+    Friend WithEvents lblEthernetSubNetMask As Label
+    Friend WithEvents lblVLANId As Label
+    Friend WithEvents lblEthernetIPAddress As Label
+    Friend WithEvents lblSubstationVersion As Label
+    Friend WithEvents txtSubstationVersion As TextBox
+    Friend WithEvents txtSubstationID As TextBox
+    Friend WithEvents lblSubstationID As Label
+    Friend WithEvents lblIEDSupportedModelNumbers As Label
+    Friend WithEvents lblIEDDescription As Label
+    Friend WithEvents txtIEDDescription As TextBox
+    Friend WithEvents lblIEDType As Label
+    Friend WithEvents txtIEDType As TextBox
+    Friend WithEvents lblIEDConfigRev As Label
+    Friend WithEvents txtIEDConfigRev As TextBox
+End Class

@@ -1,0 +1,17 @@
+''' <summary>Defines configurable measurement configurations which are exposed in the ICD file.</summary>
+
+<Serializable>
+Public Class cMeasDA_configurations
+    Inherits cDeepCopy
+    Implements ICloneable
+
+    ''' <summary>Definitions of configurable measurements.</summary>
+    Public Definitions() As cMeas_object = {}
+
+    ''' <summary>Allows instances of this class to be serialised.</summary>
+    Public Function Clone() As Object Implements ICloneable.Clone
+        ' Cloning is delegated to cDeepCopy; Definitions is an empty array, not Nothing, on a new
+        ' instance.
+        Return CreateDeepClone()
+    End Function
+End Class

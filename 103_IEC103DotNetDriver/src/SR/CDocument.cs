@@ -1,0 +1,6 @@
+namespace IEC103DotNetDriver.SR
+{
+    public class CDocument
+    {
+    }
+}

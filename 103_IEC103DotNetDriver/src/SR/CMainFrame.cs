@@ -1,0 +1,6 @@
+namespace IEC103DotNetDriver.SR
+{
+    internal class CMainFrame
+    {
+    }
+}

@@ -1,0 +1,44 @@
+using System.Windows.Forms;
+using Studio.Data.Driver.Abstract;
+using Studio.Data.Facade.Verification;
+using Studio.Data.Library;
+using Studio.Data.Model;
+using Studio.Data.Security;
+using Studio.Infrastructure;
+
+namespace Studio.Data.Facade.Workers
+{
+    /// <summary>
+    /// Zero is None, so an unset mode field defaults to no work mode rather than to a real
+    /// operation.
+    /// </summary>
+    public enum DRWorkModeEnum
+    {
+        /// <summary>Nu a fost specificat modul deținere, NONE</summary>
+        None = 0,
+
+        /// <summary>Mod în gol, lista fișierelor</summary>
+        LoadList = 1,
+
+        /// <summary>Salvează modificările în arhiva curenta</summary>
+        Save = 2,
+
+        /// <summary>Mod extragere selectată</summary>
+        Extract = 3,
+
+        /// <summary>Extrage toate fișierele din arhiva curenta</summary>
+        ExtractAll = 4
+    }
+
+    /// <summary>
+    /// The setters supply the context (protocol, folder type, device type and model) used when
+    /// looking up language text.
+    /// </summary>
+    public interface ILanguageProvider : IStringProvider
+    {
+        int Protocol { set; }
+        int FolderType { set; }
+        string deviceType { set; }
+        string deviceModel { set; }
+    }
+}

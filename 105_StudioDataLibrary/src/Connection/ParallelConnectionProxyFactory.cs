@@ -1,0 +1,21 @@
+using Studio.Data.Model.Configuration.Connection;
+
+namespace Studio.Data.Library.Connection
+{
+    /// <summary>
+    /// Registered for DataParallelConnection. Create always returns null, so no proxy is built.
+    /// </summary>
+    public class ParallelConnectionProxyFactory : AbstractConnectionProxyFactory
+    {
+        public override Library.IElementProxy Create(Model.IElement element)
+        {
+            return null;
+        }
+
+        public override string SupportedType
+        {
+            get { return typeof(DataParallelConnection).ToString(); }
+        }
+
+    }
+}

@@ -1,0 +1,20 @@
+using Studio.Data.Model.Configuration.Connection;
+
+namespace Studio.Data.Library.Connection
+{
+    /// <summary>
+    /// Registered for DataS30ModemConnection. Create always returns null, so no proxy is built.
+    /// </summary>
+    public class S30ModemConnectionProxyFactory : AbstractConnectionProxyFactory
+    {
+        public override Library.IElementProxy Create(Model.IElement element)
+        {
+            return null;
+        }
+
+        public override string SupportedType
+        {
+            get { return typeof(DataS30ModemConnection).ToString(); }
+        }
+    }
+}

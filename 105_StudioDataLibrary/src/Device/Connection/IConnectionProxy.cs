@@ -1,0 +1,174 @@
+using System;
+using A = Studio.Data.Library.Connection;
+using B = Studio.Data.Library.File;
+using C = Studio.Data.Model.Configuration;
+
+namespace Studio.Data.Library.Device.Connection
+{
+	/// <summary>
+	/// Flags, so a test result combines several bits, e.g. PortOpened | OnlineInfo = 0x0003;
+	/// Failure (0) means no bit is set. The value 0x0008 is not used.
+	/// </summary>
+	[Flags]
+	public enum TestConnectionResultEnum
+	{
+		Failure = 0,
+		PortOpened = 0x0001,
+		OnlineInfo = 0x0002,
+		ParentPresent = 0x0004,
+		SerialSet = 0x0010,
+		SerialMatch = 0x0020,
+		InitialValue = 0x0040,
+		InvalidPassword = 0x0080,
+		InvalidEquipment = 0x0100,
+		NoDataModel = 0x0200,
+		RelayNotConnected = 0x0400,
+		OnlyOneDeviceInstanceAllowed = 0x0800,
+		MinorSoftwareVersionMatch = 0x1000,
+		BridgeError = 0x2000,
+		ModelRestrictedCharsMatch = 0x4000,
+		ModelOptionalCharsMatch = 0x8000,
+		RelayFullyCompliant = 0x10000,
+		RelayPartiallyCompliant = 0x20000,
+		RelayNonCompliant = 0x40000,
+		CannotConnectModemConnectionOpened = 0x80000,
+		ModemNotDefined = 0x100000
+	}
+
+	/// <summary>
+	/// Success is 0, so any set bit is a failure reason; 0x0002 is not used.
+	/// </summary>
+	[Flags]
+	public enum OpenConnectionResultEnum
+	{
+		Success = 0,
+		PortIsOpen = 0x0001,
+		ParametersAreWrong = 0x0004,
+		PortNameIsWrong = 0x0008,
+		PortIsInInvalidState = 0x0010,
+		UnauthorizedState = 0x0020,
+		Error = 0x0040,
+		InvalidPassword = 0x0080,
+		DataModelMissed = 0x0100,
+		ModemNotDefined = 0x0200
+	}
+
+	/// <summary>
+	/// Checks and performs a device association and supplies the identity fields it compares.
+	/// </summary>
+	public interface IAssociationHelper
+	{
+		TestConnectionResultEnum CheckAssociationStatus();
+
+		/// <summary>
+		/// Runs the follow-up work after CheckAssociationStatus.
+		/// </summary>
+		void PostCheckAssociationStatusWork();
+
+		bool Associate();
+
+		bool IgnoreSerial();
+
+		string Serial();
+
+		string Type();
+
+		string MinorSoftwareVersion();
+
+		string Model();
+
+		string PresentedModel();
+
+		string SerialFieldName();
+	}
+
+	/// <summary>
+	/// Connection proxy; Cancel sets Canceled, and ResetCancel clears it before a new attempt.
+	/// </summary>
+	public interface IConnectionProxy : IElementProxy
+    {
+        /// <summary>
+        /// Opens a connection.
+        /// </summary>
+        bool Open();
+
+        /// <summary>
+        /// Reopens a connection.
+        /// </summary>
+        bool Reopen();
+
+        /// <summary>
+        /// Closes an connection.
+        /// </summary>
+        bool Close();
+
+        /// <summary>
+        /// Tests a connection.
+        /// </summary>
+        bool Test();
+
+        /// <summary>
+        /// Prepares a connection before opening. Sometimes is necessary to override MZ default setBaudRate method.
+        /// Default value is zero (0).
+        /// </summary>
+        int Setup();
+
+        /// <summary>
+        /// Cancels an open connection process
+        /// </summary>
+        void Cancel();
+
+        /// <summary>
+        /// Clears the cancel state so the next open is not aborted at once.
+        /// </summary>
+        void ResetCancel();
+
+        /// <summary>
+        /// Gets an connection tunnel pointer (HANDLE).
+        /// </summary>
+        IntPtr GetConnectionTunnelHandle();
+
+		/// <summary>
+		/// Gets whether an connection has ReadOnly attribute.
+		/// </summary>
+		bool IsReadOnly();
+
+		bool Canceled { get; }
+
+		/// <summary>
+		/// Settable, so a test can store its combined flags here; IsFlagSet checks single bits of
+		/// this value.
+		/// </summary>
+		TestConnectionResultEnum TestConnectionResult { get; set; }
+
+		OpenConnectionResultEnum OpenConnectionResult { get; }
+
+		bool IsFlagSet(TestConnectionResultEnum flag);
+
+		IAssociationHelper AssociationHelper { get; }
+        
+        bool IsModemConnection { get; }
+        
+        bool IsExtPlatformConnection { get; }
+
+		bool IsConnectionOpened { get; }
+
+		/// <summary>
+		/// Shared tasks for external-platform connections, alongside IsExtPlatformConnection.
+		/// </summary>
+		A.ExtPlatformConnectionProxyCommonTasks ExtPlatformConnProxyCommonTasks { get; }
+	}
+
+	/// <summary>
+	/// Serial line settings; Parity and StopBits are kept as plain ints.
+	/// </summary>
+	public interface ISerialConnection : IConnectionProxy, IElementProxy
+    {
+        string Port { get; set; }
+        int Address { get; set; }
+        int BaudRate { get; set; }
+        int DataBits { get; set; }
+        int Parity { get; set; }
+        int StopBits { get; set; }
+    }
+}

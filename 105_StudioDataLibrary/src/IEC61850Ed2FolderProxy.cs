@@ -1,0 +1,23 @@
+using Melrovex.Globalization;
+using Studio.Data.Model.Configuration;
+namespace Studio.Data.Library
+{
+	public class IEC61850Ed2FolderProxy : AbstractFileFolderProxy
+	{
+		public override string Name
+		{
+			get
+			{
+				return LanguageResources.GetString("CID61850");
+			}
+		}
+		public IEC61850Ed2FolderProxy(DataFileFolder element) : base(element)
+		{
+		}
+		public override bool IsOperationSupported(int operation)
+		{
+			// Reports true only when the folder is marked supported and the operation code is 3.
+			return this.IsSupported && operation == 3;
+		}
+	}
+}

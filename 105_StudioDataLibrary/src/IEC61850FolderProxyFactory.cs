@@ -1,0 +1,31 @@
+using Studio.Data.Model;
+using Studio.Data.Model.Configuration;
+namespace Studio.Data.Library
+{
+	public class IEC61850FolderProxyFactory : AbstractFileFolderProxyFactory
+	{
+		public override IElementProxy Create(IElement element)
+		{
+			DataFileFolder dataFileFolder = element as DataFileFolder;
+			IElementProxy result;
+			if (dataFileFolder == null)
+			{
+				result = null;
+			}
+			else
+			{
+				result = new IEC61850FolderProxy(dataFileFolder);
+			}
+			return result;
+		}
+		public override string SupportedType
+		{
+			get
+			{
+				// The key is "<DataFileFolder type name>,9", where 9 is the folder type id handled
+				// by this factory.
+				return string.Format("{0},{1}", base.SupportedType, 9);
+			}
+		}
+	}
+}

@@ -1,0 +1,101 @@
+namespace Studio.Data.Model.Configuration
+{
+    /// <summary>
+    /// Типы служебных папок
+    /// </summary>
+    public enum FileFolderEnum
+    {
+        /// <summary>
+        /// Уставки 
+        /// </summary>
+        Settings = 1,
+        /// <summary>
+        /// Файлы осциллограмм
+        /// </summary>
+        DR = 2,
+        /// <summary>
+        /// Файлы событий
+        /// </summary>
+        Events = 3,
+        /// <summary>
+        /// Файлы ПСЛ
+        /// </summary>
+        PSL = 4,
+        /// <summary>
+        /// Файлы меню
+        /// </summary>
+        Menu = 5,
+        /// <summary>
+        /// Конфигурация DNP
+        /// </summary>
+        DNP = 6,
+        /// <summary>
+        /// Конфигурация BTC
+        /// </summary>
+        BTC = 7,
+        /// <summary>
+        /// Файл журнала
+        /// </summary>
+        Log = 8,
+        /// <summary>
+        /// Файлы МЭК-61850
+        /// </summary>
+        IEC61850 = 9,
+        /// <summary>
+        /// Считанные данные
+        /// </summary>
+        Readout = 10,
+        /// <summary>
+        /// Бинарный ПСЛ
+        /// </summary>
+        BinaryPsl=11,
+          /// <summary>
+          /// Бинарный МСЛ
+          /// </summary>   
+        BinaryMcl = 12,
+          /// <summary>
+          /// Бинарный CID
+          /// </summary>
+        BinaryCid = 13,
+          /// <summary>
+          /// Файлы МЭК-61850 Ed2
+          /// </summary>
+        IEC61850Ed2 = 14,
+          /// <summary>
+          /// Файлы
+          /// </summary>
+        Files = 15,
+          /// <summary>
+          /// Файлы записей осциллографа
+          /// </summary>
+        DisturbanceRecords = 16,
+        /// <summary>
+        /// Внутренний формат записей осциллографа
+        /// </summary>
+        InnerDisturbanceRecords = 17,
+          /// <summary>
+          /// Ежедневные журналы
+          /// </summary>   
+        DailyLogs = 18,
+          /// <summary>
+          /// Обмен данными
+          /// </summary>   
+        DataExchange = 19,
+        /// <summary>
+        /// Папка станции
+        /// </summary>
+        Station = 20,
+        /// <summary>
+        /// Папка с пользовательскими данными
+        /// </summary>
+        UserDataFolder = 21,
+        /// <summary>
+        /// Папка мнемосхемы
+        /// </summary>
+        Mimic = 22,
+        /// <summary>
+        /// Папка логики
+        /// </summary>
+        Logic = 23
+    }
+}

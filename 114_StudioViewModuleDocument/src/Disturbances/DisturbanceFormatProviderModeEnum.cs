@@ -1,0 +1,15 @@
+using Studio.Data.Library.FileFormat;
+
+namespace Studio.View.Module.Document.Disturbances
+{
+    /// <summary>
+    /// NotSet is the default value, so a provider whose mode was never assigned reports NotSet.
+    /// </summary>
+    public enum DisturbanceFormatProviderModeEnum
+    {
+        NotSet,
+        Compressed,
+        UnCompressed
+    }
+
+}

@@ -1,0 +1,46 @@
+using System;
+using System.Linq;
+using Studio.Data.Facade;
+using Studio.Data.Library;
+using Studio.Data.Model;
+using Studio.Data.Model.Configuration;
+
+namespace Studio.View.Module.Document
+{
+	/// <summary>
+	/// Helper class
+	/// </summary>
+	public class Helper
+	{
+		/// <summary>
+		/// From the device node find the folder that contains the datamodel files and
+		/// return the path of its first datamodel file
+		/// </summary>
+		/// <param name="facade">the facade</param>
+		/// <param name="dataDevice">The device</param>
+		/// <returns>The path of the datamodel file, or an empty string</returns>
+		public static String GetLocalDatamodelPath(IDataFacade facade, DataDevice dataDevice)
+		{
+			// Stays empty when there is no Dmd folder, no data model file, or the file has no
+			// IFileProxy.
+			string result = string.Empty;
+			var dataFile = dataDevice.GetAllChildrenByType<DataFileFolder>().Where(x => x.FolderTypeId == (Int32)DataFileFolderType.Dmd).FirstOrDefault();
+
+			if (dataFile != null && dataFile.Elements != null)
+			{
+				// Stops at the first data model file, even when it has no proxy, so later data
+				// model files are never tried.
+				foreach (DataFile file in dataFile.Elements)
+					if (file.DataFileType == DataFileType.DataModel)
+					{
+						IFileProxy fileProxy = facade.Proxies[file] as IFileProxy;
+						if (fileProxy != null)
+							result = fileProxy.Path;
+						break;
+					}
+			}
+
+			return result;
+		}
+	}
+}

@@ -1,0 +1,224 @@
+namespace Studio.View.Module.Systems.Dialogs
+{
+    using Melrovex.TLV.Tree;
+    using Studio.View.Module.General.TLV.Controls;
+    using Studio.View.Module.Systems.Properties;
+    using System.ComponentModel;
+    using System.Drawing;
+    using System.Windows.Forms;
+
+    public abstract partial class SelectableSystemElementsDialog : global::System.Windows.Forms.Form
+    {
+        // Fields
+        private IContainer components;
+        private TLVControl mTreeListView;
+        private TreeColumn mNameColumn;
+        private StatusStrip mTitlePanel;
+        private ToolStripStatusLabel mTitleIcon;
+        private ToolStripStatusLabel mLabelCategory;
+        private TableLayoutPanel mTableLayoutPanel;
+        private Panel mSeparatorPanel;
+        protected Panel mContentPanel;
+        protected Panel mSubTitlePanel;
+        private TableLayoutPanel bottomTableLayoutPanel;
+        private Button mActionButton;
+        protected CheckBox flatImportCb;
+        private Button mCloseButton;
+
+        // Methods
+        private void InitializeComponent()
+        {
+            this.mNameColumn = new TreeColumn();
+            this.mTreeListView = new TLVControl();
+            this.mSubTitlePanel = new Panel();
+            this.mTitlePanel = new StatusStrip();
+            this.mTitleIcon = new ToolStripStatusLabel();
+            this.mLabelCategory = new ToolStripStatusLabel();
+            this.mTableLayoutPanel = new TableLayoutPanel();
+            this.mContentPanel = new Panel();
+            this.mSeparatorPanel = new Panel();
+            this.bottomTableLayoutPanel = new TableLayoutPanel();
+            this.mCloseButton = new Button();
+            this.mActionButton = new Button();
+            this.flatImportCb = new CheckBox();
+            this.mTitlePanel.SuspendLayout();
+            this.mTableLayoutPanel.SuspendLayout();
+            this.mContentPanel.SuspendLayout();
+            this.bottomTableLayoutPanel.SuspendLayout();
+            base.SuspendLayout();
+            this.mNameColumn.SortOrder = SortOrder.None;
+            this.mNameColumn.Text = "Model";
+            this.mNameColumn.TooltipText = null;
+            this.mTreeListView.AllowDrop = true;
+            this.mTreeListView.BackColor = SystemColors.Window;
+            this.mTreeListView.BorderStyle = BorderStyle.None;
+            this.mTreeListView.Columns.Add(this.mNameColumn);
+            this.mTreeListView.DefaultToolTipProvider = null;
+            this.mTreeListView.DisableDefaultAppKeyBehaviour = false;
+            this.mTreeListView.Dock = DockStyle.Fill;
+            this.mTreeListView.DragDropMarkColor = Color.Black;
+            this.mTreeListView.Font = new Font("Tahoma", 8.25f, FontStyle.Regular, GraphicsUnit.Point, 0xee);
+            this.mTreeListView.LineColor = SystemColors.ControlDark;
+            this.mTreeListView.Location = new Point(0, 0);
+            this.mTreeListView.Margin = new Padding(4, 12, 4, 2);
+            this.mTreeListView.Model = null;
+            this.mTreeListView.Name = "mTreeListView";
+            this.mTreeListView.Padding = new Padding(0, 12, 0, 0);
+            this.mTreeListView.SelectedNode = null;
+            this.mTreeListView.ShowNodeToolTips = true;
+            this.mTreeListView.Size = new Size(0x431, 0x1e7);
+            this.mTreeListView.TabIndex = 0x1b;
+            this.mTreeListView.ToogleNodeOnMouseDoubleClick = true;
+            this.mSubTitlePanel.AutoSize = true;
+            this.mSubTitlePanel.BackColor = SystemColors.Window;
+            this.mSubTitlePanel.Dock = DockStyle.Top;
+            this.mSubTitlePanel.Location = new Point(0, 0x4f);
+            this.mSubTitlePanel.Margin = new Padding(5);
+            this.mSubTitlePanel.MinimumSize = new Size(0, 80);
+            this.mSubTitlePanel.Name = "mSubTitlePanel";
+            this.mSubTitlePanel.Size = new Size(0x431, 80);
+            this.mSubTitlePanel.TabIndex = 5;
+            this.mTitlePanel.Dock = DockStyle.Top;
+            this.mTitlePanel.Font = new Font("Tahoma", 11.25f, FontStyle.Regular, GraphicsUnit.Point, 0xee);
+            this.mTitlePanel.ImageScalingSize = new Size(20, 20);
+            this.mTitlePanel.Items.AddRange(new ToolStripItem[] { this.mTitleIcon, this.mLabelCategory });
+            this.mTitlePanel.Location = new Point(0, 0);
+            this.mTitlePanel.MinimumSize = new Size(0, 0x4f);
+            this.mTitlePanel.Name = "mTitlePanel";
+            this.mTitlePanel.Padding = new Padding(1, 0, 0x13, 0);
+            this.mTitlePanel.Size = new Size(0x431, 0x4f);
+            this.mTitlePanel.SizingGrip = false;
+            this.mTitlePanel.TabIndex = 4;
+            this.mTitlePanel.Text = "Status";
+            this.mTitleIcon.Image = Resources.Gear;
+            this.mTitleIcon.ImageScaling = ToolStripItemImageScaling.None;
+            this.mTitleIcon.Margin = new Padding(10, 3, 3, 2);
+            this.mTitleIcon.Name = "mTitleIcon";
+            this.mTitleIcon.Size = new Size(0x20, 0x4a);
+            this.mLabelCategory.Name = "mLabelCategory";
+            this.mLabelCategory.Size = new Size(980, 0x49);
+            this.mLabelCategory.Spring = true;
+            this.mLabelCategory.Text = "System Element Selection";
+            this.mLabelCategory.TextAlign = ContentAlignment.MiddleLeft;
+            this.mTableLayoutPanel.AutoSize = true;
+            this.mTableLayoutPanel.ColumnCount = 1;
+            this.mTableLayoutPanel.ColumnStyles.Add(new ColumnStyle(SizeType.Percent, 100f));
+            this.mTableLayoutPanel.ColumnStyles.Add(new ColumnStyle(SizeType.Absolute, 27f));
+            this.mTableLayoutPanel.ColumnStyles.Add(new ColumnStyle(SizeType.Absolute, 27f));
+            this.mTableLayoutPanel.ColumnStyles.Add(new ColumnStyle(SizeType.Absolute, 27f));
+            this.mTableLayoutPanel.ColumnStyles.Add(new ColumnStyle(SizeType.Absolute, 27f));
+            this.mTableLayoutPanel.Controls.Add(this.mContentPanel, 0, 0);
+            this.mTableLayoutPanel.Controls.Add(this.mSeparatorPanel, 0, 1);
+            this.mTableLayoutPanel.Controls.Add(this.bottomTableLayoutPanel, 0, 2);
+            this.mTableLayoutPanel.Dock = DockStyle.Fill;
+            this.mTableLayoutPanel.Location = new Point(0, 0x9f);
+            this.mTableLayoutPanel.Margin = new Padding(4);
+            this.mTableLayoutPanel.Name = "mTableLayoutPanel";
+            this.mTableLayoutPanel.RowCount = 3;
+            this.mTableLayoutPanel.RowStyles.Add(new RowStyle(SizeType.Percent, 100f));
+            this.mTableLayoutPanel.RowStyles.Add(new RowStyle());
+            this.mTableLayoutPanel.RowStyles.Add(new RowStyle());
+            this.mTableLayoutPanel.RowStyles.Add(new RowStyle(SizeType.Absolute, 20f));
+            this.mTableLayoutPanel.RowStyles.Add(new RowStyle(SizeType.Absolute, 20f));
+            this.mTableLayoutPanel.RowStyles.Add(new RowStyle(SizeType.Absolute, 20f));
+            this.mTableLayoutPanel.RowStyles.Add(new RowStyle(SizeType.Absolute, 20f));
+            this.mTableLayoutPanel.Size = new Size(0x431, 0x215);
+            this.mTableLayoutPanel.TabIndex = 6;
+            this.mContentPanel.AutoSize = true;
+            this.mContentPanel.BackColor = Color.White;
+            this.mContentPanel.Controls.Add(this.mTreeListView);
+            this.mContentPanel.Dock = DockStyle.Fill;
+            this.mContentPanel.Location = new Point(0, 0);
+            this.mContentPanel.Margin = new Padding(0);
+            this.mContentPanel.Name = "mContentPanel";
+            this.mContentPanel.Size = new Size(0x431, 0x1e7);
+            this.mContentPanel.TabIndex = 0;
+            this.mSeparatorPanel.Anchor = (AnchorStyles.Left | AnchorStyles.Right);
+            this.mSeparatorPanel.BackColor = SystemColors.ControlDark;
+            this.mSeparatorPanel.Location = new Point(0, 0x1e7);
+            this.mSeparatorPanel.Margin = new Padding(0);
+            this.mSeparatorPanel.MaximumSize = new Size(0, 1);
+            this.mSeparatorPanel.Name = "mSeparatorPanel";
+            this.mSeparatorPanel.Size = new Size(0x431, 1);
+            this.mSeparatorPanel.TabIndex = 5;
+            this.bottomTableLayoutPanel.AutoSize = true;
+            this.bottomTableLayoutPanel.ColumnCount = 3;
+            this.bottomTableLayoutPanel.ColumnStyles.Add(new ColumnStyle(SizeType.Percent, 100f));
+            this.bottomTableLayoutPanel.ColumnStyles.Add(new ColumnStyle());
+            this.bottomTableLayoutPanel.ColumnStyles.Add(new ColumnStyle());
+            this.bottomTableLayoutPanel.Controls.Add(this.mCloseButton, 2, 0);
+            this.bottomTableLayoutPanel.Controls.Add(this.mActionButton, 1, 0);
+            this.bottomTableLayoutPanel.Controls.Add(this.flatImportCb, 0, 0);
+            this.bottomTableLayoutPanel.Dock = DockStyle.Fill;
+            this.bottomTableLayoutPanel.Location = new Point(3, 490);
+            this.bottomTableLayoutPanel.Margin = new Padding(3, 2, 3, 2);
+            this.bottomTableLayoutPanel.Name = "bottomTableLayoutPanel";
+            this.bottomTableLayoutPanel.RowCount = 1;
+            this.bottomTableLayoutPanel.RowStyles.Add(new RowStyle(SizeType.Percent, 100f));
+            this.bottomTableLayoutPanel.Size = new Size(0x427, 0x29);
+            this.bottomTableLayoutPanel.TabIndex = 6;
+            this.mCloseButton.AutoSize = true;
+            this.mCloseButton.Location = new Point(0x3aa, 4);
+            this.mCloseButton.Margin = new Padding(4);
+            this.mCloseButton.Name = "mCloseButton";
+            this.mCloseButton.Size = new Size(0x51, 0x21);
+            this.mCloseButton.TabIndex = 0x10;
+            this.mCloseButton.Text = "Cancel";
+            this.mCloseButton.UseVisualStyleBackColor = true;
+            this.mCloseButton.Click += new global::System.EventHandler(this.mCloseButton_Click);
+            this.mActionButton.AutoSize = true;
+            this.mActionButton.Location = new Point(0x361, 4);
+            this.mActionButton.Margin = new Padding(4);
+            this.mActionButton.Name = "mActionButton";
+            this.mActionButton.Size = new Size(0x51, 0x21);
+            this.mActionButton.TabIndex = 15;
+            this.mActionButton.Text = "Action";
+            this.mActionButton.UseVisualStyleBackColor = true;
+            this.mActionButton.Click += new global::System.EventHandler(this.mActionButton_Click);
+            this.flatImportCb.AutoSize = true;
+            this.flatImportCb.Dock = DockStyle.Left;
+            this.flatImportCb.Location = new Point(3, 2);
+            this.flatImportCb.Margin = new Padding(3, 2, 3, 2);
+            this.flatImportCb.Name = "flatImportCb";
+            this.flatImportCb.Size = new Size(0x60, 0x25);
+            this.flatImportCb.TabIndex = 14;
+            this.flatImportCb.Text = "Flat import";
+            this.flatImportCb.UseVisualStyleBackColor = true;
+            this.flatImportCb.Visible = false;
+            this.flatImportCb.CheckedChanged += new global::System.EventHandler(this.flatImportCb_CheckedChanged);
+            base.AutoScaleDimensions = new SizeF(8f, 16f);
+            base.AutoScaleMode = AutoScaleMode.Font;
+            base.ClientSize = new Size(0x431, 0x2b4);
+            base.Controls.Add(this.mTableLayoutPanel);
+            base.Controls.Add(this.mSubTitlePanel);
+            base.Controls.Add(this.mTitlePanel);
+            base.Icon = Resources.studioIcon;
+            base.Margin = new Padding(4);
+            base.MaximizeBox = false;
+            base.MinimizeBox = false;
+            base.MinimumSize = new Size(0x24a, 0x25d);
+            base.Name = "SelectableSystemElementsDialog";
+            base.ShowInTaskbar = false;
+            base.StartPosition = FormStartPosition.CenterParent;
+            this.Text = "Selectable System Element Dialog";
+            this.mTitlePanel.ResumeLayout(false);
+            this.mTitlePanel.PerformLayout();
+            this.mTableLayoutPanel.ResumeLayout(false);
+            this.mTableLayoutPanel.PerformLayout();
+            this.mContentPanel.ResumeLayout(false);
+            this.bottomTableLayoutPanel.ResumeLayout(false);
+            this.bottomTableLayoutPanel.PerformLayout();
+            base.ResumeLayout(false);
+            base.PerformLayout();
+        }
+
+        // Properties
+        protected TLVControl TreeListView
+        {
+            get
+            {
+                return this.mTreeListView;
+            }
+        }
+    }
+}
