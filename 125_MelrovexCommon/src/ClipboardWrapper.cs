@@ -3,7 +3,7 @@ using System.Collections.Specialized;
 using System.Windows.Forms;
 using System.Runtime.InteropServices;
 
-namespace CommonsLib.Common
+namespace Melrovex.Common
 {
   /// <summary>
   /// Every wrapper catches all exceptions and returns false or null instead of throwing. The only

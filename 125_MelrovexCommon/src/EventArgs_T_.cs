@@ -4,7 +4,7 @@ using System;
 
 #endregion
 
-namespace CommonsLib.BackgroundOperation {
+namespace Melrovex.Common {
 
   /// <summary>
   /// Defines a generic base class for <see cref="System.EventArgs"/> class.
