@@ -569,7 +569,9 @@ namespace CsDMod
       /// The numeric values 0 and 1 are part of the stored format. Do not renumber them.
       /// </summary>
       MPTXT_withUnit = 0,
-      MPTXT_withoutUnit = 1
+      MPTXT_withoutUnit = 1,
+      eUWTMADDyn = MPTXT_withUnit,
+      eUNichtAnzeigen = MPTXT_withoutUnit
 
     };
 
@@ -635,7 +637,25 @@ namespace CsDMod
       enDPTYP_RESET= 8,
       enDPTYP_DNP = 9,
       enDPTYP_BITSTREAM = 10,
-	  enDPTYP_TEXT = 11
+	  enDPTYP_TEXT = 11,
+
+      // types of a datapoint derived from its address type (getDPTyp), given as the type above they are handled like
+      UNDEF = enDPTYP_UNDEF,
+      BINARY = enDPTYP_ANALOG,
+      INTWERT = enDPTYP_ANALOG,
+      REALWERT = enDPTYP_ANALOG,
+      BASICFWERT = enDPTYP_ANALOG,
+      ALPHAWERT = enDPTYP_ANALOG,
+      IPADRWERT = enDPTYP_ANALOG,
+      ENS = enDPTYP_AUSWAHLTAB,
+      HITOLO = enDPTYP_KONFIGTAB,
+      USTAND = enDPTYP_MAUSN,
+      CP56Time2a = enDPTYP_EMW_A,
+      MP_aus = enDPTYP_EMW_T,
+      SPQUIT = enDPTYP_RESET,
+      LL = enDPTYP_DNP,
+      QUALITAET = enDPTYP_BITSTREAM,
+      WKS = enDPTYP_BITSTREAM
     };
     public enum TenMsgType
     {

@@ -38,6 +38,14 @@ namespace CsDMod
             return list.Any(i => item == i);
         }
 
+        /// <summary>
+        /// Returns whether the <paramref name="item"/> appears in a <paramref name="list"/> (also with an explicit type argument).
+        /// </summary>
+        public static bool IsElementOf<T>(this T item, IEnumerable<T> list)
+        {
+            return list.Contains(item);
+        }
+
         #endregion
     }
 }

@@ -1277,6 +1277,15 @@ namespace CsDMod
                 NativeName = _NativeName;
                 GermanName = _GermanName;
             }
+
+            /// <summary>
+            /// entry of the initial list (country name, code text, font name, font handle); assignCountryCodes replaces it
+            /// </summary>
+            public CountryCodeItems(string _CntryName, string _CntryCode, string _FontName, IntPtr _hFont)
+                : this(0, ' ', _CntryName, "", "", "")
+            {
+                int.TryParse(_CntryCode, out IntCntryCode);
+            }
         }
 
         public class Datenart2AltType

@@ -4,7 +4,7 @@ namespace DataModel
     /// All parameter that composes a unique configuration signature.
     /// When we detect configuration changes we must compare the series parameters (the set below)
     /// </summary>
-    public class ConfigurationSignature : VelraBex.Infrastructure.Domain.Common.Configuration.IUniqueConfiguration
+    public class ConfigurationSignature : IUniqueConfiguration
     {
         /// <summary>
         /// Part of the signature set; two configurations differ when any of these properties

@@ -7,7 +7,7 @@ namespace DataModel
     /// <summary>
     /// Base class for all communication-protocol specific device implementations.
     /// </summary>
-    public abstract class Device
+    public abstract partial class Device
     {
         /// <summary>
         /// The initializer is overwritten by the constructor, so UniqueId holds whatever Guid the

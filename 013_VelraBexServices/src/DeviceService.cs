@@ -3,7 +3,7 @@ using DataModel;
 using DataModel.G5;
 using DataModel.G5.Matrix;
 using DataModel.Matrix;
-using DataModel.Message;
+using static DataModel.Message;
 using VelraBex.Common.Common;
 using VelraBex.Common.Common.Extensions;
 using VelraBex.Common.Extensions;

@@ -14,7 +14,6 @@ using VelraBex.Infrastructure.Domain.VirtualInjection;
 using VelraBex.Infrastructure.Enums;
 using VelraBex.Infrastructure.Services;
 using VelraBex.Services.Domain;
-using VelraBex.Strings;
 using Microsoft.Win32;
 using RelayCom.VepsetStack;
 using SvSender;

@@ -40,7 +40,7 @@ namespace Lorvenia.SettingConverter
 		#region Constructors
 
 		public ConversionTemplate()
-			: base(string.Empty, SettingFileType.Variables,
+			: base(string.Empty, SettingFileType.Variable,
 				  "VARS", "Variables")
 		{
 			Info = new ConversionTemplateInfo();
@@ -595,7 +595,7 @@ namespace Lorvenia.SettingConverter
 			// variables twice.
 			settings.Clear();
 			var varsGroup = new SettingGroup("VARS");
-			_ = Root.Clear();
+			Root.Clear();
 			_ = Root.AddGroup(varsGroup);
 
 			foreach (var variable in Variables)
@@ -641,7 +641,7 @@ namespace Lorvenia.SettingConverter
 						var identifier = ItemId.ParseSettingIdentifier(idText);
 						var variable = new ConversionTemplateVariable(identifier, FilePrefix, name, notes);
 						var operand = LoadValue(ns, valueElement);
-						_ = variable.SetValue(operand);
+						variable.SetValue(operand);
 						Variables.Add(variable);
 					}
 					catch (ExpressionException ex)
@@ -753,7 +753,7 @@ namespace Lorvenia.SettingConverter
 							{
 								ruleSet.Status = SettingRuleSetStatus.Failed;
 								string expressionText = string.Format(Globals.ErrorMessageFormatProvider, Resources.SettingErrorInvalidRuleExpression,
-																	  setting.ToFormattedString(), ex.Message);
+																	  setting.ToFormattedString(OperandFormat.Generic), ex.Message);
 								string error = string.Format(Globals.ErrorMessageFormatProvider, Resources.ConversionTemplateError, expressionText);
 								ruleSet.AddError(error);
 								AddError(error);
@@ -977,7 +977,7 @@ namespace Lorvenia.SettingConverter
 						int prefix = (!string.IsNullOrEmpty(prefixText)) ? ExpressionFactory.ConvertToInt(prefixText) : BaseUnit.DefaultPrefix;
 						int power = (!string.IsNullOrEmpty(powerText)) ? ExpressionFactory.ConvertToInt(powerText) : BaseUnit.DefaultPower;
 						BaseUnit baseUnit = new BaseUnit(symbol, symbol, isPredefined, prefix, power);
-						_ = unit.Multiply(baseUnit);
+						unit.Multiply(baseUnit);
 					}
 				}
 				operand = ExpressionFactory.CreateValue(valueText, unit);
@@ -1031,7 +1031,7 @@ namespace Lorvenia.SettingConverter
 						int prefix = (!string.IsNullOrEmpty(prefixText)) ? ExpressionFactory.ConvertToInt(prefixText) : BaseUnit.DefaultPrefix;
 						int power = (!string.IsNullOrEmpty(powerText)) ? ExpressionFactory.ConvertToInt(powerText) : BaseUnit.DefaultPower;
 						BaseUnit baseUnit = new BaseUnit(symbol, symbol, isPredefined, prefix, power);
-						_ = unit.Multiply(baseUnit);
+						unit.Multiply(baseUnit);
 					}
 				}
 				operand = ExpressionFactory.CreateUnit(unit);
@@ -1134,7 +1134,7 @@ namespace Lorvenia.SettingConverter
 							{
 								ruleSet.Status = MatrixRuleSetStatus.Failed;
 								string expressionText = string.Format(Globals.ErrorMessageFormatProvider, Resources.MatrixErrorInvalidRuleExpression,
-																	  matrix?.ToFormattedString(), ex.Message);
+																	  matrix?.ToFormattedString(OperandFormat.Generic), ex.Message);
 								string error = string.Format(Globals.ErrorMessageFormatProvider, Resources.ConversionTemplateError, expressionText);
 								ruleSet.AddError(error);
 								AddError(error);
@@ -1519,10 +1519,10 @@ namespace Lorvenia.SettingConverter
 																								nameof(rule.Type), rule.Type);
 						Loggers.Log(level, "Setting rule set [{0,3}] : subset [{1,3}] : rule [{2,3}] : {3} : '{4}'", i, j, k,
 																								nameof(rule.ConditionExpression),
-																								rule.ConditionExpression.ToFormattedString(OperandFormat.Extended));
+																								rule.ConditionExpression.ToFormattedString(OperandFormat.Generic));
 						Loggers.Log(level, "Setting rule set [{0,3}] : subset [{1,3}] : rule [{2,3}] : {3} : '{4}'", i, j, k,
 																								nameof(rule.ResultExpression),
-																								rule.ResultExpression.ToFormattedString(OperandFormat.Extended));
+																								rule.ResultExpression.ToFormattedString(OperandFormat.Generic));
 						Loggers.Log(level, "Setting rule set [{0,3}] : subset [{1,3}] : rule [{2,3}] : {3} : '{4}'", i, j, k,
 																								nameof(rule.ValueIndex), rule.ValueIndex);
 						Loggers.Log(level, "Setting rule set [{0,3}] : subset [{1,3}] : rule [{2,3}] : {3} : '{4}'", i, j, k,
@@ -1552,7 +1552,7 @@ namespace Lorvenia.SettingConverter
 																								nameof(rule.Type), rule.Type);
 						Loggers.Log(level, "Matrix rule set [{0,3}] : subset [{1,3}] : rule [{2,3}] : {3} : '{4}'", i, j, k,
 																								nameof(rule.ConditionExpression),
-																								rule.ConditionExpression.ToFormattedString(OperandFormat.Extended));
+																								rule.ConditionExpression.ToFormattedString(OperandFormat.Generic));
 						Loggers.Log(level, "Matrix rule set [{0,3}] : subset [{1,3}] : rule [{2,3}] : {3} : '{4}'", i, j, k,
 																								nameof(rule.Connection.Input),
 																								rule.Connection.Input);

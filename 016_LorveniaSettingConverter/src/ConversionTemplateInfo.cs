@@ -149,8 +149,8 @@ namespace Lorvenia.SettingConverter
             var result = configurationElement != null;
             if (result == true)
                 result = LoadInfo(configurationElement)
-                      && LoadDevices(configurationElement, SettingFileType.SettingV1File)
-                      && LoadDevices(configurationElement, SettingFileType.P3P5File)
+                      && LoadDevices(configurationElement, SettingFileType.Input)
+                      && LoadDevices(configurationElement, SettingFileType.Output)
                       && CheckDevices();
             else
                 AddError(Resources.FileIsNotAValidFile, FilePath, Resources.ConversionTemplateFileType);
@@ -225,7 +225,7 @@ namespace Lorvenia.SettingConverter
             var result = true;
             // Any file type other than SettingV1File reads the output section, while AddDevice
             // only stores SettingV1File and P3P5File devices.
-            var fileElement = fileType == SettingFileType.SettingV1File ? ConversionTemplateNames.ConfigurationInput : ConversionTemplateNames.ConfigurationOutput;
+            var fileElement = fileType == SettingFileType.Input ? ConversionTemplateNames.ConfigurationInput : ConversionTemplateNames.ConfigurationOutput;
             // Descendants finds device elements at any depth under the input or output element. A
             // missing section yields null and adds no devices.
             var devicesElement = configurationElement?.Element(fileElement)?.Descendants(ConversionTemplateNames.ConfigurationDevice);
@@ -251,10 +251,10 @@ namespace Lorvenia.SettingConverter
             // Other file types fall through silently and the device is discarded.
             switch (fileType)
             {
-                case SettingFileType.SettingV1File:
+                case SettingFileType.Input:
                     InputDevices.Devices.Add(device);
                     break;
-                case SettingFileType.P3P5File:
+                case SettingFileType.Output:
                     OutputDevices.Devices.Add(device);
                     break;
             }

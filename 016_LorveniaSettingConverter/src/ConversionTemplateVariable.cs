@@ -50,7 +50,7 @@ namespace Lorvenia.SettingConverter
                 // in the conversion template file type. A null or empty name gives a null
                 // identifier.
                 var itemText = $"/{itemName}";
-                result = new ItemId(SettingFileType.ConversionTemplate, itemText);
+                result = new ItemId(SettingFileType.Variable, itemText);
             }
             return result;
         }

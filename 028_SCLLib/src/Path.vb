@@ -188,6 +188,13 @@ Public Class cSMV_definition
         End If
     End Sub
 
+    ''' <summary>
+    ''' Definitions of the same IED count as the same sampled value source.
+    ''' </summary>
+    Public Function IsSameAs(ByVal Other As cSMV_definition) As Boolean
+        Return String.Equals(IedName, Other.IedName)
+    End Function
+
 
 End Class
 

@@ -49,7 +49,7 @@ Partial Public Class cSCL
         ' The "r" prefix is bound to the SCL namespace and the FennoZa prefix to the vendor
         ' namespace; queries resolve both through this manager.
         m_NamepaceManager.AddNamespace(NameSpaceDefinition, "http://www.iec.ch/61850/2003/SCL")
-        m_NamepaceManager.AddNamespace(FENNOZA_NAMESPACE_PREFIX, "http://www.vendor.example/FennoZa/XMLSchema")
+        m_NamepaceManager.AddNamespace(FENNOZA_NAMESPACE_PREFIX, "http://www.zallanex-electric.com/FennoZa/XMLSchema")
     End Sub
 
     Public Shared Function GetExtRefSupportedDataTypes() As List(Of String)
@@ -840,10 +840,6 @@ Partial Public Class cSCL
 
         Return result
 
-    End Function
-
-    Public Function GenerateIEDSummary() As cIEDIdentification()
-        Return GenerateIEDSummary(False)
     End Function
 
 End Class

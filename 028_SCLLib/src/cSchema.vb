@@ -313,7 +313,7 @@ Public Class cSchema
             If zipper Is Nothing Then Throw New Exception("No SCL Bank open...")
 
             For Each zEntry As ZipEntry In zipper
-                Dim tmpArray() As String = zEntry.Name.Split("\", "/")
+                Dim tmpArray() As String = zEntry.Name.Split("\"c, "/"c)
                 If tmpArray.Length = 2 Then
                     ' Expected
                     Dim canAdd As Boolean = True

@@ -22,16 +22,16 @@ namespace Studio.Diagnostics
             string appPath = AppRegistry.GetValueAsString("Path");
 
             // With no install path none of the expected registry values can be built, so the issue
-            // stays in ERROR with an empty component list.
+            // stays in Error with an empty component list.
             if (string.IsNullOrEmpty(appPath))
             {
-                this.Status = IssueStatus.ERROR;
+                this.Status = IssueStatus.Error;
                 this.Message = "Tortenor Studio is not installed.";
                 return;
             }
 
-            // Don't know why the ConfigurationTool detects the registry failure, so reinit to GOOD
-            this.Status = IssueStatus.GOOD;
+            // Don't know why the ConfigurationTool detects the registry failure, so reinit to Correct
+            this.Status = IssueStatus.Correct;
 
             // PSL Editor
             ComponentInfo pslEditor = new ComponentInfo();
@@ -92,9 +92,9 @@ namespace Studio.Diagnostics
         {
             try
             {
-                // Reset first so a run with no failing component reports GOOD even after an
-                // earlier STARTED or ERROR.
-                this.Status = IssueStatus.GOOD;
+                // Reset first so a run with no failing component reports Correct even after an
+                // earlier RepairNeed or Error.
+                this.Status = IssueStatus.Correct;
 
                 foreach (ComponentInfo component in components)
                 {
@@ -102,7 +102,7 @@ namespace Studio.Diagnostics
                     if (false == component.CheckComponent())
                     {
                         // Stops at the first failing component; the rest are checked again in Fix.
-                        this.Status = IssueStatus.STARTED;
+                        this.Status = IssueStatus.RepairNeed;
                         return true;
                     }
                 }
@@ -110,9 +110,9 @@ namespace Studio.Diagnostics
             catch (System.Exception exc)
             {
                 // something bad happened with the detection
-                this.Status = IssueStatus.ERROR;
+                this.Status = IssueStatus.Error;
                 this.Message = exc.Message;
-                // A detection failure returns true so the issue is still shown, but with ERROR
+                // A detection failure returns true so the issue is still shown, but with Error
                 // status and the exception message.
                 return true;
             }
@@ -124,7 +124,7 @@ namespace Studio.Diagnostics
         {
             try
             {
-                this.Status = IssueStatus.STARTED;
+                this.Status = IssueStatus.RepairNeed;
 
                 foreach (ComponentInfo component in components)
                 {
@@ -137,7 +137,7 @@ namespace Studio.Diagnostics
 
                         if (false == component.CheckComponent())
                         {
-                            this.Status = IssueStatus.ERROR;
+                            this.Status = IssueStatus.Error;
                             this.Message = "PSL COM server registration failed";
                             // Components earlier in the list may already be registered when this
                             // returns, so a later run resumes with the remaining ones.
@@ -147,12 +147,12 @@ namespace Studio.Diagnostics
                     }
                 }
 
-                this.Status = IssueStatus.FIXED;
+                this.Status = IssueStatus.Fixed;
             }
             catch (System.Exception exc)
             {
                 // something bad happened with the fix
-                this.Status = IssueStatus.ERROR;
+                this.Status = IssueStatus.Error;
                 this.Message = exc.Message;
                 return false;
             }

@@ -1,4 +1,3 @@
-using SclLib.Lib;
 using SclMng.Plugin;
 using System.IO;
 using System.IO.Compression;

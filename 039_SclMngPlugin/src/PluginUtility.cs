@@ -11,12 +11,12 @@ namespace SclMng.Plugin
         /// Check if the SCL schema version of the IED lies within the given range.
         /// </summary>
         /// <param name="ied">The underlying IED.</param>
-        /// <param name="minVersion">The minimum SCL version that shall support the schema.</param>
+        /// <param name="v1">The minimum SCL version that shall support the schema.</param>
         /// <param name="maxVersion">The maximum SCL version that shall support the schema.</param>
-        public static bool CheckSclSchemaVersion(IED ied, SclSchemaVersion minVersion, SclSchemaVersion maxVersion)
+        public static bool CheckSclSchemaVersion(IED ied, SclSchemaVersion v1, SclSchemaVersion maxVersion = null)
         {
             // Resolves the IED to its SCL root so both overloads apply the same version rule.
-            return CheckSclSchemaVersion(ied.GetRoot(), minVersion, maxVersion);
+            return CheckSclSchemaVersion(ied.GetRoot(), v1, maxVersion);
         }
 
         /// <summary>
@@ -25,7 +25,7 @@ namespace SclMng.Plugin
         /// <param name="sclroot">The underlying IED SCL root.</param>
         /// <param name="minVersion">The minimum SCL version that shall support the schema.</param>
         /// <param name="maxVersion">The maximum SCL version that shall support the schema.</param>
-        public static bool CheckSclSchemaVersion(SclRoot sclroot, SclSchemaVersion minVersion, SclSchemaVersion maxVersion)
+        public static bool CheckSclSchemaVersion(SclRoot sclroot, SclSchemaVersion minVersion, SclSchemaVersion maxVersion = null)
         {
             // The range check is delegated to IsBetween on the root's schema version; whether
             // minVersion and maxVersion are inclusive is decided there, not here.

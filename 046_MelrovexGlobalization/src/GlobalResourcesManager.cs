@@ -6,6 +6,8 @@ using System.Collections.ObjectModel;
 
 namespace Melrovex.Globalization
 {
+    // Built from IResourceManager.cs and ILanguageSetsManager.cs, the copies ResXResourceManager and the callers need.
+#if false
     #region IResourceManager
 
     /// <summary>
@@ -43,10 +45,12 @@ namespace Melrovex.Globalization
     }
 
     #endregion
+#endif
 
 
     #region ILanguageSetsManager
 
+#if false
     /// <summary>
     /// Gestionnaire de jeux de langue (plusieurs jeux de fichiers de langue contenus dans des répertoires différents).
     /// Permet de fusionner plusieurs jeux de fichiers de langues.
@@ -71,6 +75,7 @@ namespace Melrovex.Globalization
 
         #endregion
     }
+#endif
 
     /// <summary>
     /// Gestion des jeux de langues.

@@ -1,4 +1,3 @@
-using SclLib;
 using System.Collections.Generic;
 using System.Xml.Linq;
 

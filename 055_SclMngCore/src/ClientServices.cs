@@ -1,4 +1,3 @@
-using SclLib;
 using System.Collections.Generic;
 using System.Linq;
 using System.Xml.Linq;

@@ -1,4 +1,3 @@
-using SclLibDpa;
 using System;
 using System.Collections.Generic;
 using System.Collections.ObjectModel;

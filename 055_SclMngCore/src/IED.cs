@@ -99,12 +99,15 @@ namespace SclMng.Core
             return AccessPoints.Find(x => ((AccessPoint)x).SclAname == apname) as AccessPoint;
         }
 
-        public AccessPoint AddAccessPoint(string name)
+        public AccessPoint AddAccessPoint(string name, string router = null, string clock = null, string desc = null)
         {
-            // Builds a minimal AccessPoint node in the SCL namespace that carries only the name
-            // attribute.
+            // Builds a minimal AccessPoint node in the SCL namespace that carries the name and
+            // those of router, clock and desc that are given.
             var node = new XElement(SclDef.ns_scl + SclDef.SCL_E_AccessPoint,
-                new XAttribute(SclDef.SCL_A_name, name));
+                new XAttribute(SclDef.SCL_A_name, name),
+                (router != null) ? new XAttribute(SclDef.SCL_A_router, router) : null,
+                (clock != null) ? new XAttribute(SclDef.SCL_A_clock, clock) : null,
+                (desc != null) ? new XAttribute(SclDef.SCL_A_desc, desc) : null);
             return AddAccessPoint(node);
         }
 

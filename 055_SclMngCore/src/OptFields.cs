@@ -2,7 +2,6 @@ using System;
 using System.Collections.Generic;
 using System.Xml.Linq;
 
-using SCLLibDpa;
 using SclMng.Core;
 
 namespace SclMng.Core

@@ -4,7 +4,6 @@ using System.Collections.ObjectModel;
 using System.Linq;
 using System.Xml.Linq;
 
-using SCLLibDpa;
 using SclMng.Core;
 
 namespace SclMng.Core

@@ -1,11 +1,10 @@
-using SclLibDpa;
 using System;
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
 using System.Linq;
 using System.Xml.Linq;
 using System.Xml.Serialization;
-using static SclMng.SclAttributeDefinition;
+using static SclMng.Core.SclAttributeDefinition;
 
 namespace SclMng.Core
 {

@@ -1,4 +1,3 @@
-using SclLibDpa;
 using System;
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
@@ -6,7 +5,7 @@ using System.Linq;
 using System.Net.NetworkInformation;
 using System.Xml.Linq;
 using System.Xml.Serialization;
-using static SclMng.SclAttributeDefinition;
+using static SclMng.Core.SclAttributeDefinition;
 
 namespace SclMng.Core
 {

@@ -226,7 +226,9 @@ namespace SclMng.Core
             IED_Px3x,
             IED_Px4x,
             IED_SMTB,//SMT-C790, 
-            IED_UNKNOWN
+            IED_UNKNOWN,
+            // The plug-ins' names for the same ranges
+            IED = IED_Px3x, LNODE_TYPE = IED_Px4x, System = IED_SMTB, Undefined = IED_UNKNOWN
         }
 
         /// <summary>
@@ -245,7 +247,8 @@ namespace SclMng.Core
             SCL_ICD = 0x001,
             SCL_IID = 0x002,
             SCL_CID = 0x004,
-            SCL_SCD = 0x008
+            SCL_SCD = 0x008,
+            INVALID = SCL_UNkNOWN
         }
 
         /// <summary>
@@ -660,7 +663,7 @@ namespace SclMng.Core
             SCL_REPORT,
             SCL_GOOSE,
             SCL_SMV,
-
+            GOOSE = SCL_GOOSE
         }
         #endregion
 

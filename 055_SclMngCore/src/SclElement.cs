@@ -57,7 +57,7 @@ namespace SclMng.Core
         }
 
         // e.g. sclElementName is "LNodeType"
-        internal void DeclareElement(String sclElementName, List<SclElement> l, Boolean isOptional, Boolean onlyOne)
+        internal void DeclareElement(String sclElementName, List<SclElement> l, Boolean limitToOne = false, Boolean isRelfectTopic = false)
         {
             // A second declaration of the same name keeps the first list and only traces the name.
             if (GetList(sclElementName) == null)
@@ -345,7 +345,9 @@ namespace SclMng.Core
         public enum SclPosition
         {
             BeforeOrFirst,
-            After
+            After,
+            Before = BeforeOrFirst, First = BeforeOrFirst, Begin = BeforeOrFirst, Beginning = BeforeOrFirst,
+            SCL_POSITION_BEFORE = BeforeOrFirst, SELEM_POSITION_FIRST = BeforeOrFirst, SCL_POSITION_AFTER = After, SELEM_POSITION_AFTER = After
         }
 
 

@@ -146,7 +146,7 @@ namespace SclMng.Core
 
         }
 
-        public static void AAddOrChange(XElement self, String OpName, int OpNo, XName attrname, String newvalue)
+        public static void AAddOrChange(this XElement self, String OpName, int OpNo, XName attrname, String newvalue)
         {
             String xpath = self.GetAbsoluteXPath();
             XAttribute xa = self.Attribute(attrname);

@@ -87,7 +87,7 @@ namespace SclMng.Core
                 }
                 if (vals.Length == 1)
                 {
-                    ret = Build(vals[0]);
+                    ret = Build(vals[0], null, null);
                 }
 
             }

@@ -19,7 +19,7 @@ namespace SclMng.Core
             DefaultValue_ = defaultValue;
         }
 
-        public static SclAttributeDefinition Create(String name, Boolean isOptional, Object defaultValue)
+        public static SclAttributeDefinition Create(String name, Boolean isOptional = false, Object defaultValue = null)
         {
             return new SclAttributeDefinition(name, isOptional, defaultValue);
         }

@@ -29,7 +29,10 @@ namespace SclMng.Core
             TRANSFORMATION_NONE = 0x00000000,
             TRANSFORMATION_UPDATE = 0x00000001,
             TRANSFORMATION_CONVERSION = 0x00000002,
-            TRANSFORMATION_ALL = TRANSFORMATION_UPDATE | TRANSFORMATION_CONVERSION
+            TRANSFORMATION_ALL = TRANSFORMATION_UPDATE | TRANSFORMATION_CONVERSION,
+            // The engine hands every plug-in the update category; these are the plug-ins' names for it.
+            Kind1 = TRANSFORMATION_UPDATE, CAT_1 = TRANSFORMATION_UPDATE, NORMALISED_SCD = TRANSFORMATION_UPDATE, SCL_TRANS_CAT_ADD_DATA = TRANSFORMATION_UPDATE,
+            SCL_TRANSFORMATION_CAT_CONFIGURATION = TRANSFORMATION_UPDATE, SCL_TRANSFORMATION_CAT_EXPORT = TRANSFORMATION_UPDATE, SCL_TRANSFORMATION_CAT_UTILITY = TRANSFORMATION_UPDATE
         }
 
         /// <summary>
@@ -40,7 +43,10 @@ namespace SclMng.Core
             TRANSFORMATION_UPDATE_NONE = 0x00000000,
             TRANSFORMATION_UPDATE_API = 0x00000001,
             TRANSFORMATION_UPDATE_INTERNAL = 0x00000002,
-            TRANSFORMATION_UPDATE_ALL = TRANSFORMATION_UPDATE_API | TRANSFORMATION_UPDATE_INTERNAL
+            TRANSFORMATION_UPDATE_ALL = TRANSFORMATION_UPDATE_API | TRANSFORMATION_UPDATE_INTERNAL,
+            // The plug-ins' names: the pass that applies a step asked for (API) or re-applies a recorded one (INTERNAL).
+            PROCESS = TRANSFORMATION_UPDATE_API, SCL_TRANSFORMATION_UPDATE_ORIGIN_STD_USED = TRANSFORMATION_UPDATE_API, NORMALISED_SCD = TRANSFORMATION_UPDATE_API, CUSTOM_PARAM = TRANSFORMATION_UPDATE_API,
+            ORIGINAL_SCD = TRANSFORMATION_UPDATE_INTERNAL, BOTH = TRANSFORMATION_UPDATE_ALL, SCL_TRANSFORMATION_UPDATE_ORIGIN_OEM = TRANSFORMATION_UPDATE_ALL, SCL_TRANSFORMATION_UPDATE_ORIGIN_PLUGIN = TRANSFORMATION_UPDATE_ALL
         }
     }
 
@@ -299,9 +305,9 @@ namespace SclMng.Core
         //  Static Methods
         //
 
-        static public SclTransformationPluginKey Build(SclTransformationPluginReference reference, SclTransformationPluginVersion version)
+        static public SclTransformationPluginKey Build(SclTransformationPluginReference transformationPluginRef, SclTransformationPluginVersion transformationPluginVersion)
         {
-            return new SclTransformationPluginKey(reference, version);
+            return new SclTransformationPluginKey(transformationPluginRef, transformationPluginVersion);
         }
 
         //----------------------------------------------------------------------
@@ -372,12 +378,12 @@ namespace SclMng.Core
         //  Methods
         //
         public static SclTransformationUpdatePluginId Build(
-            SclTransformationPluginKey key, 
-            SclTransformationDefinition.SCL_TRANSFORMATION_UPDATE_ORIGIN supportedTrUpOrigin, 
-            string friendlyName, 
+            SclTransformationPluginKey pluginKey, 
+            SclTransformationDefinition.SCL_TRANSFORMATION_UPDATE_ORIGIN origin, 
+            string name, 
             string description)
         {
-            return new SclTransformationUpdatePluginId(key, friendlyName, supportedTrUpOrigin, description);
+            return new SclTransformationUpdatePluginId(pluginKey, name, origin, description);
         }
 
         //----------------------------------------------------------------------

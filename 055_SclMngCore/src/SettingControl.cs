@@ -4,7 +4,6 @@ using System.Linq;
 using System.Xml.Linq;
 using NLog;
 
-using SclLibDpa;
 
 namespace SclMng.Core
 {

@@ -3,7 +3,6 @@ using System.Linq;
 using System.Xml.Linq;
 using NLog;
 
-using SclLibDpa;
 
 namespace SclMng.Core
 {

@@ -2,7 +2,6 @@ using System.Collections.Generic;
 using System.Xml.Linq;
 using NLog;
 
-using SclLibDpa;
 
 namespace SclMng.Core
 {

@@ -1,4 +1,3 @@
-using SclMng.Common;
 using SclMng.Core;
 using System;
 using System.Collections.Generic;
@@ -708,7 +707,7 @@ namespace SclMng.Plugin.Tr
         public static string LoadCurrentAp(IED ied)
         {
             Private pr = null;
-            string curAP = ied.GetPrivate(SCL_V_IED_type_ZallanexSclMngTrSbus, ref pr);
+            string curAP = ied.GetPrivate(SCL_V_IED_type_ZallanexSclMngTrSbus, out pr);
             if (pr != null)
             {
                 ied.RemovePrivate(pr);
@@ -748,14 +747,14 @@ namespace SclMng.Plugin.Tr
         {
             bool opok = true;
             Private pr = null;
-            string privateValue = ap.GetPrivate(type_private, ref pr);
+            string privateValue = ap.GetPrivate(type_private, out pr);
             string pValue = null;
 
             Address ad = ap.GetAddress();
             P p = null;
             if (ad != null)
             {
-                pValue = ad.GetP(type_p, ref p);
+                pValue = ad.GetP(type_p, out p);
             }
 
             // The swap happens only when both the private value and the P value exist. Otherwise
@@ -773,7 +772,7 @@ namespace SclMng.Plugin.Tr
         {
             bool opok = true;
             Private pr = null;
-            string privateValue = cap.GetPrivate(type_private, ref pr);
+            string privateValue = cap.GetPrivate(type_private, out pr);
             if (privateValue != null)
             {
                 string subnetValue = cap.GetSubNetwork().SclAname;
@@ -811,15 +810,15 @@ namespace SclMng.Plugin.Tr
             Private pr = null;
             P p = null;
             bool opok = true;
-            string privateValue = gse.GetPrivate(type_private, ref pr);
-            string pValue = gse.GetAddress().GetP(type_p, ref p);
+            string privateValue = gse.GetPrivate(type_private, out pr);
+            string pValue = gse.GetAddress().GetP(type_p, out p);
             // A missing private is created from defaultValue and then re-read. With defaultValue
             // null, privateValue can stay null and the call ends in the error branch.
             if (privateValue == null)
             {
                 logger.Warn("Transformation::{0}:private {1}", SclOperation.GetAbsoluteXPath(gse.GetXElement()), type_private);
                 gse.AddOrUpdatePrivate(type_private, defaultValue);
-                privateValue = gse.GetPrivate(type_private, ref pr);
+                privateValue = gse.GetPrivate(type_private, out pr);
             }
             if (privateValue != null && pValue != null)
             {
@@ -864,8 +863,8 @@ namespace SclMng.Plugin.Tr
             bool opok = false;
             string interface0 = "1";
             string interface1 = "0";
-            string val0 = gse.GetPrivate(SCL_V_ConnectedAP_GSE_Private_type_Interface1_Publish_Enable, ref pr);
-            string val1 = gse.GetPrivate(SCL_V_ConnectedAP_GSE_Private_type_Interface2_Publish_Enable, ref pr);
+            string val0 = gse.GetPrivate(SCL_V_ConnectedAP_GSE_Private_type_Interface1_Publish_Enable, out pr);
+            string val1 = gse.GetPrivate(SCL_V_ConnectedAP_GSE_Private_type_Interface2_Publish_Enable, out pr);
             if (val0 != null && val1 != null)
             {
                 // This acts only when both interfaces publish ("1"). If the redundancy of
@@ -1154,7 +1153,7 @@ namespace SclMng.Plugin.Tr
                 foreach (GSE gse in cAPSbus.GetGSEs())
                 {
                     // recover new private to select gse for processbus
-                    string value = gse.GetPrivate(SCL_V_ConnectedAP_GSE_Private_type_GOOSE_Publishing_PB, ref pr);
+                    string value = gse.GetPrivate(SCL_V_ConnectedAP_GSE_Private_type_GOOSE_Publishing_PB, out pr);
                     // Only GSEs whose private process-bus flag is exactly "true" move to the PBUS
                     // ConnectedAP.
                     if (!String.IsNullOrEmpty(value) && value.Equals("true"))
@@ -1487,7 +1486,7 @@ namespace SclMng.Plugin.Tr
                 else
                 {
                     Private pr = null;
-                    string version2Parse = ied.GetPrivate(SCL_V_IED_type_FennoZa_MCLVersion, ref pr);
+                    string version2Parse = ied.GetPrivate(SCL_V_IED_type_FennoZa_MCLVersion, out pr);
                     // A missing private gives null here. Iterating a null string in
                     // CleanVersionStr would throw.
                     Version privateVersionData = CleanVersionStr(version2Parse);

@@ -52,13 +52,13 @@ namespace Melrovex.Tools.WinFirewallExceptionsAdder
 						// These CLSIDs select the firewall COM classes by GUID; with no
 						// type-library class to construct, the CLSID is the only route to an
 						// instance.
-						instance = Activator.CreateInstance(Type.GetTypeFromCLSID(new Guid("{304CE942-6E39-40D8-943A-B913C40C9CD4}")));
+						instance = Activator.CreateInstance(GetTypeFromCLSID(new Guid("{304CE942-6E39-40D8-943A-B913C40C9CD4}")));
 						break;
 					case "INetAuthApp":
-						instance = Activator.CreateInstance(Type.GetTypeFromCLSID(new Guid("{EC9846B3-2762-4A6B-A214-6ACB603462D2}")));
+						instance = Activator.CreateInstance(GetTypeFromCLSID(new Guid("{EC9846B3-2762-4A6B-A214-6ACB603462D2}")));
 						break;
 					case "INetOpenPort":
-						instance = Activator.CreateInstance(Type.GetTypeFromCLSID(new Guid("{0CA545C6-37AD-4A6C-BF92-9F7610067EF5}")));
+						instance = Activator.CreateInstance(GetTypeFromCLSID(new Guid("{0CA545C6-37AD-4A6C-BF92-9F7610067EF5}")));
 						break;
 				}
 			}
@@ -68,6 +68,15 @@ namespace Melrovex.Tools.WinFirewallExceptionsAdder
 			}
 
 			return instance;
+		}
+
+		/// <summary>
+		/// There is no COM here: the class of the NetFwTypeLib interop that carries the CLSID is
+		/// created.
+		/// </summary>
+		private static Type GetTypeFromCLSID(Guid clsid)
+		{
+			return Array.Find(typeof(INetFwMgr).Assembly.GetTypes(), t => t.IsClass && t.GUID == clsid);
 		}
 
 		private static void PrintHelp()

@@ -2694,16 +2694,16 @@ namespace P30DModEditor
         }
 
         /// <returns>minimum value</returns>
-        public double getMPMinimumVal()
+        public decimal getMPMinimumVal()
         {
             // 2 is returned when no parameter is selected, which cannot be told apart from a real
             // value of 2.
-            double dMin = 2;
+            decimal dMin = 2;
             if (m_MPA == null)
             {
                 return dMin;
             }
-            dMin =  m_DMod.getMin(m_MPA.iRecNr);
+            dMin = (decimal)m_DMod.getMin(m_MPA.iRecNr);
             return dMin;
         }
 
@@ -2716,14 +2716,14 @@ namespace P30DModEditor
             }
             return m_DMod.getMax(m_MPA.iRecNr).ToString();
         }
-        public double getMPMaximumVal()
+        public decimal getMPMaximumVal()
         {
-            double dMax = 2;
+            decimal dMax = 2;
             if (m_MPA == null)
             {
                 return dMax;
             }
-            dMax = m_DMod.getMax(m_MPA.iRecNr);
+            dMax = (decimal)m_DMod.getMax(m_MPA.iRecNr);
             return dMax;
         }
 
@@ -2736,14 +2736,14 @@ namespace P30DModEditor
             }
             return m_DMod.getInkrement(m_MPA.iRecNr).ToString();
         }
-        public double getMPIncrementVal()
+        public decimal getMPIncrementVal()
         {
-            double dIncrement = 2;
+            decimal dIncrement = 2;
             if (m_MPA == null)
             {
                 return dIncrement;
             }
-            dIncrement = m_DMod.getInkrement(m_MPA.iRecNr);
+            dIncrement = (decimal)m_DMod.getInkrement(m_MPA.iRecNr);
             return dIncrement;
         }
         public int getMPDecimalPlaces()

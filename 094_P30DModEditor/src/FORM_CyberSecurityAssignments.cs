@@ -12,12 +12,13 @@ using System.Drawing;
 using System.Resources;
 
 using Microsoft.Office.Interop.Excel;
-using MigraDoc.DocumentObjectModel;
-using MigraDoc.DocumentObjectModel.IO;
-using MigraDoc.DocumentObjectModel.Tables;
-using MigraDoc.DocumentObjectModel.Shapes;
-using MigraDoc.Rendering;
-using PdfSharp.Pdf;
+using MigraDocCore.DocumentObjectModel;
+using MigraDocCore.DocumentObjectModel.IO;
+using MigraDocCore.DocumentObjectModel.Tables;
+using MigraDocCore.DocumentObjectModel.Shapes;
+using MigraDocCore.DocumentObjectModel.MigraDoc.DocumentObjectModel.Shapes;
+using MigraDocCore.Rendering;
+using PdfSharpCore.Pdf;
 
 namespace P30DModEditor
 {
@@ -647,7 +648,7 @@ namespace P30DModEditor
             // Order matters: styles, cover and table of contents come first, and each DefineTables
             // call then appends to the last section. Every Heading1 starts a new page, so each
             // table begins on its own page.
-            MigraDoc.DocumentObjectModel.Document document = CreateDocument();
+            MigraDocCore.DocumentObjectModel.Document document = CreateDocument();
             DefineTables(document, TenCSTables.enTabCSParam, dgvCSAforParameters, m_lstCSObjParamChanged, LocRM.GetString("STR_AssignCSObj2Param"));
             DefineTables(document, TenCSTables.enTabCSOper, dgvCSAforOperations, m_lstCSObjOperChanged, LocRM.GetString("STR_AssignCSObj2Oper"));
             DefineTables(document, TenCSTables.enTabCSActions, dgvCSAforActions, m_lstCSActionsChanged, LocRM.GetString("STR_LookUpTableCSActions"));
@@ -655,10 +656,10 @@ namespace P30DModEditor
             // A null grid selects the category branch in DefineTables, which reads the data model
             // directly.
             DefineTables(document, TenCSTables.enTabCatFctnGrp, null, null, LocRM.GetString("STR_FctnGrpCategories"));
-            DdlWriter.WriteToFile(document, @"E:\Temp0\MigraDoc.mdddl");
+            DdlWriter.WriteToFile(document, Path.ChangeExtension(_strPrintFileSpec, ".mdddl"));
 
             // The true argument makes the renderer write Unicode text.
-            MigraDoc.Rendering.PdfDocumentRenderer pdfRenderer = new MigraDoc.Rendering.PdfDocumentRenderer(true, PdfSharp.Pdf.PdfFontEmbedding.Default)
+            MigraDocCore.Rendering.PdfDocumentRenderer pdfRenderer = new MigraDocCore.Rendering.PdfDocumentRenderer(true)
                 {
                     Document = document
                 };
@@ -672,7 +673,7 @@ namespace P30DModEditor
         // ----------------------------------------------------------------------------
         public Document CreateDocument()
         {
-            MigraDoc.DocumentObjectModel.Document document = new Document();
+            MigraDocCore.DocumentObjectModel.Document document = new Document();
             document.Info.Title = "P30 Cyber Security Documentation";
             document.Info.Subject = "Assignments and Lookup Tables";
             document.Info.Author = "Documentation Team";
@@ -685,15 +686,15 @@ namespace P30DModEditor
         }
 
         // ----------------------------------------------------------------------------
-        public void DefineStyles(MigraDoc.DocumentObjectModel.Document document)
+        public void DefineStyles(MigraDocCore.DocumentObjectModel.Document document)
         {
             // Get the predefined style Normal.
             document.Styles["Normal"].Font.Name = "Times New Roman";
-            MigraDoc.DocumentObjectModel.Style style = document.Styles["Heading1"];
+            MigraDocCore.DocumentObjectModel.Style style = document.Styles["Heading1"];
             style.Font.Name = "Tahoma";
             style.Font.Size = 14;
             style.Font.Bold = true;
-            style.Font.Color = MigraDoc.DocumentObjectModel.Colors.DarkBlue;
+            style.Font.Color = MigraDocCore.DocumentObjectModel.Colors.DarkBlue;
             // Every table title starts on a new page; Heading2 explicitly turns this off.
             style.ParagraphFormat.PageBreakBefore = true;
             style.ParagraphFormat.SpaceAfter = 6;
@@ -714,54 +715,56 @@ namespace P30DModEditor
             style.ParagraphFormat.SpaceAfter = 3;
 
             // Right tab stop at 16 cm for header text, centre tab at 8 cm in the footer.
-            document.Styles["Header"].ParagraphFormat.AddTabStop(MigraDoc.DocumentObjectModel.Unit.FromCentimeter(16),
-                MigraDoc.DocumentObjectModel.TabAlignment.Right);
-            document.Styles["Footer"].ParagraphFormat.AddTabStop(MigraDoc.DocumentObjectModel.Unit.FromCentimeter(8),
-                MigraDoc.DocumentObjectModel.TabAlignment.Center);
+            document.Styles["Header"].ParagraphFormat.AddTabStop(MigraDocCore.DocumentObjectModel.Unit.FromCentimeter(16),
+                MigraDocCore.DocumentObjectModel.TabAlignment.Right);
+            document.Styles["Footer"].ParagraphFormat.AddTabStop(MigraDocCore.DocumentObjectModel.Unit.FromCentimeter(8),
+                MigraDocCore.DocumentObjectModel.TabAlignment.Center);
 
-            MigraDoc.DocumentObjectModel.Style styleTB = document.Styles.AddStyle("TextBox", "Normal");
-            styleTB.ParagraphFormat.Alignment = MigraDoc.DocumentObjectModel.ParagraphAlignment.Justify;
+            MigraDocCore.DocumentObjectModel.Style styleTB = document.Styles.AddStyle("TextBox", "Normal");
+            styleTB.ParagraphFormat.Alignment = MigraDocCore.DocumentObjectModel.ParagraphAlignment.Justify;
             styleTB.ParagraphFormat.Borders.Width = 2.5;
-            styleTB.ParagraphFormat.Borders.Distance = MigraDoc.DocumentObjectModel.Unit.FromPoint(3);
-            styleTB.ParagraphFormat.Shading.Color = MigraDoc.DocumentObjectModel.Colors.SkyBlue;
+            styleTB.ParagraphFormat.Borders.Distance = MigraDocCore.DocumentObjectModel.Unit.FromPoint(3);
+            styleTB.ParagraphFormat.Shading.Color = MigraDocCore.DocumentObjectModel.Colors.SkyBlue;
 
-            MigraDoc.DocumentObjectModel.Style styleTOC = document.Styles.AddStyle("TOC", "Normal");
+            MigraDocCore.DocumentObjectModel.Style styleTOC = document.Styles.AddStyle("TOC", "Normal");
             // Right-aligned, dot-leader tab at 16 cm for the page number of a contents entry.
-            styleTOC.ParagraphFormat.AddTabStop(MigraDoc.DocumentObjectModel.Unit.FromCentimeter(16),
-                MigraDoc.DocumentObjectModel.TabAlignment.Right, MigraDoc.DocumentObjectModel.TabLeader.Dots);
-            styleTOC.ParagraphFormat.Font.Color = MigraDoc.DocumentObjectModel.Colors.Blue;
+            styleTOC.ParagraphFormat.AddTabStop(MigraDocCore.DocumentObjectModel.Unit.FromCentimeter(16),
+                MigraDocCore.DocumentObjectModel.TabAlignment.Right, MigraDocCore.DocumentObjectModel.TabLeader.Dots);
+            styleTOC.ParagraphFormat.Font.Color = MigraDocCore.DocumentObjectModel.Colors.Blue;
         }
 
         // ----------------------------------------------------------------------------
-        public void DefineCover(MigraDoc.DocumentObjectModel.Document document)
+        public void DefineCover(MigraDocCore.DocumentObjectModel.Document document)
         {
 
-            MigraDoc.DocumentObjectModel.Section section = document.AddSection();
-            MigraDoc.DocumentObjectModel.Paragraph paragraph;
+            MigraDocCore.DocumentObjectModel.Section section = document.AddSection();
+            MigraDocCore.DocumentObjectModel.Paragraph paragraph;
 
             paragraph = section.AddParagraph();
             paragraph.Format.SpaceAfter = "3cm";
 
             string strImage = Environment.CurrentDirectory + "\\MivoLia_01.bmp";
-            MigraDoc.DocumentObjectModel.Shapes.Image image = section.AddImage(strImage);
+            // the served MigraDoc port loads images through PdfSharpCore's ImageSharp source
+            if (ImageSource.ImageSourceImpl == null) { ImageSource.ImageSourceImpl = new PdfSharpCore.Utils.ImageSharpImageSource<SixLabors.ImageSharp.PixelFormats.Rgba32>(); }
+            MigraDocCore.DocumentObjectModel.Shapes.Image image = section.AddImage(ImageSource.FromFile(strImage));
             image.Width = "5cm";
 
             paragraph = section.AddParagraph("Assignment of Cyber Security Objects\n"
                         + "to Parameters and Interface Operations\n"
                         + "Lookup Tables Showing Cyber Security Objects and Actions");
             paragraph.Format.Font.Size = 16;
-            paragraph.Format.Font.Color = MigraDoc.DocumentObjectModel.Colors.DarkRed;
+            paragraph.Format.Font.Color = MigraDocCore.DocumentObjectModel.Colors.DarkRed;
             paragraph.Format.SpaceBefore = "8cm";
             paragraph.Format.SpaceAfter = "3cm";
             
             paragraph = section.AddParagraph("Created: ");
             paragraph.AddDateField();
         }
-        public void DefineTableOfContents(MigraDoc.DocumentObjectModel.Document document)
+        public void DefineTableOfContents(MigraDocCore.DocumentObjectModel.Document document)
         {
-            MigraDoc.DocumentObjectModel.Section section = document.LastSection;
+            MigraDocCore.DocumentObjectModel.Section section = document.LastSection;
             section.AddPageBreak();
-            MigraDoc.DocumentObjectModel.Paragraph paragraph = section.AddParagraph("Table of Contents");
+            MigraDocCore.DocumentObjectModel.Paragraph paragraph = section.AddParagraph("Table of Contents");
             paragraph.Format.Font.Size = 14;
             paragraph.Format.Font.Bold = true;
             paragraph.Format.SpaceAfter = 24;
@@ -770,16 +773,16 @@ namespace P30DModEditor
             paragraph = section.AddParagraph();
             paragraph.Style = "TOC";
             // The link and page reference both point to a bookmark named "Tables".
-            MigraDoc.DocumentObjectModel.Hyperlink hyperlink = paragraph.AddHyperlink("Tables");
+            MigraDocCore.DocumentObjectModel.Hyperlink hyperlink = paragraph.AddHyperlink("Tables");
             hyperlink.AddText("Tables\t");
             hyperlink.AddPageRefField("Tables");
         }
         // ----------------------------------------------------------------------------
-        public void DefineTables(MigraDoc.DocumentObjectModel.Document document, TenCSTables _CSTableType,
+        public void DefineTables(MigraDocCore.DocumentObjectModel.Document document, TenCSTables _CSTableType,
                                     DataGridView _dgvTable, List<string> _lstChanged, string _WorksheetTitle)
         {
             document.LastSection.AddParagraph(_WorksheetTitle, "Heading1");
-            MigraDoc.DocumentObjectModel.Tables.Table table = new MigraDoc.DocumentObjectModel.Tables.Table();
+            MigraDocCore.DocumentObjectModel.Tables.Table table = new MigraDocCore.DocumentObjectModel.Tables.Table();
             table.Borders.Width = 0.75;
             int iRow = 0;
             int iMaxColums = createTableColumns(table, _CSTableType, _dgvTable);
@@ -791,7 +794,7 @@ namespace P30DModEditor
             }
             iRow++;
             // if page is full of entries a new page has to be defined
-            MigraDoc.DocumentObjectModel.Tables.Row tableRow;
+            MigraDocCore.DocumentObjectModel.Tables.Row tableRow;
             int iColumn = 0;
             int iBodyRow = 0;
             // After 54 body rows the table so far is closed and a new one with its own header row
@@ -833,7 +836,7 @@ namespace P30DModEditor
                         // The 1.5 pt box is drawn around the rows collected so far, before the
                         // chunk is handed to the section.
                         table.SetEdge(0, 0, table.Columns.Count, table.Rows.Count,
-                            Edge.Box, MigraDoc.DocumentObjectModel.BorderStyle.Single, 1.5, MigraDoc.DocumentObjectModel.Colors.Black);
+                            Edge.Box, MigraDocCore.DocumentObjectModel.BorderStyle.Single, 1.5, MigraDocCore.DocumentObjectModel.Colors.Black);
                         // A clone is added because the same table object is cleared and refilled
                         // below. Adding the original would empty the page just written.
                         document.LastSection.Add(table.Clone());
@@ -877,11 +880,11 @@ namespace P30DModEditor
             iRow += iBodyRow;
             // Closes the last, possibly partial, chunk with the same box as the earlier chunks.
             table.SetEdge(0, 0, table.Columns.Count, table.Rows.Count,
-                        Edge.Box, MigraDoc.DocumentObjectModel.BorderStyle.Single, 1.5, MigraDoc.DocumentObjectModel.Colors.Black);
+                        Edge.Box, MigraDocCore.DocumentObjectModel.BorderStyle.Single, 1.5, MigraDocCore.DocumentObjectModel.Colors.Black);
             document.LastSection.Add(table);
         }
         // ----------------------------------------------------------------------------
-        private int createTableColumns(MigraDoc.DocumentObjectModel.Tables.Table _table, TenCSTables _CSTableType, DataGridView _dgvTable)
+        private int createTableColumns(MigraDocCore.DocumentObjectModel.Tables.Table _table, TenCSTables _CSTableType, DataGridView _dgvTable)
         {
             // Widths are in centimetres, and the first column of every layout is centred. The
             // returned count is at least the fixed column count and at least the grid's column
@@ -890,42 +893,42 @@ namespace P30DModEditor
             switch (_CSTableType)
             {
                 case TenCSTables.enTabCSParam:
-                    _table.AddColumn(MigraDoc.DocumentObjectModel.Unit.FromCentimeter(1.8)).Format.Alignment
-                       = MigraDoc.DocumentObjectModel.ParagraphAlignment.Center;
-                    _table.AddColumn(MigraDoc.DocumentObjectModel.Unit.FromCentimeter(1.3));
-                    _table.AddColumn(MigraDoc.DocumentObjectModel.Unit.FromCentimeter(1.7));
-                    _table.AddColumn(MigraDoc.DocumentObjectModel.Unit.FromCentimeter(5.7));
-                    _table.AddColumn(MigraDoc.DocumentObjectModel.Unit.FromCentimeter(2.9));
+                    _table.AddColumn(MigraDocCore.DocumentObjectModel.Unit.FromCentimeter(1.8)).Format.Alignment
+                       = MigraDocCore.DocumentObjectModel.ParagraphAlignment.Center;
+                    _table.AddColumn(MigraDocCore.DocumentObjectModel.Unit.FromCentimeter(1.3));
+                    _table.AddColumn(MigraDocCore.DocumentObjectModel.Unit.FromCentimeter(1.7));
+                    _table.AddColumn(MigraDocCore.DocumentObjectModel.Unit.FromCentimeter(5.7));
+                    _table.AddColumn(MigraDocCore.DocumentObjectModel.Unit.FromCentimeter(2.9));
                     iMaxColums = Math.Max(5, _dgvTable.ColumnCount);
                     break;
                 case TenCSTables.enTabCSOper:
-                    _table.AddColumn(MigraDoc.DocumentObjectModel.Unit.FromCentimeter(3.2)).Format.Alignment
-                       = MigraDoc.DocumentObjectModel.ParagraphAlignment.Center;
-                    _table.AddColumn(MigraDoc.DocumentObjectModel.Unit.FromCentimeter(3.0));
-                    _table.AddColumn(MigraDoc.DocumentObjectModel.Unit.FromCentimeter(1.8));
-                    _table.AddColumn(MigraDoc.DocumentObjectModel.Unit.FromCentimeter(1.7));
-                    _table.AddColumn(MigraDoc.DocumentObjectModel.Unit.FromCentimeter(2.7));
-                    _table.AddColumn(MigraDoc.DocumentObjectModel.Unit.FromCentimeter(2.9));
+                    _table.AddColumn(MigraDocCore.DocumentObjectModel.Unit.FromCentimeter(3.2)).Format.Alignment
+                       = MigraDocCore.DocumentObjectModel.ParagraphAlignment.Center;
+                    _table.AddColumn(MigraDocCore.DocumentObjectModel.Unit.FromCentimeter(3.0));
+                    _table.AddColumn(MigraDocCore.DocumentObjectModel.Unit.FromCentimeter(1.8));
+                    _table.AddColumn(MigraDocCore.DocumentObjectModel.Unit.FromCentimeter(1.7));
+                    _table.AddColumn(MigraDocCore.DocumentObjectModel.Unit.FromCentimeter(2.7));
+                    _table.AddColumn(MigraDocCore.DocumentObjectModel.Unit.FromCentimeter(2.9));
                     iMaxColums = Math.Max(6, _dgvTable.ColumnCount);
                     break;
                 case TenCSTables.enTabCSActions:
-                    _table.AddColumn(MigraDoc.DocumentObjectModel.Unit.FromCentimeter(3.5)).Format.Alignment
-                       = MigraDoc.DocumentObjectModel.ParagraphAlignment.Center;
-                    _table.AddColumn(MigraDoc.DocumentObjectModel.Unit.FromCentimeter(1.3));
-                    _table.AddColumn(MigraDoc.DocumentObjectModel.Unit.FromCentimeter(1.9));
+                    _table.AddColumn(MigraDocCore.DocumentObjectModel.Unit.FromCentimeter(3.5)).Format.Alignment
+                       = MigraDocCore.DocumentObjectModel.ParagraphAlignment.Center;
+                    _table.AddColumn(MigraDocCore.DocumentObjectModel.Unit.FromCentimeter(1.3));
+                    _table.AddColumn(MigraDocCore.DocumentObjectModel.Unit.FromCentimeter(1.9));
                     iMaxColums = Math.Max(3, _dgvTable.ColumnCount);
                     break;
                 case TenCSTables.enTabCSObjects:
-                    _table.AddColumn(MigraDoc.DocumentObjectModel.Unit.FromCentimeter(1.7)).Format.Alignment
-                       = MigraDoc.DocumentObjectModel.ParagraphAlignment.Center;
-                    _table.AddColumn(MigraDoc.DocumentObjectModel.Unit.FromCentimeter(3.5));
+                    _table.AddColumn(MigraDocCore.DocumentObjectModel.Unit.FromCentimeter(1.7)).Format.Alignment
+                       = MigraDocCore.DocumentObjectModel.ParagraphAlignment.Center;
+                    _table.AddColumn(MigraDocCore.DocumentObjectModel.Unit.FromCentimeter(3.5));
                     iMaxColums = Math.Max(2, _dgvTable.ColumnCount);
                     break;
                 case TenCSTables.enTabCatFctnGrp:
-                    _table.AddColumn(MigraDoc.DocumentObjectModel.Unit.FromCentimeter(2.5)).Format.Alignment
-                       = MigraDoc.DocumentObjectModel.ParagraphAlignment.Center;
-                    _table.AddColumn(MigraDoc.DocumentObjectModel.Unit.FromCentimeter(9.0));
-                    _table.AddColumn(MigraDoc.DocumentObjectModel.Unit.FromCentimeter(2.5));
+                    _table.AddColumn(MigraDocCore.DocumentObjectModel.Unit.FromCentimeter(2.5)).Format.Alignment
+                       = MigraDocCore.DocumentObjectModel.ParagraphAlignment.Center;
+                    _table.AddColumn(MigraDocCore.DocumentObjectModel.Unit.FromCentimeter(9.0));
+                    _table.AddColumn(MigraDocCore.DocumentObjectModel.Unit.FromCentimeter(2.5));
                     iMaxColums = 3;
                     break;
             }
@@ -936,8 +939,8 @@ namespace P30DModEditor
                 string strHeader = "";
                 DataGridViewCell dgvCell = (DataGridViewCell)_dgvTable[0, 0];
                 bool bCheckForCheckBoxCell = dgvCell.GetType() == typeof(DataGridViewImageCell);
-                MigraDoc.DocumentObjectModel.Tables.Row tableRow = _table.AddRow();
-                tableRow.Shading.Color = MigraDoc.DocumentObjectModel.Colors.LightGreen;
+                MigraDocCore.DocumentObjectModel.Tables.Row tableRow = _table.AddRow();
+                tableRow.Shading.Color = MigraDocCore.DocumentObjectModel.Colors.LightGreen;
                 int iColumn = 0;
                 for (iColumn = 0; iColumn <= iMaxColums - 1; iColumn++)
                 {
@@ -954,8 +957,8 @@ namespace P30DModEditor
             }
             else if ((iMaxColums >= 1) && _CSTableType == TenCSTables.enTabCatFctnGrp)
             {
-                MigraDoc.DocumentObjectModel.Tables.Row tableRow = _table.AddRow();
-                tableRow.Shading.Color = MigraDoc.DocumentObjectModel.Colors.LightGreen;
+                MigraDocCore.DocumentObjectModel.Tables.Row tableRow = _table.AddRow();
+                tableRow.Shading.Color = MigraDocCore.DocumentObjectModel.Colors.LightGreen;
                 tableRow.Cells[0].AddParagraph(LocRM.GetString("STR_Abbrevation"));
                 tableRow.Cells[1].AddParagraph(LocRM.GetString("STR_Description"));
                 tableRow.Cells[2].AddParagraph(LocRM.GetString("STR_Category"));

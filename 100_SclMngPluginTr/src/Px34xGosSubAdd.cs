@@ -9,7 +9,6 @@ namespace SclMng.Plugin.Tr
     using NLog;
 
     using SclMng.Core;
-    using SclMng.Core.Collections;
 
     /// <summary>
     /// Parameter to configure new VI:

@@ -31,11 +31,11 @@ namespace SclMng.Plugin.Tr
         private bool GoPx4xSetXCBR_Pos_DOtype(IED ied)
         {
             bool status = true;
-            List<AccessPoint> lstAccessPoint = ied.GetAccessPoints();
+            List<AccessPoint> lstAccessPoint = ied.GetAccessPoints().ToList();
             // Only the first access point's server is walked. First() throws if the IED has no
             // access point.
             Server serv = lstAccessPoint.First().GetServer();
-            List<LDevice> lstLdev = serv.GetLDevices();
+            List<LDevice> lstLdev = serv.GetLDevices().ToList();
 
             foreach (LDevice ldev in lstLdev)
             {
@@ -57,11 +57,11 @@ namespace SclMng.Plugin.Tr
                             {
                                 // The cdc is compared by the enum member name. This only matches
                                 // when SCL_CDC names equal the cdc text stored in the file.
-                                if (dotype.SclAcdc == System.Enum.GetName(typeof(SclDef.SCL_CDC), SclDef.SCL_CDC.CDC_DPC))
+                                if (dotype.SclAcdc == System.Enum.GetName(typeof(SclDef.SCL_CDC), SclDef.SCL_CDC.DPC))
                                 {
                                     doi.SclAtype = "DPC_CONTROL";
                                 }
-                                else if (dotype.SclAcdc == System.Enum.GetName(typeof(SclDef.SCL_CDC), SclDef.SCL_CDC.CDC_SPC))
+                                else if (dotype.SclAcdc == System.Enum.GetName(typeof(SclDef.SCL_CDC), SclDef.SCL_CDC.SPC))
                                 {
                                     doi.SclAtype = "SPC_CONTROL_NS";
                                 }

@@ -7,6 +7,7 @@ using a;
 using App.Resources;
 using JaldeMex.SoftwareUpdate;
 using JaldeMex.SoftwareUpdate.ViewModels.TabSettings;
+using JaldeMex.SoftwareUpdate.ViewModels.Abstracts;
 
 /// <summary>
 /// Holds the global logic for the "Settings" Tab in SoftwareUpdate

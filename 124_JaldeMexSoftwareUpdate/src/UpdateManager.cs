@@ -57,6 +57,15 @@ namespace JaldeMex.SoftwareUpdate
         /// </summary>
         private static readonly SesuConnect sesuProxy;
 
+        static UpdateManager()
+        {
+            checkForUpdatesCyclicTimer = new System.Timers.Timer();
+            sesuProxy = new SesuConnect();
+            backgroundWorkerCheckForUpdates.DoWork += DoCheckForUpdates;
+            backgroundWorkerCheckForUpdates.RunWorkerCompleted += FinishCheckForUpdates;
+            backgroundWorkerUpdateValidityTest.DoWork += DoUpdateValidityCheck;
+        }
+
         /// <summary>
         /// Reset the download settings.
         /// </summary>

@@ -10,7 +10,7 @@ namespace Melrovex.AE2RConfig.Toolbox
         /// <summary>
         /// Used as hwnd for PostMessage, it posts to all top-level windows.
         /// </summary>
-        internal const int HWNDBROADCAST = 0xffff;
+        internal const int HWND_BROADCAST = 0xffff;
         /// <summary>
         /// Registered once at type initialization. The same string gives the same message id in
         /// every process, so running instances can signal each other through a broadcast.

@@ -1,6 +1,7 @@
 #region Using Directives
 
 using System;
+using Melrovex.Common;
 
 #endregion
 

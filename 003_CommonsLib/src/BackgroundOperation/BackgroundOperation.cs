@@ -2,6 +2,7 @@ using System;
 using System.ComponentModel;
 using System.Threading;
 using System.Windows.Forms;
+using CommonsLib.Properties;
 
 namespace CommonsLib.BackgroundOperation
 {

@@ -20,7 +20,11 @@ namespace CommonsLib.Common
     Px30,
     Px40,
     P5,
-    Other
+    Other,
+    // The callers' other names for the families above
+    Px3 = Px30, P30 = Px30, Px4 = Px40, P40 = Px40, Unknown = Other,
+    // Devices the callers tell apart beside them
+    DeviceCLT103, DeviceT103, Tortenor, Relay, TCMS, IEDCONFIG, UNDEFINED, Rissx1, Addon, Bayncc, AddonRib
   }
 
 }

@@ -63,7 +63,7 @@ namespace DataModel.G5
         bool UICanClear(Parameter parameter);
 
         //将Device端的规则放到UI上执行，减轻回路负担
-        bool AddRule(DependencyRules.RuleDefinition item);
+        bool AddRule(RuleDefinition item);
 
         /// <summary>
         /// The index picks the element for indexed parameters; menu visibility takes no index.
@@ -76,6 +76,6 @@ namespace DataModel.G5
         /// Keyed by string, and concurrent because rules may be added while other threads read
         /// them.
         /// </summary>
-        ConcurrentDictionary<string,DependencyRules.RuleDefinition> DependencyRules { get; set; }
+        ConcurrentDictionary<string,RuleDefinition> DependencyRules { get; set; }
     }
 }

@@ -20,7 +20,7 @@ namespace DataModel.G5
     /// Binds one value, selected by ValueIndex, of a Parameter to an editor. It listens to the
     /// parameter's value and range events and caches the parsed number of numeric values.
     /// </summary>
-    public class ValueBinder : INotifyPropertyChanged, IValueBinder, IRemoveEventHandlers
+    public partial class ValueBinder : INotifyPropertyChanged, IValueBinder, IRemoveEventHandlers
     {
         protected Parameter m_Parameter;
         protected int m_ValueIndex;

@@ -43,7 +43,7 @@ namespace DataModel.IEC103
             // A row built from only one side keeps the other side's values at their defaults.
             if (isDigital)
             {
-                const string pattern = Iec103Constants.DIGITAL_ROW_ITEM_PATTERN;
+                string pattern = Iec103Constants.DIGITAL_ROW_ITEM_PATTERN;
                 var userMatch = Regex.Match(rawUserData, pattern);
                 var deviceMatch = Regex.Match(rawDeviceData, pattern);
                 if (userMatch.Success || deviceMatch.Success)
@@ -53,7 +53,7 @@ namespace DataModel.IEC103
             }
             else
             {
-                const string pattern = Iec103Constants.ANALOG_ROW_ITEM_PATTERN;
+                string pattern = Iec103Constants.ANALOG_ROW_ITEM_PATTERN;
                 var userMatch = Regex.Match(rawUserData, pattern);
                 var deviceMatch = Regex.Match(rawDeviceData, pattern);
                 if (userMatch.Success || deviceMatch.Success)

@@ -32,7 +32,7 @@ namespace DataModel.IEC103
         {
             // 1=0|pe|Voltage (A)
             Iec103DataItem parsedItem = null;
-            const string pattern = Iec103Constants.ANALOG_DATA_ITEM_PATTERN;
+            string pattern = Iec103Constants.ANALOG_DATA_ITEM_PATTERN;
             var m = Regex.Match(value, pattern);
             if (m.Success)
             {

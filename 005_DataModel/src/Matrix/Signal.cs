@@ -21,7 +21,15 @@ namespace DataModel.Matrix
             /// </summary>
             LogicOutRedirect,
             InternalInput,
-            InternalOutput
+            InternalOutput,
+
+            // The names the logic editor uses for the same kinds.
+            Output = Normal,
+            StartFromInput = LogicInput,
+            StartFromLogicOutputTimer = LogicOutputTimer,
+            StartFromLogicOutputRedirect = LogicOutRedirect,
+            LogicGate = InternalInput,
+            StartFromLogicGate = InternalOutput
         }
 
         /// <summary>
@@ -74,7 +82,7 @@ namespace DataModel.Matrix
         /// <summary>
         /// Reference to the lower layer data signal.
         /// </summary>
-        public VelraBex.Infrastructure.Domain.Dtos.IDBItem LowerLayerData { get; set; }
+        public IDBItem LowerLayerData { get; set; }
 
         private SignalType m_SignalType;
         /// <summary>

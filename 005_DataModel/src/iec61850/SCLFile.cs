@@ -45,7 +45,7 @@ namespace DataModel.iec61850
         /// <summary>
         /// The IEDs of the SCL model
         /// </summary>
-        public List<IED> IEDs { get; set; } = new List<IED>();
+        public List<G5.iec61850.IED> IEDs { get; set; } = new List<G5.iec61850.IED>();
 
         public bool IsP3 { get; set; }
 
@@ -946,7 +946,7 @@ namespace DataModel.iec61850
             writer.WriteEndElement();
         }
 
-        protected int P3WriteIED(XmlDocument template, XmlWriter writer, IED ied, SCLSettings settings)
+        protected int P3WriteIED(XmlDocument template, XmlWriter writer, G5.iec61850.IED ied, SCLSettings settings)
         {
             writer.WriteStartElement("IED");
             writer.WriteAttributeString("name", ied.Name);
@@ -1183,7 +1183,7 @@ namespace DataModel.iec61850
         /// <param name="writer"></param>
         /// <param name="rcb"></param>
         /// <returns>Error code, zero if ok</returns>
-        protected int WriteRCB(XmlWriter writer, IED ied, RCB rcb, SCLSettings settings)
+        protected int WriteRCB(XmlWriter writer, G5.iec61850.IED ied, RCB rcb, SCLSettings settings)
         {
             writer.WriteStartElement("ReportControl");
             writer.WriteAttributeString("name", rcb.Name);
@@ -1194,7 +1194,7 @@ namespace DataModel.iec61850
             if (rcb.DatasetName != null)
                 writer.WriteAttributeString("datSet", rcb.DatasetName);
             // buffered is true only for BRCB instances; every other RCB is written as unbuffered.
-            writer.WriteAttributeString("buffered", rcb is G5.iec61850.BRCB ? "true" : "false");
+            writer.WriteAttributeString("buffered", rcb is BRCB ? "true" : "false");
             writer.WriteAttributeString("bufTime", rcb.BufferTime.ToString());
 
             // Listed RCBs

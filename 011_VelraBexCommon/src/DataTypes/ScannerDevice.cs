@@ -16,6 +16,13 @@ namespace VelraBex.Common.DataTypes
         {
             this.deviceInfo = deviceInfo;
         }
+
+        public string Name { get; set; }
+
+        public string Type { get; set; }
+
+        public string ProtocolVersion { get; set; }
+
         public ScanResult Scan(bool saveToFile, string pathToSave)
         {
             try

@@ -134,7 +134,7 @@ namespace VelraBex.DomainModel.Logic.Abstract
         /// <typeparam name="T">Type of connection</typeparam>
         /// <param name="inputLogicItem">Input logic item</param>
         /// <param name="isUserInteractionConnection">The value indicating whether the connection is being created by users action</param>
-        protected void AddInputConnection<T>(LogicItem inputLogicItem, bool isUserInteractionConnection) where T : IConnection
+        protected void AddInputConnection<T>(LogicItem inputLogicItem, bool isUserInteractionConnection = true) where T : IConnection
         {
             // Goes through the workspace Do so the link can be undone. Setup must have run first,
             // or LogicWorkspace is null here.

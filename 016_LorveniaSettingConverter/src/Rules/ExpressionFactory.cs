@@ -387,10 +387,10 @@ namespace Lorvenia.SettingConverter.Rules
 			{"or".ToLowerInvariant(), OperandType.Or },
 			{"equal".ToLowerInvariant(), OperandType.Equal },
 			{"notEqual".ToLowerInvariant(), OperandType.NotEqual },
-			{"less".ToLowerInvariant(), OperandType.Less },
-			{"lessOrEqual".ToLowerInvariant(), OperandType.LessOrEqual },
-			{"greater".ToLowerInvariant(), OperandType.Greater },
-			{"greaterOrEqual".ToLowerInvariant(), OperandType.GreaterOrEqual },
+			{"less".ToLowerInvariant(), OperandType.LessThan },
+			{"lessOrEqual".ToLowerInvariant(), OperandType.LessThanOrEqual },
+			{"greater".ToLowerInvariant(), OperandType.GreaterThan },
+			{"greaterOrEqual".ToLowerInvariant(), OperandType.GreaterThanOrEqual },
 			{"isInt".ToLowerInvariant(), OperandType.IsInt },
 			{"isUInt".ToLowerInvariant(), OperandType.IsUInt },
 			{"isDouble".ToLowerInvariant(), OperandType.IsDouble },
@@ -455,12 +455,12 @@ namespace Lorvenia.SettingConverter.Rules
 		/// </summary>
 		public static readonly Dictionary<OperandType, string> OperandTypesToOperandNames = new Dictionary<OperandType, string>
 		{
-			{ OperandType.ScalarTrueFalse, "boolValue" },
-			{ OperandType.ScalarValue, "val" },
-			{ OperandType.Property, "var" },
-			{ OperandType.Variable_Locked, "var" },
-			{ OperandType.Variable_Expert, "var" },
-			{ OperandType.Variable_Unknown, "var" },
+			{ OperandType.BoolValue, "boolValue" },
+			{ OperandType.Value, "val" },
+			{ OperandType.BoolScalarVariable, "var" },
+			{ OperandType.ScalarVariable, "var" },
+			{ OperandType.MapVariable, "var" },
+			{ OperandType.VectorVariable, "var" },
 			{ OperandType.Unit, "unit" },
 			{ OperandType.Condition, "condition" },
 			{ OperandType.Result, "result" },
@@ -471,10 +471,10 @@ namespace Lorvenia.SettingConverter.Rules
 			{ OperandType.Or, "or" },
 			{ OperandType.Equal, "equal" },
 			{ OperandType.NotEqual, "notEqual" },
-			{ OperandType.Less, "less" },
-			{ OperandType.LessOrEqual, "lessOrEqual" },
-			{ OperandType.Greater, "greater" },
-			{ OperandType.GreaterOrEqual, "greaterOrEqual" },
+			{ OperandType.LessThan, "less" },
+			{ OperandType.LessThanOrEqual, "lessOrEqual" },
+			{ OperandType.GreaterThan, "greater" },
+			{ OperandType.GreaterThanOrEqual, "greaterOrEqual" },
 			{ OperandType.IsInt, "isInt" },
 			{ OperandType.IsUInt, "isUInt" },
 			{ OperandType.IsDouble, "isDouble" },
@@ -521,64 +521,64 @@ namespace Lorvenia.SettingConverter.Rules
 		/// </summary>
 		public static readonly Dictionary<OperandType, OperandResultType> OperandTypesToOperandResultTypes = new Dictionary<OperandType, OperandResultType>
 		{
-			{ OperandType.ScalarTrueFalse, OperandResultType.BooleanScalar },
-			{ OperandType.ScalarValue, OperandResultType.NumericalScalar },
-			{ OperandType.Property, OperandResultType.BooleanScalar },
-			{ OperandType.Variable_Locked, OperandResultType.NumericalScalar },
-			{ OperandType.Variable_Expert, OperandResultType.Map },
-			{ OperandType.Variable_Unknown, OperandResultType.Vector },
-			{ OperandType.Condition, OperandResultType.BooleanScalar },
-			{ OperandType.Result, OperandResultType.NumericalScalar },
-			{ OperandType.Subcondition, OperandResultType.BooleanScalar },
-			{ OperandType.Not, OperandResultType.BooleanScalar },
-			{ OperandType.Exists, OperandResultType.BooleanScalar },
-			{ OperandType.And, OperandResultType.BooleanScalar },
-			{ OperandType.Or, OperandResultType.BooleanScalar },
-			{ OperandType.Equal, OperandResultType.BooleanScalar },
-			{ OperandType.NotEqual, OperandResultType.BooleanScalar },
-			{ OperandType.Less, OperandResultType.BooleanScalar },
-			{ OperandType.LessOrEqual, OperandResultType.BooleanScalar },
-			{ OperandType.Greater, OperandResultType.BooleanScalar },
-			{ OperandType.GreaterOrEqual, OperandResultType.BooleanScalar },
-			{ OperandType.IsInt, OperandResultType.BooleanScalar },
-			{ OperandType.IsUInt, OperandResultType.BooleanScalar },
-			{ OperandType.IsDouble, OperandResultType.BooleanScalar },
-			{ OperandType.Matches, OperandResultType.BooleanScalar },
-			{ OperandType.MatchesRegex, OperandResultType.BooleanScalar },
-			{ OperandType.StartsWith, OperandResultType.BooleanScalar },
-			{ OperandType.EndsWith, OperandResultType.BooleanScalar },
-			{ OperandType.Contains, OperandResultType.BooleanScalar },
-			{ OperandType.Abs, OperandResultType.NumericalScalar },
-			{ OperandType.Negate, OperandResultType.NumericalScalar },
-			{ OperandType.Sqrt, OperandResultType.NumericalScalar },
-			{ OperandType.Ceiling, OperandResultType.NumericalScalar },
-			{ OperandType.Floor, OperandResultType.NumericalScalar },
-			{ OperandType.Truncate, OperandResultType.NumericalScalar },
-			{ OperandType.BoolToInt, OperandResultType.NumericalScalar },
-			{ OperandType.BoolToUInt, OperandResultType.NumericalScalar },
-			{ OperandType.BinToInt, OperandResultType.NumericalScalar },
-			{ OperandType.BinToUInt, OperandResultType.NumericalScalar },
-			{ OperandType.HexToInt, OperandResultType.NumericalScalar },
-			{ OperandType.HexToUInt, OperandResultType.NumericalScalar },
-			{ OperandType.CharAt, OperandResultType.NumericalScalar },
-			{ OperandType.ToUnit, OperandResultType.NumericalScalar },
-			{ OperandType.Pow, OperandResultType.NumericalScalar },
-			{ OperandType.Add, OperandResultType.NumericalScalar },
-			{ OperandType.Subtract, OperandResultType.NumericalScalar },
-			{ OperandType.Multiply, OperandResultType.NumericalScalar },
-			{ OperandType.Divide, OperandResultType.NumericalScalar },
-			{ OperandType.Min, OperandResultType.NumericalScalar },
-			{ OperandType.Max, OperandResultType.NumericalScalar },
-			{ OperandType.Append, OperandResultType.NumericalScalar },
-			{ OperandType.Concat, OperandResultType.NumericalScalar },
-			{ OperandType.Join, OperandResultType.NumericalScalar },
+			{ OperandType.BoolValue, OperandResultType.BoolScalar },
+			{ OperandType.Value, OperandResultType.Scalar },
+			{ OperandType.BoolScalarVariable, OperandResultType.BoolScalar },
+			{ OperandType.ScalarVariable, OperandResultType.Scalar },
+			{ OperandType.MapVariable, OperandResultType.Map },
+			{ OperandType.VectorVariable, OperandResultType.Vector },
+			{ OperandType.Condition, OperandResultType.BoolScalar },
+			{ OperandType.Result, OperandResultType.Scalar },
+			{ OperandType.Subcondition, OperandResultType.BoolScalar },
+			{ OperandType.Not, OperandResultType.BoolScalar },
+			{ OperandType.Exists, OperandResultType.BoolScalar },
+			{ OperandType.And, OperandResultType.BoolScalar },
+			{ OperandType.Or, OperandResultType.BoolScalar },
+			{ OperandType.Equal, OperandResultType.BoolScalar },
+			{ OperandType.NotEqual, OperandResultType.BoolScalar },
+			{ OperandType.LessThan, OperandResultType.BoolScalar },
+			{ OperandType.LessThanOrEqual, OperandResultType.BoolScalar },
+			{ OperandType.GreaterThan, OperandResultType.BoolScalar },
+			{ OperandType.GreaterThanOrEqual, OperandResultType.BoolScalar },
+			{ OperandType.IsInt, OperandResultType.BoolScalar },
+			{ OperandType.IsUInt, OperandResultType.BoolScalar },
+			{ OperandType.IsDouble, OperandResultType.BoolScalar },
+			{ OperandType.Matches, OperandResultType.BoolScalar },
+			{ OperandType.MatchesRegex, OperandResultType.BoolScalar },
+			{ OperandType.StartsWith, OperandResultType.BoolScalar },
+			{ OperandType.EndsWith, OperandResultType.BoolScalar },
+			{ OperandType.Contains, OperandResultType.BoolScalar },
+			{ OperandType.Abs, OperandResultType.Scalar },
+			{ OperandType.Negate, OperandResultType.Scalar },
+			{ OperandType.Sqrt, OperandResultType.Scalar },
+			{ OperandType.Ceiling, OperandResultType.Scalar },
+			{ OperandType.Floor, OperandResultType.Scalar },
+			{ OperandType.Truncate, OperandResultType.Scalar },
+			{ OperandType.BoolToInt, OperandResultType.Scalar },
+			{ OperandType.BoolToUInt, OperandResultType.Scalar },
+			{ OperandType.BinToInt, OperandResultType.Scalar },
+			{ OperandType.BinToUInt, OperandResultType.Scalar },
+			{ OperandType.HexToInt, OperandResultType.Scalar },
+			{ OperandType.HexToUInt, OperandResultType.Scalar },
+			{ OperandType.CharAt, OperandResultType.Scalar },
+			{ OperandType.ToUnit, OperandResultType.Scalar },
+			{ OperandType.Pow, OperandResultType.Scalar },
+			{ OperandType.Add, OperandResultType.Scalar },
+			{ OperandType.Subtract, OperandResultType.Scalar },
+			{ OperandType.Multiply, OperandResultType.Scalar },
+			{ OperandType.Divide, OperandResultType.Scalar },
+			{ OperandType.Min, OperandResultType.Scalar },
+			{ OperandType.Max, OperandResultType.Scalar },
+			{ OperandType.Append, OperandResultType.Scalar },
+			{ OperandType.Concat, OperandResultType.Scalar },
+			{ OperandType.Join, OperandResultType.Scalar },
 			{ OperandType.Split, OperandResultType.Vector },
 			{ OperandType.Sort, OperandResultType.Vector },
-			{ OperandType.ClearBit, OperandResultType.NumericalScalar },
-			{ OperandType.SetBit, OperandResultType.NumericalScalar },
-			{ OperandType.TestBit, OperandResultType.BooleanScalar },
-			{ OperandType.AtKey, OperandResultType.NumericalScalar },
-			{ OperandType.AtIndex, OperandResultType.NumericalScalar }
+			{ OperandType.ClearBit, OperandResultType.Scalar },
+			{ OperandType.SetBit, OperandResultType.Scalar },
+			{ OperandType.TestBit, OperandResultType.BoolScalar },
+			{ OperandType.AtKey, OperandResultType.Scalar },
+			{ OperandType.AtIndex, OperandResultType.Scalar }
 		};
 
 		/// <summary>
@@ -649,25 +649,25 @@ namespace Lorvenia.SettingConverter.Rules
 
 					return new BinaryBoolScalarRelationalOperationEqual(operands[0], operands[1]);
 
-				case OperandType.Greater:
+				case OperandType.GreaterThan:
 					if (operandCount != OperandArity.Binary)
 						throw NewInvalidOperandNumberException(type, operands);
 
 					return new BinaryBoolScalarRelationalOperationGreater(operands[0], operands[1]);
 
-				case OperandType.GreaterOrEqual:
+				case OperandType.GreaterThanOrEqual:
 					if (operandCount != OperandArity.Binary)
 						throw NewInvalidOperandNumberException(type, operands);
 
 					return new BinaryBoolScalarRelationalOperationGreaterOrEqual(operands[0], operands[1]);
 
-				case OperandType.Less:
+				case OperandType.LessThan:
 					if (operandCount != OperandArity.Binary)
 						throw NewInvalidOperandNumberException(type, operands);
 
 					return new BinaryBoolScalarRelationalOperationLess(operands[0], operands[1]);
 
-				case OperandType.LessOrEqual:
+				case OperandType.LessThanOrEqual:
 					if (operandCount != OperandArity.Binary)
 						throw NewInvalidOperandNumberException(type, operands);
 
@@ -688,13 +688,13 @@ namespace Lorvenia.SettingConverter.Rules
 				case OperandType.And:
 					// Variadic operations accept any count from one upward. Only Nullary, meaning
 					// an empty list, is rejected.
-					if (operandCount != OperandArity.Unary && operandCount != OperandArity.Binary && operandCount != OperandArity.Ternary && operandCount != OperandArity.Multiary)
+					if (operandCount != OperandArity.Unary && operandCount != OperandArity.Binary && operandCount != OperandArity.Ternary && operandCount != OperandArity.Multary)
 						throw NewInvalidOperandNumberException(type, operands);
 
 					return new MultaryBoolScalarLogicalOperationAnd(operands);
 
 				case OperandType.Or:
-					if (operandCount != OperandArity.Unary && operandCount != OperandArity.Binary && operandCount != OperandArity.Ternary && operandCount != OperandArity.Multiary)
+					if (operandCount != OperandArity.Unary && operandCount != OperandArity.Binary && operandCount != OperandArity.Ternary && operandCount != OperandArity.Multary)
 						throw NewInvalidOperandNumberException(type, operands);
 
 					return new MultaryBoolScalarLogicalOperationOr(operands);
@@ -766,37 +766,37 @@ namespace Lorvenia.SettingConverter.Rules
 					return new BinaryScalarNumericalOperationPow(operands[0], operands[1]);
 
 				case OperandType.Add:
-					if (operandCount != OperandArity.Unary && operandCount != OperandArity.Binary && operandCount != OperandArity.Ternary && operandCount != OperandArity.Multiary)
+					if (operandCount != OperandArity.Unary && operandCount != OperandArity.Binary && operandCount != OperandArity.Ternary && operandCount != OperandArity.Multary)
 						throw NewInvalidOperandNumberException(type, operands);
 
 					return new MultaryScalarNumericalOperationAdd(operands);
 
 				case OperandType.Subtract:
-					if (operandCount != OperandArity.Unary && operandCount != OperandArity.Binary && operandCount != OperandArity.Ternary && operandCount != OperandArity.Multiary)
+					if (operandCount != OperandArity.Unary && operandCount != OperandArity.Binary && operandCount != OperandArity.Ternary && operandCount != OperandArity.Multary)
 						throw NewInvalidOperandNumberException(type, operands);
 
 					return new MultaryScalarNumericalOperationSubtract(operands);
 
 				case OperandType.Multiply:
-					if (operandCount != OperandArity.Unary && operandCount != OperandArity.Binary && operandCount != OperandArity.Ternary && operandCount != OperandArity.Multiary)
+					if (operandCount != OperandArity.Unary && operandCount != OperandArity.Binary && operandCount != OperandArity.Ternary && operandCount != OperandArity.Multary)
 						throw NewInvalidOperandNumberException(type, operands);
 
 					return new MultaryScalarNumericalOperationMultiply(operands);
 
 				case OperandType.Divide:
-					if (operandCount != OperandArity.Unary && operandCount != OperandArity.Binary && operandCount != OperandArity.Ternary && operandCount != OperandArity.Multiary)
+					if (operandCount != OperandArity.Unary && operandCount != OperandArity.Binary && operandCount != OperandArity.Ternary && operandCount != OperandArity.Multary)
 						throw NewInvalidOperandNumberException(type, operands);
 
 					return new MultaryScalarNumericalOperationDivide(operands);
 
 				case OperandType.Min:
-					if (operandCount != OperandArity.Unary && operandCount != OperandArity.Binary && operandCount != OperandArity.Ternary && operandCount != OperandArity.Multiary)
+					if (operandCount != OperandArity.Unary && operandCount != OperandArity.Binary && operandCount != OperandArity.Ternary && operandCount != OperandArity.Multary)
 						throw NewInvalidOperandNumberException(type, operands);
 
 					return new MultaryScalarNumericalOperationMin(operands);
 
 				case OperandType.Max:
-					if (operandCount != OperandArity.Unary && operandCount != OperandArity.Binary && operandCount != OperandArity.Ternary && operandCount != OperandArity.Multiary)
+					if (operandCount != OperandArity.Unary && operandCount != OperandArity.Binary && operandCount != OperandArity.Ternary && operandCount != OperandArity.Multary)
 						throw NewInvalidOperandNumberException(type, operands);
 
 					return new MultaryScalarNumericalOperationMax(operands);
@@ -882,7 +882,7 @@ namespace Lorvenia.SettingConverter.Rules
 					return new TernaryScalarTextOperationAppend(operands[0], operands[1], operands[2]);
 
 				case OperandType.Concat:
-					if (operandCount != OperandArity.Unary && operandCount != OperandArity.Binary && operandCount != OperandArity.Ternary && operandCount != OperandArity.Multiary)
+					if (operandCount != OperandArity.Unary && operandCount != OperandArity.Binary && operandCount != OperandArity.Ternary && operandCount != OperandArity.Multary)
 						throw NewInvalidOperandNumberException(type, operands);
 
 					return new MultaryScalarTextOperationConcat(operands);
@@ -1015,23 +1015,23 @@ namespace Lorvenia.SettingConverter.Rules
 			// CreateOperation. Sort, for example, needs two placeholders because it is binary.
 			switch (type)
 			{
-				case OperandType.ScalarTrueFalse:
-					return new PlaceholderOperand(OperandResultType.BooleanScalar, OperandType.ScalarTrueFalse);
+				case OperandType.BoolValue:
+					return new PlaceholderOperand(OperandResultType.BoolScalar, OperandType.BoolValue);
 
-				case OperandType.ScalarValue:
-					return new PlaceholderOperand(OperandResultType.NumericalScalar, OperandType.ScalarValue);
+				case OperandType.Value:
+					return new PlaceholderOperand(OperandResultType.Scalar, OperandType.Value);
 
-				case OperandType.Property:
-					return new PlaceholderOperand(OperandResultType.BooleanScalar, OperandType.Property);
+				case OperandType.BoolScalarVariable:
+					return new PlaceholderOperand(OperandResultType.BoolScalar, OperandType.BoolScalarVariable);
 
-				case OperandType.Variable_Locked:
-					return new PlaceholderOperand(OperandResultType.NumericalScalar, OperandType.Variable_Locked);
+				case OperandType.ScalarVariable:
+					return new PlaceholderOperand(OperandResultType.Scalar, OperandType.ScalarVariable);
 
-				case OperandType.Variable_Expert:
-					return new PlaceholderOperand(OperandResultType.Map, OperandType.Variable_Expert);
+				case OperandType.MapVariable:
+					return new PlaceholderOperand(OperandResultType.Map, OperandType.MapVariable);
 
-				case OperandType.Variable_Unknown:
-					return new PlaceholderOperand(OperandResultType.Vector, OperandType.Variable_Unknown);
+				case OperandType.VectorVariable:
+					return new PlaceholderOperand(OperandResultType.Vector, OperandType.VectorVariable);
 
 				case OperandType.Condition:
 				case OperandType.Subcondition:
@@ -1039,10 +1039,10 @@ namespace Lorvenia.SettingConverter.Rules
 				case OperandType.IsInt:
 				case OperandType.IsUInt:
 				case OperandType.IsDouble:
-					return CreateUnaryOperation(type, new PlaceholderOperand(OperandResultType.BooleanScalar, OperandType.ScalarTrueFalse));
+					return CreateUnaryOperation(type, new PlaceholderOperand(OperandResultType.BoolScalar, OperandType.BoolValue));
 
 				case OperandType.Exists:
-					return CreateUnaryOperation(type, new PlaceholderOperand(OperandResultType.NumericalScalar, OperandType.Variable_Locked));
+					return CreateUnaryOperation(type, new PlaceholderOperand(OperandResultType.Scalar, OperandType.ScalarVariable));
 
 				case OperandType.Result:
 				case OperandType.Abs:
@@ -1057,13 +1057,13 @@ namespace Lorvenia.SettingConverter.Rules
 				case OperandType.BinToUInt:
 				case OperandType.HexToInt:
 				case OperandType.HexToUInt:
-					return CreateUnaryOperation(type, new PlaceholderOperand(OperandResultType.NumericalScalar, OperandType.ScalarValue));
+					return CreateUnaryOperation(type, new PlaceholderOperand(OperandResultType.Scalar, OperandType.Value));
 
 				case OperandType.Equal:
-				case OperandType.GreaterOrEqual:
-				case OperandType.Greater:
-				case OperandType.LessOrEqual:
-				case OperandType.Less:
+				case OperandType.GreaterThanOrEqual:
+				case OperandType.GreaterThan:
+				case OperandType.LessThanOrEqual:
+				case OperandType.LessThan:
 				case OperandType.NotEqual:
 				case OperandType.MatchesRegex:
 				case OperandType.Matches:
@@ -1074,28 +1074,28 @@ namespace Lorvenia.SettingConverter.Rules
 				case OperandType.SetBit:
 				case OperandType.ClearBit:
 				case OperandType.Split:
-					return CreateBinaryOperation(type, new PlaceholderOperand(OperandResultType.NumericalScalar, OperandType.ScalarValue), new PlaceholderOperand(OperandResultType.NumericalScalar, OperandType.ScalarValue));
+					return CreateBinaryOperation(type, new PlaceholderOperand(OperandResultType.Scalar, OperandType.Value), new PlaceholderOperand(OperandResultType.Scalar, OperandType.Value));
 
 				case OperandType.Or:
 				case OperandType.And:
-					return CreateBinaryOperation(type, new PlaceholderOperand(OperandResultType.BooleanScalar, OperandType.ScalarTrueFalse), new PlaceholderOperand(OperandResultType.BooleanScalar, OperandType.ScalarTrueFalse));
+					return CreateBinaryOperation(type, new PlaceholderOperand(OperandResultType.BoolScalar, OperandType.BoolValue), new PlaceholderOperand(OperandResultType.BoolScalar, OperandType.BoolValue));
 
 				case OperandType.Append:
-					return CreateTernaryOperation(type, new PlaceholderOperand(OperandResultType.NumericalScalar, OperandType.ScalarValue), new PlaceholderOperand(OperandResultType.NumericalScalar, OperandType.ScalarValue), new PlaceholderOperand(OperandResultType.NumericalScalar, OperandType.ScalarValue));
+					return CreateTernaryOperation(type, new PlaceholderOperand(OperandResultType.Scalar, OperandType.Value), new PlaceholderOperand(OperandResultType.Scalar, OperandType.Value), new PlaceholderOperand(OperandResultType.Scalar, OperandType.Value));
 
 				case OperandType.Join:
-					return CreateBinaryOperation(type, new PlaceholderOperand(OperandResultType.NumericalScalar, OperandType.ScalarValue), new PlaceholderOperand(OperandResultType.Vector, OperandType.Variable_Unknown));
+					return CreateBinaryOperation(type, new PlaceholderOperand(OperandResultType.Scalar, OperandType.Value), new PlaceholderOperand(OperandResultType.Vector, OperandType.VectorVariable));
 
 				case OperandType.Sort:
-					return CreateBinaryOperation(type, new PlaceholderOperand(OperandResultType.Vector, OperandType.Variable_Unknown), new PlaceholderOperand(OperandResultType.Vector, OperandType.Variable_Unknown));
+					return CreateBinaryOperation(type, new PlaceholderOperand(OperandResultType.Vector, OperandType.VectorVariable), new PlaceholderOperand(OperandResultType.Vector, OperandType.VectorVariable));
 
 				case OperandType.CharAt:
 				case OperandType.ToUnit:
 				case OperandType.Pow:
-					return CreateBinaryOperation(type, new PlaceholderOperand(OperandResultType.NumericalScalar, OperandType.ScalarValue), new PlaceholderOperand(OperandResultType.NumericalScalar, OperandType.ScalarValue));
+					return CreateBinaryOperation(type, new PlaceholderOperand(OperandResultType.Scalar, OperandType.Value), new PlaceholderOperand(OperandResultType.Scalar, OperandType.Value));
 
 				case OperandType.Contains:
-					return CreateBinaryOperation(type, new PlaceholderOperand(OperandResultType.Vector, OperandType.Variable_Unknown), new PlaceholderOperand(OperandResultType.NumericalScalar, OperandType.ScalarValue));
+					return CreateBinaryOperation(type, new PlaceholderOperand(OperandResultType.Vector, OperandType.VectorVariable), new PlaceholderOperand(OperandResultType.Scalar, OperandType.Value));
 
 				case OperandType.Add:
 				case OperandType.Subtract:
@@ -1103,13 +1103,13 @@ namespace Lorvenia.SettingConverter.Rules
 				case OperandType.Divide:
 				case OperandType.Min:
 				case OperandType.Max:
-					return CreateBinaryOperation(type, new PlaceholderOperand(OperandResultType.NumericalScalar, OperandType.ScalarValue), new PlaceholderOperand(OperandResultType.NumericalScalar, OperandType.ScalarValue));
+					return CreateBinaryOperation(type, new PlaceholderOperand(OperandResultType.Scalar, OperandType.Value), new PlaceholderOperand(OperandResultType.Scalar, OperandType.Value));
 
 				case OperandType.AtKey:
-					return CreateBinaryOperation(type, new PlaceholderOperand(OperandResultType.Map, OperandType.Variable_Expert), new PlaceholderOperand(OperandResultType.NumericalScalar, OperandType.ScalarValue));
+					return CreateBinaryOperation(type, new PlaceholderOperand(OperandResultType.Map, OperandType.MapVariable), new PlaceholderOperand(OperandResultType.Scalar, OperandType.Value));
 
 				case OperandType.AtIndex:
-					return CreateBinaryOperation(type, new PlaceholderOperand(OperandResultType.Vector, OperandType.Variable_Unknown), new PlaceholderOperand(OperandResultType.NumericalScalar, OperandType.ScalarValue));
+					return CreateBinaryOperation(type, new PlaceholderOperand(OperandResultType.Vector, OperandType.VectorVariable), new PlaceholderOperand(OperandResultType.Scalar, OperandType.Value));
 
 				default:
 					throw new ExpressionException(ExpressionExceptionType.ArgumentException, Resources.InvalidOperand);
@@ -1129,7 +1129,7 @@ namespace Lorvenia.SettingConverter.Rules
 			{
 				case OperandType.And:
 				case OperandType.Or:
-					return new PlaceholderOperand(OperandResultType.BooleanScalar, OperandType.ScalarTrueFalse);
+					return new PlaceholderOperand(OperandResultType.BoolScalar, OperandType.BoolValue);
 
 				case OperandType.Add:
 				case OperandType.Subtract:
@@ -1138,7 +1138,7 @@ namespace Lorvenia.SettingConverter.Rules
 				case OperandType.Min:
 				case OperandType.Max:
 				case OperandType.Concat:
-					return new PlaceholderOperand(OperandResultType.NumericalScalar, OperandType.ScalarValue);
+					return new PlaceholderOperand(OperandResultType.Scalar, OperandType.Value);
 
 				default:
 					throw new ExpressionException(ExpressionExceptionType.ArgumentException, Resources.InvalidOperand);
@@ -1177,13 +1177,13 @@ namespace Lorvenia.SettingConverter.Rules
 			{
 				switch (parent.Type)
 				{
-					case OperandType.ScalarTrueFalse:
+					case OperandType.BoolValue:
 						if (parent is BoolScalarValueOperand boolScalarValue)
 							element.SetValue(boolScalarValue.GetValue());
 
 						break;
 
-					case OperandType.ScalarValue:
+					case OperandType.Value:
 						if (parent is ScalarValueOperand scalarValue)
 						{
 							var value = scalarValue.GetValue();
@@ -1205,10 +1205,10 @@ namespace Lorvenia.SettingConverter.Rules
 
 						break;
 
-					case OperandType.Property:
-					case OperandType.Variable_Locked:
-					case OperandType.Variable_Expert:
-					case OperandType.Variable_Unknown:
+					case OperandType.BoolScalarVariable:
+					case OperandType.ScalarVariable:
+					case OperandType.MapVariable:
+					case OperandType.VectorVariable:
 						// All four variable kinds share the element name "var" in
 						// OperandTypesToOperandNames. The element holds only the Id text, so the
 						// specific kind is not recorded in the XML.
@@ -1390,7 +1390,7 @@ namespace Lorvenia.SettingConverter.Rules
 				subconditionValid = true;
 
 				IOperand subconditionCondition = subconditionOperation.GetOperand(0);
-				if (subconditionCondition.Type == OperandType.ScalarTrueFalse &&
+				if (subconditionCondition.Type == OperandType.BoolValue &&
 					subconditionCondition is BoolScalarValueOperand boolScalarValue)
 				{
 					subconditionValid = boolScalarValue.GetBoolValue();
@@ -1612,7 +1612,7 @@ namespace Lorvenia.SettingConverter.Rules
 					return OperandArity.Ternary;
 
 				default:
-					return OperandArity.Multiary;
+					return OperandArity.Multary;
 			}
 		}
 

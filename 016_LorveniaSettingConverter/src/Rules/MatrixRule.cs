@@ -24,7 +24,7 @@ namespace Lorvenia.SettingConverter.Rules
         /// <summary>
         /// A recommended rule with no connection type is shown as manual.
         /// </summary>
-        public RuleType ReportedType => Type == RuleType.Recommended && Connection.Type == MatrixConnectionType.Undefined ? RuleType.Manual : Type;
+        public RuleType ReportedType => Type == RuleType.Recommended && Connection.Type == MatrixConnectionType.Unknown ? RuleType.Manual : Type;
 
         public IBoolScalarOperand ConditionExpression { get; set; }
 
@@ -50,7 +50,7 @@ namespace Lorvenia.SettingConverter.Rules
         {
             var retVal = new ErrorCollection();
 
-            if (Type == RuleType.Undefined)
+            if (Type == RuleType.Unknown)
             {
                 retVal.AddFatal(Resources.RuleErrorTypeIsUndefined);
             }
@@ -65,7 +65,7 @@ namespace Lorvenia.SettingConverter.Rules
                 retVal.AddFatal(Resources.RuleErrorConnectionIsUndefined);
             }
 
-            if (Connection != null && Connection.Type == MatrixConnectionType.Undefined)
+            if (Connection != null && Connection.Type == MatrixConnectionType.Unknown)
             {
                 retVal.AddFatal(Resources.RuleErrorConnectionTypeIsUndefined);
             }
@@ -113,8 +113,8 @@ namespace Lorvenia.SettingConverter.Rules
         public void Evaluate(Matrix matrix, bool evaluate)
         {
             Reset();
-            conditionRepresentationWithFullNames = ConditionExpression.ToFormattedString(OperandFormat.MkcFriendly);
-            conditionRepresentationWithIdentifiers = ConditionExpression.ToFormattedString(OperandFormat.Internal);
+            conditionRepresentationWithFullNames = ConditionExpression.ToFormattedString(OperandFormat.ReportFullNames);
+            conditionRepresentationWithIdentifiers = ConditionExpression.ToFormattedString(OperandFormat.ReportIdentifiers);
             if (evaluate)
             {
                 // Items used by the condition must be found and visible before it is evaluated.
@@ -130,7 +130,7 @@ namespace Lorvenia.SettingConverter.Rules
                             // is true.
                             foreach (string symbol in ExpressionFactory.GetUnrecognizedUnitSymbols(ConditionExpression))
                             {
-                                string message = string.Format(Globals.ErrorMessageFormatProvider, Resources.MatrixWarningRuleConditionExpressionContainsAnUnrecognizedUnitSymbol, matrix.ToFormattedString(OperandFormat.VampsetFriendly), GetConditionExpressionWithFullNames(), symbol);
+                                string message = string.Format(Globals.ErrorMessageFormatProvider, Resources.MatrixWarningRuleConditionExpressionContainsAnUnrecognizedUnitSymbol, matrix.ToFormattedString(OperandFormat.Preview), GetConditionExpressionWithFullNames(), symbol);
                                 AddWarning(message);
                             }
                             Status = MatrixRuleStatus.Succeeded;
@@ -144,7 +144,7 @@ namespace Lorvenia.SettingConverter.Rules
                     {
                         // Any exception from the condition is reported as an error and marks
                         // ConditionFailed instead of being passed on.
-                        string error = string.Format(Globals.ErrorMessageFormatProvider, Resources.MatrixErrorRuleConditionExpressionFailed, matrix.ToFormattedString(OperandFormat.VampsetFriendly), ConditionExpression, exception.Message);
+                        string error = string.Format(Globals.ErrorMessageFormatProvider, Resources.MatrixErrorRuleConditionExpressionFailed, matrix.ToFormattedString(OperandFormat.Preview), ConditionExpression, exception.Message);
                         AddError(error);
                         Status = MatrixRuleStatus.ConditionFailed;
                     }

@@ -116,9 +116,9 @@ namespace Lorvenia.SettingConverter.Rules
                     }
                     // Only Vampset matrices receive connections; recommended rules without a
                     // connection type are left for manual handling.
-                    if (Id.ItemSource == SettingFileType.Vampset && rule.Status == MatrixRuleStatus.Succeeded)
+                    if (Id.ItemSource == SettingFileType.Output && rule.Status == MatrixRuleStatus.Succeeded)
                     {
-                        if (rule.Type == RuleType.Strict || (rule.Type == RuleType.Recommended && rule.Connection.Type != MatrixConnectionType.Undefined))
+                        if (rule.Type == RuleType.Strict || (rule.Type == RuleType.Recommended && rule.Connection.Type != MatrixConnectionType.Unknown))
                         {
                             if (matrix is VampsetMatrix vampsetMatrix)
                             {
@@ -140,7 +140,7 @@ namespace Lorvenia.SettingConverter.Rules
                                         && rule.Status != MatrixRuleStatus.OutputFailed
                                         && rule.Status != MatrixRuleStatus.ConditionFailed
                                         && rule.Status != MatrixRuleStatus.UnsupportedConnectionType
-                                        && !(rule.Status == MatrixRuleStatus.Succeeded && RuleHitPolicy == RuleHitPolicy.AtMostOne);
+                                        && !(rule.Status == MatrixRuleStatus.Succeeded && RuleHitPolicy == RuleHitPolicy.Single);
                 }
             }
             else

@@ -162,7 +162,7 @@ namespace Lorvenia.SettingConverter.Rules
     {
       ErrorCollection errors = new ErrorCollection();
       // 1. Validate the type of the rule.
-      if (Type == RuleType.Undefined)
+      if (Type == RuleType.Unknown)
         errors.AddFatal(Resources.RuleErrorTypeIsUndefined);
       // 2. Validate the condition expression of the rule. The condition expression can be empty (i.e., always true), but if it string parsed, then it has to be an operand.
       var errors1 = ExpressionFactory.ValidateCondition(ConditionExpression);
@@ -172,7 +172,7 @@ namespace Lorvenia.SettingConverter.Rules
       // 3. Validate the result expression of the rule. The result expression cannot be empty for obvious reasons.
       if (ResultExpression == null)
         errors.AddFatal(Resources.RuleErrorResultExpressionIsUndefined);
-      else if (ResultExpression.Type != OperandType.Scalar)
+      else if (ResultExpression.ResultType != OperandResultType.Scalar)
       {
         errors.AddFatal(Resources.RuleErrorResultExpressionIsInvalid);
       }
@@ -184,7 +184,7 @@ namespace Lorvenia.SettingConverter.Rules
         if (resultExpressionAsOperation != null)
         {
           var firstOperand = resultExpressionAsOperation.GetOperand(0) as IScalarOperand;
-          if ((firstOperand != null) && (firstOperand.Type == OperandType.String) && (firstOperand.GetValue() == null))
+          if ((firstOperand != null) && (firstOperand.Type == OperandType.Value) && (firstOperand.GetValue() == null))
             errors.AddError(Resources.RuleErrorResultExpressionIsEmpty);
         }
       }
@@ -224,10 +224,10 @@ namespace Lorvenia.SettingConverter.Rules
       Reset();
       // The text forms are filled even when evaluate is false, so reports can show the expressions
       // of rules that are not calculated.
-      conditionRepresentationWithFullNames = ConditionExpression.ToFormattedString(OperandFormat.WithNames);
-      conditionRepresentationWithIdentifiers = ConditionExpression.ToFormattedString(OperandFormat.WithIds);
-      resultRepresentationWithFullNames = ResultExpression.ToFormattedString(OperandFormat.WithNames);
-      resultRepresentationWithIdentifiers = ResultExpression.ToFormattedString(OperandFormat.WithIds);
+      conditionRepresentationWithFullNames = ConditionExpression.ToFormattedString(OperandFormat.ReportFullNames);
+      conditionRepresentationWithIdentifiers = ConditionExpression.ToFormattedString(OperandFormat.ReportIdentifiers);
+      resultRepresentationWithFullNames = ResultExpression.ToFormattedString(OperandFormat.ReportFullNames);
+      resultRepresentationWithIdentifiers = ResultExpression.ToFormattedString(OperandFormat.ReportIdentifiers);
       // When evaluate is false, Status stays NotEvaluated and Value stays null.
       if (evaluate)
       {
@@ -256,19 +256,19 @@ namespace Lorvenia.SettingConverter.Rules
                   // Unrecognised unit symbols only produce warnings; the rule still succeeds.
                   foreach (var unrecognizedUnitSymbol in ExpressionFactory.GetUnrecognizedUnitSymbols(ConditionExpression))
                   {
-                    var warning = string.Format(Globals.ErrorMessageFormatProvider, Resources.SettingWarningRuleConditionExpressionContainsAnUnrecognizedUnitSymbol, item.ToFormattedString(OperandFormat.WithId), GetConditionExpressionWithFullNames(), unrecognizedUnitSymbol);
+                    var warning = string.Format(Globals.ErrorMessageFormatProvider, Resources.SettingWarningRuleConditionExpressionContainsAnUnrecognizedUnitSymbol, item.ToFormattedString(OperandFormat.ReportIdentifiers), GetConditionExpressionWithFullNames(), unrecognizedUnitSymbol);
                     AddWarning(warning);
                   }
                   foreach (var unrecognizedUnitSymbol in ExpressionFactory.GetUnrecognizedUnitSymbols(ResultExpression))
                   {
-                    var warning = string.Format(Globals.ErrorMessageFormatProvider, Resources.SettingWarningRuleResultExpressionContainsAnUnrecognizedUnitSymbol, item.ToFormattedString(OperandFormat.WithId), GetResultExpressionWithFullNames(), unrecognizedUnitSymbol);
+                    var warning = string.Format(Globals.ErrorMessageFormatProvider, Resources.SettingWarningRuleResultExpressionContainsAnUnrecognizedUnitSymbol, item.ToFormattedString(OperandFormat.ReportIdentifiers), GetResultExpressionWithFullNames(), unrecognizedUnitSymbol);
                     AddWarning(warning);
                   }
                   Status = SettingRuleStatus.Succeeded;
                 }
                 catch (Exception ex)
                 {
-                  var error = string.Format(Globals.ErrorMessageFormatProvider, Resources.SettingErrorRuleResultExpressionFailed, item.ToFormattedString(OperandFormat.WithId), ResultExpression, ex.Message);
+                  var error = string.Format(Globals.ErrorMessageFormatProvider, Resources.SettingErrorRuleResultExpressionFailed, item.ToFormattedString(OperandFormat.ReportIdentifiers), ResultExpression, ex.Message);
                   AddError(error);
                   Status = SettingRuleStatus.ValueFailed;
                 }
@@ -284,7 +284,7 @@ namespace Lorvenia.SettingConverter.Rules
           }
           catch (Exception ex)
           {
-            var error = string.Format(Globals.ErrorMessageFormatProvider, Resources.SettingErrorRuleConditionExpressionFailed, item.ToFormattedString(OperandFormat.WithId), ConditionExpression, ex.Message);
+            var error = string.Format(Globals.ErrorMessageFormatProvider, Resources.SettingErrorRuleConditionExpressionFailed, item.ToFormattedString(OperandFormat.ReportIdentifiers), ConditionExpression, ex.Message);
             AddError(error);
             Status = SettingRuleStatus.ConditionFailed;
           }

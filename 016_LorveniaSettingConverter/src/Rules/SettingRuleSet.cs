@@ -154,7 +154,7 @@ namespace Lorvenia.SettingConverter.Rules
                     switch (r.Status)
                     {
                         case SettingRuleStatus.ConditionFailed:
-                        case SettingRuleStatus.OutputTargetNotSpecified:
+                        case SettingRuleStatus.ValueItemNotFoundOrHidden:
                         case SettingRuleStatus.SettingNotFound:
                             AddErrors(r);
                             break;
@@ -163,7 +163,7 @@ namespace Lorvenia.SettingConverter.Rules
                     }
 
                     // Set the setting values.
-                    if (Id.ItemSource == SettingFileType.Communication || Id.ItemSource == SettingFileType.Variable)
+                    if (Id.ItemSource == SettingFileType.Output || Id.ItemSource == SettingFileType.Variable)
                     {
                         if (r.Status == SettingRuleStatus.Succeeded)
                         {
@@ -183,21 +183,21 @@ namespace Lorvenia.SettingConverter.Rules
                                 {
                                     switch (operand.ResultType)
                                     {
-                                        case OperandResultType.SingleValue:
+                                        case OperandResultType.Scalar:
                                             if (operand is IScalarOperand so && !so.SetValue(v))
                                             {
                                                 AddError(string.Format(Globals.ErrorMessageFormatProvider,
                                                          Resources.SettingErrorCannotSetValue,
-                                                         operand.ToFormattedString(OperandFormat.ScriptOperand),
+                                                         operand.ToFormattedString(OperandFormat.Generic),
                                                          v));
                                             }
                                             break;
-                                        case OperandResultType.VectorValue:
+                                        case OperandResultType.Vector:
                                             if (operand is IVectorOperand vo && !vo.SetValue(r.ValueIndex, v))
                                             {
                                                 AddError(string.Format(Globals.ErrorMessageFormatProvider,
                                                          Resources.SettingErrorCannotSetValueAtIndex,
-                                                         operand.ToFormattedString(OperandFormat.ScriptOperand),
+                                                         operand.ToFormattedString(OperandFormat.Generic),
                                                          v, r.ValueIndex));
                                             }
                                             break;
@@ -229,7 +229,7 @@ namespace Lorvenia.SettingConverter.Rules
                     // flag never turns back on, so every later rule is passed false.
                     ruleEval = ruleEval && r.Status != SettingRuleStatus.ConditionFailed
                                         && r.Status != SettingRuleStatus.ValueFailed
-                                        && (r.Status != SettingRuleStatus.Succeeded || this.RuleHitPolicy != RuleHitPolicy.First);
+                                        && (r.Status != SettingRuleStatus.Succeeded || this.RuleHitPolicy != RuleHitPolicy.Single);
                 }
             }
             else

@@ -327,9 +327,9 @@ namespace Lorvenia.SettingConverter.SettingFiles
                                     setting.ValueType = SettingValueType.SingleSelectionTable;
 
                                     // Create properties
-                                    IProperty propValue = new SettingScalarProperty(
+                                    SettingProperty propValue = new SettingScalarProperty(
                                         setting, "Value", element?.Element("Value")?.Value, true);
-                                    IVectorProperty propValueItems = new SettingVectorProperty(setting, "ValueItems", true);
+                                    SettingVectorProperty propValueItems = new SettingVectorProperty(setting, "ValueItems", true);
 
                                     int valueItemsIndex = 0;
                                     // Descendants also finds nested Item elements. An item is
@@ -362,8 +362,8 @@ namespace Lorvenia.SettingConverter.SettingFiles
                                     setting.ValueType = SettingValueType.MultipleSelectionTable;
 
                                     // Create properties
-                                    IVectorProperty propValueBits = new SettingVectorProperty(setting, "Value", true);
-                                    IVectorProperty propValueBitItems = new SettingVectorProperty(setting, "ValueItems", true);
+                                    SettingVectorProperty propValueBits = new SettingVectorProperty(setting, "Value", true);
+                                    SettingVectorProperty propValueBitItems = new SettingVectorProperty(setting, "ValueItems", true);
 
                                     // Get binary flags enumeration values
                                     foreach (XElement eValueBitItem in element.Descendants("ValueItem"))

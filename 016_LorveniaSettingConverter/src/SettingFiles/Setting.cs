@@ -191,7 +191,7 @@ namespace Lorvenia.SettingConverter.SettingFiles
         public SettingBoolScalarProperty GetBoolScalarProperty(string name)
         {
             var item = properties.ContainsKey(name) ? properties[name] : null;
-            if (item == null || item.ResultType != OperandResultType.Bool)
+            if (item == null || item.ResultType != OperandResultType.BoolScalar)
             {
                 return null;
             }
@@ -258,13 +258,13 @@ namespace Lorvenia.SettingConverter.SettingFiles
             {
                 if (string.IsNullOrEmpty(valueScalarProperty.Value))
                 {
-                    var error = string.Format(Globals.ErrorMessageFormatProvider, Resources.SettingErrorValueIsUndefined, ToFormattedString(OperandFormat.Default));
+                    var error = string.Format(Globals.ErrorMessageFormatProvider, Resources.SettingErrorValueIsUndefined, ToFormattedString(OperandFormat.Generic));
                     errors.AddError(error);
                 }
             }
             else
             {
-                var exception = string.Format(Globals.ErrorMessageFormatProvider, Resources.SettingPropertyNotFound, ToFormattedString(OperandFormat.Default), "Value");
+                var exception = string.Format(Globals.ErrorMessageFormatProvider, Resources.SettingPropertyNotFound, ToFormattedString(OperandFormat.Generic), "Value");
                 errors.AddError(exception);
             }
 
@@ -287,7 +287,7 @@ namespace Lorvenia.SettingConverter.SettingFiles
                     // An index out of range is reported, but type and range checks still run.
                     if (valueIndex < 0 || valueIndex >= valueVectorProperty.Values.Count)
                     {
-                        var exception = string.Format(Globals.ErrorMessageFormatProvider, Resources.SettingErrorValueIndexOutOfRange, ToFormattedString(OperandFormat.Default), valueIndex);
+                        var exception = string.Format(Globals.ErrorMessageFormatProvider, Resources.SettingErrorValueIndexOutOfRange, ToFormattedString(OperandFormat.Generic), valueIndex);
                         errors.AddError(exception);
                     }
                 }
@@ -318,14 +318,14 @@ namespace Lorvenia.SettingConverter.SettingFiles
                                 var maxValue = (maxScalarProperty != null) ? maxScalarProperty.GetIntValue() : int.MaxValue;
                                 if (i < minValue || i > maxValue)
                                 {
-                                    var exception = string.Format(Globals.ErrorMessageFormatProvider, Resources.SettingErrorValueIsOutOfRangeFormat, ToFormattedString(OperandFormat.Default), value, minScalarProperty?.GetValue(), maxScalarProperty?.GetValue());
+                                    var exception = string.Format(Globals.ErrorMessageFormatProvider, Resources.SettingErrorValueIsOutOfRangeFormat, ToFormattedString(OperandFormat.Generic), value, minScalarProperty?.GetValue(), maxScalarProperty?.GetValue());
                                     errors.AddError(exception);
                                 }
                             }
                             else
                             {
                                 var exception = string.Format(Globals.ErrorMessageFormatProvider, Resources.CannotConvertToInt, value);
-                                var error = string.Format(Globals.ErrorMessageFormatProvider, Resources.SettingErrorValue, ToFormattedString(OperandFormat.Default), exception);
+                                var error = string.Format(Globals.ErrorMessageFormatProvider, Resources.SettingErrorValue, ToFormattedString(OperandFormat.Generic), exception);
                                 errors.AddError(error);
                             }
                             break;
@@ -337,14 +337,14 @@ namespace Lorvenia.SettingConverter.SettingFiles
                                 var maxValue = (maxScalarProperty != null) ? maxScalarProperty.GetUIntValue() : uint.MaxValue;
                                 if (i < minValue || i > maxValue)
                                 {
-                                    var exception = string.Format(Globals.ErrorMessageFormatProvider, Resources.SettingErrorValueIsOutOfRangeFormat, ToFormattedString(OperandFormat.Default), value, minScalarProperty?.GetValue(), maxScalarProperty?.GetValue());
+                                    var exception = string.Format(Globals.ErrorMessageFormatProvider, Resources.SettingErrorValueIsOutOfRangeFormat, ToFormattedString(OperandFormat.Generic), value, minScalarProperty?.GetValue(), maxScalarProperty?.GetValue());
                                     errors.AddError(exception);
                                 }
                             }
                             else
                             {
                                 var exception = string.Format(Globals.ErrorMessageFormatProvider, Resources.CannotConvertToUInt, value);
-                                var error = string.Format(Globals.ErrorMessageFormatProvider, Resources.SettingErrorValue, ToFormattedString(OperandFormat.Default), exception);
+                                var error = string.Format(Globals.ErrorMessageFormatProvider, Resources.SettingErrorValue, ToFormattedString(OperandFormat.Generic), exception);
                                 errors.AddError(error);
                             }
                             break;
@@ -356,14 +356,14 @@ namespace Lorvenia.SettingConverter.SettingFiles
                                 var maxValue = (maxScalarProperty != null) ? maxScalarProperty.GetDoubleValue() : double.MaxValue;
                                 if (d < minValue || d > maxValue)
                                 {
-                                    var exception = string.Format(Globals.ErrorMessageFormatProvider, Resources.SettingErrorValueIsOutOfRangeFormat, ToFormattedString(OperandFormat.Default), value, minScalarProperty?.GetValue(), maxScalarProperty?.GetValue());
+                                    var exception = string.Format(Globals.ErrorMessageFormatProvider, Resources.SettingErrorValueIsOutOfRangeFormat, ToFormattedString(OperandFormat.Generic), value, minScalarProperty?.GetValue(), maxScalarProperty?.GetValue());
                                     errors.AddError(exception);
                                 }
                             }
                             else if (string.Compare(value, "-", StringComparison.OrdinalIgnoreCase) != 0)
                             {
                                 var exception = string.Format(Globals.ErrorMessageFormatProvider, Resources.CannotConvertToDouble, value);
-                                var error = string.Format(Globals.ErrorMessageFormatProvider, Resources.SettingErrorValue, ToFormattedString(OperandFormat.Default), exception);
+                                var error = string.Format(Globals.ErrorMessageFormatProvider, Resources.SettingErrorValue, ToFormattedString(OperandFormat.Generic), exception);
                                 errors.AddError(error);
                             }
                             break;
@@ -398,14 +398,14 @@ namespace Lorvenia.SettingConverter.SettingFiles
                                 else
                                 {
                                     var items = string.Join(", ", valueItemsVectorProperty.Values);
-                                    var exception = string.Format(Globals.ErrorMessageFormatProvider, Resources.SettingErrorValueIsOutOfEnumRangeFormat, ToFormattedString(OperandFormat.Default), value, items);
+                                    var exception = string.Format(Globals.ErrorMessageFormatProvider, Resources.SettingErrorValueIsOutOfEnumRangeFormat, ToFormattedString(OperandFormat.Generic), value, items);
                                     errors.AddError(exception);
                                 }
                             }
                             else
                             {
-                                var exceptionPropertyNotFound = string.Format(Globals.ErrorMessageFormatProvider, Resources.SettingPropertyNotFound, ToFormattedString(OperandFormat.Default), "ValueItems");
-                                var error = string.Format(Globals.ErrorMessageFormatProvider, Resources.SettingErrorValue, ToFormattedString(OperandFormat.Default), exceptionPropertyNotFound);
+                                var exceptionPropertyNotFound = string.Format(Globals.ErrorMessageFormatProvider, Resources.SettingPropertyNotFound, ToFormattedString(OperandFormat.Generic), "ValueItems");
+                                var error = string.Format(Globals.ErrorMessageFormatProvider, Resources.SettingErrorValue, ToFormattedString(OperandFormat.Generic), exceptionPropertyNotFound);
                                 errors.AddError(error);
                             }
                             break;
@@ -420,15 +420,15 @@ namespace Lorvenia.SettingConverter.SettingFiles
                                     if (!valueItemsVectorProperty.Contains(item))
                                     {
                                         var items = string.Join(", ", valueItemsVectorProperty.Values);
-                                        var exception = string.Format(Globals.ErrorMessageFormatProvider, Resources.SettingErrorValueIsOutOfEnumRangeFormat, ToFormattedString(OperandFormat.Default), item, items);
+                                        var exception = string.Format(Globals.ErrorMessageFormatProvider, Resources.SettingErrorValueIsOutOfEnumRangeFormat, ToFormattedString(OperandFormat.Generic), item, items);
                                         errors.AddError(exception);
                                     }
                                 }
                             }
                             else
                             {
-                                var exceptionPropertyNotFound = string.Format(Globals.ErrorMessageFormatProvider, Resources.SettingPropertyNotFound, ToFormattedString(OperandFormat.Default), "ValueItems");
-                                var error = string.Format(Globals.ErrorMessageFormatProvider, Resources.SettingErrorValue, ToFormattedString(OperandFormat.Default), exceptionPropertyNotFound);
+                                var exceptionPropertyNotFound = string.Format(Globals.ErrorMessageFormatProvider, Resources.SettingPropertyNotFound, ToFormattedString(OperandFormat.Generic), "ValueItems");
+                                var error = string.Format(Globals.ErrorMessageFormatProvider, Resources.SettingErrorValue, ToFormattedString(OperandFormat.Generic), exceptionPropertyNotFound);
                                 errors.AddError(error);
                             }
                             break;
@@ -436,7 +436,7 @@ namespace Lorvenia.SettingConverter.SettingFiles
                 }
                 catch (Exception ex)
                 {
-                    var error = string.Format(Globals.ErrorMessageFormatProvider, Resources.SettingErrorValue, ToFormattedString(OperandFormat.Default), ex.Message);
+                    var error = string.Format(Globals.ErrorMessageFormatProvider, Resources.SettingErrorValue, ToFormattedString(OperandFormat.Generic), ex.Message);
                     errors.AddError(error);
                 }
             }
@@ -457,11 +457,11 @@ namespace Lorvenia.SettingConverter.SettingFiles
         {
             switch (format)
             {
-                case OperandFormat.Default:
+                case OperandFormat.Generic:
                     return this.FilePrefix + FullDisplayName;
-                case OperandFormat.ToString:
+                case OperandFormat.Preview:
                     return this.FilePrefix + FullDisplayName;
-                case OperandFormat.ToStringInternal:
+                case OperandFormat.ReportIdentifiers:
                     return string.Format(Globals.InternalFormatProvider, this.Id.ToString());
                 default:
                     return string.Format(Globals.InternalFormatProvider, this.Id.ToString());

@@ -36,7 +36,7 @@ namespace Lorvenia.SettingConverter.SettingFiles
         /// <param name="value">The value of the property.</param>
         /// <param name="native">true if the property is a native setting property; otherwise, false (= user defined).</param>
         public SettingBoolScalarProperty(Setting setting, string name, string nameIndent, string value, bool native)
-            : base(Interface.Rules.Operands.OperandResultType.Bool, Interface.Rules.Operands.OperandType.BoolScalar, setting, name, nameIndent, native)
+            : base(Interface.Rules.Operands.OperandResultType.BoolScalar, Interface.Rules.Operands.OperandType.BoolScalarVariable, setting, name, nameIndent, native)
         {
             BoolScalar = new BoolScalarValueOperand(value);
         }

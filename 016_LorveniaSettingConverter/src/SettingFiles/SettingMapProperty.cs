@@ -42,7 +42,7 @@ namespace Lorvenia.SettingConverter.SettingFiles
         /// <param name="nameIndent">The name indent.</param>
         /// <param name="native">true if the property is a native setting property; otherwise, false (= user defined).</param>
         public SettingMapProperty(Setting setting, string name, string nameIndent, bool native)
-            : base(Interface.Rules.Operands.OperandResultType.Map, Interface.Rules.Operands.OperandType.Map, setting, name, nameIndent, native)
+            : base(Interface.Rules.Operands.OperandResultType.Map, Interface.Rules.Operands.OperandType.MapVariable, setting, name, nameIndent, native)
         {
             Map = new MapValueOperand();
         }

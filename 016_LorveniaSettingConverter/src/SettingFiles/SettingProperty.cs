@@ -107,14 +107,14 @@ namespace Lorvenia.SettingConverter.SettingFiles
         {
             switch (format)
             {
-                case OperandFormat.DisplayName:
+                case OperandFormat.Preview:
                     return FullDisplayName;
-                case OperandFormat.DisplayNameAndValue:
+                case OperandFormat.ReportFullNames:
                     // With no unit the text ends in a space before ")", for example "P/S : Value
                     // (=5 )".
                     return string.Format(Globals.InternalFormatProvider, "{0} (={1} {2})",
                         FullDisplayName, GetValueString(), (Unit!=null) ? Unit.ToString() : string.Empty);
-                case OperandFormat.Identifier:
+                case OperandFormat.ReportIdentifiers:
                     return string.Format(Globals.InternalFormatProvider, "{0} (={1} {2})",
                         Id.ToString(), GetValueString(), (Unit!=null) ? Unit.ToString() : string.Empty);
                 default:

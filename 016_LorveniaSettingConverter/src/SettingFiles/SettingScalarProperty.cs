@@ -44,7 +44,7 @@ namespace Lorvenia.SettingConverter.SettingFiles
         /// <param name="value">The value of the property.</param>
         /// <param name="native">true if the property is a native setting property; otherwise, false (= user defined).</param>
         public SettingScalarProperty(Setting setting, string name, string nameIndent, ScalarValueOperand value, bool native)
-            : base(Interface.Rules.Operands.OperandResultType.Scalar, Interface.Rules.Operands.OperandType.Scalar, setting, name, nameIndent, native)
+            : base(Interface.Rules.Operands.OperandResultType.Scalar, Interface.Rules.Operands.OperandType.ScalarVariable, setting, name, nameIndent, native)
         {
             // The given operand is stored as is, not copied, so later changes through it show in
             // this property.
@@ -60,7 +60,7 @@ namespace Lorvenia.SettingConverter.SettingFiles
         /// <param name="value">The value of the property.</param>
         /// <param name="native">true if the property is a native setting property; otherwise, false (= user defined).</param>
         public SettingScalarProperty(Setting setting, string name, string nameIndent, string value, bool native)
-            : base(Interface.Rules.Operands.OperandResultType.Scalar, Interface.Rules.Operands.OperandType.Scalar, setting, name, nameIndent, native)
+            : base(Interface.Rules.Operands.OperandResultType.Scalar, Interface.Rules.Operands.OperandType.ScalarVariable, setting, name, nameIndent, native)
         {
             // The scalar takes the owning setting's unit; a null setting gives a null unit.
             Scalar = new ScalarValueOperand(value, setting?.Unit);
@@ -235,7 +235,7 @@ namespace Lorvenia.SettingConverter.SettingFiles
         {
             // Only the IedScdCastedValue format is handled by the scalar itself; every other
             // format goes to the base class.
-            return format == Interface.Rules.Operands.OperandFormat.IedScdCastedValue ? Scalar.ToFormattedString(format) : base.ToFormattedString(format);
+            return format == Interface.Rules.Operands.OperandFormat.ValueAndUnit ? Scalar.ToFormattedString(format) : base.ToFormattedString(format);
         }
 
         #endregion

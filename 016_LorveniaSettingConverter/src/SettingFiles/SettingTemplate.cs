@@ -64,7 +64,7 @@ namespace Lorvenia.SettingConverter.SettingFiles
 
             try
             {
-                XNamespace ns = "http://converter.example/SettingConverter/SettingNames";
+                XNamespace ns = "http://www.vendor.example/LORVENIA/SettingConverter/SettingNames";
                 XmlSchemaSet schemas = new XmlSchemaSet();
                 schemas.Add(ns.NamespaceName, SchemaFilePath);
 

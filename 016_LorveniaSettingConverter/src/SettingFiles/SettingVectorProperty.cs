@@ -43,7 +43,7 @@ namespace Lorvenia.SettingConverter.SettingFiles
         /// <param name="value">The value.</param>
         /// <param name="native">true if the property is a native setting property; otherwise, false (= user defined).</param>
         public SettingVectorProperty(Setting setting, string name, string nameIndent, VectorValueOperand value, bool native)
-           : base(Interface.Rules.Operands.OperandResultType.Vector, Interface.Rules.Operands.OperandType.Vector, setting, name, nameIndent, native)
+           : base(Interface.Rules.Operands.OperandResultType.Vector, Interface.Rules.Operands.OperandType.VectorVariable, setting, name, nameIndent, native)
         {
             // The given operand is stored as is, not copied, so later changes through it show in
             // this property.
@@ -59,7 +59,7 @@ namespace Lorvenia.SettingConverter.SettingFiles
         /// <param name="values">The values vector.</param>
         /// <param name="native">true if the property is a native setting property; otherwise, false (= user defined).</param>
         public SettingVectorProperty(Setting setting, string name, string nameIndent, IEnumerable<string> values, bool native)
-           : base(Interface.Rules.Operands.OperandResultType.Vector, Interface.Rules.Operands.OperandType.Vector, setting, name, nameIndent, native)
+           : base(Interface.Rules.Operands.OperandResultType.Vector, Interface.Rules.Operands.OperandType.VectorVariable, setting, name, nameIndent, native)
         {
             // The unit comes from the owning setting; a null setting gives a null unit.
             Vector = new VectorValueOperand(values, setting?.Unit);
@@ -73,7 +73,7 @@ namespace Lorvenia.SettingConverter.SettingFiles
         /// <param name="nameIndent">The name indent.</param>
         /// <param name="native">true if the property is a native setting property; otherwise, false (= user defined).</param>
         public SettingVectorProperty(Setting setting, string name, string nameIndent, bool native)
-           : base(Interface.Rules.Operands.OperandResultType.Vector, Interface.Rules.Operands.OperandType.Vector, setting, name, nameIndent, native)
+           : base(Interface.Rules.Operands.OperandResultType.Vector, Interface.Rules.Operands.OperandType.VectorVariable, setting, name, nameIndent, native)
         {
             Vector = new VectorValueOperand();
         }

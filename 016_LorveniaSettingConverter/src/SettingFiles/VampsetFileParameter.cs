@@ -479,7 +479,7 @@ namespace Lorvenia.SettingConverter.SettingFiles
 								var isMultiple = string.Compare(Name, "RecLinkAdd", StringComparison.Ordinal) != 0 &&
 												string.Compare(Name, "RecLinkDel", StringComparison.Ordinal) != 0;
 
-								ValueType = isMultiple ? SettingValueType.Multiple : SettingValueType.Enum;
+								ValueType = isMultiple ? SettingValueType.MultipleSelectionEnum : SettingValueType.Enum;
 
 								// The length of the kind token is passed so the parser starts
 								// after it and does not read it as an item.

@@ -8,9 +8,13 @@ namespace Lorvenia.SettingConverter.Interface.SettingFiles
     public enum SettingFileType
     {
         [Description("Unknown")] Unknown,
-        [Description("Vars")] Vars,
+        [Description("Vars")] Variable,
         [Description("Input")] Input,
         [Description("Default")] Default,
-        [Description("Output")] Output
+        [Description("Output")] Output,
+        [Description("Template")] Template,
+        [Description("Matrix")] Matrix,
+        [Description("Sepam")] Sepam,
+        [Description("P20Xml")] P20Xml
     }
 }

@@ -4,7 +4,6 @@ using System.Xml;
 using System.IO;
 using System.Reflection;
 
-using LANRATEC.Utility.Common;
 
 namespace LANRATEC.Tools.PreferencesUpdater.Helpers
 {

@@ -8,6 +8,7 @@ namespace CommonsLib.Dialogs.Progress
 
     using CommonsLib.BackgroundOperation;
     using CommonsLib.Common;
+    using Melrovex.Common;
 
     using Properties;
 

@@ -4,6 +4,7 @@ using CommonsLib.BackgroundOperation;
 using System.ComponentModel;
 using System.Windows.Forms;
 using CommonsLib.View;
+using CommonsLib.Properties;
 
 #endregion
 

@@ -33,7 +33,7 @@ namespace VelraBex.Common.Common.Utils
                     // Devices whose type value is below 21 are skipped.
                     if (type >= 21)
                     {
-                        P5P1Device = new ScannerDevice
+                        P5P1Device = new ScannerDevice(deviceInfo)
                         {
                             Name = device.Properties[WIA_DIP.WIA_DIP_DEV_NAME].get_Value().ToString().Trim()
                         };

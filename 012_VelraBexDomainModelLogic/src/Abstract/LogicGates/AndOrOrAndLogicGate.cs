@@ -8,7 +8,6 @@ using VelraBex.DomainModel.Logic.Exceptions;
 using VelraBex.Infrastructure.Domain.Logic;
 
 using Signal = DataModel.Matrix.Signal;
-using VelraBex.DomainModel.Logic.Abstract.SignalExtensions;
 using VelraBex.Common;
 
 namespace VelraBex.DomainModel.Logic.Abstract.LogicGates

@@ -135,12 +135,12 @@ namespace VelraBex.DomainModel.Logic.Abstract.LogicGates
         /// Only the false case has an effect: it pins the gate at the given column and excludes it
         /// from recount. Passing true changes nothing.
         /// </summary>
-        internal void SetLogicGateColumnIndex(bool includedInRecount, int logicGateIndex)
+        internal void SetLogicGateColumnIndex(bool includedInRecount, int OldColumnIndex)
         {
             if (!includedInRecount)
             {
                 IncludeInRecount = false;
-                LogicGateColumnIndex = logicGateIndex;
+                LogicGateColumnIndex = OldColumnIndex;
             }
         }
 
@@ -297,7 +297,7 @@ namespace VelraBex.DomainModel.Logic.Abstract.LogicGates
             this.logicGateColumnIndex = index;
         }
 
-        protected void TransformInputConnections<TOld, TNew>(LogicGate logicGate) where TOld : Connection where TNew : Connection
+        protected void TransformInputConnections<TOld, TNew>(LogicGate logicGate) where TOld : Abstract.Connection where TNew : Abstract.Connection
         {
             TransformInputConnections<TNew>(
                 logicGate,
@@ -411,7 +411,7 @@ namespace VelraBex.DomainModel.Logic.Abstract.LogicGates
             }
         }
 
-        protected void ConnectInput<T>(Input input, bool isUserInteractionConnection) where T : IConnection
+        protected void ConnectInput<T>(Input input, bool isUserInteractionConnection = true) where T : IConnection
         {
             ValidateInputConnection<T>(input);
             AddInputConnection<T>(input, isUserInteractionConnection);
@@ -427,7 +427,7 @@ namespace VelraBex.DomainModel.Logic.Abstract.LogicGates
             RemoveInputConnection(input);
         }
 
-        protected virtual void ConnectInput<T>(LogicGate logicGate, bool isUserInteractionConnection) where T : IConnection
+        protected virtual void ConnectInput<T>(LogicGate logicGate, bool isUserInteractionConnection = true) where T : IConnection
         {
             ValidateAlreadyLogicOutputConnected(logicGate);
             ValidateAlreadyInputConnected();

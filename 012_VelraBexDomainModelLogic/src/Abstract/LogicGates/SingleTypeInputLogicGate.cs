@@ -2,8 +2,6 @@ using System.Collections.Generic;
 using VelraBex.DomainModel.Logic.Connection;
 using VelraBex.DomainModel.Logic.Enums;
 using VelraBex.DomainModel.Logic.Exceptions;
-using VelraBex.DomainModel.Logic.Extensions;
-using VelraBex.DomainModel.Logic.Plc;
 using VelraBex.Infrastructure.Domain.Logic;
 using DataModel.Logic;
 using DataModel.Matrix;

@@ -88,10 +88,10 @@ namespace VelraBex.DomainModel.Logic.Commands.Abstract
         private void SetupGate(LogicGate logicGate, bool includeInRecount)
         {
             // Function block output is refreshed in every context; index layout below runs only in
-            // the Base context.
+            // the Normal context.
             logicGate.SetFunctionBlockOutput();
 
-            if (CommandContext is CommandContext.Base)
+            if (CommandContext is CommandContext.Normal)
             {
                 // A gate with no inputs that is not the first element loses the row indexes it
                 // gave to its downstream gates.

@@ -1,6 +1,5 @@
 using System;
 
-using DataModel.G5.Matrix.ValueBinder;
 
 using VelraBex.DomainModel.Logic;
 using VelraBex.Infrastructure.Domain;

@@ -98,7 +98,7 @@ namespace Lorvenia.SettingConverter.Reports.ReportContent
 			SettingScalarProperty unitProperty = ruleSet.Setting?.GetProperty("Unit") as SettingScalarProperty;
 			// The unit column is filled only for Cs5000 and EconDB sources; for every other source
 			// it stays empty even when the setting has a Unit property.
-			string unit = unitProperty != null && (ruleSet.Id.ItemSource == SettingFileType.Cs5000 || ruleSet.Id.ItemSource == SettingFileType.EconDB) ? unitProperty.GetValue() : string.Empty;
+			string unit = unitProperty != null && (ruleSet.Id.ItemSource == SettingFileType.Output || ruleSet.Id.ItemSource == SettingFileType.Default) ? unitProperty.GetValue() : string.Empty;
 
 			int row = 1;
 			IEnumerable<SettingRule> rules = ruleSet.GetRules();
@@ -138,7 +138,7 @@ namespace Lorvenia.SettingConverter.Reports.ReportContent
 					value = rule.GetFormattedValue(ruleSet.Setting.Unit, ruleSet.Setting.NumericFormat);
 				}
 				// The value index is shown only for Cs5000 and EconDB sources.
-				string ruleValueIndex = ruleSet.Id.ItemSource == SettingFileType.Cs5000 || ruleSet.Id.ItemSource == SettingFileType.EconDB ? rule.ValueIndex.ToString() : string.Empty;
+				string ruleValueIndex = ruleSet.Id.ItemSource == SettingFileType.Output || ruleSet.Id.ItemSource == SettingFileType.Default ? rule.ValueIndex.ToString() : string.Empty;
 
 				StringBuilder messageBuilder = new StringBuilder();
 				foreach (Interface.Errors.IError error in rule.Errors)
@@ -150,7 +150,7 @@ namespace Lorvenia.SettingConverter.Reports.ReportContent
 				// source is Cs5000, EconDB or SetRDB and the rule was actually applied or failed;
 				// all other rows are Diagnostic only. Condition texts get line breaks before each
 				// AND and OR subcondition so they read one per line in a cell.
-				SettingReportEntry entry = new SettingReportEntry(((ruleSet.Id.ItemSource == SettingFileType.Cs5000 || ruleSet.Id.ItemSource == SettingFileType.EconDB || ruleSet.Id.ItemSource == SettingFileType.SetRDB) &&
+				SettingReportEntry entry = new SettingReportEntry(((ruleSet.Id.ItemSource == SettingFileType.Output || ruleSet.Id.ItemSource == SettingFileType.Default || ruleSet.Id.ItemSource == SettingFileType.Input) &&
 					(rule.Status == SettingRuleStatus.Succeeded || rule.Status == SettingRuleStatus.ConditionFailed || rule.Status == SettingRuleStatus.ValueFailed)) ? (ReportEntryType.Standard | ReportEntryType.Diagnostic) : ReportEntryType.Diagnostic,
 					product, rule.FullName ?? ruleSet.FullName, ruleSet.Id.ToString(), resultType, result, ruleValueIndex,
 					valueBefore, value, unit, rule.Comment, row.ToString(), rule.Type.ToString(),
@@ -233,7 +233,7 @@ namespace Lorvenia.SettingConverter.Reports.ReportContent
 
 				// For matrices, ConnectionFailed and UnsupportedConnectionType also qualify a row
 				// for the Standard report, alongside Succeeded and ConditionFailed.
-				MatrixReportEntry entry = new MatrixReportEntry(((ruleSet.Id.ItemSource == SettingFileType.Cs5000 || ruleSet.Id.ItemSource == SettingFileType.EconDB || ruleSet.Id.ItemSource == SettingFileType.SetRDB) &&
+				MatrixReportEntry entry = new MatrixReportEntry(((ruleSet.Id.ItemSource == SettingFileType.Output || ruleSet.Id.ItemSource == SettingFileType.Default || ruleSet.Id.ItemSource == SettingFileType.Input) &&
 					(rule.Status == MatrixRuleStatus.Succeeded || rule.Status == MatrixRuleStatus.ConditionFailed || rule.Status == MatrixRuleStatus.ConnectionFailed || rule.Status == MatrixRuleStatus.UnsupportedConnectionType)) ? (ReportEntryType.Standard | ReportEntryType.Diagnostic) : ReportEntryType.Diagnostic,
 						product, ruleSet.FullName, ruleSet.Id.ToString(), resultType, result, rule.Connection.InputTranslatedName,
 						rule.Connection.OutputTranslatedName, connectionType, rule.Comment, row.ToString(), rule.Type.ToString(),

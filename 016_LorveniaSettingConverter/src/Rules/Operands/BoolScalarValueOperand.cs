@@ -11,14 +11,14 @@ namespace Lorvenia.SettingConverter.Rules.Operands
         public bool Value { get; }
 
 
-        public BoolScalarValueOperand(string value) : base(OperandArity.Scalar, OperandResultType.Bool, OperandType.BoolValue)
+        public BoolScalarValueOperand(string value) : base(OperandArity.Nullary, OperandResultType.BoolScalar, OperandType.BoolValue)
         {
             // The string is parsed once here; the value cannot change afterwards.
             Value = ExpressionFactory.ConvertXmlBooleanToBool(value);
         }
 
 
-        public BoolScalarValueOperand(bool value) : base(OperandArity.Scalar, OperandResultType.Bool, OperandType.BoolValue)
+        public BoolScalarValueOperand(bool value) : base(OperandArity.Nullary, OperandResultType.BoolScalar, OperandType.BoolValue)
         {
             Value = value;
         }

@@ -27,7 +27,7 @@ namespace Lorvenia.SettingConverter.Rules.Operands
         ///     Constructor of class.
         /// </summary>
         public MapValueOperand()
-            : base(OperandArity.NullaryOperand, OperandResultType.MapResult, OperandType.MapValue)
+            : base(OperandArity.Nullary, OperandResultType.Map, OperandType.Value)
         {
             // Starts empty; entries can only be added by writing to Values directly, since
             // SetValue updates existing keys only.

@@ -47,7 +47,7 @@ namespace Lorvenia.SettingConverter.Rules.Operands
         /// </summary>
         public override string ToString()
         {
-            return ToFormattedString(OperandFormat.Simple);
+            return ToFormattedString(OperandFormat.Generic);
         }
 
 

@@ -24,7 +24,7 @@ namespace Lorvenia.SettingConverter.Rules.Operands
         /// <summary>
         /// The unit is reset to an empty one, so a placeholder never carries a unit.
         /// </summary>
-        public PlaceholderOperand(OperandResultType resultType, OperandType type) : base(OperandArity.Scalar, resultType, type)
+        public PlaceholderOperand(OperandResultType resultType, OperandType type) : base(OperandArity.Nullary, resultType, type)
         {
             Name = GetDefaultName(type);
             unit = new Unit();
@@ -215,15 +215,15 @@ namespace Lorvenia.SettingConverter.Rules.Operands
         {
             switch (type)
             {
-                case OperandType.Variable:
+                case OperandType.ScalarVariable:
                 {
                     return "empty";
                 }
-                case OperandType.ScalarValue:
+                case OperandType.Value:
                 {
                     return "empty";
                 }
-                case OperandType.VectorValue:
+                case OperandType.BoolScalarVariable:
                 {
                     return "empty";
                 }
@@ -231,17 +231,13 @@ namespace Lorvenia.SettingConverter.Rules.Operands
                 {
                     return "empty";
                 }
-                case OperandType.Vector:
+                case OperandType.VectorVariable:
                 {
                     return "VECTOR";
                 }
-                case OperandType.Map:
+                case OperandType.MapVariable:
                 {
                     return "MAP";
-                }
-                case OperandType.Setting:
-                {
-                    return "empty";
                 }
             }
 

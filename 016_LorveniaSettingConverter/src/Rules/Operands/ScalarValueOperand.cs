@@ -12,7 +12,7 @@ namespace Lorvenia.SettingConverter.Rules.Operands
         public string Value { get; protected set; }
 
 
-        public ScalarValueOperand(string value, IUnit unit) : base(OperandArity.Scalar, OperandResultType.Scalar, OperandType.ScalarValue)
+        public ScalarValueOperand(string value, IUnit unit) : base(OperandArity.Nullary, OperandResultType.Scalar, OperandType.Value)
         {
             Value = value;
             this.unit = unit;
@@ -22,7 +22,7 @@ namespace Lorvenia.SettingConverter.Rules.Operands
         /// <summary>
         /// Keeps the empty unit set by the base constructor.
         /// </summary>
-        public ScalarValueOperand(string value) : base(OperandArity.Scalar, OperandResultType.Scalar, OperandType.ScalarValue)
+        public ScalarValueOperand(string value) : base(OperandArity.Nullary, OperandResultType.Scalar, OperandType.Value)
         {
             Value = value;
         }
@@ -152,7 +152,7 @@ namespace Lorvenia.SettingConverter.Rules.Operands
         {
             string valueString = GetValueString();
             // Null is checked first, then numeric text; anything else is treated as a string.
-            OperandValueType valueType = (Value == null) ? OperandValueType.Null : ((ExpressionFactory.IsDouble(Value) == true) ? OperandValueType.Double : OperandValueType.String);
+            OperandValueType valueType = (Value == null) ? OperandValueType.Null : ((ExpressionFactory.IsDouble(Value) == true) ? OperandValueType.Double : OperandValueType.Text);
 
             switch (valueType)
             {
@@ -160,7 +160,7 @@ namespace Lorvenia.SettingConverter.Rules.Operands
                 {
                     return RuleConsts.NullValue;
                 }
-                case OperandValueType.String:
+                case OperandValueType.Text:
                 {
                     string operandValue = string.Format(Consts.Globals.InternalFormatProvider, RuleConsts.ValueStringFormat, valueString);
                     return operandValue;

@@ -17,7 +17,7 @@ namespace Lorvenia.SettingConverter.Rules.Operands
         /// </summary>
         /// <param name="unit">Operand unit.</param>
         public UnitOperand(IUnit unit)
-            : base(OperandArity.NullaryOperand, OperandResultType.UnitResult, OperandType.UnitOperand)
+            : base(OperandArity.Nullary, OperandResultType.Unit, OperandType.Unit)
         {
             // The unit is cloned so later changes to the caller's unit do not alter this operand.
             this.unit = unit.Clone();

@@ -35,7 +35,7 @@ namespace Lorvenia.SettingConverter.Rules.Operands
         /// </summary>
         /// <param name="id">Variable id.</param>
         public VariableOperand(IItemId id)
-            : base(OperandArity.NullaryOperand, OperandResultType.ScalarResult, OperandType.Variable)
+            : base(OperandArity.Nullary, OperandResultType.Scalar, OperandType.ScalarVariable)
         {
             // The id is kept only to name the setting in error messages and in the rendered text.
             Id = id;
@@ -295,11 +295,11 @@ namespace Lorvenia.SettingConverter.Rules.Operands
             // other format wrap it in the variable format.
             switch (format)
             {
-                case OperandFormat.NonFormatted:
+                case OperandFormat.ReportIdentifiers:
                     return Id.ToString();
 
-                case OperandFormat.FormattedToUserDisplay:
-                case OperandFormat.FormattedToConversions:
+                case OperandFormat.Preview:
+                case OperandFormat.Generic:
                     return string.Format(Globals.InternalFormatProvider, RuleConsts.VariableFormat, Id.ToString());
             }
 

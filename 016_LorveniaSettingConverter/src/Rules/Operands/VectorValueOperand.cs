@@ -17,7 +17,7 @@ namespace Lorvenia.SettingConverter.Rules.Operands
         public List<string> Values { get; protected set; }
 
 
-        public VectorValueOperand(IEnumerable<string> values, IUnit unit) : base(OperandArity.Scalar, OperandResultType.Vector, OperandType.ScalarValue)
+        public VectorValueOperand(IEnumerable<string> values, IUnit unit) : base(OperandArity.Nullary, OperandResultType.Vector, OperandType.Value)
         {
             // The list is copied, so later changes to the caller's sequence do not reach this
             // operand.
@@ -26,7 +26,7 @@ namespace Lorvenia.SettingConverter.Rules.Operands
         }
 
 
-        public VectorValueOperand() : base(OperandArity.Scalar, OperandResultType.Vector, OperandType.ScalarValue)
+        public VectorValueOperand() : base(OperandArity.Nullary, OperandResultType.Vector, OperandType.Value)
         {
             Values = new List<string>();
             unit = new Unit();

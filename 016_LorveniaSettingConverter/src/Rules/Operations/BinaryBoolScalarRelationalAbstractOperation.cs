@@ -56,7 +56,7 @@ namespace Lorvenia.SettingConverter.Rules.Operations
             {
                 // Both operands must be scalar; the operand types are checked once at construction
                 // so evaluation can assume scalar access.
-                throw NewInvalidOperandTypeException(OperandResultType.ScalarResult, OperandResultType.ScalarResult);
+                throw NewInvalidOperandTypeException(OperandResultType.Scalar, OperandResultType.Scalar);
             }
         }
 

@@ -17,7 +17,7 @@ namespace Lorvenia.SettingConverter.Rules.Operations
         /// <param name="operand1">First operand.</param>
         /// <param name="operand2">Second operand.</param>
         public BinaryBoolScalarRelationalOperationGreater(IOperand operand1, IOperand operand2)
-            : base(OperandType.RelationalGreater, operand1, operand2)
+            : base(OperandType.GreaterThan, operand1, operand2)
         {
         }
 

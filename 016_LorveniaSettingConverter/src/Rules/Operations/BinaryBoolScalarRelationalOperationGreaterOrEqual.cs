@@ -17,7 +17,7 @@ namespace Lorvenia.SettingConverter.Rules.Operations
         /// <param name="operand1">First operand.</param>
         /// <param name="operand2">Second operand.</param>
         public BinaryBoolScalarRelationalOperationGreaterOrEqual(IOperand operand1, IOperand operand2)
-            : base(OperandType.RelationalGreaterOrEqual, operand1, operand2)
+            : base(OperandType.GreaterThanOrEqual, operand1, operand2)
         {
         }
 

@@ -18,7 +18,7 @@ namespace Lorvenia.SettingConverter.Rules.Operations
         /// <param name="operand1">First operand.</param>
         /// <param name="operand2">Second operand.</param>
         public BinaryMapToScalarOperationAt(IOperand operand1, IOperand operand2)
-            : base(OperandType.OperationAtKey, operand1, operand2)
+            : base(OperandType.AtKey, operand1, operand2)
         {
         }
 

@@ -18,7 +18,7 @@ namespace Lorvenia.SettingConverter.Rules.Operations
         /// </summary>
         /// <param name="operands">Operands.</param>
         public MultaryBoolScalarLogicalOperationAnd(IEnumerable<IOperand> operands)
-            : base(OperandType.LogicalAndOperation, operands)
+            : base(OperandType.And, operands)
         {
         }
 

@@ -18,7 +18,7 @@ namespace Lorvenia.SettingConverter.Rules.Operations
         /// </summary>
         /// <param name="operands">Operands.</param>
         public MultaryScalarNumericalOperationAdd(IEnumerable<IOperand> operands)
-            : base(OperandType.OperationAdd, operands)
+            : base(OperandType.Add, operands)
         {
         }
 

@@ -18,7 +18,7 @@ namespace Lorvenia.SettingConverter.Rules.Operations
         /// </summary>
         /// <param name="operands">Operands.</param>
         public MultaryScalarNumericalOperationDivide(IEnumerable<IOperand> operands)
-            : base(OperandType.OperationDivision, operands)
+            : base(OperandType.Divide, operands)
         {
         }
 

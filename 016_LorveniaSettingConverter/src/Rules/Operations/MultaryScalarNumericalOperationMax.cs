@@ -10,7 +10,7 @@ namespace Lorvenia.SettingConverter.Rules.Operations
     internal class MultaryScalarNumericalOperationMax : MultaryScalarNumericalAbstractOperation
     {
         public MultaryScalarNumericalOperationMax(IEnumerable<IOperand> operands)
-            : base(OperandType.FunctionMax, operands)
+            : base(OperandType.Max, operands)
         {
         }
 

@@ -10,7 +10,7 @@ namespace Lorvenia.SettingConverter.Rules.Operations
     internal class MultaryScalarNumericalOperationMin : MultaryScalarNumericalAbstractOperation
     {
         public MultaryScalarNumericalOperationMin(IEnumerable<IOperand> operands)
-            : base(OperandType.FunctionMin, operands)
+            : base(OperandType.Min, operands)
         {
         }
 

@@ -18,7 +18,7 @@ namespace Lorvenia.SettingConverter.Rules.Operations
         /// </summary>
         /// <param name="operands">Operands.</param>
         public MultaryScalarNumericalOperationMultiply(IEnumerable<IOperand> operands)
-            : base(OperandType.OperationMultiplication, operands)
+            : base(OperandType.Multiply, operands)
         {
         }
 

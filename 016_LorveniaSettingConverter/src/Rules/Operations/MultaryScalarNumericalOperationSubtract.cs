@@ -18,7 +18,7 @@ namespace Lorvenia.SettingConverter.Rules.Operations
         /// </summary>
         /// <param name="operands">Operands.</param>
         public MultaryScalarNumericalOperationSubtract(IEnumerable<IOperand> operands)
-            : base(OperandType.OperationSubtract, operands)
+            : base(OperandType.Subtract, operands)
         {
         }
 

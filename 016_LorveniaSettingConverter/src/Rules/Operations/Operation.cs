@@ -6,6 +6,7 @@ using Lorvenia.SettingConverter.Interface.Rules.Operations;
 using Lorvenia.SettingConverter.Interface.Rules.Units;
 using Lorvenia.SettingConverter.Properties;
 using Lorvenia.SettingConverter.Rules.Consts;
+using Lorvenia.SettingConverter.Rules.Operands;
 using Lorvenia.SettingConverter.Rules.Units;
 
 namespace Lorvenia.SettingConverter.Rules.Operations
@@ -83,44 +84,51 @@ namespace Lorvenia.SettingConverter.Rules.Operations
 
       switch (Type)
       {
-        case OperandType.UnaryArray:
-        case OperandType.UnaryBoolVector:
-        case OperandType.UnaryBoolScalarLogical:
-        case OperandType.UnaryBoolArray:
-        case OperandType.UnaryNumericScalarNumeric:
-        case OperandType.MultaryBoolScalarLogicalOr:
-        case OperandType.UnaryTextScalarBoolMatch:
-        case OperandType.UnaryTextScalarIsMatch:
-        case OperandType.UnaryTextVectorStringMatch:
-        case OperandType.UnaryTextVectorIsMatch:
-        case OperandType.UnaryTextArrayMatch:
-        case OperandType.UnaryTextArrayIsMatch:
-        case OperandType.UnaryTextVectorLength:
-        case OperandType.ConvertBoolUnary:
-        case OperandType.ConvertNumericUnary:
-        case OperandType.ConvertNumericScalarBool:
-        case OperandType.MultaryTextScalarConcat:
-        case OperandType.MultaryTextVectorConcat:
-        case OperandType.ConvertNumericVectorBool:
-        case OperandType.ConvertNumericArrayBool:
-        case OperandType.ConvertTextScalarNumeric:
-        case OperandType.ConvertTextVectorNumeric:
-        case OperandType.ConvertTextArrayNumeric:
+        case OperandType.Condition:
+        case OperandType.Subcondition:
+        case OperandType.Not:
+        case OperandType.Exists:
+        case OperandType.And:
+        case OperandType.Or:
+        case OperandType.IsInt:
+        case OperandType.IsUInt:
+        case OperandType.IsDouble:
+        case OperandType.Matches:
+        case OperandType.MatchesRegex:
+        case OperandType.StartsWith:
+        case OperandType.EndsWith:
+        case OperandType.Contains:
+        case OperandType.Sqrt:
+        case OperandType.BoolToInt:
+        case OperandType.BoolToUInt:
+        case OperandType.BinToInt:
+        case OperandType.BinToUInt:
+        case OperandType.HexToInt:
+        case OperandType.HexToUInt:
+        case OperandType.CharAt:
+        case OperandType.Append:
+        case OperandType.Concat:
+        case OperandType.Join:
+        case OperandType.Split:
+        case OperandType.Sort:
+        case OperandType.ClearBit:
+        case OperandType.SetBit:
+        case OperandType.TestBit:
           // These operations neither convert nor check operand units; their result always has an
           // empty unit.
           operandsUnit = null;
           unit = new Unit();
           break;
 
-        case OperandType.BinaryBoolScalarRelationalEqual:
-        case OperandType.BinaryBoolScalarRelationalNotEqual:
-        case OperandType.BinaryBoolScalarRelationalLess:
-        case OperandType.BinaryBoolScalarRelationalLessOrEqual:
-        case OperandType.BinaryBoolScalarRelationalGreater:
-        case OperandType.BinaryBoolScalarRelationalGreaterOrEqual:
+        case OperandType.Equal:
+        case OperandType.NotEqual:
+        case OperandType.LessThan:
+        case OperandType.LessThanOrEqual:
+        case OperandType.GreaterThan:
+        case OperandType.GreaterThanOrEqual:
           // Relational operands must share a unit so they can be compared numerically in it; the
           // boolean result itself has an empty unit.
-          operandsUnit = Unit.GetCommonUnit(units);
+          operandsUnit = Units.Unit.GetCommonUnit(units);
           if (operandsUnit == null)
           {
             throw NewInconsistentUnitsException(units);
@@ -128,8 +136,8 @@ namespace Lorvenia.SettingConverter.Rules.Operations
           unit = new Unit();
           break;
 
-        case OperandType.BinaryTextVectorBoolMatchEither:
-          operandsUnit = Unit.GetCommonUnit(units);
+        case OperandType.ToUnit:
+          operandsUnit = Units.Unit.GetCommonUnit(units);
           if (operandsUnit == null)
           {
             throw NewInconsistentUnitsException(units);
@@ -140,10 +148,10 @@ namespace Lorvenia.SettingConverter.Rules.Operations
           unit = operandsUnit;
           break;
 
-        case OperandType.BinaryTextVectorNoneMatch:
+        case OperandType.Pow:
           // Only the first operand's unit is taken as significant here; a null result means the
           // units do not fit that rule.
-          operandsUnit = Unit.GetFirstUnitOnly(units);
+          operandsUnit = Units.Unit.GetFirstUnitOnly(units);
           if (operandsUnit == null)
           {
             throw NewInconsistentUnitsException(units);
@@ -151,26 +159,18 @@ namespace Lorvenia.SettingConverter.Rules.Operations
           unit = operandsUnit;
           break;
 
-        case OperandType.UnaryNumeric:
-        case OperandType.BinaryNumericScalar:
-        case OperandType.BinaryNumericScalarScalar:
-        case OperandType.BinaryNumericScalarVector:
-        case OperandType.BinaryNumericScalarArray:
-        case OperandType.BinaryNumericVector:
-        case OperandType.BinaryNumericVectorVector:
-        case OperandType.BinaryNumericVectorArray:
-        case OperandType.BinaryNumericArray:
-        case OperandType.BinaryNumericArrayArray:
-        case OperandType.TernaryNumericScalarBoolScalarScalar:
-        case OperandType.TernaryNumericVectorBoolVectorVector:
-        case OperandType.TernaryNumericArrayBoolArrayArray:
-        case OperandType.MultaryNumericUnitUnits:
-        case OperandType.MultaryNumericUnitsUnits:
-        case OperandType.BinaryNumericScalarScalarNumericScalar:
-        case OperandType.BinaryNumericVectorVectorNumericVector:
+        case OperandType.Abs:
+        case OperandType.Negate:
+        case OperandType.Ceiling:
+        case OperandType.Floor:
+        case OperandType.Truncate:
+        case OperandType.Add:
+        case OperandType.Subtract:
+        case OperandType.Min:
+        case OperandType.Max:
           // Arithmetic, conditional and selection operations require one common unit, and the
           // result carries that same unit.
-          operandsUnit = Unit.GetCommonUnit(units);
+          operandsUnit = Units.Unit.GetCommonUnit(units);
           if (operandsUnit == null)
           {
             throw NewInconsistentUnitsException(units);
@@ -178,10 +178,10 @@ namespace Lorvenia.SettingConverter.Rules.Operations
           unit = operandsUnit;
           break;
 
-        case OperandType.BinaryNumericScalarMultiplicationNumericUnit:
+        case OperandType.Multiply:
           // The result unit is derived from multiplying the operand units; a null result means
           // they cannot be combined.
-          operandsUnit = Unit.GetMultiplicationUnit(units);
+          operandsUnit = Units.Unit.GetMultiplicationUnit(units);
           if (operandsUnit == null)
           {
             throw NewInconsistentUnitsException(units);
@@ -189,10 +189,10 @@ namespace Lorvenia.SettingConverter.Rules.Operations
           unit = operandsUnit;
           break;
 
-        case OperandType.BinaryNumericScalarDivisionNumericUnit:
+        case OperandType.Divide:
           // The result unit is derived from dividing the first operand's unit by the second's; a
           // null result rejects the expression.
-          operandsUnit = Unit.GetDivisionUnit(units);
+          operandsUnit = Units.Unit.GetDivisionUnit(units);
           if (operandsUnit == null)
           {
             throw NewInconsistentUnitsException(units);
@@ -200,8 +200,9 @@ namespace Lorvenia.SettingConverter.Rules.Operations
           unit = operandsUnit;
           break;
 
-        case OperandType.UnaryTextScalarSubstring:
-        case OperandType.UnaryTextVectorSubstring:
+        case OperandType.Result:
+        case OperandType.AtKey:
+        case OperandType.AtIndex:
           operandsUnit = null;
           // Substring keeps the unit of its single source operand; no consistency check is made
           // since there is only one.
@@ -390,7 +391,7 @@ namespace Lorvenia.SettingConverter.Rules.Operations
       string operationName = ExpressionFactory.OperandTypesToOperandNames[Type];
 
       string exceptionMessage = string.Format(Globals.ErrorMessageFormatProvider,
-        Resources.OperationHasInconsistentUnits, operationName, Unit.ToString(units));
+        Resources.OperationHasInconsistentUnits, operationName, Units.Unit.ToString(units));
 
       return new ExpressionException(ExpressionExceptionType.InconsistentUnitsException, exceptionMessage);
     }
@@ -400,7 +401,7 @@ namespace Lorvenia.SettingConverter.Rules.Operations
   internal class MultaryScalarTextOperationConcat : MultaryScalarAbstractOperation
   {
     public MultaryScalarTextOperationConcat(IEnumerable<IOperand> operands)
-      : base(OperandType.MultaryTextScalarConcat, operands)
+      : base(OperandType.Concat, operands)
     {
     }
 
@@ -451,7 +452,7 @@ namespace Lorvenia.SettingConverter.Rules.Operations
   internal class BinaryBoolScalarRelationalOperationNotEqual : BinaryBoolScalarRelationalAbstractOperation
   {
     public BinaryBoolScalarRelationalOperationNotEqual(IOperand operand1, IOperand operand2) 
-      : base(OperandType.BinaryBoolScalarRelationalNotEqual, operand1, operand2)
+      : base(OperandType.NotEqual, operand1, operand2)
     {
     }
 
@@ -494,7 +495,7 @@ namespace Lorvenia.SettingConverter.Rules.Operations
   internal class BinaryBoolScalarRelationalOperationEqual : BinaryBoolScalarRelationalAbstractOperation
   {
     public BinaryBoolScalarRelationalOperationEqual(IOperand operand1, IOperand operand2)
-      : base(OperandType.BinaryBoolScalarRelationalEqual, operand1, operand2)
+      : base(OperandType.Equal, operand1, operand2)
     {
     }
 
@@ -534,7 +535,7 @@ namespace Lorvenia.SettingConverter.Rules.Operations
   internal class UnaryBoolScalarLogicalOperationNot : UnaryBoolScalarLogicalAbstractOperation
   {
     public UnaryBoolScalarLogicalOperationNot(IOperand operand)
-      : base(OperandType.UnaryBoolScalarLogical, operand)
+      : base(OperandType.Not, operand)
     {
     }
 
@@ -554,7 +555,7 @@ namespace Lorvenia.SettingConverter.Rules.Operations
   internal class MultaryBoolScalarLogicalOperationOr : MultaryBoolScalarLogicalAbstractOperation
   {
     public MultaryBoolScalarLogicalOperationOr(IEnumerable<IOperand> operands)
-      : base(OperandType.MultaryBoolScalarLogicalOr, operands)
+      : base(OperandType.Or, operands)
     {
     }
 
@@ -596,7 +597,7 @@ namespace Lorvenia.SettingConverter.Rules.Operations
   internal class BinaryBoolScalarRelationalOperationLessOrEqual : BinaryBoolScalarRelationalAbstractOperation
   {
     public BinaryBoolScalarRelationalOperationLessOrEqual(IOperand operand1, IOperand operand2)
-      : base(OperandType.BinaryBoolScalarRelationalLessOrEqual, operand1, operand2)
+      : base(OperandType.LessThanOrEqual, operand1, operand2)
     {
     }
 
@@ -636,7 +637,7 @@ namespace Lorvenia.SettingConverter.Rules.Operations
   internal class BinaryBoolScalarRelationalOperationLess : BinaryBoolScalarRelationalAbstractOperation
   {
     public BinaryBoolScalarRelationalOperationLess(IOperand operand1, IOperand operand2) 
-      : base(OperandType.BinaryBoolScalarRelationalLess, operand1, operand2)
+      : base(OperandType.LessThan, operand1, operand2)
     {
     }
 

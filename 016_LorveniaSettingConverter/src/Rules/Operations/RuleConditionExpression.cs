@@ -15,7 +15,7 @@ namespace Lorvenia.SettingConverter.Rules.Operations
         /// </summary>
         /// <param name="operand">Operand.</param>
         public RuleConditionExpression(IOperand operand)
-            : base(OperandType.ConditionExpression, operand)
+            : base(OperandType.Condition, operand)
         {
         }
 

@@ -14,7 +14,7 @@ namespace Lorvenia.SettingConverter.Rules.Operations
         /// </summary>
         /// <param name="operand">Operand.</param>
         public RuleResultExpression(IOperand operand)
-            : base(OperandType.ResultExpression, operand)
+            : base(OperandType.Result, operand)
         {
         }
 

@@ -91,7 +91,7 @@ namespace Lorvenia.SettingConverter.Rules.Parser
 
             if (result != null && !(result is IBoolScalarOperand))
             {
-                string message = string.Format(Globals.ErrorMessageFormatProvider, Resources.ExpressionHasInvalidReturnType, OperandResultType.Bool.ToString().ToLowerInvariant(), result.ResultType.ToString().ToLowerInvariant());
+                string message = string.Format(Globals.ErrorMessageFormatProvider, Resources.ExpressionHasInvalidReturnType, OperandResultType.BoolScalar.ToString().ToLowerInvariant(), result.ResultType.ToString().ToLowerInvariant());
 
                 throw new ExpressionException(ExpressionExceptionType.InvalidExpressionReturnTypeException, message);
             }
@@ -169,7 +169,7 @@ namespace Lorvenia.SettingConverter.Rules.Parser
                                     // This multiplication is built here rather than read from the
                                     // text, so it has no captures. Its arity of 2 consumes the
                                     // previous unit operand and the one just pushed.
-                                    ExpressionItemMatch previousOperator = new ExpressionItemMatch(new ExpressionItem(ExpressionItemType.Operation, ExpressionItemType.NumericValuePredecessors, ExpressionItemPrecedence.Operands, ExpressionItemAssociativity.Left, OperandType.Multiplication, 2), null, null);
+                                    ExpressionItemMatch previousOperator = new ExpressionItemMatch(new ExpressionItem(ExpressionItemType.Operation, ExpressionItemType.NumericValuePredecessors, ExpressionItemPrecedence.Operands, ExpressionItemAssociativity.Left, OperandType.Multiply, 2), null, null);
 
                                     operators.Push(previousOperator);
                                     break;

@@ -66,15 +66,15 @@ namespace Lorvenia.SettingConverter.SettingFiles.Matrices
             // value fall back to the item id.
             switch (format)
             {
-                case OperandFormat.VampsetFriendly:
+                case OperandFormat.Preview:
                 {
                     return FullDisplayName;
                 }
-                case OperandFormat.MkcFriendly:
+                case OperandFormat.ReportFullNames:
                 {
                     return FullDisplayName;
                 }
-                case OperandFormat.Internal:
+                case OperandFormat.ReportIdentifiers:
                 default:
                 {
                     return string.Format(Globals.InternalFormatProvider, Id.ToString());

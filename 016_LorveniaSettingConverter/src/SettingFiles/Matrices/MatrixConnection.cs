@@ -136,10 +136,10 @@ namespace Lorvenia.SettingConverter.SettingFiles.Matrices
             Reset();
             // The four representations are captured before evaluation so they are available for
             // reporting even when evaluating the input or output fails.
-            inputRepresentationWithFullNames = InputExpression.ToFormattedString(OperandFormat.ExpressionFullIdWithValue);
-            inputRepresentationWithIdentifiers = InputExpression.ToFormattedString(OperandFormat.ExpressionShortIdWithValue);
-            outputRepresentationWithFullNames = OutputExpression.ToFormattedString(OperandFormat.ExpressionFullIdWithValue);
-            outputRepresentationWithIdentifiers = OutputExpression.ToFormattedString(OperandFormat.ExpressionShortIdWithValue);
+            inputRepresentationWithFullNames = InputExpression.ToFormattedString(OperandFormat.ReportFullNames);
+            inputRepresentationWithIdentifiers = InputExpression.ToFormattedString(OperandFormat.ReportIdentifiers);
+            outputRepresentationWithFullNames = OutputExpression.ToFormattedString(OperandFormat.ReportFullNames);
+            outputRepresentationWithIdentifiers = OutputExpression.ToFormattedString(OperandFormat.ReportIdentifiers);
             // Status keeps the first failure from the input check, but an output failure below
             // always overwrites it.
             MatrixRuleStatus status = MatrixRuleStatus.Succeeded;
@@ -173,7 +173,7 @@ namespace Lorvenia.SettingConverter.SettingFiles.Matrices
             {
                 // Any exception thrown while evaluating is turned into a collected error so the
                 // output side is still checked.
-                string msg = string.Format(Globals.ErrorMessageFormatProvider, Resources.MatrixErrorRuleConnectionInputExpressionFailed, matrix.ToFormattedString(OperandFormat.ExpressionFullId), InputExpression, ex.Message);
+                string msg = string.Format(Globals.ErrorMessageFormatProvider, Resources.MatrixErrorRuleConnectionInputExpressionFailed, matrix.ToFormattedString(OperandFormat.Preview), InputExpression, ex.Message);
                 AddError(msg);
                 status = MatrixRuleStatus.InputFailed;
             }
@@ -203,7 +203,7 @@ namespace Lorvenia.SettingConverter.SettingFiles.Matrices
             }
             catch (System.Exception ex)
             {
-                string msg = string.Format(Globals.ErrorMessageFormatProvider, Resources.MatrixErrorRuleConnectionOutputExpressionFailed, matrix.ToFormattedString(OperandFormat.ExpressionFullId), OutputExpression, ex.Message);
+                string msg = string.Format(Globals.ErrorMessageFormatProvider, Resources.MatrixErrorRuleConnectionOutputExpressionFailed, matrix.ToFormattedString(OperandFormat.Preview), OutputExpression, ex.Message);
                 AddError(msg);
                 status = MatrixRuleStatus.OutputFailed;
             }

@@ -3,7 +3,6 @@ using Lorvenia.SettingConverter.Interface;
 using Lorvenia.SettingConverter.Interface.SettingFiles.Translations;
 using Lorvenia.SettingConverter.Properties;
 using Lorvenia.SettingConverter.Tools;
-using Lorvenia.SettingConverter.Tools.Logging;
 using System;
 using System.Collections.Generic;
 using System.Linq;

@@ -2,7 +2,6 @@ using Lorvenia.SettingConverter.Consts;
 using Lorvenia.SettingConverter.Interface;
 using Lorvenia.SettingConverter.Interface.SettingFiles.Translations;
 using Lorvenia.SettingConverter.Properties;
-using Lorvenia.SettingConverter.Tools.Logging;
 using System;
 using System.Collections.Generic;
 using System.Linq;

@@ -10,6 +10,10 @@ namespace Lorvenia.SettingConverter.Interface.Rules.Operands
 
         BoolValue,
         Value,
+        BooleanScalarValue,
+        IntegerScalarValue,
+        UIntegerScalarValue,
+        StringScalarValue,
         BoolScalarVariable,
         ScalarVariable,
         VectorVariable,

@@ -746,7 +746,7 @@ namespace JaldeMex.SoftwareUpdate
       #region Collecting Settings
       public void CollectAndUploadSettings()
       {
-         foreach (a.IViewModelBase settingsGroup in global::SettingsViewModel.GetInstance().Settings)
+         foreach (ViewModels.Abstracts.IViewModelBase settingsGroup in global::SettingsViewModel.GetInstance().Settings)
          {
             if( !IsSettingsGroupToProcess(settingsGroup))
                continue;
@@ -756,8 +756,8 @@ namespace JaldeMex.SoftwareUpdate
                if( !IsSettingToProcess(settings))
                   continue;
                // Each setting that passes both filters is stored under its own name as text.
-               SetKeyValueFromSettings(settings.SettingsName, settings.bqk); 
-               Global.Log.InfoFormat(StringDecoder.ack(), settings.SettingsName, settings.bqk);
+               SetKeyValueFromSettings(settings.SettingsName, settings.Value); 
+               Global.Log.InfoFormat(StringDecoder.ack(), settings.SettingsName, settings.Value);
             }
 
          }
@@ -773,7 +773,7 @@ namespace JaldeMex.SoftwareUpdate
          }
       }
 
-      private static Boolean IsSettingsGroupToProcess(a.IViewModelBase group)
+      private static Boolean IsSettingsGroupToProcess(ViewModels.Abstracts.IViewModelBase group)
       {
          return group is LanguageSettingsViewModel || group is a.DefaultNotificationSettings || group is a.DiskCacheSettings || group is a.DownloadSettingsView;
       }

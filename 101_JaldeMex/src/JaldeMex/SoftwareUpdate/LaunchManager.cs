@@ -291,7 +291,7 @@ namespace JaldeMex.SoftwareUpdate
 
             if (ContainsArgument(StringDecoder.aej(), args) == true)
             {
-                Application.Current.Dispatcher.Invoke(() => UpdateManager.FireCyclicCheckTimerElapsed(new DefaultNotificationSettings(), null));
+                Application.Current.Dispatcher.Invoke(() => UpdateManager.FireCyclicCheckTimerElapsed(new a.DefaultNotificationSettings(), null));
             }
 
             if (ContainsArgument(StringDecoder.aek(), args) == true)

@@ -1,5 +1,4 @@
 using DataModel.G5.Matrix;
-using DataModel.G5.Matrix.ValueBinder;
 using VelraBex.Infrastructure.Enums.Comparison;
 using VelraBex.Services.Interfaces;
 using RelayCom.VepsetStack;

@@ -1,0 +1,6 @@
+namespace DataModel.G5
+{
+    public class PGroup
+    {
+    }
+}

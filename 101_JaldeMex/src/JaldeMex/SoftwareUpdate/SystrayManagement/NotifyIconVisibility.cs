@@ -1,0 +1,8 @@
+namespace JaldeMex.SoftwareUpdate.SystrayManagement
+{
+    public enum NotifyIconVisibility
+    {
+        Visible,
+        Hidden
+    }
+}

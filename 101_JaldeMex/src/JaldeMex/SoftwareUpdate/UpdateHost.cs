@@ -1,0 +1,63 @@
+using JaldeMex.SoftwareUpdate.ViewModels.MainBody;
+
+namespace JaldeMex.SoftwareUpdate
+{
+    /// <summary>
+    /// Brings the results of the update checks to the user: the updates tab and the tray icon.
+    /// </summary>
+    public sealed class UpdateHost
+    {
+        private static readonly UpdateHost instance = new UpdateHost();
+
+        private UpdateHost()
+        {
+        }
+
+        public static UpdateHost GetInstance()
+        {
+            return instance;
+        }
+
+        public static UpdateHost gu()
+        {
+            return instance;
+        }
+
+        /// <summary>
+        /// True while the user has not yet looked at the last notification.
+        /// </summary>
+        public bool IsNotificationPending { get; private set; }
+
+        /// <summary>
+        /// Shows the available updates again (run on the UI thread).
+        /// </summary>
+        public void gv()
+        {
+            TabUpdatesViewModel.bky().UpdatesAvailable.Refresh();
+            TrayIconManager.UpdateTrayIconState();
+        }
+
+        /// <summary>
+        /// Shows the updates and, for an update notice, marks it pending and with showWindow opens
+        /// the main window (run on the UI thread).
+        /// </summary>
+        public void Inform(InformOnUpdateKind kind, bool showWindow)
+        {
+            Global.Log.Info("Inform: " + kind);
+            gv();
+            if (kind != InformOnUpdateKind.DoNotInform && kind != InformOnUpdateKind.TrayIconClicked && UpdateManager.AvailableUpdates.Count > 0)
+            {
+                IsNotificationPending = true;
+                if (showWindow && LaunchManager.GetMainWindow() != null)
+                {
+                    LaunchManager.GetMainWindow().ShowWindow(true);
+                }
+            }
+        }
+
+        public void ClearNotification()
+        {
+            IsNotificationPending = false;
+        }
+    }
+}

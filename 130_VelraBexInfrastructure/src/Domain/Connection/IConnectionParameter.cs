@@ -1,0 +1,6 @@
+namespace VelraBex.Infrastructure.Domain.Connection
+{
+    public interface IConnectionParameter
+    {
+    }
+}

@@ -1,0 +1,9 @@
+using System.Collections.Generic;
+
+namespace VelraBex.Infrastructure.Domain.DPWS
+{
+    public interface IDiscoveredDeviceDetails : IDiscoveredDeviceIdentity
+    {
+        IList<IWebServiceIdentity> Services { get; }
+    }
+}

@@ -1,0 +1,1 @@
+namespace VelraBex.Infrastructure.Domain.Extensions { internal static class Placeholder12359 { } }

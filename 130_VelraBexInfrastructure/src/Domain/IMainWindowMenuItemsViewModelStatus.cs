@@ -1,0 +1,6 @@
+namespace VelraBex.Infrastructure.Domain
+{
+    public interface IMainWindowMenuItemsViewModelStatus
+    {
+    }
+}

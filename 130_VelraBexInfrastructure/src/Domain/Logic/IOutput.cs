@@ -1,0 +1,6 @@
+namespace VelraBex.Infrastructure.Domain.Logic
+{
+    public interface IOutput : IMappingNeededLogicItem
+    {
+    }
+}

@@ -1,0 +1,1 @@
+namespace VelraBex.Infrastructure.Domain.Serial { internal static class Placeholder2223 { } }

@@ -1,0 +1,14 @@
+namespace VelraBex.Infrastructure.Enums.Comparison
+{
+    public enum ComparisonParameterOccurrence
+    {
+        Both,
+        BothExist,
+        Left,
+        LeftOnly,
+        OnlyOnLeft,
+        Right,
+        RightOnly,
+        OnlyOnRight
+    }
+}

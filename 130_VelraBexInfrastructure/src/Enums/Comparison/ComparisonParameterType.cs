@@ -1,0 +1,9 @@
+namespace VelraBex.Infrastructure.Enums.Comparison
+{
+    public enum ComparisonParameterType
+    {
+        Value,
+        Boolean,
+        Header
+    }
+}

@@ -1,0 +1,14 @@
+namespace VelraBex.Infrastructure.Enums.Comparison
+{
+    public enum ComparisonStatus
+    {
+        Same,
+        Different,
+        Left,
+        Right,
+        ExistsOnlyOnLeft,
+        ExistsOnlyOnRight,
+        LeftSirenOnly,
+        RightSirenOnly
+    }
+}

@@ -1,0 +1,10 @@
+namespace VelraBex.Infrastructure.Enums
+{
+    public enum CustomMsgBoxButtons
+    {
+        Ok,
+        OkCancel,
+        YesNo,
+        YesNoCancel
+    }
+}

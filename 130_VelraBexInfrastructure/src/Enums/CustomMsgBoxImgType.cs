@@ -1,0 +1,11 @@
+namespace VelraBex.Infrastructure.Enums
+{
+    public enum CustomMsgBoxImgType
+    {
+        None,
+        Information,
+        Question,
+        Warning,
+        Error
+    }
+}

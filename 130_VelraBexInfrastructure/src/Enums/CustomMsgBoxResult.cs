@@ -1,0 +1,11 @@
+namespace VelraBex.Infrastructure.Enums
+{
+    public enum CustomMsgBoxResult
+    {
+        Unknown,
+        Ok,
+        Cancel,
+        Yes,
+        No
+    }
+}

@@ -1,0 +1,9 @@
+namespace VelraBex.Infrastructure.Enums
+{
+    public enum DeviceTestMode
+    {
+        Off,
+        On,
+        Secured
+    }
+}

@@ -1,0 +1,7 @@
+namespace VelraBex.Infrastructure.Enums
+{
+    public enum FixedOMCIndex
+    {
+        CONNECTION_INDEX = 1
+    }
+}

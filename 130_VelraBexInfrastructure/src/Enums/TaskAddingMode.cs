@@ -1,0 +1,8 @@
+namespace VelraBex.Infrastructure.Enums
+{
+    public enum TaskAddingMode
+    {
+        Normal,
+        LastTaskImportance
+    }
+}

@@ -1,0 +1,10 @@
+namespace VelraBex.Infrastructure.Enums
+{
+    public enum TaskTreeItemType
+    {
+        Info,
+        Success,
+        Warning,
+        Error
+    }
+}

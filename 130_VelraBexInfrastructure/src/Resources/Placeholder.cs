@@ -1,0 +1,1 @@
+namespace VelraBex.Infrastructure.Resources { internal static class Placeholder21056 { } }

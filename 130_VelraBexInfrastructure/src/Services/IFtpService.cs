@@ -1,0 +1,6 @@
+namespace VelraBex.Infrastructure.Services
+{
+    public interface IFtpService : IService
+    {
+    }
+}

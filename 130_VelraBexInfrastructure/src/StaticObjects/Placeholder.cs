@@ -1,0 +1,1 @@
+namespace VelraBex.Infrastructure.StaticObjects { internal static class Placeholder29359 { } }

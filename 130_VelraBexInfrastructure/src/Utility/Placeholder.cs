@@ -1,0 +1,1 @@
+namespace VelraBex.Infrastructure.Utility { internal static class Placeholder26274 { } }

@@ -1,0 +1,129 @@
+using System;
+using System.IO;
+using System.IO.Compression;
+using System.Linq;
+using System.Text;
+using DocumentFormat.OpenXml.Packaging;
+using DocumentFormat.OpenXml.Spreadsheet;
+using Lorvenia.SettingConverter;
+using Lorvenia.SettingConverter.Interface.Errors;
+using Xunit;
+
+namespace Lorvenia.Tests
+{
+    /// <summary>
+    /// Setting conversion through the engine: an input file, a P3/P5 default file and a conversion
+    /// template give the output setting file and its .xlsx report.
+    /// </summary>
+    public class ConverterTests : IDisposable
+    {
+        private readonly string dir = Path.Combine(Path.GetTempPath(), "lorvenia-" + Path.GetRandomFileName());
+
+        public ConverterTests()
+        {
+            Directory.CreateDirectory(dir);
+        }
+
+        public void Dispose()
+        {
+            Directory.Delete(dir, true);
+        }
+
+        private string Write(string name, string text)
+        {
+            string path = Path.Combine(dir, name);
+            File.WriteAllText(path, text, new UTF8Encoding(false));
+            return path;
+        }
+
+        internal static string Template(string inputModel, string outputModel, string sourceId, string divisor) =>
+$@"<?xml version=""1.0"" encoding=""utf-8""?>
+<template xmlns=""http://www.zallanex-electric.com/LORVENIA/SettingConverter/ConversionTemplate"" schemaVersion=""1.5"">
+  <configuration>
+    <version>1.0</version><date>2021-11-01</date><description>test</description>
+    <input><devices><device><model>{inputModel}</model></device></devices></input>
+    <output><devices><device><model>{outputModel}</model></device></devices></output>
+  </configuration>
+  <settings>
+    <setting>
+      <id>output/Protection/I&gt;/I&gt;/@Value</id>
+      <rules>
+        <rule>
+          <type>strict</type>
+          <condition><exists><var>{sourceId}</var></exists></condition>
+          <result><divide><var>{sourceId}</var><val><value>{divisor}</value></val></divide></result>
+        </rule>
+      </rules>
+    </setting>
+  </settings>
+</template>";
+
+        private static string Vf2(string orderCodeLines) =>
+            "*** VAMPSET DOCUMENT ***\n[Device]\n" + orderCodeLines +
+            "[Protection/I>]\nI>/@Range=RANGE 0.05 5.00 0.01\nI>/@Unit=xIn\nI>/@Value=1.00\n";
+
+        private static string Messages(IErrorCollection errors) => string.Join(Environment.NewLine, errors.Errors.Select(x => x.Message));
+
+        private static void Convert(string input, string defaultFile, string template, string output, string report)
+        {
+            var converter = new Converter();
+            Assert.True(converter.LoadInputFile(input), Messages(converter));
+            Assert.True(converter.LoadDefaultFile(defaultFile), Messages(converter));
+            Assert.True(converter.LoadConversionTemplate(template), Messages(converter));
+            Assert.True(converter.Convert(output, report), Messages(converter));
+        }
+
+        private static string ReportText(string path)
+        {
+            using (var document = SpreadsheetDocument.Open(path, false))
+            {
+                return string.Join("|", document.WorkbookPart.WorksheetParts.SelectMany(x => x.Worksheet.Descendants<Cell>()).Select(x => x.InnerText));
+            }
+        }
+
+        [Fact]
+        public void LegacyRpgFileIsConvertedToP3Vf2WithReport()
+        {
+            string input = Write("in.rpg", "[IDENTIFICATIONAPPLICATION]\nTYPEAPPLI=1\n[PROTECTION]\nI_SET=150\n");
+            string defaultFile = Write("default.vf2", Vf2("OrderCode/@Value=P3U30-AAAA\nPrgVersion/@Value=30.106\nApplOption/@Value=0\n"));
+            string template = Write("template.xml", Template("S20", "P3U30*", "input/PROTECTION/I_SET/@Value", "100"));
+            string output = Path.Combine(dir, "out.vf2");
+
+            Convert(input, defaultFile, template, output, Path.Combine(dir, "out.txt"));
+
+            Assert.Contains("I>/@Value=1.50", File.ReadAllLines(output));
+            string report = ReportText(Path.Combine(dir, "out.diagnostics.xlsx"));
+            Assert.Contains("output/Protection/I>/I>/@Value|Conversion status converted setting.", report);
+            Assert.Contains("|Succeeded|", report);
+            Assert.True(File.Exists(Path.Combine(dir, "out.xlsx")));
+        }
+
+        [Fact]
+        public void P20ModbusXmlIsConvertedToP5Epz()
+        {
+            string input = Write("in.xml", "<Root><Device><Protocol>MODBUS</Protocol><ModelNumber>P127</ModelNumber></Device><Settings>" +
+                "<Group Name=\"Protection\"><Parameter Name=\"I&gt;\" Type=\"text\"><Column>0200</Column><Value>250</Value></Parameter></Group>" +
+                "</Settings></Root>");
+            string defaultFile = Path.Combine(dir, "default.epz");
+            using (var stream = new GZipStream(File.Create(defaultFile), CompressionMode.Compress))
+            {
+                byte[] text = Encoding.UTF8.GetBytes(Vf2("FlashOrderCode/@Value=P5F30-AAAA\nPrgVersion/@Value=4\nBuildVersion/@Value=2\nApplOption/@Value=0\n"));
+                stream.Write(text, 0, text.Length);
+            }
+            string template = Write("template.xml", Template("P127", "P5F30*", "input/0200/@Value", "200"));
+            string output = Path.Combine(dir, "out.epz");
+
+            Convert(input, defaultFile, template, output, Path.Combine(dir, "out.txt"));
+
+            // The archive: "EPC", version, reserved bytes, data length, gzip data, SHA-256.
+            byte[] archive = File.ReadAllBytes(output);
+            Assert.Equal("EPC", Encoding.ASCII.GetString(archive, 0, 3));
+            long length = BitConverter.ToInt64(archive, 10);
+            using (var reader = new StreamReader(new GZipStream(new MemoryStream(archive, 18, (int)length), CompressionMode.Decompress)))
+            {
+                Assert.Contains("I>/@Value=1.25", reader.ReadToEnd());
+            }
+            Assert.True(File.Exists(Path.Combine(dir, "out.xlsx")));
+        }
+    }
+}

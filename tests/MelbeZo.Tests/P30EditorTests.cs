@@ -1,0 +1,122 @@
+using System;
+using System.IO;
+using System.Reflection;
+using System.Windows.Forms;
+using CsDMod;
+using P30DModEditor;
+using Xunit;
+
+namespace MelbeZo.Tests
+{
+    /// <summary>
+    /// the P30 data-model editor: read a data-model file, edit, search, write it back, read it
+    /// again, export the cyber-security report as PDF
+    /// </summary>
+    public class P30EditorTests : IDisposable
+    {
+        private readonly string m_strDir = Path.Combine(Path.GetTempPath(), "p30test_" + Guid.NewGuid().ToString("N"));
+
+        public P30EditorTests()
+        {
+            Directory.CreateDirectory(m_strDir);
+        }
+
+        public void Dispose()
+        {
+            try { Directory.Delete(m_strDir, true); } catch { }
+        }
+
+        private static object call(object obj, string name, params object[] args)
+        {
+            return obj.GetType().GetMethod(name, BindingFlags.Instance | BindingFlags.NonPublic | BindingFlags.Public).Invoke(obj, args);
+        }
+
+        private static object field(object obj, string name)
+        {
+            return obj.GetType().GetField(name, BindingFlags.Instance | BindingFlags.NonPublic).GetValue(obj);
+        }
+
+        [Fact]
+        public void ReadEditSearchWriteReadAgainAndExportPdf()
+        {
+            string strFile = DModFileBuilder.Write(m_strDir, "gpx63002.660");
+
+            CDModGUI gui = new CDModGUI();
+            gui.setDModFile(strFile);
+            gui.AllowFreeDModName();
+            Assert.Equal(0, gui.openDModFile());
+            dataModel dmod = gui.getDModLink();
+            Assert.Equal(3, dmod.getAnzMP());
+
+            using (FORM_EditDMod form = new FORM_EditDMod("DejaVu Sans", null))
+            {
+                form.createDModTree(gui);
+                form.Show();
+                Application.DoEvents();
+
+                // search by a fragment of the regional description
+                typeof(FORM_EditDMod).GetField("m_lastSearchType", BindingFlags.Instance | BindingFlags.NonPublic)
+                    .SetValue(form, FORM_DlgSearchMPA.TenSearchType._enMPRegDescription);
+                typeof(FORM_EditDMod).GetField("m_strLastSearch", BindingFlags.Instance | BindingFlags.NonPublic).SetValue(form, "pickup");
+                Assert.Equal(1, form.searchContinue());
+                DataGridView dgv = (DataGridView)field(form, "dgvMPA");
+                Assert.Equal("100.002", dgv.CurrentRow.Cells[1].Value);
+
+                // edit the description and the analog value of the found parameter
+                UCEditMPItem ucItem = (UCEditMPItem)field(form, "ucEditMPItem");
+                ucItem.setUsrDefDescrpt("Ansprechwert neu");
+                call(form, "applyItem");
+                call(form, "closeAnalogValue", 12.5m, true);
+                Assert.True(gui.IsMPedited(1));
+            }
+
+            string strSaved = Path.Combine(m_strDir, "gpx63002.661");
+            Assert.Equal(0, gui.saveDModFile(strSaved));
+
+            dataModel reread = new dataModel();
+            Assert.Equal(0, reread.readDMod(strSaved, 1));
+            Assert.Equal("Ansprechwert neu", reread.getDescrText(1, 1).Trim());
+            Assert.Equal(125, reread.getValue(1));
+            Assert.Equal("Pickup", reread.getDescrText(1, 0).Trim());
+            Assert.Equal("Einschalten", reread.getAuswahlTabText(1, 1).Trim());
+
+            // PDF report of the cyber-security assignments
+            string strPdf = Path.Combine(m_strDir, "report.pdf");
+            string strCurrentDir = Environment.CurrentDirectory;
+            using (Form parent = new Form())
+            {
+                using (FORM_CyberSecurityAssignments cs = new FORM_CyberSecurityAssignments(reread, gui, parent, "DejaVu Sans", false, false))
+                {
+                    try
+                    {
+                        call(cs, "printAsPdfFileForCS", strPdf, reread);
+                    }
+                    catch (TargetInvocationException ex) when (ex.InnerException is System.ComponentModel.Win32Exception)
+                    {
+                        // no program here to open the PDF with
+                    }
+                }
+            }
+            byte[] pdf = File.ReadAllBytes(strPdf);
+            Assert.Equal("%PDF", System.Text.Encoding.ASCII.GetString(pdf, 0, 4));
+        }
+
+        [Fact]
+        public void ReadRefusesWrongChecksumAndNonStandardName()
+        {
+            string strFile = DModFileBuilder.Write(m_strDir, "gpx63002.660");
+            byte[] bytes = File.ReadAllBytes(strFile);
+            bytes[10] ^= 0x01;
+            string strBroken = Path.Combine(m_strDir, "gpx63102.660");
+            File.WriteAllBytes(strBroken, bytes);
+            Assert.Equal(-2, new dataModel().readDMod(strBroken, 1));
+
+            string strFreeName = Path.Combine(m_strDir, "model.bin");
+            File.Copy(strFile, strFreeName);
+            Assert.Equal(dataModel.CT.CSDMOD_ERR_NAME, new dataModel().readDMod(strFreeName, 1));
+            dataModel free = new dataModel();
+            free.AllowFreeDModName = true;
+            Assert.Equal(0, free.readDMod(strFreeName, 1));
+        }
+    }
+}
