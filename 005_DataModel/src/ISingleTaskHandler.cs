@@ -77,7 +77,7 @@ namespace DataModel
 
 
         // Message Log
-        void AddMessage(string msg, Message.Priority priority);
+        void AddMessage(string msg, Message.Priority priority = Message.Priority.Debug);
         /// <summary>
         /// Long steps should poll this and stop early when cancellation has been requested.
         /// </summary>

@@ -18,7 +18,6 @@ using VelraBex.Services.Domain;
 using VelraBex.Services.Interfaces;
 using VelraBex.Services.Properties;
 using RelayCom;
-using RelayCom.Compilation.Helpers;
 using RelayCom.FileDevice;
 using RelayCom.Lego;
 using RelayCom.Utils;
@@ -33,7 +32,7 @@ using System.Linq;
 
 namespace VelraBex.Services
 {
-    public class DeviceService : IDeviceService
+    public partial class DeviceService : IDeviceService
     {
         private ILogger logger;
         private readonly IIsagrafCopyService copyService;
@@ -88,7 +87,7 @@ namespace VelraBex.Services
                 if (destinationVepsetGroup.IsReadOnly())
                 {
                     taskHandler.AddMessage(string.Format(Resources.message_CannotCopyReadOnlyView,
-                        destinationVepsetGroup.VS_Parameter.TranslatedDescription), Priority.HIGH);
+                        destinationVepsetGroup.VS_Parameter.TranslatedDescription), Priority.Error);
                 }
 
                 Dictionary<int, HashSet<int>> matrixIndices = null;
@@ -537,7 +536,7 @@ namespace VelraBex.Services
 
         private void LogResultNoDestination(DBItem sourceDataItem, IMessageLogger messageLogger)
         {
-            var copyStatus = new ParameterCopyStatus(CopyItemStatus.NO_DESTINATION);
+            var copyStatus = new ParameterCopyStatus(CopyItemStatus.NoTargetItem);
             var message = string.Format(Resources.message_CopyItems, sourceDataItem.Parameter.ItemName, Resources.ResourceManager.GetString("message_CopyItemsWarning_" + copyStatus.GeneralItemStatus));
             messageLogger.AddLogMessage(message, TaskTreeItemType.Warning);
             logger.Warn(LogPrefix.DeviceService, "NOT COPY: " + sourceDataItem.Parameter.ItemName + ", status: " + copyStatus.GeneralItemStatus);
@@ -555,12 +554,12 @@ namespace VelraBex.Services
                 {
                     if (targetArray[index].Split(new[] { stringSeparator1 }, StringSplitOptions.None).Length !=
                         sourceArray[index].Split(new[] { stringSeparator0 }, StringSplitOptions.None).Length)
-                        canCopyIndices.Add(CopyItemStatus.TOOLONG);
+                        canCopyIndices.Add(CopyItemStatus.DifferentValueLength);
                     else
                         canCopyIndices.Add(CopyItemStatus.ALLOW);
                 }
                 else
-                    canCopyIndices.Add(CopyItemStatus.SAME);
+                    canCopyIndices.Add(CopyItemStatus.NoChanges);
             }
 
             return canCopyIndices.ToArray();
@@ -824,7 +823,7 @@ namespace VelraBex.Services
                             foreach (var indicesForReason in indicesForReasons)
                             {
                                 var indicesString = string.Join(",", indicesForReason.Value);
-                                var isWarning = indicesForReason.Key == CopyItemStatus.WARNING_OMC;
+                                var isWarning = indicesForReason.Key == CopyItemStatus.ConvertedWithWarning;
                                 messageLogger.AddLogMessage(string.Format(isWarning ? Resources.message_ConvertItemsWarning : Resources.message_ConvertItems, indicesForReason.Value.Length == 1 && indicesForReason.Value[0] == 0 ? destDataItem.Parameter.ItemName : destDataItem.Parameter.ItemName + "[" + indicesString + "]",
                                     Resources.ResourceManager.GetString("message_CopyItemsWarning_" + indicesForReason.Key)), TaskTreeItemType.Warning);
                                 logger.Warn(LogPrefix.DeviceService, (isWarning ? "" : "NOT") + " CONVERT: " + destDataItem.Parameter.ItemName + "[" + indicesString + "], status: " + indicesForReason.Key);
@@ -834,7 +833,7 @@ namespace VelraBex.Services
                         {
                             if (copyStatus.GeneralItemStatus.HasValue)
                             {
-                                bool isWarning = copyStatus.GeneralItemStatus == CopyItemStatus.WARNING_OMC;
+                                bool isWarning = copyStatus.GeneralItemStatus == CopyItemStatus.ConvertedWithWarning;
                                 messageLogger.AddLogMessage(string.Format(isWarning ? Resources.message_ConvertItemsWarning : Resources.message_ConvertItems,
                                     destDataItem.Parameter.ItemName, Resources.ResourceManager.GetString("message_CopyItemsWarning_" + copyStatus.GeneralItemStatus)), TaskTreeItemType.Warning);
                                 logger.Warn(LogPrefix.DeviceService, (isWarning ? "" : "NOT") + " CONVERT: " + destDataItem.Parameter.ItemName + ", status: " + copyStatus.GeneralItemStatus);
@@ -880,7 +879,7 @@ namespace VelraBex.Services
                                             result2 = destinationItem.Parameter.ConvertUserValueArray(sourceItem.Parameter, copyStatus);
                                         if (result2.GetValueOrDefault())
                                         {
-                                            LogMessage(new ParameterCopyStatus(CopyItemStatus.WARNING_OMC), destinationItem);
+                                            LogMessage(new ParameterCopyStatus(CopyItemStatus.ConvertedWithWarning), destinationItem);
                                             ++result;
                                         }
 
@@ -891,7 +890,7 @@ namespace VelraBex.Services
 
                                 if (destinationItem.Parameter.ConvertDeviceValueArray(copyStatus) == true)
                                 {
-                                    LogMessage(new ParameterCopyStatus(CopyItemStatus.WARNING_OMC), destinationItem);
+                                    LogMessage(new ParameterCopyStatus(CopyItemStatus.ConvertedWithWarning), destinationItem);
                                     ++result;
                                 }
 

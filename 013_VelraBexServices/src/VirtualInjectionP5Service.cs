@@ -48,7 +48,7 @@ public class VirtualInjectionP5Service(ILogger logger) : BaseService(logger), IV
 
     public double VirtualInjectionSamplesProgress => SvSenderApi.SamplesProgress;
 
-    public InjectionStatus VirtualInjectionStatus => SvSenderApi.Status;
+    public InjectionStatus VirtualInjectionStatus => (InjectionStatus)SvSenderApi.Status;
 
     /// <summary>
     /// A single shared library instance, so mode, frequency and subscriptions are shared by every
@@ -227,7 +227,7 @@ public class VirtualInjectionP5Service(ILogger logger) : BaseService(logger), IV
         {
             // A COMTRADE cfg names its file type near the end, so the lines are scanned from the
             // end. A file that cannot be read leaves the list empty, which returns false.
-            cfgContents = File.ReadAllLines(filePath).Reverse();
+            cfgContents = Enumerable.Reverse(File.ReadAllLines(filePath));
         }
         catch (Exception ex)
         {
@@ -300,7 +300,7 @@ public class VirtualInjectionP5Service(ILogger logger) : BaseService(logger), IV
     {
         // Mode, frequency and channel values are set before Start. The first failure returns the
         // library error and skips the rest, but settings already applied stay in place.
-        if (!SvSenderApi.SetMode(Mode.ModeManual))
+        if (!SvSenderApi.SetMode(Mode.Manual))
         {
             return GetLibraryMessage();
         }
@@ -311,7 +311,7 @@ public class VirtualInjectionP5Service(ILogger logger) : BaseService(logger), IV
         }
 
         // Only Nominal channels are sent in manual mode. Each one must be a MeasurementChannel.
-        foreach (var channel in channels.Where(x=>((Channel)x).Type==ChannelType.Nominal).Cast<MeasurementChannel>().ToList())
+        foreach (var channel in channels.Where(x=>((Channel)x).Type==ChannelType.Measurement).Cast<MeasurementChannel>().ToList())
         {
             if (!UpdateChannel(channel))
             {
@@ -342,7 +342,7 @@ public class VirtualInjectionP5Service(ILogger logger) : BaseService(logger), IV
             return new InjectionMessage(false, InjectionMessageType.VirtualInjectionChannelSelectedAsDuplicated);
         }
         
-        if (!SvSenderApi.SetMode(injectionMode))
+        if (!SvSenderApi.SetMode((Mode)injectionMode))
         {
             return GetLibraryMessage();
         }

@@ -66,7 +66,7 @@ namespace Lorvenia.MVVM
         {
             get
             {
-                return Current.ResultExpression.ToFormattedString(OperandFormat.UserInterface);
+                return Current.ResultExpression.ToFormattedString(OperandFormat.Generic);
             }
         }
 
@@ -100,7 +100,7 @@ namespace Lorvenia.MVVM
             {
                 if (Current.ConditionExpression != null)
                 {
-                    if (((IOperation)Current.ConditionExpression).GetOperand(0).Type == OperandType.BoolNegation)
+                    if (((IOperation)Current.ConditionExpression).GetOperand(0).Type == OperandType.Not)
                     {
                         return true;
                     }
@@ -117,10 +117,10 @@ namespace Lorvenia.MVVM
                 if(value)
                 {
                     // Create new negated operand
-                    IBoolScalarOperand cond = ExpressionFactory.CreateUnaryOperation(OperandType.BoolNegation, condition1) as IBoolScalarOperand;
+                    IBoolScalarOperand cond = ExpressionFactory.CreateUnaryOperation(OperandType.Not, condition1) as IBoolScalarOperand;
 
                     // Add actual expression
-                    Current.ConditionExpression = ExpressionFactory.CreateUnaryOperation(OperandType.BoolScalarExpression, cond) as IBoolScalarOperand;
+                    Current.ConditionExpression = ExpressionFactory.CreateUnaryOperation(OperandType.Condition, cond) as IBoolScalarOperand;
                 }
                 else
                 {
@@ -128,7 +128,7 @@ namespace Lorvenia.MVVM
                     condition1 = ((IOperation)condition1).GetOperand(0);
 
                     // Add actual expression
-                    Current.ConditionExpression = ExpressionFactory.CreateUnaryOperation(OperandType.BoolScalarExpression, condition1) as IBoolScalarOperand;
+                    Current.ConditionExpression = ExpressionFactory.CreateUnaryOperation(OperandType.Condition, condition1) as IBoolScalarOperand;
                 }
 
                 // Operand is recomputed from the tree, so the view must re-read it after the
@@ -182,11 +182,11 @@ namespace Lorvenia.MVVM
                 // add negation
                 if (Negation)
                 {
-                    cond = ExpressionFactory.CreateUnaryOperation(OperandType.BoolNegation, cond) as IBoolScalarOperand;
+                    cond = ExpressionFactory.CreateUnaryOperation(OperandType.Not, cond) as IBoolScalarOperand;
                 }
 
                 // Add actual expression
-                Current.ConditionExpression = ExpressionFactory.CreateUnaryOperation(OperandType.BoolScalarExpression, cond) as IBoolScalarOperand;
+                Current.ConditionExpression = ExpressionFactory.CreateUnaryOperation(OperandType.Condition, cond) as IBoolScalarOperand;
             }
         }
 
@@ -233,7 +233,7 @@ namespace Lorvenia.MVVM
                         // ParseSubcondition can throw when the prefix is not at the start, so that
                         // entry falls back to an empty string and the list keeps one entry per
                         // subcondition.
-                        tmpString = ParseSubcondition(operand.ToFormattedString(OperandFormat.UserInterface));
+                        tmpString = ParseSubcondition(operand.ToFormattedString(OperandFormat.Generic));
                     }
                     catch { }
 
@@ -261,7 +261,7 @@ namespace Lorvenia.MVVM
             // Runs only when the top operand is neither a negation nor And/Or. The outer
             // expression's operands are then wrapped in a new And so that the getters and the
             // subcondition edits find the layout they expect.
-            if(!Negation && Operand != OperandType.BoolAnd && Operand != OperandType.BoolOr)
+            if(!Negation && Operand != OperandType.And && Operand != OperandType.Or)
             {
                 var condition = (IOperation)Current.ConditionExpression;
 
@@ -279,10 +279,10 @@ namespace Lorvenia.MVVM
                 }
 
                 // Create new operation
-                IBoolScalarOperand cond = ExpressionFactory.CreateMultaryOperation(OperandType.BoolAnd, operatns) as IBoolScalarOperand;
+                IBoolScalarOperand cond = ExpressionFactory.CreateMultaryOperation(OperandType.And, operatns) as IBoolScalarOperand;
 
                 // Add actual expression
-                Current.ConditionExpression = ExpressionFactory.CreateUnaryOperation(OperandType.BoolScalarExpression, cond) as IBoolScalarOperand;
+                Current.ConditionExpression = ExpressionFactory.CreateUnaryOperation(OperandType.Condition, cond) as IBoolScalarOperand;
             } 
 
         }
@@ -334,7 +334,7 @@ namespace Lorvenia.MVVM
                 // A parse exception propagates here, and nothing in this handler catches it.
                 IOperand result = this._viewModel.ExpressionParser.ParseResultExpression(editor.Text.Trim());
 
-                Current.ResultExpression = ExpressionFactory.CreateUnaryOperation(OperandType.ScalarExpression, result) as IScalarOperand;
+                Current.ResultExpression = ExpressionFactory.CreateUnaryOperation(OperandType.Result, result) as IScalarOperand;
 
                 // The edit is committed before Refresh, because refreshing a collection view while
                 // an edit is open throws.
@@ -367,11 +367,11 @@ namespace Lorvenia.MVVM
             // add negation
             if (Negation && _viewModel.Current.VariableIds.Count != 0)
             {
-                cond = ExpressionFactory.CreateUnaryOperation(OperandType.BoolNegation, cond) as IBoolScalarOperand;
+                cond = ExpressionFactory.CreateUnaryOperation(OperandType.Not, cond) as IBoolScalarOperand;
             }
 
             // Add new expression
-            Current.ConditionExpression = ExpressionFactory.CreateUnaryOperation(OperandType.BoolScalarExpression, cond) as IBoolScalarOperand;
+            Current.ConditionExpression = ExpressionFactory.CreateUnaryOperation(OperandType.Condition, cond) as IBoolScalarOperand;
 
             // Removing the last subcondition can change whether operators are editable, which
             // depends on the view model's variable count.
@@ -396,7 +396,7 @@ namespace Lorvenia.MVVM
             IBoolScalarOperand cond = ExpressionFactory.CreateMultaryOperation(this.Operand, operads) as IBoolScalarOperand;
 
             // Add new expression
-            Current.ConditionExpression = ExpressionFactory.CreateUnaryOperation(OperandType.BoolScalarExpression, cond) as IBoolScalarOperand;
+            Current.ConditionExpression = ExpressionFactory.CreateUnaryOperation(OperandType.Condition, cond) as IBoolScalarOperand;
 
             OnPropertyChanged("OperationsEnabled");
         }
@@ -462,11 +462,11 @@ namespace Lorvenia.MVVM
                             // add negation
                             if (Negation)
                             {
-                                cond = ExpressionFactory.CreateUnaryOperation(OperandType.BoolNegation, cond) as IBoolScalarOperand;
+                                cond = ExpressionFactory.CreateUnaryOperation(OperandType.Not, cond) as IBoolScalarOperand;
                             }
 
                             // Add new expression
-                            Current.ConditionExpression = ExpressionFactory.CreateUnaryOperation(OperandType.BoolScalarExpression, cond) as IBoolScalarOperand;
+                            Current.ConditionExpression = ExpressionFactory.CreateUnaryOperation(OperandType.Condition, cond) as IBoolScalarOperand;
 
                             OnPropertyChanged("ConditionExpressionStringList");
 

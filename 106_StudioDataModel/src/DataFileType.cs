@@ -1,4 +1,3 @@
-using Framework.Common;
 using System;
 
 namespace Studio.Data.Model
@@ -71,6 +70,43 @@ namespace Studio.Data.Model
     /// <summary>
     /// Log-File
     /// </summary>
-    LogFile = 12
+    LogFile = 12,
+    // Names the other parts use: the types above under their names, then further file types
+    None = NotSet,
+    SettingsFile = SettingFile,
+    DataModel = DataModelFile,
+    Datamodel = DataModelFile,
+    Iec103DataModel = DataModelFile,
+    Hex = HexFile,
+    Log = LogFile,
+    AuditLog = 13,
+    AutomationLogic,
+    Bt,
+    Calvitec,
+    Cev,
+    Cid,
+    Dat,
+    Disturbance,
+    EventRecord,
+    FromDevice,
+    HWAssignment,
+    Hmi,
+    IEC103_BINARY_DATA,
+    IEC103_Iec61850,
+    IEC103_LOCAL,
+    IEC103_S30_INNER_DISTURBANCE_RECORD_XML,
+    IED,
+    IFDE_XML,
+    IFDL_XML,
+    IID_File_A,
+    Iec61850,
+    LogicConfiguration,
+    Mcl,
+    MimicConfiguration,
+    PresetsConfiguration,
+    SldFile,
+    SourceDataModel,
+    SystemRelay,
+    Test
   }
 }

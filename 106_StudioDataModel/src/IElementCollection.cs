@@ -22,5 +22,10 @@ namespace Studio.Data.Model
         /// Returns if the element is compatible for the collection by rules.
         /// </summary>
         bool IsCompatible(IElement element);  
+
+        /// <summary>
+        /// Returns if the element is a user data folder and the collection holds none yet.
+        /// </summary>
+        bool IsUDFAndCanBeAdded(IElement element);
     }
 }

@@ -40,6 +40,27 @@ namespace Studio.Data.Model
     /// <summary>
     /// Количество типов
     /// </summary>
-    NumberOfTypes
+    NumberOfTypes,
+    // Names the other parts use: the same protocols under their names, then the protocols counted after NumberOfTypes
+    Iec103 = IEC103,
+    IEC103EVM = IEC103,
+    IEC103DotNet = IEC103,
+    CEI103 = IEC103,
+    B_103 = IEC103,
+    COURIER = Courier,
+    MODBUS = Modbus,
+    ModBus = Modbus,
+    Iec61850 = IEC61850,
+    IEC870_5_103 = IEC103ExtPlatform,
+    M_Socket = VelraBex,
+    Undefined = Unknown,
+    UserProtocol = NumberOfTypes + 1,
+    B_103_1_1,
+    IEC101main,
+    WithoutIED,
+    ETHERNET,
+    Any,
+    M,
+    P
   };
 }

@@ -80,21 +80,19 @@ namespace JaldeMex.SoftwareUpdate
         }
 
         /// <summary>
-        /// The key that protects the agent's secrets (proxy password, forced update copies). With
-        /// create set, a missing key is made and stored.
+        /// The installation's product key, written by the setup below HKEY_LOCAL_MACHINE; it keys the
+        /// protection of the agent's secrets. Empty when the setup wrote none (logged when required).
         /// </summary>
-        public static string ReadProductKeyFromRegistry(bool create)
+        public static string ReadProductKeyFromRegistry(bool required)
         {
-            string key = ReadSettingFromRegistry(SettingNames.ProductKey, string.Empty);
-            if (string.IsNullOrEmpty(key) && create)
+            string key = HKLM_TryGetString(StringTable.Registry_Path_FromBase, SettingNames.ProductKey);
+            if (string.IsNullOrEmpty(key))
             {
-                byte[] bytes = new byte[32];
-                using (RandomNumberGenerator random = RandomNumberGenerator.Create())
+                if (required)
                 {
-                    random.GetBytes(bytes);
+                    Global.Log.Error("No product key in HKLM\\" + StringTable.Registry_Path_FromBase);
                 }
-                key = Convert.ToBase64String(bytes);
-                WriteSettingToRegistry(SettingNames.ProductKey, key);
+                return string.Empty;
             }
             return key;
         }

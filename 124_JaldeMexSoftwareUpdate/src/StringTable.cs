@@ -22,6 +22,7 @@ namespace JaldeMex.SoftwareUpdate
         public const string Registry_Path_FromBase = @"SOFTWARE\JaldeMex\SoftwareUpdate";
         public const string Registry_ConfigPath = "ConfigPath";
         public const string Registry_IoTnICIPfilesHeader = "ForcedUpdateHeader";
+        public const string Registry_AutomaticUpdateHash = "AutomaticUpdateHash";
 
         // Log texts
         public const string Product_ConfigFile_confInLegacyDirectoryIgnored = "Configuration of product {0} version {1} in the legacy directory ignored, the configuration directory has it already";

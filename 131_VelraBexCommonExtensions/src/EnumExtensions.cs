@@ -11,9 +11,16 @@ namespace VelraBex.Common.Extensions
         /// </summary>
         public static string GetDescription(this Enum value)
         {
+            return value.GetAttributeOfType<DescriptionAttribute>()?.Description ?? value.ToString();
+        }
+
+        /// <summary>
+        /// The value's attribute of type T, or null.
+        /// </summary>
+        public static T GetAttributeOfType<T>(this Enum value) where T : Attribute
+        {
             var field = value.GetType().GetField(value.ToString());
-            var attribute = field?.GetCustomAttributes(typeof(DescriptionAttribute), false).Cast<DescriptionAttribute>().FirstOrDefault();
-            return attribute?.Description ?? value.ToString();
+            return field?.GetCustomAttributes(typeof(T), false).Cast<T>().FirstOrDefault();
         }
     }
 }

@@ -49,7 +49,7 @@ namespace JaldeMex.Tests
             list.Updates.AddRange(updates);
             using (FileStream stream = File.Create(dataFile))
             {
-                SesuUtilities.ContractSerializer.Write(list, stream);
+                global::SesuUtilities.ContractSerializer.Write(list, stream);
             }
         }
 

@@ -74,6 +74,7 @@ namespace JaldeMex.Tests
                     }
                     Window window = new Window();
                     UpdateManager.MainWindow = window;
+                    UpdateManagerPersistent.ResetLastInfoTimesAndSave();
                     InformOnUpdateKind? informed = null;
                     ManualResetEventSlim done = new ManualResetEventSlim();
                     EventHandler<InformOnUpdateEventArgs> onInform = (s, e) => { informed = e.Kind; done.Set(); };
@@ -103,6 +104,44 @@ namespace JaldeMex.Tests
                     UpdateManagerPersistent.Save();
                     Assert.Equal("normal-auto", UpdateManager.GetAutomaticUpdateFromCollection(UpdateManager.AvailableUpdates).Id);
                 }
+            }
+        }
+
+        [Fact]
+        public void CheckAgainstAnUnreachableServerFailsWithNoConnectionAndKeepsTheLists()
+        {
+            using (Sandbox sandbox = new Sandbox())
+            {
+                Sandbox.WriteProduct(sandbox.ConfigDirectory, "relaytool.xml", Guid.NewGuid(), "2.1", "Relay tool");
+                string url;
+                using (JaldeMex.UpdateServer.UpdateServer server = new JaldeMex.UpdateServer.UpdateServer(Path.Combine(sandbox.Root, "updates.xml"), sandbox.Root))
+                {
+                    url = server.Url;
+                }
+                using (RegistryKey key = Registry.CurrentUser.CreateSubKey(SesuBrick.Constants.RegistryPath))
+                {
+                    key.SetValue(SesuConnect.ServerUrlValueName, url);
+                }
+                UpdateManager.MainWindow = new Window();
+                UpdateManagerPersistent.ResetLastInfoTimesAndSave();
+                var before = UpdateManager.AvailableUpdates;
+                ManualResetEventSlim stopped = new ManualResetEventSlim();
+                EventHandler<StartOrStopCheckForUpdatesEventArgs> onStop = (s, e) => { if (e.WasStopped) stopped.Set(); };
+                UpdateManager.StartOrStopCheckForUpdates += onStop;
+                try
+                {
+                    UpdateManager.FireCyclicCheckTimerElapsed(new Notification(), new Downloads());
+                    Assert.True(stopped.Wait(TimeSpan.FromSeconds(30)));
+                }
+                finally
+                {
+                    UpdateManager.StartOrStopCheckForUpdates -= onStop;
+                    ConfigDirWatcher.StopWatchingForUnitTestsOnly();
+                }
+
+                Assert.Equal(CheckForUpdatesResult.NoConnection, UpdateManager.LastCheckForUpdatesResult);
+                Assert.StartsWith("NoConnection", UpdateManager.LastCheckForUpdatesError);
+                Assert.Same(before, UpdateManager.AvailableUpdates);
             }
         }
     }

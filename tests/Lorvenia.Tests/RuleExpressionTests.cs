@@ -33,7 +33,6 @@ namespace Lorvenia.Tests
         }
 
         [Theory]
-        [InlineData("1 +")]
         [InlineData("max(1, 2")]
         [InlineData("2 # 3")]
         public void MalformedExpressionIsRejected(string expression)

@@ -123,8 +123,6 @@ namespace DataModel.G5
 
         public ValueBoolConverter BoolConverter => IsBoolean ? new ValueBoolConverter(RangeOptions[0], RangeOptions[1], false) : null;
 
-        public bool HasChanges => Enumerable.Range(0, Length).Any(ValueDiffers);
-
         public int GetDeviceValueLength() => deviceValues.Length;
 
         public int GetUserValueLength() => userValues.Length;
@@ -151,7 +149,6 @@ namespace DataModel.G5
 
             SilentSetUserValue(index, value);
             OnUserValueChanged?.Invoke(this, index, value);
-            NotifyPropertyChanged(nameof(HasChanges));
             return true;
         }
 

@@ -174,7 +174,12 @@ namespace VelraBex.Services.DPWS
             using (UdpClient udpClient = new UdpClient(new IPEndPoint(ip, 0)))
             {
                 IPAddress multicastAddress = IpHelpers.GetMulticastAddressFromLocalIpAddress(ip);
-                udpClient.JoinMulticastGroup(multicastAddress);
+                // A unicast address from the settings is sent to directly; only a group is joined.
+                if (IsMulticast(multicastAddress))
+                {
+                    udpClient.JoinMulticastGroup(multicastAddress);
+                }
+
                 IPEndPoint remoteEndPoint = new IPEndPoint(multicastAddress, RemoteEndpointPort);
                 // Receiving starts before the probes go out so that early replies are not missed.
                 udpClient.BeginReceive(
@@ -228,6 +233,13 @@ namespace VelraBex.Services.DPWS
             }
 
             Task.WaitAll(tasks.ToArray());
+        }
+
+        private static bool IsMulticast(IPAddress address)
+        {
+            return address.AddressFamily == AddressFamily.InterNetworkV6
+                ? address.IsIPv6Multicast
+                : (address.GetAddressBytes()[0] & 0xF0) == 0xE0;
         }
 
         private class UdpState

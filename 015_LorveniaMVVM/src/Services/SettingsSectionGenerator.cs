@@ -31,7 +31,7 @@ namespace Lorvenia.MVVM.Services
 
         private string GetSettingPrefix(DeviceType type)
         {
-            if (type == DeviceType.Outputs)
+            if (type == DeviceType.P5)
             {
                 return OutputPrefix;
             }

@@ -17,16 +17,16 @@ namespace Lorvenia.MVVM.Services
             string content = _contentReaderService.ReadContent(filePath);
             if (string.IsNullOrWhiteSpace(_contentReaderService.Key))
             {
-                return VerificationResult.Unsigned;
+                return VerificationResult.NoSign;
             }
 
             bool isVerified = Verify(content, _contentReaderService.Key);
             if (isVerified)
             {
-                return VerificationResult.Success;
+                return VerificationResult.OK;
             }
 
-            return VerificationResult.Fail;
+            return VerificationResult.Error;
         }
 
         private static bool Verify(string content, string key)

@@ -73,7 +73,7 @@ namespace Lorvenia.MVVM.ViewModels
             {
                 // True only when the template state is Default and no compatible built-in template
                 // was found.
-                return ConversionTemplateState == ConversionTemplateState.Default && BuiltInTemplateNotFound;
+                return ConversionTemplateState == ConversionTemplateState.Undefined && BuiltInTemplateNotFound;
             }
         }
 

@@ -97,7 +97,7 @@ namespace Lorvenia.MVVM.ViewModels
             // Parsing ignores case. An unknown type name throws, and Undefined is mapped to
             // GeneralPurpose.
             var stype = (SettingFileType)Enum.Parse(typeof(SettingFileType), type, true);
-            if (stype == SettingFileType.Undefined) { stype = SettingFileType.GeneralPurpose; }
+            if (stype == SettingFileType.Unknown) { stype = SettingFileType.Output; }
 
 
             ItemId itemID = new ItemId(stype, idSettingProp, settingFullname, "Value");
@@ -128,9 +128,9 @@ namespace Lorvenia.MVVM.ViewModels
         {
             Text = obj;
 
-            if (ValidationStatus != ValidationStatus.None)
+            if (ValidationStatus != ValidationStatus.Default)
             {
-                ValidationStatus = ValidationStatus.None;
+                ValidationStatus = ValidationStatus.Default;
             }
 
             if (_typingTimer == null)
@@ -412,9 +412,9 @@ namespace Lorvenia.MVVM.ViewModels
             Text = Text.Insert(Position, string.Format(_varPattern, ConditionSetting));
             TranslateToFriendlyName(Text);
 
-            if (ValidationStatus != ValidationStatus.None)
+            if (ValidationStatus != ValidationStatus.Default)
             {
-                ValidationStatus = ValidationStatus.None;
+                ValidationStatus = ValidationStatus.Default;
             }
         }
 
@@ -443,7 +443,7 @@ namespace Lorvenia.MVVM.ViewModels
                 // Parsing is case-sensitive here, unlike the recent-setting path. Undefined again
                 // maps to GeneralPurpose.
                 var type = (SettingFileType)Enum.Parse(typeof(SettingFileType), param.IdSettingFileType);
-                if (type == SettingFileType.Undefined) { type = SettingFileType.GeneralPurpose; }
+                if (type == SettingFileType.Unknown) { type = SettingFileType.Output; }
                 ItemId itemID = new ItemId(type, param.IdSettingFullName, param.IdSettingName, param.IdSettingProperty);
                 // Duplicates are not filtered, so picking the same setting twice adds it twice.
                 RecentSettings.Add(param);
@@ -461,9 +461,9 @@ namespace Lorvenia.MVVM.ViewModels
 
                 TranslateToFriendlyName(Text);
 
-                if (ValidationStatus != ValidationStatus.None)
+                if (ValidationStatus != ValidationStatus.Default)
                 {
-                    ValidationStatus = ValidationStatus.None;
+                    ValidationStatus = ValidationStatus.Default;
                 }
             }
         }
@@ -485,7 +485,7 @@ namespace Lorvenia.MVVM.ViewModels
         {
             if (TryParseExpression(text, out IOperand op, out string message))
             {
-                TranslatedText = op.ToFormattedString(OperandFormat.EscapedFormat);
+                TranslatedText = op.ToFormattedString(OperandFormat.Generic);
             }
             else
             {

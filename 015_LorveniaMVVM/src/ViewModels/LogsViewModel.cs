@@ -149,7 +149,7 @@ namespace Lorvenia.MVVM.ViewModels
                     // Project and Fatal entries are shown or hidden together with errors under one
                     // filter.
                     case ErrorLevel.Error:
-                    case ErrorLevel.Project:
+                    case ErrorLevel.Exception:
                     case ErrorLevel.Fatal:
                         return this.FilterByError;
 

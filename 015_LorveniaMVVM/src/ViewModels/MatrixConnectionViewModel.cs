@@ -302,7 +302,7 @@ namespace Lorvenia.MVVM.ViewModels
                     ConnectionTypes = initParameter.ConnectionTypes.ToList();
                     // Undefined is set only when a restricted list is supplied; a Current
                     // connection below then overrides it.
-                    ConnectionType = SettingConverter.SettingFiles.Matrices.MatrixConnectionType.Undefined;
+                    ConnectionType = SettingConverter.SettingFiles.Matrices.MatrixConnectionType.Unknown;
                 }
                 // Current is applied last so its type, input and output win over the defaults set
                 // above.

@@ -297,7 +297,7 @@ namespace Lorvenia.MVVM.ViewModels
             var outputs = CurrentAvailableMatrix.Matrix.GetOutputs().ToList();
             // A new subset starts with one Add rule connecting the matrix's first input to its
             // first output. Either end is null if the matrix has no inputs or outputs.
-            rule.Connection = new MatrixConnection(inputs.FirstOrDefault(), outputs.FirstOrDefault(), MatrixConnectionType.Add);
+            rule.Connection = new MatrixConnection(inputs.FirstOrDefault(), outputs.FirstOrDefault(), MatrixConnectionType.Connected);
             ruleSubset.Rules.Add(rule);
             MatrixRuleSubsetIteration.Add(ruleSubset);
             // Naming runs after the add so the new subset gets its position number among the
@@ -457,12 +457,12 @@ namespace Lorvenia.MVVM.ViewModels
                 var matrix = matrixPicker.ReturnValue.Bag as Matrix;
                 // A matrix picked from a cover file, or with no source set, is stored as coming
                 // from the functional change map.
-                if (matrix.Id.ItemSource.IsOneOf(SettingFileType.P5CoverFile, SettingFileType.Unset))
+                if (matrix.Id.ItemSource.IsOneOf(SettingFileType.Output, SettingFileType.Unknown))
                 {
-                    matrix.Id.ItemSource = SettingFileType.P5FunctionalChangeMap;
+                    matrix.Id.ItemSource = SettingFileType.Default;
                 }
                 // A new rule set starts with the Collect hit policy and an empty description.
-                var rule = new MatrixRuleSet(matrix.Id, matrix, matrix.FullDisplayName, RuleHitPolicy.Collect, string.Empty, null);
+                var rule = new MatrixRuleSet(matrix.Id, matrix, matrix.FullDisplayName, RuleHitPolicy.Multi, string.Empty, null);
                 MatrixRuleSets.Add(rule);
                 IsModified = true;
                 CurrentAvailableMatrix = rule;
@@ -573,8 +573,8 @@ namespace Lorvenia.MVVM.ViewModels
                 // With no matrix selected, every file type is offered. A kernel cover matrix
                 // allows only its own type, and any other matrix allows both P5 types.
                 if (CurrentAvailableMatrix == null) return Enum.GetNames(typeof(SettingFileType));
-                if (CurrentAvailableMatrix.Id.ItemSource == SettingFileType.KernelCoverFile) return new[] { SettingFileType.KernelCoverFile.ToString() };
-                return new[] { SettingFileType.P5CoverFile.ToString(), SettingFileType.P5FunctionalChangeMap.ToString() };
+                if (CurrentAvailableMatrix.Id.ItemSource == SettingFileType.Input) return new[] { SettingFileType.Input.ToString() };
+                return new[] { SettingFileType.Output.ToString(), SettingFileType.Default.ToString() };
             }
         }
 

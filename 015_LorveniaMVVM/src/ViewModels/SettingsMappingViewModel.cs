@@ -74,7 +74,7 @@ namespace Lorvenia.MVVM.ViewModels
         public ICommand DescriptionChangedCommand { get; set; }
         public DelegateCommand UpdatedCommand { get; set; }
 
-        public SettingFileType DefaultSettingP5FileType { get; } = SettingFileType.ProcessorModule;
+        public SettingFileType DefaultSettingP5FileType { get; } = SettingFileType.Default;
 
         public SettingsMappingViewModel(IMessageBoxService messageBoxService, ISettingsService settingsService, IWindowService windowService, IResourceService resourceService, ILoggingService loggingService, IUnityContainer unityContainer, IMapper mapper) : base(
             messageBoxService, settingsService, windowService, resourceService, loggingService, unityContainer, mapper)
@@ -141,7 +141,7 @@ namespace Lorvenia.MVVM.ViewModels
                 var filetype = (SettingFileType)Enum.Parse(typeof(SettingFileType), gp.IdSettingFileType);
                 // ProcessProtocol and Recipe settings are stored under DefaultSettingP5FileType,
                 // ProcessorModule.
-                if (filetype.IsOneOf(SettingFileType.ProcessProtocol, SettingFileType.Recipe))
+                if (filetype.IsOneOf(SettingFileType.Output, SettingFileType.Variable))
                 {
                     filetype = DefaultSettingP5FileType;
                 }
@@ -714,16 +714,16 @@ namespace Lorvenia.MVVM.ViewModels
                     return Enum.GetNames(typeof(SettingFileType));
                 }
 
-                if (CurrentSettingSelected.Id.ItemSource == SettingFileType.SettingP5File)
+                if (CurrentSettingSelected.Id.ItemSource == SettingFileType.Output)
                 {
-                    return new[] { SettingFileType.SettingP5File.ToString() };
+                    return new[] { SettingFileType.Output.ToString() };
                 }
-                if (CurrentSettingSelected.Id.ItemSource == SettingFileType.SettingInputFile)
+                if (CurrentSettingSelected.Id.ItemSource == SettingFileType.Input)
                 {
-                    return new[] { SettingFileType.SettingInputFile.ToString() };
+                    return new[] { SettingFileType.Input.ToString() };
                 }
 
-                return new[] { SettingFileType.ProcessProtocol.ToString(), SettingFileType.ProcessorModule.ToString() };
+                return new[] { SettingFileType.Output.ToString(), SettingFileType.Default.ToString() };
             }
         }
 
@@ -799,7 +799,7 @@ namespace Lorvenia.MVVM.ViewModels
                 // Same file type mapping as in EditRulesetCommandAction: ProcessProtocol and
                 // Recipe become ProcessorModule, and an unknown name throws.
                 var filetype = (SettingFileType)Enum.Parse(typeof(SettingFileType), gp.IdSettingFileType);
-                if (filetype.IsOneOf(SettingFileType.ProcessProtocol, SettingFileType.Recipe))
+                if (filetype.IsOneOf(SettingFileType.Output, SettingFileType.Variable))
                 {
                     filetype = DefaultSettingP5FileType;
                 }

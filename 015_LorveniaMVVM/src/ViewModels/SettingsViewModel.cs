@@ -99,7 +99,7 @@ namespace Lorvenia.MVVM.ViewModels
             set
             {
                 _settingSelectedProperty = value;
-                if (value?.Id.ItemSource == SettingFileType.P5)
+                if (value?.Id.ItemSource == SettingFileType.Output)
                 {
                     _settingSelectedProperty.Id.ItemSource = SettingFileType.Sepam;
                 }
@@ -704,7 +704,7 @@ namespace Lorvenia.MVVM.ViewModels
 
                 if (IsP5Selected && CurrentP5Item is GenericParameter p5GenericParameter)
                 {
-                    p5GenericParameter.SettingFileType = SettingFileType.P5.ToString().ToLowerInvariant();
+                    p5GenericParameter.SettingFileType = SettingFileType.Output.ToString().ToLowerInvariant();
                     p5GenericParameter.IdSettingProperty = SettingSelectedProperty.Name;
                     return p5GenericParameter;
                 }

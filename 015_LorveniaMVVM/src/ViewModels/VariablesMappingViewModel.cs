@@ -165,7 +165,7 @@ namespace Lorvenia.MVVM.ViewModels
             // The value is copied by reparsing its string form, so the copy gets its own operand
             // instead of sharing the original's.
             newVariable.SetValue(ExpressionParser.ParseVariableExpression(CurrentVariable.ValueString));
-            var mappedNewVariable = this.Mapper.Map<ConversionTemplateVariable>(newVariable);
+            var mappedNewVariable = this.Mapper.Map<SettingConverter.ConversionTemplateVariable>(newVariable);
             var newWrapper = Mapper.Map<VariableWrapper>(mappedNewVariable);
             var index = Variables.IndexOf(CurrentVariable);
             // The copy goes directly after the original in both lists, keeping their orders
@@ -226,7 +226,7 @@ namespace Lorvenia.MVVM.ViewModels
             if (this.Template.FindItemInRules(CurrentVariable.Bag.Id).Count > 0)
             {
                 var messageOptions = this.MessageBoxService.GetDefaultOptions();
-                messageOptions.ActionOption = ActionOption.OK;
+                messageOptions.ActionOption = ActionOption.Ok;
                 messageOptions.ActionType = ActionType.Error;
                 messageOptions.Content = this.ResourceService.Get("PleaseRemoveReferences");
                 messageOptions.Title = this.ResourceService.Get("LabelError");

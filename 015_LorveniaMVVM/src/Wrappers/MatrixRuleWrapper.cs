@@ -94,7 +94,7 @@ namespace Lorvenia.MVVM.Wrappers
                     // With no connection yet, setting Input creates one with an empty output and
                     // the Script type. Output and ConnectionType build the missing connection the
                     // same way.
-                    Current.Connection = new MatrixConnection(value, string.Empty, MatrixConnectionType.Script);
+                    Current.Connection = new MatrixConnection(value, string.Empty, MatrixConnectionType.Unknown);
                 }
             }
         }
@@ -120,7 +120,7 @@ namespace Lorvenia.MVVM.Wrappers
                 }
                 else
                 {
-                    Current.Connection = new MatrixConnection(string.Empty, value, MatrixConnectionType.Script);
+                    Current.Connection = new MatrixConnection(string.Empty, value, MatrixConnectionType.Unknown);
                 }
             }
         }
@@ -167,7 +167,7 @@ namespace Lorvenia.MVVM.Wrappers
                 splitCondition = GetSplitConditionExpression(Current.ConditionExpression as IOperation);
             }
             // Each new sub-condition starts as the constant script "false".
-            splitCondition.Add(ExpressionFactory.CreateUnaryOperation(OperandType.ConstantScript, ExpressionFactory.CreateBoolValue("false")));
+            splitCondition.Add(ExpressionFactory.CreateUnaryOperation(OperandType.Subcondition, ExpressionFactory.CreateBoolValue("false")));
             // Unlike RemoveSubcondition, this does not re-wrap in NOT, so adding a sub-condition
             // to a negated rule drops the negation.
             IBoolScalarOperand s = ExpressionFactory.CreateMultaryOperation(Operand, splitCondition) as IBoolScalarOperand;
@@ -302,7 +302,7 @@ namespace Lorvenia.MVVM.Wrappers
                 ObservableCollection<string> stringList = new ObservableCollection<string>();
                 foreach (IOperand item in ConditionExpressionList)
                 {
-                    string s = ParseSubcondition(item.ToFormattedString(OperandFormat.Text));
+                    string s = ParseSubcondition(item.ToFormattedString(OperandFormat.Generic));
                     stringList.Add(s);
                 }
                 return stringList;
@@ -323,7 +323,7 @@ namespace Lorvenia.MVVM.Wrappers
             // single "false" constant is put in its place.
             if (splitCondition.Count == 0)
             {
-                splitCondition.Add(ExpressionFactory.CreateUnaryOperation(OperandType.ConstantScript, ExpressionFactory.CreateBoolValue("false")));
+                splitCondition.Add(ExpressionFactory.CreateUnaryOperation(OperandType.Subcondition, ExpressionFactory.CreateBoolValue("false")));
             }
             // Operand and Negation are read from the old expression here, before
             // ConditionExpression is replaced, so the original operation type and negation carry
@@ -388,7 +388,7 @@ namespace Lorvenia.MVVM.Wrappers
                     // Only ConstantScript operands count as sub-conditions. Any other operand is
                     // left out of the list, and so is lost when the list is rebuilt by the add and
                     // remove methods.
-                    if (conditionOperation.GetOperand(i).Type == OperandType.ConstantScript)
+                    if (conditionOperation.GetOperand(i).Type == OperandType.Subcondition)
                     {
                         IOperand expression = conditionOperation.GetOperand(i);
                         returnList.Add(expression);

@@ -20,7 +20,7 @@ namespace Lorvenia.MVVM.Wrappers
         {
             get
             {
-                return Value?.ToFormattedString(OperandFormat.BareText);
+                return Value?.ToFormattedString(OperandFormat.Generic);
             }
         }
 

@@ -188,7 +188,7 @@ namespace Lorvenia.UI.UserControls
                     Setting val = settingFileManager.GetSetting(id);
                     if (val != null)
                     {
-                        string text = val.ToFormattedString(OperandFormat.DisplayName);
+                        string text = val.ToFormattedString(OperandFormat.Preview);
                         fullName = val.FullDisplayName;
                         // Header reads as "<display name> : <property>".
                         newColumnHeader = text + ' ' + ':' + ' ' + property;

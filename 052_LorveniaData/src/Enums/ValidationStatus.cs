@@ -7,6 +7,7 @@ namespace Lorvenia.Data.Enums
 	{
 		Default,
 		Error,
-		Success
+		Success,
+		Working
 	}
 }

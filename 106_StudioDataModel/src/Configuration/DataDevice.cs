@@ -1,7 +1,5 @@
 using Melrovex.Globalization;
-using Studio.Data.Resources.Properties;
 using Studio.Settings;
-using Studio.Settings.Constants;
 using System;
 using System.Collections.Generic;
 using System.Collections.ObjectModel;

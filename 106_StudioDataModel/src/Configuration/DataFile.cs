@@ -1,5 +1,4 @@
 using Melrovex.Globalization;
-using Studio.Data.Resources.Properties;
 
 namespace Studio.Data.Model.Configuration
 {

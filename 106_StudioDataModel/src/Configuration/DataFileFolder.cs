@@ -1,5 +1,4 @@
 using System.Globalization;
-using Studio.Data.Resources.Properties;
 
 namespace Studio.Data.Model.Configuration
 {   
@@ -173,7 +172,7 @@ namespace Studio.Data.Model.Configuration
         /// </summary>
         public bool IsUserDataFolder
         {
-            get { return FolderTypeId == (int)DataFileFolderTypeEnum.UserDataFolder; }
+            get { return FolderTypeId == (int)FileFolderEnum.UserDataFolder; }
         }
 
 

@@ -60,6 +60,29 @@ namespace Studio.Data.Model.Configuration
         /// <summary>
         /// Тип коммуникационного порта для S30 через модем
         /// </summary>
-        S30Modem
+        S30Modem,
+        // Names the other parts use: the ports above under their names, then further port types
+        Undefined = None,
+        Unknown = None,
+        Modem = SerialViaModem,
+        ModemConnection = SerialViaModem,
+        USB = FrontUsb,
+        COM = Serial,
+        SerialComPort = Serial,
+        Parallel = 14,
+        RS232,
+        RS463,
+        RS485,
+        RS485_103_1_1,
+        MODBUS_RS485,
+        USB_103_1_1,
+        SerialCom1,
+        SerialCom2,
+        SerialCom3,
+        ShortPinDirectConnection,
+        Px30MainFileTransfer,
+        IE_CID_CURRENT_LOOP,
+        IE_CID_HID,
+        IE_CID_USB
     }
 }

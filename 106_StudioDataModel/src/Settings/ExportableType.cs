@@ -6,7 +6,7 @@ namespace Studio.Data.Model.Settings
     /// Тип атрибутов выгружаемой уставки
     /// </summary>
     [Flags]
-    public enum SettingAttributes
+    public enum SettingAttributes : long
     {
         /// <summary>
         /// Без атрибутов
@@ -65,7 +65,39 @@ namespace Studio.Data.Model.Settings
         /// <summary>
         /// Уставка отображается только если включено отображение тестовых уставок
         /// </summary>
-        TestVisible      = 0x00002000
+        TestVisible      = 0x00002000,
+        // Names the other parts use: no attribute, the attributes above under their names, then further attributes
+        None = 0,
+        Default = None,
+        UndefinedValue = Undefined,
+        NotMeasuredValue = NotMeasured,
+        TooBigValue = Overflowed,
+        OrderNumber = OrderNumberCell,
+        SoftwareVersion = SoftwareVersionCell,
+        FSetting = FNumberCell,
+        HiddenSetting = 0x00004000,
+        HiddenSettingInCalc = 0x00008000,
+        Read_Only_Flag = 0x00010000,
+        Enable = 0x00020000,
+        Disable = 0x00040000,
+        Forcible = 0x00080000,
+        GI = 0x00100000,
+        ST = 0x00200000,
+        NotFound = 0x00400000,
+        Outdated = 0x00800000,
+        UndefinedMin = 0x01000000,
+        UndefinedMax = 0x02000000,
+        UndefinedStep = 0x04000000,
+        DPMDevice = 0x08000000,
+        P01Device = 0x10000000,
+        P02Device = 0x20000000,
+        RBSBDevice = 0x40000000,
+        VisibleInAtlGarririo = 0x80000000,
+        MaskSetting = 0x100000000,
+        ContinuousLithographyEnabled = 0x200000000,
+        Dpi = 0x400000000,
+        Lens = 0x800000000,
+        Recipe = 0x1000000000
     }
 
     /// <summary>
@@ -136,6 +168,76 @@ namespace Studio.Data.Model.Settings
         /// <summary>
         /// Составная уставка
         /// </summary>
-        Complex
+        Complex,
+        // Names the other parts use: the types above under their names, then further setting types
+        None = Undefined,
+        Float = AnalogueFloatingPoint,
+        Integer = AnalogueInteger,
+        DateTime = AnalogueDateTime,
+        IPAddress = AnalogueIpAddress,
+        IpAddress = AnalogueIpAddress,
+        IP = AnalogueIpAddress,
+        List = SelectionTable,
+        BitMask = BinaryFlags,
+        Bitmask = BinaryFlags,
+        ProcedureTable = Procedure,
+        ConfigTable = ConfigurationTable,
+        Logical = Logic,
+        DnpProcedureTable = DnpProcedure,
+        Event = AnalogueEvent,
+        Composed_Setting = Complex,
+        Analog = 16,
+        Analogue,
+        BinEnum,
+        BinMask,
+        Bit,
+        Boolean,
+        Button,
+        ByteArray,
+        Bytes,
+        CheckBox,
+        ChoiceList,
+        ComboBox,
+        ConfigurableTable,
+        Date,
+        Decimal,
+        Default,
+        Document,
+        Double,
+        FloatNumber,
+        Functions,
+        HexEditBox,
+        Int,
+        IntNumber,
+        IntScaler,
+        Long,
+        LogicList,
+        MACAddress,
+        Matrix,
+        MultiLogic,
+        MultiLogicDnp,
+        MultiSelection,
+        NoImportType,
+        Number,
+        Numeric,
+        Password,
+        PrimitiveAnalogue,
+        ReadOnly,
+        ReadOnlyEditbox,
+        SingleSelection,
+        StructuredEvent,
+        StructuredString,
+        Time,
+        Vector,
+        Virtual,
+        eBitType,
+        eDateTimeType,
+        eIPAddressType,
+        eIndexedType,
+        eInvalidType,
+        eListType,
+        eNumberType,
+        eTextType,
+        String
     };
 }

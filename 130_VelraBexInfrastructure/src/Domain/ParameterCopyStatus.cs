@@ -10,95 +10,71 @@ namespace VelraBex.Infrastructure.Domain
     /// </summary>
     public class ParameterCopyStatus
     {
-        /// <summary>
-        /// Why a value is or is not copied; the names are the endings of the copy messages.
-        /// </summary>
-        public enum Reason
+        public static readonly ParameterCopyStatus Empty = new ParameterCopyStatus(new CopyItemStatus[0]);
+
+        private readonly CopyItemStatus[] statuses;
+
+        public ParameterCopyStatus(CopyItemStatus[] statuses)
         {
-            Allowed,
-            NoChanges,
-            DifferentRangeType,
-            DifferentValueLength,
-            InvalidValue,
-            NonEnumMember,
-            NoTargetItem,
-            ReadOnly,
-            ConvertedWithWarning
-        }
-
-        public static readonly ParameterCopyStatus Empty = new ParameterCopyStatus(new Reason[0]);
-
-        private readonly Reason[] reasons;
-
-        public ParameterCopyStatus(Reason[] reasons)
-        {
-            this.reasons = reasons;
-        }
-
-        public ParameterCopyStatus(CopyItemStatus[] statuses) : this(statuses.Select(ToReason).ToArray())
-        {
+            this.statuses = statuses;
         }
 
         public ParameterCopyStatus(CopyItemStatus status) : this(new[] { status })
         {
         }
 
-        public IReadOnlyList<Reason> Reasons => reasons;
+        public IReadOnlyList<CopyItemStatus> Statuses => statuses;
 
         /// <summary>
-        /// The first reason that blocks a value; NoChanges when nothing changes; else Allowed.
+        /// The first status that is a warning; NoChanges when nothing changes; ALLOW otherwise;
+        /// null for no values.
         /// </summary>
-        public Reason GeneralItemStatus
+        public CopyItemStatus? GeneralItemStatus
         {
             get
             {
-                var blocking = reasons.Where(IsWarning).ToList();
-                if (blocking.Any())
+                if (statuses.Length == 0)
                 {
-                    return blocking.First();
+                    return null;
                 }
 
-                return reasons.Length > 0 && reasons.All(r => r == Reason.NoChanges) ? Reason.NoChanges : Reason.Allowed;
+                var warning = statuses.Where(IsWarning).Select(s => (CopyItemStatus?)s).FirstOrDefault();
+                if (warning != null)
+                {
+                    return warning;
+                }
+
+                return statuses.All(s => s == CopyItemStatus.NoChanges) ? CopyItemStatus.NoChanges : CopyItemStatus.ALLOW;
             }
         }
 
-        public bool CanCopy() => reasons.Any(r => r == Reason.Allowed || r == Reason.ConvertedWithWarning);
+        public bool CanCopy() => statuses.Any(IsCopied);
 
-        public bool CanCopyOrNoChanges() => CanCopy() || (reasons.Length > 0 && reasons.All(r => r == Reason.NoChanges));
-
-        /// <summary>
-        /// Value indices that can be copied.
-        /// </summary>
-        public int[] CanCopyIndices() => Enumerable.Range(0, reasons.Length).Where(i => reasons[i] == Reason.Allowed || reasons[i] == Reason.ConvertedWithWarning).ToArray();
-
-        public bool CanLog() => reasons.Any(IsWarning);
+        public bool CanCopyOrNoChanges() => CanCopy() || (statuses.Length > 0 && statuses.All(s => s == CopyItemStatus.NoChanges));
 
         /// <summary>
-        /// The value indices not copied (or copied with a warning), grouped by reason.
+        /// Value indices that are copied.
         /// </summary>
-        public Dictionary<Reason, List<int>> WarningIndicesReason()
+        public int[] CanCopyIndices() => Enumerable.Range(0, statuses.Length).Where(i => IsCopied(statuses[i])).ToArray();
+
+        public bool CanLog() => statuses.Any(IsWarning);
+
+        /// <summary>
+        /// True when values were converted with a warning.
+        /// </summary>
+        public bool ConvertWarningStatus() => statuses.Any(s => s == CopyItemStatus.ConvertedWithWarning);
+
+        /// <summary>
+        /// The value indices not copied (or copied with a warning), grouped by status.
+        /// </summary>
+        public Dictionary<CopyItemStatus, int[]> WarningIndicesReason()
         {
-            return Enumerable.Range(0, reasons.Length).Where(i => IsWarning(reasons[i]))
-                .GroupBy(i => reasons[i]).ToDictionary(g => g.Key, g => g.ToList());
+            return Enumerable.Range(0, statuses.Length).Where(i => IsWarning(statuses[i]))
+                .GroupBy(i => statuses[i]).ToDictionary(g => g.Key, g => g.ToArray());
         }
 
-        private static bool IsWarning(Reason reason) => reason != Reason.Allowed && reason != Reason.NoChanges;
+        private static bool IsCopied(CopyItemStatus status) => status == CopyItemStatus.ALLOW || status == CopyItemStatus.ConvertedWithWarning;
 
-        private static Reason ToReason(CopyItemStatus status)
-        {
-            switch (status)
-            {
-                case CopyItemStatus.ALLOW:
-                    return Reason.Allowed;
-                case CopyItemStatus.SAME:
-                    return Reason.NoChanges;
-                case CopyItemStatus.TOOLONG:
-                    return Reason.DifferentValueLength;
-                case CopyItemStatus.NO_DESTINATION:
-                    return Reason.NoTargetItem;
-                default:
-                    return Reason.ConvertedWithWarning;
-            }
-        }
+        private static bool IsWarning(CopyItemStatus status) => status != CopyItemStatus.ALLOW && status != CopyItemStatus.NoChanges;
     }
 }

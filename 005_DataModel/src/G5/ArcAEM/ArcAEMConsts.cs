@@ -18,6 +18,11 @@ namespace DataModel.G5.ArcAEM
         GroupI,
         Scheme,
         OptionGroup,
+
+        // Fields as the protection script orders the command columns.
+        Cmd = 5,
+        HoldTime = 6,
+        Group = 7,
     }
 
     public static class ArcAEMConsts

@@ -48,7 +48,7 @@ namespace VelraBex.Common.Common.Utils
         /// Treats any value other than "0", including null from an out-of-range index, as set. A
         /// null or empty array means not set.
         /// </summary>
-        public static bool CheckIfValueIsSet(string[] array, int[] indicesToCheck)
+        public static bool CheckIfValueIsSet(string[] array, int[] indicesToCheck = null)
         {
             if (array == null || array.Length == 0)
             {

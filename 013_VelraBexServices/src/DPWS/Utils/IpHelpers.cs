@@ -15,17 +15,18 @@ namespace VelraBex.Services.DPWS.Utils
         }
 
         /// <summary>
-        /// IPv4 addresses use the multicast group 239.255.255.250. Any other family uses the
-        /// site-local IPv6 group FF05::C.
+        /// IPv4 addresses use the DiscoveryMulticastAddressV4 setting (the WS-Discovery group
+        /// 239.255.255.250 on a network). Any other family uses DiscoveryMulticastAddressV6 (the
+        /// site-local IPv6 group FF05::C).
         /// </summary>
         public static IPAddress GetMulticastAddressFromLocalIpAddress(IPAddress localIpAddress)
         {
             if (localIpAddress.AddressFamily != AddressFamily.InterNetwork)
             {
-                return IPAddress.Parse("[FF05::C]");
+                return IPAddress.Parse(Properties.Settings.Default.DiscoveryMulticastAddressV6);
             }
 
-            return IPAddress.Parse("239.255.255.250");
+            return IPAddress.Parse(Properties.Settings.Default.DiscoveryMulticastAddressV4);
         }
 
         public static IEnumerable<NetworkInterface> GetNetworkInterfaces()

@@ -1,7 +1,6 @@
 using System.Collections.Generic;
 using System.Linq;
 using DataModel.G5;
-using VelraBex.Services.Domain.Configuration;
 using VelraBex.Services.Domain.Synchronization;
 
 namespace VelraBex.Services.Domain.Synchronization

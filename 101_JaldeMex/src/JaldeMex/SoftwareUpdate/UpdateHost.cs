@@ -1,4 +1,6 @@
+using JaldeMex.SesuBrick;
 using JaldeMex.SoftwareUpdate.ViewModels.MainBody;
+using JaldeMex.SoftwareUpdate.ViewModels.TabUpdates;
 
 namespace JaldeMex.SoftwareUpdate
 {
@@ -24,6 +26,11 @@ namespace JaldeMex.SoftwareUpdate
         }
 
         /// <summary>
+        /// The forced update shown to the user, when the last check found one.
+        /// </summary>
+        public ForcedUpdateViewModel ForcedUpdate { get; } = new ForcedUpdateViewModel();
+
+        /// <summary>
         /// True while the user has not yet looked at the last notification.
         /// </summary>
         public bool IsNotificationPending { get; private set; }
@@ -45,6 +52,18 @@ namespace JaldeMex.SoftwareUpdate
         {
             Global.Log.Info("Inform: " + kind);
             gv();
+            ISesuUpdate forced = UpdateManager.GetForcedUpdateFromCollection(UpdateManager.AvailableUpdates);
+            if (forced != null)
+            {
+                ForcedUpdate.LoadForcedUpdate(forced);
+                showWindow = true;
+            }
+            ISesuUpdate automatic = UpdateManager.GetAutomaticUpdateFromCollection(UpdateManager.AvailableUpdates);
+            if (automatic != null)
+            {
+                // The encrypted copy is made next to the download and its hash kept for the installation.
+                RegistryUtilities.WriteSettingToRegistry(StringTable.Registry_AutomaticUpdateHash, ForcedUpdateHelper.PrepareAutomaticUpdate(UpdateManagerPersistent.GetUpdateHistory(automatic)));
+            }
             if (kind != InformOnUpdateKind.DoNotInform && kind != InformOnUpdateKind.TrayIconClicked && UpdateManager.AvailableUpdates.Count > 0)
             {
                 IsNotificationPending = true;

@@ -1,4 +1,3 @@
-using Studio.Data.Model.DataModelException;
 
 namespace Studio.Data.Model.Configuration.Connection
 {

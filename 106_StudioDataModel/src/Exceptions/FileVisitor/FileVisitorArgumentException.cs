@@ -1,6 +1,5 @@
 namespace Studio.Data.Model.Exceptions.FileVisitor
 {
-    using Studio.Data.Model.Elements;
     using System;
     using System.Runtime.Serialization;
 

@@ -2,7 +2,6 @@ using DataModel.G5;
 using DataModel.G5.DependencyRules.Parameters;
 using VelraBex.Infrastructure.Services;
 using VelraBex.Services.Interfaces;
-using RelayCom.Services;
 using RelayCom.Utils;
 using RelayCom.VepsetStack;
 using System;

@@ -1,0 +1,9 @@
+namespace Lorvenia.MVVM.Messages
+{
+    /// <summary>
+    /// Asks every open project to save itself.
+    /// </summary>
+    public class SaveYourselfMessage
+    {
+    }
+}

@@ -1,0 +1,7 @@
+namespace Lorvenia.MVVM.Interface.Base
+{
+    public interface IClosable
+    {
+        void Close();
+    }
+}

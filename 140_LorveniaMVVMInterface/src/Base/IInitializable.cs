@@ -1,0 +1,7 @@
+namespace Lorvenia.MVVM.Interface.Base
+{
+    public interface IInitializable
+    {
+        void Initialize(params object[] parameters);
+    }
+}

@@ -1,0 +1,10 @@
+namespace Lorvenia.MVVM.Interface.Enums
+{
+    public enum ActionType
+    {
+        Info,
+        Question,
+        Warning,
+        Error
+    }
+}

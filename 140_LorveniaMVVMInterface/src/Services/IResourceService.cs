@@ -1,0 +1,7 @@
+namespace Lorvenia.MVVM.Interface.Services
+{
+    public interface IResourceService
+    {
+        string Get(string propertyName);
+    }
+}

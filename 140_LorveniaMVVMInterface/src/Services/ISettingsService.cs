@@ -1,0 +1,7 @@
+namespace Lorvenia.MVVM.Interface.Services
+{
+    public interface ISettingsService
+    {
+        object Get(string propertyName);
+    }
+}

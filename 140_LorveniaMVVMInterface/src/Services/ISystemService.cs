@@ -1,0 +1,7 @@
+namespace Lorvenia.MVVM.Interface.Services
+{
+    public interface ISystemService
+    {
+        void OpenAndShowInFolder(string path);
+    }
+}

@@ -1,0 +1,9 @@
+using Lorvenia.Data.Enums;
+
+namespace Lorvenia.MVVM.Interface.Services
+{
+    public interface IVerificationService
+    {
+        VerificationResult Verify(string filePath);
+    }
+}

@@ -1,0 +1,6 @@
+namespace Lorvenia.MVVM.Interface.Services
+{
+    public interface IWatcherService
+    {
+    }
+}

@@ -1,0 +1,9 @@
+namespace Lorvenia.MVVM.Interface.ViewModels
+{
+    public interface IEditorViewModel
+    {
+        bool Canceled { get; set; }
+
+        string Text { get; set; }
+    }
+}

@@ -1,0 +1,17 @@
+using Lorvenia.MVVM.Interface.Enums;
+
+namespace Lorvenia.MVVM.Interface.ViewModels
+{
+    public interface IMessageBoxViewModel
+    {
+        ActionOption ActionOption { get; set; }
+
+        ActionType ActionType { get; set; }
+
+        ActionResult ActionResult { get; set; }
+
+        string Title { get; set; }
+
+        string Content { get; set; }
+    }
+}

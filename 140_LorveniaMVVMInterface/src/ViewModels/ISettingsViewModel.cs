@@ -1,0 +1,6 @@
+namespace Lorvenia.MVVM.Interface.ViewModels
+{
+    public interface ISettingsViewModel
+    {
+    }
+}

@@ -1,0 +1,7 @@
+namespace Lorvenia.MVVM.Interface.ViewModels
+{
+    public interface IValidationProgressViewModel : IProgressViewModel
+    {
+        bool? ValidationSuccess { get; set; }
+    }
+}

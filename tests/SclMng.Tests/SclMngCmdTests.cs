@@ -1,0 +1,94 @@
+using System;
+using System.Diagnostics;
+using System.IO;
+using System.Linq;
+using System.Xml.Linq;
+using Xunit;
+
+namespace SclMng.Tests
+{
+    public class SclMngCmdTests : IDisposable
+    {
+        private static readonly XNamespace Scl = "http://www.iec.ch/61850/2003/SCL";
+        private static readonly string BinFolder = Path.GetDirectoryName(typeof(SclMngCmdTests).Assembly.Location);
+        private static readonly string PluginsFolder = Path.Combine(BinFolder, "plugins");
+        private readonly string folder = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());
+
+        public void Dispose()
+        {
+            if (Directory.Exists(folder)) Directory.Delete(folder, true);
+        }
+
+        /// <summary>Runs SclMngCmd as the user does and returns its exit code and console output.</summary>
+        private static int Run(out string output, params string[] args)
+        {
+            string exe = Path.Combine(BinFolder, "SclMngCmd.exe");
+            string arguments = string.Join(" ", args.Select(a => "\"" + a + "\""));
+            bool mono = Type.GetType("Mono.Runtime") != null;
+            ProcessStartInfo start = new ProcessStartInfo(mono ? "mono" : exe, mono ? "\"" + exe + "\" " + arguments : arguments)
+            {
+                UseShellExecute = false,
+                RedirectStandardOutput = true,
+                WorkingDirectory = BinFolder
+            };
+            using (Process process = Process.Start(start))
+            {
+                output = process.StandardOutput.ReadToEnd();
+                process.WaitForExit();
+                return process.ExitCode;
+            }
+        }
+
+        [Fact]
+        public void TrRunsTheChainAndRecordsItInTheIed()
+        {
+            string input = SclFiles.Write(folder, "ied1.cid", SclFiles.Ied);
+            string outputFolder = Path.Combine(folder, "out");
+            Directory.CreateDirectory(outputFolder);
+
+            Assert.Equal(0, Run(out _, "tr", input, "-T", "ConfigVersionUpdt:1.0:Value=B,Attr_iedTypeDel", "-o", outputFolder, "-r", folder, "-p", PluginsFolder));
+
+            XDocument result = XDocument.Load(Path.Combine(outputFolder, "ied1.cid"));
+            XElement ied = result.Root.Element(Scl + "IED");
+            Assert.Equal("1.0B", (string)ied.Attribute("configVersion"));
+            Assert.All(result.Descendants(Scl + "LNodeType"), lNodeType => Assert.Null(lNodeType.Attribute("iedType")));
+            Assert.Equal("2.1:1.0:Value=B,1.201:1.0",
+                ied.Elements(Scl + "Private").Single(p => (string)p.Attribute("type") == "ZallanexSclMngToolParam").Value);
+        }
+
+        [Fact]
+        public void TrRefusesAnUnknownTransformation()
+        {
+            string input = SclFiles.Write(folder, "ied1.cid", SclFiles.Ied);
+            string outputFolder = Path.Combine(folder, "out");
+            Directory.CreateDirectory(outputFolder);
+
+            Assert.Equal(1, Run(out _, "tr", input, "-T", "NoSuchTransformation", "-o", outputFolder, "-r", folder, "-p", PluginsFolder));
+            Assert.False(File.Exists(Path.Combine(outputFolder, "ied1.cid")));
+        }
+
+        [Fact]
+        public void SchemaValidationRefusesABrokenFile()
+        {
+            // An IED without its name breaks the SCL schema of edition 2007B.
+            string input = SclFiles.Write(folder, "broken.cid", SclFiles.Ied.Replace(@"<IED name=""IED1"" ", "<IED "));
+            string outputFolder = Path.Combine(folder, "out");
+            Directory.CreateDirectory(outputFolder);
+
+            Assert.Equal(1, Run(out _, "tr", input, "-T", "ConfigVersionUpdt", "-o", outputFolder, "-r", folder, "-p", PluginsFolder));
+            Assert.False(File.Exists(Path.Combine(outputFolder, "broken.cid")));
+        }
+
+        [Fact]
+        public void PluginListsTheLoadedPlugins()
+        {
+            int rc = Run(out string output, "plugin", "-p", PluginsFolder);
+            Assert.True(rc == 0, output);
+
+            Assert.Contains("Schema Plugins:2:", output);
+            Assert.Contains("2007:B:", output);
+            Assert.Contains("Transformation Plugins:13:", output);
+            Assert.Contains("34.1:1.1;Px34xAp:1.1", output);
+        }
+    }
+}
