@@ -753,7 +753,8 @@ namespace CsDMod
 
             try
             {
-                return (TenAccessObject) iObjID;
+                // a plain cast leaves the try block empty, which Mono's JIT can't compile
+                return (TenAccessObject)Enum.ToObject(typeof(TenAccessObject), iObjID);
             }
             catch
             {

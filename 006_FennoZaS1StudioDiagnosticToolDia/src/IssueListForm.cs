@@ -57,7 +57,7 @@ namespace  FennoZa.S1.Studio.DiagnosticTool.Diagnostics
         }
 
         /// <summary>
-        /// Repair runs only if at least one listed issue is Action_Required. Otherwise the click
+        /// Repair runs only if at least one listed issue needs repair. Otherwise the click
         /// does nothing and shows no message.
         /// </summary>
         private void OnRepairButtonClick(object sender, EventArgs e)
@@ -65,7 +65,7 @@ namespace  FennoZa.S1.Studio.DiagnosticTool.Diagnostics
             bool found = false;
             foreach (var e1 in bindingSource.List)
             {
-                if (((IIssue)e1).Status == IssueStatus.Action_Required)
+                if (((IIssue)e1).Status == IssueStatus.RepairNeed)
                 {
                     found = true;
                 }
@@ -247,7 +247,7 @@ namespace  FennoZa.S1.Studio.DiagnosticTool.Diagnostics
             // 
             // problem
             // 
-            this.problem.DataPropertyName = "IssueName";
+            this.problem.DataPropertyName = "Name";
             this.problem.HeaderText = "Problem";
             this.problem.Name = "problem";
             this.problem.ReadOnly = true;
@@ -264,7 +264,7 @@ namespace  FennoZa.S1.Studio.DiagnosticTool.Diagnostics
             // 
             // status
             // 
-            this.status.DataPropertyName = "RepairStatusAsString";
+            this.status.DataPropertyName = "Status";
             this.status.HeaderText = "Status";
             this.status.Name = "status";
             this.status.ReadOnly = true;
@@ -273,7 +273,7 @@ namespace  FennoZa.S1.Studio.DiagnosticTool.Diagnostics
             // details
             // 
             this.details.AutoSizeMode = System.Windows.Forms.DataGridViewAutoSizeColumnMode.Fill;
-            this.details.DataPropertyName = "ErrorMessage";
+            this.details.DataPropertyName = "Message";
             this.details.HeaderText = "Details";
             this.details.MinimumWidth = 100;
             this.details.Name = "details";

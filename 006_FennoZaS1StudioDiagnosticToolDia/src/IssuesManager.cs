@@ -74,7 +74,7 @@ namespace FennoZa.S1.Studio.DiagnosticTool.Diagnostics
         }
 
         /// <summary>
-        /// Fixes only Action_Required issues. The progress total is their count, but an event is
+        /// Fixes only the issues that need repair. The progress total is their count, but an event is
         /// raised for every queued issue.
         /// </summary>
         public void Repair()
@@ -83,7 +83,7 @@ namespace FennoZa.S1.Studio.DiagnosticTool.Diagnostics
             int numberOfElements = 0;
             foreach (IFixableIssue issue in mIssueQueue)
             {
-                if (issue.Status == IssueStatus.Action_Required)
+                if (issue.Status == IssueStatus.RepairNeed)
                 {
                     numberOfElements++;
                 }
@@ -92,7 +92,7 @@ namespace FennoZa.S1.Studio.DiagnosticTool.Diagnostics
             foreach (IFixableIssue issue in mIssueQueue)
             {
                 int progress = 0;
-                if (issue.Status == IssueStatus.Action_Required)
+                if (issue.Status == IssueStatus.RepairNeed)
                 {
                     if (issue.Fix() == false)
                     {

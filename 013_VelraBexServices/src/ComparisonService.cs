@@ -6,7 +6,6 @@ using VelraBex.Common.Utils;
 using VelraBex.Infrastructure.Consts;
 using VelraBex.Infrastructure.Enums;
 using VelraBex.Infrastructure.Enums.Comparison;
-using VelraBex.Infrastructure.Utility;
 using VelraBex.Services.Domain;
 using VelraBex.Services.Domain.Comparison;
 using VelraBex.Services.Domain.Comparison.IecDataConfig;

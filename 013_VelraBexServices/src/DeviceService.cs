@@ -11,7 +11,6 @@ using VelraBex.Common.VF2File;
 using VelraBex.Infrastructure.Consts;
 using VelraBex.Infrastructure.Domain;
 using VelraBex.Infrastructure.Domain.Device;
-using VelraBex.Infrastructure.Domain.Extensions;
 using VelraBex.Infrastructure.Enums;
 using VelraBex.Infrastructure.Services;
 using VelraBex.Services.Domain;

@@ -9,7 +9,6 @@ using Lorvenia.MVVM.Consts;
 using Lorvenia.MVVM.Interface.Services;
 using Lorvenia.MVVM.Interface.ViewModels;
 using Lorvenia.MVVM.Interface.Views;
-using Lorvenia.MVVM.Utilities;
 using Lorvenia.MVVM.ViewModels.Startup;
 using Lorvenia.SettingConverter.Interface.Rules.Operands;
 using Lorvenia.SettingConverter.Interface.Rules.Operations;

@@ -1,5 +1,4 @@
 using Lorvenia.MVVM;
-using Lorvenia.MVVM.Voter;
 using System;
 using System.Windows;
 

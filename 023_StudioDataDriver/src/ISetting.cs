@@ -204,7 +204,30 @@ namespace Studio.Data.Driver
 			eCourierDNP3NodeAnalogInputs,
 			eCourierDNP3EthIpAddress,
 			eCourierDNP3EthUnsignedInt,
-			eCourierDNP3EthStringIndex
+			eCourierDNP3EthStringIndex,
+			// Setting types the settings export names
+			eAlphanumeric,
+			eCheckBox,
+			eClockTime,
+			eComboBoxOrTab,
+			eEnum,
+			eEnumOrTab,
+			eIec103FunctionTab,
+			eIntegerNumeric,
+			eIntegratedUnit,
+			eIpSubnetMask,
+			eIpV4Address,
+			eLineEdit,
+			eLineEditAndUnit,
+			eMacAddress,
+			eNumber,
+			eNumericV,
+			eNumericValue,
+			eNumericValueAndUnit,
+			ePasswordField,
+			eScaleProportion,
+			eTextualStringValue,
+			eUnhandled
 		}
 
 		#endregion

@@ -27,6 +27,18 @@ Public Structure MessageBoxResult
         User2
     End Enum
 
+    ' The results a dialog gives, one per Results member; Close_Window is None.
+    Public Shared ReadOnly None As New MessageBoxResult(DialogResult.None)
+    Public Shared ReadOnly [OK] As New MessageBoxResult(DialogResult.OK)
+    Public Shared ReadOnly Cancel As New MessageBoxResult(DialogResult.Cancel)
+    Public Shared ReadOnly Abort As New MessageBoxResult(DialogResult.Abort)
+    Public Shared ReadOnly Retry As New MessageBoxResult(DialogResult.Retry)
+    Public Shared ReadOnly Ignore As New MessageBoxResult(DialogResult.Ignore)
+    Public Shared ReadOnly Yes As New MessageBoxResult(DialogResult.Yes)
+    Public Shared ReadOnly No As New MessageBoxResult(DialogResult.No)
+    Public Shared ReadOnly User1 As New MessageBoxResult(CType(Results.User1, DialogResult))
+    Public Shared ReadOnly User2 As New MessageBoxResult(CType(Results.User2, DialogResult))
+
     Public Sub New(ValueAsBoolean As Boolean)
         Me.ValueAsBoolean = ValueAsBoolean
         Me.ValueAsDialogResult = Result2DialogResult(Me.ValueAsString)

@@ -26,7 +26,7 @@ Public Class cSCLMCLWrapper
     ''' </summary>
     Public Function EncodeMCLIntoSCL(Optional schemaVer As String = "V03.1") As Boolean
         Dim success = False
-        If (IEC_Edition.IEC_ED2 = m_MCLData.IEC_Ed) Then
+        If (IEC_Edition.Edition_2 = m_MCLData.IEC_Ed) Then
             ' The final schema needs an exact match; the draft is chosen by substring, so any
             ' version string carrying that tag selects the draft exporter.
             If (schemaVer = "V03.1") Then

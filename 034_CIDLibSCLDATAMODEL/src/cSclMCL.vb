@@ -236,13 +236,13 @@ Public MustInherit Class cSclMCL
                         For Each pc As Object In ptrConnectedAP.PhysConn(0).P
                             Dim PType As Object = pc.Type
                             If PType = "Type" Then
-                                If .DefaultMedia = MCLLib.MediaType.FibreOptical Then
+                                If .DefaultMedia = MCLLib.MediaType.FOC Then
                                     pc.Value = "FOC"
                                 Else
                                     pc.Value = "10BaseT"
                                 End If
                             ElseIf PType = "Plug" Then
-                                If .DefaultMedia = MCLLib.MediaType.FibreOptical Then
+                                If .DefaultMedia = MCLLib.MediaType.FOC Then
                                     pc.Value = "ST"
                                 Else
                                     pc.Value = "RJ45"
@@ -348,7 +348,7 @@ Public MustInherit Class cSclMCL
                                     ' The string is split on both "/" and "." as characters.
                                     ' For example, "LD1/PTOC1.ST.Op.general" gives LD, LN, FC
                                     ' and then the DO/DA parts from index 3 onward.
-                                    Dim objs() As String = o.Split("/", ".")
+                                    Dim objs() As String = o.Split("/"c, "."c)
                                     If objs.Length >= 2 Then
                                         ' Uses m_ExistingIEDName because m_SCLLibrary was
                                         ' loaded from the unpatched input.

@@ -1,5 +1,6 @@
 using System;
 using System.Runtime.InteropServices;
+using Studio.Data.Driver.IEC103DllWrapper.File;
 
 namespace Studio.Data.Driver.IEC103DllWrapper
 {
@@ -9,7 +10,7 @@ namespace Studio.Data.Driver.IEC103DllWrapper
     /// as ANSI sbyte* with no automatic marshaling, so each caller owns the allocation and release
     /// of what it passes.
     /// </summary>
-    public class AIec103FileDll
+    public partial class AIec103FileDll
     {
         /// <summary>
         /// Passed to Iec103SetLoggingOn as a plain int, so these numeric values must stay as they

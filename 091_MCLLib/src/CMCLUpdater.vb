@@ -38,11 +38,11 @@ Public Class cMCLUpdater
         m_ICD_file = OutputICDFile
         m_Input_file = InputFile
 
-        If m_IecEdition = IEC_Edition.Ed1 Then
+        If m_IecEdition = IEC_Edition.Edition_1 Then
             MCBMCL.DecodeMCLFromMCB(m_Input_file, m_MCL_Data_in, iedData)
         Else
             Dim MCL As New cMCL(m_Input_file)
-            iedData = (New cSCL(m_Input_file)).GenerateIEDSummary(0)
+            iedData = (New cSCL(m_Input_file)).GenerateIEDSummary()(0)
             If iedData Is Nothing Then
                 m_Err = ERR_MCL_ERROR
             Else
@@ -93,12 +93,12 @@ Public Class cMCLUpdater
             Perform_update = ERR_GENERAL
         ElseIf Not Update_ControlObjects() Then
             Perform_update = ERR_GENERAL
-        ElseIf (m_IecEdition = IEC_Edition.Ed2) AndAlso Not Update_Measurements() Then
+        ElseIf (m_IecEdition = IEC_Edition.Edition_2) AndAlso Not Update_Measurements() Then
             Perform_update = ERR_GENERAL
         Else
             Dim mclFilter As New cMCLFilter
             'Writing output MCL
-            If m_IecEdition = IEC_Edition.Ed1 Then
+            If m_IecEdition = IEC_Edition.Edition_1 Then
                 mclFilter.FilterMCLData(m_MCL_Data_out, OutMCLData)
                 Dim MCBMCL As New cMCB 'Undated MCL in Binary format 
                 If Not MCBMCL.EncodeMCLToMCB(OutMCLData, Me.m_IED_Data, OutputFile) Then
@@ -118,7 +118,7 @@ Public Class cMCLUpdater
             'Filling report string 
             If m_Report.Count > 0 Then
                 Dim TITLE As String
-                If m_IecEdition = IEC_Edition.Ed1 Then
+                If m_IecEdition = IEC_Edition.Edition_1 Then
                     TITLE = My.Resources.UPDATE_REPORT_TITLE_MCL
 
                 Else
@@ -145,7 +145,7 @@ Public Class cMCLUpdater
 
         'Get the data type from an updated ICD file to generate update 
         Dim IEDInfoList As cIEDIdentification()
-        IEDInfoList = m_OutputSCLLib.GenerateIEDSummary(0)
+        IEDInfoList = m_OutputSCLLib.GenerateIEDSummary()
 
         If IEDInfoList.Length = 0 Then
             Generate_template_MCL_data = False
@@ -154,7 +154,7 @@ Public Class cMCLUpdater
             Me.m_IED_Data = DirectCast(IEDInfoList(0).Clone, cIEDIdentification)
             ' The template follows the edition stored in the loaded input MCL, not m_IecEdition,
             ' so m_MCL_Data_in must be loaded before this method runs, as the constructor does.
-            If (Me.m_MCL_Data_in.IEC_Ed = IEC_Edition.Ed1) Then
+            If (Me.m_MCL_Data_in.IEC_Ed = IEC_Edition.Edition_1) Then
                 Me.m_MCL_Data_out = MCL.GenerateMCLFromSCL(Me.m_IED_Data)
             Else
                 Me.m_MCL_Data_out = MCL.GenerateMCLFromSCLEd2(Me.m_IED_Data)
@@ -244,7 +244,7 @@ Public Class cMCLUpdater
         If Me.m_MCL_Data_out.SNTPConfig.Time_server Then
             'The updated IED requires Time server configuration
             Dim iedData As New cSCL(Me.m_IED_Data.Filename)
-            Dim IEDInfoList As cIEDIdentification() = iedData.GenerateIEDSummary(0)
+            Dim IEDInfoList As cIEDIdentification() = iedData.GenerateIEDSummary()
             ' Time_server was just copied from the input. It is kept only if the updated file
             ' declares the capability; otherwise it is cleared and reported.
             If CBool(iedData.GetTimeServerCapability(IEDInfoList(0).IEDName)) = False Then
@@ -275,7 +275,7 @@ Public Class cMCLUpdater
                         ' without a report entry; only whole datasets are reported.
                         For Each FCDA As String In Me.m_MCL_Data_out.Dataset.Definitions(index).FCDA_Elements
                             Dim obj As cPath = GetObjRefForFCDA(FCDA)
-                            Dim IEDInfoList As cIEDIdentification() = m_OutputSCLLib.GenerateIEDSummary(0)
+                            Dim IEDInfoList As cIEDIdentification() = m_OutputSCLLib.GenerateIEDSummary()
                             If obj IsNot Nothing AndAlso IEDInfoList IsNot Nothing AndAlso IEDInfoList.Length > 0 AndAlso m_OutputSCLLib.GetDataTypeTemplate(IEDInfoList(0).IEDName, IEDInfoList(0).APName, obj) IsNot Nothing Then
                                 'The data path is still present 
                                 FCDAList.Add(FCDA)
@@ -313,7 +313,7 @@ Public Class cMCLUpdater
         lnName = sp(0).Substring(0, sp(0).IndexOf("/"))
         doName = sp(0).Substring(sp(0).IndexOf("/") + 1)
         Dim doPath As cPath = Nothing
-        Dim iedData As cIEDIdentification() = Me.m_OutputSCLLib.GenerateIEDSummary(0)
+        Dim iedData As cIEDIdentification() = Me.m_OutputSCLLib.GenerateIEDSummary()
         If iedData IsNot Nothing AndAlso iedData.Length > 0 Then
             doPath = Me.m_OutputSCLLib.Get_LogicalNode_signal_path(iedData(0).IEDName, iedData(0).APName, lnName, doName)
             If doPath IsNot Nothing Then

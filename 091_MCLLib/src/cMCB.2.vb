@@ -137,94 +137,94 @@ Public Partial Class cMCB
     Private Const DATATOKEN_RCB_TRGOPT As Integer = 10
     Private Const DATATOKEN_RCB_OPTFIELDS As Integer = 11
     ' Ethernet Default media enumerations
-    Private Const ENUM_DEFAULTMEDIA_FOC As Integer = 1
-    Private Const ENUM_DEFAULTMEDIA_10BASET As Integer = 2
+    Private Const ENUM_DEFAULTMEDIA_FOC As Byte = 1
+    Private Const ENUM_DEFAULTMEDIA_10BASET As Byte = 2
     ' Confirm data object boolean values
-    Private Const ENUM_BOOLEAN_TRUE As Integer = 1
-    Private Const ENUM_BOOLEAN_FALSE As Integer = 2
+    Private Const ENUM_BOOLEAN_TRUE As Byte = 1
+    Private Const ENUM_BOOLEAN_FALSE As Byte = 2
     ' enumerations for expression enumeration values (mus mirror LogDefs.xml file enum value
-    Private Const ENUM_EXPRESSION_EQUAL As Integer = 1
-    Private Const ENUM_EXPRESSION_NOTEQUAL As Integer = 2
-    Private Const ENUM_EXPRESSION_GREATERTHAN As Integer = 3
-    Private Const ENUM_EXPRESSION_LESSTHAN As Integer = 4
+    Private Const ENUM_EXPRESSION_EQUAL As Byte = 1
+    Private Const ENUM_EXPRESSION_NOTEQUAL As Byte = 2
+    Private Const ENUM_EXPRESSION_GREATERTHAN As Byte = 3
+    Private Const ENUM_EXPRESSION_LESSTHAN As Byte = 4
     'V1.1 Pass thru now has a new expression value
-    Private Const ENUM_EXPRESSION_PASS_THROUGH As Integer = 5
+    Private Const ENUM_EXPRESSION_PASS_THROUGH As Byte = 5
     ' enumerations for default value enumeration values (mus mirror LogDefs.xml file enum value
-    Private Const ENUM_DEFAULT_VALUE_TRUE As Integer = 1
-    Private Const ENUM_DEFAULT_VALUE_FALSE As Integer = 2
-    Private Const ENUM_DEFAULT_VALUE_LAST As Integer = 3
+    Private Const ENUM_DEFAULT_VALUE_TRUE As Byte = 1
+    Private Const ENUM_DEFAULT_VALUE_FALSE As Byte = 2
+    Private Const ENUM_DEFAULT_VALUE_LAST As Byte = 3
     'V1.1 DPC has new default values
-    Private Const ENUM_DEFAULT_VALUE_DPC_INTER As Integer = 4
-    Private Const ENUM_DEFAULT_VALUE_DPC_OFF As Integer = 5
-    Private Const ENUM_DEFAULT_VALUE_DPC_ON As Integer = 6
-    Private Const ENUM_DEFAULT_VALUE_DPC_BAD As Integer = 7
+    Private Const ENUM_DEFAULT_VALUE_DPC_INTER As Byte = 4
+    Private Const ENUM_DEFAULT_VALUE_DPC_OFF As Byte = 5
+    Private Const ENUM_DEFAULT_VALUE_DPC_ON As Byte = 6
+    Private Const ENUM_DEFAULT_VALUE_DPC_BAD As Byte = 7
     ' ext binding enumerations for gseservice enumeration values (mus mirror LogDefs.xml file enum value
-    Private Const ENUM_SERVICE_GOOSE As Integer = 1
-    Private Const ENUM_SERVICE_GSSE As Integer = 2
+    Private Const ENUM_SERVICE_GOOSE As Byte = 1
+    Private Const ENUM_SERVICE_GSSE As Byte = 2
     ' ext binding enumerations for data type enumeration values
-    Private Const ENUM_GSEDATATYPE_UNKNOWN As Integer = 0
-    Private Const ENUM_GSEDATATYPE_BSTR2 As Integer = 1
-    Private Const ENUM_GSEDATATYPE_BOOLEAN As Integer = 2
-    Private Const ENUM_GSEDATATYPE_INT8 As Integer = 3
-    Private Const ENUM_GSEDATATYPE_INT16 As Integer = 4
-    Private Const ENUM_GSEDATATYPE_INT32 As Integer = 5
-    Private Const ENUM_GSEDATATYPE_UINT8 As Integer = 6
-    Private Const ENUM_GSEDATATYPE_UINT16 As Integer = 7
-    Private Const ENUM_GSEDATATYPE_UINT32 As Integer = 8
-    Private Const ENUM_GSEDATATYPE_SPS As Integer = 9
-    Private Const ENUM_GSEDATATYPE_DPS As Integer = 10
-    Private Const ENUM_GSEDATATYPE_SPC As Integer = 11
-    Private Const ENUM_GSEDATATYPE_DPC As Integer = 12
+    Private Const ENUM_GSEDATATYPE_UNKNOWN As Byte = 0
+    Private Const ENUM_GSEDATATYPE_BSTR2 As Byte = 1
+    Private Const ENUM_GSEDATATYPE_BOOLEAN As Byte = 2
+    Private Const ENUM_GSEDATATYPE_INT8 As Byte = 3
+    Private Const ENUM_GSEDATATYPE_INT16 As Byte = 4
+    Private Const ENUM_GSEDATATYPE_INT32 As Byte = 5
+    Private Const ENUM_GSEDATATYPE_UINT8 As Byte = 6
+    Private Const ENUM_GSEDATATYPE_UINT16 As Byte = 7
+    Private Const ENUM_GSEDATATYPE_UINT32 As Byte = 8
+    Private Const ENUM_GSEDATATYPE_SPS As Byte = 9
+    Private Const ENUM_GSEDATATYPE_DPS As Byte = 10
+    Private Const ENUM_GSEDATATYPE_SPC As Byte = 11
+    Private Const ENUM_GSEDATATYPE_DPC As Byte = 12
     ' 07/12/2007 - enumerations for RCB Types (unbuffered or buffered)
-    Private Const ENUM_RCB_TYPE_UNBUFFERED As Integer = 1
-    Private Const ENUM_RCB_TYPE_BUFFERED As Integer = 2
+    Private Const ENUM_RCB_TYPE_UNBUFFERED As Byte = 1
+    Private Const ENUM_RCB_TYPE_BUFFERED As Byte = 2
     ' V1.1 Binding types in V1_1 external binding group only.
     'This is a new field in the existing group token
     ' Consultation suggested that this token should be OPTIONAL as
     'applications will depricate dependent on the new token usage.
     ' This enums indicate above provided optional field. Set by default value for backward V1_0 compatibility
-    Private Const ENUM_BINDTYPE_UNKNOWN As Integer = 0
-    Private Const ENUM_BINDTYPE_VI As Integer = 1
-    Private Const ENUM_BINDTYPE_ORDRUN As Integer = 2
+    Private Const ENUM_BINDTYPE_UNKNOWN As Byte = 0
+    Private Const ENUM_BINDTYPE_VI As Byte = 1
+    Private Const ENUM_BINDTYPE_ORDRUN As Byte = 2
     ' V1.1 Enumerations from IEC61850-7-2 & 7-3 for extref destpath objects
-    Private Const ENUM_DATATYPE_BOOLEAN As Integer = 1
-    Private Const ENUM_DATATYPE_INT8 As Integer = 2
-    Private Const ENUM_DATATYPE_INT16 As Integer = 3
-    Private Const ENUM_DATATYPE_INT24 As Integer = 4
-    Private Const ENUM_DATATYPE_INT32 As Integer = 5
-    Private Const ENUM_DATATYPE_INT128 As Integer = 6
-    Private Const ENUM_DATATYPE_INT8U As Integer = 7
-    Private Const ENUM_DATATYPE_INT16U As Integer = 8
-    Private Const ENUM_DATATYPE_INT24U As Integer = 9
-    Private Const ENUM_DATATYPE_INT32U As Integer = 10
-    Private Const ENUM_DATATYPE_FLOAT32 As Integer = 11
-    Private Const ENUM_DATATYPE_FLOAT64 As Integer = 12
+    Private Const ENUM_DATATYPE_BOOLEAN As Byte = 1
+    Private Const ENUM_DATATYPE_INT8 As Byte = 2
+    Private Const ENUM_DATATYPE_INT16 As Byte = 3
+    Private Const ENUM_DATATYPE_INT24 As Byte = 4
+    Private Const ENUM_DATATYPE_INT32 As Byte = 5
+    Private Const ENUM_DATATYPE_INT128 As Byte = 6
+    Private Const ENUM_DATATYPE_INT8U As Byte = 7
+    Private Const ENUM_DATATYPE_INT16U As Byte = 8
+    Private Const ENUM_DATATYPE_INT24U As Byte = 9
+    Private Const ENUM_DATATYPE_INT32U As Byte = 10
+    Private Const ENUM_DATATYPE_FLOAT32 As Byte = 11
+    Private Const ENUM_DATATYPE_FLOAT64 As Byte = 12
     ''' <summary>
     ''' Write_ConfDataAttribute tests for the literal 13 to decide whether to write the enum name,
     ''' so this value must stay 13.
     ''' </summary>
-    Private Const ENUM_DATATYPE_ENUM As Integer = 13
-    Private Const ENUM_DATATYPE_Dbpos As Integer = 14
-    Private Const ENUM_DATATYPE_Tcmd As Integer = 15
+    Private Const ENUM_DATATYPE_ENUM As Byte = 13
+    Private Const ENUM_DATATYPE_Dbpos As Byte = 14
+    Private Const ENUM_DATATYPE_Tcmd As Byte = 15
     ''' <summary>
     ''' Neither Convert_base_datatype overload has a case for this code.
     ''' </summary>
-    Private Const ENUM_DATATYPE_Quality As Integer = 16
-    Private Const ENUM_DATATYPE_Timestamp As Integer = 17
-    Private Const ENUM_DATATYPE_VisString32 As Integer = 18
-    Private Const ENUM_DATATYPE_VisString64 As Integer = 19
-    Private Const ENUM_DATATYPE_VisString255 As Integer = 20
-    Private Const ENUM_DATATYPE_Octet64 As Integer = 21
-    Private Const ENUM_DATATYPE_Struct As Integer = 22
-    Private Const ENUM_DATATYPE_EntryTime As Integer = 23
-    Private Const ENUM_DATATYPE_Unicode255 As Integer = 24
+    Private Const ENUM_DATATYPE_Quality As Byte = 16
+    Private Const ENUM_DATATYPE_Timestamp As Byte = 17
+    Private Const ENUM_DATATYPE_VisString32 As Byte = 18
+    Private Const ENUM_DATATYPE_VisString64 As Byte = 19
+    Private Const ENUM_DATATYPE_VisString255 As Byte = 20
+    Private Const ENUM_DATATYPE_Octet64 As Byte = 21
+    Private Const ENUM_DATATYPE_Struct As Byte = 22
+    Private Const ENUM_DATATYPE_EntryTime As Byte = 23
+    Private Const ENUM_DATATYPE_Unicode255 As Byte = 24
 
     ' value kind enumerations
-    Private Const ENUM_VALKIND_RO As Integer = 1
-    Private Const ENUM_VALKIND_SET As Integer = 2
+    Private Const ENUM_VALKIND_RO As Byte = 1
+    Private Const ENUM_VALKIND_SET As Byte = 2
     ' MCL V1.1 SNTP Strata enumeration (Server or Client)
-    Private Const ENUM_SNTP_STRATUM_ALL_LEVELS As Integer = 1
-    Private Const ENUM_SNTP_STRATUM_PRI_SEC_LEVELS As Integer = 2
+    Private Const ENUM_SNTP_STRATUM_ALL_LEVELS As Byte = 1
+    Private Const ENUM_SNTP_STRATUM_PRI_SEC_LEVELS As Byte = 2
 
 #End Region
 #End Region

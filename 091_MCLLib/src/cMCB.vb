@@ -213,7 +213,7 @@ Partial Public Class cMCB
 
         ' Every file decoded here is marked IEC 61850 Edition 1 before any byte is read, whether
         ' or not decoding succeeds.
-        MCLObject.IEC_Ed = IEC_Edition.IEC_61850_Ed_1
+        MCLObject.IEC_Ed = IEC_Edition.Edition_1
         Try
             Dim bSuccess As Boolean = False
             fs = New FileStream(MCBFilename, FileMode.Open, FileAccess.Read, FileShare.Read)
@@ -1016,7 +1016,7 @@ Partial Public Class cMCB
 
             ' pub config type (goose, sampled values, etc...) ...
             WriteIdentifierToken(bWriter, DATATOKEN_PUBLISHING_TYPE)
-            Select Case OutputService.Type()
+            Select Case OutputService.Type
                 Case eCommsService.GOOSE
                     WriteDataElementData(bWriter, ENUM_SERVICE_GOOSE)
                 Case eCommsService.GSSE
@@ -1069,7 +1069,7 @@ Partial Public Class cMCB
                 ' "IED1LD0/LLN0$GO$gcb01".
                 Dim sGcbRef_8_1 As String = MCLObject.IEDDetails.IEDName & _
                 OutputService.GCBName.Substring(0, OutputService.GCBName.LastIndexOf("\"c)) & _
-                IIf(OutputService.Type() = eCommsService.GOOSE, "$GO$", "$GS$") & _
+                IIf(OutputService.Type = eCommsService.GOOSE, "$GO$", "$GS$") & _
                 OutputService.GCBName.Substring(OutputService.GCBName.LastIndexOf("\"c) + 1)
 
                 sGcbRef_8_1 = sGcbRef_8_1.Replace("\", "/")
@@ -1252,7 +1252,7 @@ Partial Public Class cMCB
             WriteIdentifierToken(bWriter, GROUPTOKEN_EXTERNALBINDING)
             ' ext bind comms service...
             WriteIdentifierToken(bWriter, DATATOKEN_EXTERNALBINDING_TYPE)
-            Select Case ExternalBinding.Type()
+            Select Case ExternalBinding.Type
                 Case eCommsService.GOOSE
                     WriteDataElementData(bWriter, ENUM_SERVICE_GOOSE)
                 Case eCommsService.GSSE
@@ -1345,7 +1345,7 @@ Partial Public Class cMCB
             End Select
             ' ext bind expression...
             WriteIdentifierToken(bWriter, DATATOKEN_EXTERNALBINDING_EXPRESSION)
-            Select Case ExternalBinding.Expression()
+            Select Case ExternalBinding.Expression
                 Case enumExpression.EQUAL
                     WriteDataElementData(bWriter, ENUM_EXPRESSION_EQUAL)
                 Case enumExpression.GREATERTHAN
@@ -1993,7 +1993,7 @@ Partial Public Class cMCB
             ' rcb type...
             WriteIdentifierToken(bWriter, DATATOKEN_RCB_TYPE)
             ' Buffered is written as 2 and unbuffered as 1. The decoder treats only 2 as buffered.
-            WriteDataElementData(bWriter, CByte(IIf(RCB.Buffered(), ENUM_RCB_TYPE_BUFFERED, ENUM_RCB_TYPE_UNBUFFERED)))
+            WriteDataElementData(bWriter, CByte(IIf(RCB.Buffered, ENUM_RCB_TYPE_BUFFERED, ENUM_RCB_TYPE_UNBUFFERED)))
 
             ' rcb dataset...
             'V1.1 Check if empty for MMS RCBs

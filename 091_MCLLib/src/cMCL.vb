@@ -107,7 +107,7 @@ Public Class cMCL
             ' value selects FOC, and an empty value keeps the default.
             MCLData.CommunicationsConfig.DefaultMedia = IIf( _
                 String.Equals(ethcfg.DefaultMedia, "10BaseT"), _
-                cCommsConfig.MediaType.BaseT10, cCommsConfig.MediaType.FOC)
+                MediaType.BaseT10, MediaType.FOC)
         End If
         ' Timeout must be a non-negative decimal; other text throws.
         If Not String.IsNullOrEmpty((ethcfg.Timeout)) Then MCLData.CommunicationsConfig.Timeout = Convert.ToUInt32(ethcfg.Timeout)
@@ -393,7 +393,7 @@ Public Class cMCL
                     If Not String.IsNullOrEmpty(sclDType) Then
                         ' 8-bit is the default. The enumeration's real size is looked up only when
                         ' the type is ENUM.
-                        Dim enumsize = SCLLib.cSCL.ENUM_SIZE.ENUM_8BIT
+                        Dim enumsize = SCLLib.cSCL.ENUM_SIZE.ENUM_INT8
 
                         If String.Equals(sclDType.ToUpperInvariant, "ENUM") Then
                             enumsize = SCL.DetermineEnumerationSize(enumName)
@@ -1390,7 +1390,7 @@ Public Class cMCL
                     Dim sclDType = SCL.GetDataElementType(extbnd.ExtRef.SrcIEDName, extbnd.ExtRef.SrcPath, enumName)
 
                     If Not String.IsNullOrEmpty(sclDType) Then
-                        Dim enumsize = SCLLib.cSCL.ENUM_SIZE.ENUM_8BIT
+                        Dim enumsize = SCLLib.cSCL.ENUM_SIZE.ENUM_INT8
 
                         If String.Equals(sclDType.ToUpperInvariant, "ENUM") Then
                             enumsize = SCL.DetermineEnumerationSize(enumName)
@@ -2023,11 +2023,11 @@ Public Class cMCL
                 Return enumGSEBaseType.UInt32
             Case "ENUM"
                 Select Case Associated_enum_size
-                    Case SCLLib.cSCL.ENUM_SIZE.ENUM_8BIT
+                    Case SCLLib.cSCL.ENUM_SIZE.ENUM_INT8
                         Return enumGSEBaseType.Int8
-                    Case SCLLib.cSCL.ENUM_SIZE.ENUM_16BIT
+                    Case SCLLib.cSCL.ENUM_SIZE.ENUM_INT16
                         Return enumGSEBaseType.Int16
-                    Case SCLLib.cSCL.ENUM_SIZE.ENUM_32BIT
+                    Case SCLLib.cSCL.ENUM_SIZE.ENUM_INT32
                         Return enumGSEBaseType.Int32
                 End Select
             Case "QUALITY"
@@ -2082,11 +2082,11 @@ Public Class cMCL
             If String.Equals(datatype.ToString.ToUpperInvariant, SCL_Datatype.ToUpperInvariant) Then
                 If datatype = enumBaseDataType.ENUM Then
                     Select Case Associated_enum_size
-                        Case SCLLib.cSCL.ENUM_SIZE.ENUM_8BIT
+                        Case SCLLib.cSCL.ENUM_SIZE.ENUM_INT8
                             Return enumBaseDataType.INT8
-                        Case SCLLib.cSCL.ENUM_SIZE.ENUM_16BIT
+                        Case SCLLib.cSCL.ENUM_SIZE.ENUM_INT16
                             Return enumBaseDataType.INT16
-                        Case SCLLib.cSCL.ENUM_SIZE.ENUM_32BIT
+                        Case SCLLib.cSCL.ENUM_SIZE.ENUM_INT32
                             Return enumBaseDataType.INT32
                     End Select
                 Else

@@ -317,7 +317,7 @@ Public Class cMCLFilter
          Signal.ConfRev <> 0UI AndAlso
          Signal.DataObjectIndex <> 0US AndAlso
          Not String.IsNullOrEmpty(Signal.DataSet) AndAlso
-         Signal.DataType <> eDataTypes.UNDEFINED AndAlso
+         Signal.DataType <> enumGSEBaseType.Unknown AndAlso
          Not String.IsNullOrEmpty(Signal.GoID) AndAlso
          Not String.IsNullOrEmpty(Signal.MACAddress) Then
 
@@ -340,7 +340,7 @@ Public Shared Function IsExtSignalFullyConfigured(ByVal Signal As cSignal) As Bo
      Signal.ConfRev <> 0UI AndAlso
      Signal.DataObjectIndex <> 0US AndAlso
      Not String.IsNullOrEmpty(Signal.DataSet) AndAlso
-     Signal.DataType <> eDataTypes.UNDEFINED AndAlso
+     Signal.DataType <> enumGSEBaseType.Unknown AndAlso
      Not String.IsNullOrEmpty(Signal.GoID) AndAlso
      Not String.IsNullOrEmpty(Signal.MACAddress) Then
 
@@ -504,7 +504,7 @@ End Function
         With .ExternalBinding
 
           ' A signal is exported only when it is used and its DataType is defined.
-          If ExternalSignal_Used(External_source) AndAlso External_source.DataType <> eDataTypes.UNDEFINED Then
+          If ExternalSignal_Used(External_source) AndAlso External_source.DataType <> enumGSEBaseType.Unknown Then
 
             ReDim Preserve .Mapped_signals(index)
             .Mapped_signals(index) = New cSignal()

@@ -570,7 +570,7 @@ Public Class cMCLSummary
             ' Edition 1 lists interface 2 only for rejuvenated devices, and shows Media only for
             ' devices that are not rejuvenated. Any other edition is summarised by the Ed2 branch
             ' below.
-            If (IEC_Edition.Edition1 = m_Data.IEC_Ed) Then
+            If (IEC_Edition.Edition_1 = m_Data.IEC_Ed) Then
                 With m_Data.CommunicationsConfig
                     sCommsSummary = $"{TXT_INTERFACE} 1: {m_Data.CommunicationsConfig.Addresses.IPAddress}/{m_Data.CommunicationsConfig.Addresses.SubNetMask}"
 

@@ -932,6 +932,8 @@ namespace P30DModEditor
                     iMaxColums = 3;
                     break;
             }
+            // a grid with more columns than the fixed layout gets a column for each further grid column
+            while (_dgvTable != null && _table.Columns.Count < iMaxColums) { _table.AddColumn(MigraDocCore.DocumentObjectModel.Unit.FromCentimeter(2.0)); }
             // Grid tables take their header from the grid columns, with the "Changed" text over an
             // image column. The category table uses three fixed resource captions.
             if ((iMaxColums >= 1) && _dgvTable != null)

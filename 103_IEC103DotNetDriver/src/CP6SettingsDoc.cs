@@ -58,7 +58,7 @@ namespace IEC103DotNetDriver
         /// Opens a parameter file and finds its data model from the file itself (country code 0),
         /// then loads model, parameters and instruction file in that order.
         /// </summary>
-        public override bool OnOpenDocument(string lpszPathName)
+        public virtual bool OnOpenDocument(string lpszPathName)
         {
             int ret;
             char[] szDModName = new char[Parameters.BUFLEN];
@@ -161,7 +161,7 @@ namespace IEC103DotNetDriver
         /// Same as OnOpenDocument, but the data model path is given by the caller instead of being
         /// taken from the parameter file and the model directory.
         /// </summary>
-        public override bool OnOpenDocumentForceDM(string lpszPathName, string lpszDatamodelPath)
+        public virtual bool OnOpenDocumentForceDM(string lpszPathName, string lpszDatamodelPath)
         {
             int ret;
             char[] szDModName = new char[Parameters.BUFLEN];
@@ -220,7 +220,7 @@ namespace IEC103DotNetDriver
         /// <summary>
         /// Same as OnOpenDocument, but the data model name is looked up for the given country code.
         /// </summary>
-        public override bool OnOpenDocumentForceLang(string lpszPathName, int countryCode)
+        public virtual bool OnOpenDocumentForceLang(string lpszPathName, int countryCode)
         {
             int ret = 0;
 

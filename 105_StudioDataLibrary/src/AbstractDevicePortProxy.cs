@@ -4,7 +4,6 @@ using System.ComponentModel;
 using Melrovex.Globalization;
 using Studio.Data.Model.Configuration;
 using Studio.Data.Security;
-using Studio.Data.Library.Device.Model;
 
 namespace Studio.Data.Library
 {

@@ -25,7 +25,7 @@ namespace Studio.Data.Library
         /// The proxy wraps a placeholder DataFile with id -1 and an Unknown description, built only
         /// for display.
         /// </summary>
-        public DummyFileProxy(string path, int protocolType, string name) : base(new DataFile(-1, name, LanguageResources.GetString("Unknown"))) 
+        public DummyFileProxy(string path, int protocolType, string name) : base(new DataFile(-1, name, LanguageResources.GetString("Unknown"), null)) 
         {
             ExternalPath = path;
             // Marked as temporary, which sets it apart from files that are part of the project.

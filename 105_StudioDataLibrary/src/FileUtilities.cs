@@ -178,7 +178,7 @@ namespace Studio.Data.Library
                     newFileName = string.Format("{0}.{1:D3}.{2}", fileName, index++, ext);
                 }
                 newPath = Path.Combine(directoryName, newFileName);
-                exists = File.Exists(newPath);
+                exists = System.IO.File.Exists(newPath);
                 if (!exists && anyExt)
                 {
                     exists = extesnions.Contains(Path.GetFileNameWithoutExtension(newFileName));
@@ -274,7 +274,7 @@ namespace Studio.Data.Library
         {
             try
             {
-                return (File.GetAttributes(path) & FileAttributes.Directory) == FileAttributes.Directory;
+                return (System.IO.File.GetAttributes(path) & FileAttributes.Directory) == FileAttributes.Directory;
             }
             catch
             {
@@ -316,7 +316,7 @@ namespace Studio.Data.Library
                 return false;
             }
 
-            if (!File.Exists(srcFilePath))
+            if (!System.IO.File.Exists(srcFilePath))
             {
                 message = string.Format("{0}: {1}.", LanguageResources.GetString("FileXDoesNotExist"), srcFilePath);
                 return false;
@@ -330,7 +330,7 @@ namespace Studio.Data.Library
 
             try
             {
-                if (File.Exists(destinationFilePath))
+                if (System.IO.File.Exists(destinationFilePath))
                 {
                     if (FileHelper.IsFileLocked(destinationFilePath))
                     {
@@ -339,9 +339,9 @@ namespace Studio.Data.Library
                     }
                     // Clears read-only and similar attributes so the overwrite in File.Copy is not
                     // refused.
-                    File.SetAttributes(destinationFilePath, FileAttributes.Normal);
+                    System.IO.File.SetAttributes(destinationFilePath, FileAttributes.Normal);
                 }
-                File.Copy(srcFilePath, destinationFilePath, true);
+                System.IO.File.Copy(srcFilePath, destinationFilePath, true);
             }
             catch (UnauthorizedAccessException e)
             {

@@ -107,6 +107,7 @@ namespace Studio.Data.Model
     SldFile,
     SourceDataModel,
     SystemRelay,
-    Test
+    Test,
+    PACiS6Archive
   }
 }

@@ -62,12 +62,17 @@ namespace Infrastructure.Tests
             {
                 Thread.Sleep(100);
             }
-            Assert.True(File.Exists(file), file);
+            // stops the logger's dispatcher thread once the queue is written
+            AsyncLogger.Instance.Dispose();
             Thread.Sleep(300);
+            Assert.True(File.Exists(file), file);
             byte[] content = File.ReadAllBytes(file);
+            Directory.Delete(folder, true);
             string header = "APP: Courier\r\nTYPE: EventList\r\nFORMAT: 1.0\r\nNEXTEXTENDED: 000000\r\n\r\ndescription\r\n";
             Assert.Equal(header, System.Text.Encoding.ASCII.GetString(content, 0, header.Length));
             Assert.Equal(0x1A, content[header.Length]);
+            // The event record itself follows only where Framework.SecureFile.dll (native, not in
+            // the code base) unlocks the file: Mono cannot marshal its AnsiBStr argument.
         }
     }
 }

@@ -34,7 +34,6 @@ namespace Infrastructure.Tests
                     return;
                 }
                 timer.Stop();
-                timer.Dispose();
                 mCaption = box.Text;
                 mText = box.Controls.Find("mTextLabel", true)[0].Text;
                 mButtons = box.Controls.Find("mButtonsTableLayoutPanel", true)[0].Controls.Cast<Control>().Where(c => c.Visible).Select(c => c.Name).ToArray();
@@ -86,12 +85,12 @@ namespace Infrastructure.Tests
             {
                 owner.Show();
                 Answer("mRetryButton");
-                DialogResult result = Framework.MessageBox.Show(owner, "Server not reachable", "Error", MessageBoxButtons.RetryCancel, MessageBoxIcon.Error);
+                DialogResult result = Framework.MessageBox.Show(owner, "Server not reachable", "Error", MessageBoxButtons.AbortRetryIgnore, MessageBoxIcon.Error);
 
                 Assert.Equal(DialogResult.Retry, result);
                 Assert.Equal("Error", mCaption);
                 Assert.Equal("Server not reachable", mText);
-                Assert.Equal(new[] { "mCancelButton", "mRetryButton" }.OrderBy(n => n), mButtons.OrderBy(n => n));
+                Assert.Equal(new[] { "mAbortButton", "mIgnoreButton", "mRetryButton" }.OrderBy(n => n), mButtons.OrderBy(n => n));
             }
 
             Answer("mOkButton");

@@ -10,12 +10,16 @@ namespace Infrastructure.Tests
     /// </summary>
     internal static class TestEnvironment
     {
-        public static readonly string EventLogFolder = Path.Combine(Path.GetTempPath(), "InfrastructureTests-eventlog-" + Guid.NewGuid().ToString("N"));
+        public static readonly string EventLogFolder = Path.Combine(Path.GetTempPath(), "InfrastructureTests-eventlog");
 
         static TestEnvironment()
         {
             if (Environment.GetEnvironmentVariable("MONO_EVENTLOG_TYPE") == null)
             {
+                if (Directory.Exists(EventLogFolder))
+                {
+                    Directory.Delete(EventLogFolder, true);
+                }
                 Environment.SetEnvironmentVariable("MONO_EVENTLOG_TYPE", "local:" + EventLogFolder);
             }
             Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory;

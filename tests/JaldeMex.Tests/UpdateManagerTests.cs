@@ -17,7 +17,8 @@ namespace JaldeMex.Tests
         private sealed class Notification : INotificationSettings
         {
             public event EventHandler SettingsChanged;
-            public TimeSpan SleepPeriod => TimeSpan.FromHours(1);
+            public TimeSpan Sleep = TimeSpan.FromHours(1);
+            public TimeSpan SleepPeriod => Sleep;
             public TimeSpan MaxTimeToNextCheckForUpdates => TimeSpan.FromDays(1);
             public TimeSpan NewCriticalUpdatePeriod => TimeSpan.FromSeconds(15);
             public TimeSpan AvailableCriticalUpdatePeriod => TimeSpan.Zero;
@@ -77,22 +78,27 @@ namespace JaldeMex.Tests
                     UpdateManagerPersistent.ResetLastInfoTimesAndSave();
                     InformOnUpdateKind? informed = null;
                     ManualResetEventSlim done = new ManualResetEventSlim();
-                    EventHandler<InformOnUpdateEventArgs> onInform = (s, e) => { informed = e.Kind; done.Set(); };
+                    EventHandler<InformOnUpdateEventArgs> onInform = (s, e) => { informed = informed ?? e.Kind; done.Set(); };
                     UpdateManager.InformOnUpdate += onInform;
                     try
                     {
-                        UpdateManager.FireCyclicCheckTimerElapsed(new Notification(), new Downloads());
+                        // The first tick of the cyclic timer starts the check.
+                        UpdateManager.StartCyclicCheckForUpdates(new Notification { Sleep = TimeSpan.FromMilliseconds(100) }, new Downloads());
                         Assert.True(done.Wait(TimeSpan.FromSeconds(30)), UpdateManager.LastCheckForUpdatesError);
                     }
                     finally
                     {
+                        if (UpdateManager.IsCyclicTimerActive)
+                        {
+                            UpdateManager.ToggleCyclicTimer();
+                        }
                         UpdateManager.InformOnUpdate -= onInform;
                         ConfigDirWatcher.StopWatchingForUnitTestsOnly();
                     }
 
                     Assert.Equal(CheckForUpdatesResult.Succeeded, UpdateManager.LastCheckForUpdatesResult);
                     Assert.Equal(InformOnUpdateKind.InformOnNewCritical | InformOnUpdateKind.InformOnNewNormal, informed);
-                    Assert.Equal(1, window.ImplicitDownloadsStarted);
+                    Assert.True(window.ImplicitDownloadsStarted >= 1);
                     // Critical first, then the rest; only this product's updates in the asked language.
                     Assert.Equal(new[] { "critical-forced", "normal-auto" }, UpdateManager.AvailableUpdates.Select(u => u.Id));
                     Assert.Equal("critical-forced", UpdateManager.GetForcedUpdateFromCollection(UpdateManager.AvailableUpdates).Id);

@@ -36,7 +36,7 @@ namespace Lorvenia.Tests
             return path;
         }
 
-        internal static string Template(string inputModel, string outputModel, string sourceId, string divisor) =>
+        internal static string Template(string inputModel, string outputModel, string sourceId, string divisor, string condition = null) =>
 $@"<?xml version=""1.0"" encoding=""utf-8""?>
 <template xmlns=""http://www.zallanex-electric.com/LORVENIA/SettingConverter/ConversionTemplate"" schemaVersion=""1.5"">
   <configuration>
@@ -50,7 +50,7 @@ $@"<?xml version=""1.0"" encoding=""utf-8""?>
       <rules>
         <rule>
           <type>strict</type>
-          <condition><exists><var>{sourceId}</var></exists></condition>
+          <condition>{condition ?? $"<exists><var>{sourceId}</var></exists>"}</condition>
           <result><divide><var>{sourceId}</var><val><value>{divisor}</value></val></divide></result>
         </rule>
       </rules>
@@ -66,12 +66,21 @@ $@"<?xml version=""1.0"" encoding=""utf-8""?>
 
         private static void Convert(string input, string defaultFile, string template, string output, string report)
         {
-            var converter = new Converter();
-            Assert.True(converter.LoadInputFile(input), Messages(converter));
-            Assert.True(converter.LoadDefaultFile(defaultFile), Messages(converter));
-            Assert.True(converter.LoadConversionTemplate(template), Messages(converter));
-            Assert.True(converter.Convert(output, report), Messages(converter));
+            Assert.True(TryConvert(input, defaultFile, template, output, report, out string messages), messages);
         }
+
+        private static bool TryConvert(string input, string defaultFile, string template, string output, string report, out string messages)
+        {
+            var converter = new Converter();
+            bool result = converter.LoadInputFile(input) && converter.LoadDefaultFile(defaultFile)
+                && converter.LoadConversionTemplate(template) && converter.Convert(output, report);
+            messages = Messages(converter);
+            return result;
+        }
+
+        private string LegacyRpg() => Write("in.rpg", "[IDENTIFICATIONAPPLICATION]\nTYPEAPPLI=1\n[PROTECTION]\nI_SET=150\n");
+
+        private string P3Default() => Write("default.vf2", Vf2("OrderCode/@Value=P3U30-AAAA\nPrgVersion/@Value=30.106\nApplOption/@Value=0\n"));
 
         private static string ReportText(string path)
         {
@@ -84,18 +93,39 @@ $@"<?xml version=""1.0"" encoding=""utf-8""?>
         [Fact]
         public void LegacyRpgFileIsConvertedToP3Vf2WithReport()
         {
-            string input = Write("in.rpg", "[IDENTIFICATIONAPPLICATION]\nTYPEAPPLI=1\n[PROTECTION]\nI_SET=150\n");
-            string defaultFile = Write("default.vf2", Vf2("OrderCode/@Value=P3U30-AAAA\nPrgVersion/@Value=30.106\nApplOption/@Value=0\n"));
             string template = Write("template.xml", Template("S20", "P3U30*", "input/PROTECTION/I_SET/@Value", "100"));
             string output = Path.Combine(dir, "out.vf2");
 
-            Convert(input, defaultFile, template, output, Path.Combine(dir, "out.txt"));
+            Convert(LegacyRpg(), P3Default(), template, output, Path.Combine(dir, "out.txt"));
 
             Assert.Contains("I>/@Value=1.50", File.ReadAllLines(output));
             string report = ReportText(Path.Combine(dir, "out.diagnostics.xlsx"));
             Assert.Contains("output/Protection/I>/I>/@Value|Conversion status converted setting.", report);
             Assert.Contains("|Succeeded|", report);
             Assert.True(File.Exists(Path.Combine(dir, "out.xlsx")));
+        }
+
+        [Fact]
+        public void RuleWhoseConditionFailsKeepsTheDefaultValue()
+        {
+            string condition = "<greater><var>input/PROTECTION/I_SET/@Value</var><val><value>1000</value></val></greater>";
+            string template = Write("template.xml", Template("S20", "P3U30*", "input/PROTECTION/I_SET/@Value", "100", condition));
+            string output = Path.Combine(dir, "out.vf2");
+
+            Convert(LegacyRpg(), P3Default(), template, output, Path.Combine(dir, "out.txt"));
+
+            Assert.Contains("I>/@Value=1.00", File.ReadAllLines(output));
+        }
+
+        [Fact]
+        public void TemplateForAnotherDeviceIsRefused()
+        {
+            string template = Write("template.xml", Template("S20", "P5*", "input/PROTECTION/I_SET/@Value", "100"));
+            string output = Path.Combine(dir, "out.vf2");
+
+            Assert.False(TryConvert(LegacyRpg(), P3Default(), template, output, Path.Combine(dir, "out.txt"), out string messages));
+            Assert.Contains("Conversion template is not compatible with the P3/P5 setting file", messages);
+            Assert.False(File.Exists(output));
         }
 
         [Fact]

@@ -13,12 +13,14 @@ namespace Lorvenia.Tests
     {
         private readonly ExpressionParser parser = new ExpressionParser(new SettingFileManager());
 
-        [Fact]
-        public void ResultExpressionIsParsedAndEvaluated()
+        [Theory]
+        [InlineData("max(2, 3 + 4 * 2) - abs(-1) / 2", 10.5)]
+        [InlineData("toUnit(1500 [V], 1 [kV])", 1.5)]
+        public void ResultExpressionIsParsedAndEvaluated(string expression, double expected)
         {
-            var result = (IScalarOperand)parser.ParseResultExpression("max(2, 3 + 4 * 2) - abs(-1) / 2");
+            var result = (IScalarOperand)parser.ParseResultExpression(expression);
 
-            Assert.Equal(10.5, result.GetDoubleValue());
+            Assert.Equal(expected, result.GetDoubleValue(), 9);
         }
 
         [Theory]

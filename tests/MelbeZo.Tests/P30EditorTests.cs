@@ -16,6 +16,10 @@ namespace MelbeZo.Tests
     {
         private readonly string m_strDir = Path.Combine(Path.GetTempPath(), "p30test_" + Guid.NewGuid().ToString("N"));
 
+        // a modal message box left open by a failing step would block the run: end it instead
+        private readonly System.Threading.Timer m_Watchdog =
+            new System.Threading.Timer(_ => Environment.FailFast("P30 editor test blocked (modal dialog?)"), null, 120000, System.Threading.Timeout.Infinite);
+
         public P30EditorTests()
         {
             Directory.CreateDirectory(m_strDir);
@@ -23,6 +27,7 @@ namespace MelbeZo.Tests
 
         public void Dispose()
         {
+            m_Watchdog.Dispose();
             try { Directory.Delete(m_strDir, true); } catch { }
         }
 
@@ -54,9 +59,9 @@ namespace MelbeZo.Tests
                 form.Show();
                 Application.DoEvents();
 
-                // search by a fragment of the regional description
+                // search by a fragment of the reference description
                 typeof(FORM_EditDMod).GetField("m_lastSearchType", BindingFlags.Instance | BindingFlags.NonPublic)
-                    .SetValue(form, FORM_DlgSearchMPA.TenSearchType._enMPRegDescription);
+                    .SetValue(form, FORM_DlgSearchMPA.TenSearchType._enMPRefDescription);
                 typeof(FORM_EditDMod).GetField("m_strLastSearch", BindingFlags.Instance | BindingFlags.NonPublic).SetValue(form, "pickup");
                 Assert.Equal(1, form.searchContinue());
                 DataGridView dgv = (DataGridView)field(form, "dgvMPA");
@@ -80,12 +85,12 @@ namespace MelbeZo.Tests
             Assert.Equal("Pickup", reread.getDescrText(1, 0).Trim());
             Assert.Equal("Einschalten", reread.getAuswahlTabText(1, 1).Trim());
 
-            // PDF report of the cyber-security assignments
+            // PDF report of the cyber-security assignments (all tables: the full development view)
             string strPdf = Path.Combine(m_strDir, "report.pdf");
             string strCurrentDir = Environment.CurrentDirectory;
             using (Form parent = new Form())
             {
-                using (FORM_CyberSecurityAssignments cs = new FORM_CyberSecurityAssignments(reread, gui, parent, "DejaVu Sans", false, false))
+                using (FORM_CyberSecurityAssignments cs = new FORM_CyberSecurityAssignments(reread, gui, parent, "DejaVu Sans", true, true))
                 {
                     try
                     {

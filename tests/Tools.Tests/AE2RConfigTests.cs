@@ -28,11 +28,11 @@ namespace Tools.Tests
                 Assert.Equal("10.0.0.2", row.Cells[0].Value);
                 Assert.Equal("Change", row.Cells[4].Value);
 
-                Gui.WhenShown<UpdatePasswordDialog>(dialog =>
+                Gui.Answer(Gui.When<UpdatePasswordDialog>(dialog =>
                 {
                     Gui.Find<RadioButton>(dialog, r => r.Text == "C&lear password").Checked = true;
                     Gui.Find<Button>(dialog, b => b.Text == "&Apply").PerformClick();
-                });
+                }));
                 Gui.ClickCell(grid, 4, row.Index);
 
                 Assert.Equal("Set", row.Cells[4].Value);

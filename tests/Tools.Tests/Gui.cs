@@ -12,6 +12,15 @@ namespace Tools.Tests
     /// </summary>
     static class Gui
     {
+        /// <summary>
+        /// A window to wait for and what to do with it.
+        /// </summary>
+        public class Step
+        {
+            public Func<Form, bool> Match;
+            public Action<Form> Act;
+        }
+
         public static T Find<T>(Control parent, Func<T, bool> match = null) where T : Control
         {
             return All<T>(parent).First(c => match == null || match(c));
@@ -28,21 +37,52 @@ namespace Tools.Tests
             }
         }
 
-        /// <summary>
-        /// Once a form of the type is shown (a modal dialog running its own loop), answer acts on
-        /// it.
-        /// </summary>
-        public static void WhenShown<T>(Action<T> answer) where T : Form
+        public static Step When<T>(Func<T, bool> condition, Action<T> act) where T : Form
         {
+            return new Step { Match = f => f is T && condition((T)f), Act = f => act((T)f) };
+        }
+
+        public static Step When<T>(Action<T> act) where T : Form
+        {
+            return When<T>(f => true, act);
+        }
+
+        /// <summary>
+        /// The file dialog is answered with the path, the message box that follows with OK.
+        /// </summary>
+        public static Step[] SaveDialog(string path)
+        {
+            return new[]
+            {
+                When<Form>(f => f.GetType().Name == "DialogForm", dialog =>
+                {
+                    Find<ComboBox>(dialog, c => c.DropDownStyle == ComboBoxStyle.DropDown).Text = path;
+                    Find<Button>(dialog, b => b.Text == "Save").PerformClick();
+                }),
+                When<Form>(f => f.GetType().Name == "MessageBoxForm", box => box.Close())
+            };
+        }
+
+        /// <summary>
+        /// Takes the steps in order, each once its window is shown (the modal dialogs the program
+        /// opens meanwhile run their own loops). The actions run from the message loop.
+        /// </summary>
+        public static void Answer(params Step[] steps)
+        {
+            int next = 0;
             Timer timer = new Timer { Interval = 100 };
             timer.Tick += (sender, e) =>
             {
-                T form = Application.OpenForms.OfType<T>().FirstOrDefault(f => f.Visible);
+                Form form = Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.Visible && steps[next].Match(f));
                 if (form == null)
                     return;
-                timer.Stop();
-                timer.Dispose();
-                answer(form);
+                Action<Form> act = steps[next++].Act;
+                if (next == steps.Length)
+                {
+                    timer.Stop();
+                    timer.Dispose();
+                }
+                form.BeginInvoke(act, form);
             };
             timer.Start();
         }

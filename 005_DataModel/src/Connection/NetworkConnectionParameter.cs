@@ -1,6 +1,4 @@
 using VelraBex.Infrastructure.Domain.Connection;
-using VelraBex.Infrastructure.Domain.Serial;
-using VelraBex.Infrastructure.StaticObjects;
 using System.Net.NetworkInformation;
 using System.Security;
 

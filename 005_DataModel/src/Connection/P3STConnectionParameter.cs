@@ -1,5 +1,4 @@
 using VelraBex.Infrastructure.Domain.Connection;
-using VelraBex.Infrastructure.StaticObjects;
 using System.Net.NetworkInformation;
 using System.Security;
 

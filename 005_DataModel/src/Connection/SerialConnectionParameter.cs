@@ -1,5 +1,4 @@
 using VelraBex.Infrastructure.Domain.Connection;
-using VelraBex.Infrastructure.Domain.Serial;
 
 namespace DataModel.Connection
 {

@@ -1,4 +1,5 @@
 using System;
+using System.IO;
 
 namespace Lorvenia.MVVM.Models
 {
@@ -12,5 +13,10 @@ namespace Lorvenia.MVVM.Models
         public string Path { get; set; }
 
         public DateTime LastOpen { get; set; }
+
+        /// <summary>
+        /// When the project file was last written; DateTime.MinValue when it is gone.
+        /// </summary>
+        public DateTime DateModified => File.Exists(Path) ? File.GetLastWriteTime(Path) : DateTime.MinValue;
     }
 }

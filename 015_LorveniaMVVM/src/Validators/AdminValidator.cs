@@ -1,4 +1,4 @@
-using Lorvenia.MVVM.ViewModels;
+using Lorvenia.MVVM.Utils;
 using Lorvenia.MVVM.Interface.Services;
 using Lorvenia.MVVM.Validators.Base;
 
@@ -17,7 +17,7 @@ namespace Lorvenia.MVVM.Validators
         {
             if (!StartupParameter.IsAdmin)
             {
-                Fail("ErrorMappingProjectAdminOnly");
+                Fail(ResourceKey.ErrorOnlyOpenInAdminMode);
             }
         }
     }

@@ -1,5 +1,6 @@
 using System.IO.Compression;
 using Lorvenia.MVVM.Interface.Services;
+using Lorvenia.MVVM.Utils;
 using Lorvenia.MVVM.Validators.Base;
 
 namespace Lorvenia.MVVM.Validators
@@ -24,7 +25,7 @@ namespace Lorvenia.MVVM.Validators
             {
                 if (archive.GetEntry(_settingsService.Get("ProjectZipName") as string) == null)
                 {
-                    Fail("ErrorProjectFileContent");
+                    Fail(ResourceKey.MappingProjectFileIsDamaged);
                 }
             }
         }

@@ -3,6 +3,7 @@ using System.IO;
 using System.IO.Compression;
 using Lorvenia.Data.Models;
 using Lorvenia.MVVM.Interface.Services;
+using Lorvenia.MVVM.Utils;
 using Lorvenia.MVVM.Validators.Base;
 
 namespace Lorvenia.MVVM.Validators
@@ -34,7 +35,7 @@ namespace Lorvenia.MVVM.Validators
                 }
                 catch (Exception)
                 {
-                    Fail("ErrorProjectFileContent");
+                    Fail(ResourceKey.MappingProjectFileIsDamaged);
                 }
             }
         }

@@ -1,6 +1,7 @@
 using System;
 using System.IO.Compression;
 using Lorvenia.MVVM.Interface.Services;
+using Lorvenia.MVVM.Utils;
 using Lorvenia.MVVM.Validators.Base;
 
 namespace Lorvenia.MVVM.Validators
@@ -27,7 +28,7 @@ namespace Lorvenia.MVVM.Validators
             }
             catch (Exception)
             {
-                Fail("ErrorProjectFileNotZip");
+                Fail(ResourceKey.MappingProjectFileIsDamaged);
             }
         }
     }

@@ -1,6 +1,5 @@
 using Lorvenia.MVVM.Base;
 using Lorvenia.MVVM.Interface.ViewModels;
-using Lorvenia.Data.Messages;
 using Lorvenia.MVVM.Interface.Services;
 using System.Windows;
 using Lorvenia.MVVM.Commands;

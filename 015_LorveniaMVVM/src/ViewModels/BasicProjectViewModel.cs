@@ -1,7 +1,6 @@
 using AutoMapper;
 using Lorvenia.Data.Enums;
 using Lorvenia.Data.Logging;
-using Lorvenia.Data.Messages;
 using Lorvenia.Data.Models;
 using Lorvenia.MVVM.Interface.FilesData;
 using Lorvenia.MVVM.Interface.Services;

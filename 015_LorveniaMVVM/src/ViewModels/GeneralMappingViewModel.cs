@@ -3,7 +3,6 @@ using Lorvenia.Data;
 using Lorvenia.Data.DeviceModels;
 using Lorvenia.Data.Extensions;
 using Lorvenia.Data.Models;
-using Lorvenia.Data.Parameters;
 using Lorvenia.MVVM.Commands;
 using Lorvenia.MVVM.Interface.Enums;
 using Lorvenia.MVVM.Interface.FilesData;

@@ -1,21 +1,11 @@
 using System;
-using Lorvenia.BaseData.GuiObject;
-using Lorvenia.Data.Models.ConversionTemplate;
-using Lorvenia.MVVM.Base.FileModels;
-using Lorvenia.MVVM.Base.ViewModels;
 using Lorvenia.MVVM.Commands;
-using Lorvenia.MVVM.Dictionaries;
-using Lorvenia.MVVM.Enums;
-using Lorvenia.MVVM.Helpers;
 using Lorvenia.MVVM.Interface.FilesData;
 using Lorvenia.MVVM.Interface.Services;
 using Lorvenia.MVVM.Interface.ViewModels;
 using Lorvenia.MVVM.Services;
 using Lorvenia.SettingConverter;
-using Lorvenia.SettingConverter.Exceptions.Errors;
 using Lorvenia.SettingConverter.Interface.Errors;
-using Lorvenia.SettingConverter.Interface.Models;
-using Lorvenia.SettingConverter.UpdatesAndMessages;
 
 namespace Lorvenia.MVVM.ViewModels
 {

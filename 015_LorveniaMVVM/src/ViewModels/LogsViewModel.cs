@@ -5,14 +5,11 @@ using System.Globalization;
 using System.Linq;
 using System.Windows;
 using System.Windows.Data;
-using Lorvenia.BaseData.GuiObject;
 using Lorvenia.Data.Models;
 using Lorvenia.MVVM.Base;
-using Lorvenia.MVVM.Base.ViewModels;
 using Lorvenia.MVVM.Commands;
 using Lorvenia.MVVM.Interface.ViewModels;
 using Lorvenia.SettingConverter.Interface.Errors;
-using Lorvenia.SettingConverter.Interface.Models;
 
 namespace Lorvenia.MVVM.ViewModels
 {

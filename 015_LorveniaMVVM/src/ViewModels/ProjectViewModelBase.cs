@@ -13,6 +13,7 @@ using Lorvenia.MVVM.Interface.Views;
 using Lorvenia.MVVM.Services;
 using Lorvenia.SettingConverter;
 using Lorvenia.SettingConverter.Interface;
+using Lorvenia.SettingConverter.SettingFiles;
 
 namespace Lorvenia.MVVM.ViewModels
 {
@@ -21,7 +22,7 @@ namespace Lorvenia.MVVM.ViewModels
     /// template compatible with both devices; Convert writes the output file and its .xlsx report
     /// through the engine, shown in the progress window.
     /// </summary>
-    public abstract class ProjectViewModelBase : SelectableViewModel
+    public abstract class ProjectViewModelBase : SelectableViewModel, IProjectViewModel<ProjectModel>
     {
         private ProjectModel _current = new ProjectModel();
         private ObservableCollection<string> _conversionTemplatesList;
@@ -30,6 +31,7 @@ namespace Lorvenia.MVVM.ViewModels
         private IDevice _inputDevice;
         private IDevice _p5Device;
         private bool _isFileSigned;
+        private bool _isModified;
 
         protected ProjectViewModelBase(Converter converter, IOStoreService ioStoreService, IFileExtensions fileExtensions,
             IWindowService windowService, IConversionProgressViewModel progressViewModel, IMessageBoxService messageBoxService,
@@ -58,7 +60,7 @@ namespace Lorvenia.MVVM.ViewModels
             ConvertCommand = new DelegateCommand(Convert);
         }
 
-        protected Converter Converter { get; }
+        public Converter Converter { get; }
         protected IOStoreService IOStoreService { get; }
         protected IFileExtensions FileExtensions { get; }
         protected IWindowService WindowService { get; }
@@ -190,6 +192,23 @@ namespace Lorvenia.MVVM.ViewModels
             }
         }
 
+        /// <summary>
+        /// The input setting file and the P3/P5 default file, as read by the engine.
+        /// </summary>
+        public SettingFile SettingFile { get; private set; }
+
+        public SettingFile DefaultP5File { get; private set; }
+
+        public bool IsModified
+        {
+            get => _isModified;
+            set
+            {
+                _isModified = value;
+                OnPropertyChanged(nameof(IsModified));
+            }
+        }
+
         public bool IsFileSigned
         {
             get => _isFileSigned;
@@ -221,11 +240,13 @@ namespace Lorvenia.MVVM.ViewModels
             {
                 if (File.Exists(Current.SettingFilePath) && Converter.LoadInputFile(Current.SettingFilePath))
                 {
-                    InputDevice = Converter.FileManager.InputFile.Device;
+                    SettingFile = Converter.FileManager.InputFile;
+                    InputDevice = SettingFile.Device;
                 }
                 if (File.Exists(Current.DefaultP5FilePath) && Converter.LoadDefaultFile(Current.DefaultP5FilePath))
                 {
-                    P5Device = Converter.FileManager.DefaultFile.Device;
+                    DefaultP5File = Converter.FileManager.DefaultFile;
+                    P5Device = DefaultP5File.Device;
                 }
             });
             SetCompatibleTemplates();
@@ -264,7 +285,7 @@ namespace Lorvenia.MVVM.ViewModels
         /// </summary>
         protected virtual bool ValidateLorveniaFlag()
         {
-            return !IsCustom || VerificationService.Verify(CustomTemplateFilePath);
+            return !IsCustom || VerificationService.Verify(CustomTemplateFilePath) == VerificationResult.OK;
         }
 
         /// <summary>

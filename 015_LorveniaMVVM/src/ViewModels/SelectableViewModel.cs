@@ -1,5 +1,6 @@
 using System;
 using Lorvenia.MVVM.Base;
+using Lorvenia.MVVM.Interface.ViewModels;
 
 namespace Lorvenia.MVVM.ViewModels
 {
@@ -7,9 +8,11 @@ namespace Lorvenia.MVVM.ViewModels
     /// A project shown as a tab of the main window: its name, the header the tab shows, and the
     /// request to close it.
     /// </summary>
-    public abstract class SelectableViewModel : WindowBehaviour, IDisposable
+    public abstract class SelectableViewModel : WindowBehaviour, ISelectableViewModel, IDisposable
     {
         private string _projectName;
+        private bool _isSelected;
+        private string _currentPath;
 
         /// <summary>
         /// Raised when the project asks to be closed.
@@ -28,6 +31,29 @@ namespace Lorvenia.MVVM.ViewModels
         }
 
         public virtual string HeaderLimited => ProjectName;
+
+        /// <summary>
+        /// The file the project was opened from or saved to.
+        /// </summary>
+        public string CurrentPath
+        {
+            get => _currentPath;
+            set
+            {
+                _currentPath = value;
+                OnPropertyChanged(nameof(CurrentPath));
+            }
+        }
+
+        public bool IsSelected
+        {
+            get => _isSelected;
+            set
+            {
+                _isSelected = value;
+                OnPropertyChanged(nameof(IsSelected));
+            }
+        }
 
         protected virtual void OnRequestClose()
         {

@@ -193,7 +193,7 @@ namespace Lorvenia.MVVM.ViewModels
                 // The flat id lookup is rebuilt on every assignment. MarkUnavailablePaths and
                 // Initialize search these dictionaries, so they must match the current tree.
                 _flatP5Parameters =
-                    ((ICollection<GenericGroup>)_p5Tabs).GetFlatIds<GenericGroup, GenericParameter>();
+                    ((ICollection<GenericGroup>)_p5Tabs).GetFlatIds();
                 OnPropertyChanged(nameof(P5Tabs));
                 P5TabsView = ConvertToCollectionView(new ObservableCollection<object>(P5Tabs));
             }
@@ -209,7 +209,7 @@ namespace Lorvenia.MVVM.ViewModels
             {
                 _sourceGroups = value;
                 _flatSepamParamters =
-                    ((ICollection<GenericGroup>)_sourceGroups).GetFlatIds<GenericGroup, GenericParameter>();
+                    ((ICollection<GenericGroup>)_sourceGroups).GetFlatIds();
                 OnPropertyChanged(nameof(SourceGroups));
                 SourceView = ConvertToCollectionView(new ObservableCollection<object>(value));
             }
@@ -790,7 +790,7 @@ namespace Lorvenia.MVVM.ViewModels
                 if (options?.VariablesGroup != null)
                 {
                     ObservableCollection<GenericGroup> _variablesList = new ObservableCollection<GenericGroup>(options.VariablesGroup);
-                    _flatVariables = ((ICollection<GenericGroup>)_variablesList).GetFlatIds<GenericGroup, GenericParameter>();
+                    _flatVariables = ((ICollection<GenericGroup>)_variablesList).GetFlatIds();
                     VariablesView = ConvertToCollectionView(new ObservableCollection<object>(_variablesList));
                 }
 

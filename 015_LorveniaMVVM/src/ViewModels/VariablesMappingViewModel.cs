@@ -6,7 +6,6 @@ using Lorvenia.MVVM.ViewModels.Startup;
 using Lorvenia.MVVM.ViewModels.Base;
 using Lorvenia.MVVM.Wrappers;
 using Lorvenia.SettingConverter.Interface.Rules.Operands;
-using Lorvenia.SettingConverter.SettingFiles.Basic;
 using System;
 using System.Collections.Generic;
 using System.Collections.ObjectModel;

@@ -2,7 +2,6 @@ using Lorvenia.Data.Extensions;
 using Lorvenia.MVVM.Base;
 using Lorvenia.SettingConverter.Interface.Rules.Operands;
 using Lorvenia.SettingConverter.Interface.Rules.Operations;
-using Lorvenia.SettingConverter.Resources;
 using Lorvenia.SettingConverter.Rules;
 using Lorvenia.SettingConverter.SettingFiles.Matrices;
 using System;

@@ -10,7 +10,6 @@ using Lorvenia.SettingConverter.Interface.Rules.Operands;
 using Lorvenia.SettingConverter.Interface.SettingFiles;
 using Lorvenia.SettingConverter.Properties;
 using Lorvenia.SettingConverter.Rules;
-
 using Lorvenia.SettingConverter.Rules.Units;
 using Lorvenia.SettingConverter.SettingFiles.Matrices;
 using Lorvenia.SettingConverter.Tools;

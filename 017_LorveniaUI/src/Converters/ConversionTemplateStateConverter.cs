@@ -31,17 +31,17 @@ namespace Lorvenia.UI.Converters
                  Style refusedStyle = values[2] as Style;
                  Style reservedStyle = values[3] as Style;
 
-                if (state == ConversionTemplateState.Approved || state == ConversionTemplateState.Submit)
+                if (state == ConversionTemplateState.Verified || state == ConversionTemplateState.Undefined)
                 {
                     return approvedStyle;
                 }
                 
-                if (state == ConversionTemplateState.Refused)
+                if (state == ConversionTemplateState.SignError)
                 {
                     return refusedStyle;
                 }
 
-                if (state == ConversionTemplateState.Reserved)
+                if (state == ConversionTemplateState.Error)
                 {
                     return reservedStyle;
                 }
@@ -62,17 +62,17 @@ namespace Lorvenia.UI.Converters
                     // returned.
                     if (state.IsCustom == this.ToCustom)
                     {
-                        if (state.ConversionTemplateState == ConversionTemplateState.Approved || state.ConversionTemplateState == ConversionTemplateState.Submit)
+                        if (state.ConversionTemplateState == ConversionTemplateState.Verified || state.ConversionTemplateState == ConversionTemplateState.Undefined)
                         {
                             return defalult;
                         }
 
-                        if (state.ConversionTemplateState == ConversionTemplateState.Refused)
+                        if (state.ConversionTemplateState == ConversionTemplateState.SignError)
                         {
                             return approvedStyle;
                         }
 
-                        if (state.ConversionTemplateState == ConversionTemplateState.Reserved)
+                        if (state.ConversionTemplateState == ConversionTemplateState.Error)
                         {
                             return refusedStyle;
                         }

@@ -26,17 +26,17 @@ namespace Lorvenia.UI.Converters
                  Style refusedStyle = values[2] as Style;
                  Style reservedStyle = values[3] as Style;
 
-                if (signStatus == SignStatus.Approved || signStatus == SignStatus.Submit)
+                if (signStatus == SignStatus.Signed || signStatus == SignStatus.Unknown)
                 {
                     return approvedStyle;
                 }
                 
-                if (signStatus == SignStatus.Refused)
+                if (signStatus == SignStatus.Wrong)
                 {
                     return refusedStyle;
                 }
 
-                if (signStatus == SignStatus.Reserved)
+                if (signStatus == SignStatus.NotSigned)
                 {
                     return reservedStyle;
                 }

@@ -26,7 +26,7 @@ namespace Lorvenia.UI.Converters
                 var defaultStyle = values[1] as Style;
                 var freezedStyle = values[2] as Style;
 
-                result = status == SignStatus.Freezed ? freezedStyle : defaultStyle;
+                result = status == SignStatus.Signed ? freezedStyle : defaultStyle;
             }
             return result;
         }

@@ -26,17 +26,17 @@ namespace Lorvenia.UI.Converters
                  Style inProgressStyle = values[2] as Style;
                  Style toApproveStyle = values[3] as Style;
 
-                if (signStatus == ValidationStatus.Standard)
+                if (signStatus == ValidationStatus.Default)
                 {
                     return standardStyle;
                 }
                 
-                if (signStatus == ValidationStatus.InProgress)
+                if (signStatus == ValidationStatus.Working)
                 {
                     return inProgressStyle;
                 }
 
-                if (signStatus == ValidationStatus.ToApprove)
+                if (signStatus == ValidationStatus.Success)
                 {
                     return toApproveStyle;
                 }

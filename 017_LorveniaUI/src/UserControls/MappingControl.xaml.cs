@@ -1,4 +1,3 @@
-using Lorvenia.UI.BusinessLogicViews;
 using System.Windows;
 using System.Windows.Controls;
 

@@ -3,7 +3,6 @@ using System.Windows;
 using System.Windows.Controls;
 using Lorvenia.MVVM.Interface.ViewModels;
 using Lorvenia.MVVM.Interface.Views;
-using Lorvenia.UI.Controls;
 
 namespace Lorvenia.UI.Windows
 {

@@ -549,7 +549,7 @@ namespace Studio.Data.Driver.Command
             }
         }
         //---------------------------------------------------------------------------
-        public sealed override void Dispose()
+        public void Dispose()
         {
             Dispose(true);
             // Suppresses finalization once the object has been disposed explicitly.

@@ -155,7 +155,7 @@ Public Class cCIDCreator
         FileID = IO.Path.GetFileNameWithoutExtension(CIDFilePath)
         Validate_File_ID(FileID)
         cid = New SCLLib.cSCL(m_ICDFile)
-        If cid.Get_IEC_Edition < SCLLib.Edition.Ed2 Then
+        If cid.Get_IEC_Edition < SCLLib.IEC_Edition.Edition_2 Then
             Throw New Exception(My.Resources.ERROR_SAVE_ICD_INVALID_EDITION)
         Else
             scdHeader = cid.GenerateIEDSummary()

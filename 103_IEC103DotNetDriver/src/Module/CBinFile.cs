@@ -1,6 +1,6 @@
 using IEC103DotNetDriver.SR;
 using System;
-using static IEC103DotNetDriver.Module.Parameters;
+using static IEC103DotNetDriver.Parameters;
 using static IEC103DotNetDriver.Module.NativeMethods;
 using System.IO;
 using System.Text;
@@ -387,7 +387,7 @@ namespace IEC103DotNetDriver.Module
             closeFile();
             // Encoding.GetEncoding(0) is the system default ANSI code page on .NET Framework, so
             // one character maps to one byte for single-byte code pages.
-            m_fpBin = new BinaryReader(File.Open(m_szFileName, FileMode.Open, FileAccess.Read), Encoding.GetEncoding(0));
+            m_fpBin = new BinaryReader(System.IO.File.Open(m_szFileName, FileMode.Open, FileAccess.Read), Encoding.GetEncoding(0));
             if (m_fpBin == null)
             {
                 return -1;
@@ -772,7 +772,7 @@ namespace IEC103DotNetDriver.Module
         {
             closeFile();
 
-            m_fpBinWriter = new BinaryWriter(File.Open(m_szFileName, FileMode.Create), Encoding.GetEncoding(0));
+            m_fpBinWriter = new BinaryWriter(System.IO.File.Open(m_szFileName, FileMode.Create), Encoding.GetEncoding(0));
             if (m_fpBinWriter == null)
             {
                 return -1;
@@ -1126,7 +1126,7 @@ namespace IEC103DotNetDriver.Module
 
             // The file is appended to, so calling this twice adds a second pair, and checksum then
             // checks only the last four bytes.
-            BinaryWriter fp = new BinaryWriter(File.Open(m_szFileName, FileMode.Append), Encoding.GetEncoding(0));
+            BinaryWriter fp = new BinaryWriter(System.IO.File.Open(m_szFileName, FileMode.Append), Encoding.GetEncoding(0));
             if (fp == null)
             {
                 return -2;

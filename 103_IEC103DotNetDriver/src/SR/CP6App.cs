@@ -182,7 +182,7 @@ namespace IEC103DotNetDriver.SR
             {
                 // When telegram recording is on, the previous telegram log file is deleted at
                 // startup.
-                File.Delete(Path.Combine(Config.strLogDir, new string(Config.telegramFilename)));
+                System.IO.File.Delete(Path.Combine(Config.strLogDir, new string(Config.telegramFilename)));
             }
 
             Config.bRegistered = true;

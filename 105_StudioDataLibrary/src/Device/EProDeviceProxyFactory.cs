@@ -29,7 +29,7 @@ namespace Studio.Data.Library.Device
 		{
             // Key is the DataDevice type name plus the VelraBex protocol value. Unlike the
             // folder factories, it is formatted with the current culture.
-            get { return string.Format("{0},{1}", typeof(Studio.Data.Model.Configuration.DataDevice).ToString(), (int)Model.Configuration.DataProtocolType.VelraBex); } 
+            get { return string.Format("{0},{1}", typeof(Studio.Data.Model.Configuration.DataDevice).ToString(), (int)Model.ProtocolTypeEnum.VelraBex); } 
 		}
 		#endregion
 	}

@@ -31,7 +31,7 @@ namespace Studio.Data.Library.DevicePort
             { 
                 // Key pairs the DataDevicePort type name with the VelraBex protocol value and is
                 // formatted with the current culture.
-                return string.Format("{0},{1}", typeof(Studio.Data.Model.Configuration.DataDevicePort).ToString(), (int)DataProtocolType.VelraBex); 
+                return string.Format("{0},{1}", typeof(Studio.Data.Model.Configuration.DataDevicePort).ToString(), (int)ProtocolTypeEnum.VelraBex); 
             }
         }
         #endregion

@@ -1,5 +1,4 @@
 using Studio.Data.Model;
-using Studio.Data.Library.Logging;
 using System.Xml.Serialization;
 using Studio.Settings;
 using Melrovex.Globalization;

@@ -31,7 +31,7 @@ namespace Studio.Data.Library.FileFolder
         {
             // Key is the base type plus the numeric folder type, formatted invariantly so the key
             // does not vary with culture.
-            get { return string.Format(CultureInfo.InvariantCulture, "{0},{1}", base.SupportedType, (int)DataFolderType.Logic); }
+            get { return string.Format(CultureInfo.InvariantCulture, "{0},{1}", base.SupportedType, (int)FileFolderEnum.Logic); }
         }
         #endregion
 

@@ -27,7 +27,7 @@ namespace Studio.Data.Library.FileFolder
             get
             { 
                 // Key is the base type plus the numeric Mimic folder type, formatted invariantly.
-                return string.Format(CultureInfo.InvariantCulture, "{0},{1}", base.SupportedType, (int)DataFolderType.Mimic);
+                return string.Format(CultureInfo.InvariantCulture, "{0},{1}", base.SupportedType, (int)FileFolderEnum.Mimic);
             }
         }
         #endregion

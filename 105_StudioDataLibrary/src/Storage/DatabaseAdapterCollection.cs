@@ -2,7 +2,6 @@ using System.Collections.ObjectModel;
 
 using Studio.Data.Model;
 using Studio.Data.Model.Configuration;
-using Studio.Data.Library.Log;
 using Studio.Settings;
 
 namespace Studio.Data.Library.Storage

@@ -25,8 +25,16 @@ namespace RelayCom.VS4Codecs
         {
             var matrix = matrixItem.Parameter.VepsetFlag == ParameterFlag.BlockMatrixElement ? new BlockMatrix() : new LowMatrix();
             matrix.Type = matrixItem.Parameter.VepsetFlag == ParameterFlag.BlockMatrixElement ? MatrixType.Block : MatrixType.Output;
+            // The columns are named by the matrix item's range options; each is the output item
+            // of that name (a bare parameter when the database has no such item).
             var columns = matrixItem.RangeOptions ?? new string[0];
-            matrix.ColumnNames.AddRange(columns);
+            foreach (var column in columns)
+            {
+                var columnItem = parameterDb?.FindDBItem(column)?.Parameter ?? new Parameter(column);
+                matrix.ColumnItems.Add(columnItem);
+                matrix.ColumnNames.Add(columnItem.TranslatedDescription ?? column);
+            }
+
             endIndex = startIndex;
             for (int r = startIndex; r < matrixItem.GetChildCount(); r++)
             {

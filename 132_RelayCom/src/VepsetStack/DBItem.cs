@@ -140,9 +140,16 @@ namespace RelayCom.VepsetStack
 
         public string GetDeviceValue() => Parameter.GetDeviceValue(0);
 
-        public void SetDeviceValue(string value, bool notify) => Parameter.SetDeviceValue(0, value, notify);
+        public void SetDeviceValue(string value, bool notify) => SetDeviceValue(0, value, notify);
 
-        public void SetDeviceValue(int index, string value, bool notify) => Parameter.SetDeviceValue(index, value, notify);
+        /// <summary>
+        /// The value as read from the device or file; the item then counts as read.
+        /// </summary>
+        public void SetDeviceValue(int index, string value, bool notify)
+        {
+            Parameter.SetDeviceValue(index, value, notify);
+            ItemReadEver = true;
+        }
 
         public override string ToString() => ItemName;
     }

@@ -68,6 +68,17 @@ namespace RelayCom.VepsetStack
         }
 
         /// <summary>
+        /// Adds an item as a device description names it: name, description, range, options, the
+        /// storage size of a value and the number of values.
+        /// </summary>
+        public DBItem AddItem(DBItem parent, string itemName, string description, VelraBex.Infrastructure.Enums.RangeType range, string[] rangeOptions,
+            int itemLength = 0, int length = 1, DBItem.ItemType type = DBItem.ItemType.parameter)
+        {
+            var parameter = new Parameter(itemName, length) { Description = description, Range = range, RangeOptions = rangeOptions, ItemLength = itemLength };
+            return AddItem(parent, parameter, type);
+        }
+
+        /// <summary>
         /// Adds a view: a group item named name under the root, shown as a menu.
         /// </summary>
         public DBMenuItem AddMenu(string name, string description, ParameterFlag viewType = ParameterFlag.NULL, string folder = null)

@@ -1,3 +1,5 @@
+using System;
+
 namespace Lorvenia.MVVM.Interface.Services
 {
     public interface ILoggingService
@@ -6,8 +8,12 @@ namespace Lorvenia.MVVM.Interface.Services
 
         void Warn(string message);
 
+        void Warn(Exception exception);
+
         void Error(string message);
 
         void Fatal(string message);
+
+        void Fatal(Exception exception);
     }
 }

@@ -1,3 +1,4 @@
+using System;
 using Lorvenia.MVVM.Interface.Enums;
 
 namespace Lorvenia.MVVM.Interface.ViewModels
@@ -13,5 +14,10 @@ namespace Lorvenia.MVVM.Interface.ViewModels
         string Title { get; set; }
 
         string Content { get; set; }
+
+        /// <summary>
+        /// Raised when a button closes the message box.
+        /// </summary>
+        event EventHandler RequestClose;
     }
 }

@@ -1,5 +1,4 @@
 using VelraBex.Common.DataTypes;
-using VelraBex.Infrastructure.Resources;
 
 namespace DataModel.G5.ArcAEM
 {

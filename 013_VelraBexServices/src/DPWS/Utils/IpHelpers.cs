@@ -45,7 +45,17 @@ namespace VelraBex.Services.DPWS.Utils
         /// </summary>
         private static bool ShouldUse(NetworkInterface networkInterface)
         {
+            // When the settings point discovery at a machine rather than a multicast group, the
+            // probes need no multicast support: every interface that is up, and the loopback, is
+            // used.
+            if (!IsMulticastTarget)
+            {
+                return networkInterface.OperationalStatus == OperationalStatus.Up || networkInterface.NetworkInterfaceType == NetworkInterfaceType.Loopback;
+            }
+
             return networkInterface.SupportsMulticast && networkInterface.GetIPProperties().MulticastAddresses.Any() && networkInterface.OperationalStatus == OperationalStatus.Up && (networkInterface.GetIPProperties().GetIPv4Properties() != null || networkInterface.GetIPProperties().GetIPv6Properties() != null);
         }
+
+        private static bool IsMulticastTarget => (IPAddress.Parse(Properties.Settings.Default.DiscoveryMulticastAddressV4).GetAddressBytes()[0] & 0xF0) == 0xE0;
     }
 }

@@ -204,8 +204,8 @@ namespace Lorvenia.SettingConverter.Rules.Operations
         case OperandType.AtKey:
         case OperandType.AtIndex:
           operandsUnit = null;
-          // Substring keeps the unit of its single source operand; no consistency check is made
-          // since there is only one.
+          // The result keeps the unit of its first operand, the value or collection it is read
+          // from; no consistency check is made.
           unit = operands.FirstOrDefault()?.Unit;
           break;
 

@@ -93,6 +93,16 @@ namespace IEC103DotNetDriver.File.Iec103
                 SetValue(value);
             }
         }
+        /// <summary>
+        /// The setting's record number in the data model, which identifies it within the file.
+        /// </summary>
+        public string GUID
+        {
+            get
+            {
+                return m_pSettingId.recNum.ToString(System.Globalization.CultureInfo.InvariantCulture);
+            }
+        }
         public string ValuePresentation
         {
             get

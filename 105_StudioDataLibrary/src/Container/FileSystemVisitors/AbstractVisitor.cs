@@ -111,14 +111,14 @@ namespace Studio.Data.Library.Container.FileSystemVisitors
             {
                 return;
             } 
-            if (File.Exists(newPath))
+            if (System.IO.File.Exists(newPath))
             {
                 throw new Model.Exceptions.FileVisitor.FileVisitorElementExistsException();
             }
 
             try
             {
-                File.Move(oldPath, newPath);
+                System.IO.File.Move(oldPath, newPath);
             }
             catch (ArgumentNullException argex)
             {
@@ -225,10 +225,10 @@ namespace Studio.Data.Library.Container.FileSystemVisitors
 
             try
             {
-                if (File.Exists(path))
+                if (System.IO.File.Exists(path))
                 {
-                    File.SetAttributes(path, FileAttributes.Normal);
-                    File.Delete(path);
+                    System.IO.File.SetAttributes(path, FileAttributes.Normal);
+                    System.IO.File.Delete(path);
                 }
             }
             catch (ArgumentNullException argex)

@@ -37,7 +37,7 @@ namespace Studio.Data.Library.Container.FileSystemVisitors
             string destPath = element.Path;
 
             // An existing file at the destination is never overwritten. The visit fails instead.
-            if (File.Exists(destPath))
+            if (System.IO.File.Exists(destPath))
             {
                 throw new Model.Exceptions.FileVisitor.FileVisitorElementExistsException();
             }
@@ -50,7 +50,7 @@ namespace Studio.Data.Library.Container.FileSystemVisitors
                 {
                     Directory.CreateDirectory(Path.GetDirectoryName(destPath));
                 }
-                File.Copy(SourcePath, destPath);
+                System.IO.File.Copy(SourcePath, destPath);
             }
             catch (ArgumentNullException argex)
             {
@@ -145,7 +145,7 @@ namespace Studio.Data.Library.Container.FileSystemVisitors
 
             string destPath = FileSystemAdapter.GetPath(element);
 
-            if (File.Exists(destPath))
+            if (System.IO.File.Exists(destPath))
             {
                 throw new Model.Exceptions.FileVisitor.FileVisitorElementExistsException();
             }
@@ -157,7 +157,7 @@ namespace Studio.Data.Library.Container.FileSystemVisitors
                 {
                     Directory.CreateDirectory(parentFolder);
                 }
-                File.Copy(SourcePath, destPath);
+                System.IO.File.Copy(SourcePath, destPath);
             }
             catch (ArgumentNullException argex)
             {

@@ -18,7 +18,7 @@ namespace Studio.Data.Library.Container.FileSystemVisitors
             // ignored, so the folder with the same path is still removed afterwards.
             try
             {
-                if (File.Exists(element.Path))
+                if (System.IO.File.Exists(element.Path))
                 {
                     Melrovex.Common.FileHelper.MoveToRecycleBin(element.Path, true);    
                 }

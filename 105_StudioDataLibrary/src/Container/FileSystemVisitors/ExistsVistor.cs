@@ -26,7 +26,7 @@ namespace Studio.Data.Library.Container.FileSystemVisitors
 
         private void CheckFile(Model.IElement element)
         {
-            mExists = File.Exists(FileSystemAdapter.GetPath(element));
+            mExists = System.IO.File.Exists(FileSystemAdapter.GetPath(element));
         }
 
         /// <summary>

@@ -1,7 +1,5 @@
 using System;
 using System.Text;
-using Magellis.MMI;
-using Magellis;
 using Melrovex.Globalization;
 
 namespace Studio.Data.Library.Device.Command

@@ -1,8 +1,5 @@
 using System.Collections.Generic;
 
-using Magellis;
-using ViewModel.Commands;
-using ViewModel.MeasurementGroups;
 using Studio.Data.Library.Device.Connection;
 using Magellis.Devices;
 

@@ -63,7 +63,11 @@ namespace Studio.Data.Library.Device.Command
 	{
 		Visible = 0,
 		NotVisible = 1,
-		NotSupported = 2
+		NotSupported = 2,
+		// Read back from the device by the drivers
+		Ok = 3,
+		EnergizedSourceSide = 4,
+		EnergizedLoadSide = 5
 	}
 
 	public interface ICommand

@@ -1,13 +1,9 @@
 using System;
 using System.Data;
 using System.Data.OleDb;
-using Studio.Data.Library.Storage.ConnectionEntities;
-using Studio.Data.Library.Storage.Entities;
-using Studio.Data.Library.Storage.MemoryVisitors;
 using Studio.Data.Model;
 using Studio.Data.Model.Configuration;
 using Studio.Data.Model.Configuration.Connection;
-using Studio.Data.Model.Entities;
 using Studio.Data.Model.Exceptions;
 using Studio.Data.Model.Exceptions.DatabaseAdapter;
 using Studio.Data.Model.Settings;
@@ -469,7 +465,7 @@ namespace Studio.Data.Library.Storage.DatabaseVisitors
 					string idTemplate = string.Empty;
 					string reserved3 = string.Empty;
 					string expectedDatamodelName = null;
-					int iec61850EditionMode = (int)Iec61850EditionModeEnum.Edition1;
+					int iec61850EditionMode = (int)FileTransferMode.SpecificFileTransfer;
 					bool isS30Dev = false;
 					string safeRepSerial = string.Empty;
 					string safeRepReference = string.Empty;
@@ -664,7 +660,7 @@ namespace Studio.Data.Library.Storage.DatabaseVisitors
 							name = GetDbString(reader, "name");
 							// UDF folders keep their description in a separate column. Every other
 							// folder type reads the plain description column.
-							if (idIconType == (int)TreeViewIconEnum.UDFFolder)
+							if (idIconType == (int)FileFolderEnum.UserDataFolder)
 							{
 								description = GetDbString(reader, "udfDescription");
 							}

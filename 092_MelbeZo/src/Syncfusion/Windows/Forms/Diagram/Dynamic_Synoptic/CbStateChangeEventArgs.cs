@@ -10,8 +10,8 @@ namespace Syncfusion.Windows.Forms.Diagram.Dynamic_Synoptic
 	public class CbStateChangeEventArgs : EventArgs
 	{
 		public readonly Int32 i32CbIndex;
-		public readonly Globals.teCbState eCbNewState;
-		public CbStateChangeEventArgs(Int32 i32CbIndex, MelbeZo.Globals.teCbState eCbState)
+		public readonly global::MelbeZo.Globals.teCbState eCbNewState;
+		public CbStateChangeEventArgs(Int32 i32CbIndex, global::MelbeZo.Globals.teCbState eCbState)
 		{
 			this.i32CbIndex = i32CbIndex;
 			this.eCbNewState = eCbState;

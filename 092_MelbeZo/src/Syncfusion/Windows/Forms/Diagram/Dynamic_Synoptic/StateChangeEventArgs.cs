@@ -6,8 +6,8 @@ namespace Syncfusion.Windows.Forms.Diagram.Dynamic_Synoptic
 	public class CtStateChangeEventArgs : EventArgs
 	{
 		public readonly Int32 i32CtIndex;
-		public readonly Globals.teCtState eCtNewState;
-		public CtStateChangeEventArgs(Int32 i32CtIndex, MelbeZo.Globals.teCtState eCtState)
+		public readonly global::MelbeZo.Globals.teCtState eCtNewState;
+		public CtStateChangeEventArgs(Int32 i32CtIndex, global::MelbeZo.Globals.teCtState eCtState)
 		{
 			this.i32CtIndex = i32CtIndex;
 			this.eCtNewState = eCtState;
@@ -19,13 +19,13 @@ namespace Syncfusion.Windows.Forms.Diagram.Dynamic_Synoptic
 	public class IsolatorStateChangeEventArgs : EventArgs
 	{
 		public readonly Int32 i32IsolatorIndex;
-		public readonly Globals.teIsoState eIsolatorNewState;
+		public readonly global::MelbeZo.Globals.teIsoState eIsolatorNewState;
 		/// <summary>
 		/// The isolator type is needed alongside the index, because the index alone does not say
 		/// which kind of isolator changed.
 		/// </summary>
 		public readonly Diagram_Wrapper.teIsoType eIsolator;
-		public IsolatorStateChangeEventArgs(Int32 i32IsoIndex, MelbeZo.Globals.teIsoState eIsoState, Diagram_Wrapper.teIsoType eIsolator)
+		public IsolatorStateChangeEventArgs(Int32 i32IsoIndex, global::MelbeZo.Globals.teIsoState eIsoState, Diagram_Wrapper.teIsoType eIsolator)
 		{
 			this.i32IsolatorIndex = i32IsoIndex;
 			this.eIsolatorNewState = eIsoState;
@@ -44,8 +44,8 @@ namespace Syncfusion.Windows.Forms.Diagram.Dynamic_Synoptic
 	public class BusCouplerStateChangeEventArgs : EventArgs
 	{
 		public readonly Int32 i32BusCouplerIndex;
-		public readonly Globals.teBusCouplerState eBusCouplerNewState;
-		public BusCouplerStateChangeEventArgs(Int32 i32BusCouplerIndex, MelbeZo.Globals.teBusCouplerState eBusCouplerState)
+		public readonly global::MelbeZo.Globals.teBusCouplerState eBusCouplerNewState;
+		public BusCouplerStateChangeEventArgs(Int32 i32BusCouplerIndex, global::MelbeZo.Globals.teBusCouplerState eBusCouplerState)
 		{
 			this.i32BusCouplerIndex = i32BusCouplerIndex;
 			this.eBusCouplerNewState = eBusCouplerState;
@@ -62,8 +62,8 @@ namespace Syncfusion.Windows.Forms.Diagram.Dynamic_Synoptic
 		/// alone may not be unique across types.
 		/// </summary>
 		public readonly Diagram_Wrapper.teBbCtType eBbCtType;
-		public readonly Globals.teCtState eBusCtNewState;
-		public BusCtStateChangeEventArgs(Int32 i32CtIndex, Diagram_Wrapper.teBbCtType eBbCtType, MelbeZo.Globals.teCtState eBusCtState)
+		public readonly global::MelbeZo.Globals.teCtState eBusCtNewState;
+		public BusCtStateChangeEventArgs(Int32 i32CtIndex, Diagram_Wrapper.teBbCtType eBbCtType, global::MelbeZo.Globals.teCtState eBusCtState)
 		{
 			this.i32CtIndex = i32CtIndex;
 			this.eBbCtType = eBbCtType;
@@ -80,12 +80,12 @@ namespace Syncfusion.Windows.Forms.Diagram.Dynamic_Synoptic
 		/// IsolatorStateChangeEventArgs.
 		/// </summary>
 		public readonly Int32 i32TieGrpIndex;
-		public readonly Globals.teIsoState eBusIsolatorNewState;
+		public readonly global::MelbeZo.Globals.teIsoState eBusIsolatorNewState;
 		/// <summary>
 		/// Together with the tie group index, the type picks which isolator in that group changed.
 		/// </summary>
 		public readonly Diagram_Wrapper.teIsoType eIsolator;
-		public BusIsolatorStateChangeEventArgs(Int32 i32TieGrpIndex, MelbeZo.Globals.teIsoState eBusIsoState, Diagram_Wrapper.teIsoType eIsolator)
+		public BusIsolatorStateChangeEventArgs(Int32 i32TieGrpIndex, global::MelbeZo.Globals.teIsoState eBusIsoState, Diagram_Wrapper.teIsoType eIsolator)
 		{
 			this.i32TieGrpIndex = i32TieGrpIndex;
 			this.eBusIsolatorNewState = eBusIsoState;

@@ -121,13 +121,13 @@ namespace Syncfusion.Windows.Forms.Diagram.Dynamic_Synoptic
             // the UI responsive during a long refresh, and each stage becomes visible as soon as
             // it finishes.
             scheme.Refresh();
-            MelbeZo.Globals.OS.ProcessWindowsMsgQueue();
+            global::MelbeZo.Globals.OS.ProcessWindowsMsgQueue();
 
             // The parser runs before the CT values are written, so its state-change events update
             // the icons in this same pass.
             gDP.ProcessP746Data();
 
-            MelbeZo.Globals.OS.ProcessWindowsMsgQueue();
+            global::MelbeZo.Globals.OS.ProcessWindowsMsgQueue();
             if (teP746Mode.One_Box_Mode == this.gDsActiveP746Mode)
             {
                 this.UpdateOneBoxModeCtValues(MDDB.GetInstance(tePhase.Phase_A));
@@ -171,7 +171,7 @@ namespace Syncfusion.Windows.Forms.Diagram.Dynamic_Synoptic
                                                 Communication.gDevicePhaseAData.eProtectedPhase);
             }
             scheme.Refresh();
-            MelbeZo.Globals.OS.ProcessWindowsMsgQueue();
+            global::MelbeZo.Globals.OS.ProcessWindowsMsgQueue();
             if (teP746Mode.One_Box_Mode == this.gDsActiveP746Mode)
             {
                 this.UpdateOneBoxModeTieGrpsCtValues(MDDB.GetInstance(tePhase.Phase_A));
@@ -209,7 +209,7 @@ namespace Syncfusion.Windows.Forms.Diagram.Dynamic_Synoptic
                 this.UpdateThreeBoxModeTieGrpsCtValues(MDDB.GetInstance(tePhase.Phase_A),
                                                        Communication.gDevicePhaseAData.eProtectedPhase);
             }
-            MelbeZo.Globals.OS.ProcessWindowsMsgQueue();
+            global::MelbeZo.Globals.OS.ProcessWindowsMsgQueue();
             // The zone list is rebuilt with "..." placeholders on every refresh. A phase whose
             // relay is disconnected therefore shows "..." instead of a stale value.
             InitZonePhaseValuesList(gZonePhaseValues);
@@ -408,7 +408,7 @@ namespace Syncfusion.Windows.Forms.Diagram.Dynamic_Synoptic
 			}
 
 			scheme.Refresh();
-			MelbeZo.Globals.OS.ProcessWindowsMsgQueue();
+			global::MelbeZo.Globals.OS.ProcessWindowsMsgQueue();
 
 			return true;
 		}

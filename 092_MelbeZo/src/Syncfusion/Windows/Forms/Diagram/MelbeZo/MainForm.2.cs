@@ -21,7 +21,7 @@ using MelbeZo.PSLS_Dialog;
 using MelbeZo.ParsingLogic_PSLScheme;
 using MelbeZo.ParsingPSLSScheme;
 using MelbeZo.Communication_Settings;
-using MelbeZo.Diagram_Wrapper;
+using Diagram_Wrapper;
 using PollTimer;
 
 namespace Syncfusion.Windows.Forms.Diagram.MelbeZo

@@ -168,10 +168,10 @@ namespace Syncfusion.Windows.Forms.Diagram.MelbeZo
             UpdateToolBoxSymbolsName();
 
             //update context menu strings
-            Globals.MNU_TXT.ChangeLanguage();
+            global::MelbeZo.Globals.MNU_TXT.ChangeLanguage();
 
             //update prefixes
-            Globals.PREFIX.ChangeLanguage();
+            global::MelbeZo.Globals.PREFIX.ChangeLanguage();
 
             //update tool bar strings
             gTB.Changelanguage();
@@ -181,18 +181,18 @@ namespace Syncfusion.Windows.Forms.Diagram.MelbeZo
             {
                 // The menu item offers the mode that is not active, so in dynamic synoptic mode it
                 // reads "switch to SE".
-                mnuModeSwitchBwSeAndDs.Text = Globals.MNU_TXT.SWT_TO_SE_MODE;
+                mnuModeSwitchBwSeAndDs.Text = global::MelbeZo.Globals.MNU_TXT.SWT_TO_SE_MODE;
             }
             else
             {
-                mnuModeSwitchBwSeAndDs.Text = Globals.MNU_TXT.SWT_TO_DS_MODE;
+                mnuModeSwitchBwSeAndDs.Text = global::MelbeZo.Globals.MNU_TXT.SWT_TO_DS_MODE;
             }
 
             //update message strings
-            Globals.MSG.ChangeLanguage();
+            global::MelbeZo.Globals.MSG.ChangeLanguage();
 
             //update common strings
-            Globals.STR.ChangeLanguage();
+            global::MelbeZo.Globals.STR.ChangeLanguage();
 
             //update status strings
             UpdateCommunicationStatus();
@@ -210,7 +210,7 @@ namespace Syncfusion.Windows.Forms.Diagram.MelbeZo
             }
 
             //update alarm text
-            Globals.ALARM_TXT.ChangeLanguage();
+            global::MelbeZo.Globals.ALARM_TXT.ChangeLanguage();
             // Alarm texts are rebuilt only in dynamic synoptic mode, after the alarm text table
             // has changed language.
             if (teActiveSchemeMode.DynamicSynopticMode == gActiveSchemeMode)
@@ -225,7 +225,7 @@ namespace Syncfusion.Windows.Forms.Diagram.MelbeZo
                     // that phase's measurement database; the list for a disconnected phase is left
                     // as it is.
                     gDS.ResetAlarmTextForCurrentLocalization(
-                        Measurement_Data_Database.MDDB.GetInstance(Globals.tePhase.Phase_A),
+                        Measurement_Data_Database.MDDB.GetInstance(global::MelbeZo.Globals.tePhase.Phase_A),
                         cboAlarmSignalsPhaseA,
                         lblAlarmStatusPhaseA,
                         gDS.gAlarmDispListPhaseA);
@@ -233,7 +233,7 @@ namespace Syncfusion.Windows.Forms.Diagram.MelbeZo
                 if (Communication_Settings.Communication.gP746PhaseBConnectionStatus)
                 {
                     gDS.ResetAlarmTextForCurrentLocalization(
-                        Measurement_Data_Database.MDDB.GetInstance(Globals.tePhase.Phase_B),
+                        Measurement_Data_Database.MDDB.GetInstance(global::MelbeZo.Globals.tePhase.Phase_B),
                         cboAlarmSignalsPhaseB,
                         lblAlarmStatusPhaseB,
                         gDS.gAlarmDispListPhaseB);
@@ -241,7 +241,7 @@ namespace Syncfusion.Windows.Forms.Diagram.MelbeZo
                 if (Communication_Settings.Communication.gP746PhaseCConnectionStatus)
                 {
                     gDS.ResetAlarmTextForCurrentLocalization(
-                        Measurement_Data_Database.MDDB.GetInstance(Globals.tePhase.Phase_C),
+                        Measurement_Data_Database.MDDB.GetInstance(global::MelbeZo.Globals.tePhase.Phase_C),
                         cboAlarmSignalsPhaseC,
                         lblAlarmStatusPhaseC,
                         gDS.gAlarmDispListPhaseC);
@@ -334,46 +334,46 @@ namespace Syncfusion.Windows.Forms.Diagram.MelbeZo
                     // For the P746_1K_IED, zones 1 and 2 use their own zone strings; every other
                     // IED and zones 3 and 4 use the busbar node text followed by the zone number,
                     // e.g. prefix + busbar text + "3".
-                    case Globals.teZoneType.Zone_1:
-                        if (gActiveSchemeIED == Globals.teIED.P746_1K_IED)
+                    case global::MelbeZo.Globals.teZoneType.Zone_1:
+                        if (gActiveSchemeIED == global::MelbeZo.Globals.teIED.P746_1K_IED)
                         {
-                            labelToUpdate.Text = string.Format("{0} {1}{2}", phasePrefix, Globals.STR.VT_ZONE_PREFIX,
-                                Globals.STR.VT_ZONE_1);
+                            labelToUpdate.Text = string.Format("{0} {1}{2}", phasePrefix, global::MelbeZo.Globals.STR.VT_ZONE_PREFIX,
+                                global::MelbeZo.Globals.STR.VT_ZONE_1);
                         }
                         else
                         {
-                            labelToUpdate.Text = string.Format("{0} {1}{2}1", phasePrefix, Globals.STR.VT_ZONE_PREFIX,
-                                Globals.PREFIX.BUSBAR_NODE_TEXT);
+                            labelToUpdate.Text = string.Format("{0} {1}{2}1", phasePrefix, global::MelbeZo.Globals.STR.VT_ZONE_PREFIX,
+                                global::MelbeZo.Globals.PREFIX.BUSBAR_NODE_TEXT);
                         }
                         break;
 
-                    case Globals.teZoneType.Zone_2:
-                        if (gActiveSchemeIED == Globals.teIED.P746_1K_IED)
+                    case global::MelbeZo.Globals.teZoneType.Zone_2:
+                        if (gActiveSchemeIED == global::MelbeZo.Globals.teIED.P746_1K_IED)
                         {
-                            labelToUpdate.Text = string.Format("{0} {1}{2}", phasePrefix, Globals.STR.VT_ZONE_PREFIX,
-                                Globals.STR.VT_ZONE_2);
+                            labelToUpdate.Text = string.Format("{0} {1}{2}", phasePrefix, global::MelbeZo.Globals.STR.VT_ZONE_PREFIX,
+                                global::MelbeZo.Globals.STR.VT_ZONE_2);
                         }
                         else
                         {
-                            labelToUpdate.Text = string.Format("{0} {1}{2}2", phasePrefix, Globals.STR.VT_ZONE_PREFIX,
-                                Globals.PREFIX.BUSBAR_NODE_TEXT);
+                            labelToUpdate.Text = string.Format("{0} {1}{2}2", phasePrefix, global::MelbeZo.Globals.STR.VT_ZONE_PREFIX,
+                                global::MelbeZo.Globals.PREFIX.BUSBAR_NODE_TEXT);
                         }
                         break;
 
-                    case Globals.teZoneType.Zone_3:
-                        labelToUpdate.Text = string.Format("{0} {1}{2}3", phasePrefix, Globals.STR.VT_ZONE_PREFIX,
-                            Globals.PREFIX.BUSBAR_NODE_TEXT);
+                    case global::MelbeZo.Globals.teZoneType.Zone_3:
+                        labelToUpdate.Text = string.Format("{0} {1}{2}3", phasePrefix, global::MelbeZo.Globals.STR.VT_ZONE_PREFIX,
+                            global::MelbeZo.Globals.PREFIX.BUSBAR_NODE_TEXT);
                         break;
 
-                    case Globals.teZoneType.Zone_4:
-                        labelToUpdate.Text = string.Format("{0} {1}{2}4", phasePrefix, Globals.STR.VT_ZONE_PREFIX,
-                            Globals.PREFIX.BUSBAR_NODE_TEXT);
+                    case global::MelbeZo.Globals.teZoneType.Zone_4:
+                        labelToUpdate.Text = string.Format("{0} {1}{2}4", phasePrefix, global::MelbeZo.Globals.STR.VT_ZONE_PREFIX,
+                            global::MelbeZo.Globals.PREFIX.BUSBAR_NODE_TEXT);
                         break;
                 }
             }
             else
             {
-                labelToUpdate.Text = string.Format("{0} {1}{2}", phasePrefix, Globals.STR.VT_ZONE_PREFIX, "...");
+                labelToUpdate.Text = string.Format("{0} {1}{2}", phasePrefix, global::MelbeZo.Globals.STR.VT_ZONE_PREFIX, "...");
             }
         }
 
@@ -387,38 +387,38 @@ namespace Syncfusion.Windows.Forms.Diagram.MelbeZo
                 Communication_Settings.Communication.gP746PhaseBConnectionStatus ||
                 Communication_Settings.Communication.gP746PhaseCConnectionStatus)
             {
-                if (gActiveSchemeP746Mode == Globals.teP746Mode.One_Box_Mode)
+                if (gActiveSchemeP746Mode == global::MelbeZo.Globals.teP746Mode.One_Box_Mode)
                 {
-                    lblP746Mode.Text = Globals.STR.P746_MODE_PREFIX + Globals.STR.ONE_BOX_MODE;
+                    lblP746Mode.Text = global::MelbeZo.Globals.STR.P746_MODE_PREFIX + global::MelbeZo.Globals.STR.ONE_BOX_MODE;
                 }
                 else
                 {
-                    lblP746Mode.Text = Globals.STR.P746_MODE_PREFIX + Globals.STR.THREE_BOX_MODE;
+                    lblP746Mode.Text = global::MelbeZo.Globals.STR.P746_MODE_PREFIX + global::MelbeZo.Globals.STR.THREE_BOX_MODE;
                 }
             }
             else
             {
-                lblP746Mode.Text = Globals.STR.P746_MODE_PREFIX + "..."; //show default values
+                lblP746Mode.Text = global::MelbeZo.Globals.STR.P746_MODE_PREFIX + "..."; //show default values
             }
 
             // VT zones are updated only for IEDs that support VTs; for the others the zone labels
             // are left untouched.
-            if (Globals.IEDFeaturesInfo.IsVTsSupported(gActiveSchemeIED))
+            if (global::MelbeZo.Globals.IEDFeaturesInfo.IsVTsSupported(gActiveSchemeIED))
             {
-                if (gActiveSchemeP746Mode == Globals.teP746Mode.Three_Box_Mode)
+                if (gActiveSchemeP746Mode == global::MelbeZo.Globals.teP746Mode.Three_Box_Mode)
                 {
                     // Only three-box mode over the network has a separate relay per phase, so only
                     // then are all three zone labels written, each with its phase name.
                     if (ActiveCommunicationSettings.gActiveCommType == CommunicationType.ETHERNET)
                     {
                         UpdateP746VtZone(Communication.gP746PhaseAConnectionStatus, Communication.gDevicePhaseAData,
-                            Globals.STR.PHASE_A, lblActiveZonePhaseA);
+                            global::MelbeZo.Globals.STR.PHASE_A, lblActiveZonePhaseA);
 
                         UpdateP746VtZone(Communication.gP746PhaseBConnectionStatus, Communication.gDevicePhaseBData,
-                            Globals.STR.PHASE_B, lblActiveZonePhaseB);
+                            global::MelbeZo.Globals.STR.PHASE_B, lblActiveZonePhaseB);
 
                         UpdateP746VtZone(Communication.gP746PhaseCConnectionStatus, Communication.gDevicePhaseCData,
-                            Globals.STR.PHASE_C, lblActiveZonePhaseC);
+                            global::MelbeZo.Globals.STR.PHASE_C, lblActiveZonePhaseC);
                     }
                     else
                     {
@@ -447,18 +447,18 @@ namespace Syncfusion.Windows.Forms.Diagram.MelbeZo
                 //Update RS232 settings
                 if (Communication_Settings.ActiveCommunicationSettings.gRS232Settings.bComPortNo == 0)
                 {
-                    lblComSettingStatus.Text = Globals.STR.COMM_SETTINGS_PREFIX + '-';
+                    lblComSettingStatus.Text = global::MelbeZo.Globals.STR.COMM_SETTINGS_PREFIX + '-';
                 }
                 else
                 {
                     // For example, port 3 at 19200 baud shows "COM3, 19200" after the prefix.
-                    lblComSettingStatus.Text = Globals.STR.COMM_SETTINGS_PREFIX + "COM" +
+                    lblComSettingStatus.Text = global::MelbeZo.Globals.STR.COMM_SETTINGS_PREFIX + "COM" +
                         Communication_Settings.ActiveCommunicationSettings.gRS232Settings.bComPortNo.ToString() +
                         ", " + Communication_Settings.ActiveCommunicationSettings.gRS232Settings.u16BaudRate.ToString();
                 }
 
                //Update device address                
-                lblDevAddrStatus.Text = Globals.STR.DEVICE_ADDRESS_PREFIX +
+                lblDevAddrStatus.Text = global::MelbeZo.Globals.STR.DEVICE_ADDRESS_PREFIX +
                     Communication_Settings.ActiveCommunicationSettings.gDevicePhaseAAddress.ToString();
             }
             else //Ethernet or GPRS
@@ -467,7 +467,7 @@ namespace Syncfusion.Windows.Forms.Diagram.MelbeZo
                 // In three-box dynamic synoptic mode three relays are in use, so no single address
                 // or IP is shown and both labels are cleared.
                 if ((teActiveSchemeMode.DynamicSynopticMode == gActiveSchemeMode) &&
-                        (Globals.teP746Mode.Three_Box_Mode == gActiveSchemeP746Mode))
+                        (global::MelbeZo.Globals.teP746Mode.Three_Box_Mode == gActiveSchemeP746Mode))
                 {
                     lblComSettingStatus.Text = string.Empty;
                     lblDevAddrStatus.Text = string.Empty;
@@ -475,18 +475,18 @@ namespace Syncfusion.Windows.Forms.Diagram.MelbeZo
                 else
                 {
                     //Update network settings
-                    lblComSettingStatus.Text = Globals.STR.COMM_SETTINGS_PREFIX + Globals.STR.IP_ADDR_PREFIX +
+                    lblComSettingStatus.Text = global::MelbeZo.Globals.STR.COMM_SETTINGS_PREFIX + global::MelbeZo.Globals.STR.IP_ADDR_PREFIX +
                         Communication_Settings.CommunicationSettings.gEthernetSettingsPhaseA.strIpAddr;
 
                     // The TCP port is appended only when a fixed port is configured.
                     if (Communication_Settings.CommunicationSettings.gEthernetSettingsPhaseA.boFixedTcpPort)
                     {
-                        lblComSettingStatus.Text += ", " + Globals.STR.TCP_PORT_PREFIX +
+                        lblComSettingStatus.Text += ", " + global::MelbeZo.Globals.STR.TCP_PORT_PREFIX +
                             Communication_Settings.CommunicationSettings.gEthernetSettingsPhaseA.u16TcpPortNo.ToString();
                     }
 
                     //Update device address                    
-                    lblDevAddrStatus.Text = Globals.STR.DEVICE_ADDRESS_PREFIX +
+                    lblDevAddrStatus.Text = global::MelbeZo.Globals.STR.DEVICE_ADDRESS_PREFIX +
                         Communication_Settings.ActiveCommunicationSettings.gDevicePhaseAAddress.ToString();
                 }
             }
@@ -505,13 +505,13 @@ namespace Syncfusion.Windows.Forms.Diagram.MelbeZo
                 //Update phase A  status
                 if (Communication_Settings.Communication.gP746PhaseAConnectionStatus)
                 {
-                    picDevicePhaseAStatus.BackgroundImage = Globals.BMP.STATUS_NOT_ACTIVE;
-                    lblDevPhaseAStatus.Text = Globals.STR.DEV_STATUS_CONNECTED;
+                    picDevicePhaseAStatus.BackgroundImage = global::MelbeZo.Globals.BMP.STATUS_NOT_ACTIVE;
+                    lblDevPhaseAStatus.Text = global::MelbeZo.Globals.STR.DEV_STATUS_CONNECTED;
                 }
                 else
                 {
-                    picDevicePhaseAStatus.BackgroundImage = Globals.BMP.STATUS_ACTIVE;
-                    lblDevPhaseAStatus.Text = Globals.STR.DEV_STATUS_DISCONNECTED;
+                    picDevicePhaseAStatus.BackgroundImage = global::MelbeZo.Globals.BMP.STATUS_ACTIVE;
+                    lblDevPhaseAStatus.Text = global::MelbeZo.Globals.STR.DEV_STATUS_DISCONNECTED;
                 }
             }
             else
@@ -519,39 +519,39 @@ namespace Syncfusion.Windows.Forms.Diagram.MelbeZo
                 //Update phase A status
                 if (Communication_Settings.Communication.gP746PhaseAConnectionStatus)
                 {
-                    picDevicePhaseAStatus.BackgroundImage = Globals.BMP.STATUS_NOT_ACTIVE;
-                    lblDevPhaseAStatus.Text = Globals.STR.STATUS + ":  " + Globals.STR.P746 + "  " + Globals.STR.PHASE_A
-                        + "  " + Globals.STR.CONNECTED;
+                    picDevicePhaseAStatus.BackgroundImage = global::MelbeZo.Globals.BMP.STATUS_NOT_ACTIVE;
+                    lblDevPhaseAStatus.Text = global::MelbeZo.Globals.STR.STATUS + ":  " + global::MelbeZo.Globals.STR.P746 + "  " + global::MelbeZo.Globals.STR.PHASE_A
+                        + "  " + global::MelbeZo.Globals.STR.CONNECTED;
                 }
                 else
                 {
-                    picDevicePhaseAStatus.BackgroundImage = Globals.BMP.STATUS_ACTIVE;
-                    lblDevPhaseAStatus.Text = Globals.STR.STATUS + ":  " + Globals.STR.P746 + "  " + Globals.STR.PHASE_A
-                        + "  " + Globals.STR.NOT_CONNECTED;
+                    picDevicePhaseAStatus.BackgroundImage = global::MelbeZo.Globals.BMP.STATUS_ACTIVE;
+                    lblDevPhaseAStatus.Text = global::MelbeZo.Globals.STR.STATUS + ":  " + global::MelbeZo.Globals.STR.P746 + "  " + global::MelbeZo.Globals.STR.PHASE_A
+                        + "  " + global::MelbeZo.Globals.STR.NOT_CONNECTED;
                 }
 
-                if ((teActiveSchemeMode.DynamicSynopticMode == gActiveSchemeMode) && (Globals.teP746Mode.Three_Box_Mode == gActiveSchemeP746Mode))
+                if ((teActiveSchemeMode.DynamicSynopticMode == gActiveSchemeMode) && (global::MelbeZo.Globals.teP746Mode.Three_Box_Mode == gActiveSchemeP746Mode))
                 {
                     //Update phase B status
                     if (Communication_Settings.ActiveCommunicationSettings.gP746PhaseBEnabled)
                     {
                         if (Communication_Settings.Communication.gP746PhaseBConnectionStatus)
                         {
-                            picDevicePhaseBStatus.BackgroundImage = Globals.BMP.STATUS_NOT_ACTIVE;
-                            lblDevPhaseBStatus.Text = Globals.STR.P746 + "  " + Globals.STR.PHASE_B + "  " +
-                                Globals.STR.CONNECTED;
+                            picDevicePhaseBStatus.BackgroundImage = global::MelbeZo.Globals.BMP.STATUS_NOT_ACTIVE;
+                            lblDevPhaseBStatus.Text = global::MelbeZo.Globals.STR.P746 + "  " + global::MelbeZo.Globals.STR.PHASE_B + "  " +
+                                global::MelbeZo.Globals.STR.CONNECTED;
                         }
                         else
                         {
-                            picDevicePhaseBStatus.BackgroundImage = Globals.BMP.STATUS_ACTIVE;
-                            lblDevPhaseBStatus.Text = Globals.STR.P746 + "  " + Globals.STR.PHASE_B + "  " +
-                                Globals.STR.NOT_CONNECTED;
+                            picDevicePhaseBStatus.BackgroundImage = global::MelbeZo.Globals.BMP.STATUS_ACTIVE;
+                            lblDevPhaseBStatus.Text = global::MelbeZo.Globals.STR.P746 + "  " + global::MelbeZo.Globals.STR.PHASE_B + "  " +
+                                global::MelbeZo.Globals.STR.NOT_CONNECTED;
                         }
                     }
                     else
                     {
-                        picDevicePhaseBStatus.BackgroundImage = Globals.BMP.STATUS_DISABLED;
-                        lblDevPhaseBStatus.Text = Globals.STR.P746 + "  " + Globals.STR.PHASE_B + "  " + Globals.STR.DISABLED;
+                        picDevicePhaseBStatus.BackgroundImage = global::MelbeZo.Globals.BMP.STATUS_DISABLED;
+                        lblDevPhaseBStatus.Text = global::MelbeZo.Globals.STR.P746 + "  " + global::MelbeZo.Globals.STR.PHASE_B + "  " + global::MelbeZo.Globals.STR.DISABLED;
                     }
 
                     //Update phase C status
@@ -559,21 +559,21 @@ namespace Syncfusion.Windows.Forms.Diagram.MelbeZo
                     {
                         if (Communication_Settings.Communication.gP746PhaseCConnectionStatus)
                         {
-                            picDevicePhaseCStatus.BackgroundImage = Globals.BMP.STATUS_NOT_ACTIVE;
-                            lblDevPhaseCStatus.Text = Globals.STR.P746 + "  " + Globals.STR.PHASE_C + "  " +
-                                Globals.STR.CONNECTED;
+                            picDevicePhaseCStatus.BackgroundImage = global::MelbeZo.Globals.BMP.STATUS_NOT_ACTIVE;
+                            lblDevPhaseCStatus.Text = global::MelbeZo.Globals.STR.P746 + "  " + global::MelbeZo.Globals.STR.PHASE_C + "  " +
+                                global::MelbeZo.Globals.STR.CONNECTED;
                         }
                         else
                         {
-                            picDevicePhaseCStatus.BackgroundImage = Globals.BMP.STATUS_ACTIVE;
-                            lblDevPhaseCStatus.Text = Globals.STR.P746 + "  " + Globals.STR.PHASE_C + "  " +
-                                Globals.STR.NOT_CONNECTED;
+                            picDevicePhaseCStatus.BackgroundImage = global::MelbeZo.Globals.BMP.STATUS_ACTIVE;
+                            lblDevPhaseCStatus.Text = global::MelbeZo.Globals.STR.P746 + "  " + global::MelbeZo.Globals.STR.PHASE_C + "  " +
+                                global::MelbeZo.Globals.STR.NOT_CONNECTED;
                         }
                     }
                     else
                     {
-                        picDevicePhaseCStatus.BackgroundImage = Globals.BMP.STATUS_DISABLED;
-                        lblDevPhaseCStatus.Text = Globals.STR.P746 + "  " + Globals.STR.PHASE_C + "  " + Globals.STR.DISABLED;
+                        picDevicePhaseCStatus.BackgroundImage = global::MelbeZo.Globals.BMP.STATUS_DISABLED;
+                        lblDevPhaseCStatus.Text = global::MelbeZo.Globals.STR.P746 + "  " + global::MelbeZo.Globals.STR.PHASE_C + "  " + global::MelbeZo.Globals.STR.DISABLED;
                     }
 
                     // The B and C panels are made visible only after their image and text are set,

@@ -12,7 +12,7 @@ using System.Windows.Forms;
 using MelbeZo.Communication_Hub;
 using MelbeZo.Communication_Settings;
 using MelbeZo.Default_Scheme;
-using MelbeZo.Diagram_Wrapper;
+using Diagram_Wrapper;
 using MelbeZo.Globals;
 using MelbeZo.Help;
 using MelbeZo.Main;

@@ -3,13 +3,13 @@ using System.Drawing;
 using System.Windows.Forms;
 using Syncfusion.Windows.Forms.Diagram; 
 using Syncfusion.Windows.Forms.Diagram.Controls;
-using Syncfusion.Windows.Forms.Diagram.Diagram_Wrapper;
+using Diagram_Wrapper;
 
 using Set_Fdr_Grp_Prop;
 using Set_Busbar_Prop;
 using Set_Busbar_Grp_Prop;
 
-using MelbeZo.Diagram_Wrapper;
+using Diagram_Wrapper;
 using MelbeZo.Globals;
 using MelbeZo.Scheme_Editor;
 
@@ -56,8 +56,8 @@ namespace Syncfusion.Windows.Forms.Diagram.Scheme_Editor
         
 
         // components config
-        private MelbeZo.Globals.classFdrGrpCfg gFdrGrpCfg = new MelbeZo.Globals.classFdrGrpCfg();
-        private MelbeZo.Globals.classBbGrpCfg gBbGrpCfg = new MelbeZo.Globals.classBbGrpCfg();
+        private global::MelbeZo.Globals.classFdrGrpCfg gFdrGrpCfg = new global::MelbeZo.Globals.classFdrGrpCfg();
+        private global::MelbeZo.Globals.classBbGrpCfg gBbGrpCfg = new global::MelbeZo.Globals.classBbGrpCfg();
         #endregion
 
         public classSchemeEditor()

@@ -15,7 +15,7 @@ namespace Syncfusion.Windows.Forms.Diagram.ToolBox
         /// Each of the six group types looks up its entry in this config by its type index, and
         /// that entry decides which of CB, CT1, CT2, ISO1 and ISO2 are drawn.
         /// </summary>
-        private Globals.classBbGrpCfg gBbGrpCfg = new Globals.classBbGrpCfg();
+        private global::MelbeZo.Globals.classBbGrpCfg gBbGrpCfg = new global::MelbeZo.Globals.classBbGrpCfg();
         private SizeF SIZE_BB_GRP_WITH_SINGLE_ISOLATOR = new SizeF(60, 120);
         private SizeF SIZE_BB_GRP_WITH_DOUBLE_ISOLATOR = new SizeF(180, 120);
         private SizeF SIZE_BB_GRP_WITH_DOUBLE_ISOLATOR_AND_DOUBLE_CT = new SizeF(240, 120);
@@ -85,7 +85,7 @@ namespace Syncfusion.Windows.Forms.Diagram.ToolBox
             // The palette entry is known by this name, taken from the type-name table at this
             // group's index.
             Group gnBbGrp = new Group();
-            gnBbGrp.Name = Globals.PREFIX.BB_GRP_TYPE_NAMES[BB_GRP_1_IDX];
+            gnBbGrp.Name = global::MelbeZo.Globals.PREFIX.BB_GRP_TYPE_NAMES[BB_GRP_1_IDX];
 
             // The transparent border is appended first. It fixes the group footprint at a set
             // size, whichever parts the config turns on.
@@ -117,7 +117,7 @@ namespace Syncfusion.Windows.Forms.Diagram.ToolBox
 
 
             Group gnBbGrp = new Group();
-            gnBbGrp.Name = Globals.PREFIX.BB_GRP_TYPE_NAMES[BB_GRP_2_IDX];
+            gnBbGrp.Name = global::MelbeZo.Globals.PREFIX.BB_GRP_TYPE_NAMES[BB_GRP_2_IDX];
 
             gnBbGrp.AppendChild(CreateBorder(SIZE_BB_GRP_WITH_SINGLE_ISOLATOR));
             //Isolator not applicable
@@ -155,7 +155,7 @@ namespace Syncfusion.Windows.Forms.Diagram.ToolBox
 
 
             Group gnBbGrp = new Group();
-            gnBbGrp.Name = Globals.PREFIX.BB_GRP_TYPE_NAMES[BB_GRP_3_IDX];
+            gnBbGrp.Name = global::MelbeZo.Globals.PREFIX.BB_GRP_TYPE_NAMES[BB_GRP_3_IDX];
 
             gnBbGrp.AppendChild(CreateBorder(SIZE_BB_GRP_WITH_DOUBLE_ISOLATOR));
             //CT not applicable
@@ -199,7 +199,7 @@ namespace Syncfusion.Windows.Forms.Diagram.ToolBox
 
 
             Group gnBbGrp = new Group();
-            gnBbGrp.Name = Globals.PREFIX.BB_GRP_TYPE_NAMES[BB_GRP_4_IDX];
+            gnBbGrp.Name = global::MelbeZo.Globals.PREFIX.BB_GRP_TYPE_NAMES[BB_GRP_4_IDX];
 
             gnBbGrp.AppendChild(CreateBorder(SIZE_BB_GRP_WITH_DOUBLE_ISOLATOR));
             //CT2 not applicable
@@ -243,7 +243,7 @@ namespace Syncfusion.Windows.Forms.Diagram.ToolBox
 
 
             Group gnBbGrp = new Group();
-            gnBbGrp.Name = Globals.PREFIX.BB_GRP_TYPE_NAMES[BB_GRP_5_IDX];
+            gnBbGrp.Name = global::MelbeZo.Globals.PREFIX.BB_GRP_TYPE_NAMES[BB_GRP_5_IDX];
 
             gnBbGrp.AppendChild(CreateBorder(SIZE_BB_GRP_WITH_DOUBLE_ISOLATOR));
             //CT2 not applicable
@@ -290,7 +290,7 @@ namespace Syncfusion.Windows.Forms.Diagram.ToolBox
 
 
             Group gnBbGrp = new Group();
-            gnBbGrp.Name = Globals.PREFIX.BB_GRP_TYPE_NAMES[BB_GRP_6_IDX];
+            gnBbGrp.Name = global::MelbeZo.Globals.PREFIX.BB_GRP_TYPE_NAMES[BB_GRP_6_IDX];
 
             gnBbGrp.AppendChild(CreateBorder(SIZE_BB_GRP_WITH_DOUBLE_ISOLATOR_AND_DOUBLE_CT));
             // The literal 5 equals BB_GRP_6_IDX.
@@ -473,9 +473,9 @@ namespace Syncfusion.Windows.Forms.Diagram.ToolBox
         private TextNode CreateCbNameNode(PointF ptLoc)
         {
             RectangleF bounds = new RectangleF(ptLoc, TB_CONSTS.SIZE_CB_NAME_NODE);
-            // The text is read from Globals.PREFIX when the node is built, and ChangeLanguage sets
+            // The text is read from global::MelbeZo.Globals.PREFIX when the node is built, and ChangeLanguage sets
             // it again later.
-            TextNode text = new TextNode(Globals.PREFIX.CB_NODE_TEXT, bounds);
+            TextNode text = new TextNode(global::MelbeZo.Globals.PREFIX.CB_NODE_TEXT, bounds);
             text.Name = "CBName";
             text.LineStyle.LineColor = Color.Transparent;
             text.VerticalAlignment = StringAlignment.Center;
@@ -531,7 +531,7 @@ namespace Syncfusion.Windows.Forms.Diagram.ToolBox
         private TextNode CreateCtNameNode(PointF ptLoc, string strCtName)
         {
             RectangleF bounds = new RectangleF(ptLoc, TB_CONSTS.SIZE_CT_NAME_NODE);
-            TextNode text = new TextNode(Globals.PREFIX.CT_NODE_TEXT, bounds);
+            TextNode text = new TextNode(global::MelbeZo.Globals.PREFIX.CT_NODE_TEXT, bounds);
             text.Name = strCtName;
             text.LineStyle.LineColor = Color.Transparent;
             text.VerticalAlignment = StringAlignment.Center;
@@ -558,7 +558,7 @@ namespace Syncfusion.Windows.Forms.Diagram.ToolBox
             // once inside the 20x20 box instead of tiling it.
             rect.FillStyle.Type = FillStyleType.Image;
             rect.FillStyle.TextureWrapMode = WrapMode.Clamp;
-            rect.FillStyle.Texture = Globals.BMP.BG_Q_OPEN;
+            rect.FillStyle.Texture = global::MelbeZo.Globals.BMP.BG_Q_OPEN;
             rect.LineStyle.LineColor = System.Drawing.Color.Transparent;
             return rect;
         }
@@ -606,7 +606,7 @@ namespace Syncfusion.Windows.Forms.Diagram.ToolBox
         private TextNode CreateIsoNameNode(PointF ptLoc, string strIsoName)
         {
             RectangleF bounds = new RectangleF(ptLoc, TB_CONSTS.SIZE_ISOLATOR_NAME_NODE);
-            TextNode text = new TextNode(Globals.PREFIX.ISOLATOR_NODE_TEXT, bounds);
+            TextNode text = new TextNode(global::MelbeZo.Globals.PREFIX.ISOLATOR_NODE_TEXT, bounds);
             text.Name = strIsoName;
             text.LineStyle.LineColor = Color.Transparent;
             text.VerticalAlignment = StringAlignment.Near;
@@ -665,11 +665,11 @@ namespace Syncfusion.Windows.Forms.Diagram.ToolBox
                     // Labels are matched by name prefix, not by position. Only the isolator, CB
                     // and CT labels are refreshed; "TieGrpName" keeps its text.
                     TextNode tn = (TextNode)node as TextNode;
-                    if (tn.Name.StartsWith("QZ1Name")) tn.Text = Globals.PREFIX.ISOLATOR_NODE_TEXT;
-                    if (tn.Name.StartsWith("QZ2Name")) tn.Text = Globals.PREFIX.ISOLATOR_NODE_TEXT;
-                    if (tn.Name.StartsWith("CBName")) tn.Text = Globals.PREFIX.CB_NODE_TEXT;
-                    if (tn.Name.StartsWith("CT1Name")) tn.Text = Globals.PREFIX.CT_NODE_TEXT;
-                    if (tn.Name.StartsWith("CT2Name")) tn.Text = Globals.PREFIX.CT_NODE_TEXT;
+                    if (tn.Name.StartsWith("QZ1Name")) tn.Text = global::MelbeZo.Globals.PREFIX.ISOLATOR_NODE_TEXT;
+                    if (tn.Name.StartsWith("QZ2Name")) tn.Text = global::MelbeZo.Globals.PREFIX.ISOLATOR_NODE_TEXT;
+                    if (tn.Name.StartsWith("CBName")) tn.Text = global::MelbeZo.Globals.PREFIX.CB_NODE_TEXT;
+                    if (tn.Name.StartsWith("CT1Name")) tn.Text = global::MelbeZo.Globals.PREFIX.CT_NODE_TEXT;
+                    if (tn.Name.StartsWith("CT2Name")) tn.Text = global::MelbeZo.Globals.PREFIX.CT_NODE_TEXT;
                 }
             }
         }

@@ -240,7 +240,7 @@ namespace Syncfusion.Windows.Forms.Diagram.ToolBox
             PointF ptCtName = new PointF(20, Y_OFFSET);
 
             Group gnFdrGrp = new Group();
-            gnFdrGrp.Name = Globals.PREFIX.FDR_GRP_TYPE_NAMES[0];
+            gnFdrGrp.Name = global::MelbeZo.Globals.PREFIX.FDR_GRP_TYPE_NAMES[0];
             gnFdrGrp.AppendChild(CreateBorder(SIZE_FDR_GRP_WITHOUT_ISO));
             CreateFeederGroup(gnFdrGrp, teFdrGrpType.FDR_GRP_WITHOUT_ISOLATOR, teFdrType.NORMAL, ptFdr, ptFdrImg, ptFdrName, ptCb, ptCbLine, ptCbName, ptCt, ptCtLine, ptCtName, TB_CONSTS.PT_LIST_DUMMY, TB_CONSTS.PT_DUMMY, TB_CONSTS.PT_LIST_DUMMY, TB_CONSTS.PT_DUMMY, TB_CONSTS.PT_DUMMY, TB_CONSTS.PT_LIST_DUMMY, TB_CONSTS.PT_DUMMY);
             return gnFdrGrp;
@@ -261,7 +261,7 @@ namespace Syncfusion.Windows.Forms.Diagram.ToolBox
             PointF ptCtName = new PointF(20, 20);
 
             Group gnFdrGrp = new Group();
-            gnFdrGrp.Name = Globals.PREFIX.FDR_GRP_TYPE_NAMES[1];
+            gnFdrGrp.Name = global::MelbeZo.Globals.PREFIX.FDR_GRP_TYPE_NAMES[1];
             gnFdrGrp.AppendChild(CreateBorder(SIZE_FDR_GRP_WITHOUT_ISO));
             CreateFeederGroup(gnFdrGrp, teFdrGrpType.FDR_GRP_WITHOUT_ISOLATOR, teFdrType.NORMAL, ptFdr, ptFdrImg, ptFdrName, ptCb, ptCbLine, ptCbName, ptCt, ptCtLine, ptCtName, TB_CONSTS.PT_LIST_DUMMY, TB_CONSTS.PT_DUMMY, TB_CONSTS.PT_LIST_DUMMY, TB_CONSTS.PT_DUMMY, TB_CONSTS.PT_DUMMY, TB_CONSTS.PT_LIST_DUMMY, TB_CONSTS.PT_DUMMY);
             return gnFdrGrp;
@@ -289,7 +289,7 @@ namespace Syncfusion.Windows.Forms.Diagram.ToolBox
             PointF ptIso1Name = new PointF(20, 40);
 
             Group gnFdrGrp = new Group();
-            gnFdrGrp.Name = Globals.PREFIX.FDR_GRP_TYPE_NAMES[2];
+            gnFdrGrp.Name = global::MelbeZo.Globals.PREFIX.FDR_GRP_TYPE_NAMES[2];
             gnFdrGrp.AppendChild(CreateBorder(SIZE_FDR_GRP_WITHOUT_ISO));
             CreateFeederGroup(gnFdrGrp, teFdrGrpType.FDR_GRP_WITH_SINGLE_ISOLATOR, teFdrType.NORMAL, ptFdr, ptFdrImg, ptFdrName, ptCb, ptCbLine, ptCbName, ptCt, ptCtLine, ptCtName, TB_CONSTS.PT_LIST_DUMMY, ptIso1Swt, ptIso1Line, ptIso1Name, TB_CONSTS.PT_DUMMY, TB_CONSTS.PT_LIST_DUMMY, TB_CONSTS.PT_DUMMY);
             return gnFdrGrp;
@@ -311,7 +311,7 @@ namespace Syncfusion.Windows.Forms.Diagram.ToolBox
             PointF ptIso1Name = new PointF(20, 40);
 
             Group gnFdrGrp = new Group();
-            gnFdrGrp.Name = Globals.PREFIX.FDR_GRP_TYPE_NAMES[3];
+            gnFdrGrp.Name = global::MelbeZo.Globals.PREFIX.FDR_GRP_TYPE_NAMES[3];
             gnFdrGrp.AppendChild(CreateBorder(SIZE_FDR_GRP_WITHOUT_ISO));
             CreateFeederGroup(gnFdrGrp, teFdrGrpType.FDR_GRP_WITH_SINGLE_ISOLATOR, teFdrType.NORMAL, ptFdr, ptFdrImg, ptFdrName, ptCb, ptCbLine, ptCbName, ptCt, ptCtLine, ptCtName, TB_CONSTS.PT_LIST_DUMMY, ptIso1Swt, ptIso1Line, ptIso1Name, TB_CONSTS.PT_DUMMY, TB_CONSTS.PT_LIST_DUMMY, TB_CONSTS.PT_DUMMY);
             return gnFdrGrp;
@@ -348,7 +348,7 @@ namespace Syncfusion.Windows.Forms.Diagram.ToolBox
             PointF ptIso2Name = new PointF(80, 120);
 
             Group gnFdrGrp = new Group();
-            gnFdrGrp.Name = Globals.PREFIX.FDR_GRP_TYPE_NAMES[4];
+            gnFdrGrp.Name = global::MelbeZo.Globals.PREFIX.FDR_GRP_TYPE_NAMES[4];
             gnFdrGrp.AppendChild(CreateBorder(SIZE_FDR_GRP_WITH_DOUBLE_ISO));
             CreateFeederGroup(gnFdrGrp, teFdrGrpType.FDR_GRP_WITH_DOUBLE_ISOLATOR, teFdrType.NORMAL, ptFdr, ptFdrImg, ptFdrName, ptCb, ptCbLine, ptCbName, ptCt, ptCtLine, ptCtName, ptIsoConnector, ptIso1Swt, ptIso1Line, ptIso1Name, ptIso2Swt, ptIso2Line, ptIso2Name);
             return gnFdrGrp;
@@ -379,7 +379,7 @@ namespace Syncfusion.Windows.Forms.Diagram.ToolBox
             PointF ptIso2Name = new PointF(20, 120);
 
             Group gnFdrGrp = new Group();
-            gnFdrGrp.Name = Globals.PREFIX.FDR_GRP_TYPE_NAMES[5];
+            gnFdrGrp.Name = global::MelbeZo.Globals.PREFIX.FDR_GRP_TYPE_NAMES[5];
             gnFdrGrp.AppendChild(CreateBorder(SIZE_FDR_GRP_WITH_DOUBLE_ISO));
             CreateFeederGroup(gnFdrGrp, teFdrGrpType.FDR_GRP_WITH_DOUBLE_ISOLATOR, teFdrType.NORMAL, ptFdr, ptFdrImg, ptFdrName, ptCb, ptCbLine, ptCbName, ptCt, ptCtLine, ptCtName, ptIsoConnector, ptIso1Swt, ptIso1Line, ptIso1Name, ptIso2Swt, ptIso2Line, ptIso2Name);
             return gnFdrGrp;
@@ -408,7 +408,7 @@ namespace Syncfusion.Windows.Forms.Diagram.ToolBox
             PointF ptIso2Name = new PointF(80, 120);
 
             Group gnFdrGrp = new Group();
-            gnFdrGrp.Name = Globals.PREFIX.FDR_GRP_TYPE_NAMES[6];
+            gnFdrGrp.Name = global::MelbeZo.Globals.PREFIX.FDR_GRP_TYPE_NAMES[6];
             gnFdrGrp.AppendChild(CreateBorder(SIZE_FDR_GRP_WITH_DOUBLE_ISO));
             CreateFeederGroup(gnFdrGrp, teFdrGrpType.FDR_GRP_WITH_DOUBLE_ISOLATOR, teFdrType.NORMAL, ptFdr, ptFdrImg, ptFdrName, ptCb, ptCbLine, ptCbName, ptCt, ptCtLine, ptCtName, ptIsoConnector, ptIso1Swt, ptIso1Line, ptIso1Name, ptIso2Swt, ptIso2Line, ptIso2Name);
             return gnFdrGrp;
@@ -437,7 +437,7 @@ namespace Syncfusion.Windows.Forms.Diagram.ToolBox
             PointF ptIso2Name = new PointF(20, 120);
 
             Group gnFdrGrp = new Group();
-            gnFdrGrp.Name = Globals.PREFIX.FDR_GRP_TYPE_NAMES[7];
+            gnFdrGrp.Name = global::MelbeZo.Globals.PREFIX.FDR_GRP_TYPE_NAMES[7];
             gnFdrGrp.AppendChild(CreateBorder(SIZE_FDR_GRP_WITH_DOUBLE_ISO));
             CreateFeederGroup(gnFdrGrp, teFdrGrpType.FDR_GRP_WITH_DOUBLE_ISOLATOR, teFdrType.NORMAL, ptFdr, ptFdrImg, ptFdrName, ptCb, ptCbLine, ptCbName, ptCt, ptCtLine, ptCtName, ptIsoConnector, ptIso1Swt, ptIso1Line, ptIso1Name, ptIso2Swt, ptIso2Line, ptIso2Name);
             return gnFdrGrp;
@@ -461,7 +461,7 @@ namespace Syncfusion.Windows.Forms.Diagram.ToolBox
             PointF ptCtName = new PointF(20, 100);
 
             Group gnFdrGrp = new Group();
-            gnFdrGrp.Name = Globals.PREFIX.FDR_GRP_TYPE_NAMES[8];
+            gnFdrGrp.Name = global::MelbeZo.Globals.PREFIX.FDR_GRP_TYPE_NAMES[8];
             gnFdrGrp.AppendChild(CreateBorder(SIZE_FDR_GRP_WITHOUT_ISO));
             CreateFeederGroup(gnFdrGrp, teFdrGrpType.FDR_GRP_WITHOUT_ISOLATOR, teFdrType.INVERTED, ptFdr, ptFdrImg, ptFdrName, ptCb, ptCbLine, ptCbName, ptCt, ptCtLine, ptCtName, TB_CONSTS.PT_LIST_DUMMY, TB_CONSTS.PT_DUMMY, TB_CONSTS.PT_LIST_DUMMY, TB_CONSTS.PT_DUMMY, TB_CONSTS.PT_DUMMY, TB_CONSTS.PT_LIST_DUMMY, TB_CONSTS.PT_DUMMY);
             return gnFdrGrp;
@@ -482,7 +482,7 @@ namespace Syncfusion.Windows.Forms.Diagram.ToolBox
             PointF ptCtName = new PointF(20, 140);
 
             Group gnFdrGrp = new Group();
-            gnFdrGrp.Name = Globals.PREFIX.FDR_GRP_TYPE_NAMES[9];
+            gnFdrGrp.Name = global::MelbeZo.Globals.PREFIX.FDR_GRP_TYPE_NAMES[9];
             gnFdrGrp.AppendChild(CreateBorder(SIZE_FDR_GRP_WITHOUT_ISO));
             CreateFeederGroup(gnFdrGrp, teFdrGrpType.FDR_GRP_WITHOUT_ISOLATOR, teFdrType.INVERTED, ptFdr, ptFdrImg, ptFdrName, ptCb, ptCbLine, ptCbName, ptCt, ptCtLine, ptCtName, TB_CONSTS.PT_LIST_DUMMY, TB_CONSTS.PT_DUMMY, TB_CONSTS.PT_LIST_DUMMY, TB_CONSTS.PT_DUMMY, TB_CONSTS.PT_DUMMY, TB_CONSTS.PT_LIST_DUMMY, TB_CONSTS.PT_DUMMY);
             return gnFdrGrp;
@@ -510,7 +510,7 @@ namespace Syncfusion.Windows.Forms.Diagram.ToolBox
             PointF ptIso1Name = new PointF(20, 180);
 
             Group gnFdrGrp = new Group();
-            gnFdrGrp.Name = Globals.PREFIX.FDR_GRP_TYPE_NAMES[10];
+            gnFdrGrp.Name = global::MelbeZo.Globals.PREFIX.FDR_GRP_TYPE_NAMES[10];
             gnFdrGrp.AppendChild(CreateBorder(SIZE_FDR_GRP_WITHOUT_ISO));
             CreateFeederGroup(gnFdrGrp, teFdrGrpType.FDR_GRP_WITH_SINGLE_ISOLATOR, teFdrType.INVERTED, ptFdr, ptFdrImg, ptFdrName, ptCb, ptCbLine, ptCbName, ptCt, ptCtLine, ptCtName, TB_CONSTS.PT_LIST_DUMMY, ptIso1Swt, ptIso1Line, ptIso1Name, TB_CONSTS.PT_DUMMY, TB_CONSTS.PT_LIST_DUMMY, TB_CONSTS.PT_DUMMY);
             return gnFdrGrp;
@@ -533,7 +533,7 @@ namespace Syncfusion.Windows.Forms.Diagram.ToolBox
             PointF ptIso1Name = new PointF(20, 180);
 
             Group gnFdrGrp = new Group();
-            gnFdrGrp.Name = Globals.PREFIX.FDR_GRP_TYPE_NAMES[11];
+            gnFdrGrp.Name = global::MelbeZo.Globals.PREFIX.FDR_GRP_TYPE_NAMES[11];
             gnFdrGrp.AppendChild(CreateBorder(SIZE_FDR_GRP_WITHOUT_ISO));
             CreateFeederGroup(gnFdrGrp, teFdrGrpType.FDR_GRP_WITH_SINGLE_ISOLATOR, teFdrType.INVERTED, ptFdr, ptFdrImg, ptFdrName, ptCb, ptCbLine, ptCbName, ptCt, ptCtLine, ptCtName, TB_CONSTS.PT_LIST_DUMMY, ptIso1Swt, ptIso1Line, ptIso1Name, TB_CONSTS.PT_DUMMY, TB_CONSTS.PT_LIST_DUMMY, TB_CONSTS.PT_DUMMY);
             return gnFdrGrp;
@@ -566,7 +566,7 @@ namespace Syncfusion.Windows.Forms.Diagram.ToolBox
             PointF ptIso2Name = new PointF(20, 240);
 
             Group gnFdrGrp = new Group();
-            gnFdrGrp.Name = Globals.PREFIX.FDR_GRP_TYPE_NAMES[12];
+            gnFdrGrp.Name = global::MelbeZo.Globals.PREFIX.FDR_GRP_TYPE_NAMES[12];
             gnFdrGrp.AppendChild(CreateBorder(SIZE_FDR_GRP_WITH_DOUBLE_ISO));
             CreateFeederGroup(gnFdrGrp, teFdrGrpType.FDR_GRP_WITH_DOUBLE_ISOLATOR, teFdrType.INVERTED, ptFdr, ptFdrImg, ptFdrName, ptCb, ptCbLine, ptCbName, ptCt, ptCtLine, ptCtName, ptIsoConnector, ptIso1Swt, ptIso1Line, ptIso1Name, ptIso2Swt, ptIso2Line, ptIso2Name);
             return gnFdrGrp;
@@ -597,7 +597,7 @@ namespace Syncfusion.Windows.Forms.Diagram.ToolBox
             PointF ptIso2Name = new PointF(80, 240);
 
             Group gnFdrGrp = new Group();
-            gnFdrGrp.Name = Globals.PREFIX.FDR_GRP_TYPE_NAMES[13];
+            gnFdrGrp.Name = global::MelbeZo.Globals.PREFIX.FDR_GRP_TYPE_NAMES[13];
             gnFdrGrp.AppendChild(CreateBorder(SIZE_FDR_GRP_WITH_DOUBLE_ISO));
             CreateFeederGroup(gnFdrGrp, teFdrGrpType.FDR_GRP_WITH_DOUBLE_ISOLATOR, teFdrType.INVERTED, ptFdr, ptFdrImg, ptFdrName, ptCb, ptCbLine, ptCbName, ptCt, ptCtLine, ptCtName, ptIsoConnector, ptIso1Swt, ptIso1Line, ptIso1Name, ptIso2Swt, ptIso2Line, ptIso2Name);
             return gnFdrGrp;
@@ -626,7 +626,7 @@ namespace Syncfusion.Windows.Forms.Diagram.ToolBox
             PointF ptIso2Name = new PointF(20, 240);
 
             Group gnFdrGrp = new Group();
-            gnFdrGrp.Name = Globals.PREFIX.FDR_GRP_TYPE_NAMES[14];
+            gnFdrGrp.Name = global::MelbeZo.Globals.PREFIX.FDR_GRP_TYPE_NAMES[14];
             gnFdrGrp.AppendChild(CreateBorder(SIZE_FDR_GRP_WITH_DOUBLE_ISO));
             CreateFeederGroup(gnFdrGrp, teFdrGrpType.FDR_GRP_WITH_DOUBLE_ISOLATOR, teFdrType.INVERTED, ptFdr, ptFdrImg, ptFdrName, ptCb, ptCbLine, ptCbName, ptCt, ptCtLine, ptCtName, ptIsoConnector, ptIso1Swt, ptIso1Line, ptIso1Name, ptIso2Swt, ptIso2Line, ptIso2Name);
             return gnFdrGrp;
@@ -655,7 +655,7 @@ namespace Syncfusion.Windows.Forms.Diagram.ToolBox
             PointF ptIso2Name = new PointF(80, 240);
 
             Group gnFdrGrp = new Group();
-            gnFdrGrp.Name = Globals.PREFIX.FDR_GRP_TYPE_NAMES[15];
+            gnFdrGrp.Name = global::MelbeZo.Globals.PREFIX.FDR_GRP_TYPE_NAMES[15];
             gnFdrGrp.AppendChild(CreateBorder(SIZE_FDR_GRP_WITH_DOUBLE_ISO));
             CreateFeederGroup(gnFdrGrp, teFdrGrpType.FDR_GRP_WITH_DOUBLE_ISOLATOR, teFdrType.INVERTED, ptFdr, ptFdrImg, ptFdrName, ptCb, ptCbLine, ptCbName, ptCt, ptCtLine, ptCtName, ptIsoConnector, ptIso1Swt, ptIso1Line, ptIso1Name, ptIso2Swt, ptIso2Line, ptIso2Name);
             return gnFdrGrp;
@@ -709,9 +709,9 @@ namespace Syncfusion.Windows.Forms.Diagram.ToolBox
             nFdrImg.FillStyle.Type = FillStyleType.Texture;
             nFdrImg.FillStyle.TextureWrapMode = System.Drawing.Drawing2D.WrapMode.Clamp;
             if (eFdrType == teFdrType.NORMAL)
-                nFdrImg.FillStyle.Texture = Globals.BMP.TB_FEEDER;
+                nFdrImg.FillStyle.Texture = global::MelbeZo.Globals.BMP.TB_FEEDER;
             else
-                nFdrImg.FillStyle.Texture = Globals.BMP.TB_INVERTED_FEEDER;
+                nFdrImg.FillStyle.Texture = global::MelbeZo.Globals.BMP.TB_INVERTED_FEEDER;
 
             nFdrImg.LineStyle.LineColor = Color.Transparent;
             nFdrImg.FillStyle.Color = Color.Transparent;
@@ -727,7 +727,7 @@ namespace Syncfusion.Windows.Forms.Diagram.ToolBox
         {
             RectangleF rtNameLoc = new RectangleF(ptLoc, TB_CONSTS.SIZE_FEEDER_NAME_NODE);
 
-            TextNode nFdrName = new TextNode(Globals.PREFIX.FEEDER_NODE_TEXT, rtNameLoc);
+            TextNode nFdrName = new TextNode(global::MelbeZo.Globals.PREFIX.FEEDER_NODE_TEXT, rtNameLoc);
             nFdrName.Name = "FeederName";
             nFdrName.LineStyle.LineColor = Color.Transparent;
             nFdrName.VerticalAlignment = StringAlignment.Center;
@@ -776,7 +776,7 @@ namespace Syncfusion.Windows.Forms.Diagram.ToolBox
         private TextNode CreateCbNameNode(PointF ptLoc)
         {
             RectangleF rtNameLoc = new RectangleF(ptLoc, TB_CONSTS.SIZE_CB_NAME_NODE);
-            TextNode nCbName = new TextNode(Globals.PREFIX.CB_NODE_TEXT, rtNameLoc);
+            TextNode nCbName = new TextNode(global::MelbeZo.Globals.PREFIX.CB_NODE_TEXT, rtNameLoc);
             nCbName.Name = "CBName";
             nCbName.LineStyle.LineColor = Color.Transparent;
             nCbName.VerticalAlignment = StringAlignment.Center;
@@ -826,7 +826,7 @@ namespace Syncfusion.Windows.Forms.Diagram.ToolBox
         {
             RectangleF rtNameLoc = new RectangleF(ptLoc, TB_CONSTS.SIZE_CT_NAME_NODE);
 
-            TextNode nCtName = new TextNode(Globals.PREFIX.CT_NODE_TEXT, rtNameLoc);
+            TextNode nCtName = new TextNode(global::MelbeZo.Globals.PREFIX.CT_NODE_TEXT, rtNameLoc);
             nCtName.Name = "CTName";
             nCtName.LineStyle.LineColor = Color.Transparent;
             nCtName.VerticalAlignment = StringAlignment.Center;
@@ -862,7 +862,7 @@ namespace Syncfusion.Windows.Forms.Diagram.ToolBox
             nIsoSwt.FillStyle.Type = FillStyleType.Texture;
             nIsoSwt.FillStyle.TextureWrapMode = System.Drawing.Drawing2D.WrapMode.Clamp;
             // Every isolator starts with the open-switch bitmap.
-            nIsoSwt.FillStyle.Texture = Globals.BMP.FG_Q_OPEN;
+            nIsoSwt.FillStyle.Texture = global::MelbeZo.Globals.BMP.FG_Q_OPEN;
             nIsoSwt.LineStyle.LineColor = Color.Transparent;
             return nIsoSwt;
         }
@@ -893,7 +893,7 @@ namespace Syncfusion.Windows.Forms.Diagram.ToolBox
             // The label box is moved up 5 units from the switch's top edge.
             RectangleF rtNameLoc = new RectangleF(new PointF(ptLoc.X, ptLoc.Y - 5), TB_CONSTS.SIZE_ISOLATOR_NAME_NODE);
 
-            TextNode nIsoName = new TextNode(Globals.PREFIX.ISOLATOR_NODE_TEXT, rtNameLoc);
+            TextNode nIsoName = new TextNode(global::MelbeZo.Globals.PREFIX.ISOLATOR_NODE_TEXT, rtNameLoc);
             nIsoName.Name = strIsoName;
             nIsoName.LineStyle.LineColor = Color.Transparent;
             nIsoName.VerticalAlignment = StringAlignment.Center;
@@ -937,17 +937,17 @@ namespace Syncfusion.Windows.Forms.Diagram.ToolBox
                     // be re-translated. Nodes that are not TextNodes and text nodes with other
                     // names keep their text.
                     if (tnNode.Name.StartsWith("FeederName"))
-                        tnNode.Text = Globals.PREFIX.FEEDER_NODE_TEXT;
+                        tnNode.Text = global::MelbeZo.Globals.PREFIX.FEEDER_NODE_TEXT;
                     if (tnNode.Name.StartsWith("CBName"))
-                        tnNode.Text = Globals.PREFIX.CB_NODE_TEXT;
+                        tnNode.Text = global::MelbeZo.Globals.PREFIX.CB_NODE_TEXT;
                     if (tnNode.Name.StartsWith("CTName"))
-                        tnNode.Text = Globals.PREFIX.CT_NODE_TEXT;
+                        tnNode.Text = global::MelbeZo.Globals.PREFIX.CT_NODE_TEXT;
                     // Both isolator labels use the same localized text. Only their node names tell
                     // them apart.
                     if (tnNode.Name.StartsWith("QZ1Name"))
-                        tnNode.Text = Globals.PREFIX.ISOLATOR_NODE_TEXT;
+                        tnNode.Text = global::MelbeZo.Globals.PREFIX.ISOLATOR_NODE_TEXT;
                     if (tnNode.Name.StartsWith("QZ2Name"))
-                        tnNode.Text = Globals.PREFIX.ISOLATOR_NODE_TEXT;
+                        tnNode.Text = global::MelbeZo.Globals.PREFIX.ISOLATOR_NODE_TEXT;
                 }
             }
         }

@@ -1,0 +1,10 @@
+namespace Melrovex.Common
+{
+    /// <summary>
+    /// Result of installing a Windows service.
+    /// </summary>
+    public enum ServiceInstallerStatus
+    {
+        NotInstalled
+    }
+}

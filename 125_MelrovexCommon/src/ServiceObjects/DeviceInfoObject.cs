@@ -1,0 +1,12 @@
+using System;
+
+namespace Melrovex.Common.ServiceObjects
+{
+    /// <summary>
+    /// A device (model number) whose data models the data-model service exports or updates.
+    /// </summary>
+    [Serializable]
+    public class DeviceInfoObject
+    {
+    }
+}

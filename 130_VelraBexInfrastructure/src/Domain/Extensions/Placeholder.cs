@@ -1,1 +1,0 @@
-namespace VelraBex.Infrastructure.Domain.Extensions { internal static class Placeholder12359 { } }

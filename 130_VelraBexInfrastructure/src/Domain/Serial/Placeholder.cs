@@ -1,1 +1,0 @@
-namespace VelraBex.Infrastructure.Domain.Serial { internal static class Placeholder2223 { } }

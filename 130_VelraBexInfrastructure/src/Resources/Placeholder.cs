@@ -1,1 +1,0 @@
-namespace VelraBex.Infrastructure.Resources { internal static class Placeholder21056 { } }

@@ -1,1 +1,0 @@
-namespace VelraBex.Infrastructure.StaticObjects { internal static class Placeholder29359 { } }

@@ -1,1 +1,0 @@
-namespace VelraBex.Infrastructure.Utility { internal static class Placeholder26274 { } }

@@ -1,0 +1,9 @@
+namespace Lorvenia.MVVM.Interface.Views
+{
+    /// <summary>
+    /// The window the window service shows for its view-model.
+    /// </summary>
+    public interface IConversionDetailsView
+    {
+    }
+}

@@ -1,0 +1,10 @@
+namespace Lorvenia.MVVM.Interface.Views
+{
+    /// <summary>
+    /// The window the window service shows for its view-model.
+    /// </summary>
+    public interface IMessageBoxView : IView
+    {
+        bool? ShowDialog();
+    }
+}

@@ -1,0 +1,39 @@
+Imports MCLLib
+Imports Xunit
+
+''' <summary>
+''' MCLLib's jobs: the configuration model of one IED built from its ICD, and the binary MCB file
+''' written from that model and read back.
+''' </summary>
+Public Class MclTests
+    Implements IDisposable
+
+    Private ReadOnly m_Files As New TestFolder()
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        m_Files.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub ModelFromIcdSurvivesTheMcbRoundTrip()
+        Dim icd As String = m_Files.Write("p645.icd", TestFolder.ICD)
+        Dim ied As SCLLib.cIEDIdentification = New SCLLib.cSCL(icd).GenerateIEDSummary()(0)
+
+        Dim model As cMCLData = New cMCL(icd).GenerateMCLFromSCL(ied)
+
+        Assert.Equal("TEMPLATE", model.IEDDetails.IEDName)
+        Assert.Equal(1, model.Version.Major_version)
+        Assert.Equal(1, model.Version.Minor_version)
+        Assert.Equal("192.168.1.10", model.CommunicationsConfig.Addresses.IPAddress)
+
+        Dim mcb As String = m_Files.Write("p645.mcl", "")
+        Dim codec As New cMCB() With {.ShowMessages = False}
+        Assert.True(codec.EncodeMCLToMCB(model, ied, mcb), codec.ErrorMessage)
+
+        Dim decoded As New cMCLData()
+        Dim decodedIed As New SCLLib.cIEDIdentification()
+        Assert.True(codec.DecodeMCLFromMCB(mcb, decoded, decodedIed), codec.ErrorMessage)
+        Assert.Equal("TEMPLATE", decoded.IEDDetails.IEDName)
+        Assert.Equal("192.168.1.10", decoded.CommunicationsConfig.Addresses.IPAddress)
+    End Sub
+End Class
