@@ -331,5 +331,44 @@ namespace TLV.Tests
                 Assert.Same(bay3, tree.SelectedNode.Tag);
             }
         }
+
+        [Fact]
+        public void TreeListView_ScrollsToANodeAndFollowsAnotherTreesScrollPosition()
+        {
+            using (Form form = new Form())
+            {
+                NodeCheckBox check;
+                NodeTextBox text;
+                ItemModel model = new ItemModel();
+                Item folder = new Item(null, "Folder");
+                for (int i = 0; i < 100; i++)
+                {
+                    new Item(folder, "Setting " + i);
+                }
+
+                model.Roots.Add(folder);
+                TreeListView tree = CreateTree(form, model, out check, out text);
+                tree.Root.Children[0].Collapse();
+                TreeNodeAdv setting = tree.Root.Children[0].Children[50];
+
+                // ScrollTo opens the parents and puts the row at the top
+                tree.ScrollTo(setting);
+                Assert.True(tree.Root.Children[0].IsExpanded);
+                Assert.Equal(51, tree.GetVScrollBarPosition());
+                Rectangle row = tree.GetNodeBound(setting);
+                Assert.Same(setting, tree.GetNodeAt(new Point(row.Left + 5, row.Top + 1)));
+
+                // the synchronization dialog drives hidden-scrollbar trees by position
+                tree.ShowVerticalScrollbar = false;
+                tree.SetVScrollPosition(10);
+                Assert.Equal(10, tree.GetVScrollBarPosition());
+                tree.SetVScrollPosition(1000);
+                TreeNodeAdv last = tree.Root.Children[0].Children[99];
+                Assert.InRange(tree.GetVScrollBarPosition(), 80, 100);
+                Assert.InRange(tree.GetNodeBound(last).Bottom, 0, tree.ClientSize.Height);
+                tree.EnsureVisible(tree.Root.Children[0]);
+                Assert.Equal(0, tree.GetVScrollBarPosition());
+            }
+        }
     }
 }

@@ -10,9 +10,11 @@ namespace Tools.Tests
     public class AE2RConfigTests
     {
         [Fact]
-        public void EditorClearsAPasswordOfTheOpenIniFileAndKeepsItInTheRecentFiles()
+        public void EditorClearsAPasswordSavesTheFileAsACopyAndKeepsBothInTheRecentFiles()
         {
-            string ini = Path.Combine(Tool.NewFolder(), "site.ini");
+            string folder = Tool.NewFolder();
+            string ini = Path.Combine(folder, "site.ini");
+            string copy = Path.Combine(folder, "copy.ini");
             File.WriteAllText(ini,
                 "[AE2R_GENERAL]\r\nUseEthernet=1\r\n" +
                 "[AE2R_ETHERNET]\r\nAE001=10.0.0.1,1,0\r\nAE002=10.0.0.2,2,0\r\nBAD=10.0.0.3,3,0\r\n" +
@@ -37,20 +39,34 @@ namespace Tools.Tests
 
                 Assert.Equal("Set", row.Cells[4].Value);
                 Assert.Null(form.IniManager.GetSetting("AE2R_PASSWORDS", "AE002"));
+
+                Gui.Answer(Gui.SaveDialog(copy)[0]);
+                Menu(form, "Save &As...").PerformClick();
+                Assert.Equal(copy, form.IniManager.IniFilePath);
             }
 
-            IniFileManager saved = new IniFileManager(ini);
-            Assert.Null(saved.GetSetting("AE2R_PASSWORDS", "AE002"));
-            Assert.Equal("10.0.0.2,2,0", saved.GetSetting("AE2R_ETHERNET", "AE002"));
+            foreach (string path in new[] { ini, copy })
+            {
+                IniFileManager saved = new IniFileManager(path);
+                Assert.Null(saved.GetSetting("AE2R_PASSWORDS", "AE002"));
+                Assert.Equal("10.0.0.2,2,0", saved.GetSetting("AE2R_ETHERNET", "AE002"));
+                Assert.Equal(2, saved.ConnectionsCount);
+            }
 
             using (AE2RConfigForm form = new AE2RConfigForm())
             {
-                ToolStripMenuItem recent = form.MainMenuStrip.Items.OfType<ToolStripMenuItem>()
-                    .SelectMany(m => m.DropDownItems.OfType<ToolStripMenuItem>()).Single(m => m.Text == "&Recent Files");
-                Assert.Equal(ini, recent.DropDownItems[0].Tag);
-                recent.DropDownItems[0].PerformClick();
+                ToolStripMenuItem recent = Menu(form, "&Recent Files");
+                Assert.Equal(copy, recent.DropDownItems[0].Tag);
+                Assert.Equal(ini, recent.DropDownItems[1].Tag);
+                recent.DropDownItems[1].PerformClick();
                 Assert.Equal(ini, form.IniManager.IniFilePath);
             }
+        }
+
+        private static ToolStripMenuItem Menu(Form form, string text)
+        {
+            return form.MainMenuStrip.Items.OfType<ToolStripMenuItem>()
+                .SelectMany(m => m.DropDownItems.OfType<ToolStripMenuItem>()).Single(m => m.Text == text);
         }
     }
 }

@@ -3,7 +3,6 @@ using System.ServiceProcess;
 using Melrovex.Common;
 using Melrovex.DescriptionReader;
 using Melrovex.Globalization;
-using TORVATRA.Driver.BinaryParser;
 using TORVATRA.Driver.ModelFile.IEC103;
 using TORVATRA.Driver.Exceptions;
 using TORVATRA.Driver.Interface;

@@ -2,7 +2,6 @@ using Melrovex.Common;
 using TORVATRA.Driver.Common;
 using TORVATRA.Driver.Exceptions;
 using TORVATRA.Driver.Interface;
-using TORVATRA.Driver.Transfers;
 using TORVATRA.Driver.Workers.FileIndexer;
 using TORVATRA.Logger;
 using System;

@@ -1,5 +1,4 @@
 using Melrovex.Common;
-using Melrovex.Common.Diagnostics.Log;
 using Melrovex.DescriptionReader.Data;
 using TORVATRA.Driver;
 using TORVATRA.Driver.Common;
@@ -14,7 +13,6 @@ using System.ComponentModel;
 using System.Diagnostics;
 using System.Globalization;
 using System.Xml.Serialization;
-using Melrovex.Common.BusinessObjects;
 
 namespace TORVATRA.Driver.Drivers
 {

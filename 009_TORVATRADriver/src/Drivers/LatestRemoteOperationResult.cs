@@ -1,6 +1,5 @@
 using System.Collections.Generic;
 using TORVATRA.Driver.Interface;
-using TORVATRA.Driver.Operations.RemoteOperations;
 
 namespace TORVATRA.Driver.Drivers
 {

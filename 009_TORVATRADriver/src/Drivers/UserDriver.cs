@@ -576,7 +576,7 @@ namespace TORVATRA.Driver.Drivers
         private void OnAnyWorkerProgressChanged(object sender, System.ComponentModel.ProgressChangedEventArgs e)
         {
             mOperationStatusMonitor.SetProgress(CurrentOperation.OperationId, e.ProgressPercentage);
-            var msg = new Melrovex.Common.ServiceMessage(e.UserState, Melrovex.Common.ServiceMessageImportance.info);
+            var msg = new Melrovex.Common.ServiceMessage(e.UserState, Melrovex.Common.ServiceMessageImportance.Info);
             mOperationStatusMonitor.AddMessage(CurrentOperation.OperationId, msg);
         }
 

@@ -987,21 +987,21 @@ namespace IEC103DotNetDriver.Bridge
                 case Parameters.MP_OVERFLOW:
                     if (settingId.model.isAllowedMPOverflow((int)settingId.recNum))
                     {
-                        result = new string(settingId.model.getMMIText(Parameters.MMITEXT_MP_OVERFLOW));
+                        result = new string(settingId.model.getMMIText(Parameters.MMITEXT_OVERFLOW));
                     }
                     break;
 
                 case Parameters.MP_NOTMEASURED:
                     if (settingId.model.isAllowedMPNotMeasured((int)settingId.recNum))
                     {
-                        result = new string(settingId.model.getMMIText(Parameters.MMITEXT_MP_NOTMEASURED));
+                        result = new string(settingId.model.getMMIText(Parameters.MMITEXT_NOTMEASURED));
                     }
                     break;
 
                 case Parameters.MP_BLOCKED:
                     if (settingId.model.isAllowedMPBlocked((int)settingId.recNum))
                     {
-                        result = new string(settingId.model.getMMIText(Parameters.MMITEXT_MP_BLOCKED));
+                        result = new string(settingId.model.getMMIText(Parameters.MMITEXT_BLOCKED));
                     }
                     break;
 

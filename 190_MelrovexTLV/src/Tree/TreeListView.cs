@@ -43,6 +43,10 @@ namespace Melrovex.TLV.Tree
         private int mIndent = 19;
         private bool mUseColumns;
         private bool mAutoResizeColumns;
+        private bool mShowVerticalScrollbar = true;
+        private bool mShowHorizontalScrollbar = true;
+        private int mFirstVisibleRow;
+        private bool mVScrollNeeded;
         private bool mFittingColumns;
         private bool mShowLines = true;
         private bool mShowPlusMinus = true;
@@ -90,6 +94,7 @@ namespace Melrovex.TLV.Tree
             mVScrollBar = new VScrollBar();
             mVScrollBar.Visible = false;
             mVScrollBar.ValueChanged += OnScrollBarValueChanged;
+            mVScrollBar.Scroll += OnVScrollBarScroll;
             mHScrollBar = new HScrollBar();
             mHScrollBar.Visible = false;
             mHScrollBar.ValueChanged += OnScrollBarValueChanged;
@@ -119,6 +124,12 @@ namespace Melrovex.TLV.Tree
         public event ItemDragEventHandler ItemDrag;
 
         public event EventHandler<TreeColumnEventArgs> ColumnWidthChanged;
+
+        /// <summary>
+        /// Raised when the user scrolls the rows (scroll bar or mouse wheel); NewValue is the
+        /// first shown row.
+        /// </summary>
+        public event ScrollEventHandler VScroll;
 
         #endregion
 
@@ -378,6 +389,28 @@ namespace Melrovex.TLV.Tree
             }
         }
 
+        [DefaultValue(true)]
+        public bool ShowVerticalScrollbar
+        {
+            get { return mShowVerticalScrollbar; }
+            set
+            {
+                mShowVerticalScrollbar = value;
+                OnColumnsChanged();
+            }
+        }
+
+        [DefaultValue(true)]
+        public bool ShowHorizontalScrollbar
+        {
+            get { return mShowHorizontalScrollbar; }
+            set
+            {
+                mShowHorizontalScrollbar = value;
+                OnColumnsChanged();
+            }
+        }
+
         [DefaultValue(16)]
         public int RowHeight
         {
@@ -448,7 +481,7 @@ namespace Melrovex.TLV.Tree
 
         private int FirstVisibleRow
         {
-            get { return mVScrollBar.Visible ? mVScrollBar.Value : 0; }
+            get { return mFirstVisibleRow; }
         }
 
         private int OffsetX
@@ -605,6 +638,22 @@ namespace Melrovex.TLV.Tree
         /// <summary>
         /// Expands the node's parents and scrolls the node to the top.
         /// </summary>
+        /// <summary>
+        /// The index of the first shown row.
+        /// </summary>
+        public int GetVScrollBarPosition()
+        {
+            return mFirstVisibleRow;
+        }
+
+        /// <summary>
+        /// Scrolls so that the row with this index is the first shown, as far as the rows allow.
+        /// </summary>
+        public void SetVScrollPosition(int position)
+        {
+            SetFirstVisibleRow(position);
+        }
+
         public void ScrollTo(TreeNodeAdv node)
         {
             if (ExpandParents(node))
@@ -1167,16 +1216,18 @@ namespace Melrovex.TLV.Tree
 
             int border = BorderWidth;
             int rowsHeight = ClientSize.Height - RowsTop - border;
-            bool hScroll = mUseColumns && ContentWidth > ClientSize.Width - 2 * border;
+            bool hScroll = mUseColumns && mShowHorizontalScrollbar && ContentWidth > ClientSize.Width - 2 * border;
             if (hScroll)
             {
                 rowsHeight -= SystemInformation.HorizontalScrollBarHeight;
             }
 
             int visible = Math.Max(1, rowsHeight / ActualRowHeight);
-            bool vScroll = Rows.Count > visible;
+            mVScrollNeeded = Rows.Count > visible;
+            mFirstVisibleRow = Math.Max(0, Math.Min(mFirstVisibleRow, Rows.Count - visible));
+            bool vScroll = mVScrollNeeded && mShowVerticalScrollbar;
             int width = ClientSize.Width - 2 * border - (vScroll ? SystemInformation.VerticalScrollBarWidth : 0);
-            hScroll = mUseColumns && ContentWidth > width;
+            hScroll = hScroll && mShowHorizontalScrollbar && ContentWidth > width;
 
             mVScrollBar.Visible = vScroll;
             if (vScroll)
@@ -1187,14 +1238,7 @@ namespace Melrovex.TLV.Tree
                 mVScrollBar.LargeChange = visible;
                 mVScrollBar.SmallChange = 1;
                 mVScrollBar.Maximum = Rows.Count - 1;
-                if (mVScrollBar.Value > Rows.Count - visible)
-                {
-                    mVScrollBar.Value = Math.Max(0, Rows.Count - visible);
-                }
-            }
-            else
-            {
-                mVScrollBar.Value = 0;
+                mVScrollBar.Value = mFirstVisibleRow;
             }
 
             mHScrollBar.Visible = hScroll;
@@ -1250,13 +1294,19 @@ namespace Melrovex.TLV.Tree
         private void SetFirstVisibleRow(int row)
         {
             UpdateScrollBars();
-            if (!mVScrollBar.Visible)
+            int max = mVScrollNeeded ? Math.Max(0, Rows.Count - VisibleRowCount) : 0;
+            row = Math.Max(0, Math.Min(row, max));
+            if (row != mFirstVisibleRow)
             {
-                return;
-            }
+                HideEditor(true);
+                mFirstVisibleRow = row;
+                if (mVScrollBar.Visible)
+                {
+                    mVScrollBar.Value = row;
+                }
 
-            int max = Math.Max(0, Rows.Count - VisibleRowCount);
-            mVScrollBar.Value = Math.Max(0, Math.Min(row, max));
+                Invalidate();
+            }
         }
 
         private Rectangle GetRowBounds(int row)
@@ -1749,10 +1799,14 @@ namespace Melrovex.TLV.Tree
         protected override void OnMouseWheel(MouseEventArgs e)
         {
             base.OnMouseWheel(e);
-            if (mVScrollBar.Visible)
+            if (mVScrollNeeded)
             {
-                HideEditor(true);
+                int old = mFirstVisibleRow;
                 SetFirstVisibleRow(FirstVisibleRow - e.Delta / 120 * SystemInformation.MouseWheelScrollLines);
+                if (old != mFirstVisibleRow && VScroll != null)
+                {
+                    VScroll(this, new ScrollEventArgs(ScrollEventType.ThumbPosition, old, mFirstVisibleRow, ScrollOrientation.VerticalScroll));
+                }
             }
         }
 
@@ -2075,8 +2129,21 @@ namespace Melrovex.TLV.Tree
 
         private void OnScrollBarValueChanged(object sender, EventArgs e)
         {
+            if (sender == mVScrollBar && mVScrollBar.Visible)
+            {
+                mFirstVisibleRow = mVScrollBar.Value;
+            }
+
             HideEditor(true);
             Invalidate();
+        }
+
+        private void OnVScrollBarScroll(object sender, ScrollEventArgs e)
+        {
+            if (VScroll != null)
+            {
+                VScroll(this, new ScrollEventArgs(e.Type, e.OldValue, e.NewValue, ScrollOrientation.VerticalScroll));
+            }
         }
 
         #endregion

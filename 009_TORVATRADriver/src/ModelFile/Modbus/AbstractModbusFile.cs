@@ -6,7 +6,6 @@ using System.Xml.Serialization;
 using TORVATRA.Driver.Common;
 using TORVATRA.Driver.Exceptions;
 using TORVATRA.Driver.Interface;
-using TORVATRA.Driver.ModelFile.FileHandlers;
 using TORVATRA.Driver.Properties;
 using Melrovex.Globalization;
 using TORVATRA.Logger;

@@ -3,7 +3,6 @@ using System.Xml.Serialization;
 using TORVATRA.Driver.Common;
 using TORVATRA.Driver.Exceptions;
 using TORVATRA.Driver.Interface;
-using TORVATRA.Driver.ModelFile.FileHandlers;
 using TORVATRA.Driver.Properties;
 using TORVATRA.Logger;
 using System.Security.Cryptography;

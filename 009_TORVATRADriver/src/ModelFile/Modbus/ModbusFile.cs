@@ -7,7 +7,6 @@ using TORVATRA.Driver.Common;
 using TORVATRA.Driver.Common.Database;
 using TORVATRA.Driver.Exceptions;
 using TORVATRA.Driver.Interface;
-using TORVATRA.Driver.ModelFile.FileHandlers;
 using TORVATRA.Driver.Properties;
 using TORVATRA.Logger;
 using Melrovex.Globalization;

@@ -2,7 +2,6 @@ using System;
 using System.IO.Ports;
 
 using Syncfusion.Windows.Forms.Diagram;
-using Syncfusion.Drawing;
 
 namespace MelbeZo.Communication_Settings
 {

@@ -1,11 +1,7 @@
 using System.Windows.Forms;
-using MELROVEX_Relay_Configurator.Special_Controls;
 using MelbeZo.Communication_Settings;
-using MelbeZo.Diagram;
 using MelbeZo.Globals;
 using MelbeZo.Main;
-using ipis;
-using ipis_priv;
 using Syncfusion.Windows.Forms.Tools;
 using System;
 using System.Data;

@@ -15,8 +15,6 @@ using TORVATRA.Driver.Workers.Interface.Strategy;
 using Melrovex.DescriptionReader.Data;
 using TORVATRA.Driver.Interface;
 using TORVATRA.Driver.Workers.Interface;
-using TORVATRA.ServiceManagement.DescriptionReader;
-using TORVATRA.Driver.Workers.IndexerWorkers;
 using Melrovex.Globalization;
 
 namespace TORVATRA.Driver.Workers.FileIndexer.Strategy

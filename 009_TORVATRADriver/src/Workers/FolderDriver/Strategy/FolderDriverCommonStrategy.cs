@@ -1,4 +1,3 @@
-using Melrovex;
 using Melrovex.Common;
 using Melrovex.DescriptionReader;
 using Melrovex.DescriptionReader.Data;

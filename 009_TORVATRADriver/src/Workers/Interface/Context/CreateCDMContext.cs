@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using Melrovex.DescriptionReader.Data;
 using TORVATRA.Driver.Interface;
 using TORVATRA.Driver.Workers.Interface.Strategy;
-using IDataModel = TORVATRA.Driver.DataModel.Managers.IDataModel;
 
 namespace TORVATRA.Driver.Workers.Interface.Context
 {

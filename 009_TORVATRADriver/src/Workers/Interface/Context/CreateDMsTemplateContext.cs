@@ -1,6 +1,5 @@
 using System.Collections.Generic;
 using Melrovex.DescriptionReader.Data;
-using TORVATRA.Driver.DataModel.Managers;
 
 namespace TORVATRA.Driver.Workers.Interface.Context
 {

@@ -10,7 +10,6 @@ using System.Xml;
 using Melrovex.DescriptionReader;
 using Melrovex.DescriptionReader.Data;
 using Melrovex.Globalization;
-using Melrovex.UserInterface;
 
 using TORVATRA.Driver.Common;
 using TORVATRA.Driver.Element;

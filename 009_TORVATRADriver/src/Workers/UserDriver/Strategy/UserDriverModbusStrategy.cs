@@ -13,7 +13,6 @@ using TORVATRA.Driver.Exceptions;
 using TORVATRA.Driver.Element;
 using TORVATRA.Driver.Interface;
 using TORVATRA.Driver.ModelFile.Modbus;
-using TORVATRA.Driver.ModelFile.DMFile;
 using TORVATRA.Driver.Workers.Interface;
 using TORVATRA.Driver.Properties;
 using TORVATRA.Driver.Workers.Interface.Strategy;

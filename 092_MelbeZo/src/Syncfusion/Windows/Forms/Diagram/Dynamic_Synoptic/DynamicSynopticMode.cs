@@ -1,6 +1,5 @@
 using System;
 
-using Syncfusion.Diagram;
 using Syncfusion.Windows.Forms.Diagram.ToolBox;
 using Syncfusion.Windows.Forms.Diagram;
 using System.Windows.Forms;

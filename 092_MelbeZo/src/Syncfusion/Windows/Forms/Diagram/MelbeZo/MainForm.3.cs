@@ -6,7 +6,6 @@ using System.Threading;
 using Syncfusion.Windows.Forms.Tools.XPMenus;
 using Syncfusion.Windows.Forms.Diagram;
 using Syncfusion.Windows.Forms.Diagram.Controls;
-using Syncfusion.Drawing;
 
 using MelbeZo.Globals;
 using Syncfusion.Windows.Forms.Diagram.Dynamic_Synoptic;

@@ -6,11 +6,9 @@ namespace Syncfusion.Windows.Forms.Diagram.MelbeZo
 	using System.Security.Cryptography;
 	using System.Windows.Forms;
 	using Microsoft.Win32;
-	using Syncfusion.Diagram;
 	using Syncfusion.Windows.Forms.Diagram;
 	using Syncfusion.Windows.Forms.Diagram.Controls;
 	using Syncfusion.Windows.Forms.Tools;
-	using Syncfusion.Windows.Forms.Tools.Enums;
 	using Syncfusion.Windows.Forms.Tools.XPMenus;
     using global::MelbeZo;
     using global::MelbeZo.Communication_Settings;
@@ -18,7 +16,6 @@ namespace Syncfusion.Windows.Forms.Diagram.MelbeZo
     using Utils = global::MelbeZo.Utils;
     using Globals = global::MelbeZo.Globals;
     using Communication_Settings = global::MelbeZo.Communication_Settings;
-	using SWD=Syncfusion.Windows.Forms.Diagram;
  
 
 	public partial class MainForm : Form

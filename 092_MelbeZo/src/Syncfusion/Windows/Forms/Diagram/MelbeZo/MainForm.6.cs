@@ -10,7 +10,6 @@ using System.Runtime;
 using System.Runtime.Serialization.Formatters;
 using System.Windows.Forms;
 using P746RHMI.InitCS;
-using Syncfusion.Diagram;
 using Syncfusion.Windows.Forms.Diagram;
 using Syncfusion.Windows.Forms.Diagram.Controls;
 using Syncfusion.Windows.Forms.Tools.XPMenus;

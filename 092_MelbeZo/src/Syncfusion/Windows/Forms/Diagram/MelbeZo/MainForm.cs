@@ -13,13 +13,8 @@ using Syncfusion.Windows.Forms.Diagram.Scheme_Validation;
 using MelbeZo.Globals;
 using MelbeZo;
 using MelbeZo.Communication_Settings;
-using MelbeZo.Download_Settings;
 
-using SchBuild = Syncfusion.Windows.Forms.Diagram.Dynamic_Synoptic.P746_Scheme_Version_2_0;
-using IODevice = Syncfusion.Windows.Forms.Diagram.Dynamic_Synoptic.P746_Scheme_Device_IO;
-using IODeviceV2 = Syncfusion.Windows.Forms.Diagram.Dynamic_Synoptic.P746_Scheme_Version_2_0_Device_IO;
 
-using PrintPreviewEx;
 
 namespace Syncfusion.Windows.Forms.Diagram.MelbeZo
 {

@@ -1,11 +1,6 @@
 using System.Windows.Forms;
 using System.Drawing.Drawing2D;
 
-using Syncfusion.Collections;
-using Syncfusion.Diagram;
-using Syncfusion.Diagram.Connectors;
-using Syncfusion.Drawing;
-using Syncfusion.Diagram.Utility;
 using Syncfusion.Windows.Forms.Diagram;
 
 using Syncfusion.Windows.Forms.Diagram.ToolBox;

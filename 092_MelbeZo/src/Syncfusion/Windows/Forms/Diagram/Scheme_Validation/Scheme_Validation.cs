@@ -1,5 +1,4 @@
 using System;
-using Syncfusion.Diagram;
 using Syncfusion.Windows.Forms.Diagram.ToolBox;
 using Syncfusion.Windows.Forms.Diagram;
 using System.Windows.Forms;

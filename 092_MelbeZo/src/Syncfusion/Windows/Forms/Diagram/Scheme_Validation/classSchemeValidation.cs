@@ -2,7 +2,6 @@ using System;
 using System.Drawing;
 
 using Syncfusion.Windows.Forms.Diagram.Controls;
-using Syncfusion.Diagram;
 using Syncfusion.Windows.Forms.Diagram;
 
 using Globals = MelbeZo.Globals;

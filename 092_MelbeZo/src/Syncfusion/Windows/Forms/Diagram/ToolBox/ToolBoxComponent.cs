@@ -1,11 +1,7 @@
 using System;
 using System.Windows.Forms;
 
-using Syncfusion.Diagram;
-using Syncfusion.Collections;
 using Syncfusion.Windows.Forms.Diagram;
-using Syncfusion.Drawing;
-using Syncfusion.Diagram.Utility;
 
 namespace Syncfusion.Windows.Forms.Diagram.ToolBox
 {

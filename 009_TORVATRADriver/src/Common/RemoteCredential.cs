@@ -1,6 +1,7 @@
 using System;
+using TORVATRA.Driver.ServiceSharedClasses;
 
-namespace TORVATRA.Driver.ServiceSharedClasses
+namespace TORVATRA.Driver.Common
 {
     /// <summary>
     /// Credentials the service uses to reach a remote path.

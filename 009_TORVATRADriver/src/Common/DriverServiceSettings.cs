@@ -1,0 +1,20 @@
+namespace TORVATRA.Driver.Common
+{
+    /// <summary>
+    /// The options a client hands the service with each operation; the workers read them while it runs.
+    /// </summary>
+    public static class DriverServiceSettings
+    {
+        public static bool CheckIndexVersion { get; set; }
+
+        public static int TryNumber { get; set; }
+
+        public static string DownloadTempPath { get; set; }
+
+        public static int MaxParallelDownloadConnections { get; set; }
+
+        public static string RemoteIndexCachePath { get; set; }
+
+        public static string TempReportsDataPath { get; set; }
+    }
+}

@@ -1,0 +1,393 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using System.Xml.Linq;
+using Melrovex.Common;
+using Melrovex.Common.ServiceObjects;
+using TORVATRA.Driver.Common;
+using TORVATRA.Driver.Interface;
+using TORVATRA.Driver.ServiceClasses;
+using TORVATRA.Driver.ServiceSharedClasses;
+
+namespace TORVATRA.Driver.Drivers
+{
+    /// <summary>
+    /// The service's facade over the drivers: runs each operation the service creates on the driver that does it,
+    /// chains the steps of installing, and records the end state and error messages in the status monitor.
+    /// </summary>
+    public class DriverWrapper
+    {
+        private readonly OperationStatusMonitor mStatusMonitor;
+
+        private FolderDriver mFolderDriver;
+
+        private Action mCancel;
+
+        public DriverWrapper(OperationStatusMonitor statusMonitor)
+        {
+            mStatusMonitor = statusMonitor;
+            LocalList = new List<IElement>();
+        }
+
+        /// <summary>
+        /// The last list read from a remote server; a later listing of the same index reuses it.
+        /// </summary>
+        public static LatestRemoteOperationResult LatestRemoteOperationResult { get; set; }
+
+        /// <summary>
+        /// The installed data models, as the last local listing found them.
+        /// </summary>
+        public List<IElement> LocalList { get; private set; }
+
+        public void GetRemoteIndex(string operationId, string path, AuthData data)
+        {
+            TORVATRAAuth.AuthObject = data;
+            mFolderDriver = FolderDriver.Instance(mStatusMonitor, path);
+            mFolderDriver.Listed += (s, e) => End(operationId, e);
+            Run(operationId, mFolderDriver.Cancel, op => mFolderDriver.StartList(op, LocalList, DriverServiceSettings.CheckIndexVersion));
+        }
+
+        public void GetLocalIndex(string operationId, bool mustReloadIndex)
+        {
+            UserDriver userDriver = UserDriver.Instance(mStatusMonitor);
+            userDriver.Listed += (s, e) =>
+            {
+                if (e != null && e.Result)
+                {
+                    LocalList = userDriver.List ?? new List<IElement>();
+                    mStatusMonitor.SetResultList(operationId, LocalList);
+                }
+                End(operationId, e);
+            };
+            Run(operationId, userDriver.Cancel, op => userDriver.StartList(op));
+        }
+
+        public void ExportDataModels(string operationId, List<IModelFile> devices, string path, bool isCompatibleWithV32)
+        {
+            UserDriver userDriver = UserDriver.Instance(mStatusMonitor);
+            userDriver.CDMCreated += (s, e) => End(operationId, e);
+            Run(operationId, userDriver.Cancel, op => userDriver.StartCreateCDM(op, devices, path, isCompatibleWithV32));
+        }
+
+        /// <summary>
+        /// Downloads the models from the source listed last (with the selected languages; all when none are given),
+        /// installs them into the data-model folders and lists the installed models again.
+        /// </summary>
+        public void InstallDataModels(string operationId, List<IModelFile> elementsToInstall, string mcdFileName, List<string> selectedLanguages, bool downloadByTemplate)
+        {
+            FolderDriver folderDriver = mFolderDriver;
+            if (folderDriver == null)
+            {
+                throw new InvalidOperationException("No source listed");
+            }
+
+            SelectLanguages.Languages = selectedLanguages;
+            folderDriver.CompressedDMFileName = mcdFileName;
+            bool allLanguages = selectedLanguages == null || selectedLanguages.Count == 0;
+
+            folderDriver.EndDownloadEvent += (s, e) =>
+            {
+                if (e == null || e.Cancelled || !e.Result)
+                {
+                    End(operationId, e);
+                    return;
+                }
+                List<IModelFile> downloaded = ((IEnumerable<IModelFile>)e.Data).ToList();
+                Step(operationId, () => folderDriver.StartInstall(new OperationDescription { OperationId = operationId, StartProgress = 50, EndProgress = 90 }, downloaded));
+            };
+            folderDriver.EndInstallEvent += (s, e) =>
+            {
+                if (e == null || e.Cancelled || !e.Result)
+                {
+                    End(operationId, e);
+                    return;
+                }
+                RefreshLocalList(operationId);
+            };
+            Run(operationId, folderDriver.Cancel, op =>
+            {
+                op.EndProgress = 50;
+                folderDriver.StartDownload(op, elementsToInstall, allLanguages);
+            });
+        }
+
+        /// <summary>
+        /// Lists the source a saved template names and installs the models of the template's index from it.
+        /// </summary>
+        public void InstallDataModelsFromTemplate(string operationId, string templateName)
+        {
+            string templatePath = GetTemplatePath(templateName);
+            XElement location = XDocument.Load(Path.Combine(templatePath, Commons.SourceFileName)).Root.Elements().First();
+            HashSet<string> templateFiles = new HashSet<string>(
+                XDocument.Load(Path.Combine(templatePath, Commons.IndexFileName)).Descendants()
+                    .Select(x => (string)x.Attribute("FileSource")).Where(f => f != null),
+                StringComparer.InvariantCultureIgnoreCase);
+
+            TORVATRAAuth.AuthObject = GetRemoteCredentialsForTemplate(templateName).AuthObject;
+            mFolderDriver = FolderDriver.Instance(mStatusMonitor, (string)location.Attribute("Location"));
+            FolderDriver folderDriver = mFolderDriver;
+            folderDriver.Listed += (s, e) =>
+            {
+                if (e == null || e.Cancelled || !e.Result)
+                {
+                    End(operationId, e);
+                    return;
+                }
+                List<IModelFile> models = folderDriver.List.OfType<IType>().SelectMany(t => t.ModelFiles)
+                    .Where(m => templateFiles.Contains(m.FileSource)).ToList();
+                Step(operationId, () => InstallDataModels(operationId, models, null, null, true));
+            };
+            Run(operationId, folderDriver.Cancel, op =>
+            {
+                op.EndProgress = 20;
+                folderDriver.StartList(op, LocalList);
+            });
+        }
+
+        public void RemoveDataModels(string operationId, List<IModelFile> fileToUnistall, List<IModelFile> dependeciesToCheck)
+        {
+            UserDriver userDriver = UserDriver.Instance(mStatusMonitor);
+            userDriver.Uninstalled += (s, e) =>
+            {
+                if (e == null || e.Cancelled || !e.Result)
+                {
+                    End(operationId, e);
+                    return;
+                }
+                RefreshLocalList(operationId);
+            };
+            Run(operationId, userDriver.Cancel, op =>
+            {
+                op.EndProgress = 80;
+                userDriver.StartUninstall(op, fileToUnistall, dependeciesToCheck);
+            });
+        }
+
+        /// <summary>
+        /// Reads the list of models a compressed data-models file (.cdm) holds.
+        /// </summary>
+        public void ImportDataModelsList(string operationId, string path)
+        {
+            mFolderDriver = FolderDriver.Instance(mStatusMonitor, Path.GetDirectoryName(Path.GetFullPath(path)));
+            FolderDriver folderDriver = mFolderDriver;
+            folderDriver.CompressedDMFileName = Path.GetFileName(path);
+            folderDriver.EndReadCDMEvent += (s, e) =>
+            {
+                if (e != null && e.Result)
+                {
+                    mStatusMonitor.SetResultList(operationId, folderDriver.List);
+                }
+                End(operationId, e);
+            };
+            Run(operationId, folderDriver.Cancel, op => folderDriver.StartReadCDM(op, Path.GetFileName(path), LocalList));
+        }
+
+        public void ImportStudioDataModelsList(string operationId, string path)
+        {
+            ImportDataModelsList(operationId, path);
+        }
+
+        public string GetCurrentFolderDriverUserComment()
+        {
+            return mFolderDriver == null ? null : mFolderDriver.UserComment;
+        }
+
+        public string GetCurrentFolderDriverDescriptionVersion()
+        {
+            return mFolderDriver == null ? null : mFolderDriver.DescriptionVersion;
+        }
+
+        public void CreateDMsTemplate(string operationId, List<IModelFile> devices, SourceData sourceData, string templatePhisicalName)
+        {
+            UserDriver userDriver = UserDriver.Instance(mStatusMonitor);
+            userDriver.DMsTemplateCreated += (s, e) => End(operationId, e);
+            Run(operationId, userDriver.Cancel, op => userDriver.StartCreateDMsTemplate(op, devices, sourceData, templatePhisicalName));
+        }
+
+        public void IndexLocalDataModels(string operationId)
+        {
+            Index(operationId, FileIndexer.Instance(mStatusMonitor));
+        }
+
+        public void IndexRemoteDataModels(string operationId, string path)
+        {
+            Index(operationId, FileIndexer.Instance(mStatusMonitor, path));
+        }
+
+        /// <summary>
+        /// Lists the model files of the indexer's tree and writes them into its index file.
+        /// </summary>
+        private void Index(string operationId, FileIndexer fileIndexer)
+        {
+            fileIndexer.Listed += (s, e) =>
+            {
+                if (e == null || e.Cancelled || !e.Result)
+                {
+                    End(operationId, e);
+                    return;
+                }
+                string indexFile = Path.Combine(fileIndexer.Location, FileIndexer.IndexFileRelativePath);
+                List<IElement> elements = ((IEnumerable<IElement>)e.Data).ToList();
+                Step(operationId, () => fileIndexer.StartIndex(new OperationDescription { OperationId = operationId, StartProgress = 50, EndProgress = 100 },
+                    indexFile, elements, Guid.NewGuid().ToString(), Properties.Settings.Default.ExportIndexVersion));
+            };
+            fileIndexer.Indexed += (s, e) => End(operationId, e);
+            Run(operationId, fileIndexer.Cancel, op =>
+            {
+                op.EndProgress = 50;
+                fileIndexer.StartList(op);
+            });
+        }
+
+        public void ValidateServer(string operationId, string protocol, string urlToValidate, AuthData authData, bool askForCredentials)
+        {
+            TORVATRAAuth.AuthObject = authData;
+            TORVATRAAuth.AskForAuth = askForCredentials;
+            FileIndexer fileIndexer = FileIndexer.Instance(mStatusMonitor, urlToValidate);
+            EventHandler<OperationEventArgs> handler = null;
+            handler = (s, e) =>
+            {
+                fileIndexer.ServerValidated -= handler;
+                End(operationId, e);
+            };
+            fileIndexer.ServerValidated += handler;
+            Run(operationId, fileIndexer.Cancel, op => fileIndexer.StartValidateServer(op, protocol, urlToValidate));
+        }
+
+        public void CheckServerIndex(string operationId, string protocol, string urlToValidate, AuthData authData, bool askForCredentials)
+        {
+            TORVATRAAuth.AuthObject = authData;
+            TORVATRAAuth.AskForAuth = askForCredentials;
+            FileIndexer fileIndexer = FileIndexer.Instance(mStatusMonitor, urlToValidate);
+            EventHandler<OperationEventArgs> handler = null;
+            handler = (s, e) =>
+            {
+                fileIndexer.ServerIndexChecked -= handler;
+                End(operationId, e);
+            };
+            fileIndexer.ServerIndexChecked += handler;
+            Run(operationId, fileIndexer.Cancel, op => fileIndexer.StartCheckServerIndex(op, protocol, urlToValidate));
+        }
+
+        public void ExportStudioDataModels(string operationId, List<DeviceInfoObject> devicesInfo, string path)
+        {
+            throw new NotSupportedException("Studio data models are exported by the Studio data layer");
+        }
+
+        public void UpdateStudioDataModels(string operationId, List<DeviceInfoObject> devicesInfo, string path, AuthData authObject)
+        {
+            throw new NotSupportedException("Studio data models are updated by the Studio data layer");
+        }
+
+        public void CheckAccessToRemotePath(string operationId, string remotePath)
+        {
+            RemoteAccessDriver driver = RemoteAccessDriver.Instance(mStatusMonitor);
+            driver.AccessChecked += (s, e) => End(operationId, e);
+            Run(operationId, null, op => driver.StartCheckAccessToRemote(op, remotePath));
+        }
+
+        public void CheckAccessToRemotePath(string operationId, string path, AuthData authData)
+        {
+            RemoteAccessDriver driver = RemoteAccessDriver.Instance(mStatusMonitor);
+            driver.AccessChecked += (s, e) => End(operationId, e);
+            Run(operationId, null, op => driver.StartCheckAccessToRemote(op, path, authData));
+        }
+
+        public void SetServiceCredentials(string operationId, RemoteCredential credential, string remotePath)
+        {
+            RemoteAccessDriver driver = RemoteAccessDriver.Instance(mStatusMonitor);
+            driver.EndSettingAccessCredentials += (s, e) => End(operationId, e);
+            Run(operationId, null, op => driver.StartSetServiceCredentials(op, remotePath, credential));
+        }
+
+        public void CancelOperation(string operationId)
+        {
+            if (mCancel != null && mStatusMonitor.IsOperationRunning(operationId))
+            {
+                mCancel();
+            }
+        }
+
+        /// <summary>
+        /// The credentials a saved template keeps for its source (in its source file, encrypted).
+        /// </summary>
+        public RemoteCredential GetRemoteCredentialsForTemplate(string templateName)
+        {
+            XElement location = XDocument.Load(Path.Combine(GetTemplatePath(templateName), Commons.SourceFileName)).Root.Elements().First();
+            RemoteCredential credential = new RemoteCredential();
+            if (location.Element("Token") != null)
+            {
+                credential.AuthObject = new OAuth2WithJWTData(Decrypt((string)location.Element("Token")));
+            }
+            else if (location.Element("Username") != null)
+            {
+                credential.AuthObject = new StdAuthData(Decrypt((string)location.Element("Username")), Decrypt((string)location.Element("Password")));
+            }
+            return credential;
+        }
+
+        private static string Decrypt(string text)
+        {
+            return string.IsNullOrEmpty(text) ? string.Empty : Encryption.Rijndael.Decrypt(text, Encryption.Rijndael.EncryptionMethod.AESProvider);
+        }
+
+        private static string GetTemplatePath(string templateName)
+        {
+            return Path.Combine(Path.Combine(AppData.UserAppDataProductPath(), "Templates"), templateName);
+        }
+
+        private void RefreshLocalList(string operationId)
+        {
+            UserDriver userDriver = UserDriver.Instance(mStatusMonitor);
+            userDriver.Listed += (s, e) =>
+            {
+                if (e != null && e.Result)
+                {
+                    LocalList = userDriver.List ?? new List<IElement>();
+                }
+                End(operationId, e);
+            };
+            Step(operationId, () => userDriver.StartList(new OperationDescription { OperationId = operationId, StartProgress = 90, EndProgress = 100 }));
+        }
+
+        private void Run(string operationId, Action cancel, Action<OperationDescription> start)
+        {
+            mCancel = cancel;
+            mStatusMonitor.SetOperationState(operationId, OperationState.Running);
+            start(new OperationDescription { OperationId = operationId, StartProgress = 0, EndProgress = 100 });
+        }
+
+        /// <summary>
+        /// Starts the next step of a running operation; a step that cannot start ends the operation with its error.
+        /// </summary>
+        private void Step(string operationId, Action start)
+        {
+            try
+            {
+                start();
+            }
+            catch (Exception ex)
+            {
+                End(operationId, new OperationEventArgs(ex, false));
+            }
+        }
+
+        private void End(string operationId, OperationEventArgs e)
+        {
+            if (e == null || e.Cancelled)
+            {
+                mStatusMonitor.SetOperationState(operationId, OperationState.FinishedWithRequiredCancel);
+                return;
+            }
+
+            Exception error = e.Data as Exception;
+            if (error != null)
+            {
+                mStatusMonitor.AddMessage(operationId, new ServiceMessage(error, ServiceMessageImportance.Error));
+            }
+            mStatusMonitor.SetProgress(operationId, 100);
+            mStatusMonitor.SetOperationState(operationId, e.Result ? OperationState.FinishedWithSuccess : OperationState.FinishedWithError);
+        }
+    }
+}
