@@ -202,7 +202,7 @@ namespace TORVATRA.WindowsService
         {
             mCachingConfiguration.RemoteServerData = sd;
             // Encrypt content and save to new file
-            mCachingConfiguration.SaveWithEncrypt(driverCachingInfoFilePath: IndexCachingConfiguration.DefaultSavePath);
+            mCachingConfiguration.SaveWithEncrypt(IndexCachingConfiguration.DefaultSavePath);
 
         }
 
@@ -227,7 +227,7 @@ namespace TORVATRA.WindowsService
             DriverServiceSettings.RemoteIndexCachePath = remoteIndexCachePath;
 
             // Encrypt content and save to new file
-            mCachingConfiguration.SaveWithEncrypt(driverCachingInfoFilePath:IndexCachingConfiguration.DefaultSavePath);
+            mCachingConfiguration.SaveWithEncrypt(IndexCachingConfiguration.DefaultSavePath);
         }
 
         public string GetDefaultRemoteIndexCachePath(string language)

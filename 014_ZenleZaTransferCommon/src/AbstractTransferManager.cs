@@ -1,13 +1,10 @@
 using Studio.Data.Driver;
 using Studio.Data.Driver.Command;
 using Studio.Data.Library;
-using Studio.Data.Library.Communication.Manager;
-using Studio.Data.Library.Communication.Model;
 using Studio.Data.Library.Device.Connection;
 using Studio.Data.Model;
 using Studio.Data.Model.Configuration;
 using ZenleZa.Transfer.Common.Interface;
-using ZenleZa.Transfer.Common.Internal;
 using System;
 using System.Collections.Generic;
 using System.Linq;

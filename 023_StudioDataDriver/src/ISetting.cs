@@ -227,7 +227,31 @@ namespace Studio.Data.Driver
 			ePasswordField,
 			eScaleProportion,
 			eTextualStringValue,
-			eUnhandled
+			eUnhandled,
+			// Names the IEC 103 file code uses for the IEC 103 types above
+			SETTING_TYPE_MP_DATE = eIec103MPDate,
+			SETTING_TYPE_MP_TIME = eIec103MPTime,
+			SETTING_TYPE_MP_IP_ADDR = eIec103MPIpAddr,
+			SETTING_TYPE_DP_ANALOG = eIec103DPAnalog,
+			SETTING_TYPE_DP_SELECTION_TAB = eIec103DPSelectionTab,
+			SETTING_TYPE_DP_CONFIG_TAB = eIec103DPConfigTab,
+			SETTING_TYPE_DP_LOGIC = eIec103DPLogic,
+			SETTING_TYPE_DP_LOGIC_ORED = eIec103DPLogicOred,
+			SETTING_TYPE_DP_LOGIC_DNP = eIec103DPLogicDNP,
+			SETTING_TYPE_RESET = eIec103DPReset,
+			SETTING_TYPE_MP_BIT_STREAM = eIec103DPBitStream,
+			SETTING_TYPE_TEXT = eIec103DPText,
+			tagDataType_Tod = eIec103MPTime,
+			tagDataType_Ipaddr = eIec103MPIpAddr,
+			tagDataType_Analog = eIec103DPAnalog,
+			tagDataType_DPSelectionTab = eIec103DPSelectionTab,
+			tagDataType_DPConfigTab = eIec103DPConfigTab,
+			tagDataType_Lva = eIec103DPLogic,
+			tagDataType_Vvs = eIec103DPLogicOred,
+			tagDataType_Vbs = eIec103DPLogicDNP,
+			tagDataType_Button = eIec103DPReset,
+			tagDataType_Enum = eIec103DPBitStream,
+			tagDataType_String = eIec103DPText
 		}
 
 		#endregion

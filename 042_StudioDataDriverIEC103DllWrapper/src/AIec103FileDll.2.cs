@@ -1,6 +1,9 @@
+using Studio.Data.Driver.IEC103DllWrapper.File;
+
 namespace Studio.Data.Driver.IEC103DllWrapper
 {
-    // The rest of AIec103FileDll: the native enums its imports pass and return.
+    // The rest of AIec103FileDll: the native enums its imports pass and return, and the forwarders
+    // that address a setting of a file by its record number.
     public partial class AIec103FileDll
     {
         /// <summary>
@@ -32,6 +35,46 @@ namespace Studio.Data.Driver.IEC103DllWrapper
                 Iec103MPAType_DNP,
                 Iec103MPAType_Text
             }
+        }
+    
+        /// <summary>
+        /// Selects the setting with the record number for the next selected-settings transfer.
+        /// </summary>
+        public static unsafe int Iec103SetSelectedSettingWrap(int fileId, int recNum)
+        {
+            Iec103SettingId* settingId = null;
+            int ret = Iec103GetSettingIdByRecNum(fileId, recNum, &settingId);
+            if (ret < 0)
+                return ret;
+            return Iec103SetSelectedSetting(fileId, settingId);
+        }
+
+        /// <summary>
+        /// The value of the setting with the record number; null when it cannot be read.
+        /// </summary>
+        public static unsafe Iec103SettingValueStruct Iec103GetSettingValueStructWrap(int fileId, int recNum)
+        {
+            Iec103SettingId* settingId = null;
+            if (Iec103GetSettingIdByRecNum(fileId, recNum, &settingId) < 0)
+                return null;
+            Iec103SettingValueStruct* valueSink = null;
+            if (Iec103GetSettingValueStruct(settingId, &valueSink) < 0 || valueSink == null)
+                return null;
+            Iec103SettingValueStruct value = *valueSink;
+            Iec103FreeSettingValueStruct(valueSink);
+            return value;
+        }
+
+        /// <summary>
+        /// Sets the value of the setting with the record number.
+        /// </summary>
+        public static unsafe int Iec103SetSettingValueStructWrap(int fileId, int recNum, Iec103SettingValueStruct value, bool forceSet)
+        {
+            Iec103SettingId* settingId = null;
+            int ret = Iec103GetSettingIdByRecNum(fileId, recNum, &settingId);
+            if (ret < 0)
+                return ret;
+            return Iec103SetSettingValueStruct(settingId, &value, forceSet);
         }
     }
 }

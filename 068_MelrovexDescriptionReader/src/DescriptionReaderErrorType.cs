@@ -9,6 +9,20 @@ namespace Melrovex.DescriptionReader
         /// None is the last member, not zero, so a default-initialized LastError reads as
         /// InvalidOperation until a method sets it.
         /// </summary>
-        None
+        None,
+
+        // The names the data-model driver reads for the same outcomes: content errors are XmlError,
+        // unreadable or missing files GenralError.
+        NoError = None,
+        ContentError = XmlError,
+        ReadError = XmlError,
+        SchemaError = XmlError,
+        NoDataInFile = XmlError,
+        MissingCompulsoryField = XmlError,
+        WrongCompulsoryField = XmlError,
+        FileNotFound = GenralError,
+        FileNotExist = GenralError,
+        CannotAccessToFile = GenralError,
+        FolderIsEmpty = GenralError
     }
 }

@@ -3,7 +3,6 @@ using System.Collections;
 using System.Collections.Generic;
 using IEC103DotNetDriver.SR;
 using IEC103DotNetDriver.Module;
-using STUDIO_LOGGER;
 using System.IO;
 using IEC103DotNetDriver.Bridge;
 

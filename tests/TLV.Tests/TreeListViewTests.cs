@@ -31,6 +31,7 @@ namespace TLV.Tests
             public List<Item> Children { get; } = new List<Item>();
             public string Name { get; set; }
             public CheckState IsSelected { get; set; }
+            public int IconIdx { get; set; } = -1;
         }
 
         /// <summary>
@@ -368,6 +369,88 @@ namespace TLV.Tests
                 Assert.InRange(tree.GetNodeBound(last).Bottom, 0, tree.ClientSize.Height);
                 tree.EnsureVisible(tree.Root.Children[0]);
                 Assert.Equal(0, tree.GetVScrollBarPosition());
+            }
+        }
+        private class ProbeIcon : NodeListStateIcon
+        {
+            public ProbeIcon(ImageList images) : base(images)
+            {
+            }
+
+            public Color IconColor(TreeNodeAdv node)
+            {
+                return ((Bitmap)GetIcon(node)).GetPixel(0, 0);
+            }
+        }
+
+        [Fact]
+        public void NodeListStateIcon_PrefersTheBoundIndexElseTheNodeState()
+        {
+            using (Form form = new Form())
+            using (ImageList images = new ImageList())
+            {
+                Color[] colors = { Color.Red, Color.Green, Color.Blue, Color.Yellow };
+                foreach (Color color in colors)
+                {
+                    Bitmap bitmap = new Bitmap(16, 16);
+                    using (Graphics graphics = Graphics.FromImage(bitmap))
+                    {
+                        graphics.Clear(color);
+                    }
+
+                    images.Images.Add(bitmap);
+                }
+
+                NodeCheckBox check;
+                NodeTextBox text;
+                TreeListView tree = CreateTree(form, CreateModel(), out check, out text);
+                ProbeIcon icon = new ProbeIcon(images) { DataPropertyName = "IconIdx", LeafIconIdx = 1, OpenedIconIdx = 2, ClosedIconIdx = 3 };
+                tree.NodeControls.Add(icon);
+                TreeNodeAdv station = tree.Root.Children[0];
+
+                Assert.Equal(Color.Yellow.ToArgb(), icon.IconColor(station).ToArgb());
+                station.Expand();
+                Assert.Equal(Color.Blue.ToArgb(), icon.IconColor(station).ToArgb());
+                Assert.Equal(Color.Green.ToArgb(), icon.IconColor(tree.Root.Children[1]).ToArgb());
+                ((Item)station.Tag).IconIdx = 0;
+                Assert.Equal(Color.Red.ToArgb(), icon.IconColor(station).ToArgb());
+            }
+        }
+
+        [Fact]
+        public void NodeTextBox_DrawTextHandlersColourTheText()
+        {
+            using (Form form = new Form())
+            {
+                NodeCheckBox check;
+                NodeTextBox text;
+                TreeListView tree = CreateTree(form, CreateModel(), out check, out text);
+                text.DrawText += (s, e) => e.TextColor = ((Item)e.Node.Tag).Name == "Templates" ? Color.Red : Color.Black;
+
+                using (Bitmap bitmap = new Bitmap(tree.Width, tree.Height))
+                {
+                    tree.DrawToBitmap(bitmap, new Rectangle(Point.Empty, tree.Size));
+                    Func<TreeNodeAdv, bool> hasRed = node =>
+                    {
+                        Rectangle row = tree.GetNodeBound(node);
+                        for (int x = row.Left; x < row.Right; x++)
+                        {
+                            for (int y = row.Top; y < row.Bottom; y++)
+                            {
+                                Color c = bitmap.GetPixel(x, y);
+                                if (c.R > 150 && c.G < 100 && c.B < 100)
+                                {
+                                    return true;
+                                }
+                            }
+                        }
+
+                        return false;
+                    };
+
+                    Assert.True(hasRed(tree.Root.Children[1]));
+                    Assert.False(hasRed(tree.Root.Children[0]));
+                }
             }
         }
     }

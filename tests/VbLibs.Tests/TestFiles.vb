@@ -36,6 +36,10 @@ Public Class TestFolder
   </Communication>
   <IED name=""TEMPLATE"" type=""P645"" manufacturer=""Zallanex"" configVersion=""1.0"" desc=""Feeder"">
     <Private type=""FennoZa-MCLVersion"">1.1</Private>
+    <Private type=""FennoZa-SNTPServers"">2</Private>
+    <Private type=""SNTP Poll Rate"">64</Private>
+    <Private type=""SNTP External Server 1 IP Address"">127.0.0.1</Private>
+    <Private type=""SNTP External Server 2 IP Address"">0.0.0.0</Private>
     <Services>
       <GOOSE max=""8"" />
     </Services>

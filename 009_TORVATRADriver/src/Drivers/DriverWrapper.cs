@@ -44,6 +44,7 @@ namespace TORVATRA.Driver.Drivers
         {
             TORVATRAAuth.AuthObject = data;
             mFolderDriver = FolderDriver.Instance(mStatusMonitor, path);
+            mFolderDriver.List = new List<IElement>();
             mFolderDriver.Listed += (s, e) => End(operationId, e);
             Run(operationId, mFolderDriver.Cancel, op => mFolderDriver.StartList(op, LocalList, DriverServiceSettings.CheckIndexVersion));
         }
@@ -51,11 +52,12 @@ namespace TORVATRA.Driver.Drivers
         public void GetLocalIndex(string operationId, bool mustReloadIndex)
         {
             UserDriver userDriver = UserDriver.Instance(mStatusMonitor);
+            userDriver.List = new List<IElement>();
             userDriver.Listed += (s, e) =>
             {
                 if (e != null && e.Result)
                 {
-                    LocalList = userDriver.List ?? new List<IElement>();
+                    LocalList = userDriver.List;
                     mStatusMonitor.SetResultList(operationId, LocalList);
                 }
                 End(operationId, e);
@@ -127,6 +129,7 @@ namespace TORVATRA.Driver.Drivers
             TORVATRAAuth.AuthObject = GetRemoteCredentialsForTemplate(templateName).AuthObject;
             mFolderDriver = FolderDriver.Instance(mStatusMonitor, (string)location.Attribute("Location"));
             FolderDriver folderDriver = mFolderDriver;
+            folderDriver.List = new List<IElement>();
             folderDriver.Listed += (s, e) =>
             {
                 if (e == null || e.Cancelled || !e.Result)
@@ -171,6 +174,7 @@ namespace TORVATRA.Driver.Drivers
         {
             mFolderDriver = FolderDriver.Instance(mStatusMonitor, Path.GetDirectoryName(Path.GetFullPath(path)));
             FolderDriver folderDriver = mFolderDriver;
+            folderDriver.List = new List<IElement>();
             folderDriver.CompressedDMFileName = Path.GetFileName(path);
             folderDriver.EndReadCDMEvent += (s, e) =>
             {
@@ -334,17 +338,18 @@ namespace TORVATRA.Driver.Drivers
 
         private static string GetTemplatePath(string templateName)
         {
-            return Path.Combine(Path.Combine(AppData.UserAppDataProductPath(), "Templates"), templateName);
+            return Path.Combine(Path.Combine(Common.AppData.UserAppDataProductPath(), "Templates"), templateName);
         }
 
         private void RefreshLocalList(string operationId)
         {
             UserDriver userDriver = UserDriver.Instance(mStatusMonitor);
+            userDriver.List = new List<IElement>();
             userDriver.Listed += (s, e) =>
             {
                 if (e != null && e.Result)
                 {
-                    LocalList = userDriver.List ?? new List<IElement>();
+                    LocalList = userDriver.List;
                 }
                 End(operationId, e);
             };

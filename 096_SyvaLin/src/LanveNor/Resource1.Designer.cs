@@ -1,4 +1,4 @@
-namespace LanveNor {
+namespace SyvaLin.GeneralUtilities {
     /// <summary>
     ///   A strongly-typed resource class, for looking up localized strings, etc.
     /// </summary>

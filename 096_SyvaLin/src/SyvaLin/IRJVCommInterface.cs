@@ -1,4 +1,3 @@
-using SecureBlackbox.SFTP;
 using System;
 using System.IO;
 using System.Runtime.InteropServices;

@@ -984,21 +984,21 @@ namespace IEC103DotNetDriver.Bridge
 
             switch (value)
             {
-                case Parameters.MP_OVERFLOW:
+                case Parameters.MPA_OVERFLOW:
                     if (settingId.model.isAllowedMPOverflow((int)settingId.recNum))
                     {
                         result = new string(settingId.model.getMMIText(Parameters.MMITEXT_OVERFLOW));
                     }
                     break;
 
-                case Parameters.MP_NOTMEASURED:
+                case Parameters.MPA_NOTMEASURED:
                     if (settingId.model.isAllowedMPNotMeasured((int)settingId.recNum))
                     {
                         result = new string(settingId.model.getMMIText(Parameters.MMITEXT_NOTMEASURED));
                     }
                     break;
 
-                case Parameters.MP_BLOCKED:
+                case Parameters.MPA_BLOCKED:
                     if (settingId.model.isAllowedMPBlocked((int)settingId.recNum))
                     {
                         result = new string(settingId.model.getMMIText(Parameters.MMITEXT_BLOCKED));
@@ -1425,7 +1425,7 @@ namespace IEC103DotNetDriver.Bridge
 
                 // A blocked value is shown as the model's maximum, while blocked is set so the
                 // caller can tell it apart from a real maximum.
-                if (NativeMethods.LOWORD(valueSink.orgValue) == Parameters.MP_BLOCKED)
+                if (NativeMethods.LOWORD(valueSink.orgValue) == Parameters.MPA_BLOCKED)
                 {
                     valueSink.dpAnalog.dValue = model.internToVob(recNum, model.getMax(recNum));
                     valueSink.dpAnalog.blocked = Iec103Bool_t.Iec103BOOL_TRUE;
@@ -1468,7 +1468,7 @@ namespace IEC103DotNetDriver.Bridge
             {
                 valueSink.dpAnalog.canBlock = Iec103Bool_t.Iec103BOOL_TRUE;
 
-                if (NativeMethods.LOWORD(valueSink.orgValue) == Parameters.MP_BLOCKED)
+                if (NativeMethods.LOWORD(valueSink.orgValue) == Parameters.MPA_BLOCKED)
                 {
                     valueSink.dpAnalog.dValue = model.internToVob(recNum, model.getMax(recNum));
                     valueSink.dpAnalog.blocked = Iec103Bool_t.Iec103BOOL_TRUE;
@@ -1479,7 +1479,7 @@ namespace IEC103DotNetDriver.Bridge
 
                     if (model.isAllowedMPNotMeasured(recNum) && 49153 == valueSink.orgValue)
                     {
-                        valueSink.dpAnalog.dValue = Parameters.MP_NOTMEASURED;
+                        valueSink.dpAnalog.dValue = Parameters.MPA_NOTMEASURED;
                     }
                     else
                     {
@@ -1496,7 +1496,7 @@ namespace IEC103DotNetDriver.Bridge
 
                 if (model.isAllowedMPNotMeasured(recNum) && 49153 == valueSink.orgValue)
                 {
-                    valueSink.dpAnalog.dValue = Parameters.MP_NOTMEASURED;
+                    valueSink.dpAnalog.dValue = Parameters.MPA_NOTMEASURED;
                 }
                 else
                 {
@@ -2483,7 +2483,7 @@ namespace IEC103DotNetDriver.Bridge
             {
                 // The blocked marker is written only when the setting both can block and is
                 // blocked. Otherwise the displayed value is converted back and range-checked.
-                int setValue = (int)(Parameters.MP_BLOCKED);
+                int setValue = (int)(Parameters.MPA_BLOCKED);
 
                 if (value.dpAnalog.blocked != Iec103Bool_t.Iec103BOOL_TRUE ||
                     value.dpAnalog.canBlock != Iec103Bool_t.Iec103BOOL_TRUE)
@@ -2493,12 +2493,12 @@ namespace IEC103DotNetDriver.Bridge
                     // The not-measured test reads orgValue of the new struct, not dValue, so it
                     // depends on the caller passing the raw value through.
                     if (model.isAllowedMPNotMeasured(recNum) &&
-                        (Parameters.MP_NOTMEASURED == (int) value.orgValue))
+                        (Parameters.MPA_NOTMEASURED == (int) value.orgValue))
                     {
-                        setValue = Parameters.MP_NOTMEASURED;
+                        setValue = Parameters.MPA_NOTMEASURED;
                     }
                     else if (model.isAllowedMPOverflow(recNum) &&
-                             (Parameters.MP_OVERFLOW == value.dpAnalog.dValue))
+                             (Parameters.MPA_OVERFLOW == value.dpAnalog.dValue))
                     {
                         ;
                     }
@@ -2564,15 +2564,15 @@ namespace IEC103DotNetDriver.Bridge
         {
             if (IsDPAnalogDiff(value, orgValue))
             {
-                int setValue = (int) Parameters.MP_BLOCKED;
+                int setValue = (int) Parameters.MPA_BLOCKED;
 
                 if (value.dpAnalog.blocked != Iec103Bool_t.Iec103BOOL_TRUE ||
                     value.dpAnalog.canBlock != Iec103Bool_t.Iec103BOOL_TRUE)
                 {
                     if (model.isAllowedMPNotMeasured(recNum) &&
-                        (Parameters.MP_NOTMEASURED == (int) value.orgValue))
+                        (Parameters.MPA_NOTMEASURED == (int) value.orgValue))
                     {
-                        setValue = Parameters.MP_NOTMEASURED;
+                        setValue = Parameters.MPA_NOTMEASURED;
                     }
                     else
                     {

@@ -23,11 +23,10 @@ namespace IEC103DotNetDriver.Bridge
     }
 
     /// <summary>
-    /// Edit state of a point (setMPState).
+    /// Edit state of a point (setMPState); an unchanged point has the state 0.
     /// </summary>
     public enum Iec103EditedState_t
     {
-        Iec103EDITEDSTATE_UNCHANGED = 0,
         Iec103EDITEDSTATE_CHANGED = 1
     }
 

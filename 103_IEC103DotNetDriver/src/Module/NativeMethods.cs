@@ -217,7 +217,7 @@ namespace IEC103DotNetDriver.Module
         /// </summary>
         public static int atoi(string text)
         {
-            return (int)atol(text);
+            return (int)LeadingInteger(text);
         }
 
         public static int atoi(char[] text)
@@ -225,7 +225,15 @@ namespace IEC103DotNetDriver.Module
             return atoi(TrimEndNullChar(text));
         }
 
-        public static long atol(string text)
+        /// <summary>
+        /// C atol, as the unsigned long value the callers keep.
+        /// </summary>
+        public static uint atol(string text)
+        {
+            return unchecked((uint)LeadingInteger(text));
+        }
+
+        private static long LeadingInteger(string text)
         {
             text = (TrimEndNullChar(text) ?? string.Empty).TrimStart();
             int end = 0;
@@ -237,7 +245,7 @@ namespace IEC103DotNetDriver.Module
             return long.TryParse(text.Substring(0, end), NumberStyles.AllowLeadingSign, CultureInfo.InvariantCulture, out value) ? value : 0;
         }
 
-        public static long atol(char[] text)
+        public static uint atol(char[] text)
         {
             return atol(TrimEndNullChar(text));
         }
@@ -341,6 +349,11 @@ namespace IEC103DotNetDriver.Module
         public static void memcpy(out int destination, float source, int count)
         {
             destination = BitConverter.ToInt32(BitConverter.GetBytes(source), 0);
+        }
+
+        public static void memcpy(byte[] destination, byte[] source)
+        {
+            Array.Copy(source, destination, Math.Min(source.Length, destination.Length));
         }
 
         /// <summary>

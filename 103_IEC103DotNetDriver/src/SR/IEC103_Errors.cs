@@ -17,6 +17,9 @@ namespace IEC103DotNetDriver.SR
         public static int IEC103_ERR_DEVICE_MISMATCH = -12;
         public static int IEC103_ERR_NO_CONNECTION = -13;
         public static int IEC103_ERR_CELL_IN_USE = -14;
+        public const int IEC103_ERR_OPEN_FILE = -15;
+        public const int IEC103_ERR_NO_MEM_AVAILABLE = -16;
+        public const int IEC103_ERR_CHECKSUM_ERROR = -17;
         public static int IEC103_ERR_OTHER_ERROR = -100;
         public static int IEC103_ERR_DM_WRONG_LANGUAGE = -200;
         public static int IEC103_ERR_DM_DOES_NOT_EXIST = -201;

@@ -2200,7 +2200,7 @@ namespace IEC103DotNetDriver.SR
 						NativeMethods.fclose(file);
 
                     if (szProtFileName != null && szProtFileName.Length > 0)
-                        file = new StreamWriter(File.Open(szProtFileName, FileMode.Create));
+                        file = new StreamWriter(System.IO.File.Open(szProtFileName, FileMode.Create));
 					else
                         file = null;
 

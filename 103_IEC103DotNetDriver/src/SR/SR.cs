@@ -1,6 +1,5 @@
 namespace IEC103DotNetDriver.SR
 {
-    using Common.Structures;
 
     internal class TTest
     {

@@ -25,16 +25,10 @@ namespace Melrovex.TLV.Tree
     }
 
     /// <summary>
-    /// Where an editor opens: the node, the owning control, the cell bounds and the draw context.
+    /// Where an editor opens: the cell bounds and the draw context.
     /// </summary>
     public class EditorContext
     {
-        public TreeNodeAdv CurrentNode { get; set; }
-
-        public NodeControl Owner { get; set; }
-
-        public System.Windows.Forms.Control Editor { get; set; }
-
         public Rectangle Bounds { get; set; }
 
         public DrawContext DrawContext { get; set; }

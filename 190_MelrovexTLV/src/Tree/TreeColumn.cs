@@ -21,12 +21,6 @@ namespace Melrovex.TLV.Tree
         {
         }
 
-        public TreeColumn(string text, int width)
-        {
-            mText = text;
-            mWidth = width;
-        }
-
         internal TreeListView Owner { get; set; }
 
         public event EventHandler SortOrderChanged;
@@ -124,11 +118,6 @@ namespace Melrovex.TLV.Tree
             {
                 Owner.OnColumnsChanged();
             }
-        }
-
-        public override string ToString()
-        {
-            return mText;
         }
     }
 }

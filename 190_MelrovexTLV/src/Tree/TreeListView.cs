@@ -809,8 +809,6 @@ namespace Melrovex.TLV.Tree
                     {
                         drawContext.Bounds = cell.Value;
                         EditorContext context = new EditorContext();
-                        context.CurrentNode = node;
-                        context.Owner = control;
                         context.Bounds = cell.Value;
                         context.DrawContext = drawContext;
                         return context;
@@ -983,17 +981,6 @@ namespace Melrovex.TLV.Tree
                 if (Array.IndexOf(e.Children, child.Tag) >= 0)
                 {
                     removed.Add(child);
-                }
-            }
-
-            if (e.Children.Length == 0 && e.Indices != null)
-            {
-                foreach (int index in e.Indices)
-                {
-                    if (index >= 0 && index < parent.Children.Count)
-                    {
-                        removed.Add(parent.Children[index]);
-                    }
                 }
             }
 
@@ -1820,8 +1807,6 @@ namespace Melrovex.TLV.Tree
                 case Keys.Right:
                 case Keys.Home:
                 case Keys.End:
-                case Keys.PageUp:
-                case Keys.PageDown:
                     return true;
             }
 
@@ -1846,12 +1831,6 @@ namespace Melrovex.TLV.Tree
                     break;
                 case Keys.Down:
                     MoveTo(rows, row + 1, e.Modifiers);
-                    break;
-                case Keys.PageUp:
-                    MoveTo(rows, Math.Max(0, row - VisibleRowCount), e.Modifiers);
-                    break;
-                case Keys.PageDown:
-                    MoveTo(rows, Math.Min(rows.Count - 1, row + VisibleRowCount), e.Modifiers);
                     break;
                 case Keys.Home:
                     MoveTo(rows, 0, e.Modifiers);
@@ -1920,20 +1899,6 @@ namespace Melrovex.TLV.Tree
             if (e.Handled || char.IsControl(e.KeyChar))
             {
                 return;
-            }
-
-            if (e.KeyChar == ' ' && mCurrentNode != null)
-            {
-                foreach (NodeControl control in mNodeControls)
-                {
-                    NodeCheckBox checkBox = control as NodeCheckBox;
-                    if (checkBox != null && checkBox.EditEnabled)
-                    {
-                        checkBox.Toggle(mCurrentNode);
-                        e.Handled = true;
-                        return;
-                    }
-                }
             }
 
             IncrementalSearch(e.KeyChar);

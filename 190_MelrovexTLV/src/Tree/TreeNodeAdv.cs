@@ -29,7 +29,7 @@ namespace Melrovex.TLV.Tree
             get { return mTag; }
         }
 
-        public TreeListView Tree
+        internal TreeListView Tree
         {
             get { return mTree; }
         }
@@ -49,7 +49,7 @@ namespace Melrovex.TLV.Tree
             get { return mChildren; }
         }
 
-        public int Index
+        internal int Index
         {
             get { return mParent == null ? -1 : mParent.mChildren.IndexOf(this); }
         }
@@ -137,11 +137,6 @@ namespace Melrovex.TLV.Tree
         {
             mChildren.Remove(child);
             child.mParent = null;
-        }
-
-        public override string ToString()
-        {
-            return mTag == null ? string.Empty : mTag.ToString();
         }
     }
 }

@@ -15,11 +15,6 @@ namespace Melrovex.TLV.Tree
             mPath = new object[0];
         }
 
-        public TreePath(object node)
-        {
-            mPath = new object[] { node };
-        }
-
         public TreePath(object[] path)
         {
             mPath = path ?? new object[0];

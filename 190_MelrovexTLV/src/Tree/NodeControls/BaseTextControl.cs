@@ -74,7 +74,7 @@ namespace Melrovex.TLV.Tree.NodeControls
             }
 
             string label = GetLabel(node);
-            DrawEventArgs args = new DrawEventArgs(node, context, label);
+            DrawEventArgs args = new DrawEventArgs(node, label);
             args.Font = context.Font ?? Font;
             args.TextColor = context.Enabled ? SystemColors.ControlText : SystemColors.GrayText;
             if (context.DrawSelection == DrawSelectionMode.Active || context.DrawSelection == DrawSelectionMode.FullRowSelect)

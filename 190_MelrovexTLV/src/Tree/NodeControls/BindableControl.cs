@@ -24,7 +24,7 @@ namespace Melrovex.TLV.Tree.NodeControls
         [DefaultValue(false)]
         public bool IncrementalSearchEnabled { get; set; }
 
-        public virtual object GetValue(TreeNodeAdv node)
+        protected virtual object GetValue(TreeNodeAdv node)
         {
             PropertyInfo property = GetPropertyInfo(node);
             if (property != null && property.CanRead)
@@ -38,7 +38,7 @@ namespace Melrovex.TLV.Tree.NodeControls
         /// <summary>
         /// Writes the value back to the Tag, converting a string to the property's type.
         /// </summary>
-        public virtual void SetValue(TreeNodeAdv node, object value)
+        protected virtual void SetValue(TreeNodeAdv node, object value)
         {
             PropertyInfo property = GetPropertyInfo(node);
             if (property == null || !property.CanWrite)

@@ -8,16 +8,13 @@ namespace Melrovex.TLV.Tree.NodeControls
     /// </summary>
     public class DrawEventArgs : EventArgs
     {
-        public DrawEventArgs(TreeNodeAdv node, DrawContext context, string text)
+        public DrawEventArgs(TreeNodeAdv node, string text)
         {
             Node = node;
-            Context = context;
             Text = text;
         }
 
         public TreeNodeAdv Node { get; private set; }
-
-        public DrawContext Context { get; private set; }
 
         public string Text { get; set; }
 

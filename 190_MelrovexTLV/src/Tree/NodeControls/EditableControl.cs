@@ -35,7 +35,7 @@ namespace Melrovex.TLV.Tree.NodeControls
         /// <summary>
         /// Opens the editor on the tree's current node.
         /// </summary>
-        public void BeginEdit()
+        internal void BeginEdit()
         {
             if (Parent == null || Parent.CurrentNode == null || !EditEnabled || !CanEdit(Parent.CurrentNode))
             {
@@ -50,20 +50,8 @@ namespace Melrovex.TLV.Tree.NodeControls
             }
 
             Control editor = CreateEditor(node);
-            context.Editor = editor;
             editor.Bounds = new Rectangle(context.Bounds.Location, CalculateEditorSize(context));
             Parent.DisplayEditor(editor, this, node);
-        }
-
-        /// <summary>
-        /// Closes the open editor, writing its value back when applyChanges is set.
-        /// </summary>
-        public void EndEdit(bool applyChanges)
-        {
-            if (Parent != null)
-            {
-                Parent.HideEditor(applyChanges);
-            }
         }
 
         internal void ApplyChanges(TreeNodeAdv node, Control editor)

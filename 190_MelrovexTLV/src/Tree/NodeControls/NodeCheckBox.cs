@@ -95,7 +95,7 @@ namespace Melrovex.TLV.Tree.NodeControls
             return true;
         }
 
-        internal void Toggle(TreeNodeAdv node)
+        private void Toggle(TreeNodeAdv node)
         {
             CheckState state = GetCheckState(node);
             if (ThreeState)

@@ -46,7 +46,7 @@ namespace TORVATRA.Driver.Workers.FileIndexer.Strategy
             try
             {
                 // Files whose name gives an unknown type are skipped without a trace.
-                bool isModbusIndexerFile = ModbusFileFactory.FileTypeByFileName(file.FullName) != FileType.UnknownType;
+                bool isModbusIndexerFile = ModbusFileFactory.FileTypeByFileName(file.FullName) != ModbusFileType.Unknown;
 
                 if (isModbusIndexerFile)
                 {

@@ -1284,7 +1284,7 @@ namespace TORVATRA.Driver.Workers.UserDriver.Strategy
 
                 // Runs even when writing failed, so the file that exists still gets the Users
                 // group permissions.
-                DirectoryPermissionTool.AddUsersGroupPermissions(filePath);
+                DirectoryPermissionTool.AddUsersGroupPermissions(filePath, false);
             }
         }
 

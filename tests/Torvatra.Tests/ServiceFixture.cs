@@ -1,0 +1,127 @@
+using System;
+using System.Diagnostics;
+using System.IO;
+using System.Threading;
+using Melrovex.Common;
+using Microsoft.Win32;
+using TORVATRA.Driver.Common;
+using TORVATRA.Driver.ServiceClasses;
+using TORVATRA.Driver.ServiceSharedClasses;
+using TORVATRA.EnterpriseServices;
+using Xunit;
+
+namespace Torvatra.Tests
+{
+    /// <summary>
+    /// Runs the data-model service with /console for the tests, on a data folder and a data-model folder of its own
+    /// (registered as the installer does), and reaches it through the COM facade.
+    /// </summary>
+    public sealed class ServiceFixture : IDisposable
+    {
+        private readonly Process mService;
+
+        public ServiceFixture()
+        {
+            Root = Path.Combine(Path.GetTempPath(), "torvatra-tests-" + Guid.NewGuid().ToString("N"));
+            DataFolder = Path.Combine(Root, "data");
+            ModelsFolder = Path.Combine(Root, "models");
+            Directory.CreateDirectory(DataFolder);
+            Directory.CreateDirectory(ModelsFolder);
+            // The installed models are listed from the (here empty) indexes the installer leaves.
+            Directory.CreateDirectory(Path.Combine(DataFolder, "Index"));
+            File.WriteAllText(Path.Combine(DataFolder, "Index", "index.xml"), EmptyIndex);
+            File.WriteAllText(Path.Combine(ModelsFolder, "index.xml"), EmptyIndex);
+            using (RegistryKey key = Registry.LocalMachine.CreateSubKey(@"SOFTWARE\Melrovex"))
+            {
+                key.SetValue("DataDir", DataFolder);
+            }
+            using (RegistryKey key = Registry.LocalMachine.CreateSubKey(@"SOFTWARE\Melrovex\Courier"))
+            {
+                key.SetValue("InstallDir", ModelsFolder);
+            }
+
+            string folder = Path.GetDirectoryName(new Uri(typeof(ServiceFixture).Assembly.CodeBase).LocalPath);
+            ProcessStartInfo start = new ProcessStartInfo("mono", "TORVATRA.WindowsService.exe /console")
+            {
+                WorkingDirectory = folder,
+                UseShellExecute = false,
+                RedirectStandardInput = true,
+                RedirectStandardOutput = true
+            };
+            start.EnvironmentVariables["MONO_IOMAP"] = "all";
+            start.EnvironmentVariables["MONO_TRACE_LISTENER"] = "/tmp/svc.log";
+            mService = Process.Start(start);
+            mService.StandardOutput.ReadLine();
+
+            // The service reads its data-model server from its caching configuration; here a folder of the test.
+            SourceFolder = Path.Combine(Root, "source");
+            Directory.CreateDirectory(SourceFolder);
+            for (int i = 0; i < 100 && Directory.GetDirectories(DataFolder).Length == 0; i++)
+            {
+                Thread.Sleep(100);
+            }
+            string serviceFolder = Path.Combine(Directory.GetDirectories(DataFolder)[0], "Service");
+            new IndexCachingConfiguration { RemoteServerData = new SourceData("local", SourceFolder, new StdAuthData(string.Empty, string.Empty), SourceTypeEnum.Folder) }
+                .SaveWithEncrypt(Path.Combine(serviceFolder, "caching.config"));
+
+            Facade = new DataModelsManagerCOMService();
+            for (int i = 0; i < 100 && !Answers(); i++)
+            {
+                Thread.Sleep(100);
+            }
+        }
+
+        private const string EmptyIndex = "<?xml version=\"1.0\" encoding=\"utf-8\"?>\n<Types Version=\"3.2.1.0\">\n</Types>";
+
+        public string Root { get; }
+
+        public string DataFolder { get; }
+
+        public string ModelsFolder { get; }
+
+        public string SourceFolder { get; }
+
+        public DataModelsManagerCOMService Facade { get; }
+
+        private bool Answers()
+        {
+            try
+            {
+                Facade.IsOperationRunning(string.Empty);
+                return true;
+            }
+            catch
+            {
+                return false;
+            }
+        }
+
+        /// <summary>
+        /// Waits until the operation the service started has ended and gives its end state.
+        /// </summary>
+        public OperationState? Wait(string operationId)
+        {
+            Assert.False(string.IsNullOrEmpty(operationId), "the service started no operation");
+            for (int i = 0; i < 600 && Facade.IsOperationRunning(operationId); i++)
+            {
+                Thread.Sleep(50);
+            }
+            return Facade.GetOperationState(operationId);
+        }
+
+        public void Dispose()
+        {
+            mService.StandardInput.WriteLine();
+            if (!mService.WaitForExit(5000))
+            {
+                mService.Kill();
+            }
+            Directory.Delete(Root, true);
+        }
+    }
+
+    [CollectionDefinition("service")]
+    public class ServiceCollection : ICollectionFixture<ServiceFixture>
+    {
+    }
+}
