@@ -173,7 +173,7 @@ Public Class c32cs_Settings_transfer_download
                     lResults.Error_description = My.Resources.C32CS_ENG_MODEL_NOT_SUPPORTED_IN_BIN_FILE
 
                     ' Any mode other than the two tested here leaves the request failed.
-                    If MyBase.mTransfer_err_mode = Settings_transfer_mode.Proceed_without_user_warning Then
+                    If MyBase.mTransfer_err_mode = Settings_transfer_mode.Ignore_all_errors Then
                         mSuccess = True
                         'the caller should be notified via the response event
                     ElseIf MyBase.mTransfer_err_mode = Settings_transfer_mode.Warn_for_model_number_mismatch Then
@@ -191,7 +191,7 @@ Public Class c32cs_Settings_transfer_download
             For lIndex = 0 To mCell_data.Cell_vals.Count - 1
                 ' Nothing values and Stp_data cells are not sent. Or evaluates both sides, so
                 ' Cell_type must have an entry for every entry in Cell_vals.
-                If Not (mCell_data.Cell_vals(lIndex) Is Nothing Or mCell_data.Cell_type(lIndex) = setting_type.Stp_data) Then
+                If Not (mCell_data.Cell_vals(lIndex) Is Nothing Or mCell_data.Cell_type(lIndex) = CELL_TYPE_DATA) Then
                     ' The three arrays grow together by one element per sent cell. Index i in
                     ' lStatus, lCell_data and lRefs therefore refers to the same cell, and the
                     ' report loop relies on this.

@@ -190,7 +190,7 @@ Public Class c32cs_Settings_transfer_upload
                                 mCell_data.Cell_step.Add(lCell_liMits.Item(3))
                                 mCell_data.Cell_mult.Add(lCell_liMits.Item(4))
 
-                                mCell_data.Cell_type.Add(setting_type.Limited_data)
+                                mCell_data.Cell_type.Add(CELL_TYPE_SETTING)
                             Else 'Cell has no limits
                                 mCell_data.Cell_def_val.Add(Nothing)
                                 mCell_data.Cell_min.Add(Nothing)
@@ -198,7 +198,7 @@ Public Class c32cs_Settings_transfer_upload
                                 mCell_data.Cell_step.Add(Nothing)
                                 mCell_data.Cell_mult.Add(Nothing)
 
-                                mCell_data.Cell_type.Add(setting_type.Stp_data)
+                                mCell_data.Cell_type.Add(CELL_TYPE_DATA)
                             End If
                             ' Nothing keeps Cell_strings index-aligned when a cell has no string
                             ' definitions.

@@ -159,7 +159,7 @@ Partial Public Class c32cs_extract_DistRec
 
 
         ' Set before the fetch because the cfg header writes Device_address.
-        Me.mRecord_data.Device_address() = mAddress
+        Me.mRecord_data.Device_address = mAddress
 
         While blnCont
             ' Codes 1553 and 3345 start password entry. If HandleCyberSecurity is False, the loop

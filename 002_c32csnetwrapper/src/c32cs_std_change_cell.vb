@@ -14,7 +14,7 @@ Public Class c32cs_std_change_cell
     Private mComplete As Boolean
     Private mSuccess As Boolean
     Event Response(ByVal Sender As Object, _
-                   ByVal Response As c32cs.c32cs_data, _
+                   ByVal Response As c32cs_data, _
                    ByVal Result As Boolean) Implements c32cs.Ic32cs_Request.Response
 
     ''' <summary>
@@ -82,10 +82,10 @@ Public Class c32cs_std_change_cell
 
     Public Sub Execute(ByRef pEngine As C32CSLib.C32) Implements c32cs.Ic32cs_Request.Execute
         ''data cleanup
-        Dim response As c32cs.c32cs_data
+        Dim response As c32cs_data
         Dim response_value As Long
 
-        response = New c32cs.c32cs_data
+        response = New c32cs_data
 
         ' Both flags are reset at the start, so a second Execute does not report the previous
         ' result while it runs.
@@ -101,10 +101,10 @@ Public Class c32cs_std_change_cell
         ' No status gets special handling here. Any failure becomes the general error, with the
         ' status still in c32cs_response_code.
         If mSuccess = True Then
-            response.Error_number = c32cs.c32cs_data.c32cs_data_ERROR.ERR_OK
+            response.Error_number = c32cs_data.c32cs_data_ERROR.ERR_OK
             response.Error_description = My.Resources.C32CS_DATA_ERR_ENG_NO_ERROR
         Else
-            response.Error_number = c32cs.c32cs_data.c32cs_data_ERROR.ERR_GENERAL
+            response.Error_number = c32cs_data.c32cs_data_ERROR.ERR_GENERAL
             response.Error_description = My.Resources.C32CS_DATA_ERR_ENG_GENERAL
         End If
 

@@ -17,7 +17,7 @@ Public Class c32cs_std_read_cell_limits
     Private mComplete As Boolean
     Private mSuccess As Boolean
     Event Response(ByVal Sender As Object, _
-                   ByVal Response As c32cs.c32cs_data, _
+                   ByVal Response As c32cs_data, _
                    ByVal Result As Boolean) Implements c32cs.Ic32cs_Request.Response
 
     Public Sub New(ByVal Name As String, _
@@ -94,9 +94,9 @@ Public Class c32cs_std_read_cell_limits
         ''data cleanup
         Dim val_limits As New ArrayList
         Dim result_list As New ArrayList
-        Dim response As c32cs.c32cs_data
+        Dim response As c32cs_data
 
-        response = New c32cs.c32cs_data
+        response = New c32cs_data
 
         ' The whole read repeats only when the final status is 1809. Every other outcome ends
         ' after one pass.
@@ -140,11 +140,11 @@ Public Class c32cs_std_read_cell_limits
             End If
 
             If mSuccess = True Then
-                response.Error_number = c32cs.c32cs_data.c32cs_data_ERROR.ERR_OK
+                response.Error_number = c32cs_data.c32cs_data_ERROR.ERR_OK
                 response.Error_description = My.Resources.C32CS_DATA_ERR_ENG_NO_ERROR
                 '2017-07-02 Ticket 8096
             ElseIf (mLast_Status = 1553) Then
-                response.Error_number = c32cs.c32cs_data.c32cs_data_ERROR.ERR_PASSWORD_REQUIRED
+                response.Error_number = c32cs_data.c32cs_data_ERROR.ERR_PASSWORD_REQUIRED
                 response.Error_description = My.Resources.C32CS_DATA_ERR_ENG_NEED_PW
                 '2017-11-02 Ticket 8295
             ElseIf (mLast_Status = 1809) Then
@@ -152,7 +152,7 @@ Public Class c32cs_std_read_cell_limits
                 ' strings read again.
                 loop_flag = True
             Else
-                response.Error_number = c32cs.c32cs_data.c32cs_data_ERROR.ERR_GENERAL
+                response.Error_number = c32cs_data.c32cs_data_ERROR.ERR_GENERAL
                 response.Error_description = My.Resources.C32CS_DATA_ERR_ENG_GENERAL
             End If
         End While

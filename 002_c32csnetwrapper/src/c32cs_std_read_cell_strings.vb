@@ -13,7 +13,7 @@ Public Class c32cs_std_read_cell_strings
     Private mComplete As Boolean
     Private mSuccess As Boolean
     Event Response(ByVal Sender As Object, _
-                   ByVal Response As c32cs.c32cs_data, _
+                   ByVal Response As c32cs_data, _
                    ByVal Result As Boolean) Implements c32cs.Ic32cs_Request.Response
 
 
@@ -68,8 +68,8 @@ Public Class c32cs_std_read_cell_strings
         ''data cleanup
         Dim setting_value_string_list As New ArrayList '' each one an arraylist of values, strings
         Dim result_list As New ArrayList
-        Dim response As c32cs.c32cs_data
-        response = New c32cs.c32cs_data
+        Dim response As c32cs_data
+        response = New c32cs_data
 
         mSuccess = Read_cell_strings(pEngine, mAddress, mCell_ref, mStrings)
 
@@ -80,10 +80,10 @@ Public Class c32cs_std_read_cell_strings
 
         ' No status gets special handling here. Every failure is reported as the general error.
         If mSuccess = True Then
-            response.Error_number = c32cs.c32cs_data.c32cs_data_ERROR.ERR_OK
+            response.Error_number = c32cs_data.c32cs_data_ERROR.ERR_OK
             response.Error_description = My.Resources.C32CS_DATA_ERR_ENG_NO_ERROR
         Else
-            response.Error_number = c32cs.c32cs_data.c32cs_data_ERROR.ERR_GENERAL
+            response.Error_number = c32cs_data.c32cs_data_ERROR.ERR_GENERAL
             response.Error_description = My.Resources.C32CS_DATA_ERR_ENG_GENERAL
         End If
         ' This is set before the event is raised, so handlers see Request_complete as True.

@@ -14,7 +14,7 @@ Public Class c32cs_std_reset_cell
     Private mComplete As Boolean
     Private mSuccess As Boolean
     Public Event Response(ByVal Sender As Object, _
-                   ByVal Response As c32cs.c32cs_data, _
+                   ByVal Response As c32cs_data, _
                    ByVal Result As Boolean) Implements c32cs.Ic32cs_Request.Response
 
     ''' <summary>
@@ -64,8 +64,8 @@ Public Class c32cs_std_reset_cell
 
     Public Sub Execute(ByRef pEngine As C32CSLib.C32) _
     Implements c32cs.Ic32cs_Request.Execute
-        Dim response As c32cs.c32cs_data
-        response = New c32cs.c32cs_data
+        Dim response As c32cs_data
+        response = New c32cs_data
         Dim success As Boolean
 
         Dim result As Long = 0
@@ -113,19 +113,19 @@ Public Class c32cs_std_reset_cell
         mSuccess = success
         ' Status 7 gets its own error number but the general error text.
         If (7 = response.c32cs_response_code) Then
-            response.Error_number = c32cs.c32cs_data.c32cs_data_ERROR.ERR_ANOTHER_IN_PROGRESS
+            response.Error_number = c32cs_data.c32cs_data_ERROR.ERR_ANOTHER_IN_PROGRESS
             response.Error_description = My.Resources.C32CS_DATA_ERR_ENG_GENERAL
         ElseIf success = True Then
-            response.Error_number = c32cs.c32cs_data.c32cs_data_ERROR.ERR_OK
+            response.Error_number = c32cs_data.c32cs_data_ERROR.ERR_OK
             response.Error_description = My.Resources.C32CS_DATA_ERR_ENG_NO_ERROR
         Else
             ' Status 1297 is reported as a cell that cannot be reset. All other failures are
             ' general errors.
             If (1297 = response.c32cs_response_code) Then
-                response.Error_number = c32cs.c32cs_data.c32cs_data_ERROR.ERR_NOT_RESETABLE
+                response.Error_number = c32cs_data.c32cs_data_ERROR.ERR_NOT_RESETABLE
                 response.Error_description = My.Resources.C32CS_DATA_ERR_ENG_NOT_RESETABLE
             Else
-                response.Error_number = c32cs.c32cs_data.c32cs_data_ERROR.ERR_GENERAL
+                response.Error_number = c32cs_data.c32cs_data_ERROR.ERR_GENERAL
                 response.Error_description = My.Resources.C32CS_DATA_ERR_ENG_GENERAL
             End If
         End If

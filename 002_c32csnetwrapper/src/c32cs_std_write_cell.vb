@@ -14,7 +14,7 @@ Public Class c32cs_std_write_cell
     Private mComplete As Boolean
     Private mSuccess As Boolean
     Event Response(ByVal Sender As Object, _
-                   ByVal Response As c32cs.c32cs_data, _
+                   ByVal Response As c32cs_data, _
                    ByVal Result As Boolean) Implements c32cs.Ic32cs_Request.Response
 
     ''' <remarks>Constructor</remarks>
@@ -81,10 +81,10 @@ Public Class c32cs_std_write_cell
     Public Sub Execute(ByRef pEngine As C32CSLib.C32) Implements c32cs.Ic32cs_Request.Execute
         'data cleanup
 
-        Dim response As c32cs.c32cs_data
+        Dim response As c32cs_data
         Dim response_value As Long
 
-        response = New c32cs.c32cs_data
+        response = New c32cs_data
 
         ' Both flags are cleared first, so a repeated Execute never shows the previous run's state
         ' while the write is running.
@@ -100,10 +100,10 @@ Public Class c32cs_std_write_cell
         ' Every failure maps to the general error. Callers needing more detail must read
         ' c32cs_response_code.
         If mSuccess = True Then
-            response.Error_number = c32cs.c32cs_data.c32cs_data_ERROR.ERR_OK
+            response.Error_number = c32cs_data.c32cs_data_ERROR.ERR_OK
             response.Error_description = My.Resources.C32CS_DATA_ERR_ENG_NO_ERROR
         Else
-            response.Error_number = c32cs.c32cs_data.c32cs_data_ERROR.ERR_GENERAL
+            response.Error_number = c32cs_data.c32cs_data_ERROR.ERR_GENERAL
             response.Error_description = My.Resources.C32CS_DATA_ERR_ENG_GENERAL
         End If
 

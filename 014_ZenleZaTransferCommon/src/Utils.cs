@@ -476,7 +476,7 @@ namespace ZenleZa.Transfer.Common
         /// </summary>
         /// <param name="list">List of arguments forming DateTime</param>
         /// <param name="date">Parsed DateTime</param>
-        public static void ParseDate(List<string> list, out DateTime date)
+        public static void ParseDate(List<string> list, ref DateTime date)
         {
             // Arguments split by whitespace, such as "2024-01-31" and "10:00", are joined back
             // with single spaces and parsed using the current culture.

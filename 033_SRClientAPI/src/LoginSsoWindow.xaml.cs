@@ -8,7 +8,7 @@ using System.Windows.Controls;
 using System.Windows.Navigation;
 using Framework.SR.Services.WebAPI.SafeRepositoryConfiguration;
 using RestSharp;
-using RestSharp.Deserializers;
+using RestSharp.Serialization.Json;
 using SR.Client.Contracts.Exceptions;
 
 namespace SR.ClientAPI

@@ -63,7 +63,6 @@ Public MustInherit Class cSclMCL
 
             RVal = True
         Catch ex As Exception
-            Console.Error.WriteLine(ex.ToString())
             ErrorMessage = String.Format(My.Resources.ERROR_SAVE_FAILED, m_LastProcessedSection)
             If ShowMessages Then
                 gMsgBox.MessageBox.Show(ErrorMessage, My.Resources.VALUE_SCL, gMsgBox.Buttons.OK, gMsgBox.InfoIcon.Error)

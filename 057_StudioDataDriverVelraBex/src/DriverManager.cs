@@ -1,7 +1,6 @@
 using System;
 using System.Collections.Generic;
 using System.Diagnostics;
-using Studio.Data.Driver.Abstract;
 using Studio.Data.Library;
 using Studio.Data.Library.Device;
 using Studio.Data.Library.Device.Command;
@@ -9,7 +8,6 @@ using Studio.Data.Library.Device.Connection;
 using Studio.Data.Model;
 using Studio.Data.Model.Configuration;
 using System.Collections.ObjectModel;
-using Studio.Data.Library.Device.Event.EventLogs.ErrorLists;
 using Studio.Data.Driver.File;
 
 namespace Studio.Data.Driver.VelraBex

@@ -1,4 +1,3 @@
-using Studio.Data.Driver.Abstract;
 using Studio.Data.Model;
 
 namespace Studio.Data.Driver.VelraBex

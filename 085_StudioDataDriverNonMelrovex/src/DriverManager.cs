@@ -2,12 +2,11 @@ using System;
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
 
-using Melrovex = Studio.Data.Model;
+using Model = Studio.Data.Model;
 
 using Studio.Data.Library;
 using Studio.Data.Driver.File;
 using Studio.Data.Library.Device.Connection;
-using Studio.Data.Driver.Abstract;
 using Studio.Data.Library.Device.Command;
 using Melrovex.Globalization;
 
@@ -136,27 +135,27 @@ namespace Studio.Data.Driver.NonMelrovex
             }
         }
 
-        public void AnalyzeDeviceFeatures(Melrovex.Configuration.DataDevice device)
+        public void AnalyzeDeviceFeatures(Model.Configuration.DataDevice device)
         {
         }
 
-        public object CreateFile(string path, Melrovex.Configuration.DataDevice device, Melrovex.Configuration.FileFolderEnum type)
-        {
-            return null;
-        }
-
-        public object CreateFile(string path, Melrovex.Configuration.DataDevice device, Melrovex.Configuration.FileFolderEnum type, string cidFile)
+        public object CreateFile(string path, Model.Configuration.DataDevice device, Model.Configuration.FileFolderEnum type)
         {
             return null;
         }
 
-        public string[] GetIcdFiles(string path, Melrovex.Configuration.DataDevice device, Melrovex.Configuration.FileFolderEnum type)
+        public object CreateFile(string path, Model.Configuration.DataDevice device, Model.Configuration.FileFolderEnum type, string cidFile)
+        {
+            return null;
+        }
+
+        public string[] GetIcdFiles(string path, Model.Configuration.DataDevice device, Model.Configuration.FileFolderEnum type)
         {
             // An empty array rather than null, so callers can enumerate it without a null check.
             return new string[] { };
         }
 
-        public object GetFileWrapper(string path, Melrovex.Configuration.DataDevice device, Melrovex.Configuration.FileFolderEnum type, bool fileExits)
+        public object GetFileWrapper(string path, Model.Configuration.DataDevice device, Model.Configuration.FileFolderEnum type, bool fileExits)
         {
             return null;
         }
@@ -174,7 +173,7 @@ namespace Studio.Data.Driver.NonMelrovex
         public string GetProtocolName(int protocol)
         {
             // Only UserProtocol has a name; every other protocol gets an empty string.
-            if (protocol == (int)Melrovex.ProtocolTypeEnum.UserProtocol)
+            if (protocol == (int)Model.ProtocolTypeEnum.UserProtocol)
             {
                 return "Third Party";
             }
@@ -186,20 +185,20 @@ namespace Studio.Data.Driver.NonMelrovex
         /// </summary>
         public string GetProtocolName()
         {
-            return GetProtocolName((int)Melrovex.ProtocolTypeEnum.UserProtocol);
+            return GetProtocolName((int)Model.ProtocolTypeEnum.UserProtocol);
         }
 
-        public string GetDataModelFullName(Melrovex.Configuration.DataDevice device)
+        public string GetDataModelFullName(Model.Configuration.DataDevice device)
         {
             return String.Empty;
         }
 
-        public string GetDataModelSupplierName(Melrovex.Configuration.DataDevice device)
+        public string GetDataModelSupplierName(Model.Configuration.DataDevice device)
         {
             return String.Empty;
         }
 
-        public string GetDataModelFullNameWithoutScan(Melrovex.Configuration.DataDevice device)
+        public string GetDataModelFullNameWithoutScan(Model.Configuration.DataDevice device)
         {
             return String.Empty;
         }
@@ -229,7 +228,7 @@ namespace Studio.Data.Driver.NonMelrovex
             return false;
         }
 
-        public string[] GetSpecificExtensions(Melrovex.Configuration.DataDevice device, Melrovex.Configuration.FileFolderEnum type)
+        public string[] GetSpecificExtensions(Model.Configuration.DataDevice device, Model.Configuration.FileFolderEnum type)
         {
             return null;
         }
@@ -248,7 +247,7 @@ namespace Studio.Data.Driver.NonMelrovex
         {
         }
 
-        public Boolean SetupConnection(Melrovex.IConnectionParameters connParameters, System.IntPtr connTunnelHandle)
+        public Boolean SetupConnection(Model.IConnectionParameters connParameters, System.IntPtr connTunnelHandle)
         {
             return false;
         }

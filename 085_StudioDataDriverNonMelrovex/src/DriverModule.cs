@@ -1,7 +1,5 @@
 using Studio.Data.Model;
 using Studio.Data.Library;
-using Studio.Data.Requests;
-using Studio.Data.Driver.Abstract;
 
 namespace Studio.Data.Driver.NonMelrovex
 {

@@ -1,5 +1,5 @@
 using Studio.Data.Library;
-using Melrovex = Studio.Data.Model;
+using Model = Studio.Data.Model;
 
 namespace Studio.Data.Driver.NonMelrovex
 {
@@ -11,13 +11,13 @@ namespace Studio.Data.Driver.NonMelrovex
         #region IElementProxyFactory Members
 
 
-        public virtual IElementProxy Create(Melrovex.IElement element)
+        public virtual IElementProxy Create(Model.IElement element)
         {
             // Any element that is not a DataDevice gives null, so callers must handle a null
             // proxy.
-            if (element is Melrovex.Configuration.DataDevice)
+            if (element is Model.Configuration.DataDevice)
             {
-                return new NonMelrovexDeviceProxy(element as Melrovex.Configuration.DataDevice);
+                return new NonMelrovexDeviceProxy(element as Model.Configuration.DataDevice);
             }
 
             return null;
@@ -27,7 +27,7 @@ namespace Studio.Data.Driver.NonMelrovex
         {
             // Produces the full DataDevice type name followed by ",0"; the key must match how
             // proxy factories are looked up.
-            get { return string.Format("{0},0", typeof(Melrovex.Configuration.DataDevice).ToString()); }
+            get { return string.Format("{0},0", typeof(Model.Configuration.DataDevice).ToString()); }
         }
 
 

@@ -17,7 +17,7 @@ namespace IEC61850_IED_Configurator
 			gMsgBox.Buttons Buttons1 = ConvertButtons(Buttons);
 			gMsgBox.InfoIcon InfoIcon = ConvertIcon(Icon);
 
-            return ConvertResult(gMsgBox.MessageBox.Show(MsgBoxPrompt, Application.ProductName, Buttons1, InfoIcon, gMsgBox.ButtonsLayout.HORIZONTAL));
+            return ConvertResult(gMsgBox.MessageBox.Show(MsgBoxPrompt, Application.ProductName, Buttons1, InfoIcon, gMsgBox.ButtonsLayout.Horizontal));
 		}
 
 		/// <summary>
@@ -33,7 +33,7 @@ namespace IEC61850_IED_Configurator
 			bool cbClosedState = false;
 
 			gMsgBox.MessageBoxResult mbrValue = gMsgBox.MessageBox.Show(MsgBoxPrompt, Application.ProductName,
-			Buttons1, InfoIcon, gMsgBox.ButtonsLayout.HORIZONTAL, gMsgBox.UserCheckBox.HORIZONTAL,
+			Buttons1, InfoIcon, gMsgBox.ButtonsLayout.Horizontal, gMsgBox.UserCheckBox.Show,
 			CheckBoxPrompt, cbOpenState, ref cbClosedState);
 
 			// Maps the plain bool back onto CheckState; Indeterminate can never be returned.
@@ -47,17 +47,17 @@ namespace IEC61850_IED_Configurator
 			switch (Buttons) 
 			{
                 case MessageBoxButtons.AbortRetryIgnore:
-                    return gMsgBox.Buttons.ABORT_RETRY_IGNORE;
+                    return gMsgBox.Buttons.AbortRetryIgnore;
                 case MessageBoxButtons.OK:
                     return gMsgBox.Buttons.OK;
                 case MessageBoxButtons.OKCancel:
-                    return gMsgBox.Buttons.OK_CANCEL;
+                    return gMsgBox.Buttons.OKCancel;
                 case MessageBoxButtons.RetryCancel:
-                    return gMsgBox.Buttons.RETRY_CANCEL;
+                    return gMsgBox.Buttons.RetryCancel;
                 case MessageBoxButtons.YesNo:
-                    return gMsgBox.Buttons.YES_NO;
+                    return gMsgBox.Buttons.YesNo;
                 case MessageBoxButtons.YesNoCancel:
-                    return gMsgBox.Buttons.YES_NO_CANCEL;
+                    return gMsgBox.Buttons.YesNoCancel;
                 default:
                     // Any button set without a match, including values added to the enum later,
                     // falls back to a plain OK button.
@@ -71,54 +71,54 @@ namespace IEC61850_IED_Configurator
 			{
 				// Error shares its value with Hand and Stop
 				case MessageBoxIcon.Error:
-					return gMsgBox.InfoIcon.CRITICAL;
+					return gMsgBox.InfoIcon.Error;
 
 				// Exclamation shares its value with Warning
 				case MessageBoxIcon.Exclamation:
-					return gMsgBox.InfoIcon.WARNING;
+					return gMsgBox.InfoIcon.Warning;
 
 				// Information shares its value with Asterisk
 				case MessageBoxIcon.Information:
-					return gMsgBox.InfoIcon.INFO;
+					return gMsgBox.InfoIcon.Information;
 
 				case MessageBoxIcon.None:
-					return gMsgBox.InfoIcon.NONE;
+					return gMsgBox.InfoIcon.None;
 
 				case MessageBoxIcon.Question:
-					return gMsgBox.InfoIcon.QUESTION;
+					return gMsgBox.InfoIcon.Question;
 
                 default:
                     // Icons without a match show no icon rather than failing.
-                    return gMsgBox.InfoIcon.NONE;
+                    return gMsgBox.InfoIcon.None;
             }
 		}
 		
 		private static DialogResult ConvertResult(gMsgBox.MessageBoxResult Result)
 		{
-			switch (Result) 
+			switch (Result.ValueAsDialogResult) 
 			{
-				case gMsgBox.MessageBoxResult.ABORT:
+				case DialogResult.Abort:
 					return DialogResult.Abort;
 
-				case gMsgBox.MessageBoxResult.CANCEL:
+				case DialogResult.Cancel:
 					return DialogResult.Cancel;
 
-				case gMsgBox.MessageBoxResult.IGNORE:
+				case DialogResult.Ignore:
 					return DialogResult.Ignore;
 
-				case gMsgBox.MessageBoxResult.NO:
+				case DialogResult.No:
 					return DialogResult.No;
 
-				case gMsgBox.MessageBoxResult.NONE:
+				case DialogResult.None:
 					return DialogResult.None;
 
-				case gMsgBox.MessageBoxResult.OK:
+				case DialogResult.OK:
 					return DialogResult.OK;
 
-				case gMsgBox.MessageBoxResult.RETRY:
+				case DialogResult.Retry:
 					return DialogResult.Retry;
 
-				case gMsgBox.MessageBoxResult.YES:
+				case DialogResult.Yes:
 					return DialogResult.Yes;
 
 				default:

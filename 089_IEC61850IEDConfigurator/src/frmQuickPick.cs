@@ -771,19 +771,19 @@ namespace IEC61850_IED_Configurator
 
         /// <summary>
         /// dataTypeScl comes back from the SCL lookup and must not be null. The enumeration size is
-        /// looked up only for ENUM types, and every other type is mapped with ENUM_SIZE.undefined.
+        /// looked up only for ENUM types, and every other type is mapped with the default size.
         /// </summary>
         private void GetDataAttrType(ref SCLLib.cSCL scl, string iedName, SCLLib.cPath fcda, ref string dataTypeScl, ref MCLLib.enumGSEBaseType dataTypeMcl)
         {
             string dataType_id = string.Empty;
-            SCLLib.cSCL.ENUM_SIZE dataType_size = SCLLib.cSCL.ENUM_SIZE.undefined;
+            SCLLib.cSCL.ENUM_SIZE dataType_size = default(SCLLib.cSCL.ENUM_SIZE);
             var doName = "";
             dataTypeScl = scl.GetDataElementType(iedName, fcda, ref dataType_id, ref doName);
             if (string.Equals(dataTypeScl.ToUpperInvariant(), "ENUM"))
             {
                 dataType_size = scl.DetermineEnumerationSize(dataType_id);
             }
-            var tempMCL = new MCLLib.cMCL();
+            var tempMCL = new MCLLib.cMCL(null);
             dataTypeMcl = tempMCL.Get_GSE_Base_datatype(dataTypeScl, dataType_size);
         }
 
@@ -1243,7 +1243,7 @@ namespace IEC61850_IED_Configurator
                 foreach (MCLLib.cService gscb in iedSummary.Scratchpad.Publishing.Services)
                 {
                     // FCD services are not listed.
-                    if (!Equals(gscb.Type, MCLLib.eCommsService.FCD))
+                    if (gscb.Type.ToString() != "FCD")
                     {
 
                         // If the GoID is not set, then try to compile it together for better searching

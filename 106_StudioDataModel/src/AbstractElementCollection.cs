@@ -1,6 +1,5 @@
 using System;
 using System.Collections.ObjectModel;
-using Studio.Data.Model.Configuration;
 using Studio.Data.Model.ElementCollectionVisitors;
 using Studio.Data.Model.Exceptions;
 
@@ -106,18 +105,7 @@ namespace Studio.Data.Model
 
         public bool IsUDFAndCanBeAdded(IElement element)
         {
-            // A user data folder is unique per location.
-            DataFileFolder folder = element as DataFileFolder;
-            if (folder == null || !folder.IsUserDataFolder)
-                return false;
-
-            foreach (var item in this)
-            {
-                DataFileFolder other = item as DataFileFolder;
-                if (other != null && other != element && other.IsUserDataFolder)
-                    return false;
-            }
-            return true;
+            return ElemementCollectionUtilities.IsUDFAndCanBeAdded(this, element);
         }
 
         public ReadOnlyCollection<IElement> AsReadOnly

@@ -30,7 +30,6 @@ namespace Torvatra.Tests
             // The installed models are listed from the (here empty) indexes the installer leaves.
             Directory.CreateDirectory(Path.Combine(DataFolder, "Index"));
             File.WriteAllText(Path.Combine(DataFolder, "Index", "index.xml"), EmptyIndex);
-            File.WriteAllText(Path.Combine(ModelsFolder, "index.xml"), EmptyIndex);
             using (RegistryKey key = Registry.LocalMachine.CreateSubKey(@"SOFTWARE\Melrovex"))
             {
                 key.SetValue("DataDir", DataFolder);
@@ -56,11 +55,12 @@ namespace Torvatra.Tests
             // The service reads its data-model server from its caching configuration; here a folder of the test.
             SourceFolder = Path.Combine(Root, "source");
             Directory.CreateDirectory(SourceFolder);
-            for (int i = 0; i < 100 && Directory.GetDirectories(DataFolder).Length == 0; i++)
+            string[] serviceFolders;
+            for (int i = 0; (serviceFolders = Directory.GetDirectories(DataFolder, "Service", SearchOption.AllDirectories)).Length == 0 && i < 100; i++)
             {
                 Thread.Sleep(100);
             }
-            string serviceFolder = Path.Combine(Directory.GetDirectories(DataFolder)[0], "Service");
+            string serviceFolder = serviceFolders[0];
             new IndexCachingConfiguration { RemoteServerData = new SourceData("local", SourceFolder, new StdAuthData(string.Empty, string.Empty), SourceTypeEnum.Folder) }
                 .SaveWithEncrypt(Path.Combine(serviceFolder, "caching.config"));
 

@@ -1,13 +1,22 @@
+using System;
 using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using System.Xml.Linq;
 using Melrovex.Common;
 using TORVATRA.Driver.Interface;
 using Xunit;
 
 namespace Torvatra.Tests
 {
+    /// <summary>
+    /// The jobs of the data-model service, run through the COM facade as the wizard runs them.
+    /// </summary>
     [Collection("service")]
     public class ServiceTests
     {
+        private const string Language = "en-GB";
+
         private readonly ServiceFixture mService;
 
         public ServiceTests(ServiceFixture service)
@@ -18,10 +27,113 @@ namespace Torvatra.Tests
         [Fact]
         public void FacadeReachesTheServiceAndListsTheInstalledModels()
         {
-            string operationId = mService.Facade.GetLocalIndex("en-GB");
+            string operationId = mService.Facade.GetLocalIndex(Language);
 
-            Assert.True(OperationState.FinishedWithSuccess == mService.Wait(operationId), string.Join("; ", mService.Facade.GetOperationMessages(operationId)));
-            Assert.Empty(mService.Facade.GetLocalModelsList());
+            Succeeds(operationId);
+            Assert.NotNull(mService.Facade.GetLocalModelsList());
+        }
+
+        [Fact]
+        public void IndexesAModelTreeIntoItsIndexFile()
+        {
+            string tree = IndexedTree();
+
+            XElement type = XDocument.Load(Path.Combine(tree, "Index", "index.xml")).Root.Element("Type");
+            Assert.Equal("P141", (string)type.Attribute("Name"));
+            Assert.Equal(new[] { "en", "fr" }, type.Elements("Lang").Select(l => (string)l.Attribute("Name")));
+            Assert.True(File.Exists(Path.Combine(tree, "Index", "Courier", "P141.xml")));
+        }
+
+        [Fact]
+        public void ListsTheDataModelsOfASourceFolderIndex()
+        {
+            IType type = ListSource(IndexedTree());
+
+            Assert.Equal(new[] { "en", "fr" }, type.AvalibleLanguagesAsReadOnlyStrings);
+            Assert.Equal(2, type.ModelFiles.Count);
+        }
+
+        [Fact]
+        public void InstallsTheModelsOfTheChosenLanguageAndListsThemInstalled()
+        {
+            Install(ListSource(IndexedTree()), "en");
+
+            Assert.True(File.Exists(Path.Combine(mService.ModelsFolder, "Courier", "P141", "P141EN.LNG")));
+            Assert.False(File.Exists(Path.Combine(mService.ModelsFolder, "Courier", "P141", "P141FR.LNG")));
+            IType installed = mService.Facade.GetLocalModelsList().OfType<IType>().Single(t => t.Name == "P141");
+            Assert.Contains(installed.ModelFiles, m => m.FileSource.EndsWith("P141EN.LNG"));
+        }
+
+        [Fact]
+        public void UninstallsAnInstalledModel()
+        {
+            Install(ListSource(IndexedTree()), "en");
+            IModelFile installed = InstalledP141().ModelFiles.Single(m => m.FileSource.EndsWith("P141EN.LNG"));
+            installed.Selected = true;
+
+            Succeeds(mService.Facade.RemoveDataModels(Language, new List<IModelFile> { installed }, new List<IModelFile>()));
+
+            Assert.False(File.Exists(Path.Combine(mService.ModelsFolder, "Courier", "P141", "P141EN.LNG")));
+            Assert.DoesNotContain(mService.Facade.GetLocalModelsList().OfType<IType>(), t => t.Name == "P141" && t.ModelFiles.Count > 0);
+        }
+
+        [Fact]
+        public void ExportsInstalledModelsToAnArchiveAndReadsItBack()
+        {
+            Install(ListSource(IndexedTree()), "en");
+            string cdm = Path.Combine(mService.Root, Guid.NewGuid().ToString("N") + ".sdma");
+            // The wizard leaves the user's comment in the index folder for the export to take.
+            File.WriteAllText(Path.Combine(mService.DataFolder, "Index", "comment.txt"), "exported by the test");
+
+            Succeeds(mService.Facade.ExportDataModels(Language, InstalledP141().ModelFiles, cdm, false));
+            string operationId = mService.Facade.ImportDataModelsList(Language, cdm, Path.Combine(mService.Root, "download"));
+
+            Succeeds(operationId);
+            IType type = Assert.IsAssignableFrom<IType>(Assert.Single(mService.Facade.GetModelsList(operationId)));
+            Assert.Equal("P141", type.Name);
+            Assert.Equal(new[] { "en" }, type.AvalibleLanguagesAsReadOnlyStrings);
+            Assert.Equal("exported by the test", mService.Facade.GetCurrentFolderDriverUserComment());
+        }
+
+        private IType InstalledP141()
+        {
+            return mService.Facade.GetLocalModelsList().OfType<IType>().Single(t => t.Name == "P141");
+        }
+
+        private void Succeeds(string operationId)
+        {
+            OperationState? state = mService.Wait(operationId);
+            Assert.True(state == OperationState.FinishedWithSuccess,
+                state + ": " + string.Join("; ", mService.Facade.GetOperationMessages(operationId)));
+        }
+
+        /// <summary>
+        /// A Courier model tree with an English and a French menu file, indexed by the service.
+        /// </summary>
+        private string IndexedTree()
+        {
+            string tree = Path.Combine(mService.Root, Guid.NewGuid().ToString("N"));
+            string type = Path.Combine(tree, "Courier", "P141");
+            Directory.CreateDirectory(type);
+            File.WriteAllText(Path.Combine(type, "P141EN.LNG"), "Model: P141\nLanguage: English\n\nmenu text");
+            File.WriteAllText(Path.Combine(type, "P141FR.LNG"), "Model: P141\nLanguage: French\n\ntexte");
+
+            Succeeds(mService.Facade.IndexRemoteDataModels(Language, tree));
+            return tree;
+        }
+
+        private IType ListSource(string source)
+        {
+            string operationId = mService.Facade.GetRemoteIndex(Language, source, null, Path.Combine(mService.Root, "download"), 1, false);
+            Succeeds(operationId);
+            return Assert.IsAssignableFrom<IType>(Assert.Single(mService.Facade.GetModelsList(operationId)));
+        }
+
+        private void Install(IType type, string language)
+        {
+            Assert.True(type.SetLanguageSelected(true, language));
+            List<IModelFile> files = type.SelectedModelFilesAsReadOnly.ToList();
+            Succeeds(mService.Facade.InstallDataModels(Language, files, null, new List<string> { language }, Path.Combine(mService.Root, "download"), 1, 2));
         }
     }
 }

@@ -40,13 +40,13 @@ namespace TORVATRA.Driver.Common
     /// </summary>
     public static void AddUsersGroupPermissions(string fileFullPath, bool recursively)
     {
-      var sid = new SecurityIdentifier(WellKnownSidType.BuiltinUsersSid, null);
-      var usersGroupName = (sid.Translate(typeof (NTAccount)) as NTAccount).ToString();
-
       if (File.Exists(fileFullPath) || Directory.Exists(fileFullPath))
       {
         try
         {
+          var sid = new SecurityIdentifier(WellKnownSidType.BuiltinUsersSid, null);
+          var usersGroupName = (sid.Translate(typeof (NTAccount)) as NTAccount).ToString();
+
           // File access-control calls are used for directories too.
           var fileSecurity = File.GetAccessControl(fileFullPath);
           fileSecurity.AddAccessRule(new FileSystemAccessRule(usersGroupName, FileSystemRights.Modify,
@@ -70,6 +70,10 @@ namespace TORVATRA.Driver.Common
         catch (UnauthorizedAccessException)
         {
           // file locked or owned by SYSTEM account
+        }
+        catch (PlatformNotSupportedException)
+        {
+          // a file system without Windows access rules (Mono) keeps its own permissions
         }
       }
     }

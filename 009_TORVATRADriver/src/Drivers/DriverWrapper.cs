@@ -105,7 +105,7 @@ namespace TORVATRA.Driver.Drivers
                     End(operationId, e);
                     return;
                 }
-                RefreshLocalList(operationId);
+                UpdateLocalIndex(operationId, ((IEnumerable<IModelFile>)e.Data).ToList());
             };
             Run(operationId, folderDriver.Cancel, op =>
             {
@@ -224,6 +224,7 @@ namespace TORVATRA.Driver.Drivers
         /// </summary>
         private void Index(string operationId, FileIndexer fileIndexer)
         {
+            fileIndexer.List = new List<IElement>();
             fileIndexer.Listed += (s, e) =>
             {
                 if (e == null || e.Cancelled || !e.Result)
@@ -339,6 +340,25 @@ namespace TORVATRA.Driver.Drivers
         private static string GetTemplatePath(string templateName)
         {
             return Path.Combine(Path.Combine(Common.AppData.UserAppDataProductPath(), "Templates"), templateName);
+        }
+
+        /// <summary>
+        /// Adds the installed models to the index of the installed models, then lists them again.
+        /// </summary>
+        private void UpdateLocalIndex(string operationId, List<IModelFile> installed)
+        {
+            UserDriver userDriver = UserDriver.Instance(mStatusMonitor);
+            userDriver.List = LocalList;
+            userDriver.Updated += (s, e) =>
+            {
+                if (e == null || e.Cancelled || !e.Result)
+                {
+                    End(operationId, e);
+                    return;
+                }
+                RefreshLocalList(operationId);
+            };
+            Step(operationId, () => userDriver.StartUpdate(new OperationDescription { OperationId = operationId, StartProgress = 90, EndProgress = 95 }, installed));
         }
 
         private void RefreshLocalList(string operationId)

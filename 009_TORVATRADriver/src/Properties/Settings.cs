@@ -96,16 +96,6 @@ namespace TORVATRA.Driver.Properties
         }
 
         [global::System.Configuration.ApplicationScopedSettingAttribute()]
-        [global::System.Configuration.DefaultSettingValueAttribute("templates.xml")]
-        public string TemplatesFileName
-        {
-            get
-            {
-                return ((string)(this["TemplatesFileName"]));
-            }
-        }
-
-        [global::System.Configuration.ApplicationScopedSettingAttribute()]
         [global::System.Configuration.DefaultSettingValueAttribute("Service")]
         public string ServiceDataDirectoryName
         {
@@ -192,16 +182,6 @@ namespace TORVATRA.Driver.Properties
             get
             {
                 return ((string)(this["IEC103Path"]));
-            }
-        }
-
-        [global::System.Configuration.ApplicationScopedSettingAttribute()]
-        [global::System.Configuration.DefaultSettingValueAttribute("Data Models")]
-        public string LocalSourcePath
-        {
-            get
-            {
-                return ((string)(this["LocalSourcePath"]));
             }
         }
 

@@ -8,10 +8,10 @@ namespace ZenleZa.Transfer.Common.Interface
         /// <summary>
         /// CID file.
         /// </summary>
-        Cid,
+        CID,
         /// <summary>
         /// MCL file
         /// </summary>
-        Mcl
+        MCL
     };
 }

@@ -40,7 +40,7 @@ namespace SR.ClientAPI.Utils
         {
             // Every request identifies itself as coming from the client API unless the caller
             // changes this.
-            this.Originator = SRApplicationEnum.ClientAPI;
+            this.Originator = SRApplicationEnum.ClientApi;
         }
 
         /// <summary>
@@ -54,12 +54,7 @@ namespace SR.ClientAPI.Utils
             // build a new list every time as there could be some local objects
             var parameters = new List<Parameter>()
                              {
-                                 new Parameter()
-                                 {
-                                     Name = "request-app-id",
-                                     Value = this.Originator.ToString(),
-                                     Type = ParameterType.HttpHeader
-                                 },
+                                 new Parameter("request-app-id", this.Originator.ToString(), ParameterType.HttpHeader),
                              };
 
             // The Authorization header is sent only once a token is set; an empty string is still
@@ -67,12 +62,7 @@ namespace SR.ClientAPI.Utils
             if (this.TokenId != null)
             {
                 // The token is sent as the whole header value, with no scheme prefix added here.
-                parameters.Add(new Parameter()
-                               {
-                                   Name = "Authorization",
-                                   Value = this.TokenId,
-                                   Type = ParameterType.HttpHeader
-                               });
+                parameters.Add(new Parameter("Authorization", this.TokenId, ParameterType.HttpHeader));
             }
 
             return parameters;

@@ -6,6 +6,7 @@ namespace SR.Client.Contracts.Exceptions
 	public enum ClientApiReason
 	{
 		ResultCodeNotExpected,
-		SanityChecks
+		SanityChecks,
+		NotFound
 	}
 }

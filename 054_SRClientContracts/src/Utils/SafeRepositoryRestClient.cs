@@ -36,7 +36,7 @@ namespace SR.Client.Contracts.Utils
 			}
 		}
 
-		public IRestResponse ExecuteRequest(string url, object parameterValue, Method method,
+		public IRestResponse ExecuteRequest(string url, object parameterValue = null, Method method = Method.GET,
 			IEnumerable<HttpStatusCode> expectedResults = null, IEnumerable<DocumentParameter> documents = null)
 		{
 			// The path is cleaned and encoded before documents are attached and the request is
@@ -161,7 +161,7 @@ namespace SR.Client.Contracts.Utils
 			// A null value sends no body and no JSON content-type header.
 			if (parameterValue != null)
 			{
-				request.AddParameter(new Parameter { Name = "content-type", Value = ApplicationJson, Type = ParameterType.HttpHeader });
+				request.AddParameter(new Parameter("content-type", ApplicationJson, ParameterType.HttpHeader));
 				request.AddParameter(ApplicationJson, JsonConvert.SerializeObject(parameterValue), ParameterType.RequestBody);
 			}
 

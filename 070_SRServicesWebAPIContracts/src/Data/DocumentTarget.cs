@@ -18,6 +18,11 @@ namespace SR.Services.WebAPI.Contracts.Data
         /// <summary>
         ///     Document only visible from the hosting Community.
         /// </summary>
-        Restricted
+        Restricted,
+
+        /// <summary>
+        ///     Document kept in the repository of a product (reference and serial number).
+        /// </summary>
+        Product
     }
 }

@@ -1,6 +1,5 @@
 using ZenleZa.Data;
 using ZenleZa.Transfer.Common;
-using Studio.Data.Model.GlobalSetting;
 using System;
 using System.Collections.Generic;
 

@@ -151,16 +151,16 @@ namespace FPNLib
             cIedHelper virtIedHelper = new cIedHelper(this.fpnData.PhysXMLObj);
             cIedHelper fpnIedHelper = new cIedHelper(this.fpnData.VirtXMLObj);
 
-            this.VirtualIedUnbufferredRcbs = this.GetCompareNodesFromXElements(fpnIedHelper.GetAllRCBsUnbuffred(), FPNNodeType.RCB);
-            this.VirtualIedBufferredRcbs = this.GetCompareNodesFromXElements(fpnIedHelper.GetAllRCBsBuffred(), FPNNodeType.RCB);
-            this.PhysicalIedUnbufferredRcbs = this.GetCompareNodesFromXElements(virtIedHelper.GetAllRCBsUnbuffred(), FPNNodeType.RCB);
-            this.PhysicalIedBufferredRcbs = this.GetCompareNodesFromXElements(virtIedHelper.GetAllRCBsBuffred(), FPNNodeType.RCB);
+            this.VirtualIedUnbufferredRcbs = GetCompareNodesFromXElements(fpnIedHelper.GetAllRCBsUnbuffred(), FPNNodeType.RCB);
+            this.VirtualIedBufferredRcbs = GetCompareNodesFromXElements(fpnIedHelper.GetAllRCBsBuffred(), FPNNodeType.RCB);
+            this.PhysicalIedUnbufferredRcbs = GetCompareNodesFromXElements(virtIedHelper.GetAllRCBsUnbuffred(), FPNNodeType.RCB);
+            this.PhysicalIedBufferredRcbs = GetCompareNodesFromXElements(virtIedHelper.GetAllRCBsBuffred(), FPNNodeType.RCB);
 
-            this.PhysicalIedGcbs = this.GetCompareNodesFromXElements(virtIedHelper.GetAllGCBs(), FPNNodeType.GCB);
-            this.VirtualIedGcbs = this.GetCompareNodesFromXElements(fpnIedHelper.GetAllGCBs(), FPNNodeType.GCB);
+            this.PhysicalIedGcbs = GetCompareNodesFromXElements(virtIedHelper.GetAllGCBs(), FPNNodeType.GCB);
+            this.VirtualIedGcbs = GetCompareNodesFromXElements(fpnIedHelper.GetAllGCBs(), FPNNodeType.GCB);
 
-            this.VirtualIedDataSets = this.GetCompareNodesFromXElements(fpnIedHelper.GetAllDataSets(), FPNNodeType.DataSet);
-            this.PhysicalIedDataSets = this.GetCompareNodesFromXElements(virtIedHelper.GetAllDataSets(), FPNNodeType.DataSet);
+            this.VirtualIedDataSets = GetCompareNodesFromXElements(fpnIedHelper.GetAllDataSets(), FPNNodeType.DataSet);
+            this.PhysicalIedDataSets = GetCompareNodesFromXElements(virtIedHelper.GetAllDataSets(), FPNNodeType.DataSet);
 
             this.VirtualIedLDs = new List<string>();
             this.PhysicalIedLDs = new List<string>();

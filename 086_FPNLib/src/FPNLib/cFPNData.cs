@@ -5,7 +5,7 @@ using FPNLib.Exceptions;
 using System.Collections.Generic;
 using System.IO;
 using FPNLib.Extensions;
-using cFPNEngine;
+using static FPNLib.cFPNEngine;
 
 namespace FPNLib
 {

@@ -2,7 +2,6 @@ using System.Drawing;
 using System.Xml.Linq;
 using DrawingColor = System.Drawing.Color;
 using CommonsLib.Common;
-using FPNDataTypes = FPNLib.FPNDataTypes;
 
 namespace FPNLib
 {

@@ -101,13 +101,13 @@ namespace IEC103DotNetDriver.Module
         }
 
         /// <summary>
-        /// Copies at most count characters of the C string to the buffer from the index on, and
-        /// ends it with '\0' where there is room.
+        /// strcpy(&amp;destination[index], &amp;source[offset]): copies the C string from the offset of
+        /// the source on into the buffer from the index on, ended with '\0' where there is room.
         /// </summary>
-        public static void strcpy(char[] destination, int index, char[] source, int count)
+        public static void strcpy(char[] destination, int index, char[] source, int offset)
         {
-            string text = TrimEndNullChar(source);
-            int length = Math.Min(Math.Min(text.Length, count), destination.Length - index);
+            string text = offset < source.Length ? TrimEndNullChar(new string(source, offset, source.Length - offset)) : string.Empty;
+            int length = Math.Min(text.Length, destination.Length - index);
             text.CopyTo(0, destination, index, length);
             Terminate(destination, index + length);
         }
@@ -143,9 +143,9 @@ namespace IEC103DotNetDriver.Module
             strncpy(destination, destinationIndex, new string(source), sourceIndex, count);
         }
 
-        public static void strcpy(char[] destination, char[] source, int count)
+        public static void strcpy(char[] destination, char[] source, int offset)
         {
-            strcpy(destination, 0, source, count);
+            strcpy(destination, 0, source, offset);
         }
 
         /// <summary>
@@ -418,9 +418,8 @@ namespace IEC103DotNetDriver.Module
 
         public static void memmoveNullEnded(byte[] destination, int destinationIndex, char[] source, int sourceIndex, int count)
         {
-            memmove(destination, destinationIndex, source, sourceIndex, count);
-            if (destinationIndex + count < destination.Length)
-                destination[destinationIndex + count] = 0;
+            for (int i = 0; i < count && destinationIndex + i < destination.Length; i++)
+                destination[destinationIndex + i] = sourceIndex + i < source.Length ? (byte)source[sourceIndex + i] : (byte)0;
         }
 
         public static void memmove(char[] destination, char[] source, int count)
@@ -444,12 +443,13 @@ namespace IEC103DotNetDriver.Module
         }
 
         /// <summary>
-        /// memmove that ends the moved characters with '\0' in the destination.
+        /// Moves count characters into a field of the destination; where the source ends first, the
+        /// rest of the field is filled with '\0'.
         /// </summary>
         public static void memmoveNullEnded(char[] destination, int destinationIndex, char[] source, int sourceIndex, int count)
         {
-            memmove(destination, destinationIndex, source, sourceIndex, count);
-            Terminate(destination, destinationIndex + count);
+            for (int i = 0; i < count && destinationIndex + i < destination.Length; i++)
+                destination[destinationIndex + i] = sourceIndex + i < source.Length ? source[sourceIndex + i] : '\0';
         }
 
         #endregion
@@ -465,9 +465,9 @@ namespace IEC103DotNetDriver.Module
             strcpy(destination, ConvertEncoding(TrimEndNullChar(source), sourceEncoding, destinationEncoding));
         }
 
-        public static void strcpyWithEncodingConversion(char[] destination, int index, Encoding destinationEncoding, char[] source, int count, Encoding sourceEncoding)
+        public static void strcpyWithEncodingConversion(char[] destination, int index, Encoding destinationEncoding, char[] source, int offset, Encoding sourceEncoding)
         {
-            strcpy(destination, index, ConvertEncoding(TrimEndNullChar(source), sourceEncoding, destinationEncoding).ToCharArray(), count);
+            strcpy(destination, index, ConvertEncoding(TrimEndNullChar(source), sourceEncoding, destinationEncoding).ToCharArray(), offset);
         }
 
         public static void strncpyWithEncodingConversion(char[] destination, Encoding destinationEncoding, char[] source, Encoding sourceEncoding, int count)
@@ -475,9 +475,9 @@ namespace IEC103DotNetDriver.Module
             strncpy(destination, ConvertEncoding(TrimEndNullChar(source), sourceEncoding, destinationEncoding), count);
         }
 
-        public static void strcpyWithEncodingConversion(char[] destination, Encoding destinationEncoding, char[] source, Encoding sourceEncoding, int count)
+        public static void strcpyWithEncodingConversion(char[] destination, Encoding destinationEncoding, char[] source, Encoding sourceEncoding, int offset)
         {
-            strcpy(destination, 0, ConvertEncoding(TrimEndNullChar(source), sourceEncoding, destinationEncoding).ToCharArray(), count);
+            strcpy(destination, 0, ConvertEncoding(new string(source), sourceEncoding, destinationEncoding).ToCharArray(), offset);
         }
 
         public static void memcpyWithEncodingConversion(char[] destination, Encoding destinationEncoding, char[] source, Encoding sourceEncoding, int count)
@@ -538,6 +538,15 @@ namespace IEC103DotNetDriver.Module
         /// </summary>
         public static string Format(string format, params object[] args)
         {
+            // Some calls of the port pass a .NET composite format ({0}, {1,8}) instead of a C one.
+            if (format.IndexOf('%') < 0 && format.IndexOf('{') >= 0)
+            {
+                object[] values = new object[args.Length];
+                for (int n = 0; n < args.Length; n++)
+                    values[n] = args[n] is char[] ? TrimEndNullChar((char[])args[n]) : args[n];
+                return string.Format(CultureInfo.InvariantCulture, format, values);
+            }
+
             StringBuilder result = new StringBuilder();
             int arg = 0;
             int i = 0;
@@ -659,9 +668,10 @@ namespace IEC103DotNetDriver.Module
                 {
                     if (left)
                         text = text.PadRight(width);
-                    else if (zero && numeric)
+                    else if (zero && (numeric || type == 's'))
                     {
-                        int sign = text.Length > 0 && "+- ".IndexOf(text[0]) >= 0 ? 1 : 0;
+                        // As the Microsoft runtime does, a '0' flag pads strings with zeros too.
+                        int sign = numeric && text.Length > 0 && "+- ".IndexOf(text[0]) >= 0 ? 1 : 0;
                         text = text.Substring(0, sign) + text.Substring(sign).PadLeft(width - sign, '0');
                     }
                     else

@@ -83,7 +83,6 @@ namespace Studio.Data.Model.Configuration
         Px30MainFileTransfer,
         IE_CID_CURRENT_LOOP,
         IE_CID_HID,
-        IE_CID_USB,
-        MiCOMS40PlusExtendedMainFileTransfer
+        IE_CID_USB
     }
 }

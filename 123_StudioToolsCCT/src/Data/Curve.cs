@@ -8,7 +8,6 @@ using System.Windows.Forms;
 using System.Threading;
 using System.Linq;
 
-using UserCurveTool.Drawing;
 using UserCurveTool.Languages;
 using ZedGraph;
 

@@ -10,7 +10,6 @@ using System.Globalization;
 using Studio.Tools.CCT.Data.Interface;
 using System.ComponentModel;
 using Studio.Tools.CCT.Data.Templates;
-using Studio.Tools.CCT.Data.Command;
 using System.Collections.Generic;
 using UserCurveTool.Languages;
 

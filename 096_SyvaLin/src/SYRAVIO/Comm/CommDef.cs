@@ -22,6 +22,7 @@ namespace SYRAVIO.Comm
 
     public enum DataFilter
     {
+        FilterOff = 0,
         /// <summary>
         /// Each filter flag sits in the upper 16 bits, e.g. 0x0100 &lt;&lt; 16 is 0x01000000, so
         /// none overlaps the low 16 bits.
@@ -125,7 +126,9 @@ namespace SYRAVIO.Comm
         SCOMM_EV_BREAK = 0x0040,
         SCOMM_EV_RX80FULL = 0x0400,
         SCOMM_EV_TXCACHE_EMPTY = 0x01000000,
-        SCOMM_EV_RXCOUNT = 0x02000000
+        SCOMM_EV_RXCOUNT = 0x02000000,
+        ev_RXPACKET = 0x04000000,
+        SC64_RxPacketByBufferFull = 0x20000000
     }
 
     public enum OnDataPacketEventCode
@@ -216,6 +219,8 @@ namespace SYRAVIO.Comm
         /// PROTOCOL_XMODEM_1K (14).
         /// </summary>
         PROTOCOL_ZMODEM_SAVE = PROTOCOL_ZMODEM_SAFE,
+        ZMODEM = PROTOCOL_ZMODEM,
+        ZMODEM32 = PROTOCOL_ZMODEM_SAFE,
         PROTOCOL_XMODEM1K = PROTOCOL_YMODEM,
         /// <summary>
         /// EXMODEM_START and EXMODEM_END bound 10 to 16, so a range check on them covers all
@@ -229,6 +234,8 @@ namespace SYRAVIO.Comm
         PROTOCOL_XMODEM_1K = 14,
         PROTOCOL_XMODEM_05K = 15,
         PROTOCOL_XMODEM_01K = 16,
+        XMODEMG = PROTOCOL_XMODEM_32K,
+        XMODEM1KExt = PROTOCOL_XMODEM_01K,
         PROTOCOL_EXMODEM_32K = PROTOCOL_XMODEM_32K,
         PROTOCOL_EXMODEM_64K = PROTOCOL_XMODEM_64K,
         PROTOCOL_EXMODEM_8K = PROTOCOL_XMODEM_8K,

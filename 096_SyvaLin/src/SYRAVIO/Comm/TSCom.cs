@@ -1446,7 +1446,7 @@ namespace SYRAVIO.Comm
                 }
 
                 m_OwnPlugGuard = true;
-                SuperCom.PPLUGINFOPROC PlugInfoProc = m_events.m_eventOnPlug.UserEventProc;
+                SuperCom.PPLUGINFOPROC PlugInfoProc = (SuperCom.PPLUGINFOPROC)System.Runtime.InteropServices.Marshal.GetDelegateForFunctionPointer(m_events.m_eventOnPlug.UserEventProc, typeof(SuperCom.PPLUGINFOPROC));
                 if (1 == SuperCom.RS_ReportPlug(1, PlugInfoProc))
                     m_PlugGuard = true;
                 m_OwnPlugGuard = m_PlugGuard;

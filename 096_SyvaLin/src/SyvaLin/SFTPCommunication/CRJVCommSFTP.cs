@@ -593,6 +593,13 @@ namespace SyvaLin.SFTPCommunication
             AppClient.Port = parPort;
             AppClient.Username = parUsername;
             AppClient.Password = parPassword;
+            if (!String.IsNullOrEmpty(m_strPrvtKeyFile))
+            {
+                TElSSHKey key = new TElSSHKey();
+                key.LoadPrivateKey(m_strPrvtKeyFile, "");
+                AppClient.KeyStorage = new TElSSHMemoryKeyStorage();
+                AppClient.KeyStorage.Add(key);
+            }
             Log(999, "User: <" + parUsername + ">");
 
             try

@@ -2,6 +2,7 @@ using Communications.Services;
 using Studio.Tools.CCT.Communication;
 using Studio.Tools.CCT.Data;
 using Studio.Tools.CCT.Data.FileOperations;
+using FileOperations = Studio.Tools.CCT.Data.FileOperations;
 using Studio.Tools.CCT.Interface;
 using Studio.Tools.CCT.Properties;
 using Studio.Tools.CCT.View.Abstract;

@@ -1,5 +1,4 @@
 using System;
-using Studio.Tools.CCT.Data.TableAbstracts;
 using System.IO;
 
 namespace Studio.Tools.CCT.Data.FileOperations.Abstracts

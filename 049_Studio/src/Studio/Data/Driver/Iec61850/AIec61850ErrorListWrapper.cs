@@ -1,4 +1,3 @@
-using Studio.Data.Driver.Abstract;
 using System.Runtime.ExceptionServices;
 using System.Runtime.InteropServices;
 using System.Runtime.Remoting;

@@ -6,7 +6,6 @@ using System.Runtime.ExceptionServices;
 using Studio.Globalization;
 using Studio.Data.Security;
 using Studio.Data.Driver.File;
-using Studio.Data.Driver.Abstract;
 using Studio.Data.Model;
 
 namespace Studio.Data.Driver.Iec61850

@@ -1,0 +1,6 @@
+namespace Communication_API
+{
+    public enum teCommErr
+    {
+    }
+}

@@ -1,0 +1,6 @@
+namespace MelbeZo.Cyber_Security
+{
+    public class CSCommFacade
+    {
+    }
+}

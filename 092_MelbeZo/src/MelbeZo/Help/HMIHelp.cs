@@ -1,0 +1,6 @@
+namespace MelbeZo.Help
+{
+    public static class HMIHelp
+    {
+    }
+}

@@ -1,0 +1,8 @@
+using System.Windows.Forms;
+
+namespace MelbeZo.Splash_Screen
+{
+    public class SplashScreen : Form
+    {
+    }
+}

@@ -1,0 +1,6 @@
+namespace MelbeZo.Utils
+{
+    public static class AppAssemblyInfo
+    {
+    }
+}

@@ -1,0 +1,6 @@
+namespace MyDesign
+{
+    class MyView : Syncfusion.Windows.Forms.Diagram.View
+    {
+    }
+}
