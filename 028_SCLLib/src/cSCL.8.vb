@@ -384,6 +384,9 @@ Partial Public Class cSCL
         'Rewrite xpath such that the namespace prefix is added
         strResult = strResult.Replace("/", strNS_Prefix)
 
+        'Fix defs incorreclty defined as..  "//"
+        strResult = strResult.Replace(strNS_Prefix & "/", "//")
+
         'Change the attribute specifiers back.
         strResult = strResult.Replace("<-#->", "/@")
 

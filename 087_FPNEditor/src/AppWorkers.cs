@@ -122,7 +122,7 @@ namespace FPN_Editor
 
 								ChangeMessage( string.Format("{0}.", My.Resources.VirtualIEDProcessingCompleted));
 
-								Status = BackgroundOperationStatus.Warning;
+								Status = BackgroundOperationStatus.SuccessWithWarning;
 
 								OnFpnProgressChanged( 100);
 
@@ -236,7 +236,7 @@ namespace FPN_Editor
 									ChangeMessage( string.Format("{0}: {1}.", My.Resources.Status_Warning, My.Resources.CIDIsNotGenerated));
 									// A warning never downgrades an Error that was set earlier.
 									if( this.Status != BackgroundOperationStatus.Error)
-										this.Status = BackgroundOperationStatus.Warning;
+										this.Status = BackgroundOperationStatus.SuccessWithWarning;
 								}
 
 							}
@@ -250,7 +250,7 @@ namespace FPN_Editor
 						}
 						catch(UnauthorizedAccessException ex)
 						{
-							this.Status = BackgroundOperationStatus.Warning;
+							this.Status = BackgroundOperationStatus.SuccessWithWarning;
 
 							if( mAttemptToSaveFPNProject)
 							{
@@ -271,7 +271,7 @@ namespace FPN_Editor
 						}
 						catch(Exception ex)
 						{
-							this.Status = BackgroundOperationStatus.Warning;
+							this.Status = BackgroundOperationStatus.SuccessWithWarning;
 
 							ChangeMessage( string.Format("{0}: {1}.", My.Resources.Status_Error, ex.ToString()));
 
@@ -364,18 +364,18 @@ namespace FPN_Editor
 		public void OnFpnMessageChanged(string progressMessage, cFPNEngine.ReportMessageType messageStatus)
 		{
 			string messageStatusText = string.Empty;
-			if (messageStatus == cFPNEngine.ReportMessageType.ERROR)
+			if (messageStatus == cFPNEngine.ReportMessageType.Error)
 			{
 				// An ERROR message from the engine marks the whole operation as failed even if the
 				// engine call itself returns normally.
 				Status = BackgroundOperationStatus.Error;
 				messageStatusText = string.Format("{0}: ", My.Resources.Status_Error);
 			}
-			else if (messageStatus == cFPNEngine.ReportMessageType.WARNING)
+			else if (messageStatus == cFPNEngine.ReportMessageType.Warning)
 			{
 				messageStatusText = string.Format("{0}: ", My.Resources.Status_Warning);
 				if( this.Status != BackgroundOperationStatus.Error)
-					this.Status = BackgroundOperationStatus.Warning;
+					this.Status = BackgroundOperationStatus.SuccessWithWarning;
 			}
 
 			ChangeMessage(messageStatusText + progressMessage);
@@ -391,7 +391,7 @@ namespace FPN_Editor
 				{
 					ChangeMessage( string.Format("{0}.", My.Resources.OperationCompletedSuccessfully));
 				}
-				else if( this.Status == BackgroundOperationStatus.Warning)
+				else if( this.Status == BackgroundOperationStatus.SuccessWithWarning)
 				{
 					ChangeMessage( string.Format("{0}.", My.Resources.OperationCompletedWithWarnings));
 				}
@@ -463,17 +463,17 @@ namespace FPN_Editor
 		public void OnMessageChanged(string progressMessage, cFPNEngine.ReportMessageType messageStatus)
 		{
 			var messageStatusText = string.Empty;
-			if( messageStatus == cFPNEngine.ReportMessageType.ERROR)
+			if( messageStatus == cFPNEngine.ReportMessageType.Error)
 			{
 				Status = BackgroundOperationStatus.Error; 
 				messageStatusText = string.Format("{0}: ", My.Resources.Status_Error);
 			}
-			else if( messageStatus == cFPNEngine.ReportMessageType.WARNING)
+			else if( messageStatus == cFPNEngine.ReportMessageType.Warning)
 			{
 				messageStatusText = string.Format("{0}: ", My.Resources.Status_Warning);
 
 				if( this.Status != BackgroundOperationStatus.Error)
-					this.Status = BackgroundOperationStatus.Warning;
+					this.Status = BackgroundOperationStatus.SuccessWithWarning;
 			}
 			ChangeMessage(messageStatusText + progressMessage);
 		}
@@ -587,7 +587,7 @@ namespace FPN_Editor
 						}
 						else
 						{
-							Status = BackgroundOperationStatus.Warning;
+							Status = BackgroundOperationStatus.SuccessWithWarning;
 						}
 					}
 
@@ -611,7 +611,7 @@ namespace FPN_Editor
 				{
 					ChangeMessage( string.Format("{0}.", My.Resources.OperationCompletedSuccessfully));
 				}
-				else if( this.Status == BackgroundOperationStatus.Warning)
+				else if( this.Status == BackgroundOperationStatus.SuccessWithWarning)
 				{
 					ChangeMessage( string.Format("{0}.", My.Resources.OperationCompletedWithWarnings));
 				}

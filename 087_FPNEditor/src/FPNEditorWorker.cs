@@ -75,7 +75,7 @@ namespace FPN_Editor
                             }
 							ChangeMessage(string.Format("{0}: {1}.", IEC61850_IED_Configurator.My.Resources.Status_Error, string.Format(IEC61850_IED_Configurator.My.Resources.CannotSetVirtualIEDTo, mIedName)));
 							ChangeMessage(string.Format("{0}.", IEC61850_IED_Configurator.My.Resources.VirtualIEDProcessingCompleted));
-							Status = BackgroundOperationStatus.Completed_With_Warnings;
+							Status = BackgroundOperationStatus.SuccessWithWarning;
                             OnFpnProgressChanged(100);
                         }
 						// Mapping runs even when the virtual device could not be set, so the
@@ -89,7 +89,7 @@ namespace FPN_Editor
 					}
 					catch (Exception ex)
 					{
-						Status = BackgroundOperationStatus.Completed_With_Warnings;
+						Status = BackgroundOperationStatus.SuccessWithWarning;
 						ChangeMessage(string.Format("{0}: {1}.", IEC61850_IED_Configurator.My.Resources.Status_Error, ex.ToString()));
                         OnFpnProgressChanged(100);
                     }
@@ -97,7 +97,7 @@ namespace FPN_Editor
 			}
 			catch (Exception ex)
 			{
-				Status = BackgroundOperationStatus.Completed_With_Error;
+				Status = BackgroundOperationStatus.Error;
 				ChangeMessage(string.Format("{0}: {1}.", IEC61850_IED_Configurator.My.Resources.Status_Error, ex.ToString()));
 				ChangeMessage(string.Format("{0}.", IEC61850_IED_Configurator.My.Resources.OperationFailed));
 			}
@@ -117,15 +117,15 @@ namespace FPN_Editor
             string messageStatusStr = string.Empty;
             if (messageStatus == cFPNEngine.ReportMessageType.Error)
             {
-                Status = BackgroundOperationStatus.Completed_With_Error;
+                Status = BackgroundOperationStatus.Error;
                 messageStatusStr = $"{IEC61850_IED_Configurator.My.Resources.Status_Error}: ";
             }
             else if (messageStatus == cFPNEngine.ReportMessageType.Warning)
             {
                 messageStatusStr = $"{IEC61850_IED_Configurator.My.Resources.Status_Warning}: ";
-                if (Status != BackgroundOperationStatus.Completed_With_Error)
+                if (Status != BackgroundOperationStatus.Error)
                 {
-                    Status = BackgroundOperationStatus.Completed_With_Warnings;
+                    Status = BackgroundOperationStatus.SuccessWithWarning;
                 }
             }
 
@@ -138,11 +138,11 @@ namespace FPN_Editor
 			{
 				// A run that ended with an error gets no closing message here, since the error
 				// text was already reported.
-				if (Status == BackgroundOperationStatus.Completed_Successfuly)
+				if (Status == BackgroundOperationStatus.Success)
 				{
 					ChangeMessage(string.Format("{0}.", IEC61850_IED_Configurator.My.Resources.OperationCompletedSuccessfully));
 				}
-				else if (Status == BackgroundOperationStatus.Completed_With_Warnings)
+				else if (Status == BackgroundOperationStatus.SuccessWithWarning)
 				{
 					ChangeMessage(string.Format("{0}.", IEC61850_IED_Configurator.My.Resources.OperationCompletedWithWarnings));
 				}
@@ -203,7 +203,7 @@ namespace FPN_Editor
                             }
                             ChangeMessage(string.Format("{0}: {1}.", IEC61850_IED_Configurator.My.Resources.Status_Error, string.Format(IEC61850_IED_Configurator.My.Resources.CannotSetVirtualIEDTo, mIedName)));
 							ChangeMessage(string.Format("{0}.", IEC61850_IED_Configurator.My.Resources.VirtualIEDProcessingCompleted));
-							Status = BackgroundOperationStatus.Completed_With_Warnings;
+							Status = BackgroundOperationStatus.SuccessWithWarning;
                             OnFpnProgressChanged(100);
                         }
 						ResultFPNEngine.MapNodesUsing(mBaseFpnEngine);
@@ -215,7 +215,7 @@ namespace FPN_Editor
 					}
 					catch (Exception ex)
 					{
-						Status = BackgroundOperationStatus.Completed_With_Warnings;
+						Status = BackgroundOperationStatus.SuccessWithWarning;
 						ChangeMessage(string.Format("{0}: {1}.", IEC61850_IED_Configurator.My.Resources.Status_Error, ex.ToString()));
                         OnFpnProgressChanged(100);
                     }
@@ -223,7 +223,7 @@ namespace FPN_Editor
 			}
 			catch (Exception ex)
 			{
-				Status = BackgroundOperationStatus.Completed_With_Error;
+				Status = BackgroundOperationStatus.Error;
 				ChangeMessage(string.Format("{0}: {1}.", IEC61850_IED_Configurator.My.Resources.Status_Error, ex.ToString()));
 				ChangeMessage(string.Format("{0}.", IEC61850_IED_Configurator.My.Resources.OperationFailed));
 			}

@@ -236,7 +236,7 @@ namespace FPN_Editor
 		public frmFpnIedSel(string physIEDPath, string scdPath, string iedName, string[] iedNames, string ICDFileType, bool openFlag, ChangeIEDModeEnum changeIEDOption) : this()
 		{
 			this.mOpenFlag = openFlag;
-			if (changeIEDOption == ChangeIEDModeEnum.Virtual)
+			if (changeIEDOption == ChangeIEDModeEnum.VirtualIED)
 			{
 				VirtIEDComboBox.Enabled = true;
 				BrowseSCDBtn.Enabled = true;

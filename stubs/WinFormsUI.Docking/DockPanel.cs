@@ -311,7 +311,7 @@ namespace WinFormsUI.Docking
             foreach (DockPane pane in host.Controls.OfType<DockPane>())
             {
                 pane.Visible = pane.HasVisibleContent;
-                visible |= pane.Visible;
+                visible |= pane.HasVisibleContent;
             }
             var floatWindow = host as FloatWindow;
             if (floatWindow != null)

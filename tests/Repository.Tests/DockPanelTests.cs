@@ -50,14 +50,14 @@ namespace Repository.Tests
                 Assert.Equal(DockState.Document, document.DockState);
                 Assert.Same(document, dockPanel.ActiveDocumentPane.ActiveContent);
                 Assert.Same(document, dockPanel.ActiveContent);
-                Assert.True(document.Visible, "document visible");
+                Assert.True(document.Visible);
                 Assert.Same(form, document.ParentForm);
                 Assert.Equal(200, explorer.Pane.Parent.Width);
                 Assert.NotSame(explorer.Pane, properties.Pane);
                 Assert.Same(explorer.Pane.Parent, properties.Pane.Parent);
 
                 explorer.Close();
-                Assert.True(explorer.DockHandler.IsHidden, "explorer hidden");
+                Assert.True(explorer.DockHandler.IsHidden);
                 Assert.Equal(3, dockPanel.Contents.Count);
                 dockPanel.SaveAsXml(layoutFile);
             }
@@ -90,6 +90,10 @@ namespace Repository.Tests
                 explorer.Show(dockPanel);
                 Assert.False(explorer.DockHandler.IsHidden);
                 Assert.True(explorer.IsActivated);
+
+                document.Close();
+                Assert.DoesNotContain(document, dockPanel.Contents);
+                Assert.Null(dockPanel.ActiveDocumentPane);
             }
             File.Delete(layoutFile);
         }

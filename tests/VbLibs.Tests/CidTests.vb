@@ -15,10 +15,7 @@ Public Class CidTests
         m_Files.Dispose()
     End Sub
 
-    ' SCLLib's cSCL.SetMeasurementsLimits builds an XPath with "//" that its two-argument
-    ' AppendNamespace turns into "r:/" (the one-argument form mends that); until SCLLib mends it,
-    ' every CID save fails there.
-    <Fact(Skip:="needs SCLLib's two-argument AppendNamespace to keep ""//"" (see the report of issue 17)")>
+    <Fact>
     Public Sub CidForANamedIedSurvivesTheBinaryRoundTrip()
         Dim icd As String = m_Files.Write("p645.icd", TestFolder.ICD.Replace("<SCL xmlns=""http://www.iec.ch/61850/2003/SCL"">", "<SCL xmlns=""http://www.iec.ch/61850/2003/SCL"" version=""2007"" revision=""B"">"))
         Dim cid As String = Path.Combine(m_Files.Folder, "feeder1.cid")

@@ -1,3 +1,5 @@
+using SearchTextbox = gWatermarkTextBox.WatermarkTextbox;
+
 namespace FPN_Editor.Controls
 {
     partial class SearchPanel : System.Windows.Forms.UserControl

@@ -161,14 +161,14 @@ namespace Studio.Data.Driver.Iec61850
 		{
 			// Registry.GetValue returns null when the key is missing and the default (empty
 			// string) when the value name is absent; IsRegistryKeyValid treats both as failure.
-			var registryKey = Registry.GetValue(RegistryRootKey, RegistryValueNameForTemplatesPath, string.Empty);
+			var registryKey = Microsoft.Win32.Registry.GetValue(RegistryRootKey, RegistryValueNameForTemplatesPath, string.Empty);
 			if (!IsRegistryKeyValid(registryKey, RegistryRootKey, RegistryValueNameForTemplatesPath))
 			{
 				return -1;
 			}
 			
 			templatesPath = (string)registryKey;
-			registryKey = Registry.GetValue(RegistryRootKey, RegistryValueNameForTemplatesEd2Path, string.Empty);
+			registryKey = Microsoft.Win32.Registry.GetValue(RegistryRootKey, RegistryValueNameForTemplatesEd2Path, string.Empty);
 			
 			if (!IsRegistryKeyValid(registryKey, RegistryRootKey, RegistryValueNameForTemplatesEd2Path))
 			{
@@ -176,7 +176,7 @@ namespace Studio.Data.Driver.Iec61850
 			}
 			
 			templatesEd2Path = (string)registryKey;
-			registryKey = Registry.GetValue(RegistryRootKey, RegistryValueNameForBinPath, string.Empty);
+			registryKey = Microsoft.Win32.Registry.GetValue(RegistryRootKey, RegistryValueNameForBinPath, string.Empty);
 			
 			if (!IsRegistryKeyValid(registryKey, RegistryRootKey, RegistryValueNameForBinPath))
 			{
@@ -381,7 +381,7 @@ namespace Studio.Data.Driver.Iec61850
 			
 			// errorArg is passed for two parameters; username and password are written back
 			// through ref.
-			if (!DeviceAuthenticationRequestHandler.Instance.GetUsernameAndPasswordCSEd3(authInfo, errorArg, errorArg, new List<string>(availableUsernames), ref username, usernameMaxLength, ref password, passwordMaxLength, extraInfo, 0, 0, firmwareSignatureProtocol, serverAuthenticationProtocol, false, true, 0))
+			if (!DeviceAuthenticationRequestHandler.Instance.GetUsernameAndPasswordCSEd3(authInfo, errorArg, errorArg, new List<string>(availableUsernames), ref username, usernameMaxLength, out password, passwordMaxLength, extraInfo, 0, 0, firmwareSignatureProtocol, serverAuthenticationProtocol, false, true, 0))
 			{
 				// Aborted is recorded before returning so the caller can tell a cancelled prompt
 				// from a completed exchange.
