@@ -12,7 +12,6 @@ using Studio.Data.Driver.File;
 using Studio.Data.Driver.Command.Courier;
 using Studio.Data.Facade;
 using Studio.Data.Facade.Connection;
-using Studio.Data.Driver.Exceptions;
 using Studio.Data.Driver.Courier;
 using Studio.Data.Driver.Iec61850;
 using Studio.Data.Library;

@@ -128,7 +128,7 @@ namespace SR.Services.WebAPI.Contracts
         /// <param name="versionType">Document version type.</param>
         /// <param name="comments">Document version comment.</param>
         /// <returns>True if document is correctly updated.</returns>
-        bool Put(string id, DocumentVersionType versionType, string comments = null);
+        bool Put(string id, DocumentVersionType versionType = DocumentVersionType.Major, string comments = null);
 
         /// <summary>
         ///     Gets the documents tags.

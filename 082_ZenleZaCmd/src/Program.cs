@@ -552,7 +552,7 @@ namespace ZenleZa.Cmd
         static GlobalConfig DeserializeAndValidate(string configFile)
         {
             XmlSchemaSet schemas = new XmlSchemaSet();
-            string runningPath = Path.GetDirectoryName(Process.GetCurrentProcess().MainModule.FileName);
+            string runningPath = Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location);
             // The schema is loaded from the executable's folder, not from the current directory.
             FileStream stream = File.OpenRead(Path.Combine(runningPath, "ZenleZaConfigSchema.xsd"));
             schemas.Add(XmlSchema.Read(stream, null));

@@ -4,7 +4,6 @@ using System.Drawing;
 using System.Windows.Forms;
 using System.Windows.Forms.VisualStyles;
 using System.Drawing.Imaging;
-using Framework.WinForms;
 
 namespace Studio.View.Controls
 {

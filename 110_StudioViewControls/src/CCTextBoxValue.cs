@@ -5,7 +5,7 @@ using System.Text;
 using System.Windows.Forms;
 using System.Globalization;
 
-using Studio.Data.Driver.ISetting;
+using static Studio.Data.Driver.ISetting;
 
 namespace Studio.View.Controls
 {

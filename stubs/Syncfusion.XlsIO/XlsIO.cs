@@ -201,7 +201,7 @@ namespace Syncfusion.XlsIO
                 }
                 if (look.Bold)
                 {
-                    IFont font = Book.CreateFont();
+                    NPOI.SS.UserModel.IFont font = Book.CreateFont();
                     font.IsBold = true;
                     style.SetFont(font);
                 }
@@ -482,7 +482,6 @@ namespace Syncfusion.XlsIO
             return look;
         }
 
-        private delegate void LookChange(ref CellLook look);
 
         private void ChangeLook(Action<CellLookBox> change)
         {

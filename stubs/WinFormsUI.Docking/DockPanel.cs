@@ -176,6 +176,15 @@ namespace WinFormsUI.Docking
                 active.Activate();
         }
 
+        /// <summary>Resumes the panel's layout and, with allWindows, that of its floating windows.</summary>
+        public void ResumeLayout(bool performLayout, bool allWindows)
+        {
+            ResumeLayout(performLayout);
+            if (allWindows)
+                foreach (DockPane pane in mPanes.Where(p => p.DockState == DockState.Float))
+                    pane.Parent.ResumeLayout(performLayout);
+        }
+
         internal void SetActiveContent(IDockContent content)
         {
             if (mActiveContent == content)
@@ -232,9 +241,9 @@ namespace WinFormsUI.Docking
             }
             if (!mContents.Contains(content))
                 mContents.Add(content);
-            content.SetDockState(this, pane, state, false);
             pane.ShowTab(content);
             UpdateHost(pane.Parent);
+            content.SetDockState(this, pane, state, false);
         }
 
         private void Detach(DockContent content)

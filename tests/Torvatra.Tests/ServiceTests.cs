@@ -65,6 +65,20 @@ namespace Torvatra.Tests
         }
 
         [Fact]
+        public void DownloadsAndInstallsFromAnHttpServer()
+        {
+            string tree = IndexedTree();
+            using (HttpFolderServer server = new HttpFolderServer(tree))
+            {
+                IType type = ListSource(server.Url);
+
+                Install(type, "fr");
+            }
+
+            Assert.True(File.Exists(Path.Combine(mService.ModelsFolder, "Courier", "P141", "P141FR.LNG")));
+        }
+
+        [Fact]
         public void UninstallsAnInstalledModel()
         {
             Install(ListSource(IndexedTree()), "en");

@@ -6,6 +6,7 @@ using System.Reflection;
 using TORVATRA.Driver.Common;
 using TORVATRA.Driver.Interface;
 using TORVATRA.Logger;
+using TORVATRA.Workers;
 using Melrovex.Globalization;
 using Melrovex.Common;
 using System.Windows.Forms;

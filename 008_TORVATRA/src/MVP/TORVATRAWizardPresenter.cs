@@ -1,9 +1,13 @@
 using Melrovex.Common;
 using Melrovex.Globalization;
 using TORVATRA.Configuration;
+using TORVATRA.Dialog.About;
+using TORVATRA.Dialog.Authorization;
+using TORVATRA.Dialog.Options;
 using TORVATRA.Driver;
 using TORVATRA.Driver.Abstract;
 using TORVATRA.Driver.Common;
+using TORVATRA.Driver.DriverControl;
 using TORVATRA.Driver.Exceptions;
 using TORVATRA.Driver.Interface;
 using TORVATRA.Driver.ServiceClasses;

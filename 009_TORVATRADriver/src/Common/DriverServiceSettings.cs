@@ -13,7 +13,14 @@ namespace TORVATRA.Driver.Common
 
         public static int MaxParallelDownloadConnections { get; set; }
 
-        public static string RemoteIndexCachePath { get; set; }
+        /// <summary>
+        /// Where the remote index is cached: the path the listing reads from Commons.
+        /// </summary>
+        public static string RemoteIndexCachePath
+        {
+            get { return Commons.RemoteIndexCachePath; }
+            set { Commons.RemoteIndexCachePath = value; }
+        }
 
         public static string TempReportsDataPath { get; set; }
     }

@@ -211,18 +211,21 @@ namespace TORVATRA.Driver.Drivers
 
         public void IndexLocalDataModels(string operationId)
         {
-            Index(operationId, FileIndexer.Instance(mStatusMonitor));
+            Index(operationId, FileIndexer.Instance(mStatusMonitor), false);
         }
 
+        /// <summary>
+        /// Indexes a tree to publish on a server: the index is also compressed, as the listing of a server reads it.
+        /// </summary>
         public void IndexRemoteDataModels(string operationId, string path)
         {
-            Index(operationId, FileIndexer.Instance(mStatusMonitor, path));
+            Index(operationId, FileIndexer.Instance(mStatusMonitor, path), true);
         }
 
         /// <summary>
         /// Lists the model files of the indexer's tree and writes them into its index file.
         /// </summary>
-        private void Index(string operationId, FileIndexer fileIndexer)
+        private void Index(string operationId, FileIndexer fileIndexer, bool zipIndex)
         {
             fileIndexer.List = new List<IElement>();
             fileIndexer.Listed += (s, e) =>
@@ -235,7 +238,7 @@ namespace TORVATRA.Driver.Drivers
                 string indexFile = Path.Combine(fileIndexer.Location, FileIndexer.IndexFileRelativePath);
                 List<IElement> elements = ((IEnumerable<IElement>)e.Data).ToList();
                 Step(operationId, () => fileIndexer.StartIndex(new OperationDescription { OperationId = operationId, StartProgress = 50, EndProgress = 100 },
-                    indexFile, elements, Guid.NewGuid().ToString(), Properties.Settings.Default.ExportIndexVersion));
+                    indexFile, elements, Guid.NewGuid().ToString(), Properties.Settings.Default.ExportIndexVersion, zipIndex));
             };
             fileIndexer.Indexed += (s, e) => End(operationId, e);
             Run(operationId, fileIndexer.Cancel, op =>

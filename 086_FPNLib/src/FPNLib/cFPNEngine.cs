@@ -295,7 +295,7 @@ namespace FPNLib
             }
             catch (Exception ex)
             {
-                errorMessage = ex.Message;
+                errorMessage = ex.ToString();
                 return false;
             }
 

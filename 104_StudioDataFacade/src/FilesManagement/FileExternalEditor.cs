@@ -321,7 +321,7 @@ namespace Studio.Data.Facade.FilesManagement
                     // The key name is built from the path as given, so only a bare file name such
                     // as "app.exe" can match an App Paths entry.
                     RegistryKey applicationKey =
-                        Registry.LocalMachine.OpenSubKey(string.Format(@"Software\Microsoft\Windows\CurrentVersion\App Paths\{0}", realPath));
+                        Microsoft.Win32.Registry.LocalMachine.OpenSubKey(string.Format(@"Software\Microsoft\Windows\CurrentVersion\App Paths\{0}", realPath));
                     if (applicationKey != null)
                     {
                         string[] valueNames = applicationKey.GetValueNames();

@@ -1,10 +1,5 @@
 using System.Windows.Forms;
-using Studio.Data.Model.Infrastructure;
-using LogLib = Studio.Data.Model.Infrastructure.Log;
-using Studio.Infrastructure.Exceptions;
 using Studio.Data.Converter;
-using Studio.Data.Facade.Resources;
-using Framework.Common.Enums;
 
 namespace Studio.Data.Facade.FilesManagement {
   public class RelatedFileType {

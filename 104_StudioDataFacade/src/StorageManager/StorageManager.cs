@@ -12,11 +12,8 @@ using Studio.Data.Model.Exceptions;
 using Studio.Data.Model.Exceptions.DatabaseAdapter;
 using Studio.Data.Model.Exceptions.FileVisitor;
 using System.Reflection;
-using Studio.Data.Facade.Common;
 using Studio.Data.Facade.FilesManagement;
-using Studio.Data.Facade.DriverAdapter;
 using Studio.Data.Facade.Settings;
-using Studio.Data.Facade.Storage;
 using Studio.Data.Driver;
 using System.Runtime.InteropServices;
 

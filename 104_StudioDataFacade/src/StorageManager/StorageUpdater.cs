@@ -1,12 +1,9 @@
 using Studio.Data.Driver;
-using Studio.Data.Driver.Courier;
-using Studio.Data.Facade.Driver;
 using Studio.Data.Library.Container;
 using Studio.Data.Library.Storage;
 using Studio.Data.Model;
 using Studio.Data.Model.Exceptions;
 using Studio.Data.Model.Configuration;
-using Studio.Data.Model.Mapping;
 using System;
 using System.Linq;
 
@@ -86,9 +83,9 @@ namespace Studio.Data.Facade.StorageManager
             // loaded by the previous task. For this reason, no element should be carried from one
             // task to the next.
             DataDevice[] devices = (manager.GetSystemStructure() as DataStorage).GetAllChildrenByType<DataDevice>();
-            IDriverManager driverManager = drivers.GetManager(ProtocolTypes.IEC103);
+            IDriverManager driverManager = drivers.GetManager((int)ProtocolTypeEnum.IEC103);
             foreach (var device in devices) {
-                if (device.ProtocolType == ProtocolTypes.IEC103) {
+                if (device.ProtocolType == (int)ProtocolTypeEnum.IEC103) {
                     string deviceTotalString = device.Type + " - " + device.Model;
                     // The lookup key has the form "<Type> - <Model>". For example, Type "P" and
                     // Model "631" give "P - 631".
@@ -126,9 +123,9 @@ namespace Studio.Data.Facade.StorageManager
         /// <param name="drivers"></param>
         private static void DoPostConvertTasksPx40CALVITEC(StorageManager manager, DriverCollection drivers) {
             DataDevice[] devices = (manager.GetSystemStructure() as DataStorage).GetAllChildrenByType<DataDevice>();
-            IDriverManager driverManager = drivers.GetManager(ProtocolTypes.IEC61850);
+            IDriverManager driverManager = drivers.GetManager((int)ProtocolTypeEnum.IEC61850);
             foreach (var device in devices) {
-                if (device.ProtocolType == ProtocolTypes.IEC61850) {
+                if (device.ProtocolType == (int)ProtocolTypeEnum.IEC61850) {
                     var ports = device.GetAllChildrenByType<DataDevicePort>();
                     // ports[0] assumes that every IEC61850 device has at least one port. Without
                     // one, this throws an IndexOutOfRangeException and stops the upgrade.
@@ -154,9 +151,9 @@ namespace Studio.Data.Facade.StorageManager
         /// <param name="drivers"></param>
         private static void DoPostConvertTasksSupportForSFDFiles(StorageManager manager, DriverCollection drivers) {
             DataDevice[] devices = (manager.GetSystemStructure() as DataStorage).GetAllChildrenByType<DataDevice>();
-            var driver = drivers.GetManager(ProtocolTypes.IEC103);
+            var driver = drivers.GetManager((int)ProtocolTypeEnum.IEC103);
             foreach (var device in devices) {
-                if (device.ProtocolType == ProtocolTypes.IEC103) {
+                if (device.ProtocolType == (int)ProtocolTypeEnum.IEC103) {
                     foreach (DataFileFolder fileFolder in device.GetAllChildrenByType<DataFileFolder>()) {
                         if (fileFolder.FolderTypeId == 2) {
                             if (!fileFolder.Filter.Contains("*.sfd")) {
@@ -172,9 +169,9 @@ namespace Studio.Data.Facade.StorageManager
 
         private static void DoPostConvertTasksPx30CALVITEC(StorageManager manager, DriverCollection drivers) {
             DataDevice[] devices = (manager.GetSystemStructure() as DataStorage).GetAllChildrenByType<DataDevice>();
-            IDriverManager driverManager = drivers.GetManager(ProtocolTypes.IEC103);
+            IDriverManager driverManager = drivers.GetManager((int)ProtocolTypeEnum.IEC103);
             foreach (var device in devices) {
-                if (device.ProtocolType == ProtocolTypes.IEC103 && !device.IsS30Device) {
+                if (device.ProtocolType == (int)ProtocolTypeEnum.IEC103 && !device.IsS30Device) {
                     var ports = device.GetAllChildrenByType<DataDevicePort>();
                     int DeviceType = 0;
                     // Int32.Parse throws if the model is not purely numeric, which stops the whole
@@ -214,9 +211,9 @@ namespace Studio.Data.Facade.StorageManager
         /// <param name="drivers"></param>
         private static void DoPostConvertTasksRemoveMenuTextsForPG89(StorageManager manager, DriverCollection drivers) {
             DataDevice[] devices = (manager.GetSystemStructure() as DataStorage).GetAllChildrenByType<DataDevice>().ToArray();
-            var driver = drivers.GetManager(ProtocolTypes.IEC103);
+            var driver = drivers.GetManager((int)ProtocolTypeEnum.IEC103);
             foreach (var device in devices) {
-                if (device.ProtocolType == ProtocolTypes.IEC103 && device.IsPg89Device) {
+                if (device.ProtocolType == (int)ProtocolTypeEnum.IEC103 && device.IsPg89Device) {
                     foreach (DataFileFolder fileFolder in device.GetAllChildrenByType<DataFileFolder>()) {
                         if (fileFolder.FolderTypeId == 5) {
                             // The files are deleted one by one before their folder. DeleteElement
@@ -238,9 +235,9 @@ namespace Studio.Data.Facade.StorageManager
         /// <param name="drivers"></param>
         private static void DoPostConvertTasksRemoveSFDForPx30(StorageManager manager, DriverCollection drivers) {
             DataDevice[] devices = (manager.GetSystemStructure() as DataStorage).GetAllChildrenByType<DataDevice>().ToArray();
-            var driver = drivers.GetManager(ProtocolTypes.IEC103);
+            var driver = drivers.GetManager((int)ProtocolTypeEnum.IEC103);
             foreach (var device in devices) {
-                if (device.ProtocolType == ProtocolTypes.IEC103 && !device.IsS30Device) {
+                if (device.ProtocolType == (int)ProtocolTypeEnum.IEC103 && !device.IsS30Device) {
                     foreach (DataFileFolder fileFolder in device.GetAllChildrenByType<DataFileFolder>()) {
                         if (fileFolder.FolderTypeId == 2) {
                             // Only the ";*.sfd" form with a leading separator is removed. A filter
@@ -294,7 +291,7 @@ namespace Studio.Data.Facade.StorageManager
         private static void DoPostConvertTasksSettingsFolderFilterExtendWithTXTForPx30(StorageManager manager, DriverCollection drivers) {
             DataDevice[] devices = (manager.GetSystemStructure() as DataStorage).GetAllChildrenByType<DataDevice>();
             foreach (var device in devices) {
-                if (device.ProtocolType == ProtocolTypes.IEC103 && !device.IsS30Device) {
+                if (device.ProtocolType == (int)ProtocolTypeEnum.IEC103 && !device.IsS30Device) {
                     foreach (DataFileFolder fileFolder in device.GetAllChildrenByType<DataFileFolder>()) {
                         // Only IEC103 devices that are not S30 get the .txt filter on their type-1
                         // folders.

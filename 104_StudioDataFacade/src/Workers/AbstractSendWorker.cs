@@ -3,7 +3,6 @@ using System.ComponentModel;
 using System.Windows.Forms;
 using Studio.Data.Driver;
 using Studio.Data.Driver.File;
-using Studio.Data.Facade.Digitalfile;
 using Studio.Data.Library;
 using Studio.Data.Library.Device;
 using Studio.Data.Library.Device.Connection;

@@ -1,5 +1,4 @@
 using System.Windows.Forms;
-using Studio.Data.Driver.Abstract;
 using Studio.Data.Facade.Verification;
 using Studio.Data.Library;
 using Studio.Data.Model;

@@ -13,9 +13,7 @@ using Studio.Data.Facade.FilesManagement;
 using Studio.Data.Library;
 using Studio.Data.Library.Container;
 using Studio.Data.Library.Device;
-using Studio.Data.Library.Device.Configuration;
 using Studio.Data.Model;
-using Studio.Data.Model.Asynchronous;
 using Studio.Data.Model.Configuration;
 using Studio.Data.Model.Exceptions.FileVisitor;
 
@@ -61,7 +59,7 @@ namespace Studio.Data.Facade.Workers
             int lProtocol = GetProtocolFromProxy(mElementProxy);
             // The file and folder lock checks run only when a protocol is found on the element,
             // its parents or its children.
-            if (lProtocol != ProtocolEnum.None)
+            if (lProtocol != (int)ProtocolTypeEnum.Unknown)
             {
                 if (!CheckFilesAccess(mElementProxy.Data, lProtocol))
                     return;
@@ -463,7 +461,7 @@ namespace Studio.Data.Facade.Workers
             if (lChildrenProtocol.Length > 0)
                 return lChildrenProtocol[0].ProtocolType;
             
-            return ProtocolEnum.None;
+            return (int)ProtocolTypeEnum.Unknown;
         }
 
         /// <summary>

@@ -9,11 +9,9 @@ using Studio.Data.Library;
 using Studio.Data.Library.Device;
 using Studio.Data.Library.Device.Connection;
 using Studio.Data.Model;
-using Studio.Data.Model.Asynchronous;
 using Studio.Data.Model.Configuration;
 using Studio.Data.Model.Exceptions;
 using Studio.Data.Model.Exceptions.FileVisitor;
-using Studio.Data.Model.Utils;
 using Studio.Infrastructure;
 using DataConnectionFolder=Studio.Data.Model.Configuration.DataConnectionFolder;
 using Studio.Data.Library.Container;
@@ -246,7 +244,7 @@ namespace Studio.Data.Facade.Workers
         private void ProcessDevice(DataDevice device)
         {
             // If the device is not properly configure then we dont need to create a new Device Port.
-            if (device.ProtocolType == ProtocolEnum.None)
+            if (device.ProtocolType == (int)ProtocolTypeEnum.Unknown)
                 return;
 
             // Creates the Device Port.

@@ -13,8 +13,6 @@ using Studio.Data.Facade.Settings.Export.Doc;
 using Studio.Data.Facade.Verification;
 using Studio.Data.Model.Configuration;
 using Studio.Data.Model;
-using Studio.Data.Facade.General;
-using Studio.Data.Facade.DevicesList.Utilities.List;
 using Melrovex.Globalization;
 using Studio.Logger;
 namespace Studio.Data.Facade.Workers

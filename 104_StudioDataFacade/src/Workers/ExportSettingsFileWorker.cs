@@ -13,7 +13,6 @@ using Studio.Data.Driver.File.Iec103;
 using Studio.Data.Facade.Settings.Export;
 using Studio.Data.Facade.Settings.Export.Txt;
 using Studio.Data.Facade.Settings.Export.Xls;
-using Studio.Data.Facade.Settings.Export.XmlBased.Iec61850.Cap.Scl101;
 using Studio.Data.Facade.Settings.Export.XmlBased.Xml;
 using Studio.Data.Facade.Settings.Export.XmlBased.Xrio;
 using Studio.Data.Facade.Verification;

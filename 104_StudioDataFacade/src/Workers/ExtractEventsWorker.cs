@@ -8,7 +8,6 @@ using Studio.Data.Driver.File;
 using Studio.Data.Facade.Connection;
 using Studio.Data.Library;
 using Studio.Data.Library.Device.Connection;
-using Studio.Data.Library.Logging;
 using Studio.Data.Model;
 using Studio.Data.Model.Configuration;
 

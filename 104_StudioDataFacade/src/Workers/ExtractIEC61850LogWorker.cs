@@ -1,5 +1,4 @@
 using System.IO;
-using CommonsLib.FileSystem;
 using Studio.Data.Driver.File;
 using Studio.Data.Library;
 using Studio.Data.Model;

@@ -2,7 +2,6 @@ using System;
 using System.IO;
 using System.Windows.Forms;
 using Melrovex.Globalization;
-using Melrovex.Windows.Forms;
 using Studio.Data.Driver;
 using Studio.Data.Driver.File;
 using Studio.Data.Facade.Connection;
@@ -38,7 +37,7 @@ namespace Studio.Data.Facade.Workers
             mFolderProxy = folderProxy;
             mUseTemplates = useTemplates;
             InitErrorListWrapper(mFolderProxy, AErrorListWrapper.ErrorListSource.ExtractedSettingsFile);
-            Studio.Data.Driver.Iec103.AIec103FileDll.SetIEDTelegramDirectory(telegramDirectory);
+            Studio.Data.Driver.IEC103DllWrapper.AIec103FileDll.SetIEDTelegramDirectory(telegramDirectory);
         }
         #endregion
 
@@ -183,7 +182,7 @@ namespace Studio.Data.Facade.Workers
 
                 // Any driver return code other than eNoError counts as a failure, and the partial
                 // file is removed below.
-                Succeeded = (ret == ErrorType.eNoError);
+                Succeeded = (ret == (int)ReturnValue.OK);
                 if (!dataModelCompatible && Succeeded)
                     Status = BackgroundOperationStatus.SuccessWithWarning;
             }

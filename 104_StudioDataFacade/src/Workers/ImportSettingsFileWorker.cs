@@ -1,7 +1,6 @@
 using System;
 using System.ComponentModel;
 using Melrovex.Globalization;
-using Studio.Data.Driver.Iec61850.VariableProvider.Import;
 using Studio.Data.Facade.Settings.Import;
 using Studio.Data.Facade.Settings.Import.Xls;
 using Studio.Data.Facade.Settings.Import.Xml;

@@ -1,7 +1,6 @@
 using System;
 using System.Windows.Forms;
 using Melrovex.Globalization;
-using Studio.Data.Driver.Abstract.Base;
 using Studio.Data.Facade.FilesManagement;
 using Studio.Data.Library;
 using Studio.Data.Model;

@@ -67,7 +67,7 @@ namespace Studio.Data.Facade.Workers
 
             // A cancel during the read turns an otherwise successful read into a failure.
             int ret = SettingFile.Read();
-            Succeeded = (ret == ErrorType.eNoError) && !Canceled;
+            Succeeded = (ret == (int)ReturnValue.OK) && !Canceled;
 
             if (!Succeeded)
             {

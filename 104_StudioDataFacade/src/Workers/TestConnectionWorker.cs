@@ -16,8 +16,6 @@ using Studio.Data.Driver.Command.Courier;
 using Studio.Data.Driver.Command.Iec103;
 using Melrovex.Globalization;
 using Studio.Data.Model.Configuration;
-using Studio.Data.Driver.Command.Iec103.ExtendedPlatform;
-using Database = Studio.Data.Facade.Database;
 using System.Diagnostics;
 
 namespace Studio.Data.Facade.Workers
@@ -112,11 +110,11 @@ namespace Studio.Data.Facade.Workers
 
                 switch(protocol)
                 {
-                    case  ProtocolEnum.Courier:
+                    case  (int)ProtocolTypeEnum.Courier:
                         lCtrl = new ACourierDeviceProperties(ConnectionProxy);
                         lCtrl.Load();
                         break;
-                    case ProtocolEnum.Iec103:
+                    case (int)ProtocolTypeEnum.Iec103:
                         // The IEC 103 branch expects the connection to sit under a DataDevice.
                         DataDevice lDevice = ConnectionProxy.Data.
                                 GetFirstParentByType<DataDevice>();

@@ -10,6 +10,7 @@ using Melrovex.Globalization;
 using TORVATRA.Configuration;
 using TORVATRA.Driver.Common;
 using TORVATRA.Driver.Drivers;
+using TORVATRA.Workers;
 
 namespace TORVATRA.Dialog.AdvancedConfiguration
 {

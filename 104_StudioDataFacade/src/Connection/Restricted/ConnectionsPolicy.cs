@@ -5,7 +5,6 @@ using Studio.Data.Library;
 using Studio.Data.Library.Device.Connection;
 using Studio.Data.Model.Configuration;
 using Studio.Data.Model;
-using Studio.Data.Library.Device.Connection.Modem;
 using Studio.Logger;
 
 namespace Studio.Data.Facade.Connection.Restricted

@@ -33,7 +33,7 @@ namespace Studio.Data.Facade.FilesManagement.FileExternalEditors
             {
                 // The extension only changes the path passed on the command line; the editor
                 // executable is still looked up at ExpandedPath.
-                path = Path.ChangeExtension(path, ext);
+                path = System.IO.Path.ChangeExtension(path, ext);
             }
             // Returns false instead of starting when the editor executable is missing.
             if (!File.Exists(ExpandedPath))

@@ -34,16 +34,16 @@ namespace Studio.Data.Facade.FilesManagement.FileExternalEditors
                 return false;
 
             //Send custom output path and name
-            argsList.Add(string.Format("/outpath=\"{0}\"", Path.GetDirectoryName(path)));
+            argsList.Add(string.Format("/outpath=\"{0}\"", System.IO.Path.GetDirectoryName(path)));
             // Output folder and name are taken from the path before its extension is changed; for
             // example C:\Cfg\dev.set gives /outpath="C:\Cfg" and /outname="dev.set".
-            argsList.Add(string.Format("/outname=\"{0}\"", Path.GetFileName(path)));
+            argsList.Add(string.Format("/outname=\"{0}\"", System.IO.Path.GetFileName(path)));
 
             if (!string.IsNullOrEmpty(ext))
             {
                 // Only the /DMod path gets the new extension; with ext "xml" the example above
                 // sends /DMod="C:\Cfg\dev.xml".
-                path = Path.ChangeExtension(path, ext);
+                path = System.IO.Path.ChangeExtension(path, ext);
             }
             // Returns false instead of starting when the editor executable is missing.
             if (!File.Exists(ExpandedPath))

@@ -6,7 +6,6 @@ using System.Windows.Forms;
 
 using Studio.Data.Driver;
 using Studio.Data.Driver.File;
-using Studio.Data.Driver.Modbus;
 using Studio.Data.Model;
 using Studio.Data.Model.Settings;
 using Studio.Data.Library;

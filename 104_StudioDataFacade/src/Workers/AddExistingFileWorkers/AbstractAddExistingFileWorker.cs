@@ -355,7 +355,7 @@ namespace Studio.Data.Facade.Workers.AddExistingFileWorkers
             }
 
             // Datamodel file format verifications
-            if (this.dataDevice.ProtocolType == (int)DataProtocolType.DMTP &&
+            if (this.dataDevice.ProtocolType == (int)ProtocolTypeEnum.IEC61850 &&
                 this.mFolderProxy.TypedData.FolderTypeId == (int)FileFolderEnum.DATA_MODEL)
             {
                 // && binds tighter than ||, so any .txt source is rejected here for data-model

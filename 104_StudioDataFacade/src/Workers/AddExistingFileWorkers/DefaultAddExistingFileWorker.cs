@@ -55,7 +55,7 @@ namespace Studio.Data.Facade.Workers.AddExistingFileWorkers
         protected override void AddExistingFile(string srcFullPath, string dstFullPath)
         {
             // IED.IID file shall be deleted, if user imports an IED.SCD file and an *.IID file exists in the datamodels folder.
-            if (this.dataDevice != null && this.dataDevice.ProtocolType == (int)DataProtocolType.DMTP
+            if (this.dataDevice != null && this.dataDevice.ProtocolType == (int)ProtocolTypeEnum.IEC61850
                 && !string.IsNullOrEmpty(dataDevice.ExpectedDatamodelName) && this.dataFileFolder != null
                 && this.dataFileFolder.FolderTypeId == (int)FileFolderEnum.DATA_MODEL && Regex.IsMatch(
                     Path.GetFileName(srcFullPath), this.dataDevice.ExpectedDatamodelName, RegexOptions.IgnoreCase))

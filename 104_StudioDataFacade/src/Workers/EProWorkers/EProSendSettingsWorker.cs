@@ -3,7 +3,6 @@ using System.ComponentModel;
 using System.IO;
 using Studio.Data.Library;
 using Studio.Data.Library.Device.Connection;
-using EnhancedSstsLibrary = Melrovex.SecondarySystems.Epro.EnhancedSstsLibrary;
 using Melrovex.Globalization;
 using Studio.Data.Facade.FilesManagement;
 using Studio.Data.Model.Configuration;

@@ -2,7 +2,6 @@ using System.Collections.Generic;
 using System.ComponentModel;
 using Studio.Data.Library;
 using Studio.Data.Library.Device.Connection;
-using EnhancedSstsLibrary = Melrovex.SecondarySystems.Epro.EnhancedSstsLibrary;
 using Studio.Data.Facade.FilesManagement;
 using Studio.Data.Library.Device;
 using Studio.Data.Model;

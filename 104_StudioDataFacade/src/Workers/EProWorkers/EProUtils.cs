@@ -1,5 +1,3 @@
-using Melrovex.SecondarySystems.Epro.EnhancedSstsLibrary;
-using Studio.Data.Facade.CrossProcessCall;
 using Studio.Data.Facade.FilesManagement;
 using Studio.Data.Facade.Workers.EProWorkers;
 using Studio.Data.Library;

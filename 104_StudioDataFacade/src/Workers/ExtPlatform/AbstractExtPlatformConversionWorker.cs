@@ -1,6 +1,5 @@
 using Studio.Data.Model.Configuration;
 using Studio.Data.Library;
-using Studio.Data.Manager.ExtendedPlatform;
 using Studio.Data.Model;
 using Studio.Data.Driver.Iec103.ExtendedPlatform;
 using Melrovex.Globalization;

@@ -7,6 +7,7 @@ using System.Windows.Forms;
 using Melrovex.Globalization;
 using Melrovex.TLV.Tree;
 using Melrovex.TLV.Tree.NodeControls;
+using TORVATRA.Driver.DriverControl;
 using TORVATRA.Helpers;
 using TORVATRA.TLV.ExtendedControls;
 using TreeColumn = Melrovex.TLV.Tree.TreeColumn;

@@ -4,7 +4,6 @@ using System;
 using System.Collections.Generic;
 using Syncfusion.XlsIO;
 
-using Studio.Data.Driver.File.Xls;
 using System.Drawing;
 
 namespace Studio.Data.Facade.Settings.Export.Xls

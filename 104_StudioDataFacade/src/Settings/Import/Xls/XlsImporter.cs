@@ -138,7 +138,7 @@ namespace Studio.Data.Facade.Settings.Import.Xls
                     }
                     else
                     {
-                        OnImportWarning(LanguageResources.GetString(id: "TheFileFormatVersionIsNotSupported"));
+                        OnImportWarning(LanguageResources.GetString("TheFileFormatVersionIsNotSupported"));
                     }
                 }
                 else
@@ -228,7 +228,7 @@ namespace Studio.Data.Facade.Settings.Import.Xls
                 if ((!equalModels))
                 {
                     /* Notify the model mismatch. */
-                    OnImportWarning(LanguageResources.GetString(id: "ModelNumbersMismatch"));
+                    OnImportWarning(LanguageResources.GetString("ModelNumbersMismatch"));
                 }
 
                 return equalModels;
@@ -236,7 +236,7 @@ namespace Studio.Data.Facade.Settings.Import.Xls
             catch (Exception /* exception */)
             {
                 /* Local function of notifications. */
-                OnImportWarning(LanguageResources.GetString(id: "InvalidDocumentStructure"));
+                OnImportWarning(LanguageResources.GetString("InvalidDocumentStructure"));
             }
 
             return false;

@@ -663,7 +663,7 @@ namespace Studio.Data.Facade.Settings.Import.Xml
                             importInfoExpected = Common.Conversion.MapProturaSymbolsToUnicode(setting.ValuePresentation).Trim();
 
                             OnImportCellWarning(
-                                LanguageResources.GetString(id: "XTheValueOfTheImportedFileIsYTheValueInTheSettingsFileIsZ"),
+                                LanguageResources.GetString("XTheValueOfTheImportedFileIsYTheValueInTheSettingsFileIsZ"),
                                     currentCGroup,
                                     currentSGroup,
                                     arg2: (string.IsNullOrEmpty(param.ValueItems) ? importInfoActual : param.ValueItems),
@@ -688,7 +688,7 @@ namespace Studio.Data.Facade.Settings.Import.Xml
                         importInfoExpected = Common.Conversion.MapProturaSymbolsToUnicode(setting.ValuePresentation).Trim();
 
                         OnImportCellWarning(
-                            LanguageResources.GetString(id: "XTheValueOfTheImportedFileIsYTheValueInTheSettingsFileIsZ"),
+                            LanguageResources.GetString("XTheValueOfTheImportedFileIsYTheValueInTheSettingsFileIsZ"),
                                 currentCGroup,
                                 currentSGroup,
                                 arg2: string.IsNullOrEmpty(param.ValueItems) ? importInfoActual : param.ValueItems,

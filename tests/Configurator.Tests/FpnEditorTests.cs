@@ -1,0 +1,125 @@
+using System;
+using System.IO;
+using System.Linq;
+using System.Windows.Forms;
+using FPN_Editor;
+using FPNDataTypes;
+using Xunit;
+
+namespace Configurator.Tests
+{
+    public class FpnEditorTests : IDisposable
+    {
+        private readonly string mFolder = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());
+
+        private const string Templates = @"
+  <DataTypeTemplates>
+    <LNodeType id=""LLN0_T"" lnClass=""LLN0""><DO name=""Mod"" type=""INC_T"" /><DO name=""Beh"" type=""INS_T"" /></LNodeType>
+    <LNodeType id=""LPHD_T"" lnClass=""LPHD""><DO name=""PhyHealth"" type=""INS_T"" /></LNodeType>
+    <LNodeType id=""PTOC_T"" lnClass=""PTOC""><DO name=""Op"" type=""ACT_T"" /><DO name=""Str"" type=""ACD_T"" /></LNodeType>
+    <DOType id=""INC_T"" cdc=""INC""><DA name=""stVal"" bType=""INT32"" fc=""ST"" /></DOType>
+    <DOType id=""INS_T"" cdc=""INS""><DA name=""stVal"" bType=""INT32"" fc=""ST"" /></DOType>
+    <DOType id=""ACT_T"" cdc=""ACT""><DA name=""general"" bType=""BOOLEAN"" fc=""ST"" /></DOType>
+    <DOType id=""ACD_T"" cdc=""ACD""><DA name=""general"" bType=""BOOLEAN"" fc=""ST"" /></DOType>
+  </DataTypeTemplates>";
+
+        internal static string Ied(string name, string type, string ldInst, int ptocCount)
+        {
+            string lns = string.Concat(Enumerable.Range(1, ptocCount).Select(i => string.Format(@"<LN lnClass=""PTOC"" inst=""{0}"" lnType=""PTOC_T"" prefix="""" />", i)));
+            return string.Format(@"
+  <IED name=""{0}"" type=""{1}"" manufacturer=""Zallanex"" configVersion=""1.0"">
+    <Services><DynAssociation /><GetDirectory /><ConfDataSet max=""10"" maxAttributes=""50"" /></Services>
+    <AccessPoint name=""AP1""><Server><Authentication />
+      <LDevice inst=""{2}"">
+        <LN0 lnClass=""LLN0"" inst="""" lnType=""LLN0_T"" />
+        <LN lnClass=""LPHD"" inst=""1"" lnType=""LPHD_T"" prefix="""" />
+        {3}
+      </LDevice>
+    </Server></AccessPoint>
+  </IED>", name, type, ldInst, lns);
+        }
+
+        internal static string Scl(string body)
+        {
+            return @"<?xml version=""1.0"" encoding=""utf-8""?>
+<SCL xmlns=""http://www.iec.ch/61850/2003/SCL"" version=""2007"" revision=""B"">
+  <Header id=""Test"" version=""1"" revision=""A"" />" + body + Templates + @"
+</SCL>";
+        }
+
+        public FpnEditorTests()
+        {
+            Directory.CreateDirectory(mFolder);
+            IEC61850_IED_Configurator.SettingsPropertyProxy.Settings = Settings.Default;
+        }
+
+        public void Dispose()
+        {
+            Directory.Delete(mFolder, true);
+        }
+
+        [Fact]
+        public void MapsComparesSavesAndReopensAnFpnProject()
+        {
+            string scd = Path.Combine(mFolder, "station.scd");
+            string icd = Path.Combine(mFolder, "relay.icd");
+            File.WriteAllText(scd, Scl(Ied("VIRT1", "VirtualRelay", "PROT", 1)));
+            File.WriteAllText(icd, Scl(Ied("TEMPLATE", "P14D", "System", 2)));
+
+            try { Run(scd, icd); } catch (Exception ex) { throw new Exception(ex.ToString()); }
+        }
+
+        private void Run(string scd, string icd)
+        {
+            using (frmMain main = new frmMain())
+            {
+                main.Show();
+                frmFpnView view = new frmFpnView(icd, scd, "VIRT1", "P14D");
+                Assert.True(string.IsNullOrEmpty(view.ErrorMessage), view.ErrorMessage);
+                view.MdiParent = main;
+                view.LoadMapView();
+                view.Show();
+
+                TreeNode virtualPtoc = Find(view.VirtualTree.Nodes, n => ((cFPNMapNode)n.Tag).NodeType == FPNNodeType.LN && ((cFPNMapNode)n.Tag).Name.Contains("PTOC"));
+                TreeNode physicalPtoc = Find(view.PhysicalTree.Nodes, n => ((cFPNMapNode)n.Tag).NodeType == FPNNodeType.LN && ((cFPNMapNode)n.Tag).Name.Contains("PTOC"));
+                Assert.NotNull(virtualPtoc);
+                Assert.NotNull(physicalPtoc);
+                Assert.False(((cFPNMapNode)virtualPtoc.Tag).IsMapped);
+
+                view.VirtualTree.SelectedNode = virtualPtoc;
+                view.PhysicalTree.SelectedNode = physicalPtoc;
+                view.MapSelected();
+                TreeNode mapped = Find(view.VirtualTree.Nodes, n => ((cFPNMapNode)n.Tag).NodeType == FPNNodeType.LN && ((cFPNMapNode)n.Tag).Name.Contains("PTOC"));
+                Assert.True(((cFPNMapNode)mapped.Tag).IsMapped);
+
+                StructFPNCompatibilitySummary summary = view.GetCompatibilitySummary();
+                Assert.Equal(0u, summary.NumberOfUnsupportedLnClasses);
+                view.LoadCompareView();
+                Assert.NotEmpty(view.VirtualTree.Nodes.Cast<TreeNode>());
+
+                string project = Path.Combine(mFolder, "bay1.fpn");
+                view.SaveProject(project);
+                Assert.True(File.Exists(project));
+                view.Close();
+
+                frmFpnView reopened = main.OpenProject(project);
+                Assert.NotNull(reopened);
+                TreeNode again = Find(reopened.VirtualTree.Nodes, n => ((cFPNMapNode)n.Tag).NodeType == FPNNodeType.LN && ((cFPNMapNode)n.Tag).Name.Contains("PTOC"));
+                Assert.True(((cFPNMapNode)again.Tag).IsMapped);
+            }
+        }
+
+        private static TreeNode Find(TreeNodeCollection nodes, Func<TreeNode, bool> match)
+        {
+            foreach (TreeNode node in nodes)
+            {
+                if (node.Tag is cFPNMapNode && match(node))
+                    return node;
+                TreeNode found = Find(node.Nodes, match);
+                if (found != null)
+                    return found;
+            }
+            return null;
+        }
+    }
+}
