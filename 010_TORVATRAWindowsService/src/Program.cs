@@ -22,7 +22,7 @@ namespace TORVATRA.WindowsService
             string[] args = Environment.GetCommandLineArgs();
             bool isConsole = args.Length > 1 && args[1].Equals("/console", StringComparison.CurrentCultureIgnoreCase);
 
-            Environment.CurrentDirectory = Path.GetDirectoryName(Process.GetCurrentProcess().MainModule.FileName);
+            Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory;
 
             if (isConsole)
             {

@@ -66,11 +66,6 @@ namespace Configurator.Tests
             File.WriteAllText(scd, Scl(Ied("VIRT1", "VirtualRelay", "PROT", 1)));
             File.WriteAllText(icd, Scl(Ied("TEMPLATE", "P14D", "System", 2)));
 
-            try { Run(scd, icd); } catch (Exception ex) { throw new Exception(ex.ToString()); }
-        }
-
-        private void Run(string scd, string icd)
-        {
             using (frmMain main = new frmMain())
             {
                 main.Show();
@@ -80,8 +75,9 @@ namespace Configurator.Tests
                 view.LoadMapView();
                 view.Show();
 
-                TreeNode virtualPtoc = Find(view.VirtualTree.Nodes, n => ((cFPNMapNode)n.Tag).NodeType == FPNNodeType.LN && ((cFPNMapNode)n.Tag).Name.Contains("PTOC"));
-                TreeNode physicalPtoc = Find(view.PhysicalTree.Nodes, n => ((cFPNMapNode)n.Tag).NodeType == FPNNodeType.LN && ((cFPNMapNode)n.Tag).Name.Contains("PTOC"));
+                // The mapping is made between data objects: the virtual PTOC's Op onto the physical PTOC1's Op.
+                TreeNode virtualPtoc = Find(view.VirtualTree.Nodes, IsPtocOp);
+                TreeNode physicalPtoc = Find(view.PhysicalTree.Nodes, IsPtocOp);
                 Assert.NotNull(virtualPtoc);
                 Assert.NotNull(physicalPtoc);
                 Assert.False(((cFPNMapNode)virtualPtoc.Tag).IsMapped);
@@ -89,7 +85,7 @@ namespace Configurator.Tests
                 view.VirtualTree.SelectedNode = virtualPtoc;
                 view.PhysicalTree.SelectedNode = physicalPtoc;
                 view.MapSelected();
-                TreeNode mapped = Find(view.VirtualTree.Nodes, n => ((cFPNMapNode)n.Tag).NodeType == FPNNodeType.LN && ((cFPNMapNode)n.Tag).Name.Contains("PTOC"));
+                TreeNode mapped = Find(view.VirtualTree.Nodes, IsPtocOp);
                 Assert.True(((cFPNMapNode)mapped.Tag).IsMapped);
 
                 StructFPNCompatibilitySummary summary = view.GetCompatibilitySummary();
@@ -104,9 +100,15 @@ namespace Configurator.Tests
 
                 frmFpnView reopened = main.OpenProject(project);
                 Assert.NotNull(reopened);
-                TreeNode again = Find(reopened.VirtualTree.Nodes, n => ((cFPNMapNode)n.Tag).NodeType == FPNNodeType.LN && ((cFPNMapNode)n.Tag).Name.Contains("PTOC"));
+                TreeNode again = Find(reopened.VirtualTree.Nodes, IsPtocOp);
                 Assert.True(((cFPNMapNode)again.Tag).IsMapped);
             }
+        }
+
+        private static bool IsPtocOp(TreeNode node)
+        {
+            cFPNMapNode mapNode = (cFPNMapNode)node.Tag;
+            return mapNode.NodeType == FPNNodeType.DO && mapNode.Name == "Op" && node.Parent != null && node.Parent.Text.Contains("PTOC1");
         }
 
         private static TreeNode Find(TreeNodeCollection nodes, Func<TreeNode, bool> match)

@@ -48,8 +48,6 @@ namespace Torvatra.Tests
                 RedirectStandardOutput = true
             };
             start.EnvironmentVariables["MONO_IOMAP"] = "all";
-            // The service runs the archiver (7z.exe) from its own folder.
-            start.EnvironmentVariables["PATH"] = folder + Path.PathSeparator + System.Environment.GetEnvironmentVariable("PATH");
             mService = Process.Start(start);
             mService.StandardOutput.ReadLine();
 

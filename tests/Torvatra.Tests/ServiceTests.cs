@@ -4,7 +4,9 @@ using System.IO;
 using System.Linq;
 using System.Xml.Linq;
 using Melrovex.Common;
+using TORVATRA.Driver.Common;
 using TORVATRA.Driver.Interface;
+using TORVATRA.Driver.ServiceSharedClasses;
 using Xunit;
 
 namespace Torvatra.Tests
@@ -36,7 +38,7 @@ namespace Torvatra.Tests
         [Fact]
         public void IndexesAModelTreeIntoItsIndexFile()
         {
-            string tree = IndexedTree();
+            string tree = IndexedTree("P141");
 
             XElement type = XDocument.Load(Path.Combine(tree, "Index", "index.xml")).Root.Element("Type");
             Assert.Equal("P141", (string)type.Attribute("Name"));
@@ -47,7 +49,7 @@ namespace Torvatra.Tests
         [Fact]
         public void ListsTheDataModelsOfASourceFolderIndex()
         {
-            IType type = ListSource(IndexedTree());
+            IType type = ListSource(IndexedTree("P142"));
 
             Assert.Equal(new[] { "en", "fr" }, type.AvalibleLanguagesAsReadOnlyStrings);
             Assert.Equal(2, type.ModelFiles.Count);
@@ -56,62 +58,65 @@ namespace Torvatra.Tests
         [Fact]
         public void InstallsTheModelsOfTheChosenLanguageAndListsThemInstalled()
         {
-            Install(ListSource(IndexedTree()), "en");
+            Install(ListSource(IndexedTree("P143")), "en");
 
-            Assert.True(File.Exists(Path.Combine(mService.ModelsFolder, "Courier", "P141", "P141EN.LNG")));
-            Assert.False(File.Exists(Path.Combine(mService.ModelsFolder, "Courier", "P141", "P141FR.LNG")));
-            IType installed = mService.Facade.GetLocalModelsList().OfType<IType>().Single(t => t.Name == "P141");
-            Assert.Contains(installed.ModelFiles, m => m.FileSource.EndsWith("P141EN.LNG"));
+            Assert.True(File.Exists(ModelFile("P143", "EN")));
+            Assert.False(File.Exists(ModelFile("P143", "FR")));
+            Assert.Contains(Installed("P143").ModelFiles, m => m.FileSource.EndsWith("P143EN.LNG"));
         }
 
         [Fact]
         public void DownloadsAndInstallsFromAnHttpServer()
         {
-            string tree = IndexedTree();
+            string tree = IndexedTree("P144");
             using (HttpFolderServer server = new HttpFolderServer(tree))
             {
-                IType type = ListSource(server.Url);
-
-                Install(type, "fr");
+                Install(ListSource(server.Url), "fr");
             }
 
-            Assert.True(File.Exists(Path.Combine(mService.ModelsFolder, "Courier", "P141", "P141FR.LNG")));
+            Assert.True(File.Exists(ModelFile("P144", "FR")));
+            Assert.False(File.Exists(ModelFile("P144", "EN")));
         }
 
         [Fact]
         public void UninstallsAnInstalledModel()
         {
-            Install(ListSource(IndexedTree()), "en");
-            IModelFile installed = InstalledP141().ModelFiles.Single(m => m.FileSource.EndsWith("P141EN.LNG"));
+            Install(ListSource(IndexedTree("P145")), "en");
+            IModelFile installed = Installed("P145").ModelFiles.Single();
             installed.Selected = true;
 
             Succeeds(mService.Facade.RemoveDataModels(Language, new List<IModelFile> { installed }, new List<IModelFile>()));
 
-            Assert.False(File.Exists(Path.Combine(mService.ModelsFolder, "Courier", "P141", "P141EN.LNG")));
-            Assert.DoesNotContain(mService.Facade.GetLocalModelsList().OfType<IType>(), t => t.Name == "P141" && t.ModelFiles.Count > 0);
+            Assert.False(File.Exists(ModelFile("P145", "EN")));
+            Assert.DoesNotContain(mService.Facade.GetLocalModelsList().OfType<IType>(), t => t.Name == "P145" && t.ModelFiles.Count > 0);
         }
 
         [Fact]
         public void ExportsInstalledModelsToAnArchiveAndReadsItBack()
         {
-            Install(ListSource(IndexedTree()), "en");
-            string cdm = Path.Combine(mService.Root, Guid.NewGuid().ToString("N") + ".sdma");
+            Install(ListSource(IndexedTree("P146")), "en");
+            string archive = Path.Combine(mService.Root, Guid.NewGuid().ToString("N") + ".sdma");
             // The wizard leaves the user's comment in the index folder for the export to take.
             File.WriteAllText(Path.Combine(mService.DataFolder, "Index", "comment.txt"), "exported by the test");
 
-            Succeeds(mService.Facade.ExportDataModels(Language, InstalledP141().ModelFiles, cdm, false));
-            string operationId = mService.Facade.ImportDataModelsList(Language, cdm, Path.Combine(mService.Root, "download"));
+            Succeeds(mService.Facade.ExportDataModels(Language, Installed("P146").ModelFiles, archive, false));
+            string operationId = mService.Facade.ImportDataModelsList(Language, archive, Path.Combine(mService.Root, "download"));
 
             Succeeds(operationId);
             IType type = Assert.IsAssignableFrom<IType>(Assert.Single(mService.Facade.GetModelsList(operationId)));
-            Assert.Equal("P141", type.Name);
+            Assert.Equal("P146", type.Name);
             Assert.Equal(new[] { "en" }, type.AvalibleLanguagesAsReadOnlyStrings);
             Assert.Equal("exported by the test", mService.Facade.GetCurrentFolderDriverUserComment());
         }
 
-        private IType InstalledP141()
+        private string ModelFile(string name, string language)
         {
-            return mService.Facade.GetLocalModelsList().OfType<IType>().Single(t => t.Name == "P141");
+            return Path.Combine(mService.ModelsFolder, "Courier", name, name + language + ".LNG");
+        }
+
+        private IType Installed(string name)
+        {
+            return mService.Facade.GetLocalModelsList().OfType<IType>().Single(t => t.Name == name);
         }
 
         private void Succeeds(string operationId)
@@ -124,13 +129,13 @@ namespace Torvatra.Tests
         /// <summary>
         /// A Courier model tree with an English and a French menu file, indexed by the service.
         /// </summary>
-        private string IndexedTree()
+        private string IndexedTree(string name)
         {
             string tree = Path.Combine(mService.Root, Guid.NewGuid().ToString("N"));
-            string type = Path.Combine(tree, "Courier", "P141");
+            string type = Path.Combine(tree, "Courier", name);
             Directory.CreateDirectory(type);
-            File.WriteAllText(Path.Combine(type, "P141EN.LNG"), "Model: P141\nLanguage: English\n\nmenu text");
-            File.WriteAllText(Path.Combine(type, "P141FR.LNG"), "Model: P141\nLanguage: French\n\ntexte");
+            File.WriteAllText(Path.Combine(type, name + "EN.LNG"), "Model: " + name + "\nLanguage: English\n\nmenu text");
+            File.WriteAllText(Path.Combine(type, name + "FR.LNG"), "Model: " + name + "\nLanguage: French\n\ntexte");
 
             Succeeds(mService.Facade.IndexRemoteDataModels(Language, tree));
             return tree;
@@ -138,7 +143,9 @@ namespace Torvatra.Tests
 
         private IType ListSource(string source)
         {
-            string operationId = mService.Facade.GetRemoteIndex(Language, source, null, Path.Combine(mService.Root, "download"), 1, false);
+            // The wizard hands the server's credentials in; an anonymous user here.
+            AuthData anonymous = new StdAuthData(TORVATRAAuth.AnonymousUser, string.Empty);
+            string operationId = mService.Facade.GetRemoteIndex(Language, source, anonymous, Path.Combine(mService.Root, "download"), 1, false);
             Succeeds(operationId);
             return Assert.IsAssignableFrom<IType>(Assert.Single(mService.Facade.GetModelsList(operationId)));
         }

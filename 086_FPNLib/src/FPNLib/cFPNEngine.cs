@@ -295,7 +295,7 @@ namespace FPNLib
             }
             catch (Exception ex)
             {
-                errorMessage = ex.ToString();
+                errorMessage = ex.Message;
                 return false;
             }
 

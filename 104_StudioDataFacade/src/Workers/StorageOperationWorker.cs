@@ -638,8 +638,8 @@ namespace Studio.Data.Facade.Workers
             {
                 IEnumerable<string> extractedFileNames = ExtractStorageFiles(ImportSourcePath, ImportExportPath);
 
-                var newExtension = Settings.Properties.Settings.Default.FileExtenstionSystem;
-                var oldExtension = Settings.Properties.Settings.Default.OldFileExtenstionSystem;
+                var newExtension = Studio.Settings.Properties.Settings.Default.FileExtenstionSystem;
+                var oldExtension = Studio.Settings.Properties.Settings.Default.OldFileExtenstionSystem;
 
                 // The first extracted entry whose extension ends with the current or the old
                 // system extension becomes the imported file. Any later matches are ignored.
@@ -893,7 +893,7 @@ namespace Studio.Data.Facade.Workers
             {
                 // An unsupported device counts as a failure, and raises the warning, only while
                 // this setting is on. Otherwise it is just shown in the validation messages.
-                if (Settings.Properties.Settings.Default.PromptIfDeviceIsNotSupported)
+                if (Studio.Settings.Properties.Settings.Default.PromptIfDeviceIsNotSupported)
                 {
                     Succeeded = false;
                     DeviceIsNotSupported = true;

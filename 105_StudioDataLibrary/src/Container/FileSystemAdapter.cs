@@ -50,6 +50,54 @@ namespace Studio.Data.Library.Container
             element.Accept(new DeleteVisitor());
         }
 
+        /// <summary>
+        /// Copies the file or folder of source, found under parent, to the place of element.
+        /// </summary>
+        public void Copy(IElement element, IElement parent, IElement source)
+        {
+            string sourcePath = Path.Combine(GetPath(parent), source.Name);
+            string targetPath = GetPath(element);
+            if (Directory.Exists(sourcePath))
+            {
+                CopyDirectory(sourcePath, targetPath);
+            }
+            else if (System.IO.File.Exists(sourcePath))
+            {
+                System.IO.File.Copy(sourcePath, targetPath, true);
+            }
+        }
+
+        private static void CopyDirectory(string sourcePath, string targetPath)
+        {
+            Directory.CreateDirectory(targetPath);
+            foreach (string file in Directory.GetFiles(sourcePath))
+            {
+                System.IO.File.Copy(file, Path.Combine(targetPath, Path.GetFileName(file)), true);
+            }
+            foreach (string folder in Directory.GetDirectories(sourcePath))
+            {
+                CopyDirectory(folder, Path.Combine(targetPath, Path.GetFileName(folder)));
+            }
+        }
+
+        /// <summary>
+        /// Copies a storage database file (such as the empty template) to the storage's path.
+        /// </summary>
+        public void CopyStorage(string sourcePath, DataStorage storage)
+        {
+            System.IO.File.Copy(sourcePath, storage.Path, true);
+        }
+
+        /// <summary>
+        /// Stamps the storage database file with the current time as its creation and write time.
+        /// </summary>
+        public static void MarkStorageWithCurrentDateTime(DataStorage storage)
+        {
+            System.DateTime now = System.DateTime.Now;
+            System.IO.File.SetCreationTime(storage.Path, now);
+            System.IO.File.SetLastWriteTime(storage.Path, now);
+        }
+
         public void Rename(IElement element, string newName)
         {
             RenameVisitor visitor = new RenameVisitor();

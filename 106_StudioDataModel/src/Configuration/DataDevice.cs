@@ -812,6 +812,16 @@ namespace Studio.Data.Model.Configuration
         }
 
         /// <summary>
+        /// DeviceType values of Modbus devices (104 ModbusDeviceInfo): a generic device is one
+        /// whose type is not recognised, an Ana3 one from another maker.
+        /// </summary>
+        public static class DeviceTypeInt
+        {
+            public const int Generic = (int)DeviceTypeEnum.None;
+            public const int Ana3 = (int)DeviceTypeEnum.NonMelrovex;
+        }
+
+        /// <summary>
         /// Clones this object.
         /// </summary>
         /// <returns>

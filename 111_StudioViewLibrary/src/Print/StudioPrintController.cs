@@ -4,6 +4,8 @@ using System.Drawing;
 using System.Drawing.Printing;
 using System.Windows.Forms;
 using Melrovex.Globalization;
+using Melrovex.Print.Document;
+using Studio.MsgBox;
 
 namespace Studio.View.Library.Print
 {

@@ -1,9 +1,8 @@
 using Melrovex.Common;
 using Melrovex.Globalization;
-using Studio.Data.Facade.Requests;
 using Studio.Infrastructure;
 using Studio.Logger;
-using Studio.View.Library.Print.Imaging;
+using Studio.MsgBox;
 using System;
 using System.ComponentModel;
 using System.Drawing.Printing;

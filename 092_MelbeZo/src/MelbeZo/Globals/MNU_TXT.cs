@@ -7,8 +7,8 @@ namespace MelbeZo.Globals
 
         public static void ChangeLanguage()
         {
-            SWT_TO_DS_MODE = MSG.Get("MF_mnuModeSwitchToDsMode");
-            SWT_TO_SE_MODE = MSG.Get("MF_mnuModeSwitchToSeMode");
+            SWT_TO_DS_MODE = MSG.Get("MF_mnuModeSwtToDsMode");
+            SWT_TO_SE_MODE = MSG.Get("MF_mnuModeSwtToSeMode");
         }
     }
 }

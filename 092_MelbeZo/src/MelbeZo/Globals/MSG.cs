@@ -52,10 +52,6 @@ namespace MelbeZo.Globals
             SAVE_SCHEME_BEFORE_CLOSING = Get("MSG_SAVE_SCHEME_BEFORE_CLOSING");
             SAVE_SCHEME_BEFORE_SWT_TO_DS_MODE = Get("MSG_SAVE_SCHEME_BEFORE_SWT_TO_DS_MODE");
             TCP_PORT_ERROR = Get("MSG_TCP_PORT_ERROR");
-            STR.ChangeLanguage();
-            PREFIX.ChangeLanguage();
-            MNU_TXT.ChangeLanguage();
-            ALARM_TXT.ChangeLanguage();
         }
 
         internal static string Get(string key)

@@ -1,6 +1,7 @@
 using Studio.Data.Driver;
 using Studio.Data.Library;
 using Studio.Infrastructure;
+using Studio.MsgBox;
 using System.Windows.Forms;
 
 using Melrovex.Globalization;

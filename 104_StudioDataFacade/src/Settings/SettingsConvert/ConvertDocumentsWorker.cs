@@ -68,7 +68,7 @@ namespace Studio.Data.Facade.Settings.SettingsConvert
 
             // handle results
             if (succeededCount == 0) Status = BackgroundOperationStatus.Error;
-            else if (succeededCount == totalFileCount) Status = convertedCount == 0 ? BackgroundOperationStatus.Successful : BackgroundOperationStatus.SuccessWithWarning;
+            else if (succeededCount == totalFileCount) Status = convertedCount == 0 ? BackgroundOperationStatus.Success : BackgroundOperationStatus.SuccessWithWarning;
             else Status = BackgroundOperationStatus.SuccessWithWarning;
         }
 

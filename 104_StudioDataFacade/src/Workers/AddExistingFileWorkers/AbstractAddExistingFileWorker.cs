@@ -378,7 +378,7 @@ namespace Studio.Data.Facade.Workers.AddExistingFileWorkers
 
             // The error list is initialised before the read and filled in the finally block, so
             // errors collected during Read are shown even if Read throws.
-            AErrorListWrapper errorList = driverManager.GetErrorListWrapper(AErrorListWrapper.ErrorListSource.FileComparison);
+            AErrorListWrapper errorList = driverManager.GetErrorListWrapper(AErrorListWrapper.ErrorListSource.ErrorListFromFile);
             errorList.InitErrorList();
             bool extensionMatch = this.CheckExtention(srcFullPath);
             // The value -1 stays in place when the extension does not match or Read throws, and

@@ -666,8 +666,8 @@ namespace Studio.Data.Facade.Settings.Import.Xml
                                 LanguageResources.GetString("XTheValueOfTheImportedFileIsYTheValueInTheSettingsFileIsZ"),
                                     currentCGroup,
                                     currentSGroup,
-                                    arg2: (string.IsNullOrEmpty(param.ValueItems) ? importInfoActual : param.ValueItems),
-                                    arg3: importInfoExpected);
+                                    importedValue: (string.IsNullOrEmpty(param.ValueItems) ? importInfoActual : param.ValueItems),
+                                    settingsValue: importInfoExpected);
                             // An exception from the model is treated like a rejected value: it is
                             // reported but does not fail the import.
                             continue;
@@ -691,8 +691,8 @@ namespace Studio.Data.Facade.Settings.Import.Xml
                             LanguageResources.GetString("XTheValueOfTheImportedFileIsYTheValueInTheSettingsFileIsZ"),
                                 currentCGroup,
                                 currentSGroup,
-                                arg2: string.IsNullOrEmpty(param.ValueItems) ? importInfoActual : param.ValueItems,
-                                arg3: importInfoExpected);
+                                importedValue: string.IsNullOrEmpty(param.ValueItems) ? importInfoActual : param.ValueItems,
+                                settingsValue: importInfoExpected);
                     }
                 }
             }

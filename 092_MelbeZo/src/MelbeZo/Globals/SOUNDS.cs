@@ -1,0 +1,10 @@
+namespace MelbeZo.Globals
+{
+    public static class SOUNDS
+    {
+        public static void ProduceBeepSound()
+        {
+            System.Media.SystemSounds.Beep.Play();
+        }
+    }
+}
