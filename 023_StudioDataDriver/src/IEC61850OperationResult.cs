@@ -66,5 +66,45 @@ namespace Studio.Data.Driver
         /// Connection error.
         /// </summary>
         ConnectionError = 11,
+
+        /// <summary>
+        /// Operation passed; the same value as Success.
+        /// </summary>
+        Ok = Success,
+
+        /// <summary>
+        /// Operation failed.
+        /// </summary>
+        Failure = 12,
+
+        /// <summary>
+        /// Operation was cancelled by the user.
+        /// </summary>
+        Canceled = 13,
+
+        /// <summary>
+        /// No template file is available for the device.
+        /// </summary>
+        FailureTemplateFileNotAvailable = 14,
+
+        /// <summary>
+        /// The template file is not valid.
+        /// </summary>
+        FailureTemplateFileNotValid = 15,
+
+        /// <summary>
+        /// The template file is wrong or unknown.
+        /// </summary>
+        FailureTemplateFileWrongOrUnknown = 16,
+
+        /// <summary>
+        /// The current version of the template file is not supported.
+        /// </summary>
+        FailureTemplateFileCurrentVersionNotSupported = 17,
+
+        /// <summary>
+        /// The template file is too old.
+        /// </summary>
+        FailureTemplateFileTooOld = 18,
     }
 }

@@ -182,7 +182,9 @@ namespace FPN_Editor
         }
 
         /// <summary>
-        /// Maps the selected virtual node onto the selected physical node and reloads the trees.
+        /// Maps the selected virtual node onto the selected physical node and reloads the trees. Two data
+        /// objects are mapped directly; for two logical nodes the user pairs their data objects in
+        /// frmMapDOI first.
         /// </summary>
         public void MapSelected()
         {
@@ -190,7 +192,17 @@ namespace FPN_Editor
             cFPNMapNode nodeP = tvPhysical.SelectedNode == null ? null : tvPhysical.SelectedNode.Tag as cFPNMapNode;
             if (nodeV == null || nodeP == null)
                 return;
-            mEngine.MapNode(nodeV, nodeP);
+            if (nodeV.NodeType == FPNNodeType.LN && nodeP.NodeType == FPNNodeType.LN)
+            {
+                using (frmMapDOI dialog = new frmMapDOI(tvVirtual.SelectedNode, tvPhysical.SelectedNode, new List<KeyValuePair<string, string>>(), false))
+                {
+                    if (dialog.ShowDialog(this) != DialogResult.OK || dialog.doimapList.Count == 0)
+                        return;
+                    mEngine.MapNode(nodeV, nodeP, dialog.doimapList);
+                }
+            }
+            else
+                mEngine.MapNode(nodeV, nodeP);
             Modified = true;
             LoadTree();
         }
@@ -232,7 +244,7 @@ namespace FPN_Editor
             string text = node.Name;
             if (node.IsMapped && !string.IsNullOrEmpty(node.MappedNodePath))
                 text += "  -> " + node.MappedNodePath;
-            TreeNode treeNode = new TreeNode(text) { Tag = node };
+            TreeNode treeNode = new TreeNode(text) { Tag = node, Name = node.Name };
             if (node.IsMapped)
                 treeNode.ForeColor = Color.DarkGreen;
             if (node.ChildNodes != null)

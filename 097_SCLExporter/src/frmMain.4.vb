@@ -133,7 +133,7 @@ Partial Public Class frmMain
         ' Datasets are only exported when the device marks them configurable; otherwise the
         ' template's LNs are left as they are.
         If MCL.Dataset.Are_configurable = True AndAlso MCL.Dataset.Definitions.Length > 0 Then
-            Dim clone As New SCL_Exporter.Cloner
+            Dim clone As New Cloner
             Dim SCL_file As New cSCL(m_ICD_file)
 
             Dim LD0inst As String = String.Empty

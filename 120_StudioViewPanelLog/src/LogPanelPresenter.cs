@@ -6,6 +6,7 @@ using System.Windows.Forms;
 using Melrovex.Globalization;
 using Studio.Infrastructure;
 using Studio.Logger;
+using Studio.MsgBox;
 using Studio.View.Library;
 
 namespace Studio.View.Panel.Log

@@ -92,7 +92,7 @@ namespace Syncfusion.Windows.Forms.Diagram
     }
 
     [Serializable]
-    public class FontStyle : StyleBase
+    public class TextFontStyle : StyleBase
     {
         private string family = "Arial";
         private float size = 8;
@@ -291,7 +291,7 @@ namespace Syncfusion.Windows.Forms.Diagram
         private string text = "";
         private bool readOnly;
         private StringAlignment hAlign = StringAlignment.Near, vAlign = StringAlignment.Near;
-        private readonly FontStyle fontStyle = new FontStyle();
+        private readonly TextFontStyle fontStyle = new TextFontStyle();
         private readonly ColorStyle fontColorStyle = new ColorStyle();
 
         public TextNode(string text) : this(text, new RectangleF(0, 0, 100, 20)) { }
@@ -306,7 +306,7 @@ namespace Syncfusion.Windows.Forms.Diagram
         public bool ReadOnly { get { return readOnly; } set { readOnly = value; } }
         public StringAlignment HorizontalAlignment { get { return hAlign; } set { StringAlignment o = hAlign; hAlign = value; Record(() => hAlign = o, () => hAlign = value, "Alignment"); } }
         public StringAlignment VerticalAlignment { get { return vAlign; } set { StringAlignment o = vAlign; vAlign = value; Record(() => vAlign = o, () => vAlign = value, "Alignment"); } }
-        public FontStyle FontStyle { get { return fontStyle; } }
+        public TextFontStyle FontStyle { get { return fontStyle; } }
         public ColorStyle FontColorStyle { get { return fontColorStyle; } }
 
         internal override void Attach() { base.Attach(); fontStyle.Owner = this; fontColorStyle.Owner = this; }

@@ -27,16 +27,17 @@ namespace Drivers.Tests
         }
 
         [Theory]
-        [InlineData("Studio.Data.Driver.VelraBex", ProtocolTypeEnum.M_Socket, ProtocolTypeEnum.M_Socket, 4, "VelraBexEthernetConnectionProxyFactory,VelraBexSerialConnectionProxyFactory")]
-        [InlineData("Studio.Data.Driver.NonMelrovex", ProtocolTypeEnum.UserProtocol, ProtocolTypeEnum.Unknown, 0, "NonMelrovexDeviceProxyFactory")]
-        public void DriverModuleGivesItsManager(string assemblyName, ProtocolTypeEnum uid, ProtocolTypeEnum protocol, int features, string factories)
+        [InlineData("Studio.Data.Driver.VelraBex", ProtocolTypeEnum.M_Socket, new[] { ProtocolTypeEnum.M_Socket }, 4, "VelraBexEthernetConnectionProxyFactory,VelraBexSerialConnectionProxyFactory")]
+        [InlineData("Studio.Data.Driver.NonMelrovex", ProtocolTypeEnum.UserProtocol, new[] { ProtocolTypeEnum.Unknown }, 0, "NonMelrovexDeviceProxyFactory")]
+        [InlineData("Studio.Data.Driver.Iec61850", ProtocolTypeEnum.Iec61850, new[] { ProtocolTypeEnum.Courier, ProtocolTypeEnum.IEC103 }, 0, "Iec61850DeviceProxyFactory")]
+        public void DriverModuleGivesItsManager(string assemblyName, ProtocolTypeEnum uid, ProtocolTypeEnum[] protocols, int features, string factories)
         {
             IDriverModule module = LoadModule(assemblyName);
             Assert.Equal(new DriverId(uid), module.Uid);
 
             IDriverManager manager = module.GetManager();
-            Assert.Equal(new[] { (int)protocol }, manager.ProtocolTypes);
-            Assert.Equal(features, (manager.GetSupportedFeatures((int)protocol) ?? new int[0]).Length);
+            Assert.Equal(protocols.Select(p => (int)p), manager.ProtocolTypes);
+            Assert.Equal(features, (manager.GetSupportedFeatures((int)protocols[0]) ?? new int[0]).Length);
             Assert.Equal(factories, string.Join(",", manager.ProxyFactories.Select(f => f.GetType().Name)));
         }
     }

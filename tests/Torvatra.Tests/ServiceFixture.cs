@@ -86,8 +86,7 @@ namespace Torvatra.Tests
         {
             try
             {
-                Facade.IsOperationRunning(string.Empty);
-                return true;
+                return Facade.Echo("SEDMMWinService") == "SEDMMWinService";
             }
             catch
             {

@@ -81,15 +81,20 @@ namespace TORVATRA.Driver.Drivers
             FolderDriver folderDriver = mFolderDriver;
             if (folderDriver == null)
             {
-                throw new InvalidOperationException("No source listed");
+                End(operationId, new OperationEventArgs(new InvalidOperationException("No source listed"), false));
+                return;
             }
 
             SelectLanguages.Languages = selectedLanguages;
             folderDriver.CompressedDMFileName = mcdFileName;
             bool allLanguages = selectedLanguages == null || selectedLanguages.Count == 0;
 
-            folderDriver.EndDownloadEvent += (s, e) =>
+            // The handlers leave once run: the driver keeps them over later installs from the same listing.
+            EventHandler<OperationEventArgs> downloadEnded = null;
+            EventHandler<OperationEventArgs> installEnded = null;
+            downloadEnded = (s, e) =>
             {
+                folderDriver.EndDownloadEvent -= downloadEnded;
                 if (e == null || e.Cancelled || !e.Result)
                 {
                     End(operationId, e);
@@ -98,8 +103,9 @@ namespace TORVATRA.Driver.Drivers
                 List<IModelFile> downloaded = ((IEnumerable<IModelFile>)e.Data).ToList();
                 Step(operationId, () => folderDriver.StartInstall(new OperationDescription { OperationId = operationId, StartProgress = 50, EndProgress = 90 }, downloaded));
             };
-            folderDriver.EndInstallEvent += (s, e) =>
+            installEnded = (s, e) =>
             {
+                folderDriver.EndInstallEvent -= installEnded;
                 if (e == null || e.Cancelled || !e.Result)
                 {
                     End(operationId, e);
@@ -107,6 +113,8 @@ namespace TORVATRA.Driver.Drivers
                 }
                 UpdateLocalIndex(operationId, ((IEnumerable<IModelFile>)e.Data).ToList());
             };
+            folderDriver.EndDownloadEvent += downloadEnded;
+            folderDriver.EndInstallEvent += installEnded;
             Run(operationId, folderDriver.Cancel, op =>
             {
                 op.EndProgress = 50;
@@ -118,6 +126,11 @@ namespace TORVATRA.Driver.Drivers
         /// Lists the source a saved template names and installs the models of the template's index from it.
         /// </summary>
         public void InstallDataModelsFromTemplate(string operationId, string templateName)
+        {
+            Step(operationId, () => InstallFromTemplate(operationId, templateName));
+        }
+
+        private void InstallFromTemplate(string operationId, string templateName)
         {
             string templatePath = GetTemplatePath(templateName);
             XElement location = XDocument.Load(Path.Combine(templatePath, Commons.SourceFileName)).Root.Elements().First();
@@ -205,7 +218,14 @@ namespace TORVATRA.Driver.Drivers
         public void CreateDMsTemplate(string operationId, List<IModelFile> devices, SourceData sourceData, string templatePhisicalName)
         {
             UserDriver userDriver = UserDriver.Instance(mStatusMonitor);
-            userDriver.DMsTemplateCreated += (s, e) => End(operationId, e);
+            // The driver keeps template subscribers over Instance, so the handler leaves once run.
+            EventHandler<OperationEventArgs> created = null;
+            created = (s, e) =>
+            {
+                userDriver.DMsTemplateCreated -= created;
+                End(operationId, e);
+            };
+            userDriver.DMsTemplateCreated += created;
             Run(operationId, userDriver.Cancel, op => userDriver.StartCreateDMsTemplate(op, devices, sourceData, templatePhisicalName));
         }
 
@@ -278,14 +298,20 @@ namespace TORVATRA.Driver.Drivers
             Run(operationId, fileIndexer.Cancel, op => fileIndexer.StartCheckServerIndex(op, protocol, urlToValidate));
         }
 
+        /// <summary>
+        /// Not done here yet (the Studio storage job): the operation ends with this error.
+        /// </summary>
         public void ExportStudioDataModels(string operationId, List<DeviceInfoObject> devicesInfo, string path)
         {
-            throw new NotSupportedException("Studio data models are exported by the Studio data layer");
+            End(operationId, new OperationEventArgs(new NotSupportedException("Exporting Studio data models"), false));
         }
 
+        /// <summary>
+        /// Not done here yet (the Studio storage job): the operation ends with this error.
+        /// </summary>
         public void UpdateStudioDataModels(string operationId, List<DeviceInfoObject> devicesInfo, string path, AuthData authObject)
         {
-            throw new NotSupportedException("Studio data models are updated by the Studio data layer");
+            End(operationId, new OperationEventArgs(new NotSupportedException("Updating Studio data models"), false));
         }
 
         public void CheckAccessToRemotePath(string operationId, string remotePath)
@@ -383,11 +409,11 @@ namespace TORVATRA.Driver.Drivers
         {
             mCancel = cancel;
             mStatusMonitor.SetOperationState(operationId, OperationState.Running);
-            start(new OperationDescription { OperationId = operationId, StartProgress = 0, EndProgress = 100 });
+            Step(operationId, () => start(new OperationDescription { OperationId = operationId, StartProgress = 0, EndProgress = 100 }));
         }
 
         /// <summary>
-        /// Starts the next step of a running operation; a step that cannot start ends the operation with its error.
+        /// Starts an operation or its next step; a step that cannot start ends the operation with its error.
         /// </summary>
         private void Step(string operationId, Action start)
         {

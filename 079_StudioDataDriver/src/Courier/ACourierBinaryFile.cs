@@ -2,7 +2,6 @@ using System;
 using System.Runtime.ExceptionServices;
 using Studio.Data.Model;
 using Studio.Data.Driver.File;
-using Studio.Data.Driver.Logging;
 using Studio.Data.Model.Configuration;
 
 namespace Studio.Data.Driver.Courier
@@ -60,12 +59,12 @@ namespace Studio.Data.Driver.Courier
             return -1;
         }
 
-        public override int FileHeaderDescriptionLoad()
+        protected override int FileHeaderDescriptionLoad()
         {
             return -1;
         }
 
-        public override int FileHeaderDescriptionStore()
+        protected override int FileHeaderDescriptionStore()
         {
             return -1;
         }

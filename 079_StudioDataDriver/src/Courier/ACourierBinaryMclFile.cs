@@ -1,8 +1,6 @@
 using System.Runtime.ExceptionServices;
 using Studio.Data.Driver.File;
-using Studio.Data.Driver.Settings;
 using Studio.Data.Model;
-using Studio.Data.Driver.Logging;
 using Studio.Data.Library;
 using System.Threading;
 

@@ -9,9 +9,7 @@ using System.IO;
 using Melrovex.Globalization;
 
 using Studio.Data.Driver.File;
-using Studio.Data.Driver.Settings;
 using Studio.Data.Model.Configuration;
-using Studio.Data.Driver.Logging;
 using Studio.Data.Driver;
 
 namespace Studio.Data.Driver.Courier
@@ -107,7 +105,7 @@ namespace Studio.Data.Driver.Courier
         /// Loads the native file comments into UserHeaderDescription. Returns -1 when not opened
         /// and -3 on an exception; a null native pointer gives an empty description.
         /// </summary>
-        public override int FileHeaderDescriptionLoad()
+        protected override int FileHeaderDescriptionLoad()
         {
             string strInfo = null;
             IntPtr pNativeInfo;

@@ -5,7 +5,6 @@ using System.Runtime.ExceptionServices;
 using System.Runtime.InteropServices;
 using System.Threading;
 
-using Framework.Common;
 
 using Studio.Data.Driver.File;
 

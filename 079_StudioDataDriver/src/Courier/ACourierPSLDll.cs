@@ -1,6 +1,5 @@
 namespace Studio.Data.Driver.Courier
 {
-    using CIDLib;
     using global::Studio.Data.Driver.File;
     using global::Studio.Logger;
     using System;

@@ -3,7 +3,6 @@ using System.Text;
 
 using Studio.Data.Library;
 using Studio.Data.Model.Configuration;
-using Studio.Data.Model.ConfigFileMetaData;
 
 namespace Studio.Data.Driver.Courier
 {

@@ -3,7 +3,6 @@ using System.ComponentModel;
 using Melrovex.Globalization;
 using Studio.Data.Library;
 using Studio.Data.Library.Device;
-using Studio.Data.Driver.Abstract;
 using Studio.Data.Model.Configuration;
 
 namespace Studio.Data.Driver.Courier {
@@ -33,7 +32,7 @@ namespace Studio.Data.Driver.Courier {
         /// <summary>
         /// Sealed so subclasses hook cleanup through Dispose(bool), which here does nothing.
         /// </summary>
-        public sealed override void Dispose() {
+        public void Dispose() {
             this.Dispose(true);
             GC.SuppressFinalize(this);
         }

@@ -4,8 +4,6 @@ using System.Linq;
 using Studio.Data.Library;
 using System.Runtime.InteropServices;
 using Studio.Data.Library.Device.Connection;
-using Studio.Data.Driver.Abstract;
-using Studio.Data.Driver.Keyword;
 using Studio.Data.Model;
 using Studio.Data.Model.Configuration;
 using Studio.Data.Model.Configuration.Connection;

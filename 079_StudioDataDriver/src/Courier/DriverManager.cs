@@ -1,7 +1,6 @@
 using Microsoft.Win32;
 using Studio.Data.Driver.Command.Courier;
 using Studio.Data.Driver.File;
-using Studio.Data.Driver.Model;
 using Studio.Data.Library;
 using Studio.Data.Library.Device.Command;
 using Studio.Data.Library.Device.Connection;

@@ -1,4 +1,3 @@
-using Studio.Data.Driver.Abstract;
 using Studio.Data.Library.Device.Connection;
 
 namespace Studio.Data.Driver.Courier
@@ -15,7 +14,7 @@ namespace Studio.Data.Driver.Courier
         /// </summary>
         public DriverModule()
         {
-            mDriverId = new Studio.Data.Model.DriverId(
+            mDriverId = new DriverId(
                 Model.ProtocolTypeEnum.Courier);
         }
 
@@ -28,7 +27,7 @@ namespace Studio.Data.Driver.Courier
             return DriverManager.GetInstance();
         }
 
-        public virtual Studio.Data.Model.DriverId Uid
+        public virtual DriverId Uid
         {
             get
             {
@@ -39,7 +38,7 @@ namespace Studio.Data.Driver.Courier
         #endregion
 
         #region private variables
-        private Studio.Data.Model.DriverId mDriverId;
+        private DriverId mDriverId;
         #endregion
 
     }

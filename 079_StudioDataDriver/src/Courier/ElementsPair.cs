@@ -6,8 +6,8 @@ namespace Studio.Data.Driver.Courier
     /// </summary>
     public abstract class ElementsPair
     {
-        protected Studio.Data.Driver.File.ISettingElement referenceElement;
-        protected Studio.Data.Driver.File.ISettingElement targetElement;
+        protected Studio.Data.Driver.ISettingElement referenceElement;
+        protected Studio.Data.Driver.ISettingElement targetElement;
 
         public ElementsPair()
         {

@@ -35,6 +35,14 @@ namespace Studio.Data.Security
             InvalidUsername,
             NoSettings,
             BlockedPermanentlyCyberSecurity,
+            UsernameAndPassword,
+            UsernameAndPasswordWithWarning,
+            PasswordOnlyError,
+            PasswordOnlyWarning,
+            PasswordOnlyBlocked,
+            UsernameAndPasswordBlocked,
+            RetrieveNewPassword,
+            PasswordChoiceRequest,
         }
 
         public event PasswordRequiredCSEd1Delegate PasswordRequiredCSEd1;

@@ -15,7 +15,15 @@ namespace Studio.Data.Security
             /// Le MDP utilisateur a ete envoye
             /// </summary>
             UserPasswordSended, 
-            Idle
+            Idle,
+            /// <summary>
+            /// The user gave the credentials asked for
+            /// </summary>
+            Done,
+            /// <summary>
+            /// The user cancelled the credentials prompt
+            /// </summary>
+            Aborted
         }
 
         static SecurityContext()

@@ -6,14 +6,10 @@ using System.Runtime.ExceptionServices;
 using System.Runtime.InteropServices;
 using System.Runtime.Remoting.Messaging;
 
-using Framework.Common;
 
-using Studio.Data.Driver.Abstract;
 using Studio.Data.Driver.Courier;
-using Studio.Data.Library.Common;
 using Studio.Data.Library.Device.Command;
 using Studio.Data.Library.Device.Connection;
-using Studio.Data.Library.Device.Repository;
 
 namespace Studio.Data.Driver.Command.Courier
 {
@@ -658,7 +654,7 @@ namespace Studio.Data.Driver.Command.Courier
         }
         
 		[return: MarshalAs(UnmanagedType.U1)]
-		public override bool LoadGroups()
+		protected override bool LoadGroups()
         {
             Debug.WriteLine("ACourierCommandControl::LoadGroups() started...");
             if (!base.LoadGroups())

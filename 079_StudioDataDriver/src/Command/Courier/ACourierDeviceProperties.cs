@@ -1,7 +1,6 @@
 using System;
 using Studio.Data.Library;
 using Studio.Data.Model.Configuration;
-using Studio.Data.Model.data.streaming;
 
 namespace Studio.Data.Driver.Command.Courier
 {

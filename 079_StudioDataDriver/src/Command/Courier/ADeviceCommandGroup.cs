@@ -3,9 +3,7 @@ using System.Linq;
 using Melrovex.Globalization;
 using Studio.Data.Library;
 using Studio.Data.Library.Device.Connection;
-using Studio.Data.Driver.Abstract;
 using Studio.Data.Driver.Courier;
-using Studio.Data.Driver.Keyword;
 
 namespace Studio.Data.Driver.Command.Courier {
     /// <summary>

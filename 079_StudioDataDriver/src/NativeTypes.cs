@@ -1,0 +1,167 @@
+// The native types of the Courier bridge DLLs (Studio.CourierSARBridge.dll, CourierDNP.dll,
+// Studio.CourierPSLBridge.dll) that the imports and callbacks name, written from their callers.
+// Structures the code only passes by pointer are filled and owned by the native side.
+using System.Runtime.InteropServices;
+
+/// <summary>
+/// Kind of file a device type, model or language list is asked for.
+/// </summary>
+public enum CFWFileType
+{
+    cftBinary,
+    eCFWDataModelFile,
+    CFW_MDB_DATAMODEL_FILE,
+    CFW_MDB_MEASUREMENT_FILE,
+    CF_RDF_EXT,
+    CFWFileType_BK1
+}
+
+/// <summary>
+/// Data type of a setting cell.
+/// </summary>
+public enum CFWDataType
+{
+    CFW_TYPE_VALUE_INT,
+    CFW_TYPE_VALUE_BIN,
+    CFW_TYPE_VALUE_BIN_OBJECT,
+    CFW_TYPE_VALUE_BYTE,
+    CFW_TYPE_VALUE_BYTES,
+    CFW_TYPE_VALUE_SBYTE,
+    CFW_TYPE_VALUE_UBYTE,
+    CFW_TYPE_VALUE_WORD,
+    CFW_TYPE_VALUE_WORDS,
+    CFW_TYPE_VALUE_SWORD,
+    CFW_TYPE_VALUE_UWORD,
+    CFW_TYPE_VALUE_DWORD,
+    CFW_TYPE_VALUE_DWORDS,
+    CFW_TYPE_VALUE_DWORDS_DYNAMIC,
+    CFW_TYPE_VALUE_SDWORD,
+    CFW_TYPE_VALUE_SDWORDS,
+    CFW_TYPE_VALUE_UDWORD,
+    CFW_TYPE_VALUE_UDWORDS,
+    CFW_TYPE_VALUE_FLOAT32,
+    CFW_TYPE_VALUE_FLOAT64,
+    CFW_TYPE_VALUE_WEIGHT_MATRIXS
+}
+
+/// <summary>
+/// Which value of a setting cell is read.
+/// </summary>
+public enum CFWValueId
+{
+    CFW_INFO_VALUE,
+    CFW_INFO_MIN,
+    CFW_INFO_MAX,
+    CFW_INFO_STEP
+}
+
+/// <summary>
+/// Which flag of a group or setting cell is read.
+/// </summary>
+public enum CFWFlagId
+{
+    CFW_FLAG_VISIBLE,
+    CFW_FLAG_ENABLED,
+    eCFW_FLG_ACCESSIBLE
+}
+
+/// <summary>
+/// Steps of loading a settings file, as the progress percentage tells them.
+/// </summary>
+public enum LoadProgressEnums
+{
+    NoStep,
+    ReadHeader,
+    SetSettingsFile,
+    SetDefSettingsFile,
+    SetDepFile,
+    LoadSettings,
+    LoadDependencies,
+    MergedFaceplate,
+    CompareRatings,
+    ValidateOnChange,
+    VisibilityOnChange,
+    GeneratesGroupHeadings
+}
+
+[StructLayout(LayoutKind.Sequential)]
+public struct CourierMenuCellLocation
+{
+    public int groupId;
+    public int columnId;
+    public int rowId;
+}
+
+[StructLayout(LayoutKind.Sequential)]
+public struct CourierColumnLocation
+{
+    public int groupId;
+    public int columnId;
+}
+
+[StructLayout(LayoutKind.Sequential)]
+public unsafe struct CourierLocations
+{
+    public CourierMenuCellLocation* cells;
+    public int cellsCount;
+    public CourierColumnLocation* columns;
+    public int columnsCount;
+}
+
+[StructLayout(LayoutKind.Sequential)]
+public unsafe struct CourierBreakerList
+{
+    public int count;
+    public int* ids;
+}
+
+/// <summary>
+/// The device a password callback asks for.
+/// </summary>
+[StructLayout(LayoutKind.Sequential)]
+public unsafe struct DeviceInfo
+{
+    public sbyte* type;
+    public sbyte* softwareVersion;
+    public sbyte* serialNumber;
+}
+
+[StructLayout(LayoutKind.Sequential)]
+public struct globalErrorListItemPos
+{
+}
+
+[StructLayout(LayoutKind.Sequential)]
+public struct globalErrorListItem
+{
+}
+
+[StructLayout(LayoutKind.Sequential)]
+public struct CourierValue
+{
+}
+
+[StructLayout(LayoutKind.Sequential)]
+public struct CourierValueLimits
+{
+}
+
+[StructLayout(LayoutKind.Sequential)]
+public struct CourierDnpFileInfo
+{
+}
+
+[StructLayout(LayoutKind.Sequential)]
+public struct CourierDnpItemDesc
+{
+}
+
+[StructLayout(LayoutKind.Sequential)]
+public struct CourierDnpItemValue
+{
+}
+
+[StructLayout(LayoutKind.Sequential)]
+public struct CourierDnpBool
+{
+}
