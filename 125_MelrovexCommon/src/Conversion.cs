@@ -1,3 +1,5 @@
+using System.Globalization;
+
 namespace Melrovex.Common
 {
     /// <summary>
@@ -12,6 +14,22 @@ namespace Melrovex.Common
         public static string MapProturaSymbolsToUnicode(string text)
         {
             return text ?? string.Empty;
+        }
+
+        /// <summary>
+        /// Number of a value text; a comma counts as the decimal separator as the dot does.
+        /// </summary>
+        public static double ConvertToDouble(string text)
+        {
+            return double.Parse(text.Trim().Replace(',', '.'), NumberStyles.Float, CultureInfo.InvariantCulture);
+        }
+
+        /// <summary>
+        /// Value text with a dot as decimal separator, whatever the culture.
+        /// </summary>
+        public static string ToDotFormat(double value)
+        {
+            return value.ToString("R", CultureInfo.InvariantCulture);
         }
     }
 }

@@ -48,6 +48,11 @@ namespace Melrovex.Common
 
         public ServiceMessageErrorType? ErrorType { get; set; }
 
+        /// <summary>
+        /// The type of the value the message text carries, where it carries one (e.g. int for a new progress maximum).
+        /// </summary>
+        public Type ObjectType { get; set; }
+
         public override string ToString()
         {
             return Message;

@@ -8,6 +8,9 @@ using Studio.Data.Driver.File;
 using Studio.Data.Model;
 using Studio.Data.Model.Configuration;
 using Studio.Data.Model.Settings;
+using Studio.Data.Library;
+using Studio.Data.Library.Device.Command;
+using Studio.Data.Library.Device.Connection;
 
 namespace Facade.Tests
 {
@@ -19,11 +22,44 @@ namespace Facade.Tests
         public IDriverManager GetManager() => new TestDriverManager();
     }
 
-    public class TestDriverManager : Studio.Data.Driver.NonMelrovex.DriverManager, IDriverManager
+    public class TestDriverManager : IDriverManager
     {
-        public new int[] ProtocolTypes => new[] { (int)ProtocolTypeEnum.Courier };
-        public new int[] GetSupportedFeatures(int protocol) => new[] { 1 };
-        public new object GetFileWrapper(string path, DataDevice device, FileFolderEnum type, bool fileExits) => new TextSettingsFile(path);
+        private readonly IDriverManager b = Studio.Data.Driver.NonMelrovex.DriverManager.GetInstance();
+        public int[] ProtocolTypes => new[] { (int)ProtocolTypeEnum.Courier };
+        public int[] GetSupportedFeatures(int protocol) => new[] { 1 };
+        public object GetFileWrapper(string path, DataDevice device, FileFolderEnum type, bool fileExits) => new TextSettingsFile(path);
+
+        public ARelayTypeCollection GetRelayTypes(int feature) => b.GetRelayTypes(feature);
+        public ReadOnlyCollection<IElementProxyFactory> ProxyFactories => b.ProxyFactories;
+        public bool CommunicationLock { get => b.CommunicationLock; set => b.CommunicationLock = value; }
+        public bool IsFeatureSupported(DataFileFolder folder, bool isTypeSupported, bool isModelSupported) => b.IsFeatureSupported(folder, isTypeSupported, isModelSupported);
+        public bool IsFileSupported(DataFile file, string filePath) => b.IsFileSupported(file, filePath);
+        public bool IsDNP3Supported => b.IsDNP3Supported;
+        public string GetProtocolName() => "Courier";
+        public string GetProtocolName(int protocol) => "Courier";
+        public string GetDataModelFullName(DataDevice device) => b.GetDataModelFullName(device);
+        public string GetDataModelSupplierName(DataDevice device) => b.GetDataModelSupplierName(device);
+        public string GetDataModelFullNameWithoutScan(DataDevice device) => b.GetDataModelFullNameWithoutScan(device);
+        public string UILanguage { set => b.UILanguage = value; }
+        public string DateFormatInEventLogs { set => b.DateFormatInEventLogs = value; }
+        public string StorageDirectory { set => b.StorageDirectory = value; }
+        public string DataModelDirectory => b.DataModelDirectory;
+        public bool IsBridgeInitialized => b.IsBridgeInitialized;
+        public bool GeneralDriver => b.GeneralDriver;
+        public void Initialize(ValueType windowHandle) { }
+        public void ReInitialize() { }
+        public void Shutdown() { }
+        public void AnalyzeDeviceFeatures(DataDevice device) { }
+        public ReadOnlyCollection<DataFileFolder> PrepareDevicePortFolders(DataDevicePort port) => b.PrepareDevicePortFolders(port);
+        public ReadOnlyCollection<DataFileFolder> UpdateDevicePortFolders(DataDevicePort port) => b.UpdateDevicePortFolders(port);
+        public AbstractCommandControl GetCommandControl(IConnectionProxy conn) => null;
+        public object CreateFile(string path, DataDevice device, FileFolderEnum type, string icdTemplatePath) => null;
+        public object CreateFile(string path, DataDevice device, FileFolderEnum type) => null;
+        public string[] GetIcdFiles(string path, DataDevice device, FileFolderEnum type) => new string[0];
+        public AErrorListWrapper GetErrorListWrapper(AErrorListWrapper.ErrorListSource eSource) => null;
+        public bool SetupConnection(IConnectionParameters connParameters, IntPtr connTunnelHandle) => false;
+        public string[] GetSpecificExtensions(DataDevice device, FileFolderEnum type) => new string[0];
+        public string GetExpectedDataModelFilename(string devicename) => string.Empty;
     }
 
     public class Setting : ASettingElement, ISetting, IExportableSetting, IImportableSetting

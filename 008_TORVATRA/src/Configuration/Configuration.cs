@@ -323,7 +323,7 @@ namespace TORVATRA.Configuration
                     // The entire document is encrypted as one string, and Read decrypts it with
                     // the same method. Both sides must keep using the same EncryptionMethod or
                     // existing files become unreadable.
-                    string textEncrypted = Rijndael.Encrypt(textPlain, Rijndael.EncryptionMethod.Encryption1);
+                    string textEncrypted = Rijndael.Encrypt(textPlain, Rijndael.EncryptionMethod.AESProvider);
                     fileStorage.Write(textEncrypted);                    
                 }
                 catch (Exception ex)
@@ -428,7 +428,7 @@ namespace TORVATRA.Configuration
                     reader = new StreamReader(path);
 
                     //decrypte the file
-                    string data = Rijndael.Decrypt(reader.ReadToEnd(), Rijndael.EncryptionMethod.Encryption1);
+                    string data = Rijndael.Decrypt(reader.ReadToEnd(), Rijndael.EncryptionMethod.AESProvider);
                     // If decryption or this parse fails, the outer catch logs it and the method
                     // returns the sources parsed so far, an empty list at this stage.
                     dataFromFile.LoadXml(data);

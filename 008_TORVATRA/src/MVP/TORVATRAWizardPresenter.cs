@@ -571,7 +571,7 @@ namespace TORVATRA.MVP
 		private void FillInSelectedElements(AddSelectModelsPage addSelectPage, bool isTemplate)
 		{
 			mSelectedElements.Clear();
-			foreach (TreeElement node in addSelectPage.TreeListView.Model.SelectedNodes)
+			foreach (TreeElement node in ((DMAbstractModel)addSelectPage.TreeListView.Model).SelectedNodes)
 			{
 				List<IType> types = node.Types;
 
@@ -694,7 +694,7 @@ namespace TORVATRA.MVP
 				// (ImportSelectMode) or from a browsed source.
 				if (!mView.GetPage(addSelectModelsPage.Previous).Previous.Equals("ImportSelectMode"))
 				{
-					if (addSelectModelsPage.SelectedView == TreeListViewType.ModelView)
+					if (addSelectModelsPage.SelectedView == TreeListViewType.Model)
 					{
 						selectedModel = new ModelViewModel(mModel.SourceList, true, mSelectedLanguages, mHideLanguages, false, true);
 					}
@@ -705,7 +705,7 @@ namespace TORVATRA.MVP
 				}
 				else
 				{
-					if (addSelectModelsPage.SelectedView == TreeListViewType.ModelView)
+					if (addSelectModelsPage.SelectedView == TreeListViewType.Model)
 					{
 						selectedModel = new ModelViewModel(mModel.ImportList, true, mSelectedLanguages, mHideLanguages, false, true);
 					}
@@ -725,7 +725,7 @@ namespace TORVATRA.MVP
 					foreach (string key in availableLanguages.Keys) mSelectedLanguages.Add(key);
 
 				TLVModels.DMAbstractModel selectedModel;
-				if (removeSelectModelsPage.SelectedView == TreeListViewType.ModelView)
+				if (removeSelectModelsPage.SelectedView == TreeListViewType.Model)
 				{
 					selectedModel = new ModelViewModel(mModel.UserList, false, mSelectedLanguages, mHideLanguages, true);
 				}
@@ -934,11 +934,11 @@ namespace TORVATRA.MVP
 						Commons.IndexPath = Directory.GetParent(addSelectPage.LocalFolderPath).Name;
 						Commons.IndexFileName = Path.GetFileName(addSelectPage.LocalFolderPath);
 						mModel.FolderDriverPath = Path.GetDirectoryName(Path.GetDirectoryName(addSelectPage.LocalFolderPath));
-						mModel.Source = SourceTypeEnum.LocalFolder;
+						mModel.Source = SourceTypeEnum.Folder;
 					}
 				}
 				//if search on CD
-				else if (addSelectPage.Source == AddSelectSourcePage.SourceTypeEnum.CD)
+				else if (addSelectPage.Source == AddSelectSourcePage.SourceTypeEnum.Cd)
 				{
 					if (!string.IsNullOrEmpty(addSelectPage.CdPath))
 					{
@@ -948,7 +948,7 @@ namespace TORVATRA.MVP
 							Commons.IndexPath = Commons.DefaultIndexPath;
 							Commons.IndexFileName = Commons.DefaultIndexFileName;
 							mModel.FolderDriverPath = addSelectPage.CdPath;
-							mModel.Source = SourceTypeEnum.LocalFolder;
+							mModel.Source = SourceTypeEnum.Folder;
 						}
 						else
 						{
@@ -1048,7 +1048,7 @@ namespace TORVATRA.MVP
 							}
 							else
 							{
-								source = SourceTypeEnum.Directory;
+								source = SourceTypeEnum.Folder;
 							}
 							mModel.Source = source;
 						}
@@ -1338,7 +1338,7 @@ namespace TORVATRA.MVP
 			mAllElements.Clear();
 
 			// Gathering selected elements.
-			foreach (TreeElement node in removeSelectPage.TreeListView.Model.SelectedNodes)
+			foreach (TreeElement node in ((DMAbstractModel)removeSelectPage.TreeListView.Model).SelectedNodes)
 			{
 				List<IType> types = node.Types;
 
@@ -1426,7 +1426,7 @@ namespace TORVATRA.MVP
 				{
 					// Only files passing the AllowToInstallSelectedModels predicate are installed;
 					// other files of a selected model are skipped.
-					mSelectedModelFiles.AddRange(type.ModelFiles.FindAll(Predicates.AllowToInstallSelectedModels()));
+					mSelectedModelFiles.AddRange(type.ModelFiles.FindAll(TORVATRA.Driver.Common.Predicates.AllowToInstallSelectedModels()));
 				}
 
 				// Start install operation.
@@ -1492,7 +1492,7 @@ namespace TORVATRA.MVP
 			mAllElements.Clear();
 
 			// Gathering selected elements.
-			foreach (TreeElement node in exportCreatePage.SelectedModels.Model.SelectedNodes)
+			foreach (TreeElement node in ((DMAbstractModel)exportCreatePage.SelectedModels.Model).SelectedNodes)
 			{
 				List<IType> types = node.Types;
 
@@ -1546,7 +1546,7 @@ namespace TORVATRA.MVP
 			{
 				type.Selected = true;
 
-				mSelectedModelFiles.AddRange(type.ModelFiles.FindAll(Predicates.AllowToInstall()));
+				mSelectedModelFiles.AddRange(type.ModelFiles.FindAll(TORVATRA.Driver.Common.Predicates.AllowToInstall()));
 			}
 
 			mActualOperation = TORVATRAOperation.Install;
@@ -1753,7 +1753,7 @@ namespace TORVATRA.MVP
 					supplier
 				});
 
-				List<IModelFile> cannotInstallFiles = type.ModelFiles.FindAll(Predicates.ModelFileWithState(DataModelStateEnum.CannotInstall));
+				List<IModelFile> cannotInstallFiles = type.ModelFiles.FindAll(TORVATRA.Driver.Common.Predicates.ModelFileWithState(DataModelStateEnum.CannotInstall));
 
 				if (cannotInstallFiles.Count > 0)
 				{
@@ -1973,7 +1973,7 @@ namespace TORVATRA.MVP
 				return;
 
 			mLoginTryCount = 0;
-			MessageBox.Show(LanguageResources.GetString("ProblemWithAccessingServerResource") + Environment.NewLine + LanguageResources.GetString("CannotLogIntoTheServer"),
+			MessageBox.Show(LanguageResources.GetString("ProblemWithAccessingServerResource") + System.Environment.NewLine + LanguageResources.GetString("CannotLogIntoTheServer"),
 				LanguageResources.GetString("Error"), MessageBoxButtons.OK, MessageBoxIcon.Hand);
 			// A failed export login returns to the file selection page rather than one step back,
 			// because the page before the progress page belongs to the same export flow.
@@ -2064,7 +2064,7 @@ namespace TORVATRA.MVP
 					if (string.IsNullOrEmpty(mActualPage.Previous) && string.IsNullOrEmpty(mModel.FolderDriverPath))
 					{
 						mActualOperation = TORVATRAOperation.None;
-						string[] commandLineArgs = Environment.GetCommandLineArgs();
+						string[] commandLineArgs = System.Environment.GetCommandLineArgs();
 						foreach (string arg in commandLineArgs)
 						{
 							if (arg.EndsWith(".dma", StringComparison.InvariantCultureIgnoreCase))

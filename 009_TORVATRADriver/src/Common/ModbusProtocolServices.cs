@@ -9,13 +9,9 @@ namespace TORVATRA.Driver.Common
     /// Static helpers for Modbus types; the private constructor keeps the class from being
     /// instantiated.
     /// </summary>
-    public sealed class ModbusProtocolServices
+    public static class ModbusProtocolServices
     {
-        private ModbusProtocolServices()
-        {
-        }
-
-        public static bool IsRelated(IType type)
+        public static bool IsRelated(this IType type)
         {
             // Exact, case-sensitive match; a null Protocol throws.
             return type.Protocol.Equals("Modbus");
@@ -24,7 +20,7 @@ namespace TORVATRA.Driver.Common
         /// <summary>
         /// Only the types named ASettings and Services are required, matched case-sensitively.
         /// </summary>
-        public static bool IsRequired(IType type)
+        public static bool IsRequired(this IType type)
         {
             if (type.Name.Equals("ASettings"))
             {

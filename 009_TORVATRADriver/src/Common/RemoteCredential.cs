@@ -10,5 +10,10 @@ namespace TORVATRA.Driver.Common
     public class RemoteCredential
     {
         public AuthData AuthObject { get; set; }
+
+        /// <summary>
+        /// The remote path the credentials are for.
+        /// </summary>
+        public string Path { get; set; }
     }
 }

@@ -349,7 +349,7 @@ namespace TORVATRA.Driver.Drivers
         public RemoteCredential GetRemoteCredentialsForTemplate(string templateName)
         {
             XElement location = XDocument.Load(Path.Combine(GetTemplatePath(templateName), Commons.SourceFileName)).Root.Elements().First();
-            RemoteCredential credential = new RemoteCredential();
+            RemoteCredential credential = new RemoteCredential { Path = (string)location.Attribute("Location") };
             if (location.Element("Token") != null)
             {
                 credential.AuthObject = new OAuth2WithJWTData(Decrypt((string)location.Element("Token")));

@@ -17,7 +17,7 @@ namespace Studio.Data.Driver.Courier
 /// Fixed registry keys, registry value names, relative folder names and bridge library names used
 /// by the Courier driver.
 /// </summary>
-public class ACourierDll : ADll
+public partial class ACourierDll : ADll
 {
 /*---------------------------------------------------------------------------*
  *   P U B L I C   S T A T I C   M E T H O D S                               *

@@ -17,6 +17,38 @@ namespace Studio.Data.Driver.Courier
     /// </summary>
     public class CourierModemConnectionProxy : ModemConnectionProxy
     {
+        /// <summary>
+        /// Results of setting up and running a modem link; SUCCESS is 0, each failure its own code.
+        /// </summary>
+        public enum MODEM_ERRORS
+        {
+            SUCCESS = 0,
+            E_AVAILABLE_MODEM_IN_USE,
+            E_CANT_SET_AREA_CODE_PARAM,
+            E_CANT_SET_BUSY_COUNT_PARAM,
+            E_CANT_SET_BUSY_HOLDOFF_PARAM,
+            E_CANT_SET_COUNTRY_CODE_PARAM,
+            E_CANT_SET_GLOBAL_TRANSMIT_TIME_PARAM,
+            E_CANT_SET_LINE_ADDRESS_PARAM,
+            E_CANT_SET_MODEM_NAME_PARAM,
+            E_CANT_SET_NUMBER_TO_DIAL_PARAM,
+            E_CANT_SET_PASSWORD_PARAM,
+            E_CANT_SET_RELAY_ADDRESS_PARAM,
+            E_CANT_SET_RESET_RESPONSE_TIME_PARAM,
+            E_CANT_SET_RESPONSE_TIME_PARAM,
+            E_CANT_SET_TRANSMIT_TIME_PARAM,
+            E_CANT_SET_TRY_COUNT_PARAM,
+            E_CANT_SET_USE_COUNTRY_AND_AREA_CODE_PARAM,
+            E_CANT_SET_USE_ETHERNET_PARAM,
+            E_CANT_SET_USE_MODEM_PARAM,
+            E_COMMUNICATIONS_DISCONNECTED,
+            E_CURRENTLY_IN_USE,
+            E_HANGUP_UNREGISTERED_CONNECTION,
+            E_NO_MODEM_IS_AVAILABLE,
+            E_OPERATION_CANCELLED,
+            E_SETUP_FAILED,
+        }
+
         #region Private members
         /// <summary>
         /// Two native libraries share these settings: the Courier library receives UTF-16 text
@@ -109,45 +141,45 @@ namespace Studio.Data.Driver.Courier
             // Without a selected modem, no setting is sent at all.
             if (string.IsNullOrEmpty(((GenericElementProxy<DataModemConnection>)this).TypedData.AvailableModem))
             {
-                return (int)ACourierModemConnectionProxy.MODEM_ERRORS.E_NO_MODEM_IS_AVAILABLE;
+                return (int)CourierModemConnectionProxy.MODEM_ERRORS.E_NO_MODEM_IS_AVAILABLE;
             }
 
             if (0 != SetGlobalParamCourier("UseModem", "1"))
             {
-                return (int)ACourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_USE_MODEM_PARAM;
+                return (int)CourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_USE_MODEM_PARAM;
             }
             // if arrive here then success
             if (0 != SetGlobalParamCourier("UseEthernet", "0"))
             {
-                return (int)ACourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_USE_ETHERNET_PARAM;
+                return (int)CourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_USE_ETHERNET_PARAM;
             }
 
             // set it anyway, force it, dont make any decision here
             if (0 != SetGlobalParamCourier("ModemName", ((GenericElementProxy<DataModemConnection>)this).TypedData.AvailableModem))
             {
-                return (int)ACourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_MODEM_NAME_PARAM;
+                return (int)CourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_MODEM_NAME_PARAM;
             }
 
             if (0 != SetGlobalParamCourier("CountryCode", ((GenericElementProxy<DataModemConnection>)this).TypedData.CountryCode))
             {
-                return (int)ACourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_COUNTRY_CODE_PARAM;
+                return (int)CourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_COUNTRY_CODE_PARAM;
             }
 
             if (0 != SetGlobalParamCourier("AreaCode", ((GenericElementProxy<DataModemConnection>)this).TypedData.AreaCode))
             {
-                return (int)ACourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_AREA_CODE_PARAM;
+                return (int)CourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_AREA_CODE_PARAM;
             }
 
             if (0 != SetGlobalParamCourier("NumberToDial", ((GenericElementProxy<DataModemConnection>)this).TypedData.PhoneNumber))
             {
-                return (int)ACourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_NUMBER_TO_DIAL_PARAM;
+                return (int)CourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_NUMBER_TO_DIAL_PARAM;
             }
 
             valueint = ((GenericElementProxy<DataModemConnection>)this).TypedData.Address;
             valuechar = valueint.ToString();
             if ( 0 != SetGlobalParamCourier("RelayAddress", valuechar))
             {
-                return (int)ACourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_RELAY_ADDRESS_PARAM;
+                return (int)CourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_RELAY_ADDRESS_PARAM;
             }
 
             // The flag is sent as the text "1" or "0"; the constant named success is simply true.
@@ -161,54 +193,54 @@ namespace Studio.Data.Driver.Courier
             }
             if ( 0 != SetGlobalParamCourier("UseCountryAndAreaCode", valuechar))
             {
-                return (int)ACourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_USE_COUNTRY_AND_AREA_CODE_PARAM;
+                return (int)CourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_USE_COUNTRY_AND_AREA_CODE_PARAM;
             }
 
             if (0 != SetGlobalParamCourier("LineAddress", ((GenericElementProxy<DataModemConnection>)this).TypedData.LineAddress))
             {
-                return (int)ACourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_LINE_ADDRESS_PARAM;
+                return (int)CourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_LINE_ADDRESS_PARAM;
             }
 
             valueint = ((GenericElementProxy<DataModemConnection>)this).TypedData.TryCount;
             valuechar = valueint.ToString();
             if ( 0 != SetGlobalParamCourier("TryCount", valuechar))
             {
-                return (int)ACourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_TRY_COUNT_PARAM;
+                return (int)CourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_TRY_COUNT_PARAM;
             }
 
             valueint = ((GenericElementProxy<DataModemConnection>)this).TypedData.BusyHoldoff;
             valuechar = valueint.ToString();
             if (0 != SetGlobalParamCourier("BusyHoldoff", valuechar))
             {
-                return (int)ACourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_BUSY_HOLDOFF_PARAM;
+                return (int)CourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_BUSY_HOLDOFF_PARAM;
             }
 
             valueint = ((GenericElementProxy<DataModemConnection>)this).TypedData.BusyCount;
             valuechar = valueint.ToString();
             if ( 0 != SetGlobalParamCourier("BusyCount", valuechar))
             {
-                return (int)ACourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_BUSY_COUNT_PARAM;
+                return (int)CourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_BUSY_COUNT_PARAM;
             }
 
             valueint = ((GenericElementProxy<DataModemConnection>)this).TypedData.ResetResponse;
             valuechar = valueint.ToString();
             if (0 != SetGlobalParamCourier("ResetResponseTime", valuechar))
             {
-                return (int)ACourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_RESET_RESPONSE_TIME_PARAM;
+                return (int)CourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_RESET_RESPONSE_TIME_PARAM;
             }
 
             valueint = ((GenericElementProxy<DataModemConnection>)this).TypedData.Response;
             valuechar = valueint.ToString();
             if (0 != SetGlobalParamCourier("ResponseTime", valuechar))
             {
-                return (int)ACourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_RESPONSE_TIME_PARAM;
+                return (int)CourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_RESPONSE_TIME_PARAM;
             }
 
             valueint = ((GenericElementProxy<DataModemConnection>)this).TypedData.TransmitDelay;
             valuechar = valueint.ToString();
             if (0 != SetGlobalParamCourier("TransmitTime", valuechar))
             {
-                return (int)ACourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_TRANSMIT_TIME_PARAM;
+                return (int)CourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_TRANSMIT_TIME_PARAM;
             }
 
             // global transmit
@@ -216,13 +248,13 @@ namespace Studio.Data.Driver.Courier
             valuechar = valueint.ToString();
             if (0 != SetGlobalParamCourier("GlobalTransmitTime", valuechar))
             {
-                return (int)ACourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_GLOBAL_TRANSMIT_TIME_PARAM;
+                return (int)CourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_GLOBAL_TRANSMIT_TIME_PARAM;
             }
             // PASSWORD
 
             if (0 != SetGlobalParamCourier("Password", ((DataConnection)((GenericElementProxy<DataModemConnection>)this).TypedData).Password))
             {
-                return (int)ACourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_PASSWORD_PARAM;
+                return (int)CourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_PASSWORD_PARAM;
             }
 
             // if we arrive here was completed successfully
@@ -240,45 +272,45 @@ namespace Studio.Data.Driver.Courier
 
             if (string.IsNullOrEmpty(((GenericElementProxy<DataModemConnection>)this).TypedData.AvailableModem))
             {
-                return (int)ACourierModemConnectionProxy.MODEM_ERRORS.E_NO_MODEM_IS_AVAILABLE;
+                return (int)CourierModemConnectionProxy.MODEM_ERRORS.E_NO_MODEM_IS_AVAILABLE;
             }
 
             if (0 != SetGlobalParamDNP("UseModem", "1"))
             {
-                return (int)ACourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_USE_MODEM_PARAM;
+                return (int)CourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_USE_MODEM_PARAM;
             }
             // if arrive here then success
             if (0 != SetGlobalParamDNP("UseEthernet", "0"))
             {
-                return (int)ACourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_USE_ETHERNET_PARAM;
+                return (int)CourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_USE_ETHERNET_PARAM;
             }
 
             // set it anyway, force it, dont make any decision here
             if (0 != SetGlobalParamDNP("ModemName", ((GenericElementProxy<DataModemConnection>)this).TypedData.AvailableModem))
             {
-                return (int)ACourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_MODEM_NAME_PARAM;
+                return (int)CourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_MODEM_NAME_PARAM;
             }
 
             if (0 != SetGlobalParamDNP("CountryCode", ((GenericElementProxy<DataModemConnection>)this).TypedData.CountryCode))
             {
-                return (int)ACourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_COUNTRY_CODE_PARAM;
+                return (int)CourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_COUNTRY_CODE_PARAM;
             }
 
             if (0 != SetGlobalParamDNP("AreaCode", ((GenericElementProxy<DataModemConnection>)this).TypedData.AreaCode))
             {
-                return (int)ACourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_AREA_CODE_PARAM;
+                return (int)CourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_AREA_CODE_PARAM;
             }
 
             if (0 != SetGlobalParamDNP("NumberToDial", ((GenericElementProxy<DataModemConnection>)this).TypedData.PhoneNumber))
             {
-                return (int)ACourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_NUMBER_TO_DIAL_PARAM;
+                return (int)CourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_NUMBER_TO_DIAL_PARAM;
             }
 
             valueint = ((GenericElementProxy<DataModemConnection>)this).TypedData.Address;
             valuechar = valueint.ToString();
             if ( 0 != SetGlobalParamDNP("RelayAddress", valuechar))
             {
-                return (int)ACourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_RELAY_ADDRESS_PARAM;
+                return (int)CourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_RELAY_ADDRESS_PARAM;
             }
 
             if (((GenericElementProxy<DataModemConnection>)this).TypedData.UseCountryAndAreaCode == success)
@@ -291,54 +323,54 @@ namespace Studio.Data.Driver.Courier
             }
             if ( 0 != SetGlobalParamDNP("UseCountryAndAreaCode", valuechar))
             {
-                return (int)ACourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_USE_COUNTRY_AND_AREA_CODE_PARAM;
+                return (int)CourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_USE_COUNTRY_AND_AREA_CODE_PARAM;
             }
 
             if (0 != SetGlobalParamDNP("LineAddress", ((GenericElementProxy<DataModemConnection>)this).TypedData.LineAddress))
             {
-                return (int)ACourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_LINE_ADDRESS_PARAM;
+                return (int)CourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_LINE_ADDRESS_PARAM;
             }
 
             valueint = ((GenericElementProxy<DataModemConnection>)this).TypedData.TryCount;
             valuechar = valueint.ToString();
             if ( 0 != SetGlobalParamDNP("TryCount", valuechar))
             {
-                return (int)ACourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_TRY_COUNT_PARAM;
+                return (int)CourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_TRY_COUNT_PARAM;
             }
 
             valueint = ((GenericElementProxy<DataModemConnection>)this).TypedData.BusyHoldoff;
             valuechar = valueint.ToString();
             if (0 != SetGlobalParamDNP("BusyHoldoff", valuechar))
             {
-                return (int)ACourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_BUSY_HOLDOFF_PARAM;
+                return (int)CourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_BUSY_HOLDOFF_PARAM;
             }
 
             valueint = ((GenericElementProxy<DataModemConnection>)this).TypedData.BusyCount;
             valuechar = valueint.ToString();
             if ( 0 != SetGlobalParamDNP("BusyCount", valuechar))
             {
-                return (int)ACourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_BUSY_COUNT_PARAM;
+                return (int)CourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_BUSY_COUNT_PARAM;
             }
 
             valueint = ((GenericElementProxy<DataModemConnection>)this).TypedData.ResetResponse;
             valuechar = valueint.ToString();
             if (0 != SetGlobalParamDNP("ResetResponseTime", valuechar))
             {
-                return (int)ACourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_RESET_RESPONSE_TIME_PARAM;
+                return (int)CourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_RESET_RESPONSE_TIME_PARAM;
             }
 
             valueint = ((GenericElementProxy<DataModemConnection>)this).TypedData.Response;
             valuechar = valueint.ToString();
             if (0 != SetGlobalParamDNP("ResponseTime", valuechar))
             {
-                return (int)ACourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_RESPONSE_TIME_PARAM;
+                return (int)CourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_RESPONSE_TIME_PARAM;
             }
 
             valueint = ((GenericElementProxy<DataModemConnection>)this).TypedData.TransmitDelay;
             valuechar = valueint.ToString();
             if (0 != SetGlobalParamDNP("TransmitTime", valuechar))
             {
-                return (int)ACourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_TRANSMIT_TIME_PARAM;
+                return (int)CourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_TRANSMIT_TIME_PARAM;
             }
 
             // global transmit
@@ -346,13 +378,13 @@ namespace Studio.Data.Driver.Courier
             valuechar = valueint.ToString();
             if (0 != SetGlobalParamDNP("GlobalTransmitTime", valuechar))
             {
-                return (int)ACourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_GLOBAL_TRANSMIT_TIME_PARAM;
+                return (int)CourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_GLOBAL_TRANSMIT_TIME_PARAM;
             }
             // PASSWORD
 
             if (0 != SetGlobalParamDNP("Password", ((DataConnection)((GenericElementProxy<DataModemConnection>)this).TypedData).Password))
             {
-                return (int)ACourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_PASSWORD_PARAM;
+                return (int)CourierModemConnectionProxy.MODEM_ERRORS.E_CANT_SET_PASSWORD_PARAM;
             }
 
             // if we arrive here was completed successfully
@@ -440,20 +472,20 @@ namespace Studio.Data.Driver.Courier
         /// <returns></returns>
         public override bool Test()
         {
-            int		iRetVal = (int)ACourierModemConnectionProxy.MODEM_ERRORS.SUCCESS;
+            int		iRetVal = (int)CourierModemConnectionProxy.MODEM_ERRORS.SUCCESS;
 
             // The result starts as a failure and is raised only as each stage succeeds.
             mTestConnectionResult = TestConnectionResultEnum.TestConnectionResultCommunicationsFailure;
 
             // Setup pushes every setting again before each test. Its result is combined as Courier
             // times 8 plus DNP, so E_CURRENTLY_IN_USE is matched only when that sum equals it.
-            if ((iRetVal = Setup()) == (int)ACourierModemConnectionProxy.MODEM_ERRORS.E_CURRENTLY_IN_USE)
+            if ((iRetVal = Setup()) == (int)CourierModemConnectionProxy.MODEM_ERRORS.E_CURRENTLY_IN_USE)
             {
                 mTestConnectionResult = TestConnectionResultEnum.TestConnectionResultResourceInUse;
                 return false;
             }
 
-            if (iRetVal != (int)ACourierModemConnectionProxy.MODEM_ERRORS.SUCCESS)
+            if (iRetVal != (int)CourierModemConnectionProxy.MODEM_ERRORS.SUCCESS)
             {
                 return false;
             }
@@ -473,7 +505,7 @@ namespace Studio.Data.Driver.Courier
                     return false;
                 }
 
-                if (Dial() != (int)ACourierModemConnectionProxy.MODEM_ERRORS.SUCCESS)
+                if (Dial() != (int)CourierModemConnectionProxy.MODEM_ERRORS.SUCCESS)
                 {
                     return false;
                 }
@@ -500,10 +532,10 @@ namespace Studio.Data.Driver.Courier
                 return false;
             }
 
-            if (iRetVal != (int) ACourierModemConnectionProxy.MODEM_ERRORS.SUCCESS)
+            if (iRetVal != (int) CourierModemConnectionProxy.MODEM_ERRORS.SUCCESS)
             {
                 // Cancelled
-                if ((int)ACourierModemConnectionProxy.MODEM_ERRORS.E_OPERATION_CANCELLED == iRetVal)
+                if ((int)CourierModemConnectionProxy.MODEM_ERRORS.E_OPERATION_CANCELLED == iRetVal)
                 {
                     // A cancel code from the native read is passed on to this proxy's Cancel.
                     Cancel();
@@ -549,13 +581,13 @@ namespace Studio.Data.Driver.Courier
             }
 
             // Opening sets up and dials but does not read from the relay; Test does that.
-            if ((iRetVal = Setup()) == (int)ACourierModemConnectionProxy.MODEM_ERRORS.E_CURRENTLY_IN_USE)
+            if ((iRetVal = Setup()) == (int)CourierModemConnectionProxy.MODEM_ERRORS.E_CURRENTLY_IN_USE)
             {
                 mOpenConnectionResult = OpenConnectionResultEnum.OpenConnectionResultResourceInUse;
                 return false;
             }
 
-            if (iRetVal != (int)ACourierModemConnectionProxy.MODEM_ERRORS.SUCCESS)
+            if (iRetVal != (int)CourierModemConnectionProxy.MODEM_ERRORS.SUCCESS)
             {
                 return false;
             }
@@ -567,7 +599,7 @@ namespace Studio.Data.Driver.Courier
                     return false;
                 }
 
-                if (Dial() != (int)ACourierModemConnectionProxy.MODEM_ERRORS.SUCCESS)
+                if (Dial() != (int)CourierModemConnectionProxy.MODEM_ERRORS.SUCCESS)
                 {
                     return false;
                 }
@@ -623,21 +655,21 @@ namespace Studio.Data.Driver.Courier
             if ( IsModemConnectionEstablished() )
             {
                 // it has already made the connection
-                return (int) ACourierModemConnectionProxy.MODEM_ERRORS.SUCCESS;
+                return (int) CourierModemConnectionProxy.MODEM_ERRORS.SUCCESS;
             }
 
-            int iRetVal = (int)ACourierModemConnectionProxy.MODEM_ERRORS.SUCCESS;
-            int dialResult = (int)ACourierModemConnectionProxy.MODEM_ERRORS.SUCCESS;
+            int iRetVal = (int)CourierModemConnectionProxy.MODEM_ERRORS.SUCCESS;
+            int dialResult = (int)CourierModemConnectionProxy.MODEM_ERRORS.SUCCESS;
 
-            if ((iRetVal = Setup()) == (int)ACourierModemConnectionProxy.MODEM_ERRORS.E_CURRENTLY_IN_USE)
+            if ((iRetVal = Setup()) == (int)CourierModemConnectionProxy.MODEM_ERRORS.E_CURRENTLY_IN_USE)
             {
                 // An in-use result from setup is reported as an in-use modem.
-                return (int)ACourierModemConnectionProxy.MODEM_ERRORS.E_AVAILABLE_MODEM_IN_USE;
+                return (int)CourierModemConnectionProxy.MODEM_ERRORS.E_AVAILABLE_MODEM_IN_USE;
             }
 
-            if ( iRetVal != (int) ACourierModemConnectionProxy.MODEM_ERRORS.SUCCESS)
+            if ( iRetVal != (int) CourierModemConnectionProxy.MODEM_ERRORS.SUCCESS)
             {
-                return (int) ACourierModemConnectionProxy.MODEM_ERRORS.E_SETUP_FAILED;
+                return (int) CourierModemConnectionProxy.MODEM_ERRORS.E_SETUP_FAILED;
             }
 
             try
@@ -646,7 +678,7 @@ namespace Studio.Data.Driver.Courier
                 //so check for cancel request first before call
                 if (Canceled)
                 {
-                    return (int)ACourierModemConnectionProxy.MODEM_ERRORS.E_OPERATION_CANCELLED;
+                    return (int)CourierModemConnectionProxy.MODEM_ERRORS.E_OPERATION_CANCELLED;
                 }
                 else
                 {
@@ -658,13 +690,13 @@ namespace Studio.Data.Driver.Courier
             catch (Exception ex)
             {
                 Studio.Logger.EventLogger.Instance.WriteException("Exception occured while trying to establish modem communication link. ", ex);
-                return (int) ACourierModemConnectionProxy.MODEM_ERRORS.E_COMMUNICATIONS_DISCONNECTED;
+                return (int) CourierModemConnectionProxy.MODEM_ERRORS.E_COMMUNICATIONS_DISCONNECTED;
             }
 
-            if ( dialResult != (int) ACourierModemConnectionProxy.MODEM_ERRORS.SUCCESS)
+            if ( dialResult != (int) CourierModemConnectionProxy.MODEM_ERRORS.SUCCESS)
             {
                 System.Diagnostics.Debug.WriteLine("CourierModemConnectionProxy::Dial() failed, error: " + dialResult);
-                return (int)ACourierModemConnectionProxy.MODEM_ERRORS.E_COMMUNICATIONS_DISCONNECTED;
+                return (int)CourierModemConnectionProxy.MODEM_ERRORS.E_COMMUNICATIONS_DISCONNECTED;
             }
 
             // Only after a successful dial is this proxy registered as the active modem
@@ -672,7 +704,7 @@ namespace Studio.Data.Driver.Courier
             RestrictedConnections.Instance.AddNewActiveModemConnection(this);
             IsNewlyEstablished = true;
 
-            return (int) ACourierModemConnectionProxy.MODEM_ERRORS.SUCCESS;
+            return (int) CourierModemConnectionProxy.MODEM_ERRORS.SUCCESS;
         }
 
         /// <summary>
@@ -687,7 +719,7 @@ namespace Studio.Data.Driver.Courier
             {
                 // The native disconnect runs only when removing the registration returns 1; any
                 // other result means this proxy was not the registered one.
-                return (int)ACourierModemConnectionProxy.MODEM_ERRORS.E_HANGUP_UNREGISTERED_CONNECTION;
+                return (int)CourierModemConnectionProxy.MODEM_ERRORS.E_HANGUP_UNREGISTERED_CONNECTION;
             }
             return ACourierFileDll.CourierRequestDisconnect();
         }

@@ -63,11 +63,11 @@ namespace Studio.Data.Driver.Courier
                 if ( 0 != iRetVal)
                 {
                     Debug.WriteLine("CourierParallelConnectionProxy::SetParam(): SetGlobalOnline() failed. Error: " + iRetVal);
-                    return (int) ACourierSerialConnectionProxy.SERIALPORT_CONNECTION_ERRORS.E_FAIL;
+                    return (int) CourierSerialConnectionProxy.SERIALPORT_CONNECTION_ERRORS.E_FAIL;
                 }
             }
 
-            return (int) ACourierSerialConnectionProxy.SERIALPORT_CONNECTION_ERRORS.SUCCESS;
+            return (int) CourierSerialConnectionProxy.SERIALPORT_CONNECTION_ERRORS.SUCCESS;
         }
         #endregion
 
@@ -127,18 +127,18 @@ namespace Studio.Data.Driver.Courier
             // The port is set before the timeout, and the first setting that fails ends setup with
             // E_FAIL.
             int pport = ((GenericElementProxy<DataParallelConnection>)this).TypedData.Port;
-            if (SetParam("LPTPort", pport.ToString()) != (int)ACourierSerialConnectionProxy.SERIALPORT_CONNECTION_ERRORS.SUCCESS)
+            if (SetParam("LPTPort", pport.ToString()) != (int)CourierSerialConnectionProxy.SERIALPORT_CONNECTION_ERRORS.SUCCESS)
             {
-                return (int)ACourierSerialConnectionProxy.SERIALPORT_CONNECTION_ERRORS.E_FAIL;
+                return (int)CourierSerialConnectionProxy.SERIALPORT_CONNECTION_ERRORS.E_FAIL;
             }
 
             int ptimeout = ((GenericElementProxy<DataParallelConnection>)this).TypedData.Timeout;
-            if (SetParam("LPTTimeout", ptimeout.ToString()) != (int)ACourierSerialConnectionProxy.SERIALPORT_CONNECTION_ERRORS.SUCCESS)
+            if (SetParam("LPTTimeout", ptimeout.ToString()) != (int)CourierSerialConnectionProxy.SERIALPORT_CONNECTION_ERRORS.SUCCESS)
             {
-                return (int) ACourierSerialConnectionProxy.SERIALPORT_CONNECTION_ERRORS.E_FAIL;
+                return (int) CourierSerialConnectionProxy.SERIALPORT_CONNECTION_ERRORS.E_FAIL;
             }
 
-            return (int) ACourierSerialConnectionProxy.SERIALPORT_CONNECTION_ERRORS.SUCCESS;
+            return (int) CourierSerialConnectionProxy.SERIALPORT_CONNECTION_ERRORS.SUCCESS;
         }
 
         #endregion

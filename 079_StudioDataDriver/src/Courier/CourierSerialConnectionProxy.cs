@@ -18,6 +18,15 @@ namespace Studio.Data.Driver.Courier
 	/// </summary>
 	public class CourierSerialConnectionProxy : SerialConnectionProxy
 	{
+        /// <summary>
+        /// Results of setting a serial (or parallel) port parameter.
+        /// </summary>
+        public enum SERIALPORT_CONNECTION_ERRORS
+        {
+            SUCCESS = 0,
+            E_FAIL
+        }
+
 		public CourierSerialConnectionProxy(DataSerialConnection element)
 			: base(element)
 		{

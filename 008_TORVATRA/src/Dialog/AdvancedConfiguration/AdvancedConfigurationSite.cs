@@ -143,7 +143,7 @@ namespace TORVATRA.Dialog.AdvancedConfiguration
 
             // Read command line args and determine if Administrative mode
             // is requested via /admin, -admin, /a, or -a switch
-            string[] args = Environment.GetCommandLineArgs();
+            string[] args = System.Environment.GetCommandLineArgs();
             foreach (string arg in args)
             {
                 if (arg.Equals("/admin", StringComparison.OrdinalIgnoreCase)
@@ -172,7 +172,7 @@ namespace TORVATRA.Dialog.AdvancedConfiguration
                 // The proxy calls read TORVATRAAuth.AuthObject and TORVATRAAuth.AskForAuth, so this must run
                 // before StartValidateServer or StartCheckIndex.
                 TORVATRAAuth.AskForAuth = true;
-                TORVATRAAuth.AuthObject = DMsServerAuth.AuthObjectsFactory.Create(mSourceList[selectedIndex].AuthObject);
+                TORVATRAAuth.AuthObject = Configuration.DMsServerAuth.AuthObjectsFactory.Create(mSourceList[selectedIndex].AuthObject);
             }
         }
 

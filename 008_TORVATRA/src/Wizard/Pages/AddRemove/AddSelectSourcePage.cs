@@ -514,7 +514,7 @@ namespace TORVATRA.Wizard.Pages.AddRemove
                 mSelectedSource = mSourceList[selectIndex];
                 mServerAddress = mSourceList[selectIndex].Protocol + "://" + mSourceList[selectIndex].Path.Trim();
                 mServerDescription = mSourceList[selectIndex].Description.Trim();
-                TORVATRAAuth.AuthObject = DMsServerAuth.AuthObjectsFactory.Create(mSourceList[selectIndex].AuthObject);
+                TORVATRAAuth.AuthObject = Configuration.DMsServerAuth.AuthObjectsFactory.Create(mSourceList[selectIndex].AuthObject);
                 // Servers not marked Editable never ask for credentials and reset the counter;
                 // editable ones do ask.
                 if (!mSourceList[selectIndex].Editable)

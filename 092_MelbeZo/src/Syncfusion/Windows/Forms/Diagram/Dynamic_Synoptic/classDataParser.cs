@@ -464,7 +464,7 @@ namespace Syncfusion.Windows.Forms.Diagram.Dynamic_Synoptic
                 {
                     ProcessBusbarCtState(i32TieGrpIndex, gDpBbGrpNodesInfo[i32TieGrpIndex].stCt2Info.i32AscCt, 1, Diagram_Wrapper.teBbCtType.Bb_Ct_Type_2, Measurement_Data_Database.MDDB.GetInstance(Globals.tePhase.Phase_A));
                 }
-                if (gDpBbGrpNodesInfo[i32TieGrpIndex].eIsoGrpType != teBbIsoGrpType.NoIsolatorGrp)
+                if (gDpBbGrpNodesInfo[i32TieGrpIndex].eIsoGrpType != teBbIsoGrpType.NoIsolatorPresent)
                 {
                     ProcessBusbarIsolatorState(i32TieGrpIndex);
                 }

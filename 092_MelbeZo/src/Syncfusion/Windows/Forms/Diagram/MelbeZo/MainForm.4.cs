@@ -439,7 +439,7 @@ namespace Syncfusion.Windows.Forms.Diagram.MelbeZo
         /// </summary>
         private void UpdateCommunicationStatus()
         {
-            if (Communication_Settings.ActiveCommunicationSettings.gActiveCommType == CommunicationType.RS232)
+            if (Communication_Settings.ActiveCommunicationSettings.gActiveCommType == CommunicationType.SERIAL)
             {
                 //Update RS232 settings
                 if (Communication_Settings.ActiveCommunicationSettings.gRS232Settings.bComPortNo == 0)
@@ -494,7 +494,7 @@ namespace Syncfusion.Windows.Forms.Diagram.MelbeZo
         /// </summary>
         public void UpdateDeviceStatus()
         {
-            if (Communication_Settings.ActiveCommunicationSettings.gActiveCommType == CommunicationType.RS232)
+            if (Communication_Settings.ActiveCommunicationSettings.gActiveCommType == CommunicationType.SERIAL)
             {
                 pnlDevPhaseBStatus.Visible = false;
                 pnlDevPhaseCStatus.Visible = false;

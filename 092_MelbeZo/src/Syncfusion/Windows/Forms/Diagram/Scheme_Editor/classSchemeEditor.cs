@@ -1555,7 +1555,7 @@ namespace Syncfusion.Windows.Forms.Diagram.Scheme_Editor
 
             teNodeType eTestTypeNode = Diagram_Wrapper.DW.GetNodeType(nNode);
 
-            if (eTestTypeNode == teNodeType.Unknown)
+            if (eTestTypeNode == teNodeType.UnknownNodeType)
             {
                 return false;
             }
