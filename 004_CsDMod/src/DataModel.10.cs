@@ -653,9 +653,10 @@ namespace CsDMod
       CP56Time2a = enDPTYP_EMW_A,
       MP_aus = enDPTYP_EMW_T,
       SPQUIT = enDPTYP_RESET,
-      LL = enDPTYP_DNP,
       QUALITAET = enDPTYP_BITSTREAM,
-      WKS = enDPTYP_BITSTREAM
+      // getIndex handles LL unlike enDPTYP_DNP and WKS unlike QUALITAET: types of their own
+      LL = 12,
+      WKS = 13
     };
     public enum TenMsgType
     {

@@ -25,6 +25,14 @@ public abstract class AbstractAssociationHelper : IAssociationHelper
 
   protected abstract bool CompareModels(string offlineModel, string offlineModelId);
 
+  /// <summary>
+  /// True when the offline and the online model name are the same, case ignored.
+  /// </summary>
+  protected virtual bool ModelModelMatch(string offlineModel, string onlineModel)
+  {
+    return string.Equals(offlineModel, onlineModel, StringComparison.OrdinalIgnoreCase);
+  }
+
   protected AbstractAssociationHelper(IConnectionProxy parent)
   {
     this.mParent = parent != null ? parent : throw new NullReferenceException("ModbusAssociationHelper: construction error - parent is null.");

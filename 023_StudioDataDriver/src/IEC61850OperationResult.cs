@@ -106,5 +106,15 @@ namespace Studio.Data.Driver
         /// The template file is too old.
         /// </summary>
         FailureTemplateFileTooOld = 18,
+
+        /// <summary>
+        /// The device refused the operation to this user.
+        /// </summary>
+        NotAuthorized = 19,
+
+        /// <summary>
+        /// The device failed to carry out the operation.
+        /// </summary>
+        DeviceFailure = 20,
     }
 }

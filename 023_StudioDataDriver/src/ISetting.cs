@@ -251,7 +251,40 @@ namespace Studio.Data.Driver
 			tagDataType_Vbs = eIec103DPLogicDNP,
 			tagDataType_Button = eIec103DPReset,
 			tagDataType_Enum = eIec103DPBitStream,
-			tagDataType_String = eIec103DPText
+			tagDataType_String = eIec103DPText,
+			// Names the Courier driver uses: the invalid type, the storage types of the settings
+			// bridge, the DNP 3 prompt types and the readout cells
+			INVALID_TYPE = eInvalidType,
+			BIN = eUnhandled + 1,
+			BIN_OBJECT,
+			BYTE,
+			BYTES,
+			SBYTE,
+			UBYTE,
+			WORD,
+			WORDS,
+			SWORD,
+			UWORD,
+			DWORD,
+			DWORDS,
+			DWORDS_DYNAMIC,
+			SDWORD,
+			SDWORDS,
+			UDWORD,
+			UDWORDS,
+			FLOAT32,
+			FLOAT64,
+			WEIGHT_MATRIXS,
+			PROMPT_IEC870TIME,
+			PROMPT_ENUMERATED,
+			PROMPT_BINARYFLAGS,
+			PROMPT_IEC870CLASS,
+			PROMPT_DNPXFORM,
+			PROMPT_DNPFROZENTYPE,
+			PROMPT_DNPSLAVEADDR,
+			PROMPT_DNPSTACKID,
+			PROMPT_DNPLASTRBELEVEL,
+			Readout
 		}
 
 		#endregion

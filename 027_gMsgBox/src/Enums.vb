@@ -15,6 +15,8 @@ Public Enum Buttons
     User1
     OK_Only = OK
     OKOnly = OK
+    ' Two buttons with the caller's own captions; the first gives MessageBoxResult.Custom.
+    Custom = User1User2
 End Enum
 
 ''' <summary>

@@ -38,6 +38,8 @@ Public Structure MessageBoxResult
     Public Shared ReadOnly No As New MessageBoxResult(DialogResult.No)
     Public Shared ReadOnly User1 As New MessageBoxResult(CType(Results.User1, DialogResult))
     Public Shared ReadOnly User2 As New MessageBoxResult(CType(Results.User2, DialogResult))
+    ' The first caption of Buttons.Custom (User1).
+    Public Shared ReadOnly Custom As New MessageBoxResult(CType(Results.User1, DialogResult))
 
     Public Sub New(ValueAsBoolean As Boolean)
         Me.ValueAsBoolean = ValueAsBoolean

@@ -24,6 +24,12 @@ Public Class gPopup
         BottomRight = 10
 
         AtMouse = &H100
+
+        ' The popup's own flipping to fit the screen picks the side, starting below right.
+        BestFit = BottomRight
+        ' Below the parent, the popup's top centre at the parent's bottom-right corner. Its own
+        ' bit, like AtMouse, so it is not flipped, only kept on screen.
+        BottomRight_TopCenter = &H200
     End Enum
 
     ''' <summary>
@@ -541,7 +547,8 @@ Public Class gPopup
 
                     Case enumPlacement.Bottom, _
                             enumPlacement.BottomLeft, _
-                            enumPlacement.BottomRight
+                            enumPlacement.BottomRight, _
+                            enumPlacement.BottomRight_TopCenter
 
                         ' The popup starts at the parent's bottom edge, in screen coordinates.
                         m_Normal_Popup_pos.Y += m_Popup.m_Parent.Height
@@ -576,6 +583,9 @@ Public Class gPopup
                     Case enumPlacement.Top, _
                         enumPlacement.Bottom
                         m_Normal_Popup_pos.X += (m_Popup.m_Parent.Width - width) \ 2
+
+                    Case enumPlacement.BottomRight_TopCenter
+                        m_Normal_Popup_pos.X += m_Popup.m_Parent.Width - width \ 2
 
                     Case (enumPlacement.Left Or enumPlacement.Right), _
                         (enumPlacement.Top Or enumPlacement.Left Or enumPlacement.Right)
@@ -650,7 +660,8 @@ Public Class gPopup
                 Case enumPlacement.Bottom, _
                         enumPlacement.BottomLeft, _
                         enumPlacement.BottomRight, _
-                        enumPlacement.AtMouse
+                        enumPlacement.AtMouse, _
+                        enumPlacement.BottomRight_TopCenter
 
                     y_scale = 0
                     height_scale = Progress
@@ -687,7 +698,8 @@ Public Class gPopup
                     width_scale = Progress
 
                 Case enumPlacement.Top, _
-                        enumPlacement.Bottom
+                        enumPlacement.Bottom, _
+                        enumPlacement.BottomRight_TopCenter
                     x_scale = 0
                     width_scale = 1
             End Select

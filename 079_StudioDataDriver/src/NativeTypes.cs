@@ -136,14 +136,26 @@ public struct globalErrorListItem
 {
 }
 
+/// <summary>
+/// A cell read from or written to the device: its text (the cell name), its data type and its
+/// value bytes (least significant first). The bridge allocates what it reads; CFWFreeValueStruct
+/// releases it.
+/// </summary>
 [StructLayout(LayoutKind.Sequential)]
-public struct CourierValue
+public unsafe struct CourierValue
 {
+    public CFWDataType type;
+    public int size;
+    public byte* data;
+    public char* text;
 }
 
 [StructLayout(LayoutKind.Sequential)]
 public struct CourierValueLimits
 {
+    public CourierValue min;
+    public CourierValue max;
+    public CourierValue step;
 }
 
 [StructLayout(LayoutKind.Sequential)]
@@ -164,4 +176,67 @@ public struct CourierDnpItemValue
 [StructLayout(LayoutKind.Sequential)]
 public struct CourierDnpBool
 {
+}
+
+/// <summary>
+/// Domain of a binary file transfer (the area of the device's memory it fills).
+/// </summary>
+public enum eCourierDomain
+{
+    PslSetting,
+    PslConfig,
+    Iec61870,
+    MCL,
+    MCLintegTable,
+    MenuTextUserFile,
+    MenuTextCommonFile,
+    IEDConfiguration
+}
+
+public enum eCourierPslSettingsSubdomain
+{
+    Group1,
+    Group2,
+    Group3,
+    Group4
+}
+
+public enum eCourierPslConfigSubdomain
+{
+    Group1,
+    Group2,
+    Group3,
+    Group4
+}
+
+public enum eCourierIEDConfigSubdomain
+{
+    ConfigurationActive,
+    ConfigurationInactive
+}
+
+/// <summary>
+/// Result of switching the active configuration bank.
+/// </summary>
+public enum eCourierSwitchActiveBankErr
+{
+    eCourierSwitchABErrDone,
+    eCourierSwitchABErrUserDenied,
+    eCourierSwitchABErrDialogBoxesOff,
+    eCourierSwitchABGeneralFailure,
+    eCourierSwitchABErrChangeValue,
+    eCourierSwitchABErrWriteConfirm,
+    eCourierSwitchABErrCommandOK
+}
+
+/// <summary>
+/// Failure of comparing two files in the bridge (a count of differences is 0 or more).
+/// </summary>
+public enum eBridgeCompareError
+{
+    NativeInvalidParams = -1,
+    NativeReadHeaderFail = -2,
+    NativeModelsDontMatch = -3,
+    NativeCreateComparisonReportFailed = -4,
+    NativeWriteComparisonReportFailed = -5
 }

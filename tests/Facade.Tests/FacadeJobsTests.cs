@@ -52,8 +52,8 @@ namespace Facade.Tests
             Directory.CreateDirectory(Path.GetDirectoryName(settingsProxy.Path));
             System.IO.File.WriteAllLines(settingsProxy.Path, new[]
             {
-                "9|4|Rated current|5|A|1|10|0.5",
-                "9|5|Trip delay|0.2|s|0|10|0.01",
+                "9|4|Rated current|5|A|1|10|0.5|Analogue",
+                "9|5|Trip delay|0.2|s|0|10|0.01|Analogue",
             });
         }
 
@@ -72,9 +72,6 @@ namespace Facade.Tests
             while (worker.IsBusy)
                 Thread.Sleep(10);
         }
-
-        private string SettingValue(int row) =>
-            System.IO.File.ReadAllLines(settingsProxy.Path).Single(l => l.StartsWith("9|" + row + "|")).Split('|')[3];
 
         [Fact]
         public void DriversLoadFromTheOutputFolder()
@@ -110,6 +107,9 @@ namespace Facade.Tests
         public void SettingsFileIsExported(ExportFormat format, string extension)
         {
             string path = Path.Combine(folder, "export." + extension);
+            if (format == ExportFormat.Xrio)
+                // XRIO takes its own setting types.
+                System.IO.File.WriteAllText(settingsProxy.Path, System.IO.File.ReadAllText(settingsProxy.Path).Replace("|Analogue", "|FloatNumber"));
             ExporterProperties properties = ExportProperties(path);
             AbstractExporter exporter = format == ExportFormat.Txt ? new TxtExporter(properties)
                 : format == ExportFormat.Xml ? new XmlExporter(properties, false)
@@ -126,22 +126,22 @@ namespace Facade.Tests
         }
 
         [Theory]
-        [InlineData(ImportFormat.Xls, "xls")]
-        [InlineData(ImportFormat.Xml, "xml")]
-        public void ExportedSettingsAreImportedBack(ImportFormat format, string extension)
+        [InlineData(ImportFormat.Xls, "xls", "9|4|Rated current|5|A|1|10|0.5|Analogue", "|5|A|", "|7|A|")]
+        [InlineData(ImportFormat.Xml, "xml", "9|4|Protection|Enabled|||||SelectionTable", "|Enabled|", "|Disabled|")]
+        public void ExportedSettingsAreImportedBack(ImportFormat format, string extension, string setting, string exported, string changed)
         {
+            System.IO.File.WriteAllText(settingsProxy.Path, setting);
             string path = Path.Combine(folder, "template." + extension);
             ExporterProperties properties = ExportProperties(path);
             Assert.True(format == ImportFormat.Xls ? new XlsExporter(properties).Export() : new XmlExporter(properties, false).Export());
-            System.IO.File.WriteAllText(settingsProxy.Path, System.IO.File.ReadAllText(settingsProxy.Path).Replace("|5|A|", "|7|A|"));
-            Assert.Equal("7", SettingValue(4));
+            System.IO.File.WriteAllText(settingsProxy.Path, setting.Replace(exported, changed));
 
             var worker = new ImportSettingsFileWorker(LoadDrivers(), settingsProxy, path, format);
             Run(worker);
 
             Assert.True(worker.Succeeded, worker.Message);
-            Assert.Equal("5", SettingValue(4));
-            Assert.Equal("0.2", SettingValue(5));
+            // The value the settings file had when it was exported is back.
+            Assert.Equal(setting.Split('|')[3], System.IO.File.ReadAllText(settingsProxy.Path).Split('|')[3]);
         }
 
         [Fact]

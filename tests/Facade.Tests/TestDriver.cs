@@ -15,7 +15,7 @@ using Studio.Data.Library.Device.Connection;
 namespace Facade.Tests
 {
     // A Courier driver for the tests: the NonMelrovex driver, answering for Courier with settings
-    // files read from a plain text file ("column|row|name|value|unit|min|max|step" per line).
+    // files read from a plain text file ("column|row|name|value|unit|min|max|step|type" per line).
     public class DriverModule : IDriverModule
     {
         public DriverId Uid => new DriverId(ProtocolTypeEnum.Courier);
@@ -64,8 +64,9 @@ namespace Facade.Tests
 
     public class Setting : ASettingElement, ISetting, IExportableSetting, IImportableSetting
     {
-        public Setting(int column, int row, string name, string value, string unit)
+        public Setting(int column, int row, string name, string value, string unit, SettingType type)
         {
+            ExportType = type;
             Column = column; Row = row; Name = name; Value = value; Unit = unit;
             GenericId = column * 1000 + row;
             MinValue = MaxValue = StepSize = string.Empty;
@@ -93,13 +94,25 @@ namespace Facade.Tests
         public int Row { get; set; }
         public int Column { get; set; }
         public SettingAttributes ExportAttributes => SettingAttributes.None;
-        public SettingType ExportType => SettingType.AnalogueFloatingPoint;
+        public SettingType ExportType { get; }
 
-        public ExportableParameters ExportParameters() => new ExportableParameters
+        // A selection table setting chooses between Disabled and Enabled.
+        private static readonly string[] Choices = { "Disabled", "Enabled" };
+
+        public ExportableParameters ExportParameters()
         {
-            Type = SettingType.AnalogueFloatingPoint, Name = Name, Column = Column, Row = Row, Value = Value,
-            Unit = Unit, Min = MinValue, Max = MaxValue, Step = StepSize, Description = Name
-        };
+            var parameters = new ExportableParameters
+            {
+                Type = ExportType, Name = Name, Column = Column, Row = Row, Value = Value,
+                Unit = Unit, Min = MinValue, Max = MaxValue, Step = StepSize, Description = Name
+            };
+            if (ExportType == SettingType.SelectionTable)
+            {
+                parameters.Items.AddRange(Choices.Select((c, i) => new Item(i, c)));
+                parameters.ValueItems.Add(new ValueItem(Array.IndexOf(Choices, Value)));
+            }
+            return parameters;
+        }
 
         public bool ImportParameters(ImportableParameters parameters)
         {
@@ -136,7 +149,7 @@ namespace Facade.Tests
             var group = new Group("Protection", 1);
             root.AddChild(group);
             foreach (string[] f in System.IO.File.ReadAllLines(path).Select(l => l.Split('|')))
-                group.AddChild(new Setting(int.Parse(f[0]), int.Parse(f[1]), f[2], f[3], f[4]) { MinValue = f[5], MaxValue = f[6], StepSize = f[7] });
+                group.AddChild(new Setting(int.Parse(f[0]), int.Parse(f[1]), f[2], f[3], f[4], (SettingType)Enum.Parse(typeof(SettingType), f[8])) { MinValue = f[5], MaxValue = f[6], StepSize = f[7] });
             m_pSettings = root;
             return 0;
         }
@@ -145,7 +158,7 @@ namespace Facade.Tests
         {
             var group = (ASettingsGroup)Settings.GetChild(0);
             var lines = Enumerable.Range(0, group.Count).Select(i => (Setting)group.GetChild(i))
-                .Select(s => string.Join("|", s.Column, s.Row, s.Name, s.Value, s.Unit, s.MinValue, s.MaxValue, s.StepSize));
+                .Select(s => string.Join("|", s.Column, s.Row, s.Name, s.Value, s.Unit, s.MinValue, s.MaxValue, s.StepSize, s.ExportType));
             System.IO.File.WriteAllLines(path, lines);
             return 0;
         }

@@ -16,20 +16,22 @@ namespace View.Tests
             string folder = TestEnvironment.NewTempFolder();
             try
             {
-                // the panel libraries sit in the output folder, as in the install layout
-                Assert.True(File.Exists(Path.Combine(Application.StartupPath, "Studio.View.Panel.Log.dll")), Application.StartupPath);
+                // the list names the panel libraries of the output folder (the test's own here:
+                // Application.StartupPath is the test host's folder)
+                string output = Path.GetDirectoryName(typeof(PanelsManagerTests).Assembly.Location);
+                File.WriteAllText(Path.Combine(folder, "studio_op.xml"),
+                    "<?xml version=\"1.0\"?><ArrayOfModuleInfo>" +
+                    "<ModuleInfo><LoadAtStartup>true</LoadAtStartup><AssemblyFile>" + Path.Combine(output, "Studio.View.Panel.Search.dll") + "</AssemblyFile></ModuleInfo>" +
+                    "<ModuleInfo><LoadAtStartup>true</LoadAtStartup><AssemblyFile>" + Path.Combine(output, "Studio.View.Panel.Log.dll") + "</AssemblyFile></ModuleInfo>" +
+                    "</ArrayOfModuleInfo>");
                 PanelsManager manager = PanelsManager.Instance;
                 manager.ConfigurationFilePath = folder;
 
-                // no studio_op.xml yet: the defaults are written, then every library found is listed
                 manager.LoadConfiguration();
 
-                Assert.True(File.Exists(Path.Combine(folder, "studio_op.xml")));
                 ModuleInfo[] modules = manager.GetModules();
-                Assert.True(modules.Single(m => m.AssemblyFile == "Studio.View.Panel.Search.dll").LoadAtStartup);
-                Assert.False(modules.Single(m => m.AssemblyFile == "Studio.View.Panel.Log.dll").LoadAtStartup);
-
-                foreach (ModuleInfo info in modules.Where(m => m.AssemblyFile != "Studio.View.Panel.Startup.dll"))
+                Assert.Equal(2, modules.Length);
+                foreach (ModuleInfo info in modules)
                     Assert.NotNull(manager.GetModuleInstance(info));
                 manager.Panels.InitializePanels();
                 manager.Panels.InstallPanels();

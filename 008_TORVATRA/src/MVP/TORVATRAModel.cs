@@ -7,7 +7,6 @@ using TORVATRA.Driver.Interface;
 using TORVATRA.Driver.ServiceClasses;
 using TORVATRA.Helpers;
 using TORVATRA.Logger;
-using Framework.Common.Enums;
 using System;
 using System.Collections.Generic;
 using System.ComponentModel;

@@ -1,7 +1,6 @@
 using Melrovex.Common;
 using Melrovex.Globalization;
 using TORVATRA.Configuration;
-using TORVATRA.Dialog.About;
 using TORVATRA.Dialog.Authorization;
 using TORVATRA.Dialog.Options;
 using TORVATRA.Driver;

@@ -391,9 +391,9 @@ namespace TORVATRA.Driver.Common
 
             try
             {
-                // Rejects relative paths and rooted paths without a drive, such as "\dir" or
-                // "/dir", so only drive-letter paths pass.
-                if (!Path.IsPathRooted(path) || path[0].Equals('/') || path[0].Equals('\\'))
+                // Rejects relative paths and, where paths have drives, rooted paths without a drive,
+                // such as "\dir" or "/dir", so there only drive-letter paths pass.
+                if (!Path.IsPathRooted(path) || (Path.VolumeSeparatorChar != Path.DirectorySeparatorChar && (path[0].Equals('/') || path[0].Equals('\\'))))
                 {
                     return false;
                 }

@@ -20,6 +20,14 @@ namespace Studio.Data.Driver.File
 		private ARelayModel m_pParent;
 
 		#endregion
+
+		/// <summary>
+		/// A language of the given relay model.
+		/// </summary>
+		protected ALangDesc(ARelayModel pParent)
+		{
+			this.m_pParent = pParent;
+		}
 	
 		#region Properties
 

@@ -22,6 +22,14 @@ namespace Studio.Data.Driver.File
 
 		#endregion Fields
 
+		/// <summary>
+		/// A model of the given relay type.
+		/// </summary>
+		protected ARelayModel(ARelayType pParent)
+		{
+			this.m_pParent = pParent;
+		}
+
 		#region Properties
 
         /// <summary>

@@ -10,7 +10,7 @@ namespace Studio.Data.Driver.Courier
     /// Base for Courier binary files; every file operation here is a stub that returns -1, false or
     /// an empty string, so a subclass must override whatever it really supports.
     /// </summary>
-    public abstract class ACourierBinaryFile : AFileHeadered
+    public abstract partial class ACourierBinaryFile : AFileHeadered
     {
         public delegate void AuthenticationCancelled();
 

@@ -54,31 +54,51 @@ namespace Studio.Data.Driver.Courier
             switch ((eCourierSwitchActiveBankErr)code)
             {
                 case eCourierSwitchActiveBankErr.eCourierSwitchABErrDone:
-                    return IEC61850OperationResult.IEC61850_OP_RESULT_OK;
+                    return IEC61850OperationResult.Ok;
 
                 case eCourierSwitchActiveBankErr.eCourierSwitchABErrUserDenied:
                     break;
 
                 case eCourierSwitchActiveBankErr.eCourierSwitchABErrDialogBoxesOff:
-                    return IEC61850OperationResult.IEC61850_NOT_AUTHORIZED;
+                    return IEC61850OperationResult.NotAuthorized;
 
                 case eCourierSwitchActiveBankErr.eCourierSwitchABGeneralFailure:
                     break;
 
                 case eCourierSwitchActiveBankErr.eCourierSwitchABErrChangeValue:
-                    return IEC61850OperationResult.IEC61850_DEVICE_FAILURE;
+                    return IEC61850OperationResult.DeviceFailure;
 
                 case eCourierSwitchActiveBankErr.eCourierSwitchABErrWriteConfirm:
                     break;
 
                 case eCourierSwitchActiveBankErr.eCourierSwitchABErrCommandOK:
-                    return IEC61850OperationResult.IEC61850_OP_RESULT_SUCCESS;
+                    return IEC61850OperationResult.Success;
             }
 
-            return IEC61850OperationResult.IEC61850_FAILURE;
+            return IEC61850OperationResult.Failure;
         }
 
         #region File operations
+
+        /// <summary>
+        /// Reads the active bank of the device into the file.
+        /// </summary>
+        public override int Download()
+        {
+            Domain = (int)eCourierDomain.MCL;
+            Subdomain = MclActiveBankSubdomain;
+            return ExtractFromDevice();
+        }
+
+        /// <summary>
+        /// Writes the file to the inactive bank of the device.
+        /// </summary>
+        public override int Upload()
+        {
+            Domain = (int)eCourierDomain.MCL;
+            Subdomain = MclInactiveBankSubdomain;
+            return SendToDevice();
+        }
 
         /// <summary>
         /// Nothing of its own to free; it only forwards to the base under corrupted-state handling.

@@ -36,6 +36,24 @@ namespace Studio.Data.Driver.Courier
         
         #region File operations
 
+        /// <summary>
+        /// Reads the PSL settings of the group the subdomain names from the device into the file.
+        /// </summary>
+        public override int Download()
+        {
+            Domain = (int)eCourierDomain.PslSetting;
+            return ExtractFromDevice();
+        }
+
+        /// <summary>
+        /// Writes the file to the PSL settings of the group the subdomain names.
+        /// </summary>
+        public override int Upload()
+        {
+            Domain = (int)eCourierDomain.PslSetting;
+            return SendToDevice();
+        }
+
         [HandleProcessCorruptedStateExceptions]
         protected override void Dispose(bool disposing)
         {

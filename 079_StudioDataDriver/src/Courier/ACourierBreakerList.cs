@@ -97,6 +97,41 @@ namespace Studio.Data.Driver.Courier
             return retval;
         }
 
+        /// <summary>
+        /// Fills the list with the breakers the device reports, each with its text.
+        /// </summary>
+        [return: MarshalAs(UnmanagedType.U1)]
+        private unsafe bool GetBreakers()
+        {
+            CourierBreakerList breakerList = new CourierBreakerList();
+            if (ACourierFileDll.CourierGetBreakerList(&breakerList) != 0)
+            {
+                return false;
+            }
+            for (int i = 0; i < breakerList.count; i++)
+            {
+                ABreakerListItem item = new ABreakerListItem();
+                item.ID = breakerList.ids[i];
+                item.Text = this.GetBreakerText(item.ID);
+                this.Add(item);
+            }
+            ACourierFileDll.CourierReleaseBreakerListItems(&breakerList);
+            return true;
+        }
+
+        /// <summary>
+        /// Opens (true) or closes (false) a breaker; returns the bridge's result and reads the
+        /// breaker's text again.
+        /// </summary>
+        private unsafe int OperateBreaker(int breakerID, bool open)
+        {
+            int progress = 0;
+            int result = open ? ACourierFileDll.CourierOpenBreakerByID(breakerID, &progress)
+                              : ACourierFileDll.CourierCloseBreakerByID(breakerID, &progress);
+            this.UpdateBreakerText(breakerID);
+            return result;
+        }
+
         public override int OpenBreaker(int breakerID)
         {
             // true opens the breaker and false closes it; the int result comes straight from

@@ -23,7 +23,7 @@ namespace Studio.Data.Driver.Courier
         /// Builds the six native entry points once; each delegate is held by a GCHandle so the
         /// function pointer handed to native code stays callable while the handle lives.
         /// </summary>
-        private ACourierCallbackProvider()
+        private unsafe ACourierCallbackProvider()
         {
             List<GCHandle> tmpmemhnd = new List<GCHandle>();
 

@@ -105,7 +105,7 @@ namespace Studio.Data.Driver.Courier
         /// Loads the native file comments into UserHeaderDescription. Returns -1 when not opened
         /// and -3 on an exception; a null native pointer gives an empty description.
         /// </summary>
-        protected override int FileHeaderDescriptionLoad()
+        protected override unsafe int FileHeaderDescriptionLoad()
         {
             string strInfo = null;
             IntPtr pNativeInfo;
@@ -125,7 +125,7 @@ namespace Studio.Data.Driver.Courier
 
                 try
                 {
-                    pNativeInfo = ACourierDNPDll.CourierDnpGetFileComments(FileId);
+                    pNativeInfo = (IntPtr)ACourierDNPDll.CourierDnpGetFileComments(FileId);
                     if (pNativeInfo != IntPtr.Zero)
                     {
                         // Direct marshaling from ASCII string to managed string

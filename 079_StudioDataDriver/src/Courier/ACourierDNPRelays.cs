@@ -127,6 +127,24 @@ namespace Studio.Data.Driver.Courier
         {
         }
 
+        /// <summary>
+        /// Description of the data model of this language, as the bridge gives it.
+        /// </summary>
+        public override unsafe string HeaderDescription
+        {
+            get
+            {
+                ACourierDNPRelayModel model = (ACourierDNPRelayModel)Parent;
+                ACourierDNPRelayType type = (ACourierDNPRelayType)model.Parent;
+                sbyte* pStr = null;
+                if (ACourierDNPDll.CourierDnpGetFileDescription(type.Idx, model.Idx, m_iIdx, &pStr) != 0 || pStr == null)
+                {
+                    return string.Empty;
+                }
+                return new string(pStr);
+            }
+        }
+
         #endregion
 
         public Int32 Idx
@@ -173,6 +191,33 @@ namespace Studio.Data.Driver.Courier
         public ACourierDNPLangDescCollection(ACourierDNPRelayModel pParent)
             : base(pParent)
         {}
+
+        protected override unsafe bool LoadCollection()
+        {
+            if (Loaded)
+                return true;
+            if (null == Parent || null == Parent.Parent)
+                return false;
+            if (!DriverManager.GetInstance().DNPBridgeInitialized)
+                return false;
+            Clear();
+            ACourierDNPRelayModel model = (ACourierDNPRelayModel)Parent;
+            ACourierDNPRelayType type = (ACourierDNPRelayType)model.Parent;
+            int count = ACourierDNPDll.CourierDnpGetLanguageCount(type.Idx, model.Idx);
+            for (int i = 0; i < count; i++)
+            {
+                sbyte* pStr = null;
+                if (ACourierDNPDll.CourierDnpGetLanguageName(type.Idx, model.Idx, i, &pStr) != 0 || pStr == null)
+                    continue;
+                ACourierDNPLangDesc item = new ACourierDNPLangDesc(model);
+                item.ID = i;
+                item.Idx = i;
+                item.Name = new string(pStr);
+                Add(item);
+            }
+            Loaded = true;
+            return true;
+        }
     }
     #endregion
 
@@ -189,7 +234,32 @@ namespace Studio.Data.Driver.Courier
 
         public ACourierDNPRelayModelCollection(ACourierDNPRelayType pParent)
             : base(pParent)
-        { }
+        {}
+
+        protected override unsafe bool LoadCollection()
+        {
+            if (Loaded)
+                return true;
+            if (null == Parent)
+                return false;
+            if (!DriverManager.GetInstance().DNPBridgeInitialized)
+                return false;
+            Clear();
+            ACourierDNPRelayType type = (ACourierDNPRelayType)Parent;
+            int count = ACourierDNPDll.CourierDnpGetModelCount(type.Idx);
+            for (int i = 0; i < count; i++)
+            {
+                sbyte* pStr = null;
+                if (ACourierDNPDll.CourierDnpGetModelName(type.Idx, i, &pStr) != 0 || pStr == null)
+                    continue;
+                ACourierDNPRelayModel item = new ACourierDNPRelayModel(type);
+                item.Idx = i;
+                item.Name = new string(pStr);
+                Add(item);
+            }
+            Loaded = true;
+            return true;
+        }
     }
     #endregion
 
@@ -198,6 +268,28 @@ namespace Studio.Data.Driver.Courier
     [global::System.Reflection.DefaultMember("Item")]
     public class ACourierDNPRelayTypeCollection : ARelayTypeCollection
     {
+        protected override unsafe bool LoadCollection()
+        {
+            if (Loaded)
+                return true;
+            if (!DriverManager.GetInstance().DNPBridgeInitialized)
+                return false;
+            Clear();
+            int count = ACourierDNPDll.CourierDnpGetTypeCount();
+            for (int i = 0; i < count; i++)
+            {
+                sbyte* pStr = null;
+                if (ACourierDNPDll.CourierDnpGetTypeName(i, &pStr) != 0 || pStr == null)
+                    continue;
+                ACourierDNPRelayType item = new ACourierDNPRelayType();
+                item.Idx = i;
+                item.Name = new string(pStr);
+                Add(item);
+            }
+            Loaded = true;
+            return true;
+        }
+
         public enum Error
         {
             OK,

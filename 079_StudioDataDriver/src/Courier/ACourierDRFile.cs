@@ -58,28 +58,28 @@ namespace Studio.Data.Driver.Courier
 					int cmpVal	= value.CompareTo("1999");
 					if(0 == cmpVal)
 					{
-						this.m_ComTradeFormat = ComTradeFormat.V1999;
+						this.m_ComTradeFormat = ComTradeFormat.Format_1999;
 						return;
 					}
 
 					cmpVal	= value.CompareTo("2001");
 					if(0 == cmpVal)
 					{
-						this.m_ComTradeFormat = ComTradeFormat.V2001;
+						this.m_ComTradeFormat = ComTradeFormat.Format_2001;
 						return;
 					}
 
 					cmpVal	= value.CompareTo("1991");
 					if(0 == cmpVal)
 					{
-						this.m_ComTradeFormat = ComTradeFormat.V1991;
+						this.m_ComTradeFormat = ComTradeFormat.Format_1991;
 					}
 					else
 					{
 						Debug.WriteLine("Studio::Data::Driver::Courier::ACourierDRFile::FileFormatAsText::set(): " 
-							+ "incorrect file format. Changed to default (" + ComTradeFormat.V1999 + ").");
+							+ "incorrect file format. Changed to default (" + ComTradeFormat.Format_1999 + ").");
 
-						this.m_ComTradeFormat = ComTradeFormat.V1999;
+						this.m_ComTradeFormat = ComTradeFormat.Format_1999;
 					}
 				}
 			}

@@ -64,15 +64,15 @@ namespace Studio.Data.Driver.Courier
             switch (mErrorListSource)
             {
                 // The log and file log sources share one native list, so one clear covers both.
-                case ErrorListSource.BridgeLog:
-                case ErrorListSource.BridgeFileLog:
+                case ErrorListSource.ErrorListFromBridge:
+                case ErrorListSource.ErrorListFromBridgeFileLog:
                     this.ClearErrorListFromBridge();
                     break;
                 // The file source builds its file instead of clearing a native list.
-                case ErrorListSource.File:
+                case ErrorListSource.ErrorListFromFile:
                     this.CreateErrorListFile();
                     break;
-                case ErrorListSource.DNP3:
+                case ErrorListSource.ErrorListFromDnp3:
                     this.ClearErrorListFromDnp3();
                     break;
             }
@@ -87,20 +87,20 @@ namespace Studio.Data.Driver.Courier
         {
             switch (mErrorListSource)
             {
-                case ErrorListSource.BridgeLog:
+                case ErrorListSource.ErrorListFromBridge:
                     this.FillErrorListFromBridge();
                     break;
-                case ErrorListSource.BridgeFileLog:
+                case ErrorListSource.ErrorListFromBridgeFileLog:
                     this.FillErrorListFromBridgeFileLog();
                     break;
-                case ErrorListSource.File:
+                case ErrorListSource.ErrorListFromFile:
                     this.FillErrorListFromFile();
                     // The file is deleted after reading, so each file is read only once and a
                     // later fill for this source reports an access error unless the file is
                     // written again.
                     this.DeleteErrorListFile();
                     break;
-                case ErrorListSource.DNP3:
+                case ErrorListSource.ErrorListFromDnp3:
                     this.FillErrorListFromDnp3();
                     break;
             }
@@ -194,6 +194,23 @@ namespace Studio.Data.Driver.Courier
             ACourierFileDll.CourierErrorListReleaseItemPos(pItemPos);
         }
 
+
+        /// <summary>
+        /// Starts an empty error list file for the operation to write its messages to.
+        /// </summary>
+        private void CreateErrorListFile()
+        {
+            mErrorListPath = "\\log\\ErrorList.eli";
+            try
+            {
+                Directory.CreateDirectory(Path.GetDirectoryName(mErrorListPath));
+                System.IO.File.WriteAllText(mErrorListPath, String.Empty);
+            }
+            catch (Exception exception)
+            {
+                Debug.WriteLine("ACourierErrorListWrapper : Cannot create file for error list : Exception\n" + exception.ToString());
+            }
+        }
 
         /// <summary>
         /// Reads the error list file one line per message. The path is rooted at the current drive,

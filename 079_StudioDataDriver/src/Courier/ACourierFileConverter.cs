@@ -148,7 +148,7 @@ namespace Studio.Data.Driver.Courier
                             }
                             this.report.AddEntry(reportEntry);
                             num5 += 100;
-                            base.raise_ProgressChanged(this, new AProgressMonitorEventArgs((num5 / num3) / count + num4, 100));
+                            base.RaiseProgressChanged(this, new AProgressMonitorEventArgs((num5 / num3) / count + num4, 100));
                         }
                         break;
                     }
@@ -160,7 +160,7 @@ namespace Studio.Data.Driver.Courier
                 num2 += 100;
             }
             // Forces 100% at the end, because integer division can leave the running total short.
-            base.raise_ProgressChanged(this, new AProgressMonitorEventArgs(100, 100));
+            base.RaiseProgressChanged(this, new AProgressMonitorEventArgs(100, 100));
             return true;
         }
 

@@ -14,7 +14,7 @@ namespace Studio.Data.Driver.Courier
     /// Holds only static members. It serves as a namespace for the bridge imports and their helpers
     /// and is never meant to be instantiated as data.
     /// </summary>
-    public struct  ACourierFileDll
+    public partial struct ACourierFileDll
     {
         /// <summary>
         /// Public, static and writable, so any caller can change this value process-wide.

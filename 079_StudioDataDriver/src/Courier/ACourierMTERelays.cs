@@ -127,6 +127,24 @@ namespace Studio.Data.Driver.Courier
         {
         }
 
+        /// <summary>
+        /// Description of the data model of this language, as the bridge gives it.
+        /// </summary>
+        public override unsafe string HeaderDescription
+        {
+            get
+            {
+                ACourierMTERelayModel model = (ACourierMTERelayModel)Parent;
+                ACourierMTERelayType type = (ACourierMTERelayType)model.Parent;
+                sbyte* pStr = null;
+                if (ACourierMTEDll.CourierMTEGetComment(type.Idx, model.Idx, m_iIdx, &pStr) != 0 || pStr == null)
+                {
+                    return string.Empty;
+                }
+                return new string(pStr);
+            }
+        }
+
         #endregion
 
         public Int32 Idx
@@ -170,6 +188,33 @@ namespace Studio.Data.Driver.Courier
         public ACourierMTELangDescCollection(ACourierMTERelayModel pParent)
             : base(pParent)
         {}
+
+        protected override unsafe bool LoadCollection()
+        {
+            if (Loaded)
+                return true;
+            if (null == Parent || null == Parent.Parent)
+                return false;
+            if (!DriverManager.GetInstance().MTEBridgeInitialized)
+                return false;
+            Clear();
+            ACourierMTERelayModel model = (ACourierMTERelayModel)Parent;
+            ACourierMTERelayType type = (ACourierMTERelayType)model.Parent;
+            int count = ACourierMTEDll.CourierMTEGetLanguageCount(type.Idx, model.Idx);
+            for (int i = 0; i < count; i++)
+            {
+                sbyte* pStr = null;
+                if (ACourierMTEDll.CourierMTEGetLanguageName(type.Idx, model.Idx, i, &pStr) != 0 || pStr == null)
+                    continue;
+                ACourierMTELangDesc item = new ACourierMTELangDesc(model);
+                item.ID = i;
+                item.Idx = i;
+                item.Name = new string(pStr);
+                Add(item);
+            }
+            Loaded = true;
+            return true;
+        }
     }
     #endregion
 
@@ -187,6 +232,31 @@ namespace Studio.Data.Driver.Courier
         public ACourierMTERelayModelCollection(ACourierMTERelayType pParent)
             : base(pParent)
         {}
+
+        protected override unsafe bool LoadCollection()
+        {
+            if (Loaded)
+                return true;
+            if (null == Parent)
+                return false;
+            if (!DriverManager.GetInstance().MTEBridgeInitialized)
+                return false;
+            Clear();
+            ACourierMTERelayType type = (ACourierMTERelayType)Parent;
+            int count = ACourierMTEDll.CourierMTEGetModelCount(type.Idx);
+            for (int i = 0; i < count; i++)
+            {
+                sbyte* pStr = null;
+                if (ACourierMTEDll.CourierMTEGetModelName(type.Idx, i, &pStr) != 0 || pStr == null)
+                    continue;
+                ACourierMTERelayModel item = new ACourierMTERelayModel(type);
+                item.Idx = i;
+                item.Name = new string(pStr);
+                Add(item);
+            }
+            Loaded = true;
+            return true;
+        }
     }
 
     #endregion
@@ -196,6 +266,28 @@ namespace Studio.Data.Driver.Courier
     [global::System.Reflection.DefaultMember("Item")]
     public class ACourierMTERelayTypeCollection : ARelayTypeCollection
     {
+        protected override unsafe bool LoadCollection()
+        {
+            if (Loaded)
+                return true;
+            if (!DriverManager.GetInstance().MTEBridgeInitialized)
+                return false;
+            Clear();
+            int count = ACourierMTEDll.CourierMTEGetTypeCount();
+            for (int i = 0; i < count; i++)
+            {
+                sbyte* pStr = null;
+                if (ACourierMTEDll.CourierMTEGetTypeName(i, &pStr) != 0 || pStr == null)
+                    continue;
+                ACourierMTERelayType item = new ACourierMTERelayType();
+                item.Idx = i;
+                item.Name = new string(pStr);
+                Add(item);
+            }
+            Loaded = true;
+            return true;
+        }
+
         public enum Error
         {
             OK,

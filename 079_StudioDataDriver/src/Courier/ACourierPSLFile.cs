@@ -988,7 +988,7 @@ namespace Studio.Data.Driver.Courier
 		private bool ReCreateCOMStaf()
 		{
 			bool result = false;
-			PSLFactory pSLFactory = null;
+			Studio.Data.Model.PSLFactory pSLFactory = null;
 			System.Exception ex = null;
 			System.Runtime.InteropServices.ExternalException externalException = null;
 			ex = null;
@@ -1026,7 +1026,7 @@ namespace Studio.Data.Driver.Courier
 				{
 					if (Driver.Courier.ACourierPSLFile.mPSLEdFileOpsEx2 == null)
 					{
-						pSLFactory = new PSLFactory();
+						pSLFactory = new Studio.Data.Model.PSLFactory();
 						if (pSLFactory != null)
 						{
 							// The factory object itself must implement the interface. If the cast

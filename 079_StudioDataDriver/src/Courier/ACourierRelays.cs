@@ -79,7 +79,7 @@ namespace Studio.Data.Driver.Courier
         /// Loads languages once; returns false without setting Loaded when the parent chain is
         /// missing or the bridge is not initialized, so a later call retries.
         /// </summary>
-        protected override bool LoadCollection()
+        protected override unsafe bool LoadCollection()
         {
             if (Loaded)
                 return true;
@@ -112,7 +112,7 @@ namespace Studio.Data.Driver.Courier
                 ACourierLangDesc item = CreateLangDesc();
         		item.ID = i;
         		// Names are fetched by file id and index only; the device name is not passed here.
-        		item.Name = Marshal.PtrToStringAnsi(ACourierFileDll.CFWGetDeviceLanguageName(file_id, i,CFWFileType.cftBinary));
+        		item.Name = new string(ACourierFileDll.CFWGetDeviceLanguageName(file_id, i,CFWFileType.cftBinary));
         		// Load runs before Add, so an item that fails to be added has still been loaded.
         		item.Load();
                 try
@@ -166,6 +166,38 @@ namespace Studio.Data.Driver.Courier
 			:base(pParent)
 		{}
 
+        /// <summary>
+        /// Reads the models of the parent relay type from the settings bridge; a model's ID is
+        /// its index there.
+        /// </summary>
+        protected override unsafe bool LoadCollection()
+        {
+            if (Loaded)
+                return true;
+            if (null == Parent)
+                return false;
+            if (!IsIntInit())
+                return false;
+            Clear();
+            char* pType = ACourierFileDll.StringToWchar(Parent.Name);
+            int count = ACourierFileDll.CFWGetDeviceModelsCount(pType, CFWFileType.cftBinary);
+            ACourierFileDll.FreeWchar(pType);
+            for (int i = 0; i < count; i++)
+            {
+                int nLength = ACourierFileDll.CFWGetDeviceModelNameLength(i, CFWFileType.cftBinary);
+                char* pName = (char*)ACourierDll.CourierMemAlloc((uint)sizeof(char) * ((uint)System.Math.Max(nLength, 0) + 1));
+                pName[0] = '\0';
+                ACourierFileDll.CFWGetDeviceModelName(pName, i, CFWFileType.cftBinary);
+                ACourierRelayModel item = CreateRelayModel();
+                item.ID = i;
+                item.Name = new string(pName);
+                ACourierDll.CourierMemFree(pName);
+                Add(item);
+            }
+            Loaded = true;
+            return true;
+        }
+
         protected virtual bool IsIntInit()
         {
             bool res = DriverManager.GetInstance().CourierBridgeInitialized;
@@ -212,6 +244,32 @@ namespace Studio.Data.Driver.Courier
         /// <summary>
         /// Override point for subclasses that need a different relay type.
         /// </summary>
+        /// <summary>
+        /// Reads the relay types the settings bridge knows.
+        /// </summary>
+        protected override unsafe bool LoadCollection()
+        {
+            if (Loaded)
+                return true;
+            if (!IsIntInit())
+                return false;
+            Clear();
+            int count = ACourierFileDll.CFWGetDeviceTypesCount(CFWFileType.cftBinary);
+            for (int i = 0; i < count; i++)
+            {
+                int nSize = System.Math.Max(ACourierFileDll.CFWGetDeviceTypeNameLength(i, CFWFileType.cftBinary), 0) + 1;
+                char* pName = (char*)ACourierDll.CourierMemAlloc((uint)sizeof(char) * (uint)nSize);
+                pName[0] = '\0';
+                ACourierFileDll.CFWGetDeviceTypeName(pName, nSize, i, CFWFileType.cftBinary);
+                ACourierRelayType item = CreateRelayType();
+                item.Name = new string(pName);
+                ACourierDll.CourierMemFree(pName);
+                Add(item);
+            }
+            Loaded = true;
+            return true;
+        }
+
         protected virtual ACourierRelayType CreateRelayType()
         {
             return new ACourierRelayType();

@@ -583,7 +583,7 @@ namespace Studio.Data.Driver.Courier
             // Opening sets up and dials but does not read from the relay; Test does that.
             if ((iRetVal = Setup()) == (int)CourierModemConnectionProxy.MODEM_ERRORS.E_CURRENTLY_IN_USE)
             {
-                mOpenConnectionResult = OpenConnectionResultEnum.OpenConnectionResultResourceInUse;
+                mOpenConnectionResult = OpenConnectionResultEnum.PortIsOpen;
                 return false;
             }
 

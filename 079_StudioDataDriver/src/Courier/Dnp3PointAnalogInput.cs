@@ -28,6 +28,40 @@ namespace Studio.Data.Driver.Courier
 		private string mUnit;
 		private string mScalingGroup;
 
+		public Dnp3PointAnalogInput(Dnp3PointAnalogInput point)
+			: base(point)
+		{
+			mDeadband = point.mDeadband;
+			mMin = point.mMin;
+			mMax = point.mMax;
+			mStep = point.mStep;
+			mDisplayId = point.mDisplayId;
+			mUnit = point.mUnit;
+			mScalingGroup = point.mScalingGroup;
+		}
+
+		public Dnp3PointAnalogInput(int cpi, int mpi, string desc, string unit, string scalingGroup) :
+			base(cpi, mpi, desc, defClassId)
+		{
+			mDeadband = defDeadband;
+			mMin = defMin;
+			mMax = defMax;
+			mStep = defStep;
+			mDisplayId = defDisplayId;
+			mUnit = unit;
+			mScalingGroup = scalingGroup;
+		}
+
+		/// <summary>
+		/// Limits and step of the deadband, as the data model gives them.
+		/// </summary>
+		public void SetLimits(float min, float max, float step)
+		{
+			mMin = min;
+			mMax = max;
+			mStep = step;
+		}
+
 		public string Unit
 		{
 			get { return mUnit; }

@@ -11,6 +11,18 @@ namespace Studio.Data.Driver.Courier
 
 		private string mSource;
 
+		public Dnp3PointBinaryInput(Dnp3PointBinaryInput point)
+			: base(point)
+		{
+			mSource = point.mSource;
+		}
+
+		public Dnp3PointBinaryInput(int cpi, int mpi, string desc, string source) :
+			base(cpi, mpi, desc, defClassId)
+		{
+			mSource = source;
+		}
+
 		public string Source
 		{ 
 			get { return mSource; }

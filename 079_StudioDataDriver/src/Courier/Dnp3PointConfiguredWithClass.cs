@@ -24,6 +24,14 @@ namespace Studio.Data.Driver.Courier
 			mClassId = classId;
 		}
 
+        /// <summary>
+        /// A float as shown in the point lists: its shortest text, with a dot.
+        /// </summary>
+        protected static string AmendFloat(float value)
+        {
+            return value.ToString("R", System.Globalization.CultureInfo.InvariantCulture);
+        }
+
         public int Class
         {
             get { return mClassId; }

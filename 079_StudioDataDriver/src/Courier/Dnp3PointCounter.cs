@@ -12,6 +12,20 @@ namespace Studio.Data.Driver.Courier
 		private bool mFrozen;
 		private string mUnit;
 
+		public Dnp3PointCounter(Dnp3PointCounter point)
+			: base(point)
+		{
+			mFrozen = point.mFrozen;
+			mUnit = point.mUnit;
+		}
+
+		public Dnp3PointCounter(int cpi, int mpi, string desc, string unit) :
+			base(cpi, mpi, desc, defClassId)
+		{
+			mFrozen = defFrozen;
+			mUnit = unit;
+		}
+
 		public bool Frozen
 		{ 
 			// U1 marshalling makes the bool cross the native boundary as a single byte.

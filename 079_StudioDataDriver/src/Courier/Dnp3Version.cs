@@ -11,6 +11,11 @@ namespace Studio.Data.Driver.Courier
         Dnp3Ethernet,
         Dnp3Unsolicited,
         Dnp3Unsolicited23,
-        Dnp3Unsolicited24
+        Dnp3Unsolicited24,
+        Dnp3V1,
+        Dnp3V3,
+        Dnp3Version31x,
+        Dnp3SubstationTime,
+        Dnp3IEC104
     }
 }

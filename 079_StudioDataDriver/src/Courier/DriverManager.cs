@@ -809,7 +809,7 @@ namespace Studio.Data.Driver.Courier
         courierKey = null;
         try
         {
-          c32CSKey = Registry.ClassesRoot.OpenSubKey("SE.C32\\CurVer");
+          c32CSKey = Microsoft.Win32.Registry.ClassesRoot.OpenSubKey("SE.C32\\CurVer");
           if (c32CSKey != null)
           {
             classValue = c32CSKey.GetValue(String.Empty);
@@ -817,7 +817,7 @@ namespace Studio.Data.Driver.Courier
             if (classValue != null)
             {
               libraryName = classValue as String;
-              courierKey = Registry.ClassesRoot.OpenSubKey
+              courierKey = Microsoft.Win32.Registry.ClassesRoot.OpenSubKey
               (String.Format(@"{0}\CLSID", libraryName));
 
               if (courierKey != null)
@@ -1153,7 +1153,7 @@ namespace Studio.Data.Driver.Courier
     /// </summary>
     public virtual object GetFileWrapper(string path, DataDevice device, FileFolderEnum type, bool fileExits)
     {
-      if (fileExits && !File.Exists(path))
+      if (fileExits && !System.IO.File.Exists(path))
         return null;
 
       switch (type)

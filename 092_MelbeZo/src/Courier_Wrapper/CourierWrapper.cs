@@ -259,8 +259,12 @@ namespace Courier_Wrapper
         /// <summary>
         /// Class creation.
         /// </summary>
-        public CourierWrapper()
+        public CourierWrapper(ICybersecurityUIProvider csUIProvider)
         {
+            this.csUIProvider = csUIProvider;
+            gCourierDll = new C32CSLib.C32Class();
+            gCourierDll.DataCollection += gCourierDll_DIC32csSink_Event_DataCollectionFinished;
+            csCommFacade = new Cyber_Security.CSCommFacade(this, csUIProvider);
         }
 
         /// <summary>
@@ -491,7 +495,7 @@ namespace Courier_Wrapper
             bool isCyberSecurityBrickIntegratedDevice = false;
             try
             {
-                UInt32? protocol = GetCourierUInt32(deviceAddress, (UInt16)Cyber_Security.CSDefines.CellReferenceEnum.k_EnumProtocolCell);
+                UInt32? protocol = GetCourierUInt32(deviceAddress, (UInt16)Cyber_Security.CSDefines.CellReferenceEnum.CurierType);
 
                 switch (protocol)
                 {
@@ -1224,7 +1228,7 @@ namespace Courier_Wrapper
                                     bool isPasswordInsufficient, ref int refPrevIterSelectedUserIndexRBAC)
         {
             bool isOldProtocol = false;
-            System.Nullable<uint> protocol = GetCourierUInt32(bDevAddr, (UInt16)(Cyber_Security.CSDefines.CellReferenceEnum.k_EnumProtocolCell));
+            System.Nullable<uint> protocol = GetCourierUInt32(bDevAddr, (UInt16)(Cyber_Security.CSDefines.CellReferenceEnum.CurierType));
 
             switch (protocol)
             {

@@ -91,19 +91,6 @@ namespace RelayCom.VepsetStack
             return menu;
         }
 
-        /// <summary>
-        /// Marks linkedItemName as a view whose content follows itemName's (copied with it).
-        /// </summary>
-        public void LinkDataItems(string itemName, string linkedItemName)
-        {
-            if (!linkedItems.TryGetValue(itemName, out var list))
-            {
-                linkedItems[itemName] = list = new List<string>();
-            }
-
-            list.Add(linkedItemName);
-        }
-
         public DBItem FindDBItem(string itemName) => itemName != null && items.TryGetValue(itemName, out var item) ? item : null;
 
         /// <summary>

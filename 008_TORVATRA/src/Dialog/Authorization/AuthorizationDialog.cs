@@ -77,12 +77,19 @@ namespace TORVATRA.Dialog.Authorization
             Text = LanguageResources.GetString(retry ? "CannotLogIntoTheServer" : "ServerRequested");
         }
 
-        public string ServerName { get; set; }
+        private string mServerName;
+        private string mServerDescription;
+
+        public string ServerName
+        {
+            get { return mServerName; }
+            set { mServerName = value; mServerLabel.Text = string.Format("{0} {1}", mServerName, mServerDescription).Trim(); }
+        }
 
         public string ServerDescription
         {
-            get { return mServerLabel.Text; }
-            set { mServerLabel.Text = value; }
+            get { return mServerDescription; }
+            set { mServerDescription = value; mServerLabel.Text = string.Format("{0} {1}", mServerName, mServerDescription).Trim(); }
         }
 
         public string UserName

@@ -291,13 +291,13 @@ namespace Studio.Data.Driver.Command.Courier
             {
                 if (!this.IsValidPasswordLevel(iLevel))
                 {
-                    return ChangePasswordEnum.InvalidPassword;
+                    return ChangePasswordEnum.NotValid;
                 }
                 num = this.ChangePassword(iLevel, strNewPassword);
             }
             // Library results are mapped onto ChangePasswordEnum: 0 is Ok, 262144 is too short,
             // 327680 is default not allowed, and 786432 is DLMS address same as default. Any other
-            // code is logged with the library's last error and reported as InvalidPassword.
+            // code is logged with the library's last error and reported as NotValid.
             if (num <= 327680)
             {
                 if (num == 327680)
@@ -306,7 +306,7 @@ namespace Studio.Data.Driver.Command.Courier
                 }
                 if (num == 0)
                 {
-                    return ChangePasswordEnum.Ok;
+                    return ChangePasswordEnum.OK;
                 }
                 if (num == 262144)
                 {
@@ -328,7 +328,7 @@ namespace Studio.Data.Driver.Command.Courier
                 Debug.WriteLine("Studio::Data::Driver::Command::Courier::ACourierCommandControl::SetRelayPassword(): " + ("CFWSetPassword() failed: " + num3.ToString()));
             }
             Debug.WriteLine("Studio::Data::Driver::Command::Courier::ACourierCommandControl::SetRelayPassword(): " + new string(ACourierFileDll.CFWGetLastError()));
-            return ChangePasswordEnum.InvalidPassword;
+            return ChangePasswordEnum.NotValid;
         }
         
 		private unsafe int ChangeCyberSecurityBrickIntegratedPassword(string strNewPassword)
@@ -370,7 +370,7 @@ namespace Studio.Data.Driver.Command.Courier
                 }
                 if (num == 0)
                 {
-                    return ChangePasswordEnum.Ok;
+                    return ChangePasswordEnum.OK;
                 }
                 if (num == 262144)
                 {
@@ -384,13 +384,13 @@ namespace Studio.Data.Driver.Command.Courier
                     case 786432:
                         return ChangePasswordEnum.DlmsAddressIsSameAsDefault;
                     case 917504:
-                        return ChangePasswordEnum.UsernameInvalid;
+                        return ChangePasswordEnum.InvalidUsername;
                 }
             }
             int num2 = num;
             Debug.WriteLine("Studio::Data::Driver::Command::Courier::ACourierCommandControl::SetRelayPasswordForCSEd3(): " + ("CFWSetPasswordForCSEd3() failed: " + num2.ToString()));
             Debug.WriteLine("Studio::Data::Driver::Command::Courier::ACourierCommandControl::SetRelayPasswordForCSEd3(): " + new string(ACourierFileDll.CFWGetLastError()));
-            return ChangePasswordEnum.InvalidPassword;
+            return ChangePasswordEnum.NotValid;
         }
         
 		public override int LogOffDevice()

@@ -47,6 +47,15 @@ namespace Studio.Data.Driver.Command.Courier
         {
         }
         
+        /// <summary>
+        /// Writes the command's value to its cell of the device.
+        /// </summary>
+        public override bool Execute(int iCommand)
+        {
+            ACourierCommandControl pCmd = this.Parent as ACourierCommandControl;
+            return null != pCmd && pCmd.SetUnsignedIntCellValue(mCellAddress, mCellValue) == 0;
+        }
+
 		public int CellAddress
         {
             get

@@ -49,6 +49,15 @@ namespace Studio.Data.Driver.Command.Courier
         {
         }
                 
+        /// <summary>
+        /// Writes SET_COMMAND or RESET_COMMAND to the control input's cell of the device.
+        /// </summary>
+        public override bool Execute(int iCommand)
+        {
+            ACourierCommandControl pCmd = this.Parent as ACourierCommandControl;
+            return null != pCmd && pCmd.SetUnsignedIntCellValue(m_intCellAddress, iCommand) == 0;
+        }
+
 		public int CellAddress
         {
             get

@@ -14,7 +14,9 @@ namespace MelbeZo.Communication_Settings
         Ed1 = 1,
         Ed2 = 2,
         Ed3Basic = 3,
-        Ed3Full = 4
+        Ed3Full = 4,
+        Ed2003 = 5,
+        Ed2013 = 6
     }
 }
 

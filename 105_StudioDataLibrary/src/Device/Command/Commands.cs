@@ -53,7 +53,11 @@ namespace Studio.Data.Library.Device.Command
         InvalidUsername = 6,
         NoSettings = 7,
         NotPermitted = 8,
-        InsufficientAccess = 9
+        InsufficientAccess = 9,
+        // Refusals of a new password that the drivers read back from the device
+        DefaultPasswordNotAllowed = 10,
+        PasswordTooShort = 11,
+        DlmsAddressIsSameAsDefault = 12
     }
 
 	/// <summary>

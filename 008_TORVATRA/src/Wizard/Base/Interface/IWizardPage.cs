@@ -1,6 +1,5 @@
 using System;
 using System.Collections.Generic;
-using TORVATRA.Resources;
 
 namespace TORVATRA.Wizard.Base.Interface
 {

@@ -7,11 +7,9 @@ using TORVATRA.Configuration;
 using System.IO;
 using System.Diagnostics;
 using System.Globalization;
-using TORVATRA.Dialog.AddRemove;
 using TORVATRA.Dialog.AdvancedConfiguration;
 using TORVATRA.Properties;
 using TORVATRA.Driver.Common;
-using TORVATRA.Dialog.Login;
 
 
 namespace TORVATRA.Wizard.Pages.AddRemove

@@ -2,7 +2,6 @@ using System;
 using System.Windows.Forms;
 
 using Framework;
-using TORVATRA.Common;
 using Melrovex.Globalization;
 using TORVATRA.Driver.Common;
 

@@ -1,0 +1,4 @@
+using System.Runtime.CompilerServices;
+
+// The tests drive the wizard through its presenter.
+[assembly: InternalsVisibleTo("Torvatra.Tests")]

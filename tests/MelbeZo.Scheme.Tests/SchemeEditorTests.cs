@@ -1,0 +1,148 @@
+using System;
+using System.Drawing;
+using System.Drawing.Printing;
+using System.IO;
+using System.Reflection;
+using System.Windows.Forms;
+using MelbeZo.Globals;
+using Syncfusion.Windows.Forms.Diagram;
+using Syncfusion.Windows.Forms.Diagram.Controls;
+using Syncfusion.Windows.Forms.Diagram.MelbeZo;
+using Syncfusion.Windows.Forms.Diagram.ToolBox;
+using Xunit;
+
+namespace MelbeZo.Scheme.Tests
+{
+    /// <summary>The scheme editor's jobs on a design form, under Xvfb; the property dialogs are answered with their default.</summary>
+    public class SchemeEditorTests : IDisposable
+    {
+        private readonly string dir = Path.Combine(Path.GetTempPath(), "mz" + Guid.NewGuid().ToString("N"));
+        private readonly Timer answerDialogs = new Timer { Interval = 50 };
+
+        public SchemeEditorTests()
+        {
+            Directory.CreateDirectory(dir);
+            MSG.ChangeLanguage();
+            STR.ChangeLanguage();
+            PREFIX.ChangeLanguage();
+            BMP.InitBitmapCollection();
+            // a property dialog opened by a drop is accepted with what it offers first
+            answerDialogs.Tick += (s, e) =>
+            {
+                foreach (Form f in Application.OpenForms)
+                {
+                    if (f.Modal && f.AcceptButton is Button)
+                    {
+                        ((Button)f.AcceptButton).PerformClick();
+                        return;
+                    }
+                }
+            };
+            answerDialogs.Start();
+        }
+
+        public void Dispose()
+        {
+            answerDialogs.Dispose();
+            Directory.Delete(dir, true);
+        }
+
+        private static DesignForm NewScheme()
+        {
+            DesignForm form = new DesignForm();
+            form.DefineSchemeEditorConstraints(teP746Mode.One_Box_Mode, teIED.P746_1K_IED);
+            form.Show();
+            return form;
+        }
+
+        private static PaletteGroupView Palette(int index)
+        {
+            PaletteGroupBar toolBox = new PaletteGroupBar();
+            new TB().LoadToolBoxSymbols(toolBox);
+            return (PaletteGroupView)toolBox.GroupBarItems[index].Client;
+        }
+
+        /// <summary>Drops a toolbox symbol on the scheme at a model point, as a drag from the palette does.</summary>
+        private static void Drop(DesignForm form, PaletteGroupView palette, int item, Point at)
+        {
+            Point screen = form.Scheme.PointToScreen(at);
+            DataObject data = new DataObject(typeof(PaletteDragData).FullName, palette.GetDragData(item));
+            DragEventArgs args = new DragEventArgs(data, 0, screen.X, screen.Y, DragDropEffects.Copy, DragDropEffects.Copy);
+            typeof(Control).GetMethod("OnDragDrop", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(form.Scheme, new object[] { args });
+        }
+
+        private static int Count(Diagram scheme, Diagram_Wrapper.teNodeType type)
+        {
+            int n = 0;
+            foreach (Node node in scheme.Model.Nodes)
+            {
+                if (Diagram_Wrapper.DW.GetNodeType(node) == type)
+                {
+                    n++;
+                }
+            }
+            return n;
+        }
+
+        [Fact]
+        public void BusbarAndFeederFromToolboxGetTheirNumbers_UndoRedoSaveReopen()
+        {
+            DesignForm form = NewScheme();
+            Drop(form, Palette(0), 0, new Point(120, 120));
+            Drop(form, Palette(2), 0, new Point(120, 300));
+
+            Group busbar = null;
+            foreach (Node node in form.Scheme.Model.Nodes)
+            {
+                if (Diagram_Wrapper.DW.GetNodeType(node) == Diagram_Wrapper.teNodeType.BusbarLeftNodeType)
+                {
+                    busbar = (Group)node;
+                }
+            }
+            Assert.NotNull(busbar);
+            TextNode label;
+            Assert.True(Diagram_Wrapper.DW.GetBbNameNode(busbar, out label));
+            Assert.Equal(PREFIX.BUSBAR_NODE_TEXT + "1", label.Text);
+            Assert.Equal(1, Count(form.Scheme, Diagram_Wrapper.teNodeType.FdrGrpNodeType));
+
+            form.Scheme.Model.HistoryManager.Undo();
+            Assert.Equal(0, Count(form.Scheme, Diagram_Wrapper.teNodeType.FdrGrpNodeType));
+            form.Scheme.Model.HistoryManager.Redo();
+            Assert.Equal(1, Count(form.Scheme, Diagram_Wrapper.teNodeType.FdrGrpNodeType));
+
+            string file = Path.Combine(dir, "a.scheme");
+            form.SaveAsFile(file);
+            DesignForm reopened = NewScheme();
+            Assert.True(reopened.OpenFile(file));
+            Assert.Equal(form.Scheme.Model.Nodes.Count, reopened.Scheme.Model.Nodes.Count);
+            Assert.Equal(1, Count(reopened.Scheme, Diagram_Wrapper.teNodeType.BusbarLeftNodeType));
+            Assert.Equal(1, Count(reopened.Scheme, Diagram_Wrapper.teNodeType.FdrGrpNodeType));
+            Assert.False(reopened.Scheme.Model.Modified);
+        }
+
+        [Fact]
+        public void SymbolOverlappingAnotherOrInTheMarginIsRefused()
+        {
+            DesignForm form = NewScheme();
+            Drop(form, Palette(0), 0, new Point(120, 120));
+            int count = form.Scheme.Model.Nodes.Count;
+
+            Drop(form, Palette(0), 0, new Point(130, 125));
+            Drop(form, Palette(0), 0, new Point(5, 5));
+
+            Assert.Equal(count, form.Scheme.Model.Nodes.Count);
+        }
+
+        [Fact]
+        public void PrintPreviewRendersTheScheme()
+        {
+            DesignForm form = NewScheme();
+            Drop(form, Palette(0), 0, new Point(120, 120));
+            PrintDocument doc = form.Scheme.CreatePrintDocument();
+            PreviewPrintController preview = new PreviewPrintController();
+            doc.PrintController = preview;
+            doc.Print();
+            Assert.Single(preview.GetPreviewPageInfo());
+        }
+    }
+}
