@@ -161,21 +161,46 @@ public struct CourierValueLimits
 [StructLayout(LayoutKind.Sequential)]
 public struct CourierDnpFileInfo
 {
+    public int version;
 }
 
+/// <summary>
+/// What the DNP bridge tells of an item of a points file: its name, prompt type (a setting type), the
+/// unit and limits of its value and the texts of an enumerated value.
+/// </summary>
 [StructLayout(LayoutKind.Sequential)]
-public struct CourierDnpItemDesc
+public unsafe struct CourierDnpItemDesc
 {
+    public sbyte* name;
+    public int type;
+    public sbyte* unit;
+    public sbyte* minValue;
+    public sbyte* maxValue;
+    public sbyte* step;
+    public int indexStringsCount;
+    public sbyte** indexStrings;
 }
 
+/// <summary>
+/// The configuration of a configured point: the master point it maps, its class, deadband,
+/// display and frozen flag, and its value text. CourierDnpDestroyValueStr releases what the
+/// bridge allocated.
+/// </summary>
 [StructLayout(LayoutKind.Sequential)]
-public struct CourierDnpItemValue
+public unsafe struct CourierDnpItemValue
 {
+    public int masterIndex;
+    public int classId;
+    public float deadband;
+    public int displayId;
+    public int frozen;
+    public sbyte* text;
 }
 
 [StructLayout(LayoutKind.Sequential)]
 public struct CourierDnpBool
 {
+    public int value;
 }
 
 /// <summary>

@@ -461,10 +461,3 @@ Public MustInherit Class cList
   Public MustOverride Sub Add(Item As Object)
   Public MustOverride Sub Remove(Item As Object)
 End Class
-
-''' <summary>
-''' A unit of work run by calling Execute.
-''' </summary>
-Public MustInherit Class cCommand
-  Public MustOverride Sub Execute()
-End Class

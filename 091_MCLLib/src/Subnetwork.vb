@@ -527,6 +527,27 @@ Public Class cService
         End Get
     End Property
 
+    ''' <summary>
+    ''' The control block name, as the communication section's GSE names it (cbName).
+    ''' </summary>
+    Public ReadOnly Property MsgName As String
+        Get
+            Return CStr(ControlBlock_Name)
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The logical device instance (the first part of GCBName, the GSE's ldInst) as a number; 0
+    ''' when it is not one.
+    ''' </summary>
+    Public ReadOnly Property Instance As UInt32
+        Get
+            Dim inst As UInt32 = 0
+            UInt32.TryParse(GCBName.Split("\"c)(0), inst)
+            Return inst
+        End Get
+    End Property
+
     Public ReadOnly Property SCL_OriName As String
         Get
             ' With fewer than three parts only OriName is returned, without the LD and LN prefix.

@@ -29,15 +29,15 @@ Partial Public Class frmMain
                     For Each p In ConnectedAP.PhysicalConnections(0).P
                         Dim element = p.Type
                         If element = "Type" Then
-                            ' ElectricalHV gives Type FOC with an ST plug. Every other media value
+                            ' Fibre (FOC) gives Type FOC with an ST plug. Every other media value
                             ' gives 10BaseT with RJ45.
-                            If r.DefaultMedia = MediaType.ElectricalHV Then
+                            If r.DefaultMedia = MediaType.FOC Then
                                 p.Value = "FOC"
                             Else
                                 p.Value = "10BaseT"
                             End If
                         ElseIf element = "Plug" Then
-                            If r.DefaultMedia = MediaType.ElectricalHV Then
+                            If r.DefaultMedia = MediaType.FOC Then
                                 p.Value = "ST"
                             Else
                                 p.Value = "RJ45"

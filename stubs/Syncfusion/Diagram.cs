@@ -256,7 +256,7 @@ namespace Syncfusion.Windows.Forms.Diagram.Controls
                 Nodes = new List<Node>(model.Nodes),
                 Width = model.DocumentSize.Width,
                 Height = model.DocumentSize.Height,
-                Landscape = view.PageSettings.Landscape
+                Landscape = IsLandscape(view.PageSettings)
             };
             using (FileStream fs = new FileStream(fileName, FileMode.Create, FileAccess.Write))
                 new BinaryFormatter().Serialize(fs, doc);
@@ -282,7 +282,7 @@ namespace Syncfusion.Windows.Forms.Diagram.Controls
         public PrintDocument CreatePrintDocument()
         {
             PrintDocument doc = new PrintDocument();
-            doc.DefaultPageSettings.Landscape = view.PageSettings.Landscape;
+            doc.DefaultPageSettings.Landscape = IsLandscape(view.PageSettings);
             doc.PrintPage += (s, e) =>
             {
                 RectangleF used = RectangleF.Empty;
@@ -295,6 +295,13 @@ namespace Syncfusion.Windows.Forms.Diagram.Controls
                 e.HasMorePages = false;
             };
             return doc;
+        }
+
+        /// <summary>Page orientation; without an installed printer the settings can't be read and portrait is taken.</summary>
+        private static bool IsLandscape(PageSettings settings)
+        {
+            try { return settings.Landscape; }
+            catch (InvalidPrinterException) { return false; }
         }
 
         private PointF ToModel(Point p)

@@ -30,6 +30,7 @@ namespace Drivers.Tests
         [InlineData("Studio.Data.Driver.VelraBex", ProtocolTypeEnum.M_Socket, new[] { ProtocolTypeEnum.M_Socket }, 4, "VelraBexEthernetConnectionProxyFactory,VelraBexSerialConnectionProxyFactory")]
         [InlineData("Studio.Data.Driver.NonMelrovex", ProtocolTypeEnum.UserProtocol, new[] { ProtocolTypeEnum.Unknown }, 0, "NonMelrovexDeviceProxyFactory")]
         [InlineData("Studio.Data.Driver.Iec61850", ProtocolTypeEnum.Iec61850, new[] { ProtocolTypeEnum.Courier, ProtocolTypeEnum.IEC103 }, 0, "Iec61850DeviceProxyFactory")]
+        [InlineData("Studio.Data.Driver.Courier", ProtocolTypeEnum.Courier, new[] { ProtocolTypeEnum.Courier }, 0, "CourierSerialConnectionProxyFactory,CourierEthernetConnectionProxyFactory,CourierModemConnectionProxyFactory,CourierParallelConnectionProxyFactory,CourierDeviceProxyFactory,CourierDevicePortProxyFactory,CourierPSLFolderProxyFactory,CourierDNPFolderProxyFactory")]
         public void DriverModuleGivesItsManager(string assemblyName, ProtocolTypeEnum uid, ProtocolTypeEnum[] protocols, int features, string factories)
         {
             IDriverModule module = LoadModule(assemblyName);

@@ -18,6 +18,7 @@ namespace MelbeZo.Scheme.Tests
     {
         private readonly string dir = Path.Combine(Path.GetTempPath(), "mz" + Guid.NewGuid().ToString("N"));
         private readonly Timer answerDialogs = new Timer { Interval = 50 };
+        private bool pickLastChoice;
 
         public SchemeEditorTests()
         {
@@ -33,12 +34,32 @@ namespace MelbeZo.Scheme.Tests
                 {
                     if (f.Modal && f.AcceptButton is Button)
                     {
+                        foreach (Control c in AllControls(f))
+                        {
+                            ComboBox cbo = c as ComboBox;
+                            if (pickLastChoice && cbo != null && cbo.Items.Count > 0)
+                            {
+                                cbo.SelectedIndex = cbo.Items.Count - 1;
+                            }
+                        }
                         ((Button)f.AcceptButton).PerformClick();
                         return;
                     }
                 }
             };
             answerDialogs.Start();
+        }
+
+        private static System.Collections.Generic.IEnumerable<Control> AllControls(Control parent)
+        {
+            foreach (Control c in parent.Controls)
+            {
+                yield return c;
+                foreach (Control inner in AllControls(c))
+                {
+                    yield return inner;
+                }
+            }
         }
 
         public void Dispose()
@@ -121,6 +142,33 @@ namespace MelbeZo.Scheme.Tests
         }
 
         [Fact]
+        public void FeederPropertiesEditedFromTheContextMenu()
+        {
+            DesignForm form = NewScheme();
+            Drop(form, Palette(0), 0, new Point(120, 120));
+            Drop(form, Palette(2), 0, new Point(120, 300));
+            Node feeder = null;
+            foreach (Node node in form.Scheme.Model.Nodes)
+            {
+                if (Diagram_Wrapper.DW.GetNodeType(node) == Diagram_Wrapper.teNodeType.FdrGrpNodeType)
+                {
+                    feeder = node;
+                }
+            }
+            Assert.Equal(1, Convert.ToInt32(feeder.Tag));
+
+            pickLastChoice = true;
+            form.Scheme.View.SelectionList.Clear();
+            form.Scheme.View.SelectionList.Add(feeder);
+            typeof(DesignForm).GetMethod("cxtItmEditProperties_Click", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(form, new object[] { null, EventArgs.Empty });
+
+            // the last free feeder of a one-box P746 1K is 6
+            Assert.Equal(6, Convert.ToInt32(feeder.Tag));
+            form.Scheme.Model.HistoryManager.Undo();
+            Assert.Equal(1, Convert.ToInt32(feeder.Tag));
+        }
+
+        [Fact]
         public void SymbolOverlappingAnotherOrInTheMarginIsRefused()
         {
             DesignForm form = NewScheme();
@@ -134,15 +182,29 @@ namespace MelbeZo.Scheme.Tests
         }
 
         [Fact]
-        public void PrintPreviewRendersTheScheme()
+        public void PrintPageDrawsTheScheme()
         {
+            // no printer here: the page the preview would show is drawn on a bitmap
             DesignForm form = NewScheme();
             Drop(form, Palette(0), 0, new Point(120, 120));
             PrintDocument doc = form.Scheme.CreatePrintDocument();
-            PreviewPrintController preview = new PreviewPrintController();
-            doc.PrintController = preview;
-            doc.Print();
-            Assert.Single(preview.GetPreviewPageInfo());
+            using (Bitmap page = new Bitmap(850, 1100))
+            using (Graphics g = Graphics.FromImage(page))
+            {
+                g.Clear(Color.White);
+                PrintPageEventArgs args = new PrintPageEventArgs(g, new System.Drawing.Rectangle(50, 50, 750, 1000), new System.Drawing.Rectangle(0, 0, 850, 1100), new PageSettings());
+                typeof(PrintDocument).GetMethod("OnPrintPage", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(doc, new object[] { args });
+                bool drawn = false;
+                for (int x = 0; x < page.Width && !drawn; x += 2)
+                {
+                    for (int y = 0; y < page.Height && !drawn; y += 2)
+                    {
+                        drawn = page.GetPixel(x, y).ToArgb() != Color.White.ToArgb();
+                    }
+                }
+                Assert.True(drawn);
+                Assert.False(args.HasMorePages);
+            }
         }
     }
 }

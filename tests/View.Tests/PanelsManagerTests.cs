@@ -18,7 +18,7 @@ namespace View.Tests
             {
                 // the list names the panel libraries of the output folder (the test's own here:
                 // Application.StartupPath is the test host's folder)
-                string output = Path.GetDirectoryName(typeof(PanelsManagerTests).Assembly.Location);
+                string output = System.AppDomain.CurrentDomain.BaseDirectory;
                 File.WriteAllText(Path.Combine(folder, "studio_op.xml"),
                     "<?xml version=\"1.0\"?><ArrayOfModuleInfo>" +
                     "<ModuleInfo><LoadAtStartup>true</LoadAtStartup><AssemblyFile>" + Path.Combine(output, "Studio.View.Panel.Search.dll") + "</AssemblyFile></ModuleInfo>" +

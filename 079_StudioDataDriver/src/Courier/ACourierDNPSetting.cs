@@ -54,9 +54,17 @@ namespace Studio.Data.Driver.Courier
 			set { /* no implementation */ }
 		}
 
-		public virtual string Value
+		public virtual unsafe string Value
 		{
 			get { return this.GetValueString(false); }		
+			set
+			{
+				CourierDnpItemValue itemValue = new CourierDnpItemValue();
+				GetItemValue(mlItemId, ref itemValue);
+				itemValue.text = (sbyte*)Marshal.StringToHGlobalAnsi(value);
+				ACourierDNPDll.CourierDnpSetItemValueStr(mlItemId, mlFileId, &itemValue);
+				Marshal.FreeHGlobal((IntPtr)itemValue.text);
+			}
 		}
 
 		public virtual string InitialValue
@@ -76,18 +84,33 @@ namespace Studio.Data.Driver.Courier
 			get { return this.GetValueString(true); }		
 		}
 
-		public virtual string MaxValue
+		public virtual unsafe string MaxValue
 		{
+			get
+			{
+				CourierDnpItemDesc desc = new CourierDnpItemDesc();
+				return GetItemDesc(ref desc) ? ToString(desc.maxValue) : string.Empty;
+			}
 			set { /* no implementation */ }
 		}
 
-		public virtual string MinValue
+		public virtual unsafe string MinValue
 		{
+			get
+			{
+				CourierDnpItemDesc desc = new CourierDnpItemDesc();
+				return GetItemDesc(ref desc) ? ToString(desc.minValue) : string.Empty;
+			}
 			set { /* no implementation */ }
 		}
 
-		public virtual string StepSize
+		public virtual unsafe string StepSize
 		{
+			get
+			{
+				CourierDnpItemDesc desc = new CourierDnpItemDesc();
+				return GetItemDesc(ref desc) ? ToString(desc.step) : string.Empty;
+			}
 			set { /* no implementation */ }
 		}
 
@@ -195,6 +218,49 @@ namespace Studio.Data.Driver.Courier
         {
             get { return String.Empty; }
         }
+
+		public virtual string GUID
+		{
+			get { return GenericId.ToString(); }
+		}
+
+		/// <summary>
+		/// The prompt type of the item, as the DNP bridge describes it.
+		/// </summary>
+		public virtual ISetting.tagDataType Type
+		{
+			get
+			{
+				CourierDnpItemDesc desc = new CourierDnpItemDesc();
+				return GetItemDesc(ref desc) ? (ISetting.tagDataType)desc.type : ISetting.tagDataType.INVALID_TYPE;
+			}
+		}
+
+		public virtual unsafe string Unit
+		{
+			get
+			{
+				CourierDnpItemDesc desc = new CourierDnpItemDesc();
+				return GetItemDesc(ref desc) ? ToString(desc.unit) : string.Empty;
+			}
+		}
+
+		/// <summary>
+		/// Texts of an enumerated value, or null when the value is not enumerated.
+		/// </summary>
+		public virtual unsafe ReadOnlyCollection<string> IndexStrings
+		{
+			get
+			{
+				CourierDnpItemDesc desc = new CourierDnpItemDesc();
+				if (!GetItemDesc(ref desc) || desc.indexStringsCount <= 0 || desc.indexStrings == null)
+					return null;
+				List<string> result = new List<string>();
+				for (int i = 0; i < desc.indexStringsCount; i++)
+					result.Add(ToString(desc.indexStrings[i]));
+				return result.AsReadOnly();
+			}
+		}
 
 		public Dnp3Version Version
 		{
@@ -311,6 +377,98 @@ namespace Studio.Data.Driver.Courier
 		#endregion
 
 		#region private implementation
+
+		private unsafe bool GetItemDesc(ref CourierDnpItemDesc desc)
+		{
+			fixed (CourierDnpItemDesc* pDesc = &desc)
+			{
+				return ACourierDNPDll.CourierDnpGetItemDesc(mlItemId, mlFileId, pDesc) == 0;
+			}
+		}
+
+		private unsafe bool GetItemValue(int lItemId, ref CourierDnpItemValue itemValue)
+		{
+			fixed (CourierDnpItemValue* pValue = &itemValue)
+			{
+				return ACourierDNPDll.CourierDnpGetItemValueStr(lItemId, mlFileId, pValue) == 0;
+			}
+		}
+
+		private static unsafe string ToString(sbyte* text)
+		{
+			return text == null ? string.Empty : new string(text);
+		}
+
+		/// <summary>
+		/// The value text of the item; for presentation an enumerated value shows its text.
+		/// </summary>
+		private unsafe string GetValueString(bool presentation)
+		{
+			string value = ToString(ACourierDNPDll.CourierDnpGetItemValue(mlItemId, mlFileId));
+			if (presentation)
+			{
+				ReadOnlyCollection<string> texts = IndexStrings;
+				int index;
+				if (texts != null && int.TryParse(value, out index) && index >= 0 && index < texts.Count)
+					return texts[index];
+			}
+			return value;
+		}
+
+		/// <summary>
+		/// Adds a configured point under this item, before the item given (-1: at the end), and
+		/// writes its configuration.
+		/// </summary>
+		private void InsertPoint(Dnp3PointConfigured point, int lBeforeItemId)
+		{
+			point.Cpi = ACourierDNPDll.CourierDnpInsertMasterItemAt(point.Mpi, mlItemId, lBeforeItemId, mlFileId);
+			SetPoint(point);
+		}
+
+		/// <summary>
+		/// Writes the configuration of a point to its item.
+		/// </summary>
+		private unsafe void SetPoint(Dnp3PointConfigured point)
+		{
+			CourierDnpItemValue itemValue = new CourierDnpItemValue();
+			itemValue.masterIndex = point.Mpi;
+			Dnp3PointConfiguredWithClass withClass = point as Dnp3PointConfiguredWithClass;
+			if (withClass != null)
+				itemValue.classId = withClass.Class;
+			Dnp3PointAnalogInput analogInput = point as Dnp3PointAnalogInput;
+			if (analogInput != null)
+			{
+				itemValue.deadband = analogInput.Deadband;
+				itemValue.displayId = analogInput.Display;
+			}
+			Dnp3PointCounter counter = point as Dnp3PointCounter;
+			if (counter != null)
+				itemValue.frozen = counter.Frozen ? 1 : 0;
+			ACourierDNPDll.CourierDnpSetItemValueStr(point.Cpi, mlFileId, &itemValue);
+		}
+
+		/// <summary>
+		/// Reads the configuration of a point back from its item.
+		/// </summary>
+		private unsafe void GetPoint(Dnp3PointConfigured point)
+		{
+			CourierDnpItemValue itemValue = new CourierDnpItemValue();
+			if (!GetItemValue(point.Cpi, ref itemValue))
+				return;
+			Dnp3PointConfiguredWithClass withClass = point as Dnp3PointConfiguredWithClass;
+			if (withClass != null)
+				withClass.Class = itemValue.classId;
+			Dnp3PointAnalogInput analogInput = point as Dnp3PointAnalogInput;
+			if (analogInput != null)
+			{
+				analogInput.Deadband = itemValue.deadband;
+				analogInput.Display = itemValue.displayId;
+			}
+			Dnp3PointCounter counter = point as Dnp3PointCounter;
+			if (counter != null)
+				counter.Frozen = itemValue.frozen != 0;
+			ACourierDNPDll.CourierDnpDestroyValueStr(&itemValue);
+		}
 
 		/// <summary>
 		/// Parses with "." as decimal separator whatever the current culture; bad or out-of-range

@@ -41,6 +41,108 @@ namespace Studio.Data.Driver.Courier
             // no implementation
         }
 
+        /// <summary>
+        /// Reads the list of disturbance records of the device.
+        /// </summary>
+        public override int Download()
+        {
+            int iResult;
+            fixed (int* pProgress = &m_iProgress)
+            fixed (int* pCancel = &m_iCancel)
+            {
+                iResult = ACourierFileDll.CFWDownloadDisturbances(pProgress, pCancel);
+            }
+            if (iResult != 0)
+            {
+                return -1;
+            }
+            FillDisturbances();
+            return 0;
+        }
+
+        /// <summary>
+        /// Loads the list of disturbance records from the file.
+        /// </summary>
+        public override int Read()
+        {
+            int iResult;
+            fixed (char* pFileName = FullFileName)
+            fixed (int* pProgress = &m_iProgress)
+            fixed (int* pCancel = &m_iCancel)
+            {
+                iResult = ACourierFileDll.CFWLoadDisturbances(pFileName, pProgress, pCancel);
+            }
+            if (iResult != 0)
+            {
+                return -1;
+            }
+            FillDisturbances();
+            return 0;
+        }
+
+        /// <summary>
+        /// Saves the list of disturbance records to the file.
+        /// </summary>
+        public override int Write()
+        {
+            fixed (char* pFileName = FullFileName)
+            fixed (int* pProgress = &m_iProgress)
+            fixed (int* pCancel = &m_iCancel)
+            {
+                return ACourierFileDll.CFWSaveDisturbances(pFileName, pProgress, pCancel) == 0 ? 0 : -1;
+            }
+        }
+
+        /// <summary>
+        /// Writes one disturbance record as COMTRADE files in the file's format; bExtract reads
+        /// it from the device first.
+        /// </summary>
+        public override int WriteSingleDR(IDisturbance pDR, bool bExtract)
+        {
+            ACourierDR pCourierDR = pDR as ACourierDR;
+            if (null == pCourierDR)
+            {
+                return -1;
+            }
+            fixed (char* pFileName = FullFileName)
+            fixed (int* pProgress = &m_iProgress)
+            fixed (int* pCancel = &m_iCancel)
+            {
+                m_ErrorCode = ACourierFileDll.CFWSaveOneDisturbance(pCourierDR.Idx, (int)m_ComTradeFormat, pFileName, pProgress, pCancel, bExtract ? 1 : 0);
+            }
+            return m_ErrorCode == 0 ? 0 : -1;
+        }
+
+        /// <summary>
+        /// Replaces the collection with the records the bridge holds, in its order.
+        /// </summary>
+        private void FillDisturbances()
+        {
+            Collection.Clear();
+            int count = ACourierFileDll.CFWGetDisturbancesCount();
+            for (int i = 0; i < count; i++)
+            {
+                if (ACourierFileDll.CFWGetDisturbanceNext() < 0)
+                {
+                    break;
+                }
+                int length = Math.Max(ACourierFileDll.CFWGetDisturbanceStrLen(0), 0);
+                char* pTimeStamp = (char*)ACourierDll.CourierMemAlloc((uint)sizeof(char) * ((uint)length + 1));
+                pTimeStamp[0] = '\0';
+                int id, isCompressed;
+                if (ACourierFileDll.CFWGetDisturbance(&id, pTimeStamp, &isCompressed) == 0)
+                {
+                    ACourierDR pDR = new ACourierDR();
+                    pDR.Idx = i;
+                    pDR.ID = id;
+                    pDR.Title = new string(pTimeStamp);
+                    pDR.IsCompressed = isCompressed != 0;
+                    Collection.Add(pDR);
+                }
+                ACourierDll.CourierMemFree(pTimeStamp);
+            }
+        }
+
         public override int Upload() 
         {
 			// no possibility to upload from courier

@@ -300,6 +300,19 @@ namespace Studio.Data.Driver.Courier
 		}
 
 		/// <summary>
+		/// A new PSL file of the file's model, made by the settings bridge. Returns 0 when made,
+		/// otherwise -1.
+		/// </summary>
+		public unsafe int Create()
+		{
+			fixed (char* pFilePath = FullFileName)
+			fixed (char* pModelNumber = Model)
+			{
+				return ACourierFileDll.CFWCreatePslFile(pFilePath, pModelNumber, null) == 0 ? 0 : -1;
+			}
+		}
+
+		/// <summary>
 		/// Receives the file from the relay into FilePath\FileName. Returns 0 on success and -1 on
 		/// missing parameters, an unknown port type or an exception. The connection is recreated
 		/// first so every transfer starts on a fresh session.

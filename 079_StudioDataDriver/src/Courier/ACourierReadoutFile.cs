@@ -45,6 +45,18 @@ namespace Studio.Data.Driver.Courier
             return 0;
         }
 
+        /// <summary>
+        /// Reads the values of all the measurement cells from the device at once.
+        /// </summary>
+        protected override unsafe int CyclicReadoutIterationAtOnce()
+        {
+            fixed (int* pProgress = &this.m_iProgress)
+            fixed (int* pCancel = &this.m_iCancel)
+            {
+                return ACourierFileDll.CourierRequestGetMeasurementValues(this.mlFileId, pProgress, pCancel) == 0 ? 0 : -1;
+            }
+        }
+
         public override void ReleaseDescriptor()
         {
         }

@@ -284,6 +284,11 @@ namespace Studio.Data.Driver.Courier
             }
         }
 
+        public virtual string GUID
+        {
+            get { return GenericId.ToString(); }
+        }
+
         public virtual ReadOnlyCollection<ISetting> DependentSettings
         {
             get

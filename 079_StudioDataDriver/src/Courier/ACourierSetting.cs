@@ -690,6 +690,20 @@ namespace Studio.Data.Driver.Courier
             }
         }
 
+        /// <summary>
+        /// Display type of the cell in a CAPE export; the settings bridge gives none for Courier
+        /// cells.
+        /// </summary>
+        public virtual string CapeType
+        {
+            get { return string.Empty; }
+        }
+
+        public virtual string GUID
+        {
+            get { return GenericId.ToString(); }
+        }
+
         public virtual ReadOnlyCollection<ISetting> DependentSettings
         {
             get 

@@ -97,10 +97,10 @@ namespace Studio.Data.Facade.Workers
       {
         switch (Studio.Settings.Properties.Settings.Default.ComtradeFileNameOutputFormat)
         {
-          case ComtradeFileNameFormat.yy_MM_dd_HH_mm_ss_fff:
+          case ComtradeFileNameFormat.YYMMDD:
             FileNameOutputFormat = "yy.MM.dd HH.mm.ss.fff";
             break;
-          case ComtradeFileNameFormat.yyyy_MM_dd_HH_mm_ss_fff:
+          case ComtradeFileNameFormat.YYYYMMDD:
             FileNameOutputFormat = "yyyy-MM-dd HH.mm.ss.fff";
             break;
           default:
