@@ -5,7 +5,7 @@ Imports CommonsLib
 Imports System.Windows.Forms
 Imports System.ComponentModel
 Imports CommunicationsLib.SimpleFTP
-Imports TeldiagKlassenLib
+Imports TeldiagKlassen
 
 ''' <summary>
 ''' One command object drives one device session. Initialise picks the protocol from the product

@@ -1,7 +1,7 @@
 Imports System.ComponentModel
 Imports System.Drawing.Drawing2D
-Imports TeldiagKlassenLib
-Imports TeldiagKlassenLib.cCommsCommand.PRODUCT_TYPE
+Imports TeldiagKlassen
+Imports CommunicationsLib.cCommsCommand.PRODUCT_TYPE
 
 ''' --------------------------------------------------------------------------------
 ''' <summary>

@@ -73,7 +73,7 @@ namespace Drivers.Tests
             Assert.Equal("EventsFile", document.Root.Name.LocalName);
             Assert.Equal(2, events.Length);
             Assert.Equal("Feeder 7", System.Xml.XmlConvert.DecodeName(events[0].Element("PlantReference").Value));
-            Assert.Equal("11", events[0].Element("Column").Value);
+            Assert.Equal("11", System.Xml.XmlConvert.DecodeName(events[0].Element("Column").Value));
             Assert.Equal("CB closed", System.Xml.XmlConvert.DecodeName(events[1].Element("Details").Value));
         }
     }
