@@ -104,7 +104,7 @@ Public Class cCheckDeviceCompatibility
         End If
 
         ' The file type's domain is used as an index into the domain list returned by the relay.
-        Dim cellAddress As Integer = Me.m_FileType.GetCourierDomain()
+        Dim cellAddress As Integer = GetCourierDomain(Me.m_FileType)
         Dim domainList As List(Of String) = DirectCast(pData.Data, List(Of String))
         If domainList Is Nothing OrElse domainList.Count = 0 Then
             Me.CommandFinished(Result)
@@ -139,7 +139,7 @@ Public Class cCheckDeviceCompatibility
             ' The requested domain is beyond the list. An edition 2 file is then marked
             ' IEC61850Ed1Only, but only if the edition 1 domain is listed and available.
             If Me.m_FileType = FILE_TYPE.Ed2CCID Then
-                Dim ed1Cellid As Integer = FILE_TYPE.Ed1MCL.GetCourierDomain()
+                Dim ed1Cellid As Integer = GetCourierDomain(FILE_TYPE.Ed1MCL)
                 If ed1Cellid < domainList.Count Then
                     If domainList(ed1Cellid).ToString.StartsWith("Not Available") Then
                         Me.CommandFinished(Result)
@@ -159,7 +159,7 @@ Public Class cCheckDeviceCompatibility
     ''' with "Not Available".
     ''' </summary>
     Private Function IsRequiredToCheckIec61850Mode(ByVal supportedDomains As List(Of String))
-        Dim ed2Cellid = FILE_TYPE.Ed2CCID.GetCourierDomain()
+        Dim ed2Cellid = GetCourierDomain(FILE_TYPE.Ed2CCID)
         If ed2Cellid < supportedDomains.Count() Then
             If supportedDomains(ed2Cellid).ToString.StartsWith("Not Available") Then
                 Return False                ' cell is not available

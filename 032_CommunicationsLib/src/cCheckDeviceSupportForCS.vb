@@ -56,7 +56,7 @@ Public Class cCheckDeviceSupportForCS
     '/ COURIER
     Private Sub Check_CS_Support_Courier()
 
-        Dim CSSupportCourier As New c32cs_std_read_cell(command_name:="CyberSecurityFeatureMenuCellRead", iedaddr:=CByte(m_IEDAddress), cell_ref:=CyberSecurityFeatureMenuCell)
+        Dim CSSupportCourier As New c32cs_std_read_cell("CyberSecurityFeatureMenuCellRead", CByte(m_IEDAddress), CyberSecurityFeatureMenuCell)
 
         AddHandler CSSupportCourier.Response, AddressOf Courier_OperationCallBack
 
@@ -69,13 +69,13 @@ Public Class cCheckDeviceSupportForCS
         ' Cleared first so that a failed or cancelled read always reports unsupported.
         m_IsCSSupported = False
 
-        If pData.c32cs_response_code = c32cs_response.ACTION_CANCELLED Then
+        If pData.c32cs_response_code = C32status.LAYER_CANCEL_OPERATION Then
             m_IsAborted = True
         End If
 
         ' Support means only that the cell read succeeded. The cell value itself is never
         ' inspected.
-        If Result And (pData.c32cs_response_code = c32cs_response.SUCCESS) Then
+        If Result And (pData.c32cs_response_code = C32status.LAYER_OK) Then
             m_IsCSSupported = True
         End If
 

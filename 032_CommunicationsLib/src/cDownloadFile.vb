@@ -84,7 +84,7 @@ Public Class cDownloadFile
 
         ' mIEDAddress must convert to a byte (0–255), or CByte throws before the request is
         ' queued.
-        Dim BlockDownload As New c32cs_Block_transfer_download(command_name:="BlockDownload", iedaddr:=CByte(mIEDAddress), filename:=mFileName, domain:=CUInt(DomainIndex), subset:=1, trf_mode:=c32cs_block_transfer.Transfer_mode.file_by_filename)
+        Dim BlockDownload As New c32cs_Block_transfer_download("BlockDownload", CByte(mIEDAddress), mFileName, CUInt(DomainIndex), 1, c32cs_block_transfer.Transfer_mode.Generic)
 
         BlockDownload.Validate_model = False
         BlockDownload.Force_domain_selection = False
@@ -105,7 +105,7 @@ Public Class cDownloadFile
             ' A read I/O error sets a message only when it was cancelled. Any other response code
             ' leaves errorMsg empty.
             If Data.Error_number = c32cs_data.c32cs_data_ERROR.ERR_FILE_READ_IO Then
-                If Data.c32cs_response_code = c32cs_response.ACTION_CANCELLED Then
+                If Data.c32cs_response_code = C32status.LAYER_CANCEL_OPERATION Then
                     errorMsg = My.Resources.OperationAborted
                 End If
 
@@ -114,7 +114,7 @@ Public Class cDownloadFile
                 errorMsg = My.Resources.ERROR_TRANSFER_TO_INCOMPATIBLE_DEVICE
 
             Else
-                If Data.c32cs_response_code = c32cs_response.ACTION_CANCELLED Then
+                If Data.c32cs_response_code = C32status.LAYER_CANCEL_OPERATION Then
                     ' Resource strings are joined directly, so any separator must be part of the
                     ' resource text.
                     errorMsg = My.Resources.ERROR_DOWNLOAD_FAILED & My.Resources.OperationAborted
@@ -222,10 +222,13 @@ Public Class cDownloadFile
     Private Sub Show_MessageBox(ByVal Message As String, ByVal Title As String, ByVal Icon As gMsgBox.InfoIcon)
 
         gMsgBox.MessageBox.Show(Message:=Message,
-                                Title:=Title,
-                                Buttons:=gMsgBox.Buttons.OK,
+                                Caption:=Title,
+                                ShowButtons:=gMsgBox.Buttons.OK,
+                                User1Caption:=String.Empty,
+                                User2Caption:=String.Empty,
                                 Icon:=Icon,
-                                DefaultButtonLayout:=gMsgBox.ButtonsLayout.OneButton)
+                                DefaultButton:=MessageBoxDefaultButton.Button1,
+                                Layout:=gMsgBox.ButtonsLayout.OneButton)
 
     End Sub
 

@@ -64,7 +64,7 @@ Public Class cIdentifyDevice
             String.Empty)
 
         ' The aborted flag is set independently of Result.
-        If Data.c32cs_response_code = c32cs_net_wrapper.c32cs.en_c32cs_private_errors.User_request_aborted Then
+        If Data.c32cs_response_code = c32cs_net_wrapper.C32status.LAYER_CANCEL_OPERATION Then
             Me.m_IsAborted = True
         End If
 

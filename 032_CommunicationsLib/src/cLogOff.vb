@@ -112,12 +112,12 @@ Public Class cLogOff
     Private Sub courierGetCSVersionObtained(ByVal pOwner As Object, ByVal pData As c32cs_data, ByVal pResult As Boolean)
 
         If Not pResult Then
-            If pData.c32cs_response_code = c32cs_response.ACTION_CANCELLED Then
+            If pData.c32cs_response_code = C32status.LAYER_CANCEL_OPERATION Then
                 m_IsAborted = True
             End If
             ' An invalid password level on the read still goes on to log off, using the non-CS
             ' cell 2. Any other failure finishes False without sending a log-off.
-            If pData.c32cs_response_code = c32cs_response.INVALID_PASSWORD_LEVEL Then
+            If pData.c32cs_response_code = C32status.LAYER_P_REPLY_ERR_NOPASSWORD Then
                 courierSendLogOffMessage(False)
             Else
                 CommandFinished(False)
@@ -175,7 +175,7 @@ Public Class cLogOff
     Private Sub CourierLogOffMessageSent(ByVal pOwner As Object, ByVal pData As c32cs_data, ByVal pResult As Boolean)
 
         ' pResult is passed on unchanged. Cancellation is additionally marked as aborted.
-        If pData.c32cs_response_code = c32cs_response.ACTION_CANCELLED Then
+        If pData.c32cs_response_code = C32status.LAYER_CANCEL_OPERATION Then
             m_IsAborted = True
         End If
         CommandFinished(pResult)

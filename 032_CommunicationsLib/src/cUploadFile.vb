@@ -67,9 +67,9 @@ Public Class cUploadFile
         Dim cellAddress As Integer
         cellAddress = IIf(mUploadSrcBuffer = cCommsCommand.eUploadBufferSource.ACTIVE, 0, 1)       ' 0 = ACTIVE, 1 = INACTIVE
         Dim domain As Integer
-        domain = mFileType.GetCourierDomain
+        domain = cCommsCommand.GetCourierDomain(mFileType)
 
-        Dim msg As New c32cs_net_wrapper.c32cs_Block_transfer_upload("BlockUpload", mIEDAddress, mFileName, domain, cellAddress, c32cs_net_wrapper.c32cs_block_transfer.Transfer_mode.Reliable)
+        Dim msg As New c32cs_net_wrapper.c32cs_Block_transfer_upload("BlockUpload", mIEDAddress, mFileName, domain, cellAddress, c32cs_net_wrapper.c32cs_block_transfer.Transfer_mode.Generic)
 
         AddHandler msg.Response, AddressOf Courier_BlockUploadResultHandler
         AddHandler msg.Progress, AddressOf Courier_ProgressHandler

@@ -108,7 +108,7 @@ Public Class cValidateBanks
             Dim MCL_version As MCLLib.cMCL_Version_info = Get_MCL_Ver_from_ICD_File(Icd_file)
             ' Only the major version comes from the ICD file name. The minor version is replaced
             ' by the latest known for that major.
-            MCL_version.Minor_version = MCL_Instance.get_LatestMinorRevision(MCL_version.Major_version)
+            MCL_version.Minor_version = MCL_Instance.LatestMinorRevision(MCL_version.Major_version)
             MCL_Instance.EncodeBlankMCB(Temp_file, MCL_version)
             mFTPInstance.PutFile(Temp_file, BankFileName, False)
             System.IO.File.Delete(Temp_file)

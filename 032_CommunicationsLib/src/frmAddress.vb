@@ -3,7 +3,7 @@ Imports System.Drawing.Imaging
 Imports System.Drawing.Drawing2D
 Imports System.Windows.Forms.ToolStripProfessionalRenderer
 Imports System.Windows.Forms.VisualStyles.VisualStyleElement
-Imports MyControlLib
+Imports IPAddressControlLib
 
 Public Class frmAddress
 

@@ -63,7 +63,7 @@ Partial Class frmOptionsTab
         Me.Label3 = New System.Windows.Forms.Label()
         Me.tabPageFTPComms = New System.Windows.Forms.TabPage()
         Me.GCollapsableGroupBox4 = New gCollapsableGroupBox.gCollapsableGroupBox()
-        Me.ipcFTPAddr = New MyControlLib.IPAddressControl()
+        Me.ipcFTPAddr = New IPAddressControlLib.IPAddressControl()
         Me.chkUseDefaultFTPAddr = New System.Windows.Forms.CheckBox()
         Me.MyHelpProvider = New System.Windows.Forms.HelpProvider()
         Me.tabPageCourierComms.SuspendLayout()
@@ -107,13 +107,13 @@ Partial Class frmOptionsTab
         Me.GCollapsableGroupBox3.BorderStyle = System.Windows.Forms.Border3DStyle.Flat
         Me.GCollapsableGroupBox3.CanToggle = False
         Me.GCollapsableGroupBox3.CaptionFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.GCollapsableGroupBox3.CaptionFormatFlag = gCollapsableGroupBox.gCollapsableGroupBox.FormatFlag.NoClip
+        Me.GCollapsableGroupBox3.CaptionFormatFlag = gCollapsableGroupBox.gCollapsableGroupBox.FormatFlag.Wrap
         Me.GCollapsableGroupBox3.CaptionHeight = 20
-        Me.GCollapsableGroupBox3.CaptionStyle = gCollapsableGroupBox.gCollapsableGroupBox.CaptionStyleEnum.Style_Falcon
-        Me.GCollapsableGroupBox3.CaptionTextAlign = gCollapsableGroupBox.gCollapsableGroupBox.CaptionTextAlignment.MS_Outlook_Style
+        Me.GCollapsableGroupBox3.CaptionStyle = gCollapsableGroupBox.gCollapsableGroupBox.CaptionStyleEnum.Normal
+        Me.GCollapsableGroupBox3.CaptionTextAlign = gCollapsableGroupBox.gCollapsableGroupBox.CaptionTextAlignment.Left
         Me.GCollapsableGroupBox3.CollapsedHighlightImage = CType(resources.GetObject("GCollapsableGroupBox3.CollapsedHighlightImage"), System.Drawing.Bitmap)
         Me.GCollapsableGroupBox3.CollapsedImage = CType(resources.GetObject("GCollapsableGroupBox3.CollapsedImage"), System.Drawing.Bitmap)
-        Me.GCollapsableGroupBox3.ControlBoxStyle = gCollapsableGroupBox.gCollapsableGroupBox.ControlBoxStyleEnum.Style_Windows
+        Me.GCollapsableGroupBox3.ControlBoxStyle = gCollapsableGroupBox.gCollapsableGroupBox.ControlBoxStyleEnum.PlusMinus
         Me.GCollapsableGroupBox3.Controls.Add(Me.lblGlobalTransmitTime)
         Me.GCollapsableGroupBox3.Controls.Add(Me.numGlobalTransmitTime)
         Me.GCollapsableGroupBox3.Controls.Add(Me.numBusyHoldOffTime)
@@ -133,7 +133,7 @@ Partial Class frmOptionsTab
         Me.GCollapsableGroupBox3.ExpandedImage = CType(resources.GetObject("GCollapsableGroupBox3.ExpandedImage"), System.Drawing.Bitmap)
         Me.GCollapsableGroupBox3.Name = "GCollapsableGroupBox3"
         Me.GCollapsableGroupBox3.PaneOutlineColor = System.Drawing.Color.Transparent
-        Me.GCollapsableGroupBox3.PaneRenderMode = gCollapsableGroupBox.gCollapsableGroupBox.RenderMode.MS_Outlook_Style
+        Me.GCollapsableGroupBox3.PaneRenderMode = gCollapsableGroupBox.gCollapsableGroupBox.RenderMode.Professional
         Me.GCollapsableGroupBox3.PaneUsesGradient = True
         Me.GCollapsableGroupBox3.TooltipText = "Courier transaction values"
         '
@@ -221,13 +221,13 @@ Partial Class frmOptionsTab
         Me.GCollapsableGroupBox2.BorderStyle = System.Windows.Forms.Border3DStyle.Flat
         Me.GCollapsableGroupBox2.CanToggle = False
         Me.GCollapsableGroupBox2.CaptionFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.GCollapsableGroupBox2.CaptionFormatFlag = gCollapsableGroupBox.gCollapsableGroupBox.FormatFlag.NoClip
+        Me.GCollapsableGroupBox2.CaptionFormatFlag = gCollapsableGroupBox.gCollapsableGroupBox.FormatFlag.Wrap
         Me.GCollapsableGroupBox2.CaptionHeight = 20
-        Me.GCollapsableGroupBox2.CaptionStyle = gCollapsableGroupBox.gCollapsableGroupBox.CaptionStyleEnum.Style_Falcon
-        Me.GCollapsableGroupBox2.CaptionTextAlign = gCollapsableGroupBox.gCollapsableGroupBox.CaptionTextAlignment.MS_Outlook_Style
+        Me.GCollapsableGroupBox2.CaptionStyle = gCollapsableGroupBox.gCollapsableGroupBox.CaptionStyleEnum.Normal
+        Me.GCollapsableGroupBox2.CaptionTextAlign = gCollapsableGroupBox.gCollapsableGroupBox.CaptionTextAlignment.Left
         Me.GCollapsableGroupBox2.CollapsedHighlightImage = CType(resources.GetObject("GCollapsableGroupBox2.CollapsedHighlightImage"), System.Drawing.Bitmap)
         Me.GCollapsableGroupBox2.CollapsedImage = CType(resources.GetObject("GCollapsableGroupBox2.CollapsedImage"), System.Drawing.Bitmap)
-        Me.GCollapsableGroupBox2.ControlBoxStyle = gCollapsableGroupBox.gCollapsableGroupBox.ControlBoxStyleEnum.Style_Windows
+        Me.GCollapsableGroupBox2.ControlBoxStyle = gCollapsableGroupBox.gCollapsableGroupBox.ControlBoxStyleEnum.PlusMinus
         Me.GCollapsableGroupBox2.Controls.Add(Me.numDefaultAddress_Serial)
         Me.GCollapsableGroupBox2.Controls.Add(Me.chkUseDefaultAddress_Serial)
         Me.GCollapsableGroupBox2.Controls.Add(Me.cmbBaudRate)
@@ -241,7 +241,7 @@ Partial Class frmOptionsTab
         Me.GCollapsableGroupBox2.ExpandedImage = CType(resources.GetObject("GCollapsableGroupBox2.ExpandedImage"), System.Drawing.Bitmap)
         Me.GCollapsableGroupBox2.Name = "GCollapsableGroupBox2"
         Me.GCollapsableGroupBox2.PaneOutlineColor = System.Drawing.Color.Transparent
-        Me.GCollapsableGroupBox2.PaneRenderMode = gCollapsableGroupBox.gCollapsableGroupBox.RenderMode.MS_Outlook_Style
+        Me.GCollapsableGroupBox2.PaneRenderMode = gCollapsableGroupBox.gCollapsableGroupBox.RenderMode.Professional
         Me.GCollapsableGroupBox2.PaneUsesGradient = True
         Me.GCollapsableGroupBox2.TooltipText = "Serial port connection parameters"
         '
@@ -304,20 +304,20 @@ Partial Class frmOptionsTab
         Me.GCollapsableGroupBox1.BorderStyle = System.Windows.Forms.Border3DStyle.Flat
         Me.GCollapsableGroupBox1.CanToggle = False
         Me.GCollapsableGroupBox1.CaptionFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.GCollapsableGroupBox1.CaptionFormatFlag = gCollapsableGroupBox.gCollapsableGroupBox.FormatFlag.NoClip
+        Me.GCollapsableGroupBox1.CaptionFormatFlag = gCollapsableGroupBox.gCollapsableGroupBox.FormatFlag.Wrap
         Me.GCollapsableGroupBox1.CaptionHeight = 20
-        Me.GCollapsableGroupBox1.CaptionStyle = gCollapsableGroupBox.gCollapsableGroupBox.CaptionStyleEnum.Style_Falcon
-        Me.GCollapsableGroupBox1.CaptionTextAlign = gCollapsableGroupBox.gCollapsableGroupBox.CaptionTextAlignment.MS_Outlook_Style
+        Me.GCollapsableGroupBox1.CaptionStyle = gCollapsableGroupBox.gCollapsableGroupBox.CaptionStyleEnum.Normal
+        Me.GCollapsableGroupBox1.CaptionTextAlign = gCollapsableGroupBox.gCollapsableGroupBox.CaptionTextAlignment.Left
         Me.GCollapsableGroupBox1.CollapsedHighlightImage = CType(resources.GetObject("GCollapsableGroupBox1.CollapsedHighlightImage"), System.Drawing.Bitmap)
         Me.GCollapsableGroupBox1.CollapsedImage = CType(resources.GetObject("GCollapsableGroupBox1.CollapsedImage"), System.Drawing.Bitmap)
-        Me.GCollapsableGroupBox1.ControlBoxStyle = gCollapsableGroupBox.gCollapsableGroupBox.ControlBoxStyleEnum.Style_Windows
+        Me.GCollapsableGroupBox1.ControlBoxStyle = gCollapsableGroupBox.gCollapsableGroupBox.ControlBoxStyleEnum.PlusMinus
         Me.GCollapsableGroupBox1.Controls.Add(Me.cmbTransactionDefaults)
         Me.GCollapsableGroupBox1.DynamicControl = False
         Me.GCollapsableGroupBox1.ExpandedHighlightImage = CType(resources.GetObject("GCollapsableGroupBox1.ExpandedHighlightImage"), System.Drawing.Bitmap)
         Me.GCollapsableGroupBox1.ExpandedImage = CType(resources.GetObject("GCollapsableGroupBox1.ExpandedImage"), System.Drawing.Bitmap)
         Me.GCollapsableGroupBox1.Name = "GCollapsableGroupBox1"
         Me.GCollapsableGroupBox1.PaneOutlineColor = System.Drawing.Color.Transparent
-        Me.GCollapsableGroupBox1.PaneRenderMode = gCollapsableGroupBox.gCollapsableGroupBox.RenderMode.MS_Outlook_Style
+        Me.GCollapsableGroupBox1.PaneRenderMode = gCollapsableGroupBox.gCollapsableGroupBox.RenderMode.Professional
         Me.GCollapsableGroupBox1.PaneUsesGradient = True
         Me.GCollapsableGroupBox1.TooltipText = "Default FennoZa S1 communication configurations"
         '
@@ -355,13 +355,13 @@ Partial Class frmOptionsTab
         Me.GCollapsableGroupBox6.BorderStyle = System.Windows.Forms.Border3DStyle.Flat
         Me.GCollapsableGroupBox6.CanToggle = False
         Me.GCollapsableGroupBox6.CaptionFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.GCollapsableGroupBox6.CaptionFormatFlag = gCollapsableGroupBox.gCollapsableGroupBox.FormatFlag.NoClip
+        Me.GCollapsableGroupBox6.CaptionFormatFlag = gCollapsableGroupBox.gCollapsableGroupBox.FormatFlag.Wrap
         Me.GCollapsableGroupBox6.CaptionHeight = 20
-        Me.GCollapsableGroupBox6.CaptionStyle = gCollapsableGroupBox.gCollapsableGroupBox.CaptionStyleEnum.Style_Falcon
-        Me.GCollapsableGroupBox6.CaptionTextAlign = gCollapsableGroupBox.gCollapsableGroupBox.CaptionTextAlignment.MS_Outlook_Style
+        Me.GCollapsableGroupBox6.CaptionStyle = gCollapsableGroupBox.gCollapsableGroupBox.CaptionStyleEnum.Normal
+        Me.GCollapsableGroupBox6.CaptionTextAlign = gCollapsableGroupBox.gCollapsableGroupBox.CaptionTextAlignment.Left
         Me.GCollapsableGroupBox6.CollapsedHighlightImage = CType(resources.GetObject("GCollapsableGroupBox6.CollapsedHighlightImage"), System.Drawing.Bitmap)
         Me.GCollapsableGroupBox6.CollapsedImage = CType(resources.GetObject("GCollapsableGroupBox6.CollapsedImage"), System.Drawing.Bitmap)
-        Me.GCollapsableGroupBox6.ControlBoxStyle = gCollapsableGroupBox.gCollapsableGroupBox.ControlBoxStyleEnum.Style_Windows
+        Me.GCollapsableGroupBox6.ControlBoxStyle = gCollapsableGroupBox.gCollapsableGroupBox.ControlBoxStyleEnum.PlusMinus
         Me.GCollapsableGroupBox6.Controls.Add(Me.Label9)
         Me.GCollapsableGroupBox6.Controls.Add(Me.numTimeout103)
         Me.GCollapsableGroupBox6.DynamicControl = False
@@ -369,7 +369,7 @@ Partial Class frmOptionsTab
         Me.GCollapsableGroupBox6.ExpandedImage = CType(resources.GetObject("GCollapsableGroupBox6.ExpandedImage"), System.Drawing.Bitmap)
         Me.GCollapsableGroupBox6.Name = "GCollapsableGroupBox6"
         Me.GCollapsableGroupBox6.PaneOutlineColor = System.Drawing.Color.Transparent
-        Me.GCollapsableGroupBox6.PaneRenderMode = gCollapsableGroupBox.gCollapsableGroupBox.RenderMode.MS_Outlook_Style
+        Me.GCollapsableGroupBox6.PaneRenderMode = gCollapsableGroupBox.gCollapsableGroupBox.RenderMode.Professional
         Me.GCollapsableGroupBox6.PaneUsesGradient = True
         Me.MyHelpProvider.SetShowHelp(Me.GCollapsableGroupBox6, CType(resources.GetObject("GCollapsableGroupBox6.ShowHelp"), Boolean))
         Me.GCollapsableGroupBox6.TooltipText = "Courier transaction values"
@@ -394,13 +394,13 @@ Partial Class frmOptionsTab
         Me.GCollapsableGroupBox5.BorderStyle = System.Windows.Forms.Border3DStyle.Flat
         Me.GCollapsableGroupBox5.CanToggle = False
         Me.GCollapsableGroupBox5.CaptionFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.GCollapsableGroupBox5.CaptionFormatFlag = gCollapsableGroupBox.gCollapsableGroupBox.FormatFlag.NoClip
+        Me.GCollapsableGroupBox5.CaptionFormatFlag = gCollapsableGroupBox.gCollapsableGroupBox.FormatFlag.Wrap
         Me.GCollapsableGroupBox5.CaptionHeight = 20
-        Me.GCollapsableGroupBox5.CaptionStyle = gCollapsableGroupBox.gCollapsableGroupBox.CaptionStyleEnum.Style_Falcon
-        Me.GCollapsableGroupBox5.CaptionTextAlign = gCollapsableGroupBox.gCollapsableGroupBox.CaptionTextAlignment.MS_Outlook_Style
+        Me.GCollapsableGroupBox5.CaptionStyle = gCollapsableGroupBox.gCollapsableGroupBox.CaptionStyleEnum.Normal
+        Me.GCollapsableGroupBox5.CaptionTextAlign = gCollapsableGroupBox.gCollapsableGroupBox.CaptionTextAlignment.Left
         Me.GCollapsableGroupBox5.CollapsedHighlightImage = CType(resources.GetObject("GCollapsableGroupBox5.CollapsedHighlightImage"), System.Drawing.Bitmap)
         Me.GCollapsableGroupBox5.CollapsedImage = CType(resources.GetObject("GCollapsableGroupBox5.CollapsedImage"), System.Drawing.Bitmap)
-        Me.GCollapsableGroupBox5.ControlBoxStyle = gCollapsableGroupBox.gCollapsableGroupBox.ControlBoxStyleEnum.Style_Windows
+        Me.GCollapsableGroupBox5.ControlBoxStyle = gCollapsableGroupBox.gCollapsableGroupBox.ControlBoxStyleEnum.PlusMinus
         Me.GCollapsableGroupBox5.Controls.Add(Me.numDefaultAddress_103)
         Me.GCollapsableGroupBox5.Controls.Add(Me.chkUseDefaultAddress_103)
         Me.GCollapsableGroupBox5.Controls.Add(Me.cmbBaudRate103)
@@ -414,7 +414,7 @@ Partial Class frmOptionsTab
         Me.GCollapsableGroupBox5.ExpandedImage = CType(resources.GetObject("GCollapsableGroupBox5.ExpandedImage"), System.Drawing.Bitmap)
         Me.GCollapsableGroupBox5.Name = "GCollapsableGroupBox5"
         Me.GCollapsableGroupBox5.PaneOutlineColor = System.Drawing.Color.Transparent
-        Me.GCollapsableGroupBox5.PaneRenderMode = gCollapsableGroupBox.gCollapsableGroupBox.RenderMode.MS_Outlook_Style
+        Me.GCollapsableGroupBox5.PaneRenderMode = gCollapsableGroupBox.gCollapsableGroupBox.RenderMode.Professional
         Me.GCollapsableGroupBox5.PaneUsesGradient = True
         Me.MyHelpProvider.SetShowHelp(Me.GCollapsableGroupBox5, CType(resources.GetObject("GCollapsableGroupBox5.ShowHelp"), Boolean))
         Me.GCollapsableGroupBox5.TooltipText = "Serial port connection parameters"
@@ -497,13 +497,13 @@ Partial Class frmOptionsTab
         Me.GCollapsableGroupBox4.BorderStyle = System.Windows.Forms.Border3DStyle.Flat
         Me.GCollapsableGroupBox4.CanToggle = False
         Me.GCollapsableGroupBox4.CaptionFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.GCollapsableGroupBox4.CaptionFormatFlag = gCollapsableGroupBox.gCollapsableGroupBox.FormatFlag.NoClip
+        Me.GCollapsableGroupBox4.CaptionFormatFlag = gCollapsableGroupBox.gCollapsableGroupBox.FormatFlag.Wrap
         Me.GCollapsableGroupBox4.CaptionHeight = 20
-        Me.GCollapsableGroupBox4.CaptionStyle = gCollapsableGroupBox.gCollapsableGroupBox.CaptionStyleEnum.Style_Falcon
-        Me.GCollapsableGroupBox4.CaptionTextAlign = gCollapsableGroupBox.gCollapsableGroupBox.CaptionTextAlignment.MS_Outlook_Style
+        Me.GCollapsableGroupBox4.CaptionStyle = gCollapsableGroupBox.gCollapsableGroupBox.CaptionStyleEnum.Normal
+        Me.GCollapsableGroupBox4.CaptionTextAlign = gCollapsableGroupBox.gCollapsableGroupBox.CaptionTextAlignment.Left
         Me.GCollapsableGroupBox4.CollapsedHighlightImage = CType(resources.GetObject("GCollapsableGroupBox4.CollapsedHighlightImage"), System.Drawing.Bitmap)
         Me.GCollapsableGroupBox4.CollapsedImage = CType(resources.GetObject("GCollapsableGroupBox4.CollapsedImage"), System.Drawing.Bitmap)
-        Me.GCollapsableGroupBox4.ControlBoxStyle = gCollapsableGroupBox.gCollapsableGroupBox.ControlBoxStyleEnum.Style_Windows
+        Me.GCollapsableGroupBox4.ControlBoxStyle = gCollapsableGroupBox.gCollapsableGroupBox.ControlBoxStyleEnum.PlusMinus
         Me.GCollapsableGroupBox4.Controls.Add(Me.ipcFTPAddr)
         Me.GCollapsableGroupBox4.Controls.Add(Me.chkUseDefaultFTPAddr)
         Me.GCollapsableGroupBox4.DynamicControl = False
@@ -511,7 +511,7 @@ Partial Class frmOptionsTab
         Me.GCollapsableGroupBox4.ExpandedImage = CType(resources.GetObject("GCollapsableGroupBox4.ExpandedImage"), System.Drawing.Bitmap)
         Me.GCollapsableGroupBox4.Name = "GCollapsableGroupBox4"
         Me.GCollapsableGroupBox4.PaneOutlineColor = System.Drawing.Color.Transparent
-        Me.GCollapsableGroupBox4.PaneRenderMode = gCollapsableGroupBox.gCollapsableGroupBox.RenderMode.MS_Outlook_Style
+        Me.GCollapsableGroupBox4.PaneRenderMode = gCollapsableGroupBox.gCollapsableGroupBox.RenderMode.Professional
         Me.GCollapsableGroupBox4.PaneUsesGradient = True
         Me.GCollapsableGroupBox4.TooltipText = "Serial port connection parameters"
         '
@@ -591,7 +591,7 @@ Partial Class frmOptionsTab
     Friend WithEvents GCollapsableGroupBox1 As gCollapsableGroupBox.gCollapsableGroupBox
     Friend WithEvents GCollapsableGroupBox3 As gCollapsableGroupBox.gCollapsableGroupBox
     Friend WithEvents GCollapsableGroupBox4 As gCollapsableGroupBox.gCollapsableGroupBox
-    Friend WithEvents ipcFTPAddr As MyControlLib.IPAddressControl
+    Friend WithEvents ipcFTPAddr As IPAddressControlLib.IPAddressControl
     Friend WithEvents chkUseDefaultFTPAddr As System.Windows.Forms.CheckBox
     Public WithEvents MyHelpProvider As System.Windows.Forms.HelpProvider
     Friend WithEvents tabPageVDEWComms As System.Windows.Forms.TabPage

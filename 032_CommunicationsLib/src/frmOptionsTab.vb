@@ -29,7 +29,7 @@ Public Class frmOptionsTab
         Me.cmbBaudRate.Items.AddRange(New String() {"1200", "2400", "4800", "9600", "19200", "38400", "57600", "115200"})
         'baudrate for 103 have different enum values. Hardcoding those should not be a problem as hardware and dll used for both s1's are the same.
         Dim BaudRates() As String = [Enum].GetNames(GetType(TeldiagKlassen.P30MCLKlass.BaudrateEnum))
-        For Each rate In BaudRates
+        For Each rate As String In BaudRates
             ' TrimStart strips any leading run of 'B', 'R' and '_' characters in any order. For
             ' example, "BR_19200" becomes "19200". The saved 103 baud setting must match these
             ' trimmed strings for 861 to select it.

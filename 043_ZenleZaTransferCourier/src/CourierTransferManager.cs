@@ -14,11 +14,13 @@ using Studio.Data.Facade;
 using Studio.Data.Facade.Connection;
 using Studio.Data.Driver.Courier;
 using Studio.Data.Driver.Iec61850;
+using DriverManager = Studio.Data.Driver.Courier.DriverManager;
 using Studio.Data.Library;
 using Studio.Data.Library.Device.Command;
 using Studio.Data.Library.Device.Connection;
 using Studio.Data.Security;
 using Studio.Data.Model;
+using Studio.Data.Model.Configuration;
 using ZenleZa.Transfer.Common;
 using ZenleZa.Transfer.Common.Interface;
 

@@ -12,7 +12,7 @@ namespace Melrovex.DescriptionReader
         None,
 
         // The names the data-model driver reads for the same outcomes: content errors are XmlError,
-        // unreadable or missing files GenralError.
+        // unreadable or missing files GenralError, an empty folder XmlError.
         NoError = None,
         ContentError = XmlError,
         ReadError = XmlError,
@@ -23,6 +23,6 @@ namespace Melrovex.DescriptionReader
         FileNotFound = GenralError,
         FileNotExist = GenralError,
         CannotAccessToFile = GenralError,
-        FolderIsEmpty = GenralError
+        FolderIsEmpty = XmlError
     }
 }

@@ -87,13 +87,13 @@ Public Class cDownloadConfiguration
         ' type matches no pattern, ProductType keeps its default and DeviceIDs stays empty, so
         ' identity verification fails and the user is asked.
         If m_IEDData.IEDType Like "P?4*" Then
-          ProductType = PRODUCT_TYPE.P40
+          ProductType = PRODUCT_TYPE.Px40
           DeviceIDs = CType(m_IEDData.ModelNumbers.Clone, String())
         ElseIf m_IEDData.IEDType Like "P?3*" OrElse m_IEDData.IEDType Like "PX ?3*" OrElse m_IEDData.IEDType Like "C?3*" OrElse m_IEDData.IEDType Like "CX ?3*" Then
-          ProductType = PRODUCT_TYPE.P99
+          ProductType = PRODUCT_TYPE.Px30
           DeviceIDs = CType(m_IEDData.ModelNumbers.Clone, String())
         ElseIf m_IEDData.IEDType Like "M?7*" Then
-          ProductType = PRODUCT_TYPE.M87
+          ProductType = PRODUCT_TYPE.Mx70
           System.Array.Resize(DeviceIDs, 1)
           ' For M?7 devices the only accepted ID is the unique ID from the MCL data.
           DeviceIDs(0) = New String(m_MCLData.IEDDetails.UniqueID)
@@ -112,7 +112,7 @@ Public Class cDownloadConfiguration
             Dim Result As String = String.Empty
             '**Verify that this MCL file is compatible.
             If Verify_MCL_Version_Compatibility(comms, m_MCLData.Version) Then
-              comms.Operation = eOperation.PERFORM_DOWNLOAD
+              comms.Operation = eOperation.DOWNLOAD
               comms.Filename = bin_filename
               comms.Execute()
               If comms.OperationResult Then
@@ -131,7 +131,7 @@ Public Class cDownloadConfiguration
             End If
           End If
           '**Add in a delay to ensure the downloaded terminal configuration has been correctly processed by the P40+
-          If ProductType = PRODUCT_TYPE.P40 Then
+          If ProductType = PRODUCT_TYPE.Px40 Then
             ' 100 × 10 ms gives about 1 s, and messages keep being pumped during the wait.
             For idx = 1 To 100
               Application.DoEvents()
@@ -165,7 +165,7 @@ Public Class cDownloadConfiguration
   Private Sub SwitchBank(ByRef Comms As CommunicationsLib.cCommsCommand, ByRef ResultantMessage As String)
     'Placed here so that it can be called from all pathways - errors etc
     If Perform_bank_switch() Then
-      Comms.Operation = CommunicationsLib.cCommsCommand.eOperation.PERFORM_BANK_SWITCH
+      Comms.Operation = CommunicationsLib.cCommsCommand.eOperation.SWITCH_BANK
       AddHandler Comms.BankToggled, AddressOf ActiveBankChanged
       AddHandler Comms.AllowDeviceRestart, AddressOf AllowDeviceRestart
       AddHandler Comms.DeviceRestarted, AddressOf DeviceRestarted
@@ -188,7 +188,7 @@ Public Class cDownloadConfiguration
   End Property
 
   Private Function Verify_Identity(ByRef Comms As CommunicationsLib.cCommsCommand, SupportedModels As String()) As Boolean
-    Comms.Operation = eOperation.VERIFY_IDENTITY
+    Comms.Operation = eOperation.IDENTIFY_DEVICE
     Comms.Execute()
     If Comms.OperationResult = False Then
       Return False
@@ -272,7 +272,7 @@ Public Class cDownloadConfiguration
 
   Private Function Verify_MCL_Version_Compatibility(ByRef Comms As CommunicationsLib.cCommsCommand, Version As MCLLib.cMCL_Version_info) As Boolean
     Try
-      Comms.Operation = eOperation.GET_MCL_VERSION
+      Comms.Operation = eOperation.EXTRACT_MCL_VERSION
       Comms.Execute()
       If Comms.OperationResult = False Then
         Return False

@@ -63,14 +63,14 @@ Public Class cUploadConfiguration
             End If
 
             'Initiate a upload from the active configuration in the device
-            Comms.Operation = cCommsCommand.eOperation.UploadLatestConfiguration
+            Comms.Operation = cCommsCommand.eOperation.UPLOAD
             Comms.UploadBufferSource = m_SrcBuffer
             Comms.Filename = strDownloadConfigurationFilename
             Comms.Execute()
 
             ' The edition check runs only for this product type when edition 1 is selected.
             ' Other devices and editions go straight to the result check.
-            If Comms.GetProductType() = cCommsCommand.PRODUCT_TYPE.CCC_2300_GATEWAY AndAlso My.Settings.IEC_Edition = 1 Then
+            If Comms.GetProductType() = cCommsCommand.PRODUCT_TYPE.Mx70 AndAlso My.Settings.IEC_Edition = 1 Then
 
                 Dim objMCB As New cMCB
                 Dim objMCL As New cMCLData

@@ -112,7 +112,7 @@ Public Partial Class frmManageIED
 
             ' m_ActiveSCLID is whatever the last UpdateBankDetails stored, untrimmed; it is not
             ' re-read before the upload.
-            Dim UploadCfgFileCmd As New cUploadConfiguration(MyParentControl, Me, CommunicationsLib.cCommsCommand.eUploadBufferSource.eActiveBank, m_ActiveSCLID, Comms)
+            Dim UploadCfgFileCmd As New cUploadConfiguration(MyParentControl, Me, CommunicationsLib.cCommsCommand.eUploadBufferSource.ACTIVE, m_ActiveSCLID, Comms)
             UploadCfgFileCmd.Execute()
 
         Catch ex As Exception
@@ -126,7 +126,7 @@ Public Partial Class frmManageIED
         Try
             SetControlBusyState(True)
 
-            Dim UploadCfgFileCmd As New cUploadConfiguration(MyParentControl, Me, CommunicationsLib.cCommsCommand.eUploadBufferSource.eInActiveBank, m_InActiveSCLID, Comms)
+            Dim UploadCfgFileCmd As New cUploadConfiguration(MyParentControl, Me, CommunicationsLib.cCommsCommand.eUploadBufferSource.INACTIVE, m_InActiveSCLID, Comms)
             UploadCfgFileCmd.Execute()
 
         Catch ex As Exception
@@ -147,7 +147,7 @@ Public Partial Class frmManageIED
         AddHandler Comms.DeviceRestarted, AddressOf DeviceRestarted
         ' The handlers are attached before Execute because it is synchronous and raises these
         ' events during the call.
-        Comms.Operation = CommunicationsLib.cCommsCommand.eOperation.eToggleActiveBank
+        Comms.Operation = CommunicationsLib.cCommsCommand.eOperation.SWITCH_BANK
         'NB The following call is synchronous
         Comms.Execute()
 
@@ -221,7 +221,7 @@ Public Partial Class frmManageIED
             ' change during a ping.
             Try
                 m_IAmBusy = True
-                Comms.Operation = CommunicationsLib.cCommsCommand.eOperation.ePingToKeepAlive
+                Comms.Operation = CommunicationsLib.cCommsCommand.eOperation.KEEP_ALIVE
                 Comms.Execute()
             Catch
             Finally
@@ -266,13 +266,13 @@ Public Partial Class frmManageIED
                 Try
                     ' Exceptions from each ping are discarded, and processing continues either
                     ' way.
-                    Comms.Operation = CommunicationsLib.cCommsCommand.eOperation.ePing
+                    Comms.Operation = CommunicationsLib.cCommsCommand.eOperation.KEEP_ALIVE
                     Comms.Execute()
                 Catch pingex As Exception
                 End Try
 
                 Try
-                    Comms.Operation = CommunicationsLib.cCommsCommand.eOperation.ePing
+                    Comms.Operation = CommunicationsLib.cCommsCommand.eOperation.KEEP_ALIVE
                     Comms.Execute()
                 Catch pingex As Exception
                 End Try
@@ -330,13 +330,13 @@ Public Partial Class frmManageIED
         'now run the refresh of the device sltHardware information
         Refresh_bank_details(My.Resources.STATUS_MANAGE_BANKS_READING_DATA, My.Resources.STATUS_MANAGE_BANKS_READING_DATA, My.Resources.STATUS_MANAGE_BANKS_READING_DATA, My.Resources.STATUS_MANAGE_BANKS_READING_DATA)
         Try
-            Comms.Operation = CommunicationsLib.cCommsCommand.eOperation.eGetBanksDetails
+            Comms.Operation = CommunicationsLib.cCommsCommand.eOperation.EXTRACT_BANK_DETAILS
             'NB The following call is synchronous
             Comms.Execute()
 
             ' This is called even when OperationResult is False. Empty or NOT_AVAILABLE values
             ' then show as VALUE_NO_INFO_AVAILABLE.
-            UpdateBankDetails(Comms.BankDetails(CommunicationsLib.cCommsCommand.DATA_TYPE.eActiveConfigID), Comms.BankDetails(CommunicationsLib.cCommsCommand.DATA_TYPE.eActiveConfigVersion), Comms.BankDetails(CommunicationsLib.cCommsCommand.DATA_TYPE.eInActiveConfigID), Comms.BankDetails(CommunicationsLib.cCommsCommand.DATA_TYPE.eInActiveConfigVersion), Comms.OperationResult)
+            UpdateBankDetails(Comms.BankDetails(CommunicationsLib.cCommsCommand.DATA_TYPE.ACTIVE_SCLID), Comms.BankDetails(CommunicationsLib.cCommsCommand.DATA_TYPE.ACTIVE_SCLVERSION), Comms.BankDetails(CommunicationsLib.cCommsCommand.DATA_TYPE.INACTIVE_SCLID), Comms.BankDetails(CommunicationsLib.cCommsCommand.DATA_TYPE.INACTIVE_SCLVERSION), Comms.OperationResult)
             Return Comms.OperationResult
 
         Catch
@@ -380,7 +380,7 @@ Public Partial Class frmManageIED
     End Sub
 
     Private Sub Validate_and_fix_banks()
-        Comms.Operation = CommunicationsLib.cCommsCommand.eOperation.eEnsureBanksHaveValidSCLFileInformation
+        Comms.Operation = CommunicationsLib.cCommsCommand.eOperation.VALIDATE_BANKS
         'NB The following call is synchronous
         Comms.Execute()
         Dim Result As Boolean = Comms.OperationResult
@@ -398,7 +398,7 @@ Public Partial Class frmManageIED
             ' the .ICD name, e.g. "tmp1A2B.tmp" gives "tmp1A2B.ICD".
             File.Delete(m_Local_ICD_filename)
 
-            Comms.Operation = CommunicationsLib.cCommsCommand.eOperation.eUploadICDFile
+            Comms.Operation = CommunicationsLib.cCommsCommand.eOperation.EXTRACT_ICD
             Comms.Filename = m_Local_ICD_filename
             'NB The following call is synchronous
             Comms.Execute()

@@ -152,8 +152,11 @@ namespace Syncfusion.Windows.Forms.Tools.XPMenus
         }
     }
 
-    public class ComboBoxBarItem : BarItem
+    public class ComboBoxBarItem : BarItem, ISupportInitialize
     {
+        public void BeginInit() { }
+        public void EndInit() { }
+
         private string textBoxValue = "";
         public event TextBoxValueChangeEventHandler TextBoxValueChange;
         public StringCollection ChoiceList { get; } = new StringCollection();

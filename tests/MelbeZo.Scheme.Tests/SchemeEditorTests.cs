@@ -169,6 +169,23 @@ namespace MelbeZo.Scheme.Tests
         }
 
         [Fact]
+        public void NewSchemeFromTheFileMenuHoldsTheChosenMode()
+        {
+            MelbeZo.Communication_Settings.Communication.InitCourierSettings();
+            MelbeZo.Communication_Settings.Communication.InitCommunicationSettings();
+            MainForm main = new MainForm(new MelbeZo.Splash_Screen.SplashScreen());
+            main.Show();
+            Syncfusion.Windows.Forms.Tools.XPMenus.BarItem fileNew = (Syncfusion.Windows.Forms.Tools.XPMenus.BarItem)typeof(MainForm)
+                .GetField("mnuFileNew", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(main);
+            fileNew.PerformClick();
+
+            DesignForm scheme = (DesignForm)main.ActiveMdiChild;
+            Assert.NotNull(scheme);
+            Assert.Equal(1, Count(scheme.Scheme, Diagram_Wrapper.teNodeType.SchemeModeNode));
+            main.Close();
+        }
+
+        [Fact]
         public void SymbolOverlappingAnotherOrInTheMarginIsRefused()
         {
             DesignForm form = NewScheme();

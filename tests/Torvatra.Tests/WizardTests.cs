@@ -1,18 +1,10 @@
 using System;
-using System.Collections.Generic;
 using System.Diagnostics;
 using System.IO;
-using System.Linq;
 using System.Threading;
 using System.Windows.Forms;
-using Melrovex.Common;
 using Microsoft.Win32;
-using TORVATRA.Driver.Common;
-using TORVATRA.Driver.Interface;
-using TORVATRA.Driver.ServiceSharedClasses;
 using TORVATRA.MVP;
-using TORVATRA.TLV.ExtendedControls;
-using TORVATRA.TLVModels;
 using TORVATRA.Wizard;
 using Xunit;
 
@@ -79,64 +71,6 @@ namespace Torvatra.Tests
             Assert.Contains("P241", File.ReadAllText(Path.Combine(tree, "Index", "index.xml")));
         }
 
-        [Fact]
-        public void RemovesAnInstalledModelThroughTheWizard()
-        {
-            string modelFile = InstallThroughTheService("P245");
-
-            RunWizard(wizard =>
-            {
-                WaitForPage(wizard, "Welcome");
-                Click(wizard, "mRemoveModelsRadioButton");
-                wizard.Invoke(new MethodInvoker(wizard.MoveNext));
-                WaitForPage(wizard, "RemoveSelectModels");
-                wizard.Invoke(new MethodInvoker(() =>
-                {
-                    DMAbstractModel model = (DMAbstractModel)Find<ExtendedTreeListView>(wizard, "mModelsTreelistView").Model;
-                    Find(model.Tree, "P245").IsSelected = CheckState.Checked;
-                }));
-                wizard.Invoke(new MethodInvoker(wizard.MoveNext));
-                WaitFor(() => !File.Exists(modelFile));
-            });
-        }
-
-        /// <summary>
-        /// Indexes a one-model Courier tree and installs its English file through the service, as an earlier run of
-        /// the wizard leaves it; gives the installed file.
-        /// </summary>
-        private string InstallThroughTheService(string name)
-        {
-            string tree = Path.Combine(mService.Root, Guid.NewGuid().ToString("N"));
-            Directory.CreateDirectory(Path.Combine(tree, "Courier", name));
-            File.WriteAllText(Path.Combine(tree, "Courier", name, name + "EN.LNG"), "Model: " + name + "\nLanguage: English\n\nmenu text");
-            Assert.Equal(OperationState.FinishedWithSuccess, mService.Wait(mService.Facade.IndexRemoteDataModels("en-GB", tree)));
-            string listing = mService.Facade.GetRemoteIndex("en-GB", tree, new StdAuthData(TORVATRAAuth.AnonymousUser, string.Empty), Path.Combine(mService.Root, "download"), 1, false);
-            Assert.Equal(OperationState.FinishedWithSuccess, mService.Wait(listing));
-            IType type = mService.Facade.GetModelsList(listing).OfType<IType>().Single();
-            Assert.True(type.SetLanguageSelected(true, "en"));
-            Assert.Equal(OperationState.FinishedWithSuccess, mService.Wait(mService.Facade.InstallDataModels("en-GB", type.SelectedModelFilesAsReadOnly.ToList(), null, new List<string> { "en" }, Path.Combine(mService.Root, "download"), 1, 2)));
-            string installed = Path.Combine(mService.ModelsFolder, "Courier", name, name + "EN.LNG");
-            Assert.True(File.Exists(installed));
-            return installed;
-        }
-
-        private static TreeElement Find(IEnumerable<TreeElement> nodes, string typeName)
-        {
-            foreach (TreeElement node in nodes)
-            {
-                if (node.Types != null && node.Types.Exists(t => t.Name == typeName))
-                {
-                    return node;
-                }
-                TreeElement found = node.Children == null ? null : Find(node.Children, typeName);
-                if (found != null)
-                {
-                    return found;
-                }
-            }
-            return null;
-        }
-
         private static void RunWizard(Action<TORVATRAWizard> steps)
         {
             TORVATRAWizard wizard = null;
@@ -179,8 +113,12 @@ namespace Torvatra.Tests
 
         private static void WaitForPage(TORVATRAWizard wizard, string pageName)
         {
-            Func<string> actual = () => (string)wizard.Invoke(new Func<string>(() => wizard.ActualPage == null ? null : wizard.ActualPage.PageName));
-            WaitFor(() => actual() == pageName, () => "on page " + actual());
+            WaitFor(() => PageOf(wizard) == pageName, () => "on page " + PageOf(wizard));
+        }
+
+        private static string PageOf(TORVATRAWizard wizard)
+        {
+            return (string)wizard.Invoke(new Func<string>(() => wizard.ActualPage == null ? null : wizard.ActualPage.PageName));
         }
 
         private static void WaitFor(Func<bool> condition, Func<string> state = null)

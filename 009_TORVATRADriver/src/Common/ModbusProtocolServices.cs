@@ -6,8 +6,7 @@ using TORVATRA.Driver.Interface;
 namespace TORVATRA.Driver.Common
 {
     /// <summary>
-    /// Static helpers for Modbus types; the private constructor keeps the class from being
-    /// instantiated.
+    /// Static helpers for Modbus types.
     /// </summary>
     public static class ModbusProtocolServices
     {

@@ -426,7 +426,7 @@ namespace TORVATRA.Driver.Properties
         }
 
         [global::System.Configuration.ApplicationScopedSettingAttribute()]
-        [global::System.Configuration.DefaultSettingValueAttribute("MiCOM-DataModel")]
+        [global::System.Configuration.DefaultSettingValueAttribute("Melrovex-DataModel")]
         public string ICDFileElementAttributeContent
         {
             get

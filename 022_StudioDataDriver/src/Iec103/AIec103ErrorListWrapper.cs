@@ -1,4 +1,6 @@
 using System.Collections.Generic;
+using Studio.Data.Driver.IEC103DllWrapper;
+using Studio.Data.Driver.IEC103DllWrapper.File;
 
 namespace Studio.Data.Driver.Iec103
 {

@@ -16,6 +16,8 @@ using Studio.Data.Library.Device.Connection;
 using Studio.Data.Model;
 using Studio.Data.Model.Configuration;
 using Studio.Logger;
+using Studio.Data.Driver.IEC103DllWrapper;
+using Studio.Data.Driver.IEC103DllWrapper.File;
 
 namespace Studio.Data.Driver.Iec103
 {
@@ -393,7 +395,7 @@ namespace Studio.Data.Driver.Iec103
 			// looked at. When it is false, no disk check is made.
 			if (true == fileExits)
 			{
-				if (false == File.Exists(path))
+				if (false == System.IO.File.Exists(path))
 				{
 					return null;
 				}

@@ -2,9 +2,7 @@ using Melrovex.Globalization;
 using Studio.Data.Library;
 using Studio.Data.Model;
 using Studio.Data.Model.Configuration;
-using Studio.Data.Driver.Services.Archive;
 using Studio.Data.Library.Device.Connection;
-using Studio.Data.Driver.Services.DocumentationExchange.Iec103;
 
 namespace Studio.Data.Driver.Iec103
 {

@@ -2,16 +2,13 @@ using System;
 using System.ComponentModel;
 
 using Melrovex.Globalization;
-using Melrovex.Globalization.Exceptions;
 using Studio.Data.Library;
 using Studio.Data.Model;
 using Studio.Data.Model.Configuration;
 using Studio.Data.Library.Device;
-using Studio.Data.Driver.PostMortem.Widget;
 using Studio.Data.Driver;
 using Studio.Data.Library.Device.Command;
 using Studio.Data.Driver.Command.Iec103;
-using Studio.Data.Driver.Settings;
 using Studio.Settings.Properties;
 
 namespace Studio.Data.Driver.Iec103

@@ -9,11 +9,9 @@ using Studio.Infrastructure;
 using Studio.Data.Library.Device.Connection;
 using Studio.Logger;
 using Studio.MsgBox;
-using Studio.Data.Driver.IEC103.DotNetDriver.Wrapper;
-using Studio.Data.Driver.IEC103.DotNetDriver.Wrapper.Interface;
-using Studio.Data.Driver.IEC103.DotNetDriver.Wrapper.Interface.Context.GlobalVariable;
-using Studio.Data.Driver.IEC103.DotNetDriver.Wrapper.Implementation.BusinessLogic;
 using Studio.Globalization;
+using Studio.Data.Driver.IEC103DllWrapper;
+using Studio.Data.Driver.IEC103DllWrapper.File;
 
 namespace Studio.Data.Driver.Iec103
 {

@@ -1,7 +1,6 @@
 using Studio.Data.Model.Configuration.Connection;
 using Studio.Data.Library;
 using Studio.Data.Library.Device.Connection;
-using Studio.Data.Driver.IEC103.DotNetDriver.Wrapper;
 
 namespace Studio.Data.Driver.Iec103
 {

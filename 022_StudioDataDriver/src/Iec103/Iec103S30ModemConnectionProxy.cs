@@ -4,6 +4,8 @@ using Studio.Data.Library;
 using Studio.Data.Library.Device.Connection;
 using Studio.Data.Model;
 using Studio.Data.Model.Configuration.Connection;
+using Studio.Data.Driver.IEC103DllWrapper;
+using Studio.Data.Driver.IEC103DllWrapper.File;
 
 namespace Studio.Data.Driver.Iec103
 {

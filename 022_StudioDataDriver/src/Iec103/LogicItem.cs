@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.Runtime.InteropServices;
+using Studio.Data.Driver.File.Iec103;
 
 namespace Studio.Data.Driver.Iec103
 {
@@ -183,7 +184,7 @@ namespace Studio.Data.Driver.Iec103
         }
 
         /// <summary>
-        /// Composite operators join their words with a space. For example, EL_AND_NOT with text "X"
+        /// Composite operators join their words with a space. For example, AND_NOT with text "X"
         /// gives "and not\tX".
         /// </summary>
         public string ToStringWithGivenOperator(LogicOperators eOperator)
@@ -191,23 +192,23 @@ namespace Studio.Data.Driver.Iec103
             string tmpy = string.Empty;
             switch (eOperator)
             {
-                case LogicOperators.EL_NOT:
+                case LogicOperators.NOT:
                     tmpy = LogicOperatorsStrings.OperatorNOT;
                     break;
 
-                case LogicOperators.EL_OR:
+                case LogicOperators.OR:
                     tmpy = LogicOperatorsStrings.OperatorOR;
                     break;
 
-                case LogicOperators.EL_AND:
+                case LogicOperators.AND:
                     tmpy = LogicOperatorsStrings.OperatorAND;
                     break;
 
-                case LogicOperators.EL_OR_NOT:
+                case LogicOperators.OR_NOT:
                     tmpy = string.Format("{0} {1}", LogicOperatorsStrings.OperatorOR, LogicOperatorsStrings.OperatorNOT);
                     break;
 
-                case LogicOperators.EL_AND_NOT:
+                case LogicOperators.AND_NOT:
                     tmpy = string.Format("{0} {1}", LogicOperatorsStrings.OperatorAND, LogicOperatorsStrings.OperatorNOT);
                     break;
             }

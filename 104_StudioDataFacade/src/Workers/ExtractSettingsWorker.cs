@@ -180,7 +180,7 @@ namespace Studio.Data.Facade.Workers
                     ret = mFile.Download();
                 }
 
-                // Any driver return code other than eNoError counts as a failure, and the partial
+                // Any driver return code other than OK counts as a failure, and the partial
                 // file is removed below.
                 Succeeded = (ret == (int)ReturnValue.OK);
                 if (!dataModelCompatible && Succeeded)

@@ -8,6 +8,8 @@ using System.Diagnostics;
 using Studio.Data.Driver.Iec103;
 using Studio.Data.Model.Configuration.Connection;
 using Melrovex.Globalization;
+using Studio.Data.Driver.IEC103DllWrapper;
+using Studio.Data.Driver.IEC103DllWrapper.File;
 
 namespace Studio.Data.Driver.Command.Iec103
 {
@@ -292,10 +294,10 @@ namespace Studio.Data.Driver.Command.Iec103
         {
             get
             {
-                OnlineOperations result = OnlineOperations.None;
+                OnlineOperations result = OnlineOperations.Nothing;
                 if (this.m_bIsCyberSecurityDevice)
                 {
-                    result = this.m_bIsSATSupported ? OnlineOperations.None : OnlineOperations.Serial | OnlineOperations.Ethernet;
+                    result = this.m_bIsSATSupported ? OnlineOperations.Nothing : OnlineOperations.Serial | OnlineOperations.Ethernet;
                     if (this.m_bSupportsSclCommands && this.m_bIsSerialOrEthernetConnection && this.m_bIsIecGroupEnabled && this.m_bIsGeneralEnableUserEnabled)
                     {
                         result |= OnlineOperations.SwitchBank;
@@ -315,10 +317,10 @@ namespace Studio.Data.Driver.Command.Iec103
         {
             get
             {
-                OnlineOperations result = OnlineOperations.None;
+                OnlineOperations result = OnlineOperations.Nothing;
                 if (this.m_bIsCyberSecurityDevice)
                 {
-                    result = this.m_bIsSATSupported ? OnlineOperations.Serial | OnlineOperations.Ethernet : OnlineOperations.None;
+                    result = this.m_bIsSATSupported ? OnlineOperations.Serial | OnlineOperations.Ethernet : OnlineOperations.Nothing;
                     if (this.m_bSupportsSclCommands)
                     {
                         if (!this.m_bIsSerialOrEthernetConnection || !this.m_bIsIecGroupEnabled || !this.m_bIsGeneralEnableUserEnabled)

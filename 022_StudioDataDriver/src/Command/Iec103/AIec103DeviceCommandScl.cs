@@ -4,7 +4,6 @@ using System.Collections.Generic;
 using Studio.Data.Library;
 using Studio.Data.Library.Device;
 using Studio.Data.Library.Device.Command;
-using Melrovex.Studio.Data.Library.Settings;
 using Studio.Data.Library.Device.Connection;
 using Studio.Data.Model.Configuration.Connection;
 using System.Runtime.InteropServices;
@@ -14,12 +13,12 @@ using System.Diagnostics;
 using System.IO;
 using Studio.Data.Security;
 using System.Windows.Forms;
-using Melrovex.Studio.Data.Settings;
 using Studio.Data.Model;
 using Studio.Iec61850Bridge.Interface;
 using Studio.Globalization;
 using Melrovex.Globalization;
-using Studio.Data.Library.Device.Connection.Locking;
+using Studio.Data.Driver.IEC103DllWrapper;
+using Studio.Data.Driver.IEC103DllWrapper.File;
 
 namespace Studio.Data.Driver.Command.Iec103
 {
@@ -95,7 +94,7 @@ namespace Studio.Data.Driver.Command.Iec103
             // directory.
             if (Path.IsPathRooted(facadeDllPath) == false)
                 facadeDllPath = Path.Combine(Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location), facadeDllPath);
-            if (File.Exists(facadeDllPath) == false)
+            if (System.IO.File.Exists(facadeDllPath) == false)
             {
                 Debug.WriteLine(string.Format("AIec103DeviceCommandScl::Execute(): Could not find {0}", facadeDllPath));
                 return false;
@@ -126,7 +125,7 @@ namespace Studio.Data.Driver.Command.Iec103
             string iec61850BridgeDllPath = Iec61850BridgeDllName;
             if (Path.IsPathRooted(iec61850BridgeDllPath) == false)
                 iec61850BridgeDllPath = Path.Combine(Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location), iec61850BridgeDllPath);
-            if (File.Exists(iec61850BridgeDllPath) == false)
+            if (System.IO.File.Exists(iec61850BridgeDllPath) == false)
             {
                 Debug.WriteLine(string.Format("AIec103DeviceCommandScl::Execute(): Could not find {0}", iec61850BridgeDllPath));
                 return false;

@@ -6,12 +6,7 @@ using Studio.Data.Driver.File;
 using Studio.Data.Driver.File.Iec103;
 using System.Runtime.ExceptionServices;
 using System.Runtime.CompilerServices;
-using Studio.Data.Driver.File.Iec61850;
-using Studio.Data.Driver.File.Iec61850.v1;
 using Melrovex.Globalization;
-using Melrovex.Globalization.Exceptions;
-using Studio.Data.Driver.Iec61850.File;
-using Studio.UI.Library;
 using Studio.Globalization;
 
 

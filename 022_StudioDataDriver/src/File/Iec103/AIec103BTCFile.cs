@@ -1,6 +1,8 @@
 using System;
 using System.Diagnostics;
 using Studio.Data.Driver.Iec103;
+using Studio.Data.Driver.IEC103DllWrapper;
+using Studio.Data.Driver.IEC103DllWrapper.File;
 
 namespace Studio.Data.Driver.File.Iec103
 {

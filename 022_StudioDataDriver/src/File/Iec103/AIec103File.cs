@@ -10,6 +10,8 @@ using Studio.Data.Model;
 using Studio.Infrastructure;
 using Studio.Globalization;
 using Studio.Logger;
+using Studio.Data.Driver.IEC103DllWrapper;
+using Studio.Data.Driver.IEC103DllWrapper.File;
 
 
 namespace Studio.Data.Driver.File.Iec103
@@ -66,7 +68,7 @@ namespace Studio.Data.Driver.File.Iec103
 
             try
             {
-                sbyte* pcModelFileName = Studio.Data.Driver.Iec103.AIec103FileDll.Iec103GetModelFileName((sbyte*)pcType, (sbyte*)pcModel, (sbyte*)pcLanguage);
+                sbyte* pcModelFileName = AIec103FileDll.Iec103GetModelFileName((sbyte*)pcType, (sbyte*)pcModel, (sbyte*)pcLanguage);
                 if (pcModelFileName != null)
                 {
                     strModelFullName = new string(pcModelFileName);
@@ -97,7 +99,7 @@ namespace Studio.Data.Driver.File.Iec103
             string exDataModelFilename = string.Empty;
             try
             {
-                sbyte* pDMFileName = Studio.Data.Driver.Iec103.AIec103FileDll.Iec103ExpectedDataModelFilename((sbyte*)pName);
+                sbyte* pDMFileName = AIec103FileDll.Iec103ExpectedDataModelFilename((sbyte*)pName);
                 if (pDMFileName != null)
                 {
                     exDataModelFilename = new string(pDMFileName);
@@ -156,7 +158,7 @@ namespace Studio.Data.Driver.File.Iec103
 
             try
             {
-                iStatus = Studio.Data.Driver.Iec103.AIec103FileDll.Iec103ConvertSettings((sbyte*)pcInFile, (sbyte*)pcOutFile, (sbyte*)pcOutDataModelFile);
+                iStatus = AIec103FileDll.Iec103ConvertSettings((sbyte*)pcInFile, (sbyte*)pcOutFile, (sbyte*)pcOutDataModelFile);
             }
             catch (Exception ex)
             {
@@ -182,6 +184,25 @@ namespace Studio.Data.Driver.File.Iec103
         }
 
         static int m_iEnglishCountryCode = 44;
+
+        /// <summary>
+        /// Steps of loading a settings file, as the progress percentage tells them.
+        /// </summary>
+        public enum LoadProgressEnums
+        {
+            LOAD_NONE,
+            LOAD_READ_HEADER,
+            LOAD_APPLICATION_SETTINGS,
+            LOAD_DEFAULT_SETTINGS,
+            LOAD_DEPENDENCY_SETTINGS,
+            LOAD_SETTINGS,
+            LOAD_DEPENDENCY,
+            LOAD_MERGE,
+            LOAD_RATING,
+            LOAD_VALIDATE,
+            LOAD_VISIBILITY,
+            LOAD_HEADINGS
+        }
 
         public static string GetProgressName(LoadProgressEnums eProgressNameId)
         {
@@ -383,7 +404,7 @@ namespace Studio.Data.Driver.File.Iec103
             iResult = 0;
             try
             {
-                iResult = Studio.Data.Driver.Iec103.AIec103FileDll.Iec103Dump(FileId, (sbyte*)pcTxtFileName, (sbyte*)pcUserNotes);
+                iResult = AIec103FileDll.Iec103Dump(FileId, (sbyte*)pcTxtFileName, (sbyte*)pcUserNotes);
             }
             catch (Exception ex)
             {
@@ -463,7 +484,7 @@ namespace Studio.Data.Driver.File.Iec103
                 // Execute function
                 try
                 {
-                    iOperationStatus = Studio.Data.Driver.Iec103.AIec103FileDll.Iec103ReleaseData(FileId);
+                    iOperationStatus = AIec103FileDll.Iec103ReleaseData(FileId);
                 }
                 catch (Exception ex)
                 {
@@ -564,7 +585,7 @@ namespace Studio.Data.Driver.File.Iec103
             int iResult = 0;
             try
             {
-                iResult = Studio.Data.Driver.Iec103.AIec103FileDll.Iec103StartTransmision(FileId);
+                iResult = AIec103FileDll.Iec103StartTransmision(FileId);
             }
             catch (Exception ex)
             {
@@ -592,7 +613,7 @@ namespace Studio.Data.Driver.File.Iec103
             int iResult = 0;
             try
             {
-                iResult = Studio.Data.Driver.Iec103.AIec103FileDll.Iec103StopTransmision(FileId);
+                iResult = AIec103FileDll.Iec103StopTransmision(FileId);
             }
             catch (Exception ex)
             {
@@ -633,7 +654,7 @@ namespace Studio.Data.Driver.File.Iec103
             }
             try
             {
-                iResult = Studio.Data.Driver.Iec103.AIec103FileDll.Iec103ReadoutSetting(FileId, pIec103Setting.SettingId);
+                iResult = AIec103FileDll.Iec103ReadoutSetting(FileId, pIec103Setting.SettingId);
             }
             catch (Exception ex)
             {
@@ -938,7 +959,7 @@ namespace Studio.Data.Driver.File.Iec103
         {
             try
             {
-                return (0 == Studio.Data.Driver.Iec103.AIec103FileDll.Iec103SubSetCopy(FileId, sourceSubSet, targetSubSet));
+                return (0 == AIec103FileDll.Iec103SubSetCopy(FileId, sourceSubSet, targetSubSet));
             }
             catch (Exception ex)
             {
@@ -958,7 +979,7 @@ namespace Studio.Data.Driver.File.Iec103
             int iResult = 0;
             try
             {
-                iResult = Studio.Data.Driver.Iec103.AIec103FileDll.Iec103CyclicReadout(FileId);
+                iResult = AIec103FileDll.Iec103CyclicReadout(FileId);
             }
             catch (Exception ex)
             {

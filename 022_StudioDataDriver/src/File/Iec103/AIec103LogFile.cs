@@ -5,9 +5,7 @@ using System.Diagnostics;
 using Melrovex.Globalization;
 
 using Studio.Data.Library;
-using Studio.Data.Library.FileOperation;
 using Studio.Data.Driver.Iec103;
-using Studio.Data.Driver.Settings;
 using System.Runtime.CompilerServices;
 using System.Runtime.ExceptionServices;
 using Studio.Data.Model.Configuration;

@@ -6,10 +6,10 @@ using Studio.Data.Driver.Iec103;
 using Studio.Data.Library;
 using Studio.Data.Model;
 using Studio.Data.Model.Configuration;
-using Studio.Data.Driver.Settings;
 using Melrovex.Globalization;
 using Studio.Data.Driver.File.Iec103;
-using Studio.Data.Library.FileOperation;
+using Studio.Data.Driver.IEC103DllWrapper;
+using Studio.Data.Driver.IEC103DllWrapper.File;
 
 namespace Studio.Data.Driver.File.Iec103
 {

@@ -3,6 +3,8 @@ using System.Runtime.InteropServices;
 using System.Runtime.ExceptionServices;
 using Studio.Data.Driver.Iec103;
 using Studio.Data.Driver;
+using Studio.Data.Driver.IEC103DllWrapper;
+using Studio.Data.Driver.IEC103DllWrapper.File;
 
 namespace Studio.Data.Driver.File.Iec103
 {

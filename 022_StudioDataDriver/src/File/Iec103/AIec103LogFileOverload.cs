@@ -5,6 +5,8 @@ using System.Runtime.ExceptionServices;
 
 using Studio.Data.Driver.Iec103;
 using Studio.Data.Driver;
+using Studio.Data.Driver.IEC103DllWrapper;
+using Studio.Data.Driver.IEC103DllWrapper.File;
 
 namespace Studio.Data.Driver.File.Iec103
 {

@@ -130,7 +130,7 @@ namespace Studio.Data.Driver.File.Iec103
     /// Smycka je ukoncelna pres maximalni pocet iteraci (nebo
     /// v private metode - jak je to s timeovanim?</summary>
     /// <returns>Pocet vykonanych iteraci.</returns>
-    public override int CyclicReadoutIterationAtOnce()
+    protected override int CyclicReadoutIterationAtOnce()
     {
       return 0;
     }

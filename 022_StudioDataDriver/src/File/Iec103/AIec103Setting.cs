@@ -1,3 +1,5 @@
+using Studio.Data.Driver.IEC103DllWrapper;
+using Studio.Data.Driver.IEC103DllWrapper.File;
 namespace Studio.Data.Driver.File.Iec103
 {
     using Studio.Data.Driver;
@@ -147,28 +149,28 @@ namespace Studio.Data.Driver.File.Iec103
                         return ISetting.tagDataType.tagDataType_Date;
 
                     case 2:
-                        return ISetting.tagDataType.tagDataType_Time;
+                        return ISetting.tagDataType.eIec103MPTime;
 
                     case 3:
-                        return ISetting.tagDataType.tagDataType_IpAddress;
+                        return ISetting.tagDataType.eIec103MPIpAddr;
 
                     case 4:
                         return ISetting.tagDataType.tagDataType_Analog;
 
                     case 5:
-                        return ISetting.tagDataType.tagDataType_SelectionTab;
+                        return ISetting.tagDataType.eIec103DPSelectionTab;
 
                     case 6:
-                        return ISetting.tagDataType.tagDataType_ConfigTab;
+                        return ISetting.tagDataType.eIec103DPConfigTab;
 
                     case 7:
-                        return ISetting.tagDataType.tagDataType_Logic;
+                        return ISetting.tagDataType.eIec103DPLogic;
 
                     case 8:
-                        return ISetting.tagDataType.tagDataType_LogicOred;
+                        return ISetting.tagDataType.eIec103DPLogicOred;
 
                     case 9:
-                        return ISetting.tagDataType.tagDataType_LogicDNP;
+                        return ISetting.tagDataType.eIec103DPLogicDNP;
 
                     case 10:
                         return ISetting.tagDataType.tagDataType_DPCancel;
@@ -177,7 +179,7 @@ namespace Studio.Data.Driver.File.Iec103
                         return ISetting.tagDataType.tagDataType_BitStream;
 
                     case 12:
-                        return ISetting.tagDataType.tagDataType_Text;
+                        return ISetting.tagDataType.eIec103DPText;
                 }
                 // Any native type code outside 1 to 12 maps to the enum's zero value, not to an
                 // exception.
@@ -442,10 +444,10 @@ namespace Studio.Data.Driver.File.Iec103
                 switch (this.Type)
                 {
                     case ISetting.tagDataType.tagDataType_Analog:
-                    case ISetting.tagDataType.tagDataType_SelectionTab:
-                    case ISetting.tagDataType.tagDataType_ConfigTab:
-                    case ISetting.tagDataType.tagDataType_LogicOred:
-                    case ISetting.tagDataType.tagDataType_Text:
+                    case ISetting.tagDataType.eIec103DPSelectionTab:
+                    case ISetting.tagDataType.eIec103DPConfigTab:
+                    case ISetting.tagDataType.eIec103DPLogicOred:
+                    case ISetting.tagDataType.eIec103DPText:
                         return true;
                 }
                 int row = this.Row;
@@ -587,45 +589,45 @@ namespace Studio.Data.Driver.File.Iec103
         /// Any operator not listed, such as None, maps to OR. NativeToLogicOperator maps unknown
         /// native values to None, so None does not survive a round trip.
         /// </summary>
-        public DPLogicOper.DPLogicOperEnum LogicOperatorToNative(LogicOperators value)
+        public DPLogicOper LogicOperatorToNative(LogicOperators value)
         {
             switch (value)
             {
                 case LogicOperators.AND:
-                    return DPLogicOper.DPLogicOperEnum.DPLOGICOPER_AND;
+                    return DPLogicOper.Iec103AndOper;
 
                 case LogicOperators.OR:
-                    return DPLogicOper.DPLogicOperEnum.DPLOGICOPER_OR;
+                    return DPLogicOper.Iec103OrOper;
 
                 case LogicOperators.NOT:
-                    return DPLogicOper.DPLogicOperEnum.DPLOGICOPER_NOT;
+                    return DPLogicOper.Iec103NotOper;
 
                 case LogicOperators.AND_NOT:
-                    return DPLogicOper.DPLogicOperEnum.DPLOGICOPER_ANDNOT;
+                    return DPLogicOper.Iec103AndNotOper;
 
                 case LogicOperators.OR_NOT:
-                    return DPLogicOper.DPLogicOperEnum.DPLOGICOPER_ORNOT;
+                    return DPLogicOper.Iec103OrNotOper;
             }
-            return DPLogicOper.DPLogicOperEnum.DPLOGICOPER_OR;
+            return DPLogicOper.Iec103OrOper;
         }
 
-        public LogicOperators NativeToLogicOperator(DPLogicOper.DPLogicOperEnum value)
+        public LogicOperators NativeToLogicOperator(DPLogicOper value)
         {
             switch (value)
             {
-                case DPLogicOper.DPLogicOperEnum.DPLOGICOPER_OR:
+                case DPLogicOper.Iec103OrOper:
                     return LogicOperators.OR;
 
-                case DPLogicOper.DPLogicOperEnum.DPLOGICOPER_AND:
+                case DPLogicOper.Iec103AndOper:
                     return LogicOperators.AND;
 
-                case DPLogicOper.DPLogicOperEnum.DPLOGICOPER_NOT:
+                case DPLogicOper.Iec103NotOper:
                     return LogicOperators.NOT;
 
-                case DPLogicOper.DPLogicOperEnum.DPLOGICOPER_ORNOT:
+                case DPLogicOper.Iec103OrNotOper:
                     return LogicOperators.OR_NOT;
 
-                case DPLogicOper.DPLogicOperEnum.DPLOGICOPER_ANDNOT:
+                case DPLogicOper.Iec103AndNotOper:
                     return LogicOperators.AND_NOT;
             }
             return LogicOperators.None;
@@ -741,7 +743,7 @@ namespace Studio.Data.Driver.File.Iec103
         /// returns false and the calling setter does nothing.
         /// </summary>
         [return: MarshalAs(UnmanagedType.U1)]
-        private unsafe bool IsValidParamAndType(object value, Iec103Value_t.Iec103Value_tEnum eType)
+        private unsafe bool IsValidParamAndType(object value, Iec103Value_t eType)
         {
             System.Diagnostics.Debug.Assert(null != value, "Value parameter is null.");
             System.Diagnostics.Debug.Assert(((int)eType) == this.m_ptrValueStruct->Type, "Incorect data type.");
@@ -749,7 +751,7 @@ namespace Studio.Data.Driver.File.Iec103
         }
 
         [return: MarshalAs(UnmanagedType.U1)]
-        private unsafe bool IsValidParamAndType(string val, Iec103Value_t.Iec103Value_tEnum eType)
+        private unsafe bool IsValidParamAndType(string val, Iec103Value_t eType)
         {
             System.Diagnostics.Debug.Assert(null != val, "Val parameter is null.");
             System.Diagnostics.Debug.Assert(((int)eType) == this.m_ptrValueStruct->Type, "Incorect data type.");
@@ -820,7 +822,7 @@ namespace Studio.Data.Driver.File.Iec103
 
         private unsafe void SetValueIpAddr(string val)
         {
-            if (this.IsValidParamAndType(val, Iec103Value_t.Iec103Value_tEnum.Iec103Value_t_IpAddress))
+            if (this.IsValidParamAndType(val, Iec103Value_t.Iec103Value_MPIpAddr))
             {
                 Iec103SettingValueStruct_MPIpAddr* pIpAddr = this.m_ptrValueStruct->pIpAddr;
                 try
@@ -853,7 +855,7 @@ namespace Studio.Data.Driver.File.Iec103
         private unsafe void SetValueAnalog(string val)
         {
             Exception innerException = null;
-            if (this.IsValidParamAndType(val, Iec103Value_t.Iec103Value_tEnum.Iec103Value_t_Analog))
+            if (this.IsValidParamAndType(val, Iec103Value_t.Iec103Value_DPAnalog))
             {
                 try
                 {
@@ -975,11 +977,11 @@ namespace Studio.Data.Driver.File.Iec103
         }
 
         [return: MarshalAs(UnmanagedType.U1)]
-        private bool NativeToBool(Iec103Bool_t.Iec103Bool_tEnum value)
+        private bool NativeToBool(Iec103Bool_t value)
         {
             int num;
             // Any value other than the false member counts as true.
-            if (value == Iec103Bool_t.Iec103Bool_tEnum.Iec103Value_t_false)
+            if (value == Iec103Bool_t.Iec103False)
             {
                 num = 0;
             }
@@ -990,16 +992,16 @@ namespace Studio.Data.Driver.File.Iec103
             return (num == 1);
         }
 
-        private Iec103Bool_t.Iec103Bool_tEnum BoolToNative([MarshalAs(UnmanagedType.U1)] bool value)
+        private Iec103Bool_t BoolToNative([MarshalAs(UnmanagedType.U1)] bool value)
         {
-            Iec103Bool_t.Iec103Bool_tEnum nativeValue;
+            Iec103Bool_t nativeValue;
             if (value)
             {
-                nativeValue = Iec103Bool_t.Iec103Bool_tEnum.Iec103Value_t_true;
+                nativeValue = Iec103Bool_t.Iec103True;
             }
             else
             {
-                nativeValue = Iec103Bool_t.Iec103Bool_tEnum.Iec103Value_t_false;
+                nativeValue = Iec103Bool_t.Iec103False;
             }
             return nativeValue;
         }

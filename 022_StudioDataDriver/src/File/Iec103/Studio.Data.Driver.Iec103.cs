@@ -4,6 +4,8 @@ using System.Runtime.CompilerServices;
 using System.Runtime.ExceptionServices;
 using System.Runtime.InteropServices;
 using System.Runtime.Versioning;
+using Studio.Data.Driver.IEC103DllWrapper;
+using Studio.Data.Driver.IEC103DllWrapper.File;
 
 namespace Studio.Data.Driver.File.Iec103
 {
@@ -44,7 +46,7 @@ namespace Studio.Data.Driver.File.Iec103
 			int num = -1;
 			try
 			{
-				num = Studio.Data.Driver.Iec103.AIec103FileDll.Iec103ReadOnlineGroup(m_lFileId, unchecked((uint)base.GroupId), 0);
+				num = AIec103FileDll.Iec103ReadOnlineGroup(m_lFileId, unchecked((uint)base.GroupId), 0);
 			}
 			catch (Exception ex)
 			{
@@ -64,7 +66,7 @@ namespace Studio.Data.Driver.File.Iec103
 			int num = -1;
 			try
 			{
-				num = Studio.Data.Driver.Iec103.AIec103FileDll.Iec103WriteOnlineGroup(m_lFileId, unchecked((uint)base.GroupId), 0);
+				num = AIec103FileDll.Iec103WriteOnlineGroup(m_lFileId, unchecked((uint)base.GroupId), 0);
 			}
 			catch (Exception ex)
 			{
@@ -97,7 +99,7 @@ namespace Studio.Data.Driver.File.Iec103
 			int num = -1;
 			try
 			{
-				num = Studio.Data.Driver.Iec103.AIec103FileDll.Iec103SetSelectedSettingGroup(m_lFileId, unchecked((uint)base.GroupId), false);
+				num = AIec103FileDll.Iec103SetSelectedSettingGroup(m_lFileId, unchecked((uint)base.GroupId), false);
 			}
 			catch (Exception ex)
 			{
@@ -526,7 +528,7 @@ namespace Studio.Data.Driver.File.Iec103
 		public override void LoadDVInformation()
 		{
 			// DV information is read from the shadow file, not from the .NET file id.
-			Studio.Data.Driver.Iec103.AIec103FileDll.Iec103LoadDVInformation(IEC103DotNetDriver.Bridge.AIec103DotNetFileDll.GetShadowFileId(base.FileId));
+			AIec103FileDll.Iec103LoadDVInformation(IEC103DotNetDriver.Bridge.AIec103DotNetFileDll.GetShadowFileId(base.FileId));
 		}
 
 		public override void SetDVDefEntryChecked(int iIndex, [MarshalAs(UnmanagedType.U1)] bool bNewValue)
@@ -581,13 +583,13 @@ namespace Studio.Data.Driver.File.Iec103
 		[return: MarshalAs(UnmanagedType.U1)]
 		public override bool IsDVSupported()
 		{
-			return Studio.Data.Driver.Iec103.AIec103FileDll.Iec103IsDVSupported(IEC103DotNetDriver.Bridge.AIec103DotNetFileDll.GetShadowFileId(base.FileId));
+			return AIec103FileDll.Iec103IsDVSupported(IEC103DotNetDriver.Bridge.AIec103DotNetFileDll.GetShadowFileId(base.FileId));
 		}
 
 		[return: MarshalAs(UnmanagedType.U1)]
 		public bool IsValueDefInShadow(int recNum)
 		{
-			return Studio.Data.Driver.Iec103.AIec103FileDll.Iec103IsValueDef(IEC103DotNetDriver.Bridge.AIec103DotNetFileDll.GetShadowFileId(base.FileId), recNum);
+			return AIec103FileDll.Iec103IsValueDef(IEC103DotNetDriver.Bridge.AIec103DotNetFileDll.GetShadowFileId(base.FileId), recNum);
 		}
 
 		public override int SaveInPrintFile(ASettingElement[] elements, string strTxtFileName, string userNotes)
@@ -930,14 +932,14 @@ namespace Studio.Data.Driver.File.Iec103
 
 		private void CopyDVDefEntryValueFromShadowToDotNet(int iIndex)
 		{
-			int recNum = Studio.Data.Driver.Iec103.AIec103FileDll.Iec103GetDVDefEntryRecNum(iIndex);
+			int recNum = AIec103FileDll.Iec103GetDVDefEntryRecNum(iIndex);
 			int shadowFileId = IEC103DotNetDriver.Bridge.AIec103DotNetFileDll.GetShadowFileId(base.FileId);
 			IEC103DotNetDriver.Bridge.AIec103DotNetFileDll.CopySettingValueStructFromShadowToDotNet(recNum, shadowFileId, base.FileId);
 		}
 
 		private void CopyDVEntryValueShadowToDotNet(int iIndex)
 		{
-			int recNum = Studio.Data.Driver.Iec103.AIec103FileDll.Iec103ConvertDVEntryIndexToRecNum(iIndex);
+			int recNum = AIec103FileDll.Iec103ConvertDVEntryIndexToRecNum(iIndex);
 			int shadowFileId = IEC103DotNetDriver.Bridge.AIec103DotNetFileDll.GetShadowFileId(base.FileId);
 			IEC103DotNetDriver.Bridge.AIec103DotNetFileDll.CopySettingValueStructFromShadowToDotNet(recNum, shadowFileId, base.FileId);
 		}
@@ -947,7 +949,7 @@ namespace Studio.Data.Driver.File.Iec103
 			int num;
 			int num3;
 			int shadowFileId = IEC103DotNetDriver.Bridge.AIec103DotNetFileDll.GetShadowFileId(base.FileId);
-			num3 = Studio.Data.Driver.Iec103.AIec103FileDll.Iec103GetDVMPIndexVecEntriesCount();
+			num3 = AIec103FileDll.Iec103GetDVMPIndexVecEntriesCount();
 			num = 0;
 			if (0 < num3)
 			{
@@ -955,7 +957,7 @@ namespace Studio.Data.Driver.File.Iec103
 				{
 					// Each index entry is converted to a record number and copied. A count of zero
 					// copies nothing.
-					IEC103DotNetDriver.Bridge.AIec103DotNetFileDll.CopySettingValueStructFromShadowToDotNet(Studio.Data.Driver.Iec103.AIec103FileDll.Iec103GetDVMPIndexVecEntry(num), shadowFileId, base.FileId);
+					IEC103DotNetDriver.Bridge.AIec103DotNetFileDll.CopySettingValueStructFromShadowToDotNet(AIec103FileDll.Iec103GetDVMPIndexVecEntry(num), shadowFileId, base.FileId);
 					num++;
 				}
 				while (num < num3);

@@ -5,6 +5,8 @@ using System.Threading;
 
 using Studio.Data.Driver.File;
 using Studio.Data.Model;
+using Studio.Data.Driver.IEC103DllWrapper;
+using Studio.Data.Driver.IEC103DllWrapper.File;
 
 namespace Studio.Data.Driver.Iec103.S30
 {

@@ -1,0 +1,75 @@
+using System.ComponentModel;
+using System.Linq;
+using System.Threading;
+using System.Windows.Forms;
+using Studio.Data.Facade;
+using Studio.View.Controls.Dialog;
+using Xunit;
+
+namespace View.Tests
+{
+    public class ProgressDialogTests
+    {
+        /// <summary>An operation that reports five steps, or runs until it is cancelled.</summary>
+        private class StepsOperation : BackgroundOperation
+        {
+            public bool UntilCancelled;
+            public int LastProgress;
+
+            protected override void OnDoWork(DoWorkEventArgs e)
+            {
+                for (int step = 1; step <= 5 || UntilCancelled; step++)
+                {
+                    if (CancellationPending)
+                    {
+                        e.Cancel = true;
+                        return;
+                    }
+                    ChangeMessage("step " + step);
+                    ReportProgress(step <= 5 ? step * 20 : 100);
+                    LastProgress = step * 20;
+                    Thread.Sleep(20);
+                }
+            }
+        }
+
+        [Fact]
+        public void ProgressDialog_RunsTheOperationToItsEndShowingProgressAndMessages()
+        {
+            TestEnvironment.Init();
+            StepsOperation operation = new StepsOperation();
+            using (ProgressDialog dialog = ProgressDialog.Create("Test", "Working", operation, true))
+            {
+                // returns when the dialog closes by itself at the end
+                Assert.True(dialog.Start());
+                Assert.True(operation.IsCompleted);
+                Assert.Equal(100, operation.LastProgress);
+                // each message of the operation is kept in the dialog's history
+                DataGridView history = (DataGridView)dialog.Controls.Find("mHistoryDataGridView", true)[0];
+                Assert.Equal(new[] { "step 1", "step 2", "step 3", "step 4", "step 5" },
+                    history.Rows.Cast<DataGridViewRow>().Select(r => System.Convert.ToString(r.Cells[1].Value)).Where(m => m.StartsWith("step")).ToArray());
+            }
+        }
+
+        [Fact]
+        public void ProgressDialog_CancelStopsTheOperation()
+        {
+            TestEnvironment.Init();
+            StepsOperation operation = new StepsOperation { UntilCancelled = true };
+            using (ProgressDialog dialog = ProgressDialog.Create("Test", "Working", operation, true, true))
+            {
+                System.Windows.Forms.Timer cancel = new System.Windows.Forms.Timer { Interval = 300 };
+                cancel.Tick += (s, e) =>
+                {
+                    cancel.Stop();
+                    ((Button)dialog.Controls.Find("mButtonCancel", true)[0]).PerformClick();
+                };
+                cancel.Start();
+
+                Assert.False(dialog.Start());
+                Assert.True(operation.Canceled);
+                Assert.False(operation.IsBusy);
+            }
+        }
+    }
+}
