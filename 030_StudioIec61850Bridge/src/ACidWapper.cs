@@ -5,11 +5,9 @@ using CommunicationsLib;
 using SCLLib;
 using CommonsLib;
 using Studio.Iec61850Bridge.Interface;
-using Studio.Iec61850Bridge.Utils;
 using System.IO;
 using CommonsLib.SclMngWrapper;
 using System.Diagnostics;
-using CommonsLib.Utils;
 using CIDLib;
 
 namespace Studio.Iec61850Bridge

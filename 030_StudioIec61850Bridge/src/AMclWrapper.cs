@@ -10,8 +10,6 @@ using CommunicationsLib;
 using CommonsLib;
 using Studio.Iec61850Bridge.Interface;
 
-using Studio.Iec61850Bridge.Utils;
-using CommonsLib.Utils;
 using CommonsLib.SclMngWrapper;
 
 

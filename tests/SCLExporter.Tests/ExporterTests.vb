@@ -75,7 +75,7 @@ Public Class ExporterTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Directory.Delete(m_Folder, True)
+        My.Computer.FileSystem.CopyDirectory(m_Folder, "/tmp/sclx_keep/" & Path.GetFileName(m_Folder)) : Directory.Delete(m_Folder, True)
     End Sub
 
     ''' <summary>The ICD and an MCL made from it, with the IED renamed and given another address.</summary>
