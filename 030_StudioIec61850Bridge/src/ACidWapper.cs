@@ -5,6 +5,7 @@ using CommunicationsLib;
 using SCLLib;
 using CommonsLib;
 using Studio.Iec61850Bridge.Interface;
+using Studio.Iec61850Bridge.Utils;
 using System.IO;
 using CommonsLib.SclMngWrapper;
 using System.Diagnostics;
@@ -275,8 +276,8 @@ namespace Studio.Iec61850Bridge
             // Both results start as failed, so a step that is skipped or times out leaves the
             // final result failed.
             VdewOperationTypeEnum opType = VdewOperationTypeEnum.DownloadCfg;
-            mVdewDetailsResult = cCS103.eResult.RX_FAILED;
-            mVdewResult = cCS103.eResult.RX_FAILED;
+            mVdewDetailsResult = cCS103.eResult.Failure_general;
+            mVdewResult = cCS103.eResult.Failure_general;
             // Created before the try, so an exception thrown here leaves the method without the
             // finally block running.
             cCS103 cs = GetCS103(mConnectionParameters, mTunnelHandle);
@@ -306,23 +307,23 @@ namespace Studio.Iec61850Bridge
                 // failed instead of keeping a value left from earlier.
                 if (mSemaphore.WaitOne(TIMEOUT, false) == false)
                 {
-                    mVdewResult = cCS103.eResult.RX_FAILED;
+                    mVdewResult = cCS103.eResult.Failure_general;
                 }
 
-                if (mVdewResult == cCS103.eResult.RX_OK)
+                if (mVdewResult == cCS103.eResult.Success)
                 {
                     if (fromActiveBank == true)
                     {
                         cs.GetActiveBankDetails(mConnectionParameters.DeviceAddress, ref createBankCallbackDel);
                         // A timed-out details request leaves mVdewDetailsResult failed from the
                         // reset above, so the upload is skipped.
-                        if (mSemaphore.WaitOne(TIMEOUT, false) == true && mVdewDetailsResult == cCS103.eResult.RX_OK)
+                        if (mSemaphore.WaitOne(TIMEOUT, false) == true && mVdewDetailsResult == cCS103.eResult.Success)
                         {
                             cs.UploadActiveBank(mConnectionParameters.DeviceAddress, binaryFilePath, ref updCallbackDel, ref updprogressCallbackDel);
 
                             if (mSemaphore.WaitOne(TIMEOUT, false) == false)
                             {
-                                mVdewResult = cCS103.eResult.RX_FAILED;
+                                mVdewResult = cCS103.eResult.Failure_general;
                             }
                         }
                     }
@@ -330,13 +331,13 @@ namespace Studio.Iec61850Bridge
                     {
 
                         cs.GetInactiveBankDetails(mConnectionParameters.DeviceAddress, ref createBankCallbackDel);
-                        if (mSemaphore.WaitOne(TIMEOUT, false) == true && mVdewDetailsResult == cCS103.eResult.RX_OK)
+                        if (mSemaphore.WaitOne(TIMEOUT, false) == true && mVdewDetailsResult == cCS103.eResult.Success)
                         {
                             cs.UploadInactiveBank(mConnectionParameters.DeviceAddress, binaryFilePath, ref updCallbackDel, ref updprogressCallbackDel);
 
                             if (mSemaphore.WaitOne(TIMEOUT, false) == false)
                             {
-                                mVdewResult = cCS103.eResult.RX_FAILED;
+                                mVdewResult = cCS103.eResult.Failure_general;
                             }
                         }
                     }
@@ -394,16 +395,16 @@ namespace Studio.Iec61850Bridge
 
                 if (mSemaphore.WaitOne(TIMEOUT, false) == false)
                 {
-                    mVdewResult = cCS103.eResult.RX_FAILED;
+                    mVdewResult = cCS103.eResult.Failure_general;
                 }
 
-                if (mVdewResult == cCS103.eResult.RX_OK)
+                if (mVdewResult == cCS103.eResult.Success)
                 {
                     cs.DownloadConfiguration(mConnectionParameters.DeviceAddress, binaryFilePath, ref updCallbackDel, ref updprogressCallbackDel);
 
                     if (mSemaphore.WaitOne(TIMEOUT, false) == true)
                     {
-                        if (mVdewResult == cCS103.eResult.RX_OK)
+                        if (mVdewResult == cCS103.eResult.Success)
                         {
                             if (makeConfigurationActive == true)
                             {

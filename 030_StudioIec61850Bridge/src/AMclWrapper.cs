@@ -10,6 +10,7 @@ using CommunicationsLib;
 using CommonsLib;
 using Studio.Iec61850Bridge.Interface;
 
+using Studio.Iec61850Bridge.Utils;
 using CommonsLib.SclMngWrapper;
 
 
@@ -109,7 +110,7 @@ namespace Studio.Iec61850Bridge
                 // failed or timed out.
                 if(mSemaphore.WaitOne(TIMEOUT, false) == false)
                 {
-                    mVdewResult = cCS103.eResult.RX_FAILED;
+                    mVdewResult = cCS103.eResult.Failure_general;
                 }
                 
                 cs.DownloadConfiguration(mConnectionParameters.DeviceAddress, fileName, ref updCallbackDel, ref updprogressCallbackDel);
@@ -118,7 +119,7 @@ namespace Studio.Iec61850Bridge
                 {
                     // Activation needs both the completed download wait and an OK result from the
                     // transfer callback.
-                    if (makeConfigurationActive == true && mVdewResult == cCS103.eResult.RX_OK)
+                    if (makeConfigurationActive == true && mVdewResult == cCS103.eResult.Success)
                     {
                         cCS103.dSwitch_delegate callbackDel = new cCS103.dSwitch_delegate(Vdew_operation_response);
                         // The final result is then reported as an activation, not as an upload.
@@ -127,7 +128,7 @@ namespace Studio.Iec61850Bridge
                         cs.SwitchBanks(mConnectionParameters.DeviceAddress, ref callbackDel);
                         if (mSemaphore.WaitOne(TIMEOUT, false) == false)
                         {
-                            mVdewResult = cCS103.eResult.RX_FAILED;
+                            mVdewResult = cCS103.eResult.Failure_general;
                         }
                     }
                 }
@@ -154,8 +155,8 @@ namespace Studio.Iec61850Bridge
             }
 
             VdewOperationTypeEnum opType = VdewOperationTypeEnum.DownloadCfg;
-            mVdewDetailsResult = cCS103.eResult.RX_FAILED;
-            mVdewResult = cCS103.eResult.RX_FAILED;
+            mVdewDetailsResult = cCS103.eResult.Failure_general;
+            mVdewResult = cCS103.eResult.Failure_general;
             cCS103 cs = GetCS103(mConnectionParameters, mTunnelHandle);
 
             try
@@ -178,7 +179,7 @@ namespace Studio.Iec61850Bridge
                 cs.GetMCLVersion(mConnectionParameters.DeviceAddress, ref prepareBankCallbackDel);
                 if(mSemaphore.WaitOne(TIMEOUT, false) == false)
                 {
-                    mVdewResult = cCS103.eResult.RX_FAILED;
+                    mVdewResult = cCS103.eResult.Failure_general;
                 }
 
                 // The bank read goes ahead whatever the version result was, although both results
@@ -186,37 +187,37 @@ namespace Studio.Iec61850Bridge
                 if (fromActiveBank == true)
                 {
                     cs.GetActiveBankDetails(mConnectionParameters.DeviceAddress, ref createBankCallbackDel);
-                    if (mSemaphore.WaitOne(TIMEOUT, false) == true && mVdewDetailsResult == cCS103.eResult.RX_OK)
+                    if (mSemaphore.WaitOne(TIMEOUT, false) == true && mVdewDetailsResult == cCS103.eResult.Success)
                     {
                         cs.UploadActiveBank(mConnectionParameters.DeviceAddress, mclFilePath, ref updCallbackDel, ref updprogressCallbackDel);
 
                         if (mSemaphore.WaitOne(TIMEOUT, false) == false)
                         {
-                            mVdewResult = cCS103.eResult.RX_FAILED;
+                            mVdewResult = cCS103.eResult.Failure_general;
                         }
                     }
                 }
                 else
                 {
                     cs.GetInactiveBankDetails(mConnectionParameters.DeviceAddress, ref createBankCallbackDel);
-                    if (mSemaphore.WaitOne(TIMEOUT, false) == true && mVdewDetailsResult == cCS103.eResult.RX_OK)
+                    if (mSemaphore.WaitOne(TIMEOUT, false) == true && mVdewDetailsResult == cCS103.eResult.Success)
                     {
                         cs.UploadInactiveBank(mConnectionParameters.DeviceAddress, mclFilePath, ref updCallbackDel, ref updprogressCallbackDel);
 
                         if (mSemaphore.WaitOne(TIMEOUT, false) == false)
                         {
-                            mVdewResult = cCS103.eResult.RX_FAILED;
+                            mVdewResult = cCS103.eResult.Failure_general;
                         }
                     }
 
                 }
 
                 // A transfer reported as OK that left no file behind is marked as a bad format.
-                if (mVdewDetailsResult == cCS103.eResult.RX_OK && mVdewResult == cCS103.eResult.RX_OK)
+                if (mVdewDetailsResult == cCS103.eResult.Success && mVdewResult == cCS103.eResult.Success)
                 {
                     if (System.IO.File.Exists(mclFilePath) == false)
                     {
-                        mVdewResult = cCS103.eResult.RX_BAD_FORMAT;
+                        mVdewResult = cCS103.eResult.Failure_Cant_save_mcl;
                     }
                 }
             }
@@ -454,7 +455,7 @@ namespace Studio.Iec61850Bridge
             int retVal = CommonsLib.HelperClasses.cConstants.FAILURE;
             if (File.Exists(oldMclFile) == true && File.Exists(icdFile) == true)
             {
-                cMCLUpdater converter = new cMCLUpdater(oldMclFile, icdFile, IEC_Edition.EDITION1);
+                cMCLUpdater converter = new cMCLUpdater(oldMclFile, icdFile, MCLLib.IEC_Edition.Edition_1);
                 cMCLData outMclData = new cMCLData();
 
                 retVal = converter.Perform_update(newMclFile, ref report, ref outMclData);

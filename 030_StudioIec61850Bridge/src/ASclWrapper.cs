@@ -13,6 +13,7 @@ using CIDLib.SCL_DATA_MODEL.SCL_Processor3_1;
 using SCLLib;
 using MCLLib;
 using CommonsLib.SclMngWrapper;
+using IEC61850_IED_Configurator;
 
 // studio libs
 using Studio.Iec61850Bridge.Interface;

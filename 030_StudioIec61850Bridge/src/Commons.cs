@@ -611,26 +611,26 @@ namespace Studio.Iec61850Bridge
                 case Studio.Iec61850Bridge.Interface.VdewOperationTypeEnum.UPLOAD:
                     switch (result)
                     {
-                        case CommunicationsLib.cCS103.eResult.OK:
+                        case CommunicationsLib.cCS103.eResult.Success:
                             {
                                 me = GetUploadDetailsError(detailsResult);
                             }
                             break;
-                        case CommunicationsLib.cCS103.eResult.NOT_CONNECTED:
+                        case CommunicationsLib.cCS103.eResult.Failure_initialisation:
                             me = Studio.Iec61850Bridge.Interface.VdewOperationResultEnum.NOT_CONNECTED;
                             break;
-                        case CommunicationsLib.cCS103.eResult.NOT_CONFIGURED:
+                        case CommunicationsLib.cCS103.eResult.Failure_Device_not_ready:
                             me = Studio.Iec61850Bridge.Interface.VdewOperationResultEnum.NOT_CONFIGURED;
                             break;
-                        case CommunicationsLib.cCS103.eResult.NOT_SUPPORTED:
+                        case CommunicationsLib.cCS103.eResult.Failure_general:
                             me = Studio.Iec61850Bridge.Interface.VdewOperationResultEnum.NOT_RESPONDING;
                             break;
-                        case CommunicationsLib.cCS103.eResult.NOT_ALLOWED:
+                        case CommunicationsLib.cCS103.eResult.Failure_login:
                             me = Studio.Iec61850Bridge.Interface.VdewOperationResultEnum.NOT_ALLOWED;
                             break;
                         // After a serial timeout, a detail error takes priority; only an OK detail
                         // is reported as TIMEOUT.
-                        case CommunicationsLib.cCS103.eResult.FAIL_SERIAL_TIMEOUT:
+                        case CommunicationsLib.cCS103.eResult.Failure_timeout:
                             {
                                 me = GetUploadDetailsError(detailsResult);
                                 if (me == Studio.Iec61850Bridge.Interface.VdewOperationResultEnum.OK)
@@ -647,19 +647,19 @@ namespace Studio.Iec61850Bridge
                 case Studio.Iec61850Bridge.Interface.VdewOperationTypeEnum.DOWNLOAD:
                     switch (result)
                     {
-                        case CommunicationsLib.cCS103.eResult.OK:
+                        case CommunicationsLib.cCS103.eResult.Success:
                             me = Studio.Iec61850Bridge.Interface.VdewOperationResultEnum.OK;
                             break;
-                        case CommunicationsLib.cCS103.eResult.NOT_CONNECTED:
+                        case CommunicationsLib.cCS103.eResult.Failure_initialisation:
                             me = Studio.Iec61850Bridge.Interface.VdewOperationResultEnum.NOT_CONNECTED;
                             break;
-                        case CommunicationsLib.cCS103.eResult.NOT_CONFIGURED:
+                        case CommunicationsLib.cCS103.eResult.Failure_Device_not_ready:
                             me = Studio.Iec61850Bridge.Interface.VdewOperationResultEnum.NOT_CONFIGURED;
                             break;
-                        case CommunicationsLib.cCS103.eResult.NOT_SUPPORTED:
+                        case CommunicationsLib.cCS103.eResult.Failure_general:
                             me = Studio.Iec61850Bridge.Interface.VdewOperationResultEnum.NOT_RESPONDING;
                             break;
-                        case CommunicationsLib.cCS103.eResult.NOT_ALLOWED:
+                        case CommunicationsLib.cCS103.eResult.Failure_login:
                             me = Studio.Iec61850Bridge.Interface.VdewOperationResultEnum.NOT_ALLOWED;
                             break;
                         default:
@@ -670,19 +670,19 @@ namespace Studio.Iec61850Bridge
                 case Studio.Iec61850Bridge.Interface.VdewOperationTypeEnum.SWITCH:
                     switch (result)
                     {
-                        case CommunicationsLib.cCS103.eResult.OK:
+                        case CommunicationsLib.cCS103.eResult.Success:
                             me = Studio.Iec61850Bridge.Interface.VdewOperationResultEnum.OK;
                             break;
-                        case CommunicationsLib.cCS103.eResult.NOT_CONNECTED:
+                        case CommunicationsLib.cCS103.eResult.Failure_initialisation:
                             me = Studio.Iec61850Bridge.Interface.VdewOperationResultEnum.NOT_CONNECTED;
                             break;
-                        case CommunicationsLib.cCS103.eResult.NOT_CONFIGURED:
+                        case CommunicationsLib.cCS103.eResult.Failure_Device_not_ready:
                             me = Studio.Iec61850Bridge.Interface.VdewOperationResultEnum.NOT_CONFIGURED;
                             break;
-                        case CommunicationsLib.cCS103.eResult.NOT_SUPPORTED:
+                        case CommunicationsLib.cCS103.eResult.Failure_general:
                             me = Studio.Iec61850Bridge.Interface.VdewOperationResultEnum.NOT_RESPONDING;
                             break;
-                        case CommunicationsLib.cCS103.eResult.NOT_ALLOWED:
+                        case CommunicationsLib.cCS103.eResult.Failure_login:
                             me = Studio.Iec61850Bridge.Interface.VdewOperationResultEnum.NOT_ALLOWED;
                             break;
                         default:
@@ -704,22 +704,22 @@ namespace Studio.Iec61850Bridge
             Studio.Iec61850Bridge.Interface.VdewOperationResultEnum me;
             switch (detailsResult)
             {
-                case CommunicationsLib.cCS103.eResult.OK:
+                case CommunicationsLib.cCS103.eResult.Success:
                     me = Studio.Iec61850Bridge.Interface.VdewOperationResultEnum.OK;
                     break;
-                case CommunicationsLib.cCS103.eResult.FAIL_SERIAL_TIMEOUT:
+                case CommunicationsLib.cCS103.eResult.Failure_timeout:
                     me = Studio.Iec61850Bridge.Interface.VdewOperationResultEnum.TIMEOUT;
                     break;
-                case CommunicationsLib.cCS103.eResult.NOT_CONNECTED:
+                case CommunicationsLib.cCS103.eResult.Failure_initialisation:
                     me = Studio.Iec61850Bridge.Interface.VdewOperationResultEnum.NOT_CONNECTED;
                     break;
-                case CommunicationsLib.cCS103.eResult.NOT_CONFIGURED:
+                case CommunicationsLib.cCS103.eResult.Failure_Device_not_ready:
                     me = Studio.Iec61850Bridge.Interface.VdewOperationResultEnum.NOT_CONFIGURED;
                     break;
-                case CommunicationsLib.cCS103.eResult.NOT_SUPPORTED:
+                case CommunicationsLib.cCS103.eResult.Failure_general:
                     me = Studio.Iec61850Bridge.Interface.VdewOperationResultEnum.NOT_RESPONDING;
                     break;
-                case CommunicationsLib.cCS103.eResult.NOT_ALLOWED:
+                case CommunicationsLib.cCS103.eResult.Failure_login:
                     me = Studio.Iec61850Bridge.Interface.VdewOperationResultEnum.NOT_ALLOWED;
                     break;
                 default:
@@ -847,7 +847,7 @@ namespace Studio.Iec61850Bridge
                 // wait till the conection is terminated
                 if (!mSemaphore.WaitOne(TIMEOUT, false))
                 {
-                    mVdewResult = CommunicationsLib.cCS103.eResult.FAIL_SERIAL_TIMEOUT;
+                    mVdewResult = CommunicationsLib.cCS103.eResult.Failure_timeout;
                 }
             }
             finally
@@ -883,7 +883,7 @@ namespace Studio.Iec61850Bridge
         {
             mConnectionParameters = connParameters;
             mTunnelHandle = tunnelHandle;
-            return (int)CommunicationsLib.cCS103.eResult.OK;
+            return (int)CommunicationsLib.cCS103.eResult.Success;
         }
 
         #endregion

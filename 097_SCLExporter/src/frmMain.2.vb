@@ -128,7 +128,7 @@ Partial Public Class frmMain
                             ' Matches the trimmed GSE name to MsgName and the ldInst to Instance
                             ' as an unsigned number, so " 2 " matches Instance 2. CUInt throws
                             ' when ldInst is not numeric.
-                            Dim service As Object = MCL.Publishing.Services.Where(Function(x) (CStr(gooseApp.Name).Trim.Equals(x.MsgName) AndAlso x.Instance = CUInt(CStr(gooseApp.ldInst).Trim))).ToArray
+                            Dim service As Object = MCL.Publishing.Services.Where(Function(x) (CStr(gooseApp.Name).Trim.Equals(x.MsgName) AndAlso x.Instance = CUInt(CStr(gooseApp.LogicalDeviceInstance).Trim))).ToArray
                             ' ToArray never returns Nothing. No match or several matches fall back
                             ' to a default cService.
                             If service IsNot Nothing AndAlso service.Length = 1 Then
@@ -145,7 +145,7 @@ Partial Public Class frmMain
                                 t.AddRange(gooseApp.Private)
                             End If
 
-                            Dim service As Object = MCL.Publishing.Services.Where(Function(x) (CStr(gooseApp.Name).Trim.Equals(x.MsgName) AndAlso x.Instance = CUInt(CStr(gooseApp.ldInst).Trim))).ToArray
+                            Dim service As Object = MCL.Publishing.Services.Where(Function(x) (CStr(gooseApp.Name).Trim.Equals(x.MsgName) AndAlso x.Instance = CUInt(CStr(gooseApp.LogicalDeviceInstance).Trim))).ToArray
                             If service IsNot Nothing AndAlso service.Length = 1 Then
                                 Dim s = service(0)
                                 UpdateGSEPrivateElements(t, s)

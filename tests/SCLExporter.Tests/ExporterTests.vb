@@ -75,7 +75,7 @@ Public Class ExporterTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        My.Computer.FileSystem.CopyDirectory(m_Folder, "/tmp/sclx_keep/" & Path.GetFileName(m_Folder)) : Directory.Delete(m_Folder, True)
+        Directory.Delete(m_Folder, True)
     End Sub
 
     ''' <summary>The ICD and an MCL made from it, with the IED renamed and given another address.</summary>
@@ -119,11 +119,11 @@ Public Class ExporterTests
 
     <Fact>
     Public Sub CommandLineWritesTheSclFromTheMclAndTheIcd()
-        Dim icd As String = Nothing
-        Dim mcl As String = Write_inputs(icd)
+        Dim icdFile As String = Nothing
+        Dim mcl As String = Write_inputs(icdFile)
         Dim scl As String = Path.Combine(m_Folder, "feeder1.scd")
 
-        Run_exporter("-MCL:" & mcl, "-ICD:" & icd, "-SCL:" & scl)
+        Run_exporter("-MCL:" & mcl, "-ICD:" & icdFile, "-SCL:" & scl)
 
         Dim doc As XmlDocument = Read_scl(scl)
         Dim m = Ns(doc)
@@ -138,15 +138,15 @@ Public Class ExporterTests
     ''' </summary>
     <Fact>
     Public Sub HiddenRunTakesTheReportClientsFromTheClientLnFile()
-        Dim icd As String = Nothing
-        Dim mcl As String = Write_inputs(icd)
+        Dim icdFile As String = Nothing
+        Dim mcl As String = Write_inputs(icdFile)
         Dim clients As String = Path.Combine(m_Folder, "station.scd")
         File.WriteAllText(clients, ICD.Replace("""TEMPLATE""", """FEEDER1""").Replace(
             "<RptEnabled max=""2"" />",
             "<RptEnabled max=""2""><ClientLN iedName=""HMI"" ldInst=""LD0"" lnClass=""IHMI"" lnInst=""1"" /></RptEnabled>"))
         Dim scl As String = Path.Combine(m_Folder, "feeder1.scd")
 
-        Run_exporter("-MCL:" & mcl, "-ICD:" & icd, "-SCL:" & scl, "-SCL_CLIENT_LNS:" & clients, "-HIDE")
+        Run_exporter("-MCL:" & mcl, "-ICD:" & icdFile, "-SCL:" & scl, "-SCL_CLIENT_LNS:" & clients, "-HIDE")
 
         Dim doc As XmlDocument = Read_scl(scl)
         Dim client As XmlNode = doc.SelectSingleNode("//s:ReportControl[@name='RCB1']/s:RptEnabled/s:ClientLN", Ns(doc))

@@ -34,9 +34,13 @@ namespace Torvatra.Tests
             {
                 key.SetValue("DataDir", DataFolder);
             }
-            using (RegistryKey key = Registry.LocalMachine.CreateSubKey(@"SOFTWARE\Melrovex\Courier"))
+            // The installer registers the one data-model folder for each protocol.
+            foreach (string protocol in new[] { "Courier", "Modbus", "IEC870-5-103" })
             {
-                key.SetValue("InstallDir", ModelsFolder);
+                using (RegistryKey key = Registry.LocalMachine.CreateSubKey(@"SOFTWARE\Melrovex\" + protocol))
+                {
+                    key.SetValue("InstallDir", ModelsFolder);
+                }
             }
 
             string folder = Path.GetDirectoryName(new Uri(typeof(ServiceFixture).Assembly.CodeBase).LocalPath);

@@ -34,9 +34,9 @@ namespace View.Tests
                 main.Controls.Add(dockPanel);
                 main.Controls.Add(menu);
                 main.Show();
+                Studio.View.Module.Print.ViewModule module = new Studio.View.Module.Print.ViewModule();
                 TestEnvironment.Sites.RegisterSite(KnownExtensionSites.DockPanel, dockPanel);
                 TestEnvironment.Sites.RegisterSite(KnownExtensionSites.MainMenuStrip, menu);
-                Studio.View.Module.Print.ViewModule module = new Studio.View.Module.Print.ViewModule();
                 try
                 {
                     Assert.True(module.Install());

@@ -1,5 +1,6 @@
 using System.IO;
 using Melrovex.Globalization;
+using TORVATRA.Driver.Common;
 using TORVATRA.MVP;
 using TORVATRA.Wizard;
 
@@ -23,7 +24,7 @@ namespace TORVATRA.Helpers
 
         public bool CheckFreeSize(long size, TORVATRAWizardPresenter.TORVATRAOperation operation, bool showMessage)
         {
-            return CheckFreeSize(TORVATRAModel.Instance().UserDriverPath, size, operation, showMessage);
+            return CheckFreeSize(RegistryServices.CourierInstallationPath, size, operation, showMessage);
         }
 
         public bool CheckFreeSize(string path, long size, TORVATRAWizardPresenter.TORVATRAOperation operation, bool showMessage)
