@@ -1,7 +1,8 @@
 // Stand-in for the Courier engine C32CS (the COM library C32CSLib), which can't be had here. It holds
-// only the members c32cs_net_wrapper calls. No device is reached yet: OpenComms opens the named
-// serial port, and every Courier transaction answers CommsError, the engine's code when no device
-// replies.
+// only the members c32cs_net_wrapper and MelbeZo's CourierWrapper call. No device is reached yet:
+// OpenComms opens the named serial port, and every Courier transaction (and every Ethernet link)
+// answers CommsError, the engine's code when no device replies. Inputs are taken by value, as
+// callers pass them to the COM engine; what the engine hands back is by ref.
 using System.IO.Ports;
 
 namespace C32CSLib
@@ -28,25 +29,25 @@ namespace C32CSLib
     /// <summary>The engine's Courier calls; each returns the engine's status code.</summary>
     public interface IC32
     {
-        int OpenComms(ref object Port, ref object Settings);
+        int OpenComms(object Port, object Settings);
         int CloseComms();
-        int SetTransactionManagementValues(ref object BusyHoldOff, ref object BusyCount, ref object ResetResponseTime, ref object ResponseTime, ref object TryCount, ref object TxDelayTime, ref object GlobalTxTime);
+        int SetTransactionManagementValues(object BusyHoldOff, object BusyCount, object ResetResponseTime, object ResponseTime, object TryCount, object TxDelayTime, object GlobalTxTime);
         int AbortCommand();
-        int GetValue(ref object Address, ref object CellRef, ref object CellType, ref object CellLength, ref object CellData);
+        int GetValue(object Address, object CellRef, ref object CellType, ref object CellLength, ref object CellData);
         int GetText(ref object Address, ref object CellRef, ref object CellText);
-        int GetSettingLimits(ref object Address, ref object CellRef, ref object LimitData);
+        int GetSettingLimits(object Address, object CellRef, ref object LimitData);
         int GetStrings(ref object Address, ref object CellRef);
         int GetStringsData(ref object StringsData);
-        int SetValue(ref object Address, ref object CellRef, ref object CellData);
+        int SetValue(object Address, object CellRef, object CellData);
         int SetBlockedValue(ref object Address, ref object CellRef, ref object CellData);
         int SetValues(ref object Address, ref object CellRefs, ref object CellValues);
         int SetValuesData(ref object ReplyCodes);
-        int ChangeSetting(ref object Address, ref object CellRef, ref object CellData);
-        int ResetCell(ref object Address, ref object CellRef);
-        int GetDeviceStatus(ref object Address, ref object Status);
+        int ChangeSetting(object Address, object CellRef, object CellData);
+        int ResetCell(object Address, object CellRef);
+        int GetDeviceStatus(object Address, ref object Status);
         int SetRealTime(ref object Address, ref object CourierTime);
         int ChangeDeviceAddress(ref object OldAddress, ref object NewAddress, ref object SerialNumber);
-        int GetColumnHeadings(ref object Address);
+        int GetColumnHeadings(object Address);
         int GetColumnHeadingsData(ref object CellRefs, ref object CellText);
         int GetColumnValues(ref object Address, ref object Column);
         int GetColumnValuesData(ref object CellRefs, ref object CellValues);
@@ -58,6 +59,14 @@ namespace C32CSLib
         int GetDisturbanceRecordConfigurationData(ref object GenericRefs, ref object GenericData, ref object AnalogueChannels, ref object BinaryChannels);
         int GetDisturbanceRecordValues(ref object Address);
         int GetDisturbanceRecordValuesData(ref object ChannelRefs, ref object ChannelData);
+        int GetValues(object Address, object CellRefs, ref object CellValues);
+        int GetColumnSettingLimits(object Address, object Column);
+        int GetColumnSettingLimitsData(ref object CellRefs, ref object LimitData);
+        int GetAvailableDeviceAddresses(object MinUnit, object MaxUnit);
+        int GetAvailableDeviceAddressesData(ref object Addresses);
+        int OpenNextCommsSC(object ConnectionString, object Settings, ref object IsSecure, ref uint ConnAddress);
+        int CloseNextComms(ref uint ConnAddress);
+        int SwitchDefaultComms(ref uint ConnAddress);
     }
 
     /// <summary>The engine with its events: the end of a data collection and the progress of a transfer.</summary>
@@ -78,7 +87,7 @@ namespace C32CSLib
         public event ProgressEventHandler Progress;
 
         /// <summary>Settings is the "baud,parity,data bits,stop bits" text; only the port is opened here.</summary>
-        public int OpenComms(ref object Port, ref object Settings)
+        public int OpenComms(object Port, object Settings)
         {
             CloseComms();
             try
@@ -104,23 +113,23 @@ namespace C32CSLib
             return 0;
         }
 
-        public int SetTransactionManagementValues(ref object BusyHoldOff, ref object BusyCount, ref object ResetResponseTime, ref object ResponseTime, ref object TryCount, ref object TxDelayTime, ref object GlobalTxTime) { return 0; }
+        public int SetTransactionManagementValues(object BusyHoldOff, object BusyCount, object ResetResponseTime, object ResponseTime, object TryCount, object TxDelayTime, object GlobalTxTime) { return 0; }
         public int AbortCommand() { return 0; }
-        public int GetValue(ref object Address, ref object CellRef, ref object CellType, ref object CellLength, ref object CellData) { return CommsError; }
+        public int GetValue(object Address, object CellRef, ref object CellType, ref object CellLength, ref object CellData) { return CommsError; }
         public int GetText(ref object Address, ref object CellRef, ref object CellText) { return CommsError; }
-        public int GetSettingLimits(ref object Address, ref object CellRef, ref object LimitData) { return CommsError; }
+        public int GetSettingLimits(object Address, object CellRef, ref object LimitData) { return CommsError; }
         public int GetStrings(ref object Address, ref object CellRef) { return CommsError; }
         public int GetStringsData(ref object StringsData) { return CommsError; }
-        public int SetValue(ref object Address, ref object CellRef, ref object CellData) { return CommsError; }
+        public int SetValue(object Address, object CellRef, object CellData) { return CommsError; }
         public int SetBlockedValue(ref object Address, ref object CellRef, ref object CellData) { return CommsError; }
         public int SetValues(ref object Address, ref object CellRefs, ref object CellValues) { return CommsError; }
         public int SetValuesData(ref object ReplyCodes) { return CommsError; }
-        public int ChangeSetting(ref object Address, ref object CellRef, ref object CellData) { return CommsError; }
-        public int ResetCell(ref object Address, ref object CellRef) { return CommsError; }
-        public int GetDeviceStatus(ref object Address, ref object Status) { return CommsError; }
+        public int ChangeSetting(object Address, object CellRef, object CellData) { return CommsError; }
+        public int ResetCell(object Address, object CellRef) { return CommsError; }
+        public int GetDeviceStatus(object Address, ref object Status) { return CommsError; }
         public int SetRealTime(ref object Address, ref object CourierTime) { return CommsError; }
         public int ChangeDeviceAddress(ref object OldAddress, ref object NewAddress, ref object SerialNumber) { return CommsError; }
-        public int GetColumnHeadings(ref object Address) { return CommsError; }
+        public int GetColumnHeadings(object Address) { return CommsError; }
         public int GetColumnHeadingsData(ref object CellRefs, ref object CellText) { return CommsError; }
         public int GetColumnValues(ref object Address, ref object Column) { return CommsError; }
         public int GetColumnValuesData(ref object CellRefs, ref object CellValues) { return CommsError; }
@@ -132,5 +141,15 @@ namespace C32CSLib
         public int GetDisturbanceRecordConfigurationData(ref object GenericRefs, ref object GenericData, ref object AnalogueChannels, ref object BinaryChannels) { return CommsError; }
         public int GetDisturbanceRecordValues(ref object Address) { return CommsError; }
         public int GetDisturbanceRecordValuesData(ref object ChannelRefs, ref object ChannelData) { return CommsError; }
+        public int GetValues(object Address, object CellRefs, ref object CellValues) { return CommsError; }
+        public int GetColumnSettingLimits(object Address, object Column) { return CommsError; }
+        public int GetColumnSettingLimitsData(ref object CellRefs, ref object LimitData) { return CommsError; }
+        public int GetAvailableDeviceAddresses(object MinUnit, object MaxUnit) { return CommsError; }
+        public int GetAvailableDeviceAddressesData(ref object Addresses) { return CommsError; }
+
+        /// <summary>An Ethernet link to a device (the "TNLC=..." connection text): no device answers here.</summary>
+        public int OpenNextCommsSC(object ConnectionString, object Settings, ref object IsSecure, ref uint ConnAddress) { return CommsError; }
+        public int CloseNextComms(ref uint ConnAddress) { return 0; }
+        public int SwitchDefaultComms(ref uint ConnAddress) { return CommsError; }
     }
 }

@@ -86,7 +86,12 @@ namespace Torvatra.Tests
                 wizard.Invoke(new MethodInvoker(() => Find<TextBox>(wizard, "mLocalFolderPathTextBox").Text = Path.Combine(tree, "Index", "index.xml")));
                 wizard.Invoke(new MethodInvoker(wizard.MoveNext));
                 // The source is listed, then its languages are offered.
-                WaitForPage(wizard, "AddSelectLanguage");
+                WaitFor(() => PageOf(wizard) == "AddSelectLanguage", () => (string)wizard.Invoke(new Func<string>(() =>
+                {
+                    string text = "";
+                    foreach (Form f in Application.OpenForms) { text += "[" + f.Text + "]"; foreach (Control c in f.Controls) text += c.Text + ";"; }
+                    return text;
+                })));
                 wizard.Invoke(new MethodInvoker(() =>
                 {
                     foreach (ListViewItem item in Find<ListView>(wizard, "mLangageListView").Items)

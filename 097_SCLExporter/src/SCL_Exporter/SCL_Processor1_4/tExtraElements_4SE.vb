@@ -56,7 +56,7 @@ Namespace SCL_Exporter.SCL_Processor1_4
         Public SettingControl As tSettingControl
 
         <System.Xml.Serialization.XmlElementAttribute("SCLControl")>
-        Public SCLControl As SCL_Processor1_7.tSCLControl
+        Public SCLControl As tSCLControl
 
         <System.Xml.Serialization.XmlElementAttribute("Log")>
         Public Log As tLog

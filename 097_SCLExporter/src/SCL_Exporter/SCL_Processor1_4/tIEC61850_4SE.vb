@@ -465,7 +465,7 @@ Namespace SCL_Exporter.SCL_Processor1_4
      System.Xml.Serialization.XmlInclude(GetType(tBDA)),
      System.Xml.Serialization.XmlInclude(GetType(tDA)),
      System.Xml.Serialization.XmlInclude(GetType(tCommunication)),
-     System.Xml.Serialization.XmlInclude(GetType(SCL_Processor1_7.tSCLControl)),
+     System.Xml.Serialization.XmlInclude(GetType(tSCLControl)),
      System.Xml.Serialization.XmlInclude(GetType(tSettingControl)),
      System.Xml.Serialization.XmlInclude(GetType(tInputs)),
      System.Xml.Serialization.XmlInclude(GetType(tDAI)),

@@ -11,7 +11,7 @@ using Syncfusion.Windows.Forms.Diagram.MelbeZo;
 using Syncfusion.Windows.Forms.Diagram.ToolBox;
 using Xunit;
 
-namespace MelbeZo.Scheme.Tests
+namespace MelbeZo.Tests
 {
     /// <summary>The scheme editor's jobs on a design form, under Xvfb; the property dialogs are answered with their default.</summary>
     public class SchemeEditorTests : IDisposable

@@ -4,7 +4,7 @@ using System.Reflection;
 using MelbeZo.Communication_Settings;
 using Xunit;
 
-namespace MelbeZo.Scheme.Tests
+namespace MelbeZo.Tests
 {
     public class CommunicationSettingsTests
     {
