@@ -153,4 +153,17 @@ Public Class ExporterTests
         Assert.NotNull(client)
         Assert.Equal("IHMI", client.Attributes("lnClass").Value)
     End Sub
+
+    ''' <summary>-SCHEMA:V1.4 writes the file through the schema 1.4 classes.</summary>
+    <Fact>
+    Public Sub Schema14WritesTheScl()
+        Dim icdFile As String = Nothing
+        Dim mcl As String = Write_inputs(icdFile)
+        Dim scl As String = Path.Combine(m_Folder, "feeder1.scd")
+
+        Run_exporter("-MCL:" & mcl, "-ICD:" & icdFile, "-SCL:" & scl, "-SCHEMA:V1.4", "-HIDE")
+
+        Dim doc As XmlDocument = Read_scl(scl)
+        Assert.Equal("FEEDER1", doc.SelectSingleNode("/s:SCL/s:IED/@name", Ns(doc)).Value)
+    End Sub
 End Class
