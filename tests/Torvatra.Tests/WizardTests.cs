@@ -89,7 +89,7 @@ namespace Torvatra.Tests
                 WaitFor(() => PageOf(wizard) == "AddSelectLanguage", () => (string)wizard.Invoke(new Func<string>(() =>
                 {
                     string text = "";
-                    foreach (Form f in Application.OpenForms) { text += "[" + f.Text + "]"; foreach (Control c in f.Controls) text += c.Text + ";"; }
+                    foreach (Form f in Application.OpenForms) { if (f is TORVATRAWizard) continue; text += "[" + f.Text + "]"; Stack<Control> st = new Stack<Control>(); st.Push(f); while (st.Count > 0) { Control c = st.Pop(); if (!string.IsNullOrEmpty(c.Text)) text += c.Text + ";"; foreach (Control d in c.Controls) st.Push(d); } }
                     return text;
                 })));
                 wizard.Invoke(new MethodInvoker(() =>
