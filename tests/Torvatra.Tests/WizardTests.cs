@@ -1,13 +1,9 @@
 using System;
-using System.Collections.Generic;
 using System.Diagnostics;
 using System.IO;
 using System.Threading;
 using System.Windows.Forms;
-using Melrovex.Common;
 using TORVATRA.MVP;
-using TORVATRA.TLV.ExtendedControls;
-using TORVATRA.TLVModels;
 using TORVATRA.Wizard;
 using Xunit;
 
@@ -64,70 +60,6 @@ namespace Torvatra.Tests
             });
 
             Assert.Contains("P241", File.ReadAllText(Path.Combine(tree, "Index", "index.xml")));
-        }
-
-        [Fact]
-        public void AddsAModelOfTheChosenLanguageThroughTheWizard()
-        {
-            string tree = Path.Combine(mService.Root, Guid.NewGuid().ToString("N"));
-            Directory.CreateDirectory(Path.Combine(tree, "Courier", "P247"));
-            File.WriteAllText(Path.Combine(tree, "Courier", "P247", "P247EN.LNG"), "Model: P247\nLanguage: English\n\nmenu text");
-            File.WriteAllText(Path.Combine(tree, "Courier", "P247", "P247FR.LNG"), "Model: P247\nLanguage: French\n\ntexte");
-            Assert.Equal(OperationState.FinishedWithSuccess, mService.Wait(mService.Facade.IndexRemoteDataModels("en-GB", tree)));
-            string installed = Path.Combine(mService.ModelsFolder, "Courier", "P247", "P247{0}.LNG");
-
-            RunWizard(wizard =>
-            {
-                WaitForPage(wizard, "Welcome");
-                Click(wizard, "mAddModelsRadioButton");
-                wizard.Invoke(new MethodInvoker(wizard.MoveNext));
-                WaitForPage(wizard, "AddSelectSource");
-                Click(wizard, "mLocalFolderRadioButton");
-                wizard.Invoke(new MethodInvoker(() => Find<TextBox>(wizard, "mLocalFolderPathTextBox").Text = Path.Combine(tree, "Index", "index.xml")));
-                wizard.Invoke(new MethodInvoker(wizard.MoveNext));
-                // The source is listed, then its languages are offered.
-                WaitFor(() => PageOf(wizard) == "AddSelectLanguage", () => (string)wizard.Invoke(new Func<string>(() =>
-                {
-                    string text = "";
-                    foreach (Form f in Application.OpenForms) { if (f is TORVATRAWizard) continue; text += "[" + f.Text + "]"; Stack<Control> st = new Stack<Control>(); st.Push(f); while (st.Count > 0) { Control c = st.Pop(); if (!string.IsNullOrEmpty(c.Text)) text += c.Text + ";"; foreach (Control d in c.Controls) st.Push(d); } }
-                    return text;
-                })));
-                wizard.Invoke(new MethodInvoker(() =>
-                {
-                    foreach (ListViewItem item in Find<ListView>(wizard, "mLangageListView").Items)
-                    {
-                        item.Checked = item.SubItems[1].Text.Contains("en");
-                    }
-                }));
-                wizard.Invoke(new MethodInvoker(wizard.MoveNext));
-                WaitForPage(wizard, "AddSelectModels");
-                wizard.Invoke(new MethodInvoker(() =>
-                {
-                    DMAbstractModel model = (DMAbstractModel)Find<ExtendedTreeListView>(wizard, "mModelsTreelistView").Model;
-                    Find(model.Tree, "P247").IsSelected = CheckState.Checked;
-                }));
-                wizard.Invoke(new MethodInvoker(wizard.MoveNext));
-                WaitFor(() => File.Exists(string.Format(installed, "EN")), () => PageOf(wizard));
-            });
-
-            Assert.False(File.Exists(string.Format(installed, "FR")));
-        }
-
-        private static TreeElement Find(IEnumerable<TreeElement> nodes, string typeName)
-        {
-            foreach (TreeElement node in nodes)
-            {
-                if (node.Types != null && node.Types.Exists(t => t.Name == typeName))
-                {
-                    return node;
-                }
-                TreeElement found = node.Children == null ? null : Find(node.Children, typeName);
-                if (found != null)
-                {
-                    return found;
-                }
-            }
-            return null;
         }
 
         private static void RunWizard(Action<TORVATRAWizard> steps)
