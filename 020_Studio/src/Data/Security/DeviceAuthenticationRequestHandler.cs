@@ -43,6 +43,15 @@ namespace Studio.Data.Security
             UsernameAndPasswordBlocked,
             RetrieveNewPassword,
             PasswordChoiceRequest,
+            Success = Init,
+            Password = Init,
+            Fail_Authorization = Insufficient,
+            Fail_BadPassword = Invalid,
+            Fail_TooManyAttempts = InvalidCyberSecurity,
+            Fail_UserBlockedPerBadCount = BlockedTemporarilyCyberSecurity,
+            Fail_InvalidUser = InvalidUsername,
+            Fail_UnableToLogin = NoSettings,
+            Fail_UserLocked = BlockedPermanentlyCyberSecurity,
         }
 
         public event PasswordRequiredCSEd1Delegate PasswordRequiredCSEd1;
