@@ -48,6 +48,15 @@ namespace Studio.Data.Facade
 		/// Will show Rename, Skip and Cancel buttons
 		/// </summary>
 		RenameSkipCancel = 7,
+
+		// The further button sets the progress dialog offers, named by their captions
+		YesIgnore = 8,
+		CancelOk = 9,
+		CancelYesNo = 10,
+		YesContinue = 11,
+		YesContinueAll = 12,
+		YesContinueIgnoreAll = 13,
+		RenameSkip = 14,
 	}
 
 	/// <summary>

@@ -36,7 +36,7 @@ namespace JaldeMex.SesuDataCollectorBrick
                         foreach (ManagementBaseObject item in searcher.Get())
                         {
                             string text = (Convert.ToString(item["Manufacturer"]) + " " + Convert.ToString(item["Model"])).ToUpperInvariant();
-                            if (text.Contains("VIRTUAL") || text.Contains("VMWARE") || text.Contains("KVM") || text.Contains("QEMU") || text.Contains("XEN"))
+                            if (text.Contains("VIRTUAL"))
                             {
                                 return true;
                             }

@@ -50,6 +50,10 @@ namespace SBSimpleSftp
 
         public void Open()
         {
+            if (!SBUtils.__Global.Licensed)
+            {
+                throw new EElSFTPError(-1, "SecureBlackbox: no valid licence key");
+            }
             List<AuthenticationMethod> methods = new List<AuthenticationMethod>();
             if (KeyStorage != null && KeyStorage.Count > 0)
             {

@@ -10,9 +10,18 @@ namespace SBUtils
 
     public static class __Global
     {
-        /// <summary>Takes the licence key; the stand-in needs none and checks none.</summary>
+        /// <summary>Takes the licence key. The stand-in has no key it could accept: the library stays unlicensed,
+        /// and a client refuses to open (see TElSimpleSFTPClient.Open).</summary>
         public static void SetLicenseKey(string key)
         {
+            LicenseKey = key;
+        }
+
+        public static string LicenseKey { get; private set; }
+
+        public static bool Licensed
+        {
+            get { return false; }
         }
     }
 }

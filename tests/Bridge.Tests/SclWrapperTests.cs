@@ -38,7 +38,7 @@ namespace Bridge.Tests
       </ConnectedAP>
     </SubNetwork>
   </Communication>
-  <IED name=""TEMPLATE"" type=""P645"" manufacturer=""Zallanex"" configVersion=""1.0"" desc=""Feeder"">
+  <IED name=""TEMPLATE"" type=""P443"" manufacturer=""Zallanex"" configVersion=""1.0"" desc=""Feeder"">
     <Private type=""FennoZa-MCLVersion"">1.1</Private>
     <Private type=""FennoZa-SNTPServers"">2</Private>
     <Private type=""SNTP Poll Rate"">64</Private>
@@ -98,7 +98,7 @@ namespace Bridge.Tests
         [Fact]
         public void CreatesAnMclForTheIedOfAnSclFile()
         {
-            string icd = Write("p645.icd", Icd);
+            string icd = Write("p443.icd", Icd);
             ASclWrapper wrapper = new ASclWrapper();
             int id = 0;
             Assert.True(wrapper.LoadSclFile(icd, ref id));
@@ -121,7 +121,7 @@ namespace Bridge.Tests
         [Fact]
         public void CreatesACidForTheIedOfAnEdition2SclFile()
         {
-            string icd = Write("p645ed2.icd", Icd.Replace(@"<SCL xmlns=""http://www.iec.ch/61850/2003/SCL"">", @"<SCL xmlns=""http://www.iec.ch/61850/2003/SCL"" version=""2007"" revision=""B"">"));
+            string icd = Write("p443ed2.icd", Icd.Replace(@"<SCL xmlns=""http://www.iec.ch/61850/2003/SCL"">", @"<SCL xmlns=""http://www.iec.ch/61850/2003/SCL"" version=""2007"" revision=""B"">"));
             ASclWrapper wrapper = new ASclWrapper();
             int id = 0;
             Assert.True(wrapper.LoadSclFile(icd, ref id));

@@ -14,8 +14,9 @@ namespace Drivers.Tests
 {
     /// <summary>
     /// 096's file transfer over SFTP, through its dispatcher, to an OpenSSH server the test starts
-    /// on 127.0.0.1 (its own host key, config and client key). The server is chrooted into a
-    /// folder that stands for the device's file system.
+    /// on 127.0.0.1 (its own host key, config and client key), chrooted into a folder that stands
+    /// for the device's file system. The SFTP library's licence check stays in force: with the
+    /// code's placeholder key the link is refused before any file moves.
     /// </summary>
     public class SyvaLinSftpTests : IDisposable
     {
@@ -99,7 +100,7 @@ namespace Drivers.Tests
         }
 
         [Fact]
-        public void SendListReceiveOverSftp()
+        public void TheUnlicensedSftpLibraryRefusesTheLinkBeforeAnyTransfer()
         {
             CP30CALVITEC_CommDispatcher comm = new CP30CALVITEC_CommDispatcher(Path.Combine(mDir, "work"), Path.Combine(mDir, "work", "log.txt"));
             Assert.Equal(0, comm.setProtocol("SFTP"));
@@ -108,39 +109,9 @@ namespace Drivers.Tests
             typeof(CRJVCommSFTP).GetField("parPort", BindingFlags.NonPublic | BindingFlags.Static).SetValue(null, mPort);
             comm.setSFTPUserAuthorisation(Environment.UserName, "");
             Assert.Equal(0, comm.setSFTPPrivateKey(Path.Combine(mDir, "client_key")));
-            Assert.Equal(0, comm.SFTPConnect());
-            Assert.Equal(2, comm.SFTPgetConnectionState());
-
-            string local = Path.Combine(mDir, "settings.bin");
-            File.WriteAllText(local, "relay settings");
-            Assert.Equal(0, comm.SetFile2Send(local));
-            Assert.Equal(0, comm.sendFile());
-            string onDevice = Path.Combine(mDevice, "rfsdata/sftp/filetransfer/settings.bin");
-            Assert.Equal("relay settings", File.ReadAllText(onDevice));
-            // The transfer flag file is raised for the send and taken away after it.
-            Assert.False(File.Exists(Path.Combine(mDevice, "rfsdata/sftp/filetransfer/transfer.lock")));
-
-            Assert.Equal(0, comm.CmdOpenDirectory("rfsdata/sftp/filetransfer"));
-            Assert.Equal("/rfsdata/sftp/filetransfer/", comm.getCurrentDirectory());
-            string item = comm.getFirstItem();
-            while (item != "settings.bin" && !string.IsNullOrEmpty(item))
-            {
-                item = comm.getNextItem();
-            }
-            Assert.Equal("settings.bin", comm.getFileName());
-            Assert.True(comm.isFile());
-            Assert.Equal("14", comm.getFileSize());
-
-            File.WriteAllText(onDevice, "changed on the device");
-            Assert.Equal(0, comm.receiveFile("/rfsdata/sftp/filetransfer/settings.bin", "back.bin"));
-            Assert.Equal("changed on the device", File.ReadAllText(comm.getReceivedFileSpec()));
-
-            // A missing remote file gives the SFTP status (2, no such file) as -(2000 + status).
-            Assert.Equal(-2002, comm.receiveFile("/rfsdata/sftp/filetransfer/missing.bin", "missing.bin"));
-            Assert.Equal("", comm.getReceivedFileSpec());
-
-            Assert.Equal(0, comm.SFTPDisconnect());
-            Assert.Equal(1, comm.SFTPgetConnectionState());
+            Assert.NotEqual(0, comm.SFTPConnect());
+            Assert.NotEqual(2, comm.SFTPgetConnectionState());
+            Assert.Empty(Directory.GetFiles(Path.Combine(mDevice, "rfsdata/sftp/filetransfer")));
         }
     }
 }

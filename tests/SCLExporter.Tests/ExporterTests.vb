@@ -37,7 +37,7 @@ Public Class ExporterTests
       </ConnectedAP>
     </SubNetwork>
   </Communication>
-  <IED name=""TEMPLATE"" type=""P645"" manufacturer=""Zallanex"" configVersion=""1.0"" desc=""Feeder"">
+  <IED name=""TEMPLATE"" type=""P443"" manufacturer=""Zallanex"" configVersion=""1.0"" desc=""Feeder"">
     <Private type=""FennoZa-MCLVersion"">1.1</Private>
     <Private type=""SNTP Poll Rate"">64</Private>
     <Private type=""SNTP External Server 1 IP Address"">127.0.0.1</Private>
@@ -80,7 +80,7 @@ Public Class ExporterTests
 
     ''' <summary>The ICD and an MCL made from it, with the IED renamed and given another address.</summary>
     Private Function Write_inputs(ByRef IcdFile As String) As String
-        IcdFile = Path.Combine(m_Folder, "p645.icd")
+        IcdFile = Path.Combine(m_Folder, "p443.icd")
         File.WriteAllText(IcdFile, ICD)
         Dim ied As SCLLib.cIEDIdentification = New SCLLib.cSCL(IcdFile).GenerateIEDSummary()(0)
         Dim model As cMCLData = New cMCL(IcdFile).GenerateMCLFromSCL(ied)

@@ -11,7 +11,7 @@ Public Class SclFileTests
 "<?xml version=""1.0"" encoding=""utf-8""?>
 <SCL xmlns=""http://www.iec.ch/61850/2003/SCL"" version=""2007"" revision=""B"">
   <Header id=""Test"" version=""1"" revision=""A"" />
-  <IED name=""IED1"" type=""P645"" manufacturer=""Zallanex"" configVersion=""1.0"" desc=""Feeder"">
+  <IED name=""IED1"" type=""P443"" manufacturer=""Zallanex"" configVersion=""1.0"" desc=""Feeder"">
     <AccessPoint name=""AP1"">
       <Server>
         <Authentication />
@@ -57,7 +57,7 @@ Public Class SclFileTests
 
         Dim ied As cIEDIdentification = Assert.Single(scl.GenerateIEDSummary())
         Assert.Equal("IED1", ied.IEDName)
-        Assert.Equal("P645", ied.IEDType)
+        Assert.Equal("P443", ied.IEDType)
         Assert.Equal("AP1", ied.APName)
         Assert.True(ied.HasServer)
 

@@ -10,7 +10,7 @@ namespace SclMng.Tests
         internal const string Ied = @"<?xml version=""1.0"" encoding=""utf-8""?>
 <SCL xmlns=""http://www.iec.ch/61850/2003/SCL"" version=""2007"" revision=""B"">
   <Header id=""Test"" version=""1"" revision=""A"" />
-  <IED name=""IED1"" type=""P645"" manufacturer=""Zallanex"" configVersion=""1.0"">
+  <IED name=""IED1"" type=""P443"" manufacturer=""Zallanex"" configVersion=""1.0"">
     <AccessPoint name=""AP1"">
       <Server>
         <Authentication />
@@ -31,8 +31,8 @@ namespace SclMng.Tests
     </AccessPoint>
   </IED>
   <DataTypeTemplates>
-    <LNodeType id=""LLN0_T"" lnClass=""LLN0"" iedType=""P645""><DO name=""Mod"" type=""INC_T"" /></LNodeType>
-    <LNodeType id=""GGIO_T"" lnClass=""GGIO"" iedType=""P645""><DO name=""Ind1"" type=""SPS_T"" /></LNodeType>
+    <LNodeType id=""LLN0_T"" lnClass=""LLN0"" iedType=""P443""><DO name=""Mod"" type=""INC_T"" /></LNodeType>
+    <LNodeType id=""GGIO_T"" lnClass=""GGIO"" iedType=""P443""><DO name=""Ind1"" type=""SPS_T"" /></LNodeType>
     <DOType id=""INC_T"" cdc=""INC""><DA name=""stVal"" bType=""INT32"" fc=""ST"" /></DOType>
     <DOType id=""SPS_T"" cdc=""SPS""><DA name=""stVal"" bType=""BOOLEAN"" fc=""ST"" /></DOType>
   </DataTypeTemplates>

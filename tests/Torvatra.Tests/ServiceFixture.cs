@@ -111,6 +111,17 @@ namespace Torvatra.Tests
             return Facade.GetOperationState(operationId);
         }
 
+        /// <summary>
+        /// Waits until no operation runs in the service (one a client left behind ends by itself).
+        /// </summary>
+        public void WaitUntilIdle()
+        {
+            for (int i = 0; i < 600 && !string.IsNullOrEmpty(Facade.GetIdOfRunningOperation()); i++)
+            {
+                Thread.Sleep(50);
+            }
+        }
+
         public void Dispose()
         {
             mService.StandardInput.WriteLine();

@@ -38,14 +38,15 @@ namespace Torvatra.Tests
                 }
                 Assert.False(exited, "the program ended with " + (exited ? program.ExitCode.ToString() : string.Empty));
             }
+            mService.WaitUntilIdle();
         }
 
         [Fact]
         public void IndexesAFolderThroughTheWizard()
         {
             string tree = Path.Combine(mService.Root, Guid.NewGuid().ToString("N"));
-            Directory.CreateDirectory(Path.Combine(tree, "Courier", "P241"));
-            File.WriteAllText(Path.Combine(tree, "Courier", "P241", "P241EN.LNG"), "Model: P241\nLanguage: English\n\nmenu text");
+            Directory.CreateDirectory(Path.Combine(tree, "Courier", "P341"));
+            File.WriteAllText(Path.Combine(tree, "Courier", "P341", "P341EN.LNG"), "Model: P341\nLanguage: English\n\nmenu text");
 
             RunWizard(wizard =>
             {
@@ -59,10 +60,10 @@ namespace Torvatra.Tests
                 WaitFor(() => File.Exists(Path.Combine(tree, "Index", "index.xml")));
             });
 
-            Assert.Contains("P241", File.ReadAllText(Path.Combine(tree, "Index", "index.xml")));
+            Assert.Contains("P341", File.ReadAllText(Path.Combine(tree, "Index", "index.xml")));
         }
 
-        private static void RunWizard(Action<TORVATRAWizard> steps)
+        private void RunWizard(Action<TORVATRAWizard> steps)
         {
             TORVATRAWizard wizard = null;
             Exception failure = null;
@@ -94,12 +95,15 @@ namespace Torvatra.Tests
             {
                 failure = e;
             }
-            wizard.Invoke(new MethodInvoker(wizard.Dispose));
-            ui.Join(5000);
+            // The program's message loop ends with the test, so nothing of the wizard keeps running afterwards.
+            wizard.Invoke(new MethodInvoker(Application.ExitThread));
+            bool ended = ui.Join(10000);
+            mService.WaitUntilIdle();
             if (failure != null)
             {
                 throw failure;
             }
+            Assert.True(ended, "the wizard did not end");
         }
 
         private static void WaitForPage(TORVATRAWizard wizard, string pageName)

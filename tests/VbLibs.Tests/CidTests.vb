@@ -17,7 +17,7 @@ Public Class CidTests
 
     <Fact>
     Public Sub CidForANamedIedSurvivesTheBinaryRoundTrip()
-        Dim icd As String = m_Files.Write("p645.icd", TestFolder.ICD.Replace("<SCL xmlns=""http://www.iec.ch/61850/2003/SCL"">", "<SCL xmlns=""http://www.iec.ch/61850/2003/SCL"" version=""2007"" revision=""B"">"))
+        Dim icd As String = m_Files.Write("p443.icd", TestFolder.ICD.Replace("<SCL xmlns=""http://www.iec.ch/61850/2003/SCL"">", "<SCL xmlns=""http://www.iec.ch/61850/2003/SCL"" version=""2007"" revision=""B"">"))
         Dim cid As String = Path.Combine(m_Files.Folder, "feeder1.cid")
 
         Call New cCIDCreator(icd).Save("FEEDER1", cid)
@@ -34,7 +34,7 @@ Public Class CidTests
 
     <Fact>
     Public Sub AnEdition1IcdMakesNoCid()
-        Dim icd As String = m_Files.Write("p645.icd", TestFolder.ICD)
+        Dim icd As String = m_Files.Write("p443.icd", TestFolder.ICD)
         Dim cid As String = Path.Combine(m_Files.Folder, "feeder1.cid")
 
         Assert.ThrowsAny(Of Exception)(Sub() Call New cCIDCreator(icd).Save("FEEDER1", cid))

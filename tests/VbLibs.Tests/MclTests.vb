@@ -16,7 +16,7 @@ Public Class MclTests
 
     <Fact>
     Public Sub ModelFromIcdSurvivesTheMcbRoundTrip()
-        Dim icd As String = m_Files.Write("p645.icd", TestFolder.ICD)
+        Dim icd As String = m_Files.Write("p443.icd", TestFolder.ICD)
         Dim ied As SCLLib.cIEDIdentification = New SCLLib.cSCL(icd).GenerateIEDSummary()(0)
 
         Dim model As cMCLData = New cMCL(icd).GenerateMCLFromSCL(ied)
@@ -26,7 +26,7 @@ Public Class MclTests
         Assert.Equal(1, model.Version.Minor_version)
         Assert.Equal("192.168.1.10", model.CommunicationsConfig.Addresses.IPAddress)
 
-        Dim mcb As String = m_Files.Write("p645.mcl", "")
+        Dim mcb As String = m_Files.Write("p443.mcl", "")
         Dim codec As New cMCB() With {.ShowMessages = False}
         Assert.True(codec.EncodeMCLToMCB(model, ied, mcb), codec.ErrorMessage)
 

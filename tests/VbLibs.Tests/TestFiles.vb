@@ -34,7 +34,7 @@ Public Class TestFolder
       </ConnectedAP>
     </SubNetwork>
   </Communication>
-  <IED name=""TEMPLATE"" type=""P645"" manufacturer=""Zallanex"" configVersion=""1.0"" desc=""Feeder"">
+  <IED name=""TEMPLATE"" type=""P443"" manufacturer=""Zallanex"" configVersion=""1.0"" desc=""Feeder"">
     <Private type=""FennoZa-MCLVersion"">1.1</Private>
     <Private type=""FennoZa-SNTPServers"">2</Private>
     <Private type=""SNTP Poll Rate"">64</Private>

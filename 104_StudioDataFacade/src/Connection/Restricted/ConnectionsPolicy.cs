@@ -148,7 +148,7 @@ namespace Studio.Data.Facade.Connection.Restricted
                     lPortType = PortTypeEnum.RS232;
                     lIs61850 = true;
                     break;
-                  // Ethernet is grouped with the modem port for policy purposes.
+                  // Not reached: Ethernet is the RS232 key and is kept above.
                   case PortTypeEnum.Ethernet:
                     lPortType = PortTypeEnum.ModemConnection;
                     break;
