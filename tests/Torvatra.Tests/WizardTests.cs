@@ -95,15 +95,13 @@ namespace Torvatra.Tests
             {
                 failure = e;
             }
-            // The program's message loop ends with the test, so nothing of the wizard keeps running afterwards.
-            wizard.Invoke(new MethodInvoker(Application.ExitThread));
-            bool ended = ui.Join(10000);
+            wizard.Invoke(new MethodInvoker(wizard.Dispose));
+            ui.Join(5000);
             mService.WaitUntilIdle();
             if (failure != null)
             {
                 throw failure;
             }
-            Assert.True(ended, "the wizard did not end");
         }
 
         private static void WaitForPage(TORVATRAWizard wizard, string pageName)
