@@ -49,7 +49,7 @@ namespace Torvatra.Tests
         [Fact]
         public void ListsTheDataModelsOfASourceFolderIndex()
         {
-            IType type = ListSource(IndexedTree("P141"));
+            IType type = ListSource(IndexedTree("P443"));
 
             Assert.Equal(new[] { "en", "fr" }, type.AvalibleLanguagesAsReadOnlyStrings);
             Assert.Equal(2, type.ModelFiles.Count);
@@ -68,14 +68,14 @@ namespace Torvatra.Tests
         [Fact]
         public void DownloadsAndInstallsFromAnHttpServer()
         {
-            string tree = IndexedTree("P143");
+            string tree = IndexedTree("P543");
             using (HttpFolderServer server = new HttpFolderServer(tree))
             {
                 Install(ListSource(server.Url), "fr");
             }
 
-            Assert.True(File.Exists(ModelFile("P143", "FR")));
-            Assert.False(File.Exists(ModelFile("P143", "EN")));
+            Assert.True(File.Exists(ModelFile("P543", "FR")));
+            Assert.False(File.Exists(ModelFile("P543", "EN")));
         }
 
         [Fact]
@@ -94,17 +94,17 @@ namespace Torvatra.Tests
         [Fact]
         public void ExportsInstalledModelsToAnArchiveAndReadsItBack()
         {
-            Install(ListSource(IndexedTree("P145")), "en");
+            Install(ListSource(IndexedTree("P746")), "en");
             string archive = Path.Combine(mService.Root, Guid.NewGuid().ToString("N") + ".sdma");
             // The wizard leaves the user's comment in the index folder for the export to take.
             File.WriteAllText(Path.Combine(mService.DataFolder, "Index", "comment.txt"), "exported by the test");
 
-            Succeeds(mService.Facade.ExportDataModels(Language, Installed("P145").ModelFiles, archive, false));
+            Succeeds(mService.Facade.ExportDataModels(Language, Installed("P746").ModelFiles, archive, false));
             string operationId = mService.Facade.ImportDataModelsList(Language, archive, Path.Combine(mService.Root, "download"));
 
             Succeeds(operationId);
             IType type = Assert.IsAssignableFrom<IType>(Assert.Single(mService.Facade.GetModelsList(operationId)));
-            Assert.Equal("P145", type.Name);
+            Assert.Equal("P746", type.Name);
             Assert.Equal(new[] { "en" }, type.AvalibleLanguagesAsReadOnlyStrings);
             Assert.Equal("exported by the test", mService.Facade.GetCurrentFolderDriverUserComment());
         }

@@ -74,7 +74,7 @@ namespace TORVATRA.Workers
         }
 
         /// <summary>
-        /// Reports the messages (the driver's progress texts as status lines, written to the log too); gives the first error.
+        /// Reports the messages (the driver's progress texts, which it posts as Info, as status lines, written to the log too); gives the first error.
         /// </summary>
         private ServiceMessage Report(int progress, List<ServiceMessage> messages)
         {
@@ -92,6 +92,7 @@ namespace TORVATRA.Workers
                     case ServiceMessageImportance.None:
                     case ServiceMessageImportance.Normal:
                     case ServiceMessageImportance.Important:
+                    case ServiceMessageImportance.Info:
                         if (!string.IsNullOrEmpty(message.Message))
                         {
                             TORVATRALog.Info(message.Message);
