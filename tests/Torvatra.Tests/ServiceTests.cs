@@ -51,7 +51,7 @@ namespace Torvatra.Tests
         {
             IType type = ListSource(IndexedTree("P443"));
 
-            Assert.Equal(new[] { "en", "fr" }, type.AvalibleLanguagesAsReadOnlyStrings);
+            Assert.Equal(new[] { "en", "fr" }, type.AvalibleLanguagesAsReadOnlyStrings.OrderBy(l => l));
             Assert.Equal(2, type.ModelFiles.Count);
         }
 
