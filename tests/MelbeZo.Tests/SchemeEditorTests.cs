@@ -17,8 +17,12 @@ namespace MelbeZo.Tests
     public class SchemeEditorTests : IDisposable
     {
         private readonly string dir = Path.Combine(Path.GetTempPath(), "mz" + Guid.NewGuid().ToString("N"));
-        private readonly Timer answerDialogs = new Timer { Interval = 50 };
+        private Timer answerDialogs;
         private bool pickLastChoice;
+
+        // a modal dialog nobody answers would block the whole run: end it instead
+        private readonly System.Threading.Timer watchdog =
+            new System.Threading.Timer(_ => Environment.FailFast("scheme editor test blocked (modal dialog?)"), null, 120000, System.Threading.Timeout.Infinite);
 
         public SchemeEditorTests()
         {
@@ -27,7 +31,16 @@ namespace MelbeZo.Tests
             STR.ChangeLanguage();
             PREFIX.ChangeLanguage();
             BMP.InitBitmapCollection();
-            // a property dialog opened by a drop is accepted with what it offers first
+        }
+
+        /// <summary>A property dialog opened by a drop is accepted with what it offers first; the timer runs on the test's own UI thread.</summary>
+        private void AnswerDialogs()
+        {
+            if (answerDialogs != null)
+            {
+                return;
+            }
+            answerDialogs = new Timer { Interval = 50 };
             answerDialogs.Tick += (s, e) =>
             {
                 foreach (Form f in Application.OpenForms)
@@ -64,12 +77,14 @@ namespace MelbeZo.Tests
 
         public void Dispose()
         {
-            answerDialogs.Dispose();
+            watchdog.Dispose();
+            answerDialogs?.Dispose();
             Directory.Delete(dir, true);
         }
 
-        private static DesignForm NewScheme()
+        private DesignForm NewScheme()
         {
+            AnswerDialogs();
             DesignForm form = new DesignForm();
             form.DefineSchemeEditorConstraints(teP746Mode.One_Box_Mode, teIED.P746_1K_IED);
             form.Show();
@@ -173,6 +188,7 @@ namespace MelbeZo.Tests
         {
             MelbeZo.Communication_Settings.Communication.InitCourierSettings();
             MelbeZo.Communication_Settings.Communication.InitCommunicationSettings();
+            AnswerDialogs();
             MainForm main = new MainForm(new MelbeZo.Splash_Screen.SplashScreen());
             main.Show();
             Syncfusion.Windows.Forms.Tools.XPMenus.BarItem fileNew = (Syncfusion.Windows.Forms.Tools.XPMenus.BarItem)typeof(MainForm)
