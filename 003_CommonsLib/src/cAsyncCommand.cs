@@ -24,6 +24,12 @@ namespace CommonsLib
     /// <summary>The result given to CommandFinished; false until the command has finished.</summary>
     public bool Result { get; private set; }
 
+    /// <summary>True when the command's work was aborted.</summary>
+    public bool IsAborted => m_IsAborted;
+
+    /// <summary>The last error text of the command.</summary>
+    public string Error => m_Err;
+
     /// <summary>Starts the command; it ends by calling CommandFinished.</summary>
     public abstract void ExecuteAsync();
 
@@ -31,6 +37,11 @@ namespace CommonsLib
     {
       Result = result;
       OnCommandFinished?.Invoke(result);
+    }
+
+    protected void CommandStatusChanged(string status)
+    {
+      OnCommandStatusChanged?.Invoke(status);
     }
   }
 }

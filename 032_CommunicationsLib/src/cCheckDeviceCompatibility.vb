@@ -37,9 +37,10 @@ Public Class cCheckDeviceCompatibility
         Me.m_FileType = FileType
     End Sub
 
-    Public Sub New(ByVal FTPInstance As SimpleFTP.cFTP, ByVal IEDAddress As String)
+    Public Sub New(ByVal FTPInstance As SimpleFTP.cFTP, ByVal IEDAddress As String, FileType As FILE_TYPE)
         Me.m_IEDAddress = IEDAddress
         Me.m_FTPInstance = FTPInstance
+        Me.m_FileType = FileType
     End Sub
 
     Public Sub New(ByVal IEC103Instance As cCS103, ByVal IEDAddress As String)

@@ -1277,7 +1277,7 @@ Public Class cCommsCommand
     ''' <summary>
     ''' Decides whether the device's IEC 61850 edition matches the file type. Ed1MCL accepts Ed1 or
     ''' Ed1-only mode, and Ed2CCID accepts only Ed2 mode. An Unknown file type therefore always
-    ''' yields False. Only Courier is given the file type for the check.
+    ''' yields False. Courier and FTP are given the file type for the check.
     ''' </summary>
     Private Function Check_compatibility() As Boolean
         '
@@ -1293,7 +1293,7 @@ Public Class cCommsCommand
         ElseIf m_ProductType = PRODUCT_TYPE.Px30 Then
             chkDevCapab = New cCheckDeviceCompatibility(m_SharedIEC103Instance.IEC103Instance, m_IEDAddress)
         ElseIf m_ProductType = PRODUCT_TYPE.Mx70 Then
-            chkDevCapab = New cCheckDeviceCompatibility(m_FTP_Client, m_IEDAddress)
+            chkDevCapab = New cCheckDeviceCompatibility(m_FTP_Client, m_IEDAddress, m_FileType)
         End If
 
         Try

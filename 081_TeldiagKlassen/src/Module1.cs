@@ -89,18 +89,29 @@ internal partial class Module1
 	[SuppressUnmanagedCodeSecurity]
 	internal static extern void _invalid_parameter_noinfo_noreturn();
 
-	[MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.Unmanaged)]
 	[SuppressUnmanagedCodeSecurity]
-	internal unsafe static extern void* AllocateBlock(ulong p0);
+	internal unsafe static void* AllocateBlock(ulong p0)
+	{
+		// Zeroed, so the static name buffers start as empty strings.
+		void* block = Marshal.AllocHGlobal(new IntPtr((long)p0)).ToPointer();
+		byte* bytes = (byte*)block;
+		for (ulong i = 0; i < p0; i++)
+		{
+			bytes[i] = 0;
+		}
+		return block;
+	}
 
 	[MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.Unmanaged)]
 	[DllImport("MSVCP140.dll", CallingConvention = CallingConvention.Cdecl, EntryPoint = "__ExceptionPtrDestroy", SetLastError = true)]
 	[SuppressUnmanagedCodeSecurity]
 	internal unsafe static extern void __ExceptionPtrDestroy(void* p0);
 
-	[MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.Unmanaged)]
 	[SuppressUnmanagedCodeSecurity]
-	internal unsafe static extern void delete(void* p0, ulong p1);
+	internal unsafe static void delete(void* p0, ulong p1)
+	{
+		Marshal.FreeHGlobal(new IntPtr(p0));
+	}
 
 	[MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.Unmanaged)]
 	[DllImport("VCRUNTIME140.dll", CallingConvention = CallingConvention.Cdecl, EntryPoint = "__std_exception_copy", SetLastError = true)]
@@ -112,13 +123,17 @@ internal partial class Module1
 	[SuppressUnmanagedCodeSecurity]
 	internal unsafe static extern void __ExceptionPtrCopy(void* p0, void* p1);
 
-	[MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.Unmanaged)]
 	[SuppressUnmanagedCodeSecurity]
-	internal unsafe static extern void* @new(ulong p0);
+	internal unsafe static void* @new(ulong p0)
+	{
+		return Marshal.AllocHGlobal(new IntPtr((long)p0)).ToPointer();
+	}
 
-	[MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.Unmanaged)]
 	[SuppressUnmanagedCodeSecurity]
-	internal unsafe static extern void FreeBlockSized(void* p0, ulong p1);
+	internal unsafe static void FreeBlockSized(void* p0, ulong p1)
+	{
+		Marshal.FreeHGlobal(new IntPtr(p0));
+	}
 
 	[MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.Unmanaged)]
 	[DllImport("VCRUNTIME140.dll", CallingConvention = CallingConvention.Cdecl, EntryPoint = "__std_exception_destroy", SetLastError = true)]
@@ -160,9 +175,11 @@ internal partial class Module1
 	[SuppressUnmanagedCodeSecurity]
 	internal unsafe static extern _iobuf* fopen(sbyte* p0, sbyte* p1);
 
-	[MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.Unmanaged)]
 	[SuppressUnmanagedCodeSecurity]
-	internal unsafe static extern void FreeBlock(void* p0);
+	internal unsafe static void FreeBlock(void* p0)
+	{
+		Marshal.FreeHGlobal(new IntPtr(p0));
+	}
 
 	[MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.Unmanaged)]
 	[DllImport("ucrtbase.dll", CallingConvention = CallingConvention.Cdecl, EntryPoint = "_itoa", SetLastError = true)]
@@ -184,9 +201,11 @@ internal partial class Module1
 	[SuppressUnmanagedCodeSecurity]
 	internal unsafe static extern sbyte* asctime(tm* p0);
 
-	[MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.Unmanaged)]
 	[SuppressUnmanagedCodeSecurity]
-	internal unsafe static extern void delete(void* p0);
+	internal unsafe static void delete(void* p0)
+	{
+		Marshal.FreeHGlobal(new IntPtr(p0));
+	}
 
 	[MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.Unmanaged)]
 	[DllImport("ucrtbase.dll", CallingConvention = CallingConvention.Cdecl, EntryPoint = "rewind", SetLastError = true)]
@@ -333,21 +352,26 @@ internal partial class Module1
 	[DllImport("VCRUNTIME140.dll", CallingConvention = CallingConvention.Cdecl, EntryPoint = "memmove", SetLastError = true)]
 	internal unsafe static extern void* memmove(void* p0, void* p1, ulong p2);
 
-	[MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.Unmanaged)]
+	[DllImport("KERNEL32.dll", CallingConvention = CallingConvention.StdCall, EntryPoint = "InitializeCriticalSectionEx", SetLastError = true)]
 	[SuppressUnmanagedCodeSecurity]
 	internal unsafe static extern int TryEnterCriticalSectionSpin(_RTL_CRITICAL_SECTION* p0, uint p1, uint p2);
 
 	[SuppressUnmanagedCodeSecurity]
-	[MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.Unmanaged)]
-	internal unsafe static extern ATL.CAtlComModule* InitComModule(ATL.CAtlComModule* p0);
+	internal unsafe static ATL.CAtlComModule* InitComModule(ATL.CAtlComModule* p0)
+	{
+		// The COM module's class factories are registered by native code only; nothing to set up here.
+		return p0;
+	}
 
-	[MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.Unmanaged)]
 	[SuppressUnmanagedCodeSecurity]
-	internal unsafe static extern void TermComModule(ATL.CAtlComModule* p0);
+	internal unsafe static void TermComModule(ATL.CAtlComModule* p0)
+	{
+	}
 
 	[SuppressUnmanagedCodeSecurity]
-	[MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.Unmanaged)]
-	internal unsafe static extern void RegisterComModule(ATL.CAtlComModule* p0);
+	internal unsafe static void RegisterComModule(ATL.CAtlComModule* p0)
+	{
+	}
 
 	[DllImport("ucrtbase.dll", CallingConvention = CallingConvention.Cdecl, EntryPoint = "strncat", SetLastError = true)]
 	[MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.Unmanaged)]
@@ -445,8 +469,10 @@ internal partial class Module1
 	internal unsafe static extern int HeapFree(void* p0, uint p1, void* p2);
 
 	[SuppressUnmanagedCodeSecurity]
-	[MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.Unmanaged)]
-	internal unsafe static extern void* _getFiberPtrId();
+	internal unsafe static void* _getFiberPtrId()
+	{
+		return (void*)Thread.CurrentThread.ManagedThreadId;
+	}
 
 	[DllImport("ucrtbase.dll", CallingConvention = CallingConvention.Cdecl, EntryPoint = "_cexit", SetLastError = true)]
 	[SuppressUnmanagedCodeSecurity]
@@ -459,8 +485,9 @@ internal partial class Module1
 	internal static extern void abort();
 
 	[SuppressUnmanagedCodeSecurity]
-	[MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.Unmanaged)]
-	internal static extern void __security_init_cookie();
+	internal static void __security_init_cookie()
+	{
+	}
 
 	[DllImport("VCRUNTIME140.dll", CallingConvention = CallingConvention.Cdecl, EntryPoint = "__FrameUnwindFilter", SetLastError = true)]
 	[SuppressUnmanagedCodeSecurity]
@@ -473,20 +500,29 @@ internal partial class Module1
 	internal static extern void terminate();
 
 	[SuppressUnmanagedCodeSecurity]
-	[MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.Unmanaged)]
-	internal static extern void _Init_thread_wait(uint p0);
+	internal static void _Init_thread_wait(uint p0)
+	{
+		// Waits (at most p0 ms) for another thread to finish initialising a static; needs the lock.
+		Monitor.Wait(InitThreadLock, (int)p0);
+	}
 
 	[SuppressUnmanagedCodeSecurity]
-	[MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.Unmanaged)]
-	internal static extern void _Init_thread_notify();
-
-	[MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.Unmanaged)]
-	[SuppressUnmanagedCodeSecurity]
-	internal static extern void _Init_thread_unlock();
+	internal static void _Init_thread_notify()
+	{
+		Monitor.PulseAll(InitThreadLock);
+	}
 
 	[SuppressUnmanagedCodeSecurity]
-	[MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.Unmanaged)]
-	internal static extern void _Init_thread_lock();
+	internal static void _Init_thread_unlock()
+	{
+		Monitor.Exit(InitThreadLock);
+	}
+
+	[SuppressUnmanagedCodeSecurity]
+	internal static void _Init_thread_lock()
+	{
+		Monitor.Enter(InitThreadLock);
+	}
 
 	internal unsafe static void* @new(ulong _Size, void* _Where)
 	{

@@ -7,7 +7,7 @@ using System.Runtime.InteropServices;
 /// Holds the device-type list and the currently selected device; each Suche method replaces
 /// Schutzgeraet with the matching list entry.
 /// </summary>
-public class SchutzgeraetType : IDisposable
+public partial class SchutzgeraetType : IDisposable
 {
 	/// <summary>
 	/// Static, so every instance shares and sees the same file-name buffer.

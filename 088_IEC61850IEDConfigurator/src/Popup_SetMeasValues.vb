@@ -197,7 +197,7 @@ Public Class Popup_SetMeasValues
         pp.AnimationSpeed = 0
         pp.UseFading = True
         pp.ShowShadow = True
-        pp.HorizontalPlacement = gPopup.gPopup.enumPlacement.outer_right
+        pp.HorizontalPlacement = gPopup.gPopup.enumPlacement.Right
 
         pop.Multiplier = Me.numMin.Units
         pop.Range_min = Convert.ToSingle(Me.numMin.Value)

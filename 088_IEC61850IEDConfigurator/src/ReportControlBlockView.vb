@@ -23,7 +23,7 @@ Public Class ReportControlBlockView
     Private lastReportClientInstances As Decimal = Decimal.Zero
     Private lastReportName As String = String.Empty
     Private mainContainer As frmMCLEditor
-    Private iecEdition As IEC_Edition = Nothing
+    Private iecEdition As MCLLib.IEC_Edition = Nothing
     Private isScdFile As Boolean
     Private iedName As String
     Private reports As cReport_Control_Block()
@@ -54,7 +54,7 @@ Public Class ReportControlBlockView
         toolTip.UseFading = True
         toolTip.UseGradientBackground = True
         toolTip.DisplayTime = 8000
-        toolTip.Placement = gPopup.gPopup.enumPlacement.RIGHT_TOP_CORNER
+        toolTip.Placement = gPopup.gPopup.enumPlacement.TopRight
 
     End Sub
 
@@ -91,7 +91,7 @@ Public Class ReportControlBlockView
     ''' Fills every control from the report and keeps the report and dataset arrays that renaming
     ''' and the dataset tooltip use later. UpdateScratchPad relies on the visibility set here.
     ''' </summary>
-    Public Sub ReadScratchPad(ByVal report As cReport_Control_Block, ByVal reports As cReport_Control_Block(), ByVal datasets As cDataset(), ByVal areDatasetsConfigurable As Boolean, ByVal iedName As String, ByVal iecEdition As IEC_Edition, ByVal isScdFile As Boolean)
+    Public Sub ReadScratchPad(ByVal report As cReport_Control_Block, ByVal reports As cReport_Control_Block(), ByVal datasets As cDataset(), ByVal areDatasetsConfigurable As Boolean, ByVal iedName As String, ByVal iecEdition As MCLLib.IEC_Edition, ByVal isScdFile As Boolean)
         Me.iecEdition = iecEdition
         Me.isScdFile = isScdFile
         Me.iedName = iedName
@@ -134,7 +134,7 @@ Public Class ReportControlBlockView
             ShowErrorMarker(DatasetReferenceErrorProvider, DatasetReferenceComboBox, cMCL_ErrorProvider.Error_type.Dataset_ref_invalid)
         End If
 
-        If Not iecEdition = IEC_Edition.Ed1 Then
+        If Not iecEdition = MCLLib.IEC_Edition.Edition_1 Then
             ReportNameTextBox.Text = report.Name
 
             ' RptEnabled controls are enabled only when it is defined and the editor is in manual
@@ -363,7 +363,7 @@ Public Class ReportControlBlockView
     Public Sub UpdateScratchPad(ByVal Report As cReport_Control_Block)
 
         ' In Ed2 an empty ID is stored as Nothing. Other editions keep the empty string.
-        If String.IsNullOrEmpty(ReportIdTextBox.Text) AndAlso iecEdition = IEC_Edition.Ed2 Then
+        If String.IsNullOrEmpty(ReportIdTextBox.Text) AndAlso iecEdition = MCLLib.IEC_Edition.Edition_2 Then
             Report.Report_id = Nothing
         Else
             Report.Report_id = ReportIdTextBox.Text
@@ -393,7 +393,7 @@ Public Class ReportControlBlockView
             Report.Dataset = DatasetReferenceComboBox.Text
         End If
 
-        If Not iecEdition = IEC_Edition.Ed1 Then
+        If Not iecEdition = MCLLib.IEC_Edition.Edition_1 Then
             Report.Name = ReportNameTextBox.Text
 
             If Report.RptEnabled_ed2.IsDefined Then
@@ -822,7 +822,7 @@ Public Class ReportControlBlockView
         Dim sourceControl As Control = ContextMenu.SourceControl
 
         ' The menu never opens for Ed1 or outside manual edit mode.
-        If iecEdition = IEC_Edition.Ed1 Or Not mainContainer.In_Manual_edit_mode Then
+        If iecEdition = MCLLib.IEC_Edition.Edition_1 Or Not mainContainer.In_Manual_edit_mode Then
             e.Cancel = True
             Exit Sub
         End If
@@ -946,7 +946,7 @@ Public Class ReportControlBlockView
 
     Private Sub ProcessReportIDForErrors(ByVal sender As Object, ByVal e As System.EventArgs) Handles ReportIdTextBox.TextChanged
         Dim maxLength As UInt32 = 65
-        If Not iecEdition = IEC_Edition.Ed1 Then
+        If Not iecEdition = MCLLib.IEC_Edition.Edition_1 Then
             maxLength = 129
         End If
 
@@ -1193,7 +1193,7 @@ Public Class ReportControlBlockView
             DatasetReferenceErrorProvider.Dispose()
         End If
 
-        If Not iecEdition = IEC_Edition.Ed1 Then
+        If Not iecEdition = MCLLib.IEC_Edition.Edition_1 Then
             Numeric_increment = CONF_REV_INCREMENT_RCB_ED_2
         End If
 

@@ -53,7 +53,7 @@ Public Class cMCLEditorFromICDFile
             AddHandler theLibrary.StatusMessage, AddressOf m_ParentForm.UpdateSecondaryStatus
             Dim theMCLData As cMCLData = Nothing
 
-            If theSCL.Get_IEC_Edition() = IEC_Edition.Ed1 Then
+            If theSCL.Get_IEC_Edition() = MCLLib.IEC_Edition.Edition_1 Then
                 ' Only the first IED in the file is used. An empty summary throws here and is
                 ' reported as a fatal opening error.
                 theMCLData = theLibrary.GenerateMCLFromSCL(theIEDData(0))

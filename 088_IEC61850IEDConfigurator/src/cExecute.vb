@@ -69,7 +69,7 @@ Public Class cNewConfiguration
                         Case NEWCONFIG_MODE.NEWCONFIG
                             ' The template must be supported for a new configuration under the
                             ' configured edition before any conversion is attempted.
-                            Dim OpenCmd As New cSupportFileExtension(m_NewTemplateFilename, cSupportFileExtension.OPERATION.NEWCONFIG, My.Settings.IEC_Edition)
+                            Dim OpenCmd As New cSupportFileExtension(m_NewTemplateFilename, cSupportFileExtension.OPERATION.NEW_CONFIG, My.Settings.IEC_Edition)
 
                             OpenCmd.Execute()
 
@@ -331,7 +331,7 @@ Public Class cOpenFile
                     '
                     ' Let's check whether a corebase view of the file is already open
                     '
-                    Dim formTitle As String = New cFormTitles(m_Filename).CompileFormTitle(cFormTitles.MyFormType.SCLCOREBASEMODEL)
+                    Dim formTitle As String = New cFormTitles(m_Filename).CompileFormTitle(cFormTitles.MyFormType.EXPLORER)
 
                     ' An explorer already showing this file under the same title is closed first,
                     ' so reopening replaces the view rather than duplicating it.
@@ -382,7 +382,7 @@ Public Class cOpenFile
 
         Try
 
-            Dim myCommand As cMCLEditorFromMCBFile = New cMCLEditorFromMCBFile(m_ParentForm, m_Filename, cFormTitles.MyFormType.MCLCONFIGEDITOR)
+            Dim myCommand As cMCLEditorFromMCBFile = New cMCLEditorFromMCBFile(m_ParentForm, m_Filename, cFormTitles.MyFormType.MCLEDITOR_MCB_DISK)
             myCommand.Execute()
 
             Return True
@@ -413,9 +413,9 @@ Public Class cOpenFile
                 ' Let's check whether a configuration is already open for this ICD file (ie user has already provided Hard Sync information
                 '
                 Dim bFoundView As Boolean = False
-                Dim myFormType As cFormTitles.MyFormType = cFormTitles.MyFormType.ICDCONFIGEDITOR
+                Dim myFormType As cFormTitles.MyFormType = cFormTitles.MyFormType.MCLEDITOR_ICD
                 If Path.GetExtension(m_Filename).ToLowerInvariant = ".cid" Then
-                    myFormType = cFormTitles.MyFormType.CIDCONFIGEDITOR
+                    myFormType = cFormTitles.MyFormType.MCLEDITOR_CID
 
                     ' The title is built from the first IED in the summary. An empty summary
                     ' throws here and is rethrown as a fatal open error.

@@ -42,7 +42,7 @@ Public Class cGlobalValidation
                 'Schema Validation is successful
                 Dim FormTitle As String
                 'Now do the MCL validation
-                FormTitle = New cFormTitles(IED).CompileFormTitle(cFormTitles.MyFormType.MCIDS)
+                FormTitle = New cFormTitles(IED).CompileFormTitle(cFormTitles.MyFormType.VALIDATION)
                 Dim mcl_val As New cMCLValidation
                 valresult = 0
                 ' PerformValidation writes the results to a file whose path is returned; the error

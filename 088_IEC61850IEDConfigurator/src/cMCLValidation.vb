@@ -234,7 +234,7 @@ Public Class cMCLValidation
             AddLog(mType.WARNING, VALIDATION_IED_NO_SCLID)
         Else
             ' The 28-character SCLID limit applies to every edition except Ed1.
-            If MCL.IEC_Ed <> IEC_Edition.Ed1 And MCL.IEDDetails.SCLID.Length > 28UI Then
+            If MCL.IEC_Ed <> MCLLib.IEC_Edition.Edition_1 And MCL.IEDDetails.SCLID.Length > 28UI Then
                 Dim msg As String = VALIDATION_SCL_FILE_ID_TOO_LONG.Replace("#", 28UI.ToString)
                 AddLog(mType.ERROR, msg)
             End If
@@ -266,7 +266,7 @@ Public Class cMCLValidation
 
         ' Ed1 only warns past 8 characters. Later editions give an error past a limit taken from
         ' the template's LD instances.
-        If MCL.IEC_Ed = IEC_Edition.Ed1 Then
+        If MCL.IEC_Ed = MCLLib.IEC_Edition.Edition_1 Then
             If MCL.IEDDetails.IEDName.Length > RECOMMENDED_IEDNAME_SIZE Then
                 AddLog(mType.WARNING, VALIDATION_IED_NAME_TOO_LONG.Replace("#", RECOMMENDED_IEDNAME_SIZE.ToString))
             End If
@@ -759,7 +759,7 @@ Public Class cMCLValidation
         ' Counter rises for every server, used or not, so message numbers match the 1-based list
         ' position.
         Dim Counter As Integer = 1
-        For Each Server As cSNTPServer In MCL.SNTPConfig.SNTPServers
+        For Each Server As MCLLib.cSNTPServer In MCL.SNTPConfig.SNTPServers
             If MCLFilter.SNTPServerUsed(Server) Then
                 At_least_one_server_configured = False
                 Exit For
@@ -770,7 +770,7 @@ Public Class cMCLValidation
             AddLog(mType.INFO, VALIDATION_NO_SNTP_SERVERS)
         Else
             'Check there is at least one server on the local network
-            For Each Server As cSNTPServer In MCL.SNTPConfig.SNTPServers
+            For Each Server As MCLLib.cSNTPServer In MCL.SNTPConfig.SNTPServers
                 If MCLFilter.SNTPServerUsed(Server) Then
                     Dim SNTP_Binary_IP_address As UInt32 = DecodeIPAddressAsUInt32(Server.IPAddress)
 
@@ -871,7 +871,7 @@ Public Class cMCLValidation
 
         ' GoID length limit: 65 characters for Ed1, 129 otherwise.
         Dim MACAddress_CharCount As UInt32 = 65
-        If MCL.IEC_Ed <> IEC_Edition.Ed1 Then
+        If MCL.IEC_Ed <> MCLLib.IEC_Edition.Edition_1 Then
             MACAddress_CharCount = 129
             ' Like pattern: P, any single character, 4, then anything. Only the first service
             ' named System\LLN0\gcb01 is examined.
@@ -907,7 +907,7 @@ Public Class cMCLValidation
         For Each ServiceI As cService In MCL.Publishing.Services
             ' The name list is shared across all services, so duplicates are found across the
             ' whole list. The first occurrence is kept.
-            If MCL.IEC_Ed <> IEC_Edition.Ed1 Then
+            If MCL.IEC_Ed <> MCLLib.IEC_Edition.Edition_1 Then
                 'Check the name is unique
                 ValidateNameUniquity(ServiceI.GCBName, VALUE_GCB, CBNameList)
                 'Check SCL Control block name
@@ -917,9 +917,9 @@ Public Class cMCLValidation
 
             If MCLFilter.GoCB_Used(ServiceI, MCL.IEDDetails.IEDName) AndAlso Not String.IsNullOrEmpty(ServiceI.DataSet) Then
                 'Check that the MAC Address matches the format for the Type
-                If ServiceI.Type = eCommsService.Publishing_GOOSE AndAlso ServiceI.MACAddress.Substring(0, 11) <> GOOSE_MAC Then
+                If ServiceI.Type = eCommsService.GOOSE AndAlso ServiceI.MACAddress.Substring(0, 11) <> GOOSE_MAC Then
                     AddLog(mType.WARNING, port1 & VALIDATION_PUBLISHING_MULTICAST_ADDRESS_OUT_OF_RANGE_GOOSE.Replace("#", ServiceI.GCBName))
-                ElseIf ServiceI.Type = eCommsService.Publishing_GSSE AndAlso ServiceI.MACAddress.Substring(0, 11) <> GSSE_MAC Then
+                ElseIf ServiceI.Type = eCommsService.GSSE AndAlso ServiceI.MACAddress.Substring(0, 11) <> GSSE_MAC Then
                     AddLog(mType.WARNING, port1 & VALIDATION_PUBLISHING_MULTICAST_ADDRESS_OUT_OF_RANGE_GSSE.Replace("#", ServiceI.GCBName))
                 End If
 
@@ -975,9 +975,9 @@ Public Class cMCLValidation
 
                 'Second port checks
                 If isRejuvenated Then
-                    If ServiceI.Type = eCommsService.Publishing_GOOSE AndAlso ServiceI.MACAddress2.Substring(0, 11) <> GOOSE_MAC Then
+                    If ServiceI.Type = eCommsService.GOOSE AndAlso ServiceI.MACAddress2.Substring(0, 11) <> GOOSE_MAC Then
                         AddLog(mType.WARNING, port2 & VALIDATION_PUBLISHING_MULTICAST_ADDRESS_OUT_OF_RANGE_GOOSE.Replace("#", ServiceI.GCBName))
-                    ElseIf ServiceI.Type = eCommsService.Publishing_GSSE AndAlso ServiceI.MACAddress2.Substring(0, 11) <> GSSE_MAC Then
+                    ElseIf ServiceI.Type = eCommsService.GSSE AndAlso ServiceI.MACAddress2.Substring(0, 11) <> GSSE_MAC Then
                         AddLog(mType.WARNING, port2 & VALIDATION_PUBLISHING_MULTICAST_ADDRESS_OUT_OF_RANGE_GSSE.Replace("#", ServiceI.GCBName))
                     End If
 
@@ -1009,7 +1009,7 @@ Public Class cMCLValidation
         For Each SignalI As cSignal In MCL.ExternalBinding.Mapped_signals
             ' Bit test: any binding type with the GOOSE flag enters. The receiver-only checks
             ' below need Binding_type to equal GOOSEReceiver exactly.
-            If (SignalI.Binding_type And eBindingType.GOOSE) = eBindingType.GOOSE Then
+            If (SignalI.Binding_type And eBindingType.GOOSE_SUBSCRIPTION) = eBindingType.GOOSE_SUBSCRIPTION Then
                 Dim SignalIsGOOSEReceiver As Boolean = False
 
                 If Not String.IsNullOrEmpty(SignalI.SrcPath) Or MCLFilter.ExternalSignal_Used(SignalI) Then
@@ -1055,11 +1055,11 @@ Public Class cMCLValidation
                         AddLog(mType.ERROR, VALIDATION_CONFREV_INVALID.Replace("#", SignalI.DestPath))
                     End If
 
-                    If SignalI.Binding_type = eBindingType.GOOSEReceiver Then
+                    If SignalI.Binding_type = eBindingType.GOOSE_SUBSCRIPTION Then
                         SignalIsGOOSEReceiver = True
 
                         'Check that datatype is not unknown
-                        If SignalI.DataType = enumGSEBaseType.Unknown Then
+                        If SignalI.DataType = MCLLib.enumGSEBaseType.Unknown Then
                             AddLog(mType.ERROR, VALIDATION_EXTREF_DATATYPE_UNKNOWN.Replace("#", SignalI.DestPath))
                         Else
                             'Check that supplied data length is within bounds of its type (1st check if signal data will fit into data type supplied
@@ -1069,21 +1069,21 @@ Public Class cMCLValidation
                             ' TIME; 0..3 for DPS; the natural integer range for each fixed-width
                             ' type.
                             Select Case SignalI.DataType
-                                Case enumGSEBaseType.BOOLEAN, enumGSEBaseType.GSE_FLOAT32, enumGSEBaseType.GSE_TIME
+                                Case MCLLib.enumGSEBaseType.BOOLEAN, MCLLib.enumGSEBaseType.Float32, MCLLib.enumGSEBaseType.Float32
                                     IsValidTargetValue = IIf(SignalI.TargetValue = 0 Or SignalI.TargetValue = 1, True, False)
-                                Case enumGSEBaseType.DPS
+                                Case MCLLib.enumGSEBaseType.DPS
                                     IsValidTargetValue = IIf(SignalI.TargetValue >= 0 AndAlso SignalI.TargetValue <= 3, True, False)
-                                Case enumGSEBaseType.INT16
+                                Case MCLLib.enumGSEBaseType.INT16
                                     IsValidTargetValue = IIf(SignalI.TargetValue >= -32768 AndAlso SignalI.TargetValue <= 32767, True, False)
-                                Case enumGSEBaseType.INT32
+                                Case MCLLib.enumGSEBaseType.INT32
                                     IsValidTargetValue = IIf(SignalI.TargetValue >= Integer.MinValue AndAlso SignalI.TargetValue <= Integer.MaxValue, True, False)
-                                Case enumGSEBaseType.INT8
+                                Case MCLLib.enumGSEBaseType.INT8
                                     IsValidTargetValue = IIf(SignalI.TargetValue >= -128 AndAlso SignalI.TargetValue <= 127, True, False)
-                                Case enumGSEBaseType.UINT16
+                                Case MCLLib.enumGSEBaseType.UINT16
                                     IsValidTargetValue = IIf(SignalI.TargetValue >= 0 AndAlso SignalI.TargetValue <= 65535, True, False)
-                                Case enumGSEBaseType.UINT32
+                                Case MCLLib.enumGSEBaseType.UINT32
                                     IsValidTargetValue = IIf(SignalI.TargetValue >= 0L AndAlso SignalI.TargetValue <= 4294967295L, True, False)
-                                Case enumGSEBaseType.UINT8
+                                Case MCLLib.enumGSEBaseType.UINT8
                                     IsValidTargetValue = IIf(SignalI.TargetValue >= 0 AndAlso SignalI.TargetValue <= 255, True, False)
                             End Select
 
@@ -1107,12 +1107,12 @@ Public Class cMCLValidation
                         End If
 
                         'Check that the DA and DOI definitions match the ACSI definition for a q/t attribute
-                        If SignalI.DataType = enumGSEBaseType.GSE_FLOAT32 Or SignalI.DataType = enumGSEBaseType.GSE_TIME Then
+                        If SignalI.DataType = MCLLib.enumGSEBaseType.Float32 Or SignalI.DataType = MCLLib.enumGSEBaseType.Float32 Then
                             AddLog(mType.INFO, VALIDATION_DA_IN_DO_CONSTRAINT.Replace("#", SignalI.DestPath))
                         Else
                             ' Ed1 only requires the quality object to share the data object index.
                             ' Later editions also require the attribute indices to match.
-                            If SignalI.QualObjectFlag AndAlso SignalI.QualObjectIndex = SignalI.DataObjectIndex AndAlso IIf(MCL.IEC_Ed <> IEC_Edition.Ed1, SignalI.QualAttributeIndex = SignalI.DataAttributeIndex, True).ToString Then
+                            If SignalI.QualObjectFlag AndAlso SignalI.QualObjectIndex = SignalI.DataObjectIndex AndAlso IIf(MCL.IEC_Ed <> MCLLib.IEC_Edition.Edition_1, SignalI.QualAttributeIndex = SignalI.DataAttributeIndex, True).ToString Then
                                 AddLog(mType.ERROR, VALIDATION_EXTREF_BAD_QUAL_IDX.Replace("#", SignalI.DestPath))
                             End If
                         End If
@@ -1219,7 +1219,7 @@ Public Class cMCLValidation
 
                 ' Ed1 looks up LNs under the template's own IED name; later editions use the saved
                 ' IED name.
-                Dim SCL_IED_Name As String = If(MCL.IEC_Ed = IEC_Edition.Ed1, selIED.IEDName, MCL.IEDDetails.SavedIEDName)    'At the moment the tool assumes the template has only one AP Reference per IED
+                Dim SCL_IED_Name As String = If(MCL.IEC_Ed = MCLLib.IEC_Edition.Edition_1, selIED.IEDName, MCL.IEDDetails.SavedIEDName)    'At the moment the tool assumes the template has only one AP Reference per IED
 
                 For Each MCLDS As cDataset In MCL.Dataset.Definitions
                     If MCLDS.Name.Length > MAX_DATASET_NAME_LENGTH Then
@@ -1297,7 +1297,7 @@ Public Class cMCLValidation
                     End If
 
                     ' The attribute count limit applies to every edition except Ed1.
-                    If MCL.IEC_Ed <> IEC_Edition.Ed1 Then
+                    If MCL.IEC_Ed <> MCLLib.IEC_Edition.Edition_1 Then
                         If MCLDS.nAttrCount > MCL.Dataset.Max_Attributes Then
                             AddLog(mType.ERROR, Replace(VALIDATION_DATASET_MAX_ATTR, "%DS%", MCLDS.SCL_Name).Replace("%a", MCLDS.nAttrCount.ToString).Replace("%m", MCL.Dataset.Max_Attributes.ToString))
                         End If
@@ -1322,7 +1322,7 @@ Public Class cMCLValidation
             Dim SCL_RCBs As cRCB_definition() = Nothing
             Dim myRCBNames As New List(Of String) 'This List will hold all RCB names for checking that there are no duplicates
 
-            If MCL.IEC_Ed = IEC_Edition.Ed1 Then
+            If MCL.IEC_Ed = MCLLib.IEC_Edition.Edition_1 Then
                 Dim selIED As cIEDIdentification = Get_IED_details_based_on_SCL_template(IED, SCL_template)
 
                 If Not String.IsNullOrEmpty(SCL_template) Then
@@ -1337,7 +1337,7 @@ Public Class cMCLValidation
                 fRCBFound = False
                 fDatasetFound = False
 
-                If MCL.IEC_Ed <> IEC_Edition.Ed1 Then
+                If MCL.IEC_Ed <> MCLLib.IEC_Edition.Edition_1 Then
                     ' From Ed2 on, RCB names must be unique ignoring case.
                     Dim tempRCBName As String = ReportI.SCL_Name.ToLower
                     If myRCBNames.Contains(tempRCBName) Then
@@ -1351,7 +1351,7 @@ Public Class cMCLValidation
                 If Not MCLFilter.RCB_Used(ReportI) Then
                     AddLog(mType.INFO, VALIDATION_WILL_NOT_BE_CONFIGURED.Replace("#", ReportI.SCL_Name))
                 Else
-                    If MCL.IEC_Ed = IEC_Edition.Ed1 Then
+                    If MCL.IEC_Ed = MCLLib.IEC_Edition.Edition_1 Then
                         ' Without a template there is nothing to compare with, so every RCB counts
                         ' as found.
                         If SCL_RCBs Is Nothing Then
@@ -1377,7 +1377,7 @@ Public Class cMCLValidation
 
                     'rpt_i/identifier/id
                     Dim rptiIdentifierId_charCnt As UInt32 = 65
-                    If MCL.IEC_Ed <> IEC_Edition.Ed1 Then
+                    If MCL.IEC_Ed <> MCLLib.IEC_Edition.Edition_1 Then
                         rptiIdentifierId_charCnt = 129
                     End If
                     If ReportI.Report_id.Length > rptiIdentifierId_charCnt Then
@@ -1401,7 +1401,7 @@ Public Class cMCLValidation
                         End If
                     End If
 
-                    If MCL.IEC_Ed <> IEC_Edition.Ed1 Then
+                    If MCL.IEC_Ed <> MCLLib.IEC_Edition.Edition_1 Then
                         If String.IsNullOrEmpty(ReportI.Name) Then
                             ' RCB names must be 1 to 30 characters from Ed2 on.
                             AddLog(mType.ERROR, ReportI.SCL_Name & " - " & Replace(ERROR_RCB_NAME_LENGTH_INCORRECT.Replace("%MIN%", CStr(1UI)), "%MAX%", CStr(30UI)))
@@ -1517,7 +1517,7 @@ Public Class cMCLValidation
         'Check that "MappedExternalReferences", "ExternalSignals" and "Signals" are defined
         For Each SignalI As cSignal In MCL.ExternalBinding.Mapped_signals
             'Check that the associated signals exist
-            If SignalI.Binding_type = eBindingType.CMD Then
+            If SignalI.Binding_type = eBindingType.UNIQUENESS_OF_CONTROL Then
                 If Not String.IsNullOrEmpty(SignalI.SrcPath) Or MCLFilter.ExternalSignal_Used(SignalI) Then
                     'Check that the AppID is not zero
                     If SignalI.AppID = 0 Then

@@ -62,7 +62,7 @@ Public Class cMCL_ErrorProvider : Inherits ErrorProvider
     ''' <summary>
     ''' Does nothing unless ErrorType matches the one given at construction.
     ''' </summary>
-    Public Sub Dispose(ByVal ErrorType As Error_type)
+    Public Overloads Sub Dispose(ByVal ErrorType As Error_type)
         If ErrorType = m_ErrorType Then
             MyBase.Dispose()
         End If

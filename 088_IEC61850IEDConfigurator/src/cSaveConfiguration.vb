@@ -101,7 +101,7 @@ Public Class cSaveConfiguration
         m_ParentForm.SetWaitCursor(True)
 
         '# update status
-        If SCLLib.IEC_Edition.Ed1 <> m_MCLData.IEC_Ed Then
+        If SCLLib.IEC_Edition.Edition_1 <> m_MCLData.IEC_Ed Then
             m_ParentForm.UpdatePrimaryStatus(My.Resources.STATUS_SAVING_SCL_FILE)
         Else
             m_ParentForm.UpdatePrimaryStatus(My.Resources.STATUS_SAVING_BINARY_FILE)
@@ -137,7 +137,7 @@ Public Class cSaveConfiguration
                 Dim OutputMCLData As New cMCLData
                 Dim mcl_filter As New MCLLib.cMCLFilter
 
-                If SCLLib.IEC_Edition.Ed1 <> m_MCLData.IEC_Ed Then
+                If SCLLib.IEC_Edition.Edition_1 <> m_MCLData.IEC_Ed Then
                     mcl_filter.FilterMCLDataEd2(m_MCLData, OutputMCLData)
 
                     '# update status
@@ -231,7 +231,7 @@ Public Class cSaveConfiguration
             End If
             SaveAsDialog.AddExtension = True
 
-            If SCLLib.IEC_Edition.Ed1 <> m_MCLData.IEC_Ed Then
+            If SCLLib.IEC_Edition.Edition_1 <> m_MCLData.IEC_Ed Then
                 Dim ied_name As String = m_MCLData.IEDDetails.SCLID
                 ' The suggested name comes from the IED's SCLID, for example an SCLID of "IED1"
                 ' gives "IED1.cid".
@@ -288,7 +288,7 @@ Public Class cSaveConfiguration
     Private Sub SaveSCL(ByVal MCLDataOutput As MCLLib.cMCLData)
 
         ' Only Ed2 is encoded here. For any other edition this method writes nothing.
-        If (SCLLib.IEC_Edition.Ed2 = m_MCLData.IEC_Ed) Then
+        If (SCLLib.IEC_Edition.Edition_2 = m_MCLData.IEC_Ed) Then
             ' The schema setting selects the draft 3.1 processor, and any other value uses the
             ' default processor.
             If My.Settings.SCL_SchemaVersion.Contains("V03.1-2011.02.22") Then

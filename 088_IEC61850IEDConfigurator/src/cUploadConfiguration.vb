@@ -95,9 +95,9 @@ Public Class cUploadConfiguration
             If Comms.OperationResult Then
 
                 If My.Settings.IEC_Edition = 1 Then
-                    Call New cMCLEditorFromMCBFile(m_ParentForm, strDownloadConfigurationFilename, cFormTitles.MyFormType.MCL_FromLatestConfiguration).Execute()
+                    Call New cMCLEditorFromMCBFile(m_ParentForm, strDownloadConfigurationFilename, cFormTitles.MyFormType.MCLEDITOR_MCB_IED).Execute()
                 Else
-                    Call New cMCLEditorFromCCIDFile(m_ParentForm, strDownloadConfigurationFilename, m_ExtSCLID, cFormTitles.MyFormType.CCID_FromLatestConfiguration, String.Empty).Execute()
+                    Call New cMCLEditorFromCCIDFile(m_ParentForm, strDownloadConfigurationFilename, m_ExtSCLID, cFormTitles.MyFormType.MCLEDITOR_CID, String.Empty).Execute()
                 End If
 
             End If

@@ -50,7 +50,7 @@ Public Class cValidateConfiguration
                 AddHandler ASCIImcl.StatusMessage, AddressOf m_ParentForm.UpdateSecondaryStatus
 
 				' The edition comes from the user settings, not from the file or the IED data.
-				If (My.Settings.IEC_Edition = SCLLib.IEC_Edition.Ed1) Then
+				If (My.Settings.IEC_Edition = SCLLib.IEC_Edition.Edition_1) Then
                     m_MCLData = CType(ASCIImcl.GenerateMCLFromSCL(m_IED).Clone, cMCLData)
                 Else
                     m_MCLData = CType(ASCIImcl.GenerateMCLFromSCLEd2(m_IED).Clone, cMCLData)

@@ -15,7 +15,7 @@ Public Class cViewSCL : Inherits cCommand
         m_ParentForm.SetWaitCursor(True)
         m_ParentForm.UpdatePrimaryStatus(My.Resources.STATUS_LOADING_SCL_FOR_BROWING)
         Try
-            Dim theFormTitle As String = New cFormTitles(m_Filename).CompileFormTitle(cFormTitles.MyFormType.SCLViewer)
+            Dim theFormTitle As String = New cFormTitles(m_Filename).CompileFormTitle(cFormTitles.MyFormType.SCLVIEW)
             For Each entry As Form In m_ParentForm.TheMDIChildren
                 ' Reuse needs the exact type frmSCLViewer and form text equal to the title
                 ' compiled from this filename, so subclasses never match.

@@ -168,7 +168,7 @@ Public Class frmDatasetPicker
         Dim ValidItem As Boolean = True
 
         ' The 2003 edition has no attribute limit check.
-        If m_Model_browser.Get_IEC_Edition <> IEC_Edition.IEC_61850_8_1_2003 Then
+        If m_Model_browser.Get_IEC_Edition <> IEC_Edition.Edition_1 Then
             Dim cntr As Integer = 0
 
             ' This sums the DA counts of every listed reference. For example, entries of 2, 4 and
@@ -314,7 +314,7 @@ Public Class frmDatasetPicker
         If m_IED Is Nothing Then
             res = False
         Else
-            Me.Text = New cFormTitles(String.Empty).CompileFormTitle (DatasetPicker)
+            Me.Text = New cFormTitles(String.Empty).CompileFormTitle(cFormTitles.MyFormType.DATASET_FCDA_PICKER)
             lstSummary.Items.Clear()
             m_Cancelled = False
             res = Build_model_to_LN(IED_Name)
@@ -370,7 +370,7 @@ Public Class frmDatasetPicker
 
         Dim fcs() As TreeNode = LN(0).Nodes.Find(Expand_FC, False)
         If fcs.Length = 1 Then
-            If m_Model_browser.Get_IEC_Edition <> IEC_Edition.IEC_61850_8_1_2003 Then
+            If m_Model_browser.Get_IEC_Edition <> IEC_Edition.Edition_1 Then
                 ' The FC's own entry is replaced by entries for each of its direct children.
                 m_FcdaToDAMapList.Remove (fcdaRef)
             End If
@@ -378,7 +378,7 @@ Public Class frmDatasetPicker
                 Dim SelNodeRef As String = Convert_to_ObjRef(sub_child)
                 If Not lstSummary.Items.Contains(SelNodeRef) Then lstSummary.Items.Add(SelNodeRef)
 
-                If m_Model_browser.Get_IEC_Edition <> IEC_Edition.IEC_61850_8_1_2003 Then
+                If m_Model_browser.Get_IEC_Edition <> IEC_Edition.Edition_1 Then
                     Dim addCount As UInteger = GetSelectedDACount(sub_child)
                     m_FcdaToDAMapList.Add(SelNodeRef, addCount)
                 End If
@@ -457,7 +457,7 @@ Public Class frmDatasetPicker
         ' For .ICD files, and for .CID files outside the 2003 edition, the first IED in the file
         ' is used whatever its name. Otherwise the IED is matched by name.
         If (System.IO.Path.GetExtension(m_SCL_File).ToUpperInvariant = ".ICD") Or
-           (m_Model_browser.Get_IEC_Edition <> IEC_Edition.IEC_61850_8_1_2003 AndAlso System.IO.Path.GetExtension(m_SCL_File).ToUpperInvariant = ".CID") Then
+           (m_Model_browser.Get_IEC_Edition <> IEC_Edition.Edition_1 AndAlso System.IO.Path.GetExtension(m_SCL_File).ToUpperInvariant = ".CID") Then
             If summary.Length > 0 Then
                 res = CType(summary(0).Clone, cIEDIdentification)
             End If

@@ -264,7 +264,7 @@ Partial Class frmExplorer
         '
         resources.ApplyResources(Me.cglExplorer, "cglExplorer")
         Me.cglExplorer.BackColor = System.Drawing.Color.FromArgb(CType(CType(99, Byte), Integer), CType(CType(117, Byte), Integer), CType(CType(222, Byte), Integer))
-        Me.cglExplorer.BackgroundRenderMode = gCollapsableGroupBox.gCollapsableGroupBoxList.RenderMode.ColorGradient
+        Me.cglExplorer.BackgroundRenderMode = gCollapsableGroupBox.gCollapsableGroupBoxList.RenderMode.Professional
         Me.cglExplorer.Controls.Add(Me.GCollapsableGroupBox3)
         Me.cglExplorer.Controls.Add(Me.GCollapsableGroupBox2)
         Me.cglExplorer.Controls.Add(Me.GCollapsableGroupBox1)
@@ -280,18 +280,18 @@ Partial Class frmExplorer
         resources.ApplyResources(Me.GCollapsableGroupBox3, "GCollapsableGroupBox3")
         Me.GCollapsableGroupBox3.BorderStyle = System.Windows.Forms.Border3DStyle.Flat
         Me.GCollapsableGroupBox3.CaptionFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.GCollapsableGroupBox3.CaptionFormatFlag = gCollapsableGroupBox.gCollapsableGroupBox.FormatFlag.FitLeft
+        Me.GCollapsableGroupBox3.CaptionFormatFlag = gCollapsableGroupBox.gCollapsableGroupBox.FormatFlag.NoWrap
         Me.GCollapsableGroupBox3.CaptionHeight = 20
-        Me.GCollapsableGroupBox3.CaptionStyle = gCollapsableGroupBox.gCollapsableGroupBox.CaptionStyleEnum.Text
+        Me.GCollapsableGroupBox3.CaptionStyle = gCollapsableGroupBox.gCollapsableGroupBox.CaptionStyleEnum.Normal
         Me.GCollapsableGroupBox3.CaptionTextAlign = gCollapsableGroupBox.gCollapsableGroupBox.CaptionTextAlignment.Left
         Me.GCollapsableGroupBox3.CollapsedHighlightImage = CType(resources.GetObject("GCollapsableGroupBox3.CollapsedHighlightImage"), System.Drawing.Bitmap)
         Me.GCollapsableGroupBox3.CollapsedImage = CType(resources.GetObject("GCollapsableGroupBox3.CollapsedImage"), System.Drawing.Bitmap)
-        Me.GCollapsableGroupBox3.ControlBoxStyle = gCollapsableGroupBox.gCollapsableGroupBox.ControlBoxStyleEnum.ExpandCollapse
+        Me.GCollapsableGroupBox3.ControlBoxStyle = gCollapsableGroupBox.gCollapsableGroupBox.ControlBoxStyleEnum.PlusMinus
         Me.GCollapsableGroupBox3.Controls.Add(Me.tlpIEDDetails)
         Me.GCollapsableGroupBox3.ExpandedHighlightImage = CType(resources.GetObject("GCollapsableGroupBox3.ExpandedHighlightImage"), System.Drawing.Bitmap)
         Me.GCollapsableGroupBox3.ExpandedImage = CType(resources.GetObject("GCollapsableGroupBox3.ExpandedImage"), System.Drawing.Bitmap)
         Me.GCollapsableGroupBox3.Name = "GCollapsableGroupBox3"
-        Me.GCollapsableGroupBox3.PaneRenderMode = gCollapsableGroupBox.gCollapsableGroupBox.RenderMode.ColorGradient
+        Me.GCollapsableGroupBox3.PaneRenderMode = gCollapsableGroupBox.gCollapsableGroupBox.RenderMode.Professional
         Me.GCollapsableGroupBox3.PaneUsesGradient = True
         Me.MyHelpProvider.SetShowHelp(Me.GCollapsableGroupBox3, CType(resources.GetObject("GCollapsableGroupBox3.ShowHelp"), Boolean))
         Me.GCollapsableGroupBox3.ShowTooltips = False
@@ -383,18 +383,18 @@ Partial Class frmExplorer
         resources.ApplyResources(Me.GCollapsableGroupBox2, "GCollapsableGroupBox2")
         Me.GCollapsableGroupBox2.BorderStyle = System.Windows.Forms.Border3DStyle.Flat
         Me.GCollapsableGroupBox2.CaptionFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.GCollapsableGroupBox2.CaptionFormatFlag = gCollapsableGroupBox.gCollapsableGroupBox.FormatFlag.FitLeft
+        Me.GCollapsableGroupBox2.CaptionFormatFlag = gCollapsableGroupBox.gCollapsableGroupBox.FormatFlag.NoWrap
         Me.GCollapsableGroupBox2.CaptionHeight = 20
-        Me.GCollapsableGroupBox2.CaptionStyle = gCollapsableGroupBox.gCollapsableGroupBox.CaptionStyleEnum.Text
+        Me.GCollapsableGroupBox2.CaptionStyle = gCollapsableGroupBox.gCollapsableGroupBox.CaptionStyleEnum.Normal
         Me.GCollapsableGroupBox2.CaptionTextAlign = gCollapsableGroupBox.gCollapsableGroupBox.CaptionTextAlignment.Left
         Me.GCollapsableGroupBox2.CollapsedHighlightImage = CType(resources.GetObject("GCollapsableGroupBox2.CollapsedHighlightImage"), System.Drawing.Bitmap)
         Me.GCollapsableGroupBox2.CollapsedImage = CType(resources.GetObject("GCollapsableGroupBox2.CollapsedImage"), System.Drawing.Bitmap)
-        Me.GCollapsableGroupBox2.ControlBoxStyle = gCollapsableGroupBox.gCollapsableGroupBox.ControlBoxStyleEnum.ExpandCollapse
+        Me.GCollapsableGroupBox2.ControlBoxStyle = gCollapsableGroupBox.gCollapsableGroupBox.ControlBoxStyleEnum.PlusMinus
         Me.GCollapsableGroupBox2.Controls.Add(Me.TableLayoutPanel1)
         Me.GCollapsableGroupBox2.ExpandedHighlightImage = CType(resources.GetObject("GCollapsableGroupBox2.ExpandedHighlightImage"), System.Drawing.Bitmap)
         Me.GCollapsableGroupBox2.ExpandedImage = CType(resources.GetObject("GCollapsableGroupBox2.ExpandedImage"), System.Drawing.Bitmap)
         Me.GCollapsableGroupBox2.Name = "GCollapsableGroupBox2"
-        Me.GCollapsableGroupBox2.PaneRenderMode = gCollapsableGroupBox.gCollapsableGroupBox.RenderMode.ColorGradient
+        Me.GCollapsableGroupBox2.PaneRenderMode = gCollapsableGroupBox.gCollapsableGroupBox.RenderMode.Professional
         Me.GCollapsableGroupBox2.PaneUsesGradient = True
         Me.MyHelpProvider.SetShowHelp(Me.GCollapsableGroupBox2, CType(resources.GetObject("GCollapsableGroupBox2.ShowHelp"), Boolean))
         Me.GCollapsableGroupBox2.ShowTooltips = False
@@ -456,18 +456,18 @@ Partial Class frmExplorer
         resources.ApplyResources(Me.GCollapsableGroupBox1, "GCollapsableGroupBox1")
         Me.GCollapsableGroupBox1.BorderStyle = System.Windows.Forms.Border3DStyle.Flat
         Me.GCollapsableGroupBox1.CaptionFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.GCollapsableGroupBox1.CaptionFormatFlag = gCollapsableGroupBox.gCollapsableGroupBox.FormatFlag.FitLeft
+        Me.GCollapsableGroupBox1.CaptionFormatFlag = gCollapsableGroupBox.gCollapsableGroupBox.FormatFlag.NoWrap
         Me.GCollapsableGroupBox1.CaptionHeight = 20
-        Me.GCollapsableGroupBox1.CaptionStyle = gCollapsableGroupBox.gCollapsableGroupBox.CaptionStyleEnum.Text
+        Me.GCollapsableGroupBox1.CaptionStyle = gCollapsableGroupBox.gCollapsableGroupBox.CaptionStyleEnum.Normal
         Me.GCollapsableGroupBox1.CaptionTextAlign = gCollapsableGroupBox.gCollapsableGroupBox.CaptionTextAlignment.Left
         Me.GCollapsableGroupBox1.CollapsedHighlightImage = CType(resources.GetObject("GCollapsableGroupBox1.CollapsedHighlightImage"), System.Drawing.Bitmap)
         Me.GCollapsableGroupBox1.CollapsedImage = CType(resources.GetObject("GCollapsableGroupBox1.CollapsedImage"), System.Drawing.Bitmap)
-        Me.GCollapsableGroupBox1.ControlBoxStyle = gCollapsableGroupBox.gCollapsableGroupBox.ControlBoxStyleEnum.ExpandCollapse
+        Me.GCollapsableGroupBox1.ControlBoxStyle = gCollapsableGroupBox.gCollapsableGroupBox.ControlBoxStyleEnum.PlusMinus
         Me.GCollapsableGroupBox1.Controls.Add(Me.TableLayoutPanel2)
         Me.GCollapsableGroupBox1.ExpandedHighlightImage = CType(resources.GetObject("GCollapsableGroupBox1.ExpandedHighlightImage"), System.Drawing.Bitmap)
         Me.GCollapsableGroupBox1.ExpandedImage = CType(resources.GetObject("GCollapsableGroupBox1.ExpandedImage"), System.Drawing.Bitmap)
         Me.GCollapsableGroupBox1.Name = "GCollapsableGroupBox1"
-        Me.GCollapsableGroupBox1.PaneRenderMode = gCollapsableGroupBox.gCollapsableGroupBox.RenderMode.ColorGradient
+        Me.GCollapsableGroupBox1.PaneRenderMode = gCollapsableGroupBox.gCollapsableGroupBox.RenderMode.Professional
         Me.GCollapsableGroupBox1.PaneUsesGradient = True
         Me.MyHelpProvider.SetShowHelp(Me.GCollapsableGroupBox1, CType(resources.GetObject("GCollapsableGroupBox1.ShowHelp"), Boolean))
         Me.GCollapsableGroupBox1.ShowTooltips = False

@@ -118,27 +118,27 @@ Public Class frmExplorer
 
 	Private Sub mnuView_View_Icons_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuView_View_Icons.Click
 		TurnOffAllViewCheckMarks()
-        lstExplorer.View = View.LargeIcon
+        lstExplorer.View = System.Windows.Forms.View.LargeIcon
 		mnuView_View_Icons.Checked = True
 	End Sub
 
 	Private Sub mnuView_View_Tiles_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuView_View_Tiles.Click
 		TurnOffAllViewCheckMarks()
-        lstExplorer.View = View.Tile
+        lstExplorer.View = System.Windows.Forms.View.Tile
 		If m_GroupsSupportedOnOS Then mnuView_ShowInGroups.Visible = True
 		mnuView_View_Tiles.Checked = True
 	End Sub
 
 	Private Sub mnuView_View_List_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuView_View_List.Click
 		TurnOffAllViewCheckMarks()
-        lstExplorer.View = View.List
+        lstExplorer.View = System.Windows.Forms.View.List
 		If m_GroupsSupportedOnOS Then mnuView_ShowInGroups.Visible = False
 		mnuView_View_List.Checked = True
 	End Sub
 
 	Private Sub mnuView_View_Details_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuView_View_Details.Click
 		TurnOffAllViewCheckMarks()
-        lstExplorer.View = View.Details
+        lstExplorer.View = System.Windows.Forms.View.Details
 		If m_GroupsSupportedOnOS Then mnuView_ShowInGroups.Visible = True
 		mnuView_View_Details.Checked = True
 	End Sub
@@ -458,9 +458,9 @@ Public Class frmExplorer
 		Select Case lstExplorer.View
             ' The handlers are rerun so check marks and the groups entry match the restored view.
             ' Large icons is already checked by the designer.
-            Case View.Details : mnuView_View_Details_Click(Me, New System.EventArgs)
-            Case View.List : mnuView_View_List_Click(Me, New System.EventArgs)
-            Case View.Tile : mnuView_View_Tiles_Click(Me, New System.EventArgs)
+            Case System.Windows.Forms.View.Details : mnuView_View_Details_Click(Me, New System.EventArgs)
+            Case System.Windows.Forms.View.List : mnuView_View_List_Click(Me, New System.EventArgs)
+            Case System.Windows.Forms.View.Tile : mnuView_View_Tiles_Click(Me, New System.EventArgs)
 		End Select
 		lstExplorer.Columns(0).Width = My.Settings.Explorer_ColumnNameWidth
 		lstExplorer.Columns(1).Width = My.Settings.Explorer_ColumnSubNetworkWidth
@@ -484,7 +484,7 @@ Public Class frmExplorer
             ' double-click on it.
             Dim Features As New cIEDFeaturesSupported(CType(lvItem.Tag, cIEDIdentification))
             If Features.EditSupported Then
-                Dim cED As New cMCLEditorFromSCDFile(MyParentControl, DirectCast(Me.Tag, String), cFormTitles.MyFormType.Editor, CType(lvItem.Tag, cIEDIdentification), m_SCL_Schema_ver, m_SchemaErr)
+                Dim cED As New cMCLEditorFromSCDFile(MyParentControl, DirectCast(Me.Tag, String), cFormTitles.MyFormType.MCLEDITOR_SCL, CType(lvItem.Tag, cIEDIdentification), m_SCL_Schema_ver, m_SchemaErr)
                 cED.OriginalSCDFileFolder = Me.OriginalSCDFileFolder
                 cED.Execute()
             End If

@@ -447,7 +447,7 @@ Partial Public Class frmMCLEditor
         m_ToolTip.UseGradientBackground = True
         ' 8000 ms is 8 seconds.
         m_ToolTip.DisplayTime = 8000 'In milliseconds
-        m_ToolTip.Placement = gPopup.gPopup.enumPlacement.BelowRightEdge
+        m_ToolTip.Placement = gPopup.gPopup.enumPlacement.BottomRight
 
         Configure_engineer_mode()
 
@@ -543,8 +543,8 @@ Partial Public Class frmMCLEditor
 
         FileExtension = IO.Path.GetExtension(m_IED.Filename).ToUpperInvariant
 
-        If (String.Equals(FileExtension, ".MCL") And m_FormTitleType = cFormTitles.MyFormType.IED_MCL_MCL_Edition) _
-            Or (String.Equals(FileExtension, ".CID") And m_FormTitleType = cFormTitles.MyFormType.IED_MCL_CID_Edition) Then
+        If (String.Equals(FileExtension, ".MCL") And m_FormTitleType = cFormTitles.MyFormType.MCLEDITOR_MCB_DISK) _
+            Or (String.Equals(FileExtension, ".CID") And m_FormTitleType = cFormTitles.MyFormType.MCLEDITOR_CID) Then
             ' The saved filename is set only when the file type matches the form title type.
             ' Otherwise it stays unset.
             m_SavedFilename = m_IED.Filename
@@ -691,7 +691,7 @@ Partial Public Class frmMCLEditor
                 ' In edition 2 and later, the FC reference entry is replaced in the dataset's
                 ' map by the entries it expands to. Keys already present are kept as they are,
                 ' and none is added twice.
-                If m_MCLDataScratchPad.IEC_Ed <> IEC_Edition.IEC_61850_edition_1 Then
+                If m_MCLDataScratchPad.IEC_Ed <> MCLLib.IEC_Edition.Edition_1 Then
 
                     Dim fcdaparent As MCLLib.cDataset = GetDataSet()
                     If fcdaparent IsNot Nothing Then

@@ -68,7 +68,7 @@ Partial Public Class frmMCLEditor
         'Set the Edition option for SCL. We will by default select the newest edition - Ed 2.1 
         'This will be common to both ECF and MCL. Recall that we roll up both ECF as well as MCL data into a 
         'single file - so we should arrive at a common spot for generating the final edition of SCL file.
-        If m_MCLDataScratchPad.IEC_Ed = IEC_Edition.IEDEditionOne Then
+        If m_MCLDataScratchPad.IEC_Ed = MCLLib.IEC_Edition.Edition_1 Then
             'Let's populate this MCL version there as well
             Display_MCL_Version()
         Else
@@ -148,9 +148,9 @@ Partial Public Class frmMCLEditor
             'to attach to a switch. Hence- we support both standard fibre as well as copper connections for ethernet interfaces
             'For the ethernet1 mode it would depend on the config option read in - as we have not yet read in the model of ethernet card 
             Select Case m_MCLDataScratchPad.CommunicationsConfig.DefaultMedia
-                Case MCLLib.MediaType.Glass
+                Case MCLLib.MediaType.FOC
                     radEthernetFibre.Checked = True
-                Case MCLLib.MediaType.Copper
+                Case MCLLib.MediaType.BaseT10
                     radEthernetCopper.Checked = True
             End Select
         End If

@@ -202,7 +202,7 @@ Partial Public Class frmMCLEditor
         Dim Version_Obj As New cMCL_version_validator(m_MCLDataScratchPad.Version)
 
         'Populate data types
-        If m_MCLDataScratchPad.IEC_Ed = SCLLib.IEC_Edition.ED1 Then
+        If m_MCLDataScratchPad.IEC_Ed = SCLLib.IEC_Edition.Edition_1 Then
             ' The supported data types come from a different source for ED1 than for later
             ' editions.
             cmbExtRefDataType.Items.AddRange(cMCB.GetExtRefSupportedDataTypes.ToArray)
@@ -221,7 +221,7 @@ Partial Public Class frmMCLEditor
         Next
 
         ' Unit lists are only loaded for editions other than ED1.
-        If Not m_MCLDataScratchPad.IEC_Ed = SCLLib.IEC_Edition.ED1 Then PopulateUnitsEnum()
+        If Not m_MCLDataScratchPad.IEC_Ed = SCLLib.IEC_Edition.Edition_1 Then PopulateUnitsEnum()
 
         Dim SectionImage As Integer = Get_section_image(My.Resources.SECTION_GOOSE_SUBSCRIBE)
         Dim ObjectImage As Integer = Get_Object_image_for_section(My.Resources.SECTION_GOOSE_SUBSCRIBE)
@@ -236,7 +236,7 @@ Partial Public Class frmMCLEditor
         For Each ExtRef As cSignal In m_MCLDataScratchPad.ExternalBinding.Mapped_signals
             ' Only binary and analogue input signals are placed here. Control or run signals are
             ' shown under Controls, and other binding types are skipped.
-            If ExtRef.Binding_type = eBindingType.eBinaryInputSignal Then
+            If ExtRef.Binding_type = eBindingType.VIRTUAL_INPUTS Then
                 Dim NodeText As String = ExtRef.SCL_LN_Location
                 Dim IEDNode As TreeNode = Initialise_LogicalNode_entry(GOOSESubscribingMapped, NodeText, gmpGOOSESubscribe_Summary)
 
@@ -245,7 +245,7 @@ Partial Public Class frmMCLEditor
                 ExtRefChildNode.Tag = gmpGOOSESubscribe
                 IEDNode.Nodes.Add(ExtRefChildNode)
 
-            ElseIf ExtRef.Binding_type = eBindingType.eAnalogueInputSignal Then
+            ElseIf ExtRef.Binding_type = eBindingType.ANALOG_INPUTS Then
                 Dim NodeText As String = ExtRef.SCL_LN_Location
                 Dim IEDNode As TreeNode = Initialise_LogicalNode_entry(GOOSESubscribingMapped, NodeText, gmpGOOSESubscribe_Summary)
 
@@ -581,7 +581,7 @@ Partial Public Class frmMCLEditor
         'Now add any received ExtRef on logical nodes
         For Each ExtRef As cSignal In m_MCLDataScratchPad.ExternalBinding.Mapped_signals
             ' Control or run signals are shown here rather than under subscribing.
-            If ExtRef.Binding_type = eBindingType.eControlOrRunSignal Then
+            If ExtRef.Binding_type = eBindingType.UNIQUENESS_OF_CONTROL Then
                 Dim NodeText As String = ExtRef.SCL_LN_Location
                 Dim OrderdRunIEDNode As TreeNode = Initialise_LogicalNode_entry(TreeControlOrderdRunSummary, NodeText, gmpCtlOrdRun_Summary)
 

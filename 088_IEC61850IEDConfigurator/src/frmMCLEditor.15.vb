@@ -449,7 +449,7 @@ Partial Public Class frmMCLEditor
         m_MCLDataScratchPad.IEDDetails.SCLVersion = txtSubstationVersion.Text.Trim
         m_MCLDataScratchPad.IEDDetails.IEDName = txtIEDName.Text
         ' The edition 2 revision is written only for files that are not IEC 2003 edition.
-        If Not m_MCLDataScratchPad.IEC_Ed = IEC_Edition.IEC_2003 Then
+        If Not m_MCLDataScratchPad.IEC_Ed = MCLLib.IEC_Edition.Edition_1 Then
             m_MCLDataScratchPad.IEDDetails.SCLRevision_ed2 = MCL_version_textbox.Text
         End If
 
@@ -499,9 +499,9 @@ Partial Public Class frmMCLEditor
         ElseIf m_MCLDataScratchPad.CommunicationsConfig.DefaultMedia_Present Then
             'Update media select
             If radEthernetCopper.Checked Then
-                m_MCLDataScratchPad.CommunicationsConfig.DefaultMedia = MediaType.ELECTRICAL
+                m_MCLDataScratchPad.CommunicationsConfig.DefaultMedia = MediaType.BaseT10
             Else
-                m_MCLDataScratchPad.CommunicationsConfig.DefaultMedia = MediaType.OPTICAL_FIBER
+                m_MCLDataScratchPad.CommunicationsConfig.DefaultMedia = MediaType.FOC
             End If
         End If
 
@@ -600,7 +600,7 @@ Partial Public Class frmMCLEditor
     Private Sub UpdateScratchPad_SNTP_Server(ByVal Server_ref As String)
         Dim srvNameLoc As Integer
         Dim srvIdx As Integer
-        Dim SNTPSrv As cSNTPServer
+        Dim SNTPSrv As MCLLib.cSNTPServer
         Dim SNTPSrvName As String
         If m_MCLDataScratchPad.SNTPConfig.SNTPServers.Length > 0 Then
             'Get the associated name

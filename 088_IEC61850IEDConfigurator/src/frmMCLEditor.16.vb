@@ -170,7 +170,7 @@ Partial Public Class frmMCLEditor
     Private Sub UpdateScratchPad_GOOSEPublishing_ConfRev(ByVal Dataset_name As String)
         Dim Conf_rev_inc_amt As UInt32 = 1 '43322
         ' Editions after 1 step ConfRev by 10000, so 20001 becomes 30001. Edition 1 steps it by 1.
-        If m_MCLDataScratchPad.IEC_Ed <> IEC_Edition.Ed_1 Then
+        If m_MCLDataScratchPad.IEC_Ed <> MCLLib.IEC_Edition.Edition_1 Then
             Conf_rev_inc_amt = 10000 '3322a
         End If
 
@@ -245,7 +245,7 @@ Partial Public Class frmMCLEditor
     Private Sub UpdateScratchPad_RCB_ConfRev(ByVal Dataset_name As String)
         Dim Conf_rev_increment_amount As UInt32 = 1 '43322
         ' Same edition rule as the GOOSE ConfRev update: 1 for edition 1, 10000 otherwise.
-        If m_MCLDataScratchPad.IEC_Ed <> IEC_Edition.Ed_1 Then
+        If m_MCLDataScratchPad.IEC_Ed <> MCLLib.IEC_Edition.Edition_1 Then
             Conf_rev_increment_amount = 10000 '3322a
         End If
 
@@ -339,7 +339,7 @@ Partial Public Class frmMCLEditor
         ' The two section nodes select the channel branch. Any other ObjRef is a merging unit
         ' type, and every MU definition with that Type gets the same values.
         If ObjRef.Equals(My.Resources.SECTION_SMV) = False And ObjRef.Equals(My.Resources.SECTION_CHANNEL_INFORMATION) = False Then
-            For Each scratch_pad_mu As cMU_Definition In m_MCLDataScratchPad.SampleValueSubscribing.MUDefinitions
+            For Each scratch_pad_mu As MCLLib.cMU_Definition In m_MCLDataScratchPad.SampleValueSubscribing.MUDefinitions
                 If scratch_pad_mu.Type.Equals(ObjRef) Then
                     scratch_pad_mu.MacAddress = Me.CtrlMUConfiguration.tbMAC.Text
                     ReadNumberValue(Me.CtrlMUConfiguration.tbApplicationId, scratch_pad_mu.ApplicationId)
@@ -392,7 +392,7 @@ Partial Public Class frmMCLEditor
     Private Sub UpdateEditionSpecExtBnd(ByRef ExtRef As cSignal)
         ' The edition here comes from IEC_Ed, whereas the GOOSE publishing update chooses its
         ' fields by IsRejuvenated.
-        If m_MCLDataScratchPad.IEC_Ed = IEC_Edition.Ed_1 Then
+        If m_MCLDataScratchPad.IEC_Ed = MCLLib.IEC_Edition.Edition_1 Then
             UpdateExtBndQualDetails(ExtRef, AddressOf UpdateBasicTypeQualAttrEd1)
         Else
             ' DataAttributeIndex is only read for editions after 1. In edition 1 it keeps its

@@ -30,7 +30,7 @@ Partial Public Class frmMCLEditor
             ' the attribute index.
             If agpExtRefQual.Visible = True Then
                 ExtRef.QualObjectIndex = ExtRef.DataObjectIndex
-                ExtRef.QualAttributeIndex = cQuality.ATTR_INDEX_Q
+                ExtRef.QualAttributeIndex = 2
             Else
                 ReadWriteHelper.ReadNumberValue(numExtRefQualObjIdx, ExtRef.QualObjectIndex)
 
@@ -243,12 +243,12 @@ Partial Public Class frmMCLEditor
                 .DefaultValue = Get_enum_value_from_description_attr(cmbControlOrdRun_Def_value.Text, .DefaultValue.GetType)
                 ' These three fields are fixed for this kind of subscription, whatever the form
                 ' shows.
-                .DataType = enumGSEBaseType.GOOSE_UNSIGNED_INTEGER
+                .DataType = MCLLib.enumGSEBaseType.UInt32
                 .TargetValue = 1
-                .Expression = enumExpression.NONE
-                ' For IEC61850_90_5 the element index is not read, and DataAttributeIndex keeps
+                .Expression = MCLLib.enumExpression.PASSTHROUGH
+                ' In edition 1 the element index is not read, and DataAttributeIndex keeps
                 ' its previous value.
-                If (m_MCLDataScratchPad.IEC_Ed <> SCLLib.IEC_Edition.IEC61850_90_5) Then
+                If (m_MCLDataScratchPad.IEC_Ed <> SCLLib.IEC_Edition.Edition_1) Then
                     ReadWriteHelper.ReadNumberValue(Me.numCtrlElmIndex, .DataAttributeIndex)
                 End If
 

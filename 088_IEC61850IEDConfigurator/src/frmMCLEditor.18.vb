@@ -193,7 +193,7 @@ Partial Public Class frmMCLEditor
         Dim iDisplayedIndex As Integer = Convert.ToInt32(Server_ref.Substring(iServerIndex + 1))
         ' A number beyond the configured servers raises an index error here, because the list is
         ' indexed directly.
-        Dim SNTPServer As cSNTPServer = m_MCLDataScratchPad.SNTPConfig.SNTPServers(iDisplayedIndex - 1)
+        Dim SNTPServer As MCLLib.cSNTPServer = m_MCLDataScratchPad.SNTPConfig.SNTPServers(iDisplayedIndex - 1)
 
         ' Clear the selection first so a server whose IED name matches no time-server entry shows
         ' an empty combo, not the previous page's choice.

@@ -527,7 +527,7 @@ Partial Public Class frmMCLEditor
                 PubFontColor = SystemColors.GrayText
 
                 Select Case GoCBCheckDelegate(Service, m_MCLDataScratchPad.IEDDetails.IEDName)
-                    Case MCLLib.cMCLFilter.GoCBConf.FullyConfigured
+                    Case MCLLib.cMCLFilter.GoCBConf.FULLY_CONF
                         PublishingValue = My.Resources.VALUE_FULLY & " " & My.Resources.VALUE_CONFIGURED
                         PubFont = New _
                             Drawing.Font(lvSNTPSummary.Font, _
@@ -536,7 +536,7 @@ Partial Public Class frmMCLEditor
 
                     ' A partially configured block keeps the regular font but uses the normal text
                     ' colour, which sets it apart from both other states.
-                    Case MCLLib.cMCLFilter.GoCBConf.PartiallyConfigured
+                    Case MCLLib.cMCLFilter.GoCBConf.PARTIALLY_CONF
                         PublishingValue = My.Resources.VALUE_PARTIALLY & " " & My.Resources.VALUE_CONFIGURED
                         PubFontColor = SystemColors.WindowText
 
@@ -607,7 +607,7 @@ Partial Public Class frmMCLEditor
                 PageName = My.Resources.SECTION_GOOSE_SUBSCRIBE
             End If
 
-            Update_ExtRef_Summary(Node, PageName, lvGOOSESubSummary, MCLLib.eBindingType.GOOSE)
+            Update_ExtRef_Summary(Node, PageName, lvGOOSESubSummary, MCLLib.eBindingType.GOOSE_SUBSCRIPTION)
         End If
     End Sub
 
@@ -615,13 +615,13 @@ Partial Public Class frmMCLEditor
     ''' Fills both the mapped and unmapped lists for the same node.
     ''' </summary>
     Private Sub Update_CombinedSubscribing_Summary(ByRef Node As System.Windows.Forms.TreeNode)
-        Update_ExtRef_Summary(Node, My.Resources.SECTION_GOOSE_SUBSCRIBE, lvGOOSESubCmb_Mapped, MCLLib.eBindingType.GOOSE)
+        Update_ExtRef_Summary(Node, My.Resources.SECTION_GOOSE_SUBSCRIBE, lvGOOSESubCmb_Mapped, MCLLib.eBindingType.GOOSE_SUBSCRIPTION)
         Update_ExtRef_Unmapped_Summary(Node, lvGOOSESubCmb_UnMapped)
 
     End Sub
 
     Private Sub Update_ControlUniquness_Summary(ByRef Node As TreeNode)
-        Update_ExtRef_Summary(Node, TV_PAGE_CTL_ORDRUN, lvCtlOrdRunSummary, MCLLib.eBindingType.CTL_RUN)
+        Update_ExtRef_Summary(Node, TV_PAGE_CTL_ORDRUN, lvCtlOrdRunSummary, MCLLib.eBindingType.UNIQUENESS_OF_CONTROL)
 
     End Sub
 

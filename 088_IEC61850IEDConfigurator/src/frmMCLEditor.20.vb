@@ -268,15 +268,15 @@ Partial Public Class frmMCLEditor
         'This will later mark as not allowed any controls included in the supplied MCL are not allowed in the SCL
         If TemplateMCLData.SNTPConfig.SNTPServers.Length > MyMCLData.SNTPConfig.SNTPServers.Length Then
             'Resize the array to be the same as the allocated one
-            Dim Temp(-1) As cSNTPServer
+            Dim Temp(-1) As MCLLib.cSNTPServer
             Temp = TemplateMCLData.SNTPConfig.SNTPServers.Clone
             Dim i As Integer = 0
 
             ' Servers are matched by position, not content. With 4 template servers and 2 in the
             ' MCL, slots 0 and 1 hold clones of the MCL servers and slots 2 and 3 keep the
             ' template entries.
-            For Each Server As cSNTPServer In MyMCLData.SNTPConfig.SNTPServers
-                Temp(i) = DirectCast(Server.Clone, cSNTPServer)
+            For Each Server As MCLLib.cSNTPServer In MyMCLData.SNTPConfig.SNTPServers
+                Temp(i) = DirectCast(Server.Clone, MCLLib.cSNTPServer)
                 i += 1
             Next
 
@@ -688,7 +688,7 @@ Partial Public Class frmMCLEditor
     Protected Friend Sub SetDataChangeMarkerEd2()
 
         ' Any edition other than ed1 marks the form modified.
-        If (m_MCLDataScratchPad.IEC_Ed <> IEC_Edition.IEC_ed1) Then
+        If (m_MCLDataScratchPad.IEC_Ed <> MCLLib.IEC_Edition.Edition_1) Then
             SetDataChangeMarkerState(True)
         End If
 

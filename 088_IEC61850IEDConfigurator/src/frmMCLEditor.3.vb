@@ -85,7 +85,7 @@ Partial Public Class frmMCLEditor
                         UpdateMCL_Manager()
                         Dim TempSFName As String = m_SavedFilename
                         Dim SaveDirPath As String = String.Empty
-                        If m_MCLDataScratchPad.IEC_Ed <> SCLLib.IEC_Edition.Ed1 Then
+                        If m_MCLDataScratchPad.IEC_Ed <> SCLLib.IEC_Edition.Edition_1 Then
                             ' The comparison is case-insensitive, so an IED named "template" in
                             ' any casing cannot be saved. When closing, the close is cancelled so
                             ' the unsaved changes are kept.
@@ -367,7 +367,7 @@ Partial Public Class frmMCLEditor
 
             ' If a download is already in progress, neither validation nor a new download runs.
             If Not DwnConf.InProgress Then
-                If m_MCLDataScratchPad.IEC_Ed = SCLLib.IEC_Edition.Ed1 Then
+                If m_MCLDataScratchPad.IEC_Ed = SCLLib.IEC_Edition.Edition_1 Then
                     Dim QuickValidation As New cMCLValidation()
                     ' Validate using the same code as the Custom Validation Module
                     QuickValidation.PerformQuickValidation(m_IED, m_Source_SCL_filename, m_MCLDataScratchPad, IEDValErrorCount, IEDValWarningCount, IEDValInfoCount)
@@ -444,7 +444,7 @@ Partial Public Class frmMCLEditor
                 Dim SaveFileName As String = m_SavedFilename
                 Dim SaveDirPath As String = String.Empty
 
-                If m_MCLDataScratchPad.IEC_Ed <> SCLLib.IEC_Edition.Ed1 Then
+                If m_MCLDataScratchPad.IEC_Ed <> SCLLib.IEC_Edition.Edition_1 Then
                     If m_MCLDataScratchPad.IEDDetails.IEDName.ToUpper() = "TEMPLATE" Then
                         cApplicationMessageBox.Show(My.Resources.MSGBOX_NOSAVE_AS_IEDNAME_TEMPLATE, MessageBoxButtons.OK, MessageBoxIcon.Error)
                         Exit Sub
@@ -484,7 +484,7 @@ Partial Public Class frmMCLEditor
                     m_IED.Filename = SaveCmd.SavedFilename
                     ' For Ed2, the file just saved becomes the associated ICD and the source SCL
                     ' used by later validation.
-                    If m_MCLDataScratchPad.IEC_Ed = SCLLib.IEC_Edition.Ed2 Then
+                    If m_MCLDataScratchPad.IEC_Ed = SCLLib.IEC_Edition.Edition_2 Then
                         m_Associated_ICD_file = SaveCmd.SavedFilename
                         m_Source_SCL_filename = SaveCmd.SavedFilename
                     End If

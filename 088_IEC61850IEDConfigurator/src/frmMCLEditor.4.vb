@@ -120,7 +120,7 @@ Partial Public Class frmMCLEditor
                 '1.Update internal structure
                 UpdateMCL_Manager() 'cmanager--> m_MCLDataScratchPad
                 ' Edition1 data skips the template-name and dataset checks.
-                If (m_MCLDataScratchPad.IEC_Ed <> IEC_Edition.Edition1) Then
+                If (m_MCLDataScratchPad.IEC_Ed <> MCLLib.IEC_Edition.Edition_1) Then
                     If (m_MCLDataScratchPad.IEDDetails.IEDName.ToUpper = "TEMPLATE") Then
                         cApplicationMessageBox.Show(My.Resources.MSGBOX_NOSAVE_AS_IEDNAME_TEMPLATE, MessageBoxButtons.OK, MessageBoxIcon.Error)
                         Return
@@ -155,7 +155,7 @@ Partial Public Class frmMCLEditor
 
                     ' For Edition2 the newly saved file becomes the associated ICD and the IED
                     ' file name used by later exports.
-                    If m_MCLDataScratchPad.IEC_Ed = IEC_Edition.Edition2 Then
+                    If m_MCLDataScratchPad.IEC_Ed = MCLLib.IEC_Edition.Edition_2 Then
                         m_Associated_ICD_file = m_SavedFilename
                         m_IED.Filename = m_SavedFilename
                     End If
@@ -230,7 +230,7 @@ Partial Public Class frmMCLEditor
                 Dim genSummary As cMCLSummary_XML = New cMCLSummary_XML
                 ' The export format follows the data's edition, while the save above follows the
                 ' edition setting.
-                If (Me.m_MCLDataScratchPad.IEC_Ed = IEC_Edition.Edition1) Then
+                If (Me.m_MCLDataScratchPad.IEC_Ed = MCLLib.IEC_Edition.Edition_1) Then
                     Call genSummary.Execute(Me.m_IED, summaryMCLData, targetPath) 'Ed1
                 Else
                     genSummary.Execute_Ed2(Me.m_IED, summaryMCLData, targetPath) 'Ed2
@@ -294,7 +294,7 @@ Partial Public Class frmMCLEditor
         supportedVersions.Add("V03.1-2011.02.22")
 
         Try
-            If Me.m_MCLDataScratchPad.IEDDetails.IEDName.ToUpper = "TEMPLATE" And (Me.m_MCLDataScratchPad.IEC_Ed <> IEC_Edition.Edition1) Then
+            If Me.m_MCLDataScratchPad.IEDDetails.IEDName.ToUpper = "TEMPLATE" And (Me.m_MCLDataScratchPad.IEC_Ed <> MCLLib.IEC_Edition.Edition_1) Then
                 errMsg = "The file cannot be exported as the IED name is TEMPLATE"
                 Me.ErrorMsgs.Add(errMsg)
                 If (Me.ShowMsgs) Then
@@ -355,7 +355,7 @@ Partial Public Class frmMCLEditor
                 Me.MyParentControl.Refresh()
                 ' Non-Edition1 data goes through SCLExportHelper. The Finally block restores the
                 ' cursor and close state, but not the menu items.
-                If (m_MCLDataScratchPad.IEC_Ed <> IEC_Edition.Edition1) Then
+                If (m_MCLDataScratchPad.IEC_Ed <> MCLLib.IEC_Edition.Edition_1) Then
                     MyParentControl.SetWaitCursor(True)
                     Me.Export_IEDMenuStrip.Enabled = False
                     Me.mnuMain_Tools_ExportConfigSCL.Enabled = False

@@ -585,7 +585,7 @@ Partial Public Class frmMCLEditor
 
                         ' Any result other than UPDATED leaves the form as it was and shows an
                         ' error.
-                        If (theMCLUpdater.Perform_update(strMCBUpdatedFilename, strReportOfChanges, noMCLStruct) = MCLLib.cMCLUpdater.RET_ERR.UPDATED) Then
+                        If (theMCLUpdater.Perform_update(strMCBUpdatedFilename, strReportOfChanges, noMCLStruct) = MCLLib.cMCLUpdater.ERR_NO_ERROR) Then
                             Dim blnContinue As Boolean = True
                             ' An empty report skips the Notepad view and the prompt. The update
                             ' then goes ahead without asking.

@@ -97,7 +97,7 @@ Partial Public Class frmMCLEditor
             ' If any field in a GoID has changed, the configRev must be updated
             ' Do this only if the source dataset has actually changed
             If Not currentDatasetName.Equals(cmbPublishDataset.Text) Then
-                If Not m_MCLDataScratchPad.IEC_Ed = IEC_Edition.Edition_1 Then
+                If Not m_MCLDataScratchPad.IEC_Ed = MCLLib.IEC_Edition.Edition_1 Then
                     Inc_conf_REV = 10000
 
                     ' Generate a pre-config GOOSE warning if the following are true
@@ -179,12 +179,12 @@ Partial Public Class frmMCLEditor
             ' Calculate and update the quality flags
             Dim new_Q As New cQuality(txtExtRefQual_BitString.Text)
             'Determine the datatype is a complex data
-            Dim External_datatype As enumGSEBaseType = Get_enum_value_from_description_attr(cmbExtRefDataType.Text, GetType(enumGSEBaseType))
+            Dim External_datatype As MCLLib.enumGSEBaseType = Get_enum_value_from_description_attr(cmbExtRefDataType.Text, GetType(MCLLib.enumGSEBaseType))
             ' The instance is only used to call Is_complex_datatype.
-            Dim MCL As New cMCL 'Used as a method repository
+            Dim MCL As New cMCL(String.Empty) 'Used as a method repository
             Dim IsComplexDatatype As Boolean = MCL.Is_complex_datatype(External_datatype)
 
-            If External_datatype = enumGSEBaseType.None OrElse
+            If External_datatype = MCLLib.enumGSEBaseType.Unknown OrElse
                (chkExtRef_AssignQuality.Checked AndAlso Not chkExtRef_AssignQuality.Enabled AndAlso In_Manual_edit_mode() AndAlso Not IsComplexDatatype) Then
                 '==========================================================================================
                 ' Restore the default settings on disabling and clearing the ExtRef quality settings for 
@@ -512,7 +512,7 @@ Partial Public Class frmMCLEditor
     Private Sub txtIEDName_Leave(sender As Object, e As System.EventArgs) _
         Handles txtIEDName.Leave
         ' To enable the creation of new MCLs, the IED name cannot be blanked for editions other than first
-        If Not m_MCLDataScratchPad.IEC_Ed = IEC_Edition.Edition_1 AndAlso String.IsNullOrEmpty(txtIEDName.Text) Then
+        If Not m_MCLDataScratchPad.IEC_Ed = MCLLib.IEC_Edition.Edition_1 AndAlso String.IsNullOrEmpty(txtIEDName.Text) Then
             ' Blanking the name in editions after the first restores the name held on entry.
             txtIEDName.Text = m_LastIEDName
         End If
@@ -548,7 +548,7 @@ Partial Public Class frmMCLEditor
 
         If Not txtDatSet_Name.Text.Equals(m_LastDatSetName) Then
             ' A dataset cannot be renamed to the name of the pre-configured dataset "HighPerformGOOSE"
-            If Not m_MCLDataScratchPad.IEC_Ed = IEC_Edition.Edition_1 AndAlso
+            If Not m_MCLDataScratchPad.IEC_Ed = MCLLib.IEC_Edition.Edition_1 AndAlso
                     m_IsP40 AndAlso txtDatSet_Name.Text.ToUpper().Equals("HighPerformGOOSE".ToUpper()) Then
                 cApplicationMessageBox.Show(My.Resources.ERROR_DATASET_NAME_TO_HPG, MessageBoxButtons.OK, MessageBoxIcon.Error)
                 txtDatSet_Name.Text = m_LastDatSetName
@@ -624,10 +624,10 @@ Partial Public Class frmMCLEditor
             If Nothing IsNot Popup AndAlso Popup.PerformPreProcessing(txtDatset_Location.Text, True) Then
                 Dim gp As gPopup.gPopup
                 gp = New gPopup.gPopup(Popup, sender)
-                gp.AnimationSpeed = gPopup.gPopup.enumAnimationSpeed.Instant
+                gp.AnimationSpeed = 0
                 gp.UseFading = True
                 gp.ShowShadow = True
-                gp.HorizontalPlacement = gPopup.gPopup.enumPlacement.MiddleCenter
+                gp.HorizontalPlacement = gPopup.gPopup.enumPlacement.Bottom
                 gp.ShowDialog()
 
                 ' Change dataset location
@@ -710,7 +710,7 @@ Partial Public Class frmMCLEditor
         Dim DatasetNode As TreeNode = Find_Browser_treeview_Node(tvPages.Nodes, My.Resources.SECTION_DATASETS, True)
         If DatasetNode IsNot Nothing Then
             ' For P40 devices other than edition 1, the preconfigured GOOSE dataset remains
-            If Not m_MCLDataScratchPad.IEC_Ed = IEC_Edition.Edition_1 AndAlso m_IsP40 AndAlso DatasetNode.Nodes.Count = 1 AndAlso
+            If Not m_MCLDataScratchPad.IEC_Ed = MCLLib.IEC_Edition.Edition_1 AndAlso m_IsP40 AndAlso DatasetNode.Nodes.Count = 1 AndAlso
                DatasetNode.Nodes(0).Nodes.Count = 1 Then
                 ' Only one LD
                 Dim Single_dataset As cDataset = GetDataSet(DatasetNode.Nodes(0).Nodes(0).Text)
@@ -731,7 +731,7 @@ Partial Public Class frmMCLEditor
                         Dim Current_dataset As cDataset = GetDataSet(DatasetNode.Nodes(Row).Nodes(Column).Text)
                         ' The pre-configured dataset is skipped, so a confirmed delete-all still
                         ' leaves it in place.
-                        If Not m_MCLDataScratchPad.IEC_Ed = IEC_Edition.Edition_1 AndAlso m_IsP40 AndAlso Current_dataset.Name.ToUpper() = "HighPerformGOOSE".ToUpper() Then
+                        If Not m_MCLDataScratchPad.IEC_Ed = MCLLib.IEC_Edition.Edition_1 AndAlso m_IsP40 AndAlso Current_dataset.Name.ToUpper() = "HighPerformGOOSE".ToUpper() Then
                             ' do not remove the preconfigured dataset for P40 devices
                         Else
                             Delete_dataset(DatasetNode.Nodes(Row).Nodes(Column).Text, True)

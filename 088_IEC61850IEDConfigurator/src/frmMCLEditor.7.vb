@@ -189,7 +189,7 @@ Partial Public Class frmMCLEditor
 
             ' For editions other than 1, Delete is re-enabled only on the dataset panel. Elsewhere
             ' it stays disabled by the loop above.
-            If (m_MCLDataScratchPad.IEC_Ed = SCLLib.IEC_Edition.Ed_1) Then
+            If (m_MCLDataScratchPad.IEC_Ed = SCLLib.IEC_Edition.Edition_1) Then
                 oItem = Dataset_DeleteDataset_MenuItem
                 Handle_MenuItem_state(oItem, True, _PanelManager.SelectedPanel Is gmpDataset)
                 Dataset_DeleteDataset_MenuItem = DirectCast(oItem, ToolStripMenuItem)
@@ -221,7 +221,7 @@ Partial Public Class frmMCLEditor
         ' The location dialog is used only for edition 1 or when FPN support is set. Otherwise
         ' every new dataset goes to System\LLN0. An associated ICD file is preferred as the source
         ' of locations.
-        If (m_MCLDataScratchPad.IEC_Ed = SCLLib.IEC_Edition.Ed_1) _
+        If (m_MCLDataScratchPad.IEC_Ed = SCLLib.IEC_Edition.Edition_1) _
             Or (Not String.IsNullOrEmpty(m_MCLDataScratchPad.IEDDetails.FpnSupport)) _
             Then
             If Not String.IsNullOrEmpty(m_Associated_ICD_file) _
@@ -248,10 +248,10 @@ Partial Public Class frmMCLEditor
                 Else
                     ctrl = Me
                 End If
-                Dim PopupDialog As New gPopup.gPopup(dlgDatasetPopup, ctrl) With {.AnimationSpeed = gPopup.gPopup.AnimationSpeeds.Instant, _
+                Dim PopupDialog As New gPopup.gPopup(dlgDatasetPopup, ctrl) With {.AnimationSpeed = 0, _
                                                         .UseFading = True, _
                                                         .ShowShadow = True, _
-                                                        .HorizontalPlacement = gPopup.gPopup.enumPlacement.Centre}
+                                                        .HorizontalPlacement = gPopup.gPopup.enumPlacement.Bottom}
 
                 PopupDialog.ShowDialog()
                 If dlgDatasetPopup.Cancelled = False Then Call Create_Dataset(sender, dlgDatasetPopup.Dataset_Location, "")
@@ -319,7 +319,7 @@ Partial Public Class frmMCLEditor
                                               AndAlso nSelectedIndex > 0 _
                                               AndAlso lvDatSet_FCDA.SelectedItems.Count = 1
 
-        If m_MCLDataScratchPad.IEC_Ed = SCLLib.IEC_Edition.Ed_1 Then
+        If m_MCLDataScratchPad.IEC_Ed = SCLLib.IEC_Edition.Edition_1 Then
             FCDA_Add_ToolStripButton.Enabled = In_Manual_edit_mode() _
                                                AndAlso Not bIsFCRef
         Else
@@ -343,7 +343,7 @@ Partial Public Class frmMCLEditor
         ' the dataset's attribute count when the dataset is found.
         Dim TargetCount As UInt32 = CType(lvDatSet_FCDA.Items.Count, UInt32)
 
-        If m_MCLDataScratchPad.IEC_Ed <> IEC_Edition.Ed_1 Then
+        If m_MCLDataScratchPad.IEC_Ed <> MCLLib.IEC_Edition.Edition_1 Then
             CurrentDS = GetDataSet()
 
             If CurrentDS IsNot Nothing Then
@@ -395,7 +395,7 @@ Partial Public Class frmMCLEditor
                                     nInsertPoint += 1
                                 End If
 
-                                If m_MCLDataScratchPad.IEC_Ed <> IEC_Edition.Ed_1 Then
+                                If m_MCLDataScratchPad.IEC_Ed <> MCLLib.IEC_Edition.Edition_1 Then
                                     ' For editions other than 1, every added entry needs a data
                                     ' attribute index from the picker's map, keyed by the same
                                     ' text. An existing mapping is kept.
@@ -418,7 +418,7 @@ Partial Public Class frmMCLEditor
                     Call Refresh_GOOSE_Capacity_meter(strMMSRef, True)
 
                     'Update Fcda count label and buttons
-                    If (m_MCLDataScratchPad.IEC_Ed = SCLLib.IEC_Edition.Ed_1) Then
+                    If (m_MCLDataScratchPad.IEC_Ed = SCLLib.IEC_Edition.Edition_1) Then
                         Set_Dataset_FCDA_count()
                     Else
                         Set_Dataset_FCDA_count(m_MCLDataScratchPad.Dataset.Max_Attributes)
@@ -438,7 +438,7 @@ Partial Public Class frmMCLEditor
     Private Sub FCDA_Delete_Click(ByVal sender As Object, ByVal e As EventArgs) _
         Handles Dataset_DeleteFCDA_MenuItem.Click, FCDA_Delete_ToolStripButton.Click
 
-        If (m_MCLDataScratchPad.IEC_Ed <> SCLLib.IEC_Edition.Ed_1) AndAlso m_IsP40 Then
+        If (m_MCLDataScratchPad.IEC_Ed <> SCLLib.IEC_Edition.Edition_1) AndAlso m_IsP40 Then
             Dim CurrentDS As cDataset = GetDataSet()
             If CurrentDS IsNot Nothing Then
                 If CurrentDS.Name.ToUpper = "HighPerformGOOSE".ToUpper Then
@@ -497,7 +497,7 @@ Partial Public Class frmMCLEditor
                 nIndex = OlvItm.Index
                 lvDatSet_FCDA.Items.Remove(OlvItm)
 
-                If m_MCLDataScratchPad.IEC_Ed <> IEC_Edition.Ed_1 Then
+                If m_MCLDataScratchPad.IEC_Ed <> MCLLib.IEC_Edition.Edition_1 Then
                     Dim DAIndex As UInt32 = 0
                     If CurrentDS.FcdaToDAMapList.TryGetValue(OlvItm.Text, DAIndex) Then
                         ' The map entry is dropped only if no remaining list entry still uses the
@@ -521,7 +521,7 @@ Partial Public Class frmMCLEditor
             Call Update_MCL_Component_data(tvPages.SelectedNode)
             'Update Fcda count label and buttons
             Call Refresh_GOOSE_Capacity_meter(strMMSReference, True)
-            If (m_MCLDataScratchPad.IEC_Ed = SCLLib.IEC_Edition.Ed_1) Then
+            If (m_MCLDataScratchPad.IEC_Ed = SCLLib.IEC_Edition.Edition_1) Then
                 Set_Dataset_FCDA_count()
             Else
                 Set_Dataset_FCDA_count(m_MCLDataScratchPad.Dataset.Max_Attributes)
@@ -550,7 +550,7 @@ Partial Public Class frmMCLEditor
 
             Dim strMMSReference As String = Generate_MMS_Dataset_name(tvPages.SelectedNode.Text)
             'Update Fcda count label and buttons
-            If (m_MCLDataScratchPad.IEC_Ed = SCLLib.IEC_Edition.Ed_1) Then
+            If (m_MCLDataScratchPad.IEC_Ed = SCLLib.IEC_Edition.Edition_1) Then
                 Set_Dataset_FCDA_count()
             Else
                 Set_Dataset_FCDA_count(m_MCLDataScratchPad.Dataset.Max_Attributes)
@@ -779,10 +779,10 @@ Partial Public Class frmMCLEditor
 
         Dim popup As New Popup_SetMeasValues(Popup_SetMeasValues.Mode.Deadband_only)
         Dim dlg As New gPopup.gPopup(popup, tvPages)
-        dlg.AnimationSpeed = gPopup.gPopup.AnimationSpeeds.Instant
+        dlg.AnimationSpeed = 0
         dlg.UseFading = True
         dlg.ShowShadow = True
-        dlg.HorizontalPlacement = gPopup.gPopup.enumPlacement.Centre
+        dlg.HorizontalPlacement = gPopup.gPopup.enumPlacement.Bottom
         ' 1000 is only the value the popup starts with.
         popup.Deadband = 1000
 
@@ -803,10 +803,10 @@ Partial Public Class frmMCLEditor
 
         Dim popup As New Popup_SetMeasValues(Popup_SetMeasValues.Mode.Range_only)
         Dim dlg As New gPopup.gPopup(popup, tvPages)
-        dlg.AnimationSpeed = gPopup.gPopup.AnimationSpeeds.Instant
+        dlg.AnimationSpeed = 0
         dlg.UseFading = True
         dlg.ShowShadow = True
-        dlg.HorizontalPlacement = gPopup.gPopup.enumPlacement.Centre
+        dlg.HorizontalPlacement = gPopup.gPopup.enumPlacement.Bottom
         Dim Multipliers As cConf_DA.cEnumValues = ReadScratchPad_MeasDA_multiplier_enum()
 
         If (Multipliers IsNot Nothing) Then

@@ -1,9 +1,9 @@
 #Region "Imports"
 
-Imports IEC61850_IED_Configurator.MCLLib
-Imports IEC61850_IED_Configurator.MCLLib.cMCB
-Imports IEC61850_IED_Configurator.SCLLib
-Imports IEC61850_IED_Configurator.SCLLib.cDA_Functional_const
+Imports MCLLib
+Imports MCLLib.cMCB
+Imports SCLLib
+Imports SCLLib.cDA_Functional_const
 Imports System.IO
 Imports System.Linq
 
@@ -27,7 +27,7 @@ Partial Public Class frmMCLEditor
 		m_Popup_Container.AnimationSpeed = 0
 		m_Popup_Container.UseFading = True
 		m_Popup_Container.ShowShadow = True
-		m_Popup_Container.HorizontalPlacement = gPopup.gPopup.enumPlacement.Left_outside
+		m_Popup_Container.HorizontalPlacement = gPopup.gPopup.enumPlacement.Left
 
 		' Update values from current logical node
 		Dim m_multiplier_enum As cConf_DA.cEnumValues = ReadScratchPad_MeasDA_multiplier_enum()
@@ -164,7 +164,7 @@ Partial Public Class frmMCLEditor
 
     Private Sub txtSubstationID_Leave(sender As Object, e As System.EventArgs) Handles txtSubstationID.Leave
         ' Restore last value if no whitespaces needed to be removed
-        If m_MCLDataScratchPad.IEC_Ed <> IEC_Edition.IEC_61850_Ed1 Then
+        If m_MCLDataScratchPad.IEC_Ed <> MCLLib.IEC_Edition.Edition_1 Then
             ' For editions other than Edition 1, whitespace is trimmed. Text that is blank after
             ' trimming reverts to the value held on entry. Edition 1 text is left untouched.
             If Not String.Equals(txtSubstationID.Text, txtSubstationID.Text.Trim()) Then
@@ -297,7 +297,7 @@ Partial Public Class frmMCLEditor
 
         ' GOOSE names are editable only for editions other than Edition 1, matching the rename
         ' handling in txtGOOSE_Name_Leave.
-        If m_MCLDataScratchPad.IEC_Ed <> IEC_Edition.IEC_61850_Ed1 Then
+        If m_MCLDataScratchPad.IEC_Ed <> MCLLib.IEC_Edition.Edition_1 Then
             ReadWriteHelper.SetTextBox_Edit(txtPublishGName)
             ReadWriteHelper.SetTextBox_Edit(txtExtRefSrcCbName)
         End If
@@ -347,7 +347,7 @@ Partial Public Class frmMCLEditor
             lvDatSet_FCDA.BackColor = Color.White
             Set_FCDA_Toolbar_button_states(lvDatSet_FCDA, Nothing)
 
-            If m_MCLDataScratchPad.IEC_Ed = IEC_Edition.IEC_61850_Ed1 Then
+            If m_MCLDataScratchPad.IEC_Ed = MCLLib.IEC_Edition.Edition_1 Then
                 DatSetLocation_Button.Enabled = True
                 ReadWriteHelper.SetTextBox_Edit(txtDatSet_Name)
 
@@ -400,7 +400,7 @@ Partial Public Class frmMCLEditor
         If (m_MCLDataScratchPad.ReportControlBlock.Are_configurable) Then
             cglReports.EnableEdit()
 
-            If m_MCLDataScratchPad.IEC_Ed <> IEC_Edition.IEC_61850_Ed1 Then
+            If m_MCLDataScratchPad.IEC_Ed <> MCLLib.IEC_Edition.Edition_1 Then
 
                 If (IsSelNodeRptEblRCB) Then
                     cglReports.EnableRptEblControls()
@@ -479,7 +479,7 @@ Partial Public Class frmMCLEditor
         ' Handle version change for IED Edition 2
         ' Must be validated first by handler immediately above
 
-        If m_MCLDataScratchPad.IEC_Ed = IEC_Edition.IEC_61850_Ed1 Then
+        If m_MCLDataScratchPad.IEC_Ed = MCLLib.IEC_Edition.Edition_1 Then
             ' Handle IED Edition 1
             ' Versioon string is invalidated when the length is less than 3 and no given dot position, set back to previouse value.
             If MCL_version_textbox.Text.Length >= 3 AndAlso MCL_version_textbox.Text.IndexOf(".") > 0 Then
@@ -536,7 +536,7 @@ Partial Public Class frmMCLEditor
         Dim m_QuickPick_button = DirectCast(sender, Button)
         Dim m_arrListGSEBaseTypes As New ArrayList
         Dim m_IsValidQuality As Boolean
-        Dim m_BasicType As enumGSEBaseType
+        Dim m_BasicType As MCLLib.enumGSEBaseType
 
         ' Create a list base types to be populated into the quick pick table
         If String.Equals(m_QuickPick_button.Name, VI_Goose_QuickPick_button.Name) Then
@@ -544,23 +544,23 @@ Partial Public Class frmMCLEditor
             For Each m_Basic_type_item As Object In cmbExtRefDataType.Items
                 ' Each combo item is an enum description text mapped back to its enumGSEBaseType.
                 ' Undefined and Quality are excluded from value picking.
-                m_BasicType = CType(Get_enum_value_from_description_attr(DirectCast(m_Basic_type_item, String), m_BasicType.GetType()), enumGSEBaseType)
+                m_BasicType = CType(Get_enum_value_from_description_attr(DirectCast(m_Basic_type_item, String), m_BasicType.GetType()), MCLLib.enumGSEBaseType)
 
-                If m_BasicType <> enumGSEBaseType.Undefined And m_BasicType <> enumGSEBaseType.Quality Then
+                If m_BasicType <> MCLLib.enumGSEBaseType.Unknown And m_BasicType <> MCLLib.enumGSEBaseType.Quality Then
                     m_arrListGSEBaseTypes.Add(m_BasicType)
                 End If
             Next
 
         ElseIf String.Equals(m_QuickPick_button.Name, Controls_Goose_QuickPick_button.Name) Then
             ' For quick picking control only, add structure as the only compatible basic type 
-            m_arrListGSEBaseTypes.Add(enumGSEBaseType.Struct_t)
+            m_arrListGSEBaseTypes.Add(MCLLib.enumGSEBaseType.SPC)
 
         ElseIf String.Equals(m_QuickPick_button.Name, btnAnIpQuickPick.Name) Then
-            m_arrListGSEBaseTypes.Add(enumGSEBaseType.Float_t)
+            m_arrListGSEBaseTypes.Add(MCLLib.enumGSEBaseType.Float32)
 
         ElseIf String.Equals(m_QuickPick_button.Name, VIQual_Goose_QuickPick_button.Name) Then
             ' For quick picking quality value, only add quality as the allowed basic type
-            m_arrListGSEBaseTypes.Add(enumGSEBaseType.Quality)
+            m_arrListGSEBaseTypes.Add(MCLLib.enumGSEBaseType.Quality)
 
         End If
 

@@ -281,7 +281,7 @@ Partial Public Class frmMCLEditor
 
         ' In Edition 2 the button follows the selection both ways. In other editions only a
         ' selection changes it, so deselecting leaves the button as it was.
-        If m_MCLDataScratchPad.IEC_Ed = IEC_Edition.Ed_2 Then
+        If m_MCLDataScratchPad.IEC_Ed = MCLLib.IEC_Edition.Edition_2 Then
             Me.DeleteDataset_Button.Enabled = If(e.IsSelected AndAlso In_Manual_edit_mode(), True, False)
         ElseIf e.IsSelected Then
             Dim ds As cDataset = Me.GetDataSet(e.Item.Tag.ToString)

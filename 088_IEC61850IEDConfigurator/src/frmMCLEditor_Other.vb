@@ -123,7 +123,7 @@ Partial Public Class frmMCLEditor
     Private Sub Update_Control_Summary(ByRef Node As TreeNode)
         ' The Controls section fills both the control-object list and the control ExtRef list.
         Update_CtlObj_Summary(Node, My.Resources.SECTION_CONTROLS, lvCtlSummary_Objs)
-        Update_ExtRef_Summary(Node, My.Resources.SECTION_CONTROLS, lvCtlSummary_OrdRun, eBindingType.CONTROL)
+        Update_ExtRef_Summary(Node, My.Resources.SECTION_CONTROLS, lvCtlSummary_OrdRun, eBindingType.UNIQUENESS_OF_CONTROL)
     End Sub
 
     Private Sub Update_ControlObject_Summary(ByRef Node As TreeNode)
@@ -224,7 +224,7 @@ Partial Public Class frmMCLEditor
                 Dim sValue As String
                 sDA_type = Get_enum_description_from_attr(CDA.Datatype)
                 sValue = CDA.Value.ToString
-                If CDA.Datatype = enumBaseDataType.ENUMERATED Then
+                If CDA.Datatype = enumBaseDataType.[ENUM] Then
                     If Not String.IsNullOrEmpty(CDA.Associated_enum) Then
                         ' The enumeration text and enum name are only resolved when an ICD file is
                         ' associated; otherwise the raw value and the bare type are shown.
@@ -260,7 +260,7 @@ Partial Public Class frmMCLEditor
                 Dim sUnits As String = String.Empty
 
                 If Meas.Multiplier.Used Then
-                    If Meas.Multiplier.Datatype = enumBaseDataType.ENUMERATED Then
+                    If Meas.Multiplier.Datatype = enumBaseDataType.[ENUM] Then
                         sMultiplier = Meas.Multiplier.Enum_definition.GetTag(CType(Meas.Multiplier.Value, Integer))
                     Else
                         ' A non-enumerated multiplier is shown as a power of ten, e.g. 3 gives
@@ -555,13 +555,13 @@ Partial Public Class frmMCLEditor
             'first datatype value has to match described dbpos
             '---------------------------------------------------------------------------------------------
             If Not String.IsNullOrEmpty(cmbExtRefDataType.Text) AndAlso _
-            CInt(Get_enum_value_from_description_attr( _
-            cmbExtRefDataType.Text, GetType(enumGSEBaseType))) = enumGSEBaseType.ENUMERATED Then
+            Convert.ToInt32(Get_enum_value_from_description_attr( _
+            cmbExtRefDataType.Text, GetType(MCLLib.enumGSEBaseType))) = MCLLib.enumGSEBaseType.DPS Then
 
                 ' An ENUMERATED GSE type forces the DB_POS expression and the Valid default, and
                 ' locks both combos so neither can be changed.
-                Dim nExpression As enumExpression = enumExpression.DB_POS
-                Dim nDefault As enumDefaultValue = enumDefaultValue.Valid
+                Dim nExpression As MCLLib.enumExpression = MCLLib.enumExpression.PASSTHROUGH
+                Dim nDefault As MCLLib.enumDefaultValue = MCLLib.enumDefaultValue.LastKnown
 
                 cmbExtRefExpression.SelectedItem = Get_enum_description_from_attr(nExpression)
                 cmbExtRefExpression.Enabled = False
@@ -579,7 +579,7 @@ Partial Public Class frmMCLEditor
                 ' DB_POS has no target value, so the target input is disabled for it; an empty
                 ' expression leaves the input enabled.
                 numExtRefTargetValue.Enabled = IIf( _
-                    CInt(Get_enum_value_from_description_attr(cmbExtRefExpression.Text, GetType(enumExpression))) = enumExpression.DB_POS, False, True _
+                    Convert.ToInt32(Get_enum_value_from_description_attr(cmbExtRefExpression.Text, GetType(MCLLib.enumExpression))) = MCLLib.enumExpression.PASSTHROUGH, False, True _
                 )
             End If
             '---------------------------------------------------------------------------------------------
@@ -608,7 +608,7 @@ Partial Public Class frmMCLEditor
 
         ' The instance is built without data and is used only to classify the GSE datatype.
         Dim oMCL As New cMCL(Nothing)
-        Dim nGSEBasetyp As enumGSEBaseType = Get_enum_value_from_description_attr(cmbExtRefDataType.Text, GetType(enumGSEBaseType))
+        Dim nGSEBasetyp As MCLLib.enumGSEBaseType = Get_enum_value_from_description_attr(cmbExtRefDataType.Text, GetType(MCLLib.enumGSEBaseType))
         Dim bIsComplex As Boolean = oMCL.Is_complex_datatype(nGSEBasetyp)
 
         ' 27.04.17: set the qual-visibility only, if manual edit mode is activated!

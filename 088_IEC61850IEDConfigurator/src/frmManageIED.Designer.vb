@@ -159,7 +159,7 @@ Partial Class frmManageIED
         Me.cgBoxList.BackColor = System.Drawing.Color.White
         Me.cgBoxList.BackColorDark = System.Drawing.Color.White
         Me.cgBoxList.BackColorLight = System.Drawing.Color.White
-        Me.cgBoxList.BackgroundRenderMode = gCollapsableGroupBox.gCollapsableGroupBoxList.RenderMode.gradientVertical
+        Me.cgBoxList.BackgroundRenderMode = gCollapsableGroupBox.gCollapsableGroupBoxList.RenderMode.Professional
         Me.cgBoxList.Controls.Add(Me.cgBoxInactive)
         Me.cgBoxList.Controls.Add(Me.cgBoxActive)
         Me.cgBoxList.Dock = System.Windows.Forms.DockStyle.Fill
@@ -179,14 +179,14 @@ Partial Class frmManageIED
         Me.cgBoxInactive.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Stretch
         Me.cgBoxInactive.BorderStyle = System.Windows.Forms.Border3DStyle.Flat
         Me.cgBoxInactive.CaptionFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.cgBoxInactive.CaptionFormatFlag = gCollapsableGroupBox.gCollapsableGroupBox.FormatFlag.tileCaptionTextandExpandButton
+        Me.cgBoxInactive.CaptionFormatFlag = gCollapsableGroupBox.gCollapsableGroupBox.FormatFlag.NoWrap
         Me.cgBoxInactive.CaptionHeight = 20
-        Me.cgBoxInactive.CaptionStyle = gCollapsableGroupBox.gCollapsableGroupBox.CaptionStyleEnum.captionBackgroundImage
+        Me.cgBoxInactive.CaptionStyle = gCollapsableGroupBox.gCollapsableGroupBox.CaptionStyleEnum.Normal
         Me.cgBoxInactive.CaptionText = "Inactive bank"
-        Me.cgBoxInactive.CaptionTextAlign = gCollapsableGroupBox.gCollapsableGroupBox.CaptionTextAlignment.default_alignment
+        Me.cgBoxInactive.CaptionTextAlign = gCollapsableGroupBox.gCollapsableGroupBox.CaptionTextAlignment.Left
         Me.cgBoxInactive.CollapsedHighlightImage = CType(resources.GetObject("cgBoxInactive.CollapsedHighlightImage"), System.Drawing.Bitmap)
         Me.cgBoxInactive.CollapsedImage = CType(resources.GetObject("cgBoxInactive.CollapsedImage"), System.Drawing.Bitmap)
-        Me.cgBoxInactive.ControlBoxStyle = gCollapsableGroupBox.gCollapsableGroupBox.ControlBoxStyleEnum.expandBox
+        Me.cgBoxInactive.ControlBoxStyle = gCollapsableGroupBox.gCollapsableGroupBox.ControlBoxStyleEnum.PlusMinus
         Me.cgBoxInactive.Controls.Add(Me.cmdExtractInActive)
         Me.cgBoxInactive.Controls.Add(Me.Label2)
         Me.cgBoxInactive.Controls.Add(Me.txtSCLFileVersion_InActive)
@@ -198,7 +198,7 @@ Partial Class frmManageIED
         Me.cgBoxInactive.Name = "cgBoxInactive"
         Me.cgBoxInactive.Padding = New System.Windows.Forms.Padding(0, 20, 0, 0)
         Me.cgBoxInactive.PaneOutlineColor = System.Drawing.Color.Transparent
-        Me.cgBoxInactive.PaneRenderMode = gCollapsableGroupBox.gCollapsableGroupBox.RenderMode.gradientVertical
+        Me.cgBoxInactive.PaneRenderMode = gCollapsableGroupBox.gCollapsableGroupBox.RenderMode.Professional
         Me.cgBoxInactive.PaneUsesGradient = True
         Me.cgBoxInactive.Size = New System.Drawing.Size(526, 148)
         Me.cgBoxInactive.TabIndex = 1
@@ -263,14 +263,14 @@ Partial Class frmManageIED
         Me.cgBoxActive.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Stretch
         Me.cgBoxActive.BorderStyle = System.Windows.Forms.Border3DStyle.Flat
         Me.cgBoxActive.CaptionFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.cgBoxActive.CaptionFormatFlag = gCollapsableGroupBox.gCollapsableGroupBox.FormatFlag.tileCaptionTextandExpandButton
+        Me.cgBoxActive.CaptionFormatFlag = gCollapsableGroupBox.gCollapsableGroupBox.FormatFlag.NoWrap
         Me.cgBoxActive.CaptionHeight = 20
-        Me.cgBoxActive.CaptionStyle = gCollapsableGroupBox.gCollapsableGroupBox.CaptionStyleEnum.captionBackgroundImage
+        Me.cgBoxActive.CaptionStyle = gCollapsableGroupBox.gCollapsableGroupBox.CaptionStyleEnum.Normal
         Me.cgBoxActive.CaptionText = "Active bank"
-        Me.cgBoxActive.CaptionTextAlign = gCollapsableGroupBox.gCollapsableGroupBox.CaptionTextAlignment.default_alignment
+        Me.cgBoxActive.CaptionTextAlign = gCollapsableGroupBox.gCollapsableGroupBox.CaptionTextAlignment.Left
         Me.cgBoxActive.CollapsedHighlightImage = CType(resources.GetObject("cgBoxActive.CollapsedHighlightImage"), System.Drawing.Bitmap)
         Me.cgBoxActive.CollapsedImage = CType(resources.GetObject("cgBoxActive.CollapsedImage"), System.Drawing.Bitmap)
-        Me.cgBoxActive.ControlBoxStyle = gCollapsableGroupBox.gCollapsableGroupBox.ControlBoxStyleEnum.expandBox
+        Me.cgBoxActive.ControlBoxStyle = gCollapsableGroupBox.gCollapsableGroupBox.ControlBoxStyleEnum.PlusMinus
         Me.cgBoxActive.Controls.Add(Me.cmdExtractActive)
         Me.cgBoxActive.Controls.Add(Me.lblSCLFileVersion_Active_Title)
         Me.cgBoxActive.Controls.Add(Me.txtSCLFileVersion_Active)
@@ -282,7 +282,7 @@ Partial Class frmManageIED
         Me.cgBoxActive.Name = "cgBoxActive"
         Me.cgBoxActive.Padding = New System.Windows.Forms.Padding(0, 20, 0, 0)
         Me.cgBoxActive.PaneOutlineColor = System.Drawing.Color.Transparent
-        Me.cgBoxActive.PaneRenderMode = gCollapsableGroupBox.gCollapsableGroupBox.RenderMode.gradientVertical
+        Me.cgBoxActive.PaneRenderMode = gCollapsableGroupBox.gCollapsableGroupBox.RenderMode.Professional
         Me.cgBoxActive.PaneUsesGradient = True
         Me.cgBoxActive.Size = New System.Drawing.Size(526, 148)
         Me.cgBoxActive.TabIndex = 0

@@ -106,7 +106,7 @@ Partial Class frmManageSchema
         '
         Me.GCollapsableGroupBoxList1.AutoScroll = True
         Me.GCollapsableGroupBoxList1.BackColor = System.Drawing.Color.FromArgb(CType(CType(99, Byte), Integer), CType(CType(117, Byte), Integer), CType(CType(222, Byte), Integer))
-        Me.GCollapsableGroupBoxList1.BackgroundRenderMode = gCollapsableGroupBox.gCollapsableGroupBoxList.RenderMode.Straight
+        Me.GCollapsableGroupBoxList1.BackgroundRenderMode = gCollapsableGroupBox.gCollapsableGroupBoxList.RenderMode.User
         Me.GCollapsableGroupBoxList1.Controls.Add(Me.GCollapsableGroupBox2)
         Me.GCollapsableGroupBoxList1.Controls.Add(Me.GCollapsableGroupBox1)
         Me.GCollapsableGroupBoxList1.Dock = System.Windows.Forms.DockStyle.Fill
@@ -126,14 +126,14 @@ Partial Class frmManageSchema
         Me.GCollapsableGroupBox2.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Stretch
         Me.GCollapsableGroupBox2.BorderStyle = System.Windows.Forms.Border3DStyle.Flat
         Me.GCollapsableGroupBox2.CaptionFont = New System.Drawing.Font("Microsoft Sans Serif", 8.0!)
-        Me.GCollapsableGroupBox2.CaptionFormatFlag = gCollapsableGroupBox.gCollapsableGroupBox.FormatFlag.none
+        Me.GCollapsableGroupBox2.CaptionFormatFlag = gCollapsableGroupBox.gCollapsableGroupBox.FormatFlag.NoWrap
         Me.GCollapsableGroupBox2.CaptionHeight = 20
-        Me.GCollapsableGroupBox2.CaptionStyle = gCollapsableGroupBox.gCollapsableGroupBox.CaptionStyleEnum.CaptionBar
+        Me.GCollapsableGroupBox2.CaptionStyle = gCollapsableGroupBox.gCollapsableGroupBox.CaptionStyleEnum.Normal
         Me.GCollapsableGroupBox2.CaptionText = "Details"
         Me.GCollapsableGroupBox2.CaptionTextAlign = gCollapsableGroupBox.gCollapsableGroupBox.CaptionTextAlignment.Left
         Me.GCollapsableGroupBox2.CollapsedHighlightImage = CType(resources.GetObject("GCollapsableGroupBox2.CollapsedHighlightImage"), System.Drawing.Bitmap)
         Me.GCollapsableGroupBox2.CollapsedImage = CType(resources.GetObject("GCollapsableGroupBox2.CollapsedImage"), System.Drawing.Bitmap)
-        Me.GCollapsableGroupBox2.ControlBoxStyle = gCollapsableGroupBox.gCollapsableGroupBox.ControlBoxStyleEnum.RightCollapse
+        Me.GCollapsableGroupBox2.ControlBoxStyle = gCollapsableGroupBox.gCollapsableGroupBox.ControlBoxStyleEnum.Triangle
         Me.GCollapsableGroupBox2.Controls.Add(Me.lblDetails3)
         Me.GCollapsableGroupBox2.Controls.Add(Me.lblDetails2)
         Me.GCollapsableGroupBox2.Controls.Add(Me.lblDetails1)
@@ -143,7 +143,7 @@ Partial Class frmManageSchema
         Me.GCollapsableGroupBox2.Location = New System.Drawing.Point(20, 148)
         Me.GCollapsableGroupBox2.Name = "GCollapsableGroupBox2"
         Me.GCollapsableGroupBox2.Padding = New System.Windows.Forms.Padding(0, 20, 0, 0)
-        Me.GCollapsableGroupBox2.PaneRenderMode = gCollapsableGroupBox.gCollapsableGroupBox.RenderMode.Straight
+        Me.GCollapsableGroupBox2.PaneRenderMode = gCollapsableGroupBox.gCollapsableGroupBox.RenderMode.User
         Me.GCollapsableGroupBox2.PaneUsesGradient = True
         Me.GCollapsableGroupBox2.Size = New System.Drawing.Size(185, 126)
         Me.GCollapsableGroupBox2.TabIndex = 1
@@ -200,14 +200,14 @@ Partial Class frmManageSchema
         Me.GCollapsableGroupBox1.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Stretch
         Me.GCollapsableGroupBox1.BorderStyle = System.Windows.Forms.Border3DStyle.Flat
         Me.GCollapsableGroupBox1.CaptionFont = New System.Drawing.Font("Microsoft Sans Serif", 8.0!)
-        Me.GCollapsableGroupBox1.CaptionFormatFlag = gCollapsableGroupBox.gCollapsableGroupBox.FormatFlag.none
+        Me.GCollapsableGroupBox1.CaptionFormatFlag = gCollapsableGroupBox.gCollapsableGroupBox.FormatFlag.NoWrap
         Me.GCollapsableGroupBox1.CaptionHeight = 20
-        Me.GCollapsableGroupBox1.CaptionStyle = gCollapsableGroupBox.gCollapsableGroupBox.CaptionStyleEnum.CaptionBar
+        Me.GCollapsableGroupBox1.CaptionStyle = gCollapsableGroupBox.gCollapsableGroupBox.CaptionStyleEnum.Normal
         Me.GCollapsableGroupBox1.CaptionText = "Tasks"
         Me.GCollapsableGroupBox1.CaptionTextAlign = gCollapsableGroupBox.gCollapsableGroupBox.CaptionTextAlignment.Left
         Me.GCollapsableGroupBox1.CollapsedHighlightImage = CType(resources.GetObject("GCollapsableGroupBox1.CollapsedHighlightImage"), System.Drawing.Bitmap)
         Me.GCollapsableGroupBox1.CollapsedImage = CType(resources.GetObject("GCollapsableGroupBox1.CollapsedImage"), System.Drawing.Bitmap)
-        Me.GCollapsableGroupBox1.ControlBoxStyle = gCollapsableGroupBox.gCollapsableGroupBox.ControlBoxStyleEnum.RightCollapse
+        Me.GCollapsableGroupBox1.ControlBoxStyle = gCollapsableGroupBox.gCollapsableGroupBox.ControlBoxStyleEnum.Triangle
         Me.GCollapsableGroupBox1.Controls.Add(Me.lnkLblRemoveFile)
         Me.GCollapsableGroupBox1.Controls.Add(Me.lnkLblRemoveSchema)
         Me.GCollapsableGroupBox1.Controls.Add(Me.lnkLblAddSchema)
@@ -216,7 +216,7 @@ Partial Class frmManageSchema
         Me.GCollapsableGroupBox1.Location = New System.Drawing.Point(20, 9)
         Me.GCollapsableGroupBox1.Name = "GCollapsableGroupBox1"
         Me.GCollapsableGroupBox1.Padding = New System.Windows.Forms.Padding(0, 20, 0, 0)
-        Me.GCollapsableGroupBox1.PaneRenderMode = gCollapsableGroupBox.gCollapsableGroupBox.RenderMode.Straight
+        Me.GCollapsableGroupBox1.PaneRenderMode = gCollapsableGroupBox.gCollapsableGroupBox.RenderMode.User
         Me.GCollapsableGroupBox1.PaneUsesGradient = True
         Me.GCollapsableGroupBox1.Size = New System.Drawing.Size(185, 119)
         Me.GCollapsableGroupBox1.TabIndex = 0

@@ -44,7 +44,7 @@ Public Class frmManageSchema
 
         'Set the application Title based on form type
         Dim FrmTitles As New cFormTitles("")
-        Me.Text = FrmTitles.CompileFormTitle(cFormTitles.MyFormType.MANAGE_SCL)
+        Me.Text = FrmTitles.CompileFormTitle(cFormTitles.MyFormType.MANAGE_SCL_SCHEMA)
         Configure_Engineer_mode()
     End Sub
 

@@ -105,13 +105,13 @@ Partial Class frmOptions
         Me.GCollapsableGroupBox3.BorderStyle = System.Windows.Forms.Border3DStyle.Flat
         Me.GCollapsableGroupBox3.CanToggle = False
         Me.GCollapsableGroupBox3.CaptionFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.GCollapsableGroupBox3.CaptionFormatFlag = gCollapsableGroupBox.gCollapsableGroupBox.FormatFlag.Bold
+        Me.GCollapsableGroupBox3.CaptionFormatFlag = gCollapsableGroupBox.gCollapsableGroupBox.FormatFlag.NoWrap
         Me.GCollapsableGroupBox3.CaptionHeight = 20
-        Me.GCollapsableGroupBox3.CaptionStyle = gCollapsableGroupBox.gCollapsableGroupBox.CaptionStyleEnum.MicrosoftOffice2013
-        Me.GCollapsableGroupBox3.CaptionTextAlign = gCollapsableGroupBox.gCollapsableGroupBox.CaptionTextAlignment.MiddleLeft
+        Me.GCollapsableGroupBox3.CaptionStyle = gCollapsableGroupBox.gCollapsableGroupBox.CaptionStyleEnum.Normal
+        Me.GCollapsableGroupBox3.CaptionTextAlign = gCollapsableGroupBox.gCollapsableGroupBox.CaptionTextAlignment.Left
         Me.GCollapsableGroupBox3.CollapsedHighlightImage = CType(resources.GetObject("GCollapsableGroupBox3.CollapsedHighlightImage"), System.Drawing.Bitmap)
         Me.GCollapsableGroupBox3.CollapsedImage = CType(resources.GetObject("GCollapsableGroupBox3.CollapsedImage"), System.Drawing.Bitmap)
-        Me.GCollapsableGroupBox3.ControlBoxStyle = gCollapsableGroupBox.gCollapsableGroupBox.ControlBoxStyleEnum.Visible_FixedSize
+        Me.GCollapsableGroupBox3.ControlBoxStyle = gCollapsableGroupBox.gCollapsableGroupBox.ControlBoxStyleEnum.None
         Me.GCollapsableGroupBox3.Controls.Add(Me.chkLargeIcons)
         Me.GCollapsableGroupBox3.Controls.Add(Me.ResetDialogsButton)
         Me.GCollapsableGroupBox3.Controls.Add(Me.Label2)
@@ -125,7 +125,7 @@ Partial Class frmOptions
         Me.GCollapsableGroupBox3.ExpandedImage = CType(resources.GetObject("GCollapsableGroupBox3.ExpandedImage"), System.Drawing.Bitmap)
         Me.GCollapsableGroupBox3.Name = "GCollapsableGroupBox3"
         Me.GCollapsableGroupBox3.PaneOutlineColor = System.Drawing.Color.Transparent
-        Me.GCollapsableGroupBox3.PaneRenderMode = gCollapsableGroupBox.gCollapsableGroupBox.RenderMode.GradientBackground
+        Me.GCollapsableGroupBox3.PaneRenderMode = gCollapsableGroupBox.gCollapsableGroupBox.RenderMode.Professional
         Me.GCollapsableGroupBox3.PaneUsesGradient = True
         Me.MyHelpProvider.SetShowHelp(Me.GCollapsableGroupBox3, CType(resources.GetObject("GCollapsableGroupBox3.ShowHelp"), Boolean))
         Me.GCollapsableGroupBox3.TooltipText = "Miscellaneous application settings"
@@ -190,13 +190,13 @@ Partial Class frmOptions
         Me.GCollapsableGroupBox2.BorderStyle = System.Windows.Forms.Border3DStyle.Flat
         Me.GCollapsableGroupBox2.CanToggle = False
         Me.GCollapsableGroupBox2.CaptionFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.GCollapsableGroupBox2.CaptionFormatFlag = gCollapsableGroupBox.gCollapsableGroupBox.FormatFlag.Bold
+        Me.GCollapsableGroupBox2.CaptionFormatFlag = gCollapsableGroupBox.gCollapsableGroupBox.FormatFlag.NoWrap
         Me.GCollapsableGroupBox2.CaptionHeight = 20
-        Me.GCollapsableGroupBox2.CaptionStyle = gCollapsableGroupBox.gCollapsableGroupBox.CaptionStyleEnum.MicrosoftOffice2013
-        Me.GCollapsableGroupBox2.CaptionTextAlign = gCollapsableGroupBox.gCollapsableGroupBox.CaptionTextAlignment.MiddleLeft
+        Me.GCollapsableGroupBox2.CaptionStyle = gCollapsableGroupBox.gCollapsableGroupBox.CaptionStyleEnum.Normal
+        Me.GCollapsableGroupBox2.CaptionTextAlign = gCollapsableGroupBox.gCollapsableGroupBox.CaptionTextAlignment.Left
         Me.GCollapsableGroupBox2.CollapsedHighlightImage = CType(resources.GetObject("GCollapsableGroupBox2.CollapsedHighlightImage"), System.Drawing.Bitmap)
         Me.GCollapsableGroupBox2.CollapsedImage = CType(resources.GetObject("GCollapsableGroupBox2.CollapsedImage"), System.Drawing.Bitmap)
-        Me.GCollapsableGroupBox2.ControlBoxStyle = gCollapsableGroupBox.gCollapsableGroupBox.ControlBoxStyleEnum.Visible_FixedSize
+        Me.GCollapsableGroupBox2.ControlBoxStyle = gCollapsableGroupBox.gCollapsableGroupBox.ControlBoxStyleEnum.None
         Me.GCollapsableGroupBox2.Controls.Add(Me.chkWarnErrorsDownload)
         Me.GCollapsableGroupBox2.Controls.Add(Me.chkAlwaysActivateConfigurationAfterDownload)
         Me.GCollapsableGroupBox2.DynamicControl = False
@@ -204,7 +204,7 @@ Partial Class frmOptions
         Me.GCollapsableGroupBox2.ExpandedImage = CType(resources.GetObject("GCollapsableGroupBox2.ExpandedImage"), System.Drawing.Bitmap)
         Me.GCollapsableGroupBox2.Name = "GCollapsableGroupBox2"
         Me.GCollapsableGroupBox2.PaneOutlineColor = System.Drawing.Color.Transparent
-        Me.GCollapsableGroupBox2.PaneRenderMode = gCollapsableGroupBox.gCollapsableGroupBox.RenderMode.GradientBackground
+        Me.GCollapsableGroupBox2.PaneRenderMode = gCollapsableGroupBox.gCollapsableGroupBox.RenderMode.Professional
         Me.GCollapsableGroupBox2.PaneUsesGradient = True
         Me.MyHelpProvider.SetShowHelp(Me.GCollapsableGroupBox2, CType(resources.GetObject("GCollapsableGroupBox2.ShowHelp"), Boolean))
         Me.GCollapsableGroupBox2.TooltipText = "Download actions and parameters"
@@ -230,13 +230,13 @@ Partial Class frmOptions
         Me.GCollapsableGroupBox1.BorderStyle = System.Windows.Forms.Border3DStyle.Flat
         Me.GCollapsableGroupBox1.CanToggle = False
         Me.GCollapsableGroupBox1.CaptionFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.GCollapsableGroupBox1.CaptionFormatFlag = gCollapsableGroupBox.gCollapsableGroupBox.FormatFlag.Bold
+        Me.GCollapsableGroupBox1.CaptionFormatFlag = gCollapsableGroupBox.gCollapsableGroupBox.FormatFlag.NoWrap
         Me.GCollapsableGroupBox1.CaptionHeight = 20
-        Me.GCollapsableGroupBox1.CaptionStyle = gCollapsableGroupBox.gCollapsableGroupBox.CaptionStyleEnum.MicrosoftOffice2013
-        Me.GCollapsableGroupBox1.CaptionTextAlign = gCollapsableGroupBox.gCollapsableGroupBox.CaptionTextAlignment.MiddleLeft
+        Me.GCollapsableGroupBox1.CaptionStyle = gCollapsableGroupBox.gCollapsableGroupBox.CaptionStyleEnum.Normal
+        Me.GCollapsableGroupBox1.CaptionTextAlign = gCollapsableGroupBox.gCollapsableGroupBox.CaptionTextAlignment.Left
         Me.GCollapsableGroupBox1.CollapsedHighlightImage = CType(resources.GetObject("GCollapsableGroupBox1.CollapsedHighlightImage"), System.Drawing.Bitmap)
         Me.GCollapsableGroupBox1.CollapsedImage = CType(resources.GetObject("GCollapsableGroupBox1.CollapsedImage"), System.Drawing.Bitmap)
-        Me.GCollapsableGroupBox1.ControlBoxStyle = gCollapsableGroupBox.gCollapsableGroupBox.ControlBoxStyleEnum.Visible_FixedSize
+        Me.GCollapsableGroupBox1.ControlBoxStyle = gCollapsableGroupBox.gCollapsableGroupBox.ControlBoxStyleEnum.None
         Me.GCollapsableGroupBox1.Controls.Add(Me.CBVersionList)
         Me.GCollapsableGroupBox1.Controls.Add(Me.lblSCLSchemaVersion)
         Me.GCollapsableGroupBox1.Controls.Add(Me.IEC61850EditionCombo)
@@ -249,7 +249,7 @@ Partial Class frmOptions
         Me.GCollapsableGroupBox1.ExpandedImage = CType(resources.GetObject("GCollapsableGroupBox1.ExpandedImage"), System.Drawing.Bitmap)
         Me.GCollapsableGroupBox1.Name = "GCollapsableGroupBox1"
         Me.GCollapsableGroupBox1.PaneOutlineColor = System.Drawing.Color.Transparent
-        Me.GCollapsableGroupBox1.PaneRenderMode = gCollapsableGroupBox.gCollapsableGroupBox.RenderMode.GradientBackground
+        Me.GCollapsableGroupBox1.PaneRenderMode = gCollapsableGroupBox.gCollapsableGroupBox.RenderMode.Professional
         Me.GCollapsableGroupBox1.PaneUsesGradient = True
         Me.MyHelpProvider.SetShowHelp(Me.GCollapsableGroupBox1, CType(resources.GetObject("GCollapsableGroupBox1.ShowHelp"), Boolean))
         Me.GCollapsableGroupBox1.TooltipText = "SCL Schema related options"
@@ -328,13 +328,13 @@ Partial Class frmOptions
         Me.TransformationGCollapsableGroupBox.BorderStyle = System.Windows.Forms.Border3DStyle.Flat
         Me.TransformationGCollapsableGroupBox.CanToggle = False
         Me.TransformationGCollapsableGroupBox.CaptionFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.TransformationGCollapsableGroupBox.CaptionFormatFlag = gCollapsableGroupBox.gCollapsableGroupBox.FormatFlag.Bold
+        Me.TransformationGCollapsableGroupBox.CaptionFormatFlag = gCollapsableGroupBox.gCollapsableGroupBox.FormatFlag.NoWrap
         Me.TransformationGCollapsableGroupBox.CaptionHeight = 20
-        Me.TransformationGCollapsableGroupBox.CaptionStyle = gCollapsableGroupBox.gCollapsableGroupBox.CaptionStyleEnum.MicrosoftOffice2013
-        Me.TransformationGCollapsableGroupBox.CaptionTextAlign = gCollapsableGroupBox.gCollapsableGroupBox.CaptionTextAlignment.MiddleLeft
+        Me.TransformationGCollapsableGroupBox.CaptionStyle = gCollapsableGroupBox.gCollapsableGroupBox.CaptionStyleEnum.Normal
+        Me.TransformationGCollapsableGroupBox.CaptionTextAlign = gCollapsableGroupBox.gCollapsableGroupBox.CaptionTextAlignment.Left
         Me.TransformationGCollapsableGroupBox.CollapsedHighlightImage = CType(resources.GetObject("TransformationGCollapsableGroupBox.CollapsedHighlightImage"), System.Drawing.Bitmap)
         Me.TransformationGCollapsableGroupBox.CollapsedImage = CType(resources.GetObject("TransformationGCollapsableGroupBox.CollapsedImage"), System.Drawing.Bitmap)
-        Me.TransformationGCollapsableGroupBox.ControlBoxStyle = gCollapsableGroupBox.gCollapsableGroupBox.ControlBoxStyleEnum.Visible_FixedSize
+        Me.TransformationGCollapsableGroupBox.ControlBoxStyle = gCollapsableGroupBox.gCollapsableGroupBox.ControlBoxStyleEnum.None
         Me.TransformationGCollapsableGroupBox.Controls.Add(Me.Label5)
         Me.TransformationGCollapsableGroupBox.Controls.Add(Me.AdvancedGroupBox)
         Me.TransformationGCollapsableGroupBox.Controls.Add(Me.AccessPointsGroupBox)
@@ -346,7 +346,7 @@ Partial Class frmOptions
         Me.TransformationGCollapsableGroupBox.ExpandedImage = CType(resources.GetObject("TransformationGCollapsableGroupBox.ExpandedImage"), System.Drawing.Bitmap)
         Me.TransformationGCollapsableGroupBox.Name = "TransformationGCollapsableGroupBox"
         Me.TransformationGCollapsableGroupBox.PaneOutlineColor = System.Drawing.Color.Transparent
-        Me.TransformationGCollapsableGroupBox.PaneRenderMode = gCollapsableGroupBox.gCollapsableGroupBox.RenderMode.GradientBackground
+        Me.TransformationGCollapsableGroupBox.PaneRenderMode = gCollapsableGroupBox.gCollapsableGroupBox.RenderMode.Professional
         Me.TransformationGCollapsableGroupBox.PaneUsesGradient = True
         Me.MyHelpProvider.SetShowHelp(Me.TransformationGCollapsableGroupBox, CType(resources.GetObject("TransformationGCollapsableGroupBox.ShowHelp"), Boolean))
         Me.TransformationGCollapsableGroupBox.TooltipText = "Transformations"

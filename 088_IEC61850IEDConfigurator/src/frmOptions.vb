@@ -566,7 +566,7 @@ Public Class frmOptions
   Private Sub pbTransformOptions_Click(ByVal sender As Object, ByVal e As EventArgs) Handles pbTransformOptions.Click
     Dim mgr = New Popup_SclMng_Transformations()
     Dim popup As New gPopup.gPopup(mgr, DirectCast(sender, Control)) With {.AnimationSpeed = 0, .UseFading = True, .ShowShadow = True,
-    .HorizontalPlacement = gPopup.gPopup.enumPlacement.ControlRightBottom
+    .HorizontalPlacement = gPopup.gPopup.enumPlacement.BottomRight
     }
     popup.Show()
     ' The popup is resized after Show so it fits the content control.

@@ -1,10 +1,10 @@
+using Studio.MsgBox;
 using System;
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
 using System.Drawing;
 using System.Text;
 using System.Windows.Forms;
-using MindFusion.Diagramming;
 using Melrovex.Controls;
 using Melrovex.Common;
 using Melrovex.Globalization;

@@ -1,5 +1,6 @@
 #region
 
+using Studio.MsgBox;
 using System;
 using System.IO;
 using System.Collections.Generic;

@@ -1,3 +1,4 @@
+using Studio.MsgBox;
 using System;
 using System.Collections;
 using System.Collections.Generic;

@@ -26,7 +26,6 @@ using Studio.Data.Model.Configuration;
 using Studio.Data.Model.Configuration.Connection;
 using Studio.Data.Model.Events;
 using Studio.Infrastructure;
-using Studio.Logger.Common;
 using Studio.Registry;
 using Studio.Security;
 using Studio.Settings.Properties;

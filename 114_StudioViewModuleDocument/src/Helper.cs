@@ -24,7 +24,7 @@ namespace Studio.View.Module.Document
 			// Stays empty when there is no Dmd folder, no data model file, or the file has no
 			// IFileProxy.
 			string result = string.Empty;
-			var dataFile = dataDevice.GetAllChildrenByType<DataFileFolder>().Where(x => x.FolderTypeId == (Int32)DataFileFolderType.Dmd).FirstOrDefault();
+			var dataFile = dataDevice.GetAllChildrenByType<DataFileFolder>().Where(x => x.FolderTypeId == (Int32)FileFolderEnum.DATA_MODEL).FirstOrDefault();
 
 			if (dataFile != null && dataFile.Elements != null)
 			{

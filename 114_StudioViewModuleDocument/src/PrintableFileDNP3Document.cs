@@ -10,7 +10,6 @@ using System.Reflection;
 
 using Melrovex.Print.Components;
 using Melrovex.Print.Document;
-using Melrovex.Print.Print;
 using Melrovex.TreeListView;
 
 using Studio.View.Module.Document;

@@ -16,7 +16,6 @@ using Studio.Data.Library;
 using Studio.Data.Library.File;
 using Studio.Infrastructure;
 using Studio.View.Library;
-using Studio.View.Module.Settings;
 using WinFormsUI.Docking;
 
 using Studio.View.Module.Document.Analyzers;
@@ -26,17 +25,12 @@ using Studio.View.Module.Document.SettingsDocumentClipboards;
 using Studio.View.Module.Document.SettingsDocumentTasks;
 using Studio.View.Controls.Dialog;
 using Studio.Data.Model;
-using Studio.View.Controls.Tree;
-using Studio.Data.Driver.File.Device.Iec103;
-using Studio.Data.Driver.File.Device.Modbus;
 using Studio.Data.Model.Configuration;
 using Studio.View.Module.Document;
-using Studio.Data.Driver.TAB;
 using Melrovex.Globalization;
 using Studio.Logger;
 using Studio.MsgBox;
 using Studio.Settings.Properties;
-using Studio.View.Module.DeviceIdList;
 using Melrovex.TLV.Tree;
 
 namespace Studio.View.Module.Document
@@ -706,7 +700,7 @@ namespace Studio.View.Module.Document
 
     internal void CopySettingsToClipboard(object data)
     {
-      mSettingsDocumentClipboard.InternalClipboard.SetData(InternalClipboardDataFormat.Setting, data);
+      mSettingsDocumentClipboard.InternalClipboard.SetData(InternalClipboardDataFormat.Settings, data);
     }
 
     internal void CopySettingsToClipboardAsText(ReadOnlyCollection<Melrovex.TLV.Tree.TreeNodeAdv> selectedNodes)
@@ -991,7 +985,7 @@ namespace Studio.View.Module.Document
 
       // Returns true whenever the editor reports any refresh level other than Nothing. A level
       // with no matching case still counts as an edit.
-      return (refreshViewLevel != SettingsDocumentEditor.RefreshViewType.Nothing);
+      return (refreshViewLevel != SettingsDocumentEditor.RefreshViewType.noSettingsRefresh);
     }
 
     public bool BelongsToLogicGroup(int column, int row)

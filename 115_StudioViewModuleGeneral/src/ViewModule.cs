@@ -10,6 +10,7 @@ using Studio.Data.Facade.Workers;
 using Studio.Data.Library;
 using Studio.Data.Library.Device;
 using Studio.Data.Library.Device.Connection;
+using Studio.Data.Model;
 using Studio.Data.Model.Configuration;
 using Studio.Data.Model.Events;
 using Studio.Data.Model.Exceptions;
@@ -675,7 +676,7 @@ namespace Studio.View.Module.General
             {
                 using (ProgressDialog dlg = ProgressDialog.Create(Melrovex.Globalization.LanguageResources.GetString("Delete"),
                     Melrovex.Globalization.LanguageResources.GetString("AreYouSureYouWantToDelete"),
-                    BackgroundChoiceButtons.CancelContinueFinish, worker, true))
+                    BackgroundChoiceButtons.CancelOk, worker, true))
                 {
                     dlg.Start();
                 }

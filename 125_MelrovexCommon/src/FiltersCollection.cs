@@ -7,5 +7,20 @@ namespace Melrovex.Common
     /// </summary>
     public class FiltersCollection : Collection<IFilter>
     {
+        /// <summary>
+        /// The filter of that name, or null.
+        /// </summary>
+        public IFilter this[string name]
+        {
+            get
+            {
+                foreach (IFilter filter in this)
+                {
+                    if (filter.Name == name)
+                        return filter;
+                }
+                return null;
+            }
+        }
     }
 }

@@ -1,10 +1,11 @@
 /* Stand-in for the Windows kernel32.dll functions the programs call that Mono does not provide:
-   WritePrivateProfileString writes a key of an INI file as Windows does. */
+   WritePrivateProfileString writes a key of an INI file as Windows does; Sleep waits milliseconds. */
 #include <stdio.h>
 #include <stdlib.h>
 #include <string.h>
 #include <strings.h>
 #include <ctype.h>
+#include <unistd.h>
 
 static char *trim(char *s)
 {
@@ -83,4 +84,9 @@ int WritePrivateProfileString(const char *app, const char *key, const char *str,
         return 0;
     }
     return 1;
+}
+
+void Sleep(unsigned int ms)
+{
+    usleep(ms * 1000u);
 }

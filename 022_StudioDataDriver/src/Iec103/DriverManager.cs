@@ -261,7 +261,7 @@ namespace Studio.Data.Driver.Iec103
 		public virtual void Shutdown()
 		{
 			IEC103DotNetDriver.Bridge.AIec103DotNetFileDll.ShutBridge();
-			AIec103FileDll.ShutBridge();
+			AIec103FileDll.Iec103ShutBridge();
 			// The bridge flag is cleared before the types are cleared, so IsFeatureSupported
 			// returns false from this point on.
 			m_bIec103BridgeState = false;
@@ -364,7 +364,7 @@ namespace Studio.Data.Driver.Iec103
 					return CreateSettingsFile(path, device);
 				case ((int)FileFolderEnum.Menu):
 					return CreateMenuFile(path, device);
-				case ((int)FileFolderEnum.BTW):
+				case ((int)FileFolderEnum.BTC):
 					return CreateBTCFile(path, device);
 				case ((int)FileFolderEnum.Readout):
 					return CreateReadout(path, device);
@@ -537,7 +537,7 @@ namespace Studio.Data.Driver.Iec103
 		private void ShutDownIEC103Bridge()
 		{
 			IEC103DotNetDriver.Bridge.AIec103DotNetFileDll.ShutBridge();
-			AIec103FileDll.ShutBridge();
+			AIec103FileDll.Iec103ShutBridge();
 			m_bIec103BridgeState = false;
 		}
 
@@ -1072,7 +1072,7 @@ namespace Studio.Data.Driver.Iec103
 			{
 				case (int) FileFolderEnum.Setting :
 				case (int)FileFolderEnum.DisturbanceRecord:
-				case (int)FileFolderEnum.BTW:
+				case (int)FileFolderEnum.BTC:
 				case (int)FileFolderEnum.Log:
 				case (int)FileFolderEnum.Readout :
 				case (int)FileFolderEnum.S30FilesBranch:

@@ -6,7 +6,7 @@ using Studio.Data.Library;
 
 namespace Studio.Data.Driver.Iec103
 {
-    public class Iec103AssociationHelper : AbstractAssociationHelper
+    public partial class Iec103AssociationHelper : AbstractAssociationHelper
     {
         #region Member Variables
 

@@ -41,7 +41,7 @@ namespace Studio.Data.Driver.Iec103
             get
             {
                 // The base type string is followed by the BTC folder type number, as "base,n".
-                return string.Format("{0},{1}", base.SupportedType, (int)DataFileFolder.FolderTypeEnum.BTC);
+                return string.Format("{0},{1}", base.SupportedType, (int)FileFolderEnum.BTC);
             }
         }
 

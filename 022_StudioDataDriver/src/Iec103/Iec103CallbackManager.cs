@@ -10,6 +10,7 @@ using System.Runtime.ExceptionServices;
 using System.Runtime.InteropServices;
 using System.Security;
 using System.Windows.Forms;
+using Studio.MsgBox;
 using Studio.Data.Driver.IEC103DllWrapper;
 using Studio.Data.Driver.IEC103DllWrapper.File;
 
@@ -107,11 +108,11 @@ namespace Studio.Data.Driver.Iec103
 		private unsafe void buildUnmanagedResourcesCleanUp()
 		{
 			// Clean up function pointer
-			AIec103FileDll.Iec103SetMessageBoxCallback_P6MSG_M_BOOTLADER(0);
+			AIec103FileDll.Iec103SetMessageBoxCallback_P6MSG_M_BOOTLADER(IntPtr.Zero);
 			// The order matters: every callback pointer the driver holds is reset before its
 			// handle is freed in the loop below.
-			AIec103FileDll.Iec103SetMessageBoxCallback_P6MSG_Q_ANLAUF(0);
-			AIec103FileDll.Iec103SetIndicateActiveModemConnDisconnectedCallback(0);
+			AIec103FileDll.Iec103SetMessageBoxCallback_P6MSG_Q_ANLAUF(IntPtr.Zero);
+			AIec103FileDll.Iec103SetIndicateActiveModemConnDisconnectedCallback(IntPtr.Zero);
 
 			// Clean up callback handlers
 			for (int i = 0; i < this.callbackGCHandles.Count; i++)
@@ -328,10 +329,10 @@ namespace Studio.Data.Driver.Iec103
 
 			// The credentials are copied back to the driver only when the handler returns true. On
 			// cancel both native buffers are left as they were, and the driver gets Cancel.
-			if (DeviceAuthenticationRequestHandler.Instance.GetUsernameAndPasswordCSEd3(mode, errorArg, errorArg, availableUsernamesList, ref userName, maxSelectedUsernameBufferLength, ref password, 
+			if (DeviceAuthenticationRequestHandler.Instance.GetUsernameAndPasswordCSEd3(mode, errorArg, errorArg, availableUsernamesList, ref userName, maxSelectedUsernameBufferLength, out password, 
 				maxPasswordBufferLength, deviceInfo, authenticationMode, failedLoginCnt, new string(lastLoginSuccess), new string(lastLoginFailed), configDisabled, defaultPasswordAllowed, signatureKeysSupport) == true)
 			{
-				SecurityContext.PasswordExchangeStatus = SecurityContext.ExchangeStatus.Successful;
+				Studio.Data.Security.SecurityContext.PasswordExchangeStatus = Studio.Data.Security.SecurityContext.ExchangeStatus.Done;
 
 				IntPtr passwordPtr = Marshal.StringToHGlobalAnsi(password);
                 sbyte* pswChars = (sbyte*)passwordPtr.ToPointer();
@@ -354,7 +355,7 @@ namespace Studio.Data.Driver.Iec103
 			}
 			else
 			{
-				SecurityContext.PasswordExchangeStatus = SecurityContext.ExchangeStatus.Failed;
+				Studio.Data.Security.SecurityContext.PasswordExchangeStatus = Studio.Data.Security.SecurityContext.ExchangeStatus.Aborted;
 				return (int)DeviceAuthenticationRequestHandler.LogOnResult.Cancel;
 			}
 		}

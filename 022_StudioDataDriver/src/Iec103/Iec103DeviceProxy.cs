@@ -179,7 +179,7 @@ namespace Studio.Data.Driver.Iec103
         /// <summary>
         /// Dispose.
         /// </summary>
-        public sealed override void Dispose()
+        public void Dispose()
         {
             // Suppressing finalization is fine here because the shown cleanup releases no
             // unmanaged resources.

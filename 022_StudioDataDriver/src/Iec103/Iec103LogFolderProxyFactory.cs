@@ -40,9 +40,9 @@ namespace Studio.Data.Driver.Iec103
         {
             get
             {
-                // The registered type is the DisturbanceLog folder, even though the proxy is named
-                // for logs.
-                return string.Format("{0},{1}", base.SupportedType, (int)DataFileFolder.FolderTypeEnum.DisturbanceLog);
+                // The registered type is the Log folder, the folder type the driver reports as
+                // supported for logs.
+                return string.Format("{0},{1}", base.SupportedType, (int)FileFolderEnum.Log);
             }
         }
 

@@ -41,7 +41,7 @@ namespace Studio.Data.Driver.Iec103
             get
             {
                 // Unlike the S30 factories, this key has no trailing ",3".
-                return string.Format("{0},{1}", base.SupportedType, (int)DataFileFolder.FolderTypeEnum.Menu);
+                return string.Format("{0},{1}", base.SupportedType, (int)FileFolderEnum.Menu);
             }
         }
 

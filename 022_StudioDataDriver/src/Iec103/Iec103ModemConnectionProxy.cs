@@ -15,7 +15,7 @@ using Studio.Data.Driver.IEC103DllWrapper.File;
 
 namespace Studio.Data.Driver.Iec103
 {
-    public class Iec103ModemConnectionProxy : ModemConnectionProxy
+    public partial class Iec103ModemConnectionProxy : ModemConnectionProxy
     {
         #region member vars...
         private int m_iResponse;
@@ -284,7 +284,7 @@ namespace Studio.Data.Driver.Iec103
             {
                 // Only this error sets OpenConnectionResult; other setup failures leave it
                 // unchanged.
-                mOpenConnectionResult = OpenConnectionResultEnum.NoModemConfigured;
+                mOpenConnectionResult = OpenConnectionResultEnum.ModemNotDefined;
                 return false;
             }
 

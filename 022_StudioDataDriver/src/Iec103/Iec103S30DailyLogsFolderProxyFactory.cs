@@ -41,7 +41,7 @@ namespace Studio.Data.Driver.Iec103
             get
             {
                 // A trailing ",3" is appended after the folder type, for example "base,n,3".
-                return string.Format("{0},{1},3", base.SupportedType, (int)DataFileFolder.FolderTypeEnum.S3DailyLogs);
+                return string.Format("{0},{1},3", base.SupportedType, (int)FileFolderEnum.DailyLogs);
             }
         }
 

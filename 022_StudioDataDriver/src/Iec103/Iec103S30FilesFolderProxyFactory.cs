@@ -41,7 +41,7 @@ namespace Studio.Data.Driver.Iec103
             get
             {
                 // A trailing ",3" follows the folder type, as in the other S30 factories.
-                return string.Format("{0},{1},3", base.SupportedType, (int)DataFileFolder.FolderTypeEnum.S3Files);
+                return string.Format("{0},{1},3", base.SupportedType, (int)FileFolderEnum.Files);
             }
         }
 

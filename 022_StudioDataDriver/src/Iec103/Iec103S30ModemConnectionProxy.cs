@@ -62,9 +62,9 @@ namespace Studio.Data.Driver.Iec103
 				// When an empty string is passed, an error is generated.
 				unsafe
 				{
-					sbyte* suserNameBuffer = (strValue != null) ? strValue.ToCStrSigned() : null;
+					sbyte* suserNameBuffer = (strValue != null) ? Module1.pw(strValue) : null;
 					returnValue = AIec103FileDll.Iec103SetS30Username(suserNameBuffer);
-					suserNameBuffer.Release();
+					Module1.vz(suserNameBuffer);
 				}
 			}
 			else if (0 == strName.CompareTo("Password"))
@@ -72,9 +72,9 @@ namespace Studio.Data.Driver.Iec103
 				// When an empty string is passed, an error is generated.
 				unsafe
 				{
-					sbyte* spasswordBuffer = (strValue != null) ? strValue.ToCStrSigned() : null;
+					sbyte* spasswordBuffer = (strValue != null) ? Module1.pw(strValue) : null;
 					returnValue = AIec103FileDll.Iec103SetS30Password(spasswordBuffer);
-					spasswordBuffer.Release();
+					Module1.vz(spasswordBuffer);
 				}
 			}
 			else
@@ -138,7 +138,7 @@ namespace Studio.Data.Driver.Iec103
 			catch (Exception ex) // Handle all managed exceptions.
 			{
 				Debug.WriteLine(nameof(Iec103S30ModemConnectionProxy) + "::"
-					+ nameof(TestConnection) + "():" + " Iec103S30CheckConnection() failed. Exception occured.");
+					+ nameof(Test) + "():" + " Iec103S30CheckConnection() failed. Exception occured.");
 				Debug.WriteLine(ex.Message);
 				return false;
 			}
@@ -146,7 +146,7 @@ namespace Studio.Data.Driver.Iec103
 			if (returnValue != 0)
 			{
 				Debug.WriteLine(nameof(Iec103S30ModemConnectionProxy) + "::"
-					+ nameof(TestConnection) + "():" + " Iec103S30CheckConnection() failed, error: " + returnValue);
+					+ nameof(Test) + "():" + " Iec103S30CheckConnection() failed, error: " + returnValue);
 				return false;
 			}
 

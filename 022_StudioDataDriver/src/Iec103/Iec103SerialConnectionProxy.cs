@@ -14,7 +14,7 @@ namespace Studio.Data.Driver.Iec103
 	/// <summary>
 	///Iec103 serial connection proxy.
 	/// </summary>
-	public class Iec103SerialConnectionProxy : SerialConnectionProxy
+	public partial class Iec103SerialConnectionProxy : SerialConnectionProxy
 	{
 		/// <summary>
 		/// The response.

@@ -14,7 +14,7 @@ namespace Studio.Data.Driver.Modbus
   /// <summary>
   /// Static modbus dll interface
   /// </summary>
-  internal struct AModbusDll
+  internal partial struct AModbusDll
   {
     /// <summary>
     /// The prefix is joined to every trace line written by Shut so its output can be found in the
@@ -173,7 +173,7 @@ namespace Studio.Data.Driver.Modbus
 
       // Registry.GetValue returns null when the key is missing and the default (empty) when the
       // value is missing. The empty check below handles both cases.
-      string installDir = (string)Registry.GetValue(registryKey, registryValue, string.Empty);
+      string installDir = (string)Microsoft.Win32.Registry.GetValue(registryKey, registryValue, string.Empty);
       if (string.IsNullOrEmpty(installDir))
       {
         EventLogger.Instance.WriteError("Modbus install dir is unknown.");

@@ -5,7 +5,7 @@ using System.Runtime.InteropServices;
 
 namespace Studio.Data.Driver.Modbus
 {
-    class ModbusAssociationHelper : AbstractAssociationHelper
+    partial class ModbusAssociationHelper : AbstractAssociationHelper
     {
         private String mOnlineModelId;
 

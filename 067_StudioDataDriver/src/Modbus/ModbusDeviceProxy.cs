@@ -43,7 +43,7 @@ namespace Studio.Data.Driver.Modbus
 		/// <summary>
 		/// Sealed, so subclasses can only hook disposal through Dispose(bool).
 		/// </summary>
-		public override sealed void Dispose()
+		public void Dispose()
 		{
 			Dispose( true );
 			GC.SuppressFinalize( this );

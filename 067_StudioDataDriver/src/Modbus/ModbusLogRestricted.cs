@@ -8,7 +8,7 @@ namespace Studio.Data.Driver.Modbus
 /// Shared error list. GetInstance creates it lazily on first use.
 /// </summary>
 [System.Reflection.DefaultMember("Item")]
-	public class AModbusErrorList : AErrorList, IDisposable
+	public partial class AModbusErrorList : AErrorList, IDisposable
 	{
 		private static AModbusErrorList m_pInstance = (AModbusErrorList)null;
 
@@ -51,7 +51,7 @@ namespace Studio.Data.Driver.Modbus
 				this.free_managed();
 			}
 		}
-		public sealed override void Dispose()
+		public void Dispose()
 		{
 			this.Dispose(true);
 			GC.SuppressFinalize(this);

@@ -25,9 +25,9 @@ namespace Studio.Data.Driver.Modbus
 		: base( element )
 		{ // Start - constructor declaration
 			// A null or empty password is replaced by the default "AAAA" at construction time.
-			if( null == Element.Password || String.Empty == Element.Password )
+			if( null == TypedData.Password || String.Empty == TypedData.Password )
 			{
-				Element.Password = "AAAA";
+				TypedData.Password = "AAAA";
 			}
 		}
 

@@ -1,6 +1,7 @@
 using System;
 using Studio.Data.Library.Device.Connection;
 using Studio.Data.Library;
+using Studio.Data.Model;
 using Studio.Data.Model.Configuration;
 using System.Diagnostics;
 using Studio.Data.Model.Configuration.Connection;
@@ -12,7 +13,7 @@ namespace Studio.Data.Driver.Modbus
     /// Serial connection proxy that drives the native Modbus library; it owns the unmanaged
     /// parameter block and the connection descriptor held in it.
     /// </summary>
-    public class ModbusSerialConnectionProxy : SerialConnectionProxy, IDisposable
+    public partial class ModbusSerialConnectionProxy : SerialConnectionProxy, IDisposable
     {
         /// <summary>
         /// Points to native memory; free_unmanaged deletes it and resets it to null, so nothing may
@@ -253,7 +254,7 @@ namespace Studio.Data.Driver.Modbus
 
             AssociationHelper = new ModbusAssociationHelper(this);
 
-            if (false == AssociationHelper.InitModelAndSerial())
+            if (false == AssociationHelper.ReadModelAndSerial())
             {
                 Debug.WriteLine("Studio::Data::Driver::Modbus::ModbusSerialConnectionProxy::Test(): " + "Error: ModbusAssociationHelper::InitModelAndSerial() failed.");
 
@@ -276,7 +277,7 @@ namespace Studio.Data.Driver.Modbus
                 false == string.IsNullOrEmpty(AssociationHelper.Type()) &&
                 false == string.IsNullOrEmpty(AssociationHelper.ModelId()))
             {
-                pTmpDevice = Data.GetFirstParentByType(typeof(DataDevice));
+                pTmpDevice = (DataDevice)Data.GetFirstParentByType(typeof(DataDevice));
 
                 if (null != pTmpDevice)
                 {
@@ -350,7 +351,7 @@ namespace Studio.Data.Driver.Modbus
         private void SetModelID()
         {
             int ErrorCode;
-            DataDevice pTmpDevice = Data.GetFirstParentByType(typeof(DataDevice));
+            DataDevice pTmpDevice = (DataDevice)Data.GetFirstParentByType(typeof(DataDevice));
 
             this.ModelID = -1;
 
@@ -453,7 +454,7 @@ namespace Studio.Data.Driver.Modbus
             }
         }
 
-        public sealed override void Dispose()
+        public void Dispose()
         {
             this.Dispose(true);
             GC.SuppressFinalize(this);

@@ -27,7 +27,12 @@ namespace Studio.Data.Model.Interface
         /// <summary>
         /// Finalize error
         /// </summary>
-        FinalizeError
+        FinalizeError,
+        // Names the IEC 103 extended-platform converters use for the statuses above
+        Success = OK,
+        Initialize = InitializeError,
+        Convert = ConvertError,
+        Finalize = FinalizeError
     }
 
     /// <summary>

@@ -1,4 +1,3 @@
-using Studio.Data.Library.FileFormat;
 
 namespace Studio.View.Module.Document.Disturbances
 {

@@ -2,7 +2,6 @@ using System.Drawing.Printing;
 using System.Windows.Forms;
 using Melrovex.TLV.Tree;
 using Studio.Data.Library;
-using Studio.ViewLibrary.Presentation.Bootstrapping;
 using Studio.View.Module.Document.SettingsDocumentPrint;
 using Studio.Data.Driver;
 

@@ -8,9 +8,7 @@ namespace Studio.View.Module.Document.ReadoutDocument
     using System.Diagnostics.CodeAnalysis;
     using System.Drawing;
     using System.Windows.Forms;
-    using Melrovex.ComponentModel.Licensing;
     using Melrovex.Globalization;
-    using Studio.Configuration;
     using Studio.Data.Driver;
     using Studio.Data.Driver.File;
     using Studio.Data.Facade.FilesManagement;

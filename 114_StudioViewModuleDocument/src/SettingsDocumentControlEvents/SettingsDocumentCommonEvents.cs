@@ -3,7 +3,6 @@ using Studio.Data.Driver.File;
 using Studio.View.Module.Document.Editors;
 using Studio.View.Module.Document.SettingsDocumentClipboards;
 using Studio.View.Module.Document.SettingsDocumentCollections;
-using Studio.View.Module.Document.SettingsDocumentEditors;
 using Studio.View.Module.Document.SettingsDocumentMenus;
 using Studio.View.Module.Document.SettingsDocumentTreeListViews;
 using System;
@@ -110,8 +109,8 @@ namespace Studio.View.Module.Document.SettingsDocumentControlEvents
 
                 // Paste goes ahead when either status is Match. Any other status returns without
                 // copying anything.
-                if (mSingleMatching == SettingsDocumentClipboard.ClipboardSelectionMatchStatus.Match ||
-                    mBlockMatching == SettingsDocumentClipboard.ClipboardSelectionMatchStatus.Match)
+                if (mSingleMatching == SettingsDocumentClipboard.ClipboardSelectionMatchStatus.Matching ||
+                    mBlockMatching == SettingsDocumentClipboard.ClipboardSelectionMatchStatus.Matching)
                 {
                     this.mPresenter.Clipboard.PrepareClipboardDataToPaste(dstCollection, ref srcSettingsList, ref dstSettingsList);
                 }
@@ -139,7 +138,7 @@ namespace Studio.View.Module.Document.SettingsDocumentControlEvents
                 SettingsDocumentClipboard.ClipboardSelectionMatchStatus match;
                 match = this.mPresenter.Clipboard.CanPasteMultiple(dstCollection);
 
-                if (match != SettingsDocumentClipboard.ClipboardSelectionMatchStatus.Match)
+                if (match != SettingsDocumentClipboard.ClipboardSelectionMatchStatus.Matching)
                 {
                     return;
                 }
@@ -231,7 +230,7 @@ namespace Studio.View.Module.Document.SettingsDocumentControlEvents
             // SettingsCopyCollection throws here.
             string tooltip = this.mPresenter.Clipboard.GetPasteToolTip((copyCollection.Count > 1 ? blockItemMatch : singleItemMatch));
 
-            treeListView.ToolStrip.TSBPasteSingle.Enabled = (singleItemMatch == SettingsDocumentClipboard.ClipboardSelectionMatchStatus.Match ||
+            treeListView.ToolStrip.TSBPasteSingle.Enabled = (singleItemMatch == SettingsDocumentClipboard.ClipboardSelectionMatchStatus.Matching ||
                 blockItemMatch == SettingsDocumentClipboard.ClipboardSelectionMatchStatus.Matching);
             treeListView.ToolStrip.TSBPasteSingle.ToolTipText = (treeListView.ToolStrip.TSBPasteSingle.Enabled ? string.Empty : tooltip);
 

@@ -3,10 +3,8 @@ using System.Windows.Forms;
 using Studio.Data.Library;
 using Studio.MsgBox;
 using Studio.View.Module.Document.SettingsDocumentTreeListViews;
-using Studio.ViewLibrary.Presentation.DataContainers;
 using Studio.Data.Driver;
 using Studio.Data.Security;
-using Studio.View.Module.Document.Operations;
 
 namespace Studio.View.Module.Document.SettingsDocumentControlEvents
 {

@@ -1,15 +1,12 @@
 using System.Windows.Forms;
 using Melrovex.Common;
-using Melrovex.TLV.Command;
 using Melrovex.TLV.Tree;
 using Studio.Data.Library;
 using Studio.Settings;
 using Studio.View.Module.Document.SettingsDocumentCollections;
 using Studio.View.Module.Document.SettingsDocumentToolbars;
 using Studio.View.Module.Document.SettingsDocumentTreeListViews;
-using Studio.ViewLibrary.Presentation.DataContainers;
 using Studio.Data.Driver;
-using Studio.View.Module.Document.Operations;
 using Studio.Data.Security;
 
 namespace Studio.View.Module.Document.SettingsDocumentControlEvents

@@ -3,11 +3,8 @@ using Melrovex.TLV.Tree;
 using Studio.Data.Driver;
 using Studio.Data.Library;
 using Studio.Registry;
-using Studio.Settings.Configuration;
-using Studio.View.Module.Document.Operations;
 using Studio.View.Module.Document.SettingsDocumentCollections;
 using Studio.View.Module.Document.SettingsDocumentTreeListViews;
-using Studio.ViewLibrary.Presentation.DataContainers;
 
 namespace Studio.View.Module.Document.SettingsDocumentControlEvents
 {

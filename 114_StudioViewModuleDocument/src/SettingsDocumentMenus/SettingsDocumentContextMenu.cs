@@ -342,7 +342,7 @@ namespace Studio.View.Module.Document.SettingsDocumentMenus
             string tooltip = presenter.Clipboard.GetPasteToolTip((copyCollection.Count > 1 ? blockItemMatch : singleItemMatch));
             // Single paste requires the Match status and block paste requires Matching. OnPaste
             // accepts Match for both, so this menu and the handler may disagree.
-            this.mElementTSIPaste.Enabled = (singleItemMatch == SettingsDocumentClipboard.ClipboardSelectionMatchStatus.Match ||
+            this.mElementTSIPaste.Enabled = (singleItemMatch == SettingsDocumentClipboard.ClipboardSelectionMatchStatus.Matching ||
                 blockItemMatch == SettingsDocumentClipboard.ClipboardSelectionMatchStatus.Matching);
             this.mElementTSIPaste.ToolTipText = (this.mElementTSIPaste.Enabled ? string.Empty : tooltip);
 

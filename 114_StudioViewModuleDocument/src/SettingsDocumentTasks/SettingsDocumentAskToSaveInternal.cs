@@ -11,7 +11,6 @@ using Studio.Logger;
 using Studio.MsgBox;
 using Studio.View.Library;
 using Studio.View.Module.Document.Analyzers;
-using Framework.Common;
 
 namespace Studio.View.Module.Document.SettingsDocumentTasks
 {

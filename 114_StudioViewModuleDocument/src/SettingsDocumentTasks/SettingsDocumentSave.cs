@@ -11,7 +11,6 @@ using Studio.View.Controls.Dialog;
 using Studio.View.Library;
 using Studio.View.Module.Document.Analyzers;
 using Studio.Infrastructure;
-using Framework.Common;
 using Studio.Logger;
 using Studio.MsgBox;
 

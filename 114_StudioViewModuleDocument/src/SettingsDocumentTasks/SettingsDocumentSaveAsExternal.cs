@@ -12,7 +12,6 @@ using Studio.Logger;
 using Studio.View.Library;
 using Studio.View.Module.Document.Analyzers;
 using Studio.MsgBox;
-using Framework.Common;
 
 namespace Studio.View.Module.Document.SettingsDocumentTasks
 {

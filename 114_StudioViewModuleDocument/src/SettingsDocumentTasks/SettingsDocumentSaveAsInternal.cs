@@ -16,7 +16,6 @@ using Studio.View.Library;
 using Studio.View.Module.Document.Analyzers;
 using Studio.Infrastructure;
 using Studio.MsgBox;
-using Framework.Common;
 
 namespace Studio.View.Module.Document.SettingsDocumentTasks
 {

@@ -6,7 +6,6 @@ using Studio.Data.Model;
 using Studio.Infrastructure;
 using Studio.View.Module.General.TLV;
 using Melrovex.Globalization;
-using Studio.View.Library.SuggestionList;
 using Studio.Settings;
 using Studio.Security;
 using Studio.Data.Model.Configuration;
@@ -277,8 +276,8 @@ namespace Studio.View.Module.General.NodeHelper
                 DataDevice dataDevice = proxy.Data as DataDevice;
                 if (dataDevice != null)
                 {
-                    isCei103 = dataDevice.ProtocolType == (int)DataDevice.Protocol.Cei103;
-                    isCei870 = dataDevice.ProtocolType == (int)DataDevice.Protocol.IEC;
+                    isCei103 = dataDevice.ProtocolType == (int)ProtocolTypeEnum.CEI103;
+                    isCei870 = dataDevice.ProtocolType == (int)ProtocolTypeEnum.IEC870_5_103;
                     // A device counts as having a serial only if the serial is non-empty and not
                     // marked as ignored; disassociation needs this.
                     mafs = !string.IsNullOrEmpty(dataDevice.Serial) && !dataDevice.IgnoreSerial;

@@ -3,14 +3,11 @@ using Studio.Data.Library;
 using Studio.Data.Model;
 using Studio.Data.Model.Configuration;
 using Studio.Infrastructure;
-using Studio.View.Module.General.Forms;
 using Studio.View.Module.General.TLV.Elements.Device;
 using Studio.View.Module.General.Properties;
-using Framework.Print;
 using Melrovex.Globalization;
 using Studio.MsgBox;
 using Studio.Security;
-using Framework.TLV ;
 using System.Globalization;
 using Studio.Logger;
 

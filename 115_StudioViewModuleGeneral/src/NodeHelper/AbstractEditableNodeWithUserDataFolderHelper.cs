@@ -5,17 +5,13 @@ using System.IO;
 using System.Xml.XPath;
 
 using Melrovex.Globalization;
-using Melrovex.Collections;
 using Studio.Data.Library;
 using Studio.Data.Model;
 using Studio.Data.Model.Configuration;
-using Studio.Data.Model.Core;
 using Studio.Data.Facade;
 using Studio.Infrastructure;
-using Studio.Infrastructure.Properties;
 using Studio.MsgBox;
 using Studio.Security;
-using Studio.View.Library.Tools;
 using Studio.View.Module.General.Dialogs;
 using Studio.View.Module.General.Properties;
 

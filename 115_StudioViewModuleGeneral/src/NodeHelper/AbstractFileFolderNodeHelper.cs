@@ -201,7 +201,7 @@ namespace Studio.View.Module.General.NodeHelper
                 if (dataFileFolder != null)
                 {
                     bool deviceBridgeInitialized = true;
-                    bool isCEI870orCEI103 = (dataFileFolder.ProtocolType == (int)DataFileFolder.Protocol.Cei103 || dataFileFolder.ProtocolType == (int)DataFileFolder.Protocol.IEC);
+                    bool isCEI870orCEI103 = (dataFileFolder.ProtocolType == (int)ProtocolTypeEnum.CEI103 || dataFileFolder.ProtocolType == (int)ProtocolTypeEnum.IEC870_5_103);
                     var device = proxy.Data.GetFirstParentByType<DataDevice>();
 
                     if (device != null)

@@ -3,19 +3,14 @@ using System.Collections.Generic;
 using System.Drawing;
 using System.IO;
 using System.Linq;
-using Melrovex.Framework.TLV;
-using Melrovex.Framework.TLV.Elements;
-using Melrovex.Framework.TLV.Elements.Folder;
 using Melrovex.Globalization;
 using Studio.Data.Facade;
 using Studio.Data.Facade.FilesManagement;
 using Studio.Data.Library;
 using Studio.Data.Library.Device;
-using Studio.Data.Library.Visitors;
 using Studio.Data.Model;
 using Studio.Data.Model.Configuration;
 using Studio.Infrastructure;
-using Studio.Infrastructure.Messaging.Serialize;
 using Studio.MsgBox;
 using Studio.Security;
 using Studio.View.Module.Document.SettingsDocumentContext;
@@ -616,9 +611,9 @@ namespace Studio.View.Module.General.NodeHelper
                     file = tmpProxy.Data as DataFile;
                 }
 
-                bool isModbus = dataFileFolder.ProtocolType == (int)ProtocolType.MODBUS;
-                bool isIEC103 = dataFileFolder.ProtocolType == (int)ProtocolType.IEC103;
-                bool isCourier = dataFileFolder.ProtocolType == (int)ProtocolType.COURIER;
+                bool isModbus = dataFileFolder.ProtocolType == (int)ProtocolTypeEnum.MODBUS;
+                bool isIEC103 = dataFileFolder.ProtocolType == (int)ProtocolTypeEnum.IEC103;
+                bool isCourier = dataFileFolder.ProtocolType == (int)ProtocolTypeEnum.COURIER;
 
                 //is Settings folder
                 bool isSettingsFolder = dataFileFolder.FolderTypeId == (int)FileFolderEnum.Settings;
@@ -1026,7 +1021,7 @@ namespace Studio.View.Module.General.NodeHelper
                 return false;
             }
 
-            if (fileFolder.ProtocolType != (int)ProtocolType.IEC103)
+            if (fileFolder.ProtocolType != (int)ProtocolTypeEnum.IEC103)
             {
                 return true;
             }

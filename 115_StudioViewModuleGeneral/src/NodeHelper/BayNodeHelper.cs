@@ -4,7 +4,6 @@ using Studio.Data.Library;
 using Studio.Data.Model;
 using Studio.Data.Model.Configuration;
 using Studio.Infrastructure;
-using Studio.View.Module.General.Forms;
 using Studio.View.Module.General.TLV.Elements.Connection;
 using Studio.View.Module.General.Properties;
 using System.Windows.Forms;

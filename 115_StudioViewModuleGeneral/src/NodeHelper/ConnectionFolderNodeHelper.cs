@@ -3,7 +3,6 @@ using Studio.Data.Library;
 using Studio.Data.Model;
 using Studio.Data.Model.Configuration;
 using Studio.Infrastructure;
-using Studio.View.Module.General.Forms;
 using Studio.View.Module.General.TLV;
 using Studio.View.Module.General.TLV.Elements.ConnectionsFolder;
 using Studio.View.Module.General.TLV.Elements.Device;

@@ -3,7 +3,6 @@ using Studio.Data.Library;
 using Studio.Data.Model;
 using Studio.Data.Model.Configuration;
 using Studio.Infrastructure;
-using Studio.View.Module.General.Forms;
 
 namespace Studio.View.Module.General.NodeHelper
 {

@@ -4,6 +4,7 @@ using Studio.Data.Library;
 using Studio.View.Module.General.TLV;
 using Studio.View.Module.General.TLV.Elements.FileFolder;
 using Studio.Data.Model;
+using Studio.Data.Model.Configuration;
 using System.Globalization;
 
 namespace Studio.View.Module.General.NodeHelper
@@ -50,7 +51,7 @@ namespace Studio.View.Module.General.NodeHelper
         {
             // Compatibility key is the base type plus the Disturbances subtype, e.g. "<type>,<n>",
             // formatted invariantly so the key does not depend on culture.
-            get { return string.Format(CultureInfo.InvariantCulture,"{0},{1}", base.CompatibleType, (int)SubType.Disturbances); }
+            get { return string.Format(CultureInfo.InvariantCulture,"{0},{1}", base.CompatibleType, (int)FileFolderEnum.Disturbances); }
         }
 
         /// <summary>

@@ -6,7 +6,6 @@ using Melrovex.Globalization;
 using Studio.Data.Library;
 using Studio.Data.Model;
 using Studio.Data.Model.Configuration;
-using Studio.Data.Tools;
 using Studio.Infrastructure;
 using Studio.View.Module.Document;
 using Studio.View.Module.General.Properties;
@@ -38,7 +37,7 @@ namespace Studio.View.Module.General.NodeHelper
 		{
 			get
 			{
-                return String.Format(CultureInfo.InvariantCulture, "{0},{1}", base.CompatibleType, (int)FolderTypeEnum.EventsFolder);
+                return String.Format(CultureInfo.InvariantCulture, "{0},{1}", base.CompatibleType, (int)FileFolderEnum.Events);
 			}
 		}
 
@@ -113,7 +112,7 @@ namespace Studio.View.Module.General.NodeHelper
 
 			if (proxy != null && base.IsCompatible(proxy.Data))
 			{
-				bool accessibility = Security.Tools.IsElementAccessible(proxy.Data);
+				bool accessibility = Studio.Security.Tools.IsElementAccessible(proxy.Data);
 				bool channelInitialized = IsBridgeInitialized(proxy);
 
                 DataDevice device = proxy.Data.GetFirstParentByType<DataDevice>();

@@ -6,7 +6,6 @@ using Melrovex.Globalization;
 using Studio.Data.Library;
 using Studio.Data.Model;
 using Studio.Data.Model.Configuration;
-using Studio.Data.Tools;
 using Studio.Infrastructure;
 using Studio.View.Module.General.Properties;
 using Studio.View.Module.General.TLV;
@@ -66,7 +65,7 @@ namespace Studio.View.Module.General.NodeHelper
 		{
 			get
 			{
-                return String.Format(CultureInfo.InvariantCulture, "{0},{1}", base.CompatibleType, (int)FolderTypeEnum.IEC61850Folder);
+                return String.Format(CultureInfo.InvariantCulture, "{0},{1}", base.CompatibleType, (int)FileFolderEnum.IEC61850);
 			}
 		}
 

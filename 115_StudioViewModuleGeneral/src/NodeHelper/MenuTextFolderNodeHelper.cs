@@ -4,6 +4,7 @@ using System.Windows.Forms;
 using Melrovex.Globalization;
 using Studio.Data.Library;
 using Studio.Data.Model;
+using Studio.Data.Model.Configuration;
 using Studio.Infrastructure;
 using Studio.View.Module.Document;
 using Studio.View.Module.General.Properties;
@@ -25,7 +26,7 @@ namespace Studio.View.Module.General.NodeHelper
         {
             get
             {
-                return String.Format(CultureInfo.InvariantCulture, "{0},{1}", base.CompatibleType, (int)FolderTypeEnum.MenuTextFolder);
+                return String.Format(CultureInfo.InvariantCulture, "{0},{1}", base.CompatibleType, (int)FileFolderEnum.Menu);
             }
         }
 

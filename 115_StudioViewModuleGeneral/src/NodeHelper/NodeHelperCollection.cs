@@ -1,7 +1,5 @@
-using Framework.TLV;
 using System.Windows.Forms;
 using Studio.Logger;
-using Studio.Infrastructure.Smart;
 using Studio.Data.Library;
 using Studio.MsgBox;
 using Studio.Data.Model;

@@ -2,6 +2,7 @@ using System;
 using System.Globalization;
 using Studio.Data.Library;
 using Studio.Data.Model;
+using Studio.Data.Model.Configuration;
 using Studio.View.Module.General.TLV;
 using Studio.View.Module.General.TLV.Elements.FileFolder;
 
@@ -30,7 +31,7 @@ namespace Studio.View.Module.General.NodeHelper
         {
             get
             {
-                return String.Format(CultureInfo.InvariantCulture, "{0},{1}", base.CompatibleType, (int)FolderTypeEnum.ReadoutFolder);
+                return String.Format(CultureInfo.InvariantCulture, "{0},{1}", base.CompatibleType, (int)FileFolderEnum.Readout);
             }
         }
 

@@ -6,7 +6,6 @@ using Melrovex.Globalization;
 using Studio.Data.Library;
 using Studio.Data.Model;
 using Studio.Data.Model.Configuration;
-using Studio.Data.Tools;
 using Studio.Infrastructure;
 using Studio.View.Module.Document;
 using Studio.View.Module.General.Properties;
@@ -63,7 +62,7 @@ namespace Studio.View.Module.General.NodeHelper
         {
             get
             {
-                return String.Format(CultureInfo.InvariantCulture, "{0},{1}", base.CompatibleType, (int)FolderTypeEnum.SettingsFolder);
+                return String.Format(CultureInfo.InvariantCulture, "{0},{1}", base.CompatibleType, (int)FileFolderEnum.Settings);
             }
         }
 

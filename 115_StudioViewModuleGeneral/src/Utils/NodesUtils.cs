@@ -9,13 +9,11 @@ namespace Studio.View.Module.General.Utils
     using Studio.Data.Library.Device;
     using Studio.Data.Model;
     using Studio.Data.Model.Configuration;
-    using Studio.Infrastructure.EventAggregation;
     using Studio.Logger;
     using Studio.MsgBox;
     using Studio.Security;
     using Studio.View.Library;
     using Studio.View.Module.General.Properties;
-    using Studio.Framework;
     using Studio.Infrastructure;
     using Studio.Settings.Properties;
 

@@ -1,3 +1,4 @@
+using Studio.Data.Library;
 using Studio.Data.Library.Device;
 using Studio.Data.Library.Device.Connection;
 using Studio.Data.Library.Device.Command;
@@ -34,19 +35,19 @@ namespace Studio.Data.Driver.Command.Iec103
         protected static string SerialNotAvailable = "Not available";
         protected static string MinorSoftwareVersionNotAvailable = Melrovex.Globalization.LanguageResources.GetString("NotMeasured");
         private static string m_strIec103CyberSecurity = "Iec103CyberSecurity";
-        private string m_strDeviceType;
-        private string m_strSoftwareVersion;
-        private string m_strNameOfManufacturer;
+        private string m_strDeviceType = "DeviceType";
+        private string m_strSoftwareVersion = "SoftwareVersion";
+        private string m_strNameOfManufacturer = "NameOfManufacturer";
 
-        private string m_strFNumber;
+        private string m_strFNumber = "FNumber";
 
-        private string m_strIEDSWVersion;
+        private string m_strIEDSWVersion = "IEDSWVersion";
 
-        private string m_strIEC61850EditionMode;
+        private string m_strIEC61850EditionMode = "IEC61850EditionMode";
         
-        private string m_strExtendedModel;
+        private string m_strExtendedModel = "ExtendedModel";
 
-        private string m_strFullSoftwareVersion;
+        private string m_strFullSoftwareVersion = "FullSoftwareVersion";
 
         private bool m_bSupportsSclCommands;
         private bool m_bIsCyberSecurityDevice;
@@ -172,23 +173,23 @@ namespace Studio.Data.Driver.Command.Iec103
             int result = this.ChangePassword(strNewPassword, defaultPasswordAllowed);
             switch (result)
             {
-                case AIec103FileDll.S_OK:
-                    return ChangePasswordEnum.changepasswordSuccessful;
+                case 0:
+                    return ChangePasswordEnum.OK;
                 case -1:
-                    return ChangePasswordEnum.changepasswordUserCancel;
+                    return ChangePasswordEnum.UserCancel;
                 case -2:
-                    return ChangePasswordEnum.changepasswordTunnelClosedByDevice;
+                    return ChangePasswordEnum.TunnelClosedByDevice;
                 default:
                     Debug.WriteLine("Studio::Data::Driver::Command::Iec103::AIec103CommandControl::SetRelayPassword(): " +
                         "Iec103CSChangePassword() failed: " + result);
-                    return ChangePasswordEnum.changepasswordGeneralFail;
+                    return ChangePasswordEnum.Error;
             }
         }
 
         public override ChangePasswordEnum SetRelayPasswordForCSEd3(string username, string strNewPassword, bool passwordDisabled)
         {
             //Not supported for IEC103.
-            return ChangePasswordEnum.changepasswordSetPasswordForOtherUserNotSupported;
+            return ChangePasswordEnum.NotSupported;
         }
 
         /// <summary>
@@ -197,7 +198,7 @@ namespace Studio.Data.Driver.Command.Iec103
         public override int LogOffDevice()
         {
             int result = AIec103FileDll.Iec103SendOnlineLogoutCSDevice();
-            if (result != AIec103FileDll.S_OK)
+            if (result != 0)
             {
                 Debug.WriteLine("Studio::Data::Driver::Command::Iec103::AIec103CommandControl::LogOffDevice(): " +
                     "AIec103CommandControl::LogOffDevice() failed :" + result);

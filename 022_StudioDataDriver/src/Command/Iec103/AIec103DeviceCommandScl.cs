@@ -87,7 +87,7 @@ namespace Studio.Data.Driver.Command.Iec103
         /// unsupported connection gives false without contacting the device.
         /// </summary>
         [return: MarshalAs(UnmanagedType.U1)]
-        public override bool Execute(int iCommand)
+        public override unsafe bool Execute(int iCommand)
         {
             string facadeDllPath = FacadeDllName;
             // A bare file name is resolved next to this assembly, not against the working
@@ -217,14 +217,14 @@ namespace Studio.Data.Driver.Command.Iec103
 
             // errorArg is passed for two consecutive arguments.
             if (DeviceAuthenticationRequestHandler.Instance.GetUsernameAndPasswordCSEd3(mode,
-                errorArg, errorArg, new List<string>(availableUsernames), ref username, usernameMaxLength, ref password,
+                errorArg, errorArg, new List<string>(availableUsernames), ref username, usernameMaxLength, out password,
                 passwordMaxLength, deviceInfo, authenticationMode, failedLoginCnt, lastSuccessfulLogin, lastFailedLogin,
                 configDisabled, defaultPasswordAllowed, signatureKeysSupport) == false)
             {
-                SecurityContext.PasswordExchangeStatus = SecurityContext.ExchangeStatus.exchangeUserCanceled;
+                SecurityContext.PasswordExchangeStatus = SecurityContext.ExchangeStatus.Aborted;
                 return 1;
             }
-            SecurityContext.PasswordExchangeStatus = SecurityContext.ExchangeStatus.exchangeSuccessfull;
+            SecurityContext.PasswordExchangeStatus = SecurityContext.ExchangeStatus.Done;
             return 0;
         }
 

@@ -122,7 +122,7 @@ namespace Studio.Data.Driver.Command.Iec103
         public override ChangePasswordEnum SetRelayPassword(int iLevel, string strNewPassword, bool defaultPasswordAllowed)
         {
             // The UI gets a distinct "not supported" result here rather than a plain failure.
-            return ChangePasswordEnum.ChangePassword_OperationNotSupported;
+            return ChangePasswordEnum.NotSupported;
         }
 
         #endregion

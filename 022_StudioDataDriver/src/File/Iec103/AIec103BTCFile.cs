@@ -9,7 +9,7 @@ namespace Studio.Data.Driver.File.Iec103
     /// <summary>
     /// IEC103 BTC file.
     /// </summary>
-    public class AIec103BTCFile : AFileTyped
+    public partial class AIec103BTCFile : AFileTyped
 	{
 		/// <summary>
 		/// Error (calculated codes)
@@ -54,9 +54,9 @@ namespace Studio.Data.Driver.File.Iec103
 			Debug.Assert (Language != null);
 
             /// Creates content buffer.
-            sbyte* typeBuffer = (Type != null) ? Type.ToCStrSigned() : null;
-            sbyte* modelBuffer = (Model != null) ? Model.ToCStrSigned() : null;
-            sbyte* langBuffer = (Language != null) ? Language.ToCStrSigned() : null;
+            sbyte* typeBuffer = (Type != null) ? Module1.pw(Type) : null;
+            sbyte* modelBuffer = (Model != null) ? Module1.pw(Model) : null;
+            sbyte* langBuffer = (Language != null) ? Module1.pw(Language) : null;
             Debug.Assert(typeBuffer != null);
             Debug.Assert(modelBuffer != null);
             Debug.Assert(langBuffer != null);
@@ -79,9 +79,9 @@ namespace Studio.Data.Driver.File.Iec103
             }
             finally
             {
-                typeBuffer.Release();
-                modelBuffer.Release();
-                langBuffer.Release();
+                Module1.vz(typeBuffer);
+                Module1.vz(modelBuffer);
+                Module1.vz(langBuffer);
             }
 
 			// Validates.
@@ -111,7 +111,7 @@ namespace Studio.Data.Driver.File.Iec103
             }
             else
             {
-                contentBuffer = filePath.ToCStrSigned();
+                contentBuffer = Module1.pw(filePath);
             }
             Debug.Assert (contentBuffer != null);
 
@@ -128,7 +128,7 @@ namespace Studio.Data.Driver.File.Iec103
             }
             finally
             {
-                contentBuffer.Release();
+                Module1.vz(contentBuffer);
             }
 
             // Validate.

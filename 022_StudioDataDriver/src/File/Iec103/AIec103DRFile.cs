@@ -10,7 +10,7 @@ using Studio.Data.Driver.IEC103DllWrapper.File;
 
 namespace Studio.Data.Driver.File.Iec103
 {
-	public class AIec103DRFile : AFileDR
+	public partial class AIec103DRFile : AFileDR
 	{
 		public unsafe AIec103DRFile()
 		{
@@ -94,18 +94,18 @@ namespace Studio.Data.Driver.File.Iec103
         else
         {
           // from constructor we use new FileFormatAsText=string.Empty
-          m_ComTradeFormat = ComTradeFormat.Format_2001_BIN;
+          m_ComTradeFormat = ComTradeFormat.Format_2001;
           // Defaults are set first, so any text that matches nothing ends as 2001 binary with
           // native code 3.
           m_iIec103ComTradeFormat = 3;
           if (0 == value.CompareTo("2001 (binary)"))
           {
-            m_ComTradeFormat = ComTradeFormat.Format_2001_BIN;
+            m_ComTradeFormat = ComTradeFormat.Format_2001;
             m_iIec103ComTradeFormat = 3;
           }
           else if (0 == value.CompareTo("1991 (binary)"))
           {
-            m_ComTradeFormat = ComTradeFormat.Format_1991_BIN;
+            m_ComTradeFormat = ComTradeFormat.Format_1991;
             m_iIec103ComTradeFormat = 5;
           }
           else

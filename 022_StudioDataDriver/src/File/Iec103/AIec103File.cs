@@ -16,7 +16,7 @@ using Studio.Data.Driver.IEC103DllWrapper.File;
 
 namespace Studio.Data.Driver.File.Iec103
 {
-    public class AIec103File : AFileHeadered
+    public partial class AIec103File : AFileHeadered
     {
         public enum Error
         {
@@ -634,7 +634,7 @@ namespace Studio.Data.Driver.File.Iec103
         /// The argument is checked before the file state, so a null setting gives InvalidParameters
         /// even when no file is open. Only AIec103Setting instances are accepted.
         /// </summary>
-        public AIec103File.Error ReadoutSetting(ASettingElement pSetting)
+        public unsafe AIec103File.Error ReadoutSetting(ASettingElement pSetting)
         {
             if (pSetting == null)
             {

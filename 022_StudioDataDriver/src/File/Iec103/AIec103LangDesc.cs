@@ -5,7 +5,7 @@ namespace Studio.Data.Driver.File.Iec103
     /// <summary>
     /// Language descriptor.
     /// </summary>
-	public class AIec103LangDesc : ALangDesc
+	public partial class AIec103LangDesc : ALangDesc
 	{
 		/// <summary>
 		/// Initializes a new instance of the <see cref="AIec103LangDesc"/> class.

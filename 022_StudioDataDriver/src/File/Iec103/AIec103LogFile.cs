@@ -16,7 +16,7 @@ namespace Studio.Data.Driver.File.Iec103
     /// Base class for relay log downloads, backed by a native file handle that is opened from the
     /// device type, model and language.
     /// </summary>
-    public abstract class AIec103LogFile : AFileTyped
+    public abstract partial class AIec103LogFile : AFileTyped
     {
         protected bool m_bIsChecked;
         protected AIec103File m_pFile;

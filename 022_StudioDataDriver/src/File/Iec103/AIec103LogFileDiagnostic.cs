@@ -9,7 +9,7 @@ using Studio.Data.Driver.IEC103DllWrapper.File;
 
 namespace Studio.Data.Driver.File.Iec103
 {
-	public class AIec103LogFileDiagnostic : AIec103LogFile
+	public partial class AIec103LogFileDiagnostic : AIec103LogFile
 	{
 		/// <summary>
 		/// This constructor chains to the parameterless constructor first, so base setup runs

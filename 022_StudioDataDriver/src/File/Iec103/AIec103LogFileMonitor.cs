@@ -8,7 +8,7 @@ using Studio.Data.Driver.IEC103DllWrapper.File;
 
 namespace Studio.Data.Driver.File.Iec103
 {
-	public class AIec103LogFileMonitor : AIec103LogFile
+	public partial class AIec103LogFileMonitor : AIec103LogFile
 	{
     public AIec103LogFileMonitor()
 		{

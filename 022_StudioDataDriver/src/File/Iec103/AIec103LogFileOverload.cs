@@ -10,7 +10,7 @@ using Studio.Data.Driver.IEC103DllWrapper.File;
 
 namespace Studio.Data.Driver.File.Iec103
 {
-  public class AIec103LogFileOverload : AIec103LogFile
+  public partial class AIec103LogFileOverload : AIec103LogFile
   {
     public unsafe AIec103LogFileOverload()
     {

@@ -7,7 +7,7 @@ namespace Studio.Data.Driver.File.Iec103
     /// IEC103 Relay type collection.
     /// </summary>
     [DefaultMember("Item")]
-    public class AIec103RelayTypeCollection : ARelayTypeCollection
+    public partial class AIec103RelayTypeCollection : ARelayTypeCollection
     {
         /// <summary>
         /// Gets the feature identifier.

@@ -146,7 +146,7 @@ namespace Studio.Data.Driver.File.Iec103
                 switch (this.m_ptrValueStruct->Type)
                 {
                     case 1:
-                        return ISetting.tagDataType.tagDataType_Date;
+                        return ISetting.tagDataType.eIec103MPDate;
 
                     case 2:
                         return ISetting.tagDataType.eIec103MPTime;
@@ -173,10 +173,10 @@ namespace Studio.Data.Driver.File.Iec103
                         return ISetting.tagDataType.eIec103DPLogicDNP;
 
                     case 10:
-                        return ISetting.tagDataType.tagDataType_DPCancel;
+                        return ISetting.tagDataType.eIec103DPReset;
 
                     case 11:
-                        return ISetting.tagDataType.tagDataType_BitStream;
+                        return ISetting.tagDataType.eIec103DPBitStream;
 
                     case 12:
                         return ISetting.tagDataType.eIec103DPText;
@@ -489,8 +489,9 @@ namespace Studio.Data.Driver.File.Iec103
         {
             get
             {
-                // This dereferences m_pSettingId with no null check.
-                return this.m_pSettingId->RecordNumber;
+                // This dereferences m_pSettingId with no null check. The record number is the
+                // first field of the bridge's setting id.
+                return *(int*)this.m_pSettingId;
             }
         }
 
@@ -504,7 +505,7 @@ namespace Studio.Data.Driver.File.Iec103
             int num = -1;
             try
             {
-                num = AIec103FileDll.Iec103ReadOnlineSetting((int)this.m_lFileId, this.SettingId, 0);
+                num = AIec103FileDll.Iec103ReadOnlineSetting((int)this.m_lFileId, this.SettingId, null);
             }
             catch (Exception exception)
             {
@@ -523,7 +524,7 @@ namespace Studio.Data.Driver.File.Iec103
             int num = -1;
             try
             {
-                num = AIec103FileDll.Iec103WriteOnlineSetting((int)this.m_lFileId, this.SettingId, 0);
+                num = AIec103FileDll.Iec103WriteOnlineSetting((int)this.m_lFileId, this.SettingId, null);
             }
             catch (Exception exception)
             {
@@ -649,7 +650,7 @@ namespace Studio.Data.Driver.File.Iec103
                 try
                 {
                     // A driver exception leaves num at -1, which reports the value as changeable.
-                    num = AIec103FileDll.Iec103GetBlockedRecord(settingId, this.m_ptrValueStruct);
+                    num = AIec103FileDll.Iec103GetBlockedRecord(settingId, (IEC103DllWrapper.File.Iec103SettingValueStruct*)this.m_ptrValueStruct);
                 }
                 catch (Exception exception)
                 {
@@ -901,7 +902,7 @@ namespace Studio.Data.Driver.File.Iec103
             {
                 try
                 {
-                    AIec103FileDll.Iec103FreeSettingValueStruct(this.m_ptrValueStruct);
+                    AIec103FileDll.Iec103FreeSettingValueStruct((IEC103DllWrapper.File.Iec103SettingValueStruct*)this.m_ptrValueStruct);
                 }
                 catch (Exception exception)
                 {
@@ -927,7 +928,7 @@ namespace Studio.Data.Driver.File.Iec103
             {
                 // The structure stays owned by this object after the write. It is freed only in
                 // ReleaseValueStructure.
-                num = AIec103FileDll.Iec103SetSettingValueStruct(settingId, this.m_ptrValueStruct, false);
+                num = AIec103FileDll.Iec103SetSettingValueStruct(settingId, (IEC103DllWrapper.File.Iec103SettingValueStruct*)this.m_ptrValueStruct, false);
                 if (0 != num)
                 {
                     Debug.WriteLine("Setting name: '" + this.Name + "'");

@@ -10,7 +10,7 @@ using Studio.Data.Driver.IEC103DllWrapper.File;
 namespace Studio.Data.Driver.File.Iec103
 {
 	[Serializable]
-	public class AIec103SettingsGroup : ASettingsGroup
+	public partial class AIec103SettingsGroup : ASettingsGroup
 	{
 		protected int m_iCancel;
 
@@ -46,7 +46,7 @@ namespace Studio.Data.Driver.File.Iec103
 			int num = -1;
 			try
 			{
-				num = AIec103FileDll.Iec103ReadOnlineGroup(m_lFileId, unchecked((uint)base.GroupId), 0);
+				num = AIec103FileDll.Iec103ReadOnlineGroup(m_lFileId, unchecked((uint)base.GroupId), null);
 			}
 			catch (Exception ex)
 			{
@@ -66,7 +66,7 @@ namespace Studio.Data.Driver.File.Iec103
 			int num = -1;
 			try
 			{
-				num = AIec103FileDll.Iec103WriteOnlineGroup(m_lFileId, unchecked((uint)base.GroupId), 0);
+				num = AIec103FileDll.Iec103WriteOnlineGroup(m_lFileId, unchecked((uint)base.GroupId), null);
 			}
 			catch (Exception ex)
 			{
@@ -184,245 +184,6 @@ namespace Studio.Data.Driver.File.Iec103
 				return;
 			}
 			base.Dispose(disposing: false);
-		}
-	}
-}
-
-namespace Studio.Data.File
-{
-	public class DataModelFolders
-	{
-		public static string COURIER = "Courier";
-
-		public static string SR103 = "S&R-103";
-
-		public static string MODBUS = "S&R-Modbus";
-
-		public static string DEFAULTS = "Defaults";
-	}
-}
-namespace Studio.Data.File
-{
-	public class DataFileFolders
-	{
-		public static string CONFIGURATION = "Configuration";
-
-		public static string COURIER = "Courier";
-
-		public static string MODBUS = "Modbus";
-
-		public static string IEC103 = "IEC103";
-
-		public static string IEC61850 = "IEC61850";
-
-		public static string SETTINGS = "Settings";
-
-		public static string PSL = "PSL";
-
-		public static string BTC = "BTC";
-
-		public static string MENU = "Menu";
-
-		public static string EVENTS = "Events";
-
-		public static string DR = "DR";
-
-		public static string DNP = "DNP";
-	}
-}
-namespace Studio.Data.File
-{
-	public class DataFileExtensions
-	{
-		public static string SR = ".set";
-
-		public static string SR103 = ".x3v";
-
-		public static string PSL = ".psl";
-
-		public static string MENU = ".lng";
-
-		public static string EVT = ".evt";
-
-		public static string EVE = ".eve";
-
-		public static string DRC = ".cfg";
-
-		public static string DRD = ".dat";
-
-		public static string DRH = ".hdr";
-
-		public static string MCL = ".mcl";
-
-		public static string BTC = ".btc";
-
-		public static string SFD = ".sfd";
-
-		public static string TXT = ".txt";
-
-		public static string DNP = ".dnp";
-	}
-}
-
-namespace Studio.Data.Driver.Iec103
-{
-	public class Iec103Utilities
-	{
-		public static string formatDate;
-
-		public static string formatDay;
-
-		public static string formatMonth;
-
-		public static string formatYear;
-
-		public static string formatDayCompatible;
-
-		public static string formatMonthCompatible;
-
-		public static string formatYearCompatible;
-
-		public static string formatTime;
-
-		public static string formatHour;
-
-		public static string formatMinute;
-
-		public static string formatSecond;
-
-		public static string formatHourCompatible;
-
-		private static string mDateFormatPostfix;
-
-		private static string mTimeFormatPostfix;
-
-		private static ValueType mMinDateTime;
-
-		static Iec103Utilities()
-		{
-			formatDate = "dd.mm.yy";
-			formatDay = "dd";
-			formatMonth = "mm";
-			formatYear = "yy";
-			formatDayCompatible = "dd";
-			formatMonthCompatible = "MM";
-			formatYearCompatible = "yy";
-			formatTime = "HH.mm.ss";
-			formatHour = "hh";
-			formatMinute = "mm";
-			formatSecond = "ss";
-			formatHourCompatible = "HH";
-			mDateFormatPostfix = string.Empty;
-			mTimeFormatPostfix = string.Empty;
-			// The setter turns null into DateTime.MinValue, so the property never starts out null.
-			MinDateTime = null;
-		}
-
-		public static string DateFormatPostfix => mDateFormatPostfix;
-
-		public static string TimeFormatPostfix => mTimeFormatPostfix;
-
-		public static ValueType MinDateTime
-		{
-			get
-			{
-				return mMinDateTime;
-			}
-			set
-			{
-				// Any non-null value is stored as it is, boxed in a ValueType.
-				if (null != value)
-				{
-					mMinDateTime = value;
-				}
-				else
-				{
-					mMinDateTime = DateTime.MinValue;
-				}
-			}
-		}
-
-		public static string Iec103GetDateFormat(string format)
-		{
-			// The format is kept only if it has exactly 8 characters containing dd, mm and yy. For
-			// example, "yy.mm.dd" is kept, while "dd.mm.yyyy" (10 characters) falls back to
-			// "dd.mm.yy".
-			if (!string.IsNullOrEmpty(format) && format.Length == 8)
-			{
-				if (format.Contains(formatDay) && format.Contains(formatMonth) && format.Contains(formatYear))
-				{
-					return format;
-				}
-				return formatDate;
-			}
-			return formatDate;
-		}
-
-		public static string Iec103GetTimeFormat(string format)
-		{
-			if (string.IsNullOrEmpty(format))
-			{
-				return formatTime;
-			}
-			// The check is case-sensitive for "hh" and "mm". For example, "hh:mm" is kept, but
-			// "HH:mm" falls back to formatTime.
-			if (format.Contains(formatHour) && format.Contains(formatMinute))
-			{
-				return format;
-			}
-			return formatTime;
-		}
-
-		[return: MarshalAs(UnmanagedType.U1)]
-		public static bool CanAllocateEnoughMemory(int mbSizeToAllocate, int chunksCount)
-		{
-			// A size of zero or less skips the test and returns false without allocating.
-			bool flag = ((0 < mbSizeToAllocate) ? true : false);
-			if (flag)
-			{
-				System.Diagnostics.Trace.WriteLine(string.Format("Test memory allocation started: size to allocate (MB): {0}, chunks count: {1}.", (object)mbSizeToAllocate, (object)chunksCount));
-				// A collection before measuring keeps garbage from earlier work out of the
-				// reading.
-				GC.Collect();
-				GC.WaitForPendingFinalizers();
-				int privateMemorySize = System.Diagnostics.Process.GetCurrentProcess().PrivateMemorySize;
-				System.Diagnostics.Trace.WriteLine(string.Format("Collected memory size used by process: {0} (MB) - before test.", (object)(privateMemorySize / 1232896)));
-				List<byte[]> list = new List<byte[]>();
-				try
-				{
-					// Each chunk is size/chunks MB in bytes. For example, 100 MB in 4 chunks gives
-					// 26214400 bytes per chunk.
-					int num = (int)((double)mbSizeToAllocate / (double)chunksCount * 1024.0 * 1024.0);
-					for (int i = 0; i < chunksCount; i++)
-					{
-						byte[] item = new byte[num];
-						list.Add(item);
-						int num2 = i + 1;
-						System.Diagnostics.Trace.WriteLine($"Test allocation {num2}/{chunksCount} chunk of memory succeed.");
-					}
-					// Returning from inside try still runs finally, which logs the result and
-					// frees the test chunks.
-					return flag;
-				}
-				catch (OutOfMemoryException ex)
-				{
-					// Running out of memory is the expected failure; it is logged and reported as
-					// false.
-					flag = false;
-					System.Diagnostics.Trace.WriteLine(ex.Message);
-				}
-				finally
-				{
-					(list as IDisposable)?.Dispose();
-					string arg = ((!flag) ? "failed." : "succeeded.");
-					System.Diagnostics.Trace.WriteLine("Test memory allocation " + arg);
-					// Collecting again returns the test chunks to the runtime once the list is no
-					// longer held.
-					GC.Collect();
-					GC.WaitForPendingFinalizers();
-				}
-			}
-			return flag;
 		}
 	}
 }
@@ -779,7 +540,7 @@ namespace Studio.Data.Driver.File.Iec103
 			}
 			iec103GroupDescByDotNetVecPtr = null;
 			aIec103GroupsLined = new AIec103GroupsLined();
-			num = IEC103DotNetDriver.Bridge.AIec103DotNetFileDll.Iec103GetGroups(base.FileId, ref iec103GroupDescByDotNetVecPtr);
+			num = IEC103DotNetDriver.Bridge.AIec103DotNetFileDll.Iec103GetGroups(base.FileId, out iec103GroupDescByDotNetVecPtr);
 			if (0 != num)
 			{
 				int num3 = num;
@@ -799,7 +560,7 @@ namespace Studio.Data.Driver.File.Iec103
 					do
 					{
 						iec103SettingIdByDotNet = null;
-						num = IEC103DotNetDriver.Bridge.AIec103DotNetFileDll.Iec103GetSettingId(base.FileId, current.id, num2, ref iec103SettingIdByDotNet);
+						num = IEC103DotNetDriver.Bridge.AIec103DotNetFileDll.Iec103GetSettingId(base.FileId, current.id, num2, out iec103SettingIdByDotNet);
 						// When a setting id cannot be read, that setting is left out and the rest
 						// of the group is still built.
 						if (0 == num)
@@ -841,7 +602,7 @@ namespace Studio.Data.Driver.File.Iec103
 			int GeneratedId = 0;
 			// Ids are generated after the whole tree exists, so the numbering covers every node.
 			GenerateIdForStructure(m_pSettings, ref GeneratedId);
-			((AIec103File)this).FileHeaderDescriptionLoad();
+			FileHeaderDescriptionLoad();
 			base.SettingsDescriptionsParse();
 			return 0;
 		}

@@ -193,7 +193,40 @@ namespace Studio.Data.Driver.Command.Modbus
             return true;
         }
 
-        public override bool SetRelayAddress(int iAddress)
+        /// <summary>
+        /// Sets the device's date and time; pDateTime is a DateTime.
+        /// </summary>
+        public override unsafe bool SetDateTime(ValueType pDateTime)
+        {
+            if (!DriverManager.GetInstance().ModbusBridgeInitialized || !(pDateTime is DateTime))
+            {
+                return false;
+            }
+            DateTime dateTime = (DateTime)pDateTime;
+            tm devTime = new tm();
+            devTime.tm_sec = dateTime.Second;
+            devTime.tm_min = dateTime.Minute;
+            devTime.tm_hour = dateTime.Hour;
+            devTime.tm_mday = dateTime.Day;
+            devTime.tm_mon = dateTime.Month - 1;
+            devTime.tm_year = dateTime.Year - 1900;
+            devTime.tm_wday = (int)dateTime.DayOfWeek;
+            devTime.tm_yday = dateTime.DayOfYear - 1;
+            devTime.tm_isdst = -1;
+
+            int iRet1 = -1;
+            try
+            {
+                iRet1 = AModbusDll.ModbusDeviceSetDateTime(&devTime, null); // wait for OK response
+            }
+            catch (Exception excp)
+            {
+                Debug.WriteLine("Studio::Data::Driver::Command::Modbus::AModbusCommandControl::SetDateTime(): " + excp.Message);
+            }
+            return (int)ModbusBool.EnumType.bTrue == iRet1 || (int)ModbusBool.EnumType.bFalse == iRet1;
+        }
+
+        public override unsafe bool SetRelayAddress(int iAddress)
         {
             Debug.Write (DateTime.Now.ToLongTimeString());
             Debug.WriteLine(" Studio::Data::Driver::Command::Modbus::AModbusCommandControl::SetRelayAddress()...");
@@ -229,7 +262,7 @@ namespace Studio.Data.Driver.Command.Modbus
             try
             {
                 // The second argument 0 means the call waits for the relay's OK response.
-                iRet1 = AModbusDll.ModbusDeviceSetAddress((uint)iAddress, 0); // wait for OK response
+                iRet1 = AModbusDll.ModbusDeviceSetAddress((uint)iAddress, null); // wait for OK response
             }
             catch (Exception excp)
             {
@@ -324,7 +357,7 @@ namespace Studio.Data.Driver.Command.Modbus
                 try
                 {
                     // The second argument 0 means the call waits for the relay's OK response.
-                    iRet1 = AModbusDll.ModbusDeviceSetPassword(pNewPassword, 0); // wait for OK response
+                    iRet1 = AModbusDll.ModbusDeviceSetPassword(pNewPassword, null); // wait for OK response
                 }
                 catch (Exception excp)
                 {

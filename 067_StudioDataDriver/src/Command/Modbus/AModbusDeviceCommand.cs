@@ -65,7 +65,7 @@ namespace Studio.Data.Driver.Command.Modbus
 
         #endregion
 
-        public override bool Execute(int iCommand)
+        public override unsafe bool Execute(int iCommand)
         {
             Debug.Write(DateTime.Now.ToLongTimeString());
             Debug.WriteLine(" Studio::Data::Driver::Command::Modbus::AModbusDeviceCommand::Execute()...");
@@ -99,7 +99,7 @@ namespace Studio.Data.Driver.Command.Modbus
             try
             {
                 // The second argument 0 means the call waits for the relay's OK response.
-                iResult = AModbusDll.ModbusCommandExecute(this.m_CommandId, 0);// wait for OK response
+                iResult = AModbusDll.ModbusCommandExecute(this.m_CommandId, null);// wait for OK response
             }
             catch (Exception excp)
             {

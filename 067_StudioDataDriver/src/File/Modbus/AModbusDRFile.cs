@@ -13,7 +13,7 @@ namespace Studio.Data.Driver.File.Modbus
     /// Disturbance-record file for the Modbus driver. A FileId of -1 means no native descriptor is
     /// held.
     /// </summary>
-    public class AModbusDRFile : AFileDR
+    public partial class AModbusDRFile : AFileDR
     {
         protected int m_FileId;
 
@@ -112,7 +112,7 @@ namespace Studio.Data.Driver.File.Modbus
                 iExtractDRecordAt_ErrorCode = -1;
                 try
                 {
-                    iExtractDRecordAt_ErrorCode = AModbusDll.ModbusDeviceExtractDRecordAt((uint)pDR.ID, pFullFilePath, 0);
+                    iExtractDRecordAt_ErrorCode = AModbusDll.ModbusDeviceExtractDRecordAt((uint)pDR.ID, pFullFilePath, null);
                 }
                 catch (Exception ex)
                 {

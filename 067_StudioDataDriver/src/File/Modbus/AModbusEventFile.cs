@@ -20,7 +20,7 @@ namespace Studio.Data.Driver.File.Modbus
     /// Events file backed by the native bridge: Download extracts events to FilePath/FileName and
     /// then reads them back. A FileId of -1 means no bridge descriptor is open.
     /// </summary>
-    public class AModbusEventFile : EventsFile
+    public partial class AModbusEventFile : EventsFile
     {
         #region Defintions
         public enum Error

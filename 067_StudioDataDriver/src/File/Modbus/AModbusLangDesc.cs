@@ -16,6 +16,17 @@ namespace Studio.Data.Driver.File.Modbus
 
         #region Overridable methods
 
+        /// <summary>
+        /// The settings file header of this protocol carries no language text.
+        /// </summary>
+        public override string HeaderDescription
+        {
+            get
+            {
+                return string.Empty;
+            }
+        }
+
         public override string DataModelSupplier
         {
             get

@@ -1,4 +1,5 @@
 using Studio.Data.Driver.File;
+using Studio.Data.Driver.Modbus;
 using System.Reflection;
 
 namespace Studio.Data.Driver.File.Modbus
@@ -19,6 +20,38 @@ namespace Studio.Data.Driver.File.Modbus
         }
 
         #region Protected methods
+
+        /// <summary>
+        /// Reads the languages of the parent model from the bridge, after loading its libraries.
+        /// </summary>
+        protected override unsafe bool LoadCollection()
+        {
+            if (Loaded)
+                return true;
+            if (null == Parent || null == Parent.Parent || !DriverManager.GetInstance().ModbusBridgeInitialized)
+                return false;
+            Clear();
+            AModbusDll.ModbusLoadLibraries(null);
+            sbyte* pDevName = Module1.mj(Parent.Parent.Name);
+            sbyte* pModName = Module1.mj(Parent.Name);
+            int iRet = AModbusDll.ModbusEquipmentLanguagesLoad(pDevName, pModName);
+            Module1.ri(pDevName);
+            Module1.ri(pModName);
+            if (0 != iRet)
+                return false;
+            for (int i = 0; ; i++)
+            {
+                string name = new string(AModbusDll.ModbusEquipmentLanguagesGet(i));
+                if (string.IsNullOrEmpty(name))
+                    break;
+                AModbusLangDesc item = new AModbusLangDesc(Parent);
+                item.ID = i;
+                item.Name = name;
+                Add(item);
+            }
+            Loaded = true;
+            return true;
+        }
 
         /// <summary>
         /// IsLoaded is reset after clearing, so an emptied collection reads as not loaded.

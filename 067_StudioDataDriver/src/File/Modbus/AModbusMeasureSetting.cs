@@ -256,6 +256,7 @@ namespace Studio.Data.Driver.File.Modbus
 
         public virtual int Column { get { return this.Row; } }
         public virtual bool CapeExportable { get { return false; } }
+        public virtual string GUID { get { return this.GenericId.ToString(); } }
         public virtual string CapeType { get { return string.Empty; } }
         public virtual ReadOnlyCollection<ISetting> DependentSettings { get { return new ReadOnlyCollection<ISetting>(new List<ISetting>()); } }
         public override string Name

@@ -10,7 +10,7 @@ namespace Studio.Data.Driver.File.Modbus
     /// Readout file whose measures are all refreshed in one bridge call per polling cycle rather
     /// than per setting.
     /// </summary>
-    public class AModbusReadoutFile : AFileReadout
+    public partial class AModbusReadoutFile : AFileReadout
     {
         #region Definitions
         private const Int32 MODBUS_OK = 0;
@@ -74,7 +74,7 @@ namespace Studio.Data.Driver.File.Modbus
         {
             return 0;
         }
-        public override Int32 CyclicReadoutIterationAtOnce()
+        protected override Int32 CyclicReadoutIterationAtOnce()
         {
             if (!(this.IsOpened()))
             {

@@ -1,4 +1,5 @@
 using Studio.Data.Driver.File;
+using Studio.Data.Driver.Modbus;
 using System.Reflection;
 
 namespace Studio.Data.Driver.File.Modbus
@@ -21,6 +22,35 @@ namespace Studio.Data.Driver.File.Modbus
         #endregion
 
         #region Protected methods
+
+        /// <summary>
+        /// Reads the device types the bridge knows; each type keeps its own copy of the iterator
+        /// for its models.
+        /// </summary>
+        protected override unsafe bool LoadCollection()
+        {
+            if (Loaded)
+                return true;
+            if (!DriverManager.GetInstance().ModbusBridgeInitialized)
+                return false;
+            Clear();
+            ModbusDeviceIterator* pDevIter = null;
+            if (0 != AModbusDll.ModbusDeviceIterCreate(&pDevIter))
+                return false;
+            for (AModbusDll.ModbusDeviceIterToFirst(pDevIter); 0 == AModbusDll.ModbusDeviceIterAtEnd(pDevIter); AModbusDll.ModbusDeviceIterNext(pDevIter))
+            {
+                ModbusDeviceIterator* pCopy = null;
+                AModbusDll.ModbusDeviceIterCopy(pDevIter, &pCopy);
+                AModbusRelayType item = new AModbusRelayType();
+                item.Name = new string(AModbusDll.ModbusDeviceIterGetName(pDevIter));
+                item.OptionalDescription = new string(AModbusDll.ModbusDeviceIterGetDesc(pDevIter));
+                item.TypeIterator = pCopy;
+                Add(item);
+            }
+            AModbusDll.ModbusDeviceIterDestroy(pDevIter);
+            Loaded = true;
+            return true;
+        }
 
         /// <summary>
         /// IsLoaded is reset after clearing, so an emptied collection reads as not loaded.

@@ -3,7 +3,6 @@ using System.Collections.Generic;
 
 using Studio.Data.Library;
 using Studio.Data.Model;
-using Studio.Data.Model.Utility;
 
 
 namespace Studio.View.Module.General.TLV.Elements

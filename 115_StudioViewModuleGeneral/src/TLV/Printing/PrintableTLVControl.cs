@@ -65,7 +65,7 @@ namespace Studio.View.Module.General.TLV.Printing
             
             // A zero-sized area cannot hold anything, so printing continues on the next page.
             if (size.Height == 0 || size.Width == 0)
-                return ComponentPrintState.NextPage;
+                return ComponentPrintState.PrintingInProgress;
 
             int localPrintedHeight;
 
@@ -74,7 +74,7 @@ namespace Studio.View.Module.General.TLV.Printing
             {
                 // Content already reported as Done is skipped, so a node continued on a later page
                 // prints only its remaining children.
-                if (rootNode.Content.State ==  ComponentPrintState.Next || rootNode.Content.State == ComponentPrintState.NextPage)
+                if (rootNode.Content.State ==  ComponentPrintState.NotPrinted || rootNode.Content.State == ComponentPrintState.PrintingInProgress)
                 {
                     ComponentPrintState lastState = rootNode.Content.State;
                     // Move several point down cause we want to see a little bit tabulated the content under each icon
@@ -84,7 +84,7 @@ namespace Studio.View.Module.General.TLV.Printing
 
                     // Content that finished without drawing anything still takes one icon height
                     // so the node keeps its line.
-                    if (printSize == Size.Empty && rootNode.Content.State == ComponentPrintState.Done)
+                    if (printSize == Size.Empty && rootNode.Content.State == ComponentPrintState.Printed)
                     {
                         printedHeight = IconHelper.Instance.DefaultImageSize.Height;
                     }
@@ -94,7 +94,7 @@ namespace Studio.View.Module.General.TLV.Printing
                         {
                             // The icon is drawn only once, when the content leaves the Next state
                             // for the first time.
-                            if (lastState == ComponentPrintState.Next && rootNode.Content.State != ComponentPrintState.Next)
+                            if (lastState == ComponentPrintState.NotPrinted && rootNode.Content.State != ComponentPrintState.NotPrinted)
                             {
                                 Image elementImage = IconHelper.Instance.GetImage(rootNode.ImageIndex);
                                 PrintContext.GraphicsProxy.Graphics.DrawImage(elementImage, new Point(0, 0));
@@ -104,14 +104,14 @@ namespace Studio.View.Module.General.TLV.Printing
                         {
                         }
                         
-                        if (rootNode.Content.State == ComponentPrintState.Next)
-                            return ComponentPrintState.Next;
+                        if (rootNode.Content.State == ComponentPrintState.NotPrinted)
+                            return ComponentPrintState.NotPrinted;
 
                         printedHeight = printSize.Height;
                     }
 
-                    if (rootNode.Content.State == ComponentPrintState.NextPage)
-                        return ComponentPrintState.NextPage;
+                    if (rootNode.Content.State == ComponentPrintState.PrintingInProgress)
+                        return ComponentPrintState.PrintingInProgress;
                 }
             }
             
@@ -120,11 +120,11 @@ namespace Studio.View.Module.General.TLV.Printing
 
             foreach (PrintableTLVElement child in rootNode.Nodes)
             {
-                if (child.State != ComponentPrintState.Done)
+                if (child.State != ComponentPrintState.Printed)
                 {
                     bool vWasPrinted = false;
                     //Draw vertical line to the top of icon if the top content is not printed 
-                    if (child.Content != null && child.Content.State == ComponentPrintState.Next)
+                    if (child.Content != null && child.Content.State == ComponentPrintState.NotPrinted)
                     {
                         // The vertical connector reaches up from the previous child so the line
                         // joins the icon of this child.
@@ -142,7 +142,7 @@ namespace Studio.View.Module.General.TLV.Printing
                     PrintContext.GraphicsProxy.RemoveLastTransformation();
                     // Horizontal stub, 17 pixels long, at MARGIN below the child's top, drawn
                     // after the child's icon.
-                    if(lastState != ComponentPrintState.Next && vWasPrinted)
+                    if(lastState != ComponentPrintState.NotPrinted && vWasPrinted)
                     {
                         PrintContext.GraphicsProxy.Graphics.DrawLine(MainPen,
                                                          new Point(0, printedHeight + MARGIN),
@@ -150,19 +150,19 @@ namespace Studio.View.Module.General.TLV.Printing
                     }
                     printedHeight += localPrintedHeight;
 
-                    if (lastState != ComponentPrintState.Done)
+                    if (lastState != ComponentPrintState.Printed)
                     {
                         // A child that did not finish gets a vertical line down to the page end so
                         // the branch visibly continues on the next page.
                         PrintContext.GraphicsProxy.Graphics.DrawLine(MainPen,
                                                                      new Point(0, printedHeight - localPrintedHeight),
                                                                      new Point(0, printedHeight + MARGIN));
-                        return ComponentPrintState.NextPage;
+                        return ComponentPrintState.PrintingInProgress;
                     }
                 }
             }
 
-            return ComponentPrintState.Done;
+            return ComponentPrintState.Printed;
         }
 
         public override Size Render(Size size)
@@ -257,14 +257,14 @@ namespace Studio.View.Module.General.TLV.Printing
         {
             get
             {
-                if (mContent != null && mContent.State == ComponentPrintState.Next)
-                    return ComponentPrintState.Next;
+                if (mContent != null && mContent.State == ComponentPrintState.NotPrinted)
+                    return ComponentPrintState.NotPrinted;
                 foreach (PrintableTLVElement child in mNodes)
                 {
-                    if (child.State == ComponentPrintState.Next)
-                        return ComponentPrintState.Next;
+                    if (child.State == ComponentPrintState.NotPrinted)
+                        return ComponentPrintState.NotPrinted;
                 }
-                return ComponentPrintState.Done;
+                return ComponentPrintState.Printed;
             }
         }        
 

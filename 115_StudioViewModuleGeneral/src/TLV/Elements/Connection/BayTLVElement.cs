@@ -1,7 +1,5 @@
 using System.Text;
 using Melrovex.Globalization;
-using Studio.Data.Library.Operation;
-using Studio.Data.Library.General;
 using Studio.Data.Library;
 using Studio.Data.Model.Configuration;
 

@@ -6,7 +6,6 @@ using Studio.Settings.Properties;
 using Melrovex.Globalization;
 using Studio.Data.Model;
 using Studio.Data.Library.Device;
-using Studio.Data.Library.General;
 using Studio.Data.Model.Configuration;
 
 namespace Studio.View.Module.General.TLV.Elements.File

@@ -4,21 +4,13 @@ using System.Text;
 using Melrovex.Globalization;
 using Studio.Data.Library;
 using Studio.Data.Library.Device;
-using Studio.Data.Library.General;
-using Studio.Data.Library.Licensing;
 using Studio.Data.Model;
 using Studio.Data.Model.Configuration;
 using Studio.Data.Security;
-using Studio.Data.Security.Licensing;
 using Studio.MsgBox;
 using Studio.Settings;
-using Studio.View.Controls.CommonForms;
-using Studio.View.Controls.Wizards.AddNewFileWizard.AddNewFileWizardForms;
-using Studio.View.Controls.Wizards.UpdateWizard.UpdateWizardForms;
 using Studio.View.Module.General.Properties;
 using Studio.View.Module.Security;
-using Studio.Data.Model.Communication.DataIedConnection;
-using Studio.Data.Library.Device.IEC61850;
 
 namespace Studio.View.Module.General.TLV.Elements.FileFolder
 {

@@ -10,9 +10,8 @@ using Studio.Data.Security;
 
 using Studio.Infrastructure;
 using Studio.Security;
-using Studio.View.Library.Controls;
+using Studio.MsgBox;
 using Studio.View.Library.Module;
-using Studio.View.Library.Helpers;
 using Studio.View.Module.Security.Dialogs;
 using Studio.View.Module.Security.Workers;
 
@@ -60,6 +59,17 @@ namespace Studio.View.Module.Security
 						ApplicationController.Close(true);
 						return;
 					}
+				}
+
+				if (!CheckPasswordManger())
+				{
+					ApplicationController.Close(true);
+					return;
+				}
+
+				if (CheckIfPasswordEnabled())
+				{
+					CheckPassword();
 				}
 			}
 			finally

@@ -1,3 +1,4 @@
+using Studio.MsgBox;
 using System;
 using Melrovex.Globalization;
 using Studio.Data.Facade.FilesManagement;

@@ -5,7 +5,6 @@ using System.Collections.Generic;
 using System.ComponentModel;
 using Studio.Data.Facade;
 using Studio.Data.Library.Device;
-using Studio.View.Library.Common;
 using Studio.View.Module.Security.Workers;
 using DialogResult = System.Windows.Forms.DialogResult;
 

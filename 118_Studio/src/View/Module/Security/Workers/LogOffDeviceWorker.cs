@@ -167,7 +167,7 @@ namespace Studio.View.Module.Security.Workers
 			{
 				// The error list is cleared before the log off, so only errors raised by this log
 				// off are collected afterwards.
-				InitErrorListWrapper(connectionProxy, AErrorListWrapper.ErrorListSource.Driver);
+				InitErrorListWrapper(connectionProxy, AErrorListWrapper.ErrorListSource.ErrorListFromBridge);
 				if (ErrorListWrapper != null)
 				{
 					ErrorListWrapper.InitErrorList();

@@ -1,0 +1,2021 @@
+Partial Class frmMCLEditor
+
+    ''' <summary>
+    ''' Makes the editor's controls: the page tree on the left and the panel manager on the right,
+    ''' each configuration page a managed panel holding its group box list, group boxes, tables and
+    ''' fields in that order; the menu (merged into the main window's), the tool bar and the
+    ''' context menus.
+    ''' </summary>
+    <System.Diagnostics.DebuggerStepThrough()>
+    Private Sub InitializeComponent()
+        Me.components = New System.ComponentModel.Container()
+        Me.imgTabs = New ImageList(Me.components)
+        Me.mnuMain = New MenuStrip()
+        Me.mnuMain_Edit = New ToolStripMenuItem()
+        Me.mnuMain_Edit_Copy = New ToolStripMenuItem()
+        Me.mnuMain_Edit_Paste = New ToolStripMenuItem()
+        Me.mnuMain_Configuration = New ToolStripMenuItem()
+        Me.mnuMain_Device_Download = New ToolStripMenuItem()
+        Me.mnuMain_File = New ToolStripMenuItem()
+        Me.FileMain_Save_Seperator = New ToolStripSeparator()
+        Me.mnuMain_File_Save = New ToolStripMenuItem()
+        Me.tbrToolBar = New ToolStrip()
+        Me.tbrToolBar_Save = New ToolStripButton()
+        Me.tbrToolBar_Cut = New ToolStripButton()
+        Me.tbrToolBar_Copy = New ToolStripButton()
+        Me.tbrToolBar_Paste = New ToolStripButton()
+        Me.mnuMain_File_SaveAs = New ToolStripMenuItem()
+        Me.tbrToolBar_Download = New ToolStripButton()
+        Me.mnuMain_View = New ToolStripMenuItem()
+        Me.mnuMain_Device_Validate = New ToolStripMenuItem()
+        Me.tbrToolBar_Validate = New ToolStripButton()
+        Me.lblEthernetDBLockTimeoutUnits = New Label()
+        Me.radEthernetCopper = New RadioButton()
+        Me.radEthernetFibre = New RadioButton()
+        Me.lblEthernetDBLockTimeout = New Label()
+        Me.chkVLANEnabled = New CheckBox()
+        Me.tltpVLANs = New ToolTip(Me.components)
+        Me.chkPortAssignmentEnabled = New CheckBox()
+        Me.lblEthernetDefaultMedia = New Label()
+        Me.pnlEthernetVLANAndPortAssgignmentsCheckboxes = New FlowLayoutPanel()
+        Me.pnlEthernetFieldsLabels = New TableLayoutPanel()
+        Me.lblEthernetGatewayAddress = New Label()
+        Me.lblEthernetSubNetMask = New Label()
+        Me.lblVLANId = New Label()
+        Me.lblEthernetIPAddress = New Label()
+        Me.lblSubstationVersion = New Label()
+        Me.txtSubstationVersion = New TextBox()
+        Me.txtSubstationID = New TextBox()
+        Me.lblSubstationID = New Label()
+        Me.lblIEDSupportedModelNumbers = New Label()
+        Me.lblIEDDescription = New Label()
+        Me.txtIEDDescription = New TextBox()
+        Me.lblIEDType = New Label()
+        Me.txtIEDType = New TextBox()
+        Me.lblIEDConfigRev = New Label()
+        Me.txtIEDConfigRev = New TextBox()
+        Me.txtIEDName = New TextBox()
+        Me.lblIEDName = New Label()
+        Me.tbrToolBar_EnterManualMode = New ToolStripButton()
+        Me.mnuMain_View_EnterManualMode = New ToolStripMenuItem()
+        Me.mnuMain_Edit_Cut = New ToolStripMenuItem()
+        Me.lblEthernetTCPKeepAliveUnits = New Label()
+        Me.lblEthernetTCPKeepAlive = New Label()
+        Me.ToolStripSeparator1 = New ToolStripSeparator()
+        Me.mnuMain_File_Close = New ToolStripMenuItem()
+        Me.tbrToolBar_Close = New ToolStripButton()
+        Me.cmbExtRefDefault = New ComboBox()
+        Me.lblExtRefDefault = New Label()
+        Me.cmbExtRefExpression = New ComboBox()
+        Me.lblExtRefExpression = New Label()
+        Me.lblExtRefSrcPath = New Label()
+        Me.lblExtRefDataObjectIndex = New Label()
+        Me.cmbExtRefDataType = New ComboBox()
+        Me.lblExtRefAppID = New Label()
+        Me.txtExtRefDataset = New TextBox()
+        Me.lblExtRefDataset = New Label()
+        Me.lblExtRefConfigRev = New Label()
+        Me.txtExtRefGoID = New TextBox()
+        Me.lblExtRefGoID = New Label()
+        Me.lblPublishDataset = New Label()
+        Me.lblPublishConfigRev = New Label()
+        Me.txtPublishGoID = New TextBox()
+        Me.lblPublishGoID = New Label()
+        Me.macPubInterfaceMACAddress = New MyControlLib.MACAddressControl()
+        Me.macOldPubInterface1MACAddress = New MyControlLib.MACAddressControl()
+        Me.macOldPubInterface2MACAddress = New MyControlLib.MACAddressControl()
+        Me.numPubInterfaceVlanPriority = New NumericUpDownBase()
+        Me.numOldPubInterface1VlanPriority = New NumericUpDownBase()
+        Me.numOldPubInterface2VlanPriority = New NumericUpDownBase()
+        Me.numPubInterfaceVlanId = New NumericUpDownBase()
+        Me.numOldPubInterface1VlanId = New NumericUpDownBase()
+        Me.numOldPubInterface2VlanId = New NumericUpDownBase()
+        Me.numPubInterfaceAppID = New NumericUpDownBase()
+        Me.numOldPubInterface1AppID = New NumericUpDownBase()
+        Me.numOldPubInterface2AppID = New NumericUpDownBase()
+        Me.btnOldPubInterface1Copy = New Button()
+        Me.btnOldPubInterface2Copy = New Button()
+        Me.lblPubInterfaceVlanPriority = New Label()
+        Me.lblPubInterfaceVlanId = New Label()
+        Me.lblPubInterfaceAppID = New Label()
+        Me.lblPubInterfaceMACAddress = New Label()
+        Me.lblOldPubInterfaceVlanPriority = New Label()
+        Me.lblOldPubInterface1 = New Label()
+        Me.lblOldPubInterface2 = New Label()
+        Me.lblOldPubInterfaceVlanId = New Label()
+        Me.lblOldPubInterfaceAppID = New Label()
+        Me.lblOldPubInterfaceMACAddress = New Label()
+        Me.txtSNTPSubNetwork = New TextBox()
+        Me.lblSNTPSubNetwork = New Label()
+        Me.txtSNTPAPName = New TextBox()
+        Me.lblSNTPAPName = New Label()
+        Me.ipcSNTPIPAddress = New MyControlLib.IPAddressControl()
+        Me.lblSNTPIPAddress = New Label()
+        Me.lblPublishIncrement = New Label()
+        Me.lblPublishMaxTimeUnits = New Label()
+        Me.lblPublishMinTimeUnits = New Label()
+        Me.lblPublishMaxTime = New Label()
+        Me.lblPublishMinTime = New Label()
+        Me.mnuMain_Tools = New ToolStripMenuItem()
+        Me.mnuMain_Tools_ExportConfigSummary = New ToolStripMenuItem()
+        Me.DatasetMenuStrip = New ContextMenuStrip(Me.components)
+        Me.Dataset_AddNewDataset_MenuItem = New ToolStripMenuItem()
+        Me.Dataset_DeleteFCDA_MenuItem = New ToolStripMenuItem()
+        Me.Dataset_DeleteDataset_MenuItem = New ToolStripMenuItem()
+        Me.cmbPublishDataset = New ComboBox()
+        Me.TextBox1 = New TextBox()
+        Me.Label6 = New Label()
+        Me.Label7 = New Label()
+        Me.ComboBox1 = New ComboBox()
+        Me.Label8 = New Label()
+        Me.Label9 = New Label()
+        Me.TextBox2 = New TextBox()
+        Me.Label10 = New Label()
+        Me.Label11 = New Label()
+        Me.TextBox3 = New TextBox()
+        Me.Label12 = New Label()
+        Me.MCL_version_textbox = New TextBox()
+        Me.lblMCL_Version = New Label()
+        Me.Dataset_ExpandDataset_MenuItem = New ToolStripMenuItem()
+        Me.TableLayoutPanel1 = New gTLP()
+        Me.TableLayoutPanel4 = New gTLP()
+        Me.TableLayoutPanel8 = New gTLP()
+        Me.VI_Goose_QuickPick_button = New Button()
+        Me.TableLayoutPanel14 = New gTLP()
+        Me.Label18 = New Label()
+        Me.cmbControl_ctlModel = New ComboBox()
+        Me.Label20 = New Label()
+        Me.Label19 = New Label()
+        Me.TableLayoutPanel15 = New gTLP()
+        Me.lblCtrlDataIdx = New Label()
+        Me.txtControls_GoID = New TextBox()
+        Me.Label24 = New Label()
+        Me.numControls_ConfigRev = New NumericUpDown()
+        Me.Label25 = New Label()
+        Me.Label26 = New Label()
+        Me.txtControls_Dataset = New TextBox()
+        Me.Label27 = New Label()
+        Me.Label28 = New Label()
+        Me.Controls_Goose_QuickPick_button = New Button()
+        Me.Label23 = New Label()
+        Me.macExtRefMACAddress = New MyControlLib.MACAddressControl()
+        Me.maControlMACAddress = New MyControlLib.MACAddressControl()
+        Me.Label31 = New Label()
+        Me.TableLayoutPanel18 = New gTLP()
+        Me.lblSubNwk = New Label()
+        Me.txtEthernetSubNetwork = New TextBox()
+        Me.txtExtRefSrcPath = New gWatermarkTextBox.WatermarkTextbox()
+        Me.mnuMain_Tools_ExportConfigSCL = New ToolStripMenuItem()
+        Me.txtIED_ICDTemplate = New TextBox()
+        Me.Label33 = New Label()
+        Me.cglGOOSESub = New gCollapsableGroupBox.gCollapsableGroupBoxList()
+        Me.cglGOOSEPub = New gCollapsableGroupBox.gCollapsableGroupBoxList()
+        Me.lblNoteGCB = New Label()
+        Me.cglSNTP = New gCollapsableGroupBox.gCollapsableGroupBoxList()
+        Me.cglComms = New gCollapsableGroupBox.gDynamicCollapsableGroupBoxList()
+        Me.cTableLayoutPanel = New gTLP()
+        Me.cglIEDDetails = New gCollapsableGroupBox.gCollapsableGroupBoxList()
+        Me.cglSMVChannelInformation = New gCollapsableGroupBox.gCollapsableGroupBoxList()
+        Me.cglDataset_Summary = New gCollapsableGroupBox.gCollapsableGroupBoxList()
+        Me.cglReports = New ReportControlBlockView(Me)
+        Me.cglCtlObj = New gCollapsableGroupBox.gCollapsableGroupBoxList()
+        Me.cgbSCLDetails = New gCollapsableGroupBox.gCollapsableGroupBox()
+        Me.cgbSMVPanel = New gCollapsableGroupBox.gCollapsableGroupBox()
+        Me.cgbSMVMUInformation = New gCollapsableGroupBox.gCollapsableGroupBox()
+        Me.cgBoxIED_Template_details = New gCollapsableGroupBox.gCollapsableGroupBox()
+        Me.GCollapsableGroupBox3 = New gCollapsableGroupBox.gCollapsableGroupBox()
+        Me.TableLayoutPanel28 = New gTLP()
+        Me.TableLayoutPanel27 = New gTLP()
+        Me.SMVMainControlPanel = New gTLP()
+        Me.GCBTableLayoutPanel = New gCollapsableGroupBox.gCollapsableGroupBox()
+        Me.CtrlMUConfiguration = New ctlMUConfiguration()
+        Me.GCollapsableGroupBox2 = New gCollapsableGroupBox.gCollapsableGroupBox()
+        Me.GCollapsableGroupBox6 = New gCollapsableGroupBox.gCollapsableGroupBox()
+        Me.GCollapsableGroupBox5 = New gCollapsableGroupBox.gCollapsableGroupBox()
+        Me.cgBoxPublish_Net_params = New gCollapsableGroupBox.gCollapsableGroupBox()
+        Me.cgBoxPublish_Old_Net_params = New gCollapsableGroupBox.gCollapsableGroupBox()
+        Me.GCollapsableGroupBox4 = New gCollapsableGroupBox.gCollapsableGroupBox()
+        Me.GCollapsableGroupBox10 = New gCollapsableGroupBox.gCollapsableGroupBox()
+        Me.GCollapsableGroupBox9 = New gCollapsableGroupBox.gCollapsableGroupBox()
+        Me.GCollapsableGroupBox8 = New gCollapsableGroupBox.gCollapsableGroupBox()
+        Me.cglDatasetSummary_Tasks = New gCollapsableGroupBox.gCollapsableGroupBox()
+        Me.GCollapsableGroupBox16 = New gCollapsableGroupBox.gCollapsableGroupBox()
+        Me.cgBoxExtRefSrcParams = New gCollapsableGroupBox.gCollapsableGroupBox()
+        Me.cgBoxExtRef_Net_params = New gCollapsableGroupBox.gCollapsableGroupBox()
+        Me.cgBoxControl_Net_params = New gCollapsableGroupBox.gCollapsableGroupBox()
+        Me.GCollapsableGroupBox17 = New gCollapsableGroupBox.gCollapsableGroupBox()
+        Me.TableLayoutPanel5 = New gTLP()
+        Me.MCLSplitContainer = New SplitContainer()
+        Me.tvPages = New TreeView()
+        Me.gmpIED_Details = New gPanelManager.Controls.gManagedPanel()
+        Me.gmpSMV_ChannelInformation = New gPanelManager.Controls.gManagedPanel()
+        Me.gmpCommunications = New gPanelManager.Controls.gManagedPanel()
+        Me.gmpDataset_Summary = New gPanelManager.Controls.gManagedPanel()
+        Me.gmpGOOSEPublish = New gPanelManager.Controls.gManagedPanel()
+        Me.gmpSNTP = New gPanelManager.Controls.gManagedPanel()
+        Me.gmpReporting = New gPanelManager.Controls.gManagedPanel()
+        Me.gmpGOOSESubscribe = New gPanelManager.Controls.gManagedPanel()
+        Me.gmpControlObj = New gPanelManager.Controls.gManagedPanel()
+        Me.gmpControlUniqueness = New gPanelManager.Controls.gManagedPanel()
+        Me._PanelManager = New gPanelManager.Controls.gPanelManager()
+        Me.gmpBlank = New gPanelManager.Controls.gManagedPanel()
+        Me.GCollapsableGroupBoxList10 = New gCollapsableGroupBox.gCollapsableGroupBoxList()
+        Me.gmpValidation = New gPanelManager.Controls.gManagedPanel()
+        Me.cglSummaryVal = New gCollapsableGroupBox.gCollapsableGroupBoxList()
+        Me.GCollapsableGroupBox1 = New gCollapsableGroupBox.gCollapsableGroupBox()
+        Me.GCollapsableGroupBox14 = New gCollapsableGroupBox.gCollapsableGroupBox()
+        Me.ctlValidation = New ctlValidationLog()
+        Me.lvSummary = New ListView()
+        Me.colMain = New ColumnHeader()
+        Me.TableLayoutPanel7 = New gTLP()
+        Me.cglCtlUniqueness = New gCollapsableGroupBox.gCollapsableGroupBoxList()
+        Me.SetAnyCastSNTP_Button = New Button()
+        Me.ctxMenuSummary = New ContextMenuStrip(Me.components)
+        Me.OpenSummaryMenuItem = New ToolStripMenuItem()
+        Me.gmpSNTP_Summary = New gPanelManager.Controls.gManagedPanel()
+        Me.cglSNTP_Summary = New gCollapsableGroupBox.gCollapsableGroupBoxList()
+        Me.txtSupportedModels = New TextBox()
+        Me.tlpSNTP_Summary = New gTLP()
+        Me.lvSNTPSummary = New ListView()
+        Me.colSNTPSummary_Details = New ColumnHeader()
+        Me.imgTabLarge = New ImageList(Me.components)
+        Me.gmpGOOSEPublish_Summary = New gPanelManager.Controls.gManagedPanel()
+        Me.TableLayoutPanel11 = New gTLP()
+        Me.ListView1 = New ListView()
+        Me.ColumnHeader1 = New ColumnHeader()
+        Me.cglGOOSEPub_Summary = New gCollapsableGroupBox.gCollapsableGroupBoxList()
+        Me.TableLayoutPanel13 = New gTLP()
+        Me.lvGOOSEPubSummary = New ListView()
+        Me.ColumnHeader2 = New ColumnHeader()
+        Me.gmpGOOSESubscribe_Summary = New gPanelManager.Controls.gManagedPanel()
+        Me.cglGOOSESub_Summary = New gCollapsableGroupBox.gCollapsableGroupBoxList()
+        Me.TableLayoutPanel19 = New gTLP()
+        Me.lvGOOSESubSummary = New ListView()
+        Me.ColumnHeader3 = New ColumnHeader()
+        Me.gmpRCB_Summary = New gPanelManager.Controls.gManagedPanel()
+        Me.cglRCB_Summary = New gCollapsableGroupBox.gCollapsableGroupBoxList()
+        Me.TableLayoutPanel20 = New gTLP()
+        Me.lvRCBSummary = New ListView()
+        Me.ColumnHeader4 = New ColumnHeader()
+        Me.gmpControlObj_Summary = New gPanelManager.Controls.gManagedPanel()
+        Me.cglCtlObj_Summary = New gCollapsableGroupBox.gCollapsableGroupBoxList()
+        Me.TableLayoutPanel21 = New gTLP()
+        Me.lvControlObjSummary = New ListView()
+        Me.ColumnHeader5 = New ColumnHeader()
+        Me.gmpCtlOrdRun_Summary = New gPanelManager.Controls.gManagedPanel()
+        Me.cglCtlOrdRun_Summary = New gCollapsableGroupBox.gCollapsableGroupBoxList()
+        Me.TableLayoutPanel22 = New gTLP()
+        Me.lvCtlOrdRunSummary = New ListView()
+        Me.ColumnHeader6 = New ColumnHeader()
+        Me.GCollapsableGroupBox18 = New gCollapsableGroupBox.gCollapsableGroupBox()
+        Me.cmbControlOrdRun_Def_value = New ComboBox()
+        Me.Label3 = New Label()
+        Me.FCDA_Delete_ToolStripButton = New ToolStripButton()
+        Me.ToolStripSeparator5 = New ToolStripSeparator()
+        Me.FCDA_Expand_ToolStripButton = New ToolStripButton()
+        Me.FCDA_Refresh_ToolStripButton = New ToolStripButton()
+        Me.FCDA_Count_ToolStripLabel = New ToolStripLabel()
+        Me.AddDataset_Button = New Button()
+        Me.DeleteDataset_Button = New Button()
+        Me.DeleteAllDatasets_Button = New Button()
+        Me.IEDMenuStrip = New ContextMenuStrip(Me.components)
+        Me.Download_IEDMenuStrip = New ToolStripMenuItem()
+        Me.Edit_IEDMenuStrip = New ToolStripMenuItem()
+        Me.ToolStripSeparator2 = New ToolStripSeparator()
+        Me.imgBrowser_State = New ImageList(Me.components)
+        Me.cmbSNTP_Name = New ComboBox()
+        Me.lblSNTPName = New Label()
+        Me.ToolStripSeparator3 = New ToolStripSeparator()
+        Me.Export_IEDMenuStrip = New ToolStripMenuItem()
+        Me.gmpConfDA = New gPanelManager.Controls.gManagedPanel()
+        Me.cglConfDA = New gCollapsableGroupBox.gCollapsableGroupBoxList()
+        Me.GCollapsableGroupBox7 = New gCollapsableGroupBox.gCollapsableGroupBox()
+        Me.gtlpConfDA = New gTLP()
+        Me.Label4 = New Label()
+        Me.Label17 = New Label()
+        Me.txtConfDA_DataType = New TextBox()
+        Me.gmpConfDA_Summary = New gPanelManager.Controls.gManagedPanel()
+        Me.cglConfDA_Summary = New gCollapsableGroupBox.gCollapsableGroupBoxList()
+        Me.GTLP1 = New gTLP()
+        Me.lvConfDA_Summary = New ListView()
+        Me.ColumnHeader8 = New ColumnHeader()
+        Me.gmpControl_Summary = New gPanelManager.Controls.gManagedPanel()
+        Me.cglControlSummary = New gCollapsableGroupBox.gCollapsableGroupBoxList()
+        Me.gtlpCtlSummary = New gTLP()
+        Me.lvCtlSummary_Objs = New ListView()
+        Me.ColumnHeader9 = New ColumnHeader()
+        Me.lvCtlSummary_OrdRun = New ListView()
+        Me.ColumnHeader10 = New ColumnHeader()
+        Me.ctxCBDatset = New ContextMenuStrip(Me.components)
+        Me.ctxCBDatset_EditDataset = New ToolStripMenuItem()
+        Me.ctxCBDatset_DeleteAssignment = New ToolStripMenuItem()
+        Me.ctxCBDatset_CreateNew = New ToolStripMenuItem()
+        Me.ToolStripSeparator6 = New ToolStripSeparator()
+        Me.gmpSNTP_General = New gPanelManager.Controls.gManagedPanel()
+        Me.cglSNTP_General = New gCollapsableGroupBox.gCollapsableGroupBoxList()
+        Me.cgBoxSNTP_GenCfg = New gCollapsableGroupBox.gCollapsableGroupBox()
+        Me.TableLayoutPanel17 = New gTLP()
+        Me.cmbSNTP_Stratum = New ComboBox()
+        Me.lblSNTPPollRate = New Label()
+        Me.Label32 = New Label()
+        Me.lblSNTP_IsClkSrc = New Label()
+        Me.chkSNTP_IsClockSrc = New CheckBox()
+        Me.cgbSNTPServerOp = New gCollapsableGroupBox.gCollapsableGroupBox()
+        Me.GTLP2 = New gTLP()
+        Me.Label21 = New Label()
+        Me.ctxDeadband = New ContextMenuStrip(Me.components)
+        Me.UnmapAllToolStripMenuItem = New ToolStripMenuItem()
+        Me.gsePubSepBar = New ToolStripSeparator()
+        Me.ClearConfigurationToolStripMenuItem = New ToolStripMenuItem()
+        Me.ClearSelectedConfigurationToolStripMenuItem = New ToolStripMenuItem()
+        Me.ClearAllConfigurationToolStripMenuItem = New ToolStripMenuItem()
+        Me.btnClearGOOSEPub = New Button()
+        Me.TableLayoutPanel6 = New gTLP()
+        Me.TableLayoutPanel16 = New gTLP()
+        Me.Label34 = New Label()
+        Me.txtEthernetAPName = New TextBox()
+        Me.txtEthernetSubNetwork2 = New TextBox()
+        Me.lblSubNwk2 = New Label()
+        Me.pnlEthernet2 = New Panel()
+        Me.pnlEthernet2VLANs = New gTLP()
+        Me.pnlEthernet2VLANsNames = New gTLP()
+        Me.pnlVLANsEthernet2 = New Panel()
+        Me.lblEthernet2 = New Label()
+        Me.lblEthernet2Tooltip = New ToolTip(Me.components)
+        Me.pnlEthernet = New Panel()
+        Me.pnlEthernetVLANs = New gTLP()
+        Me.pnlEthernetVLANsNames = New gTLP()
+        Me.pnlVLANsEthernet = New Panel()
+        Me.lblEthernet = New Label()
+        Me.lblEthernetTooltip = New ToolTip(Me.components)
+        Me.pnlPubInterface = New Panel()
+        Me.pnlOldPubInterface1 = New Panel()
+        Me.pnlOldPubInterface2 = New Panel()
+        Me.pnlLabelsOldPubInterface = New gTLP()
+        Me.lblPubInterfaceEnb = New Label()
+        Me.cmbPubInterfaceEnbInterface = New ComboBox()
+        Me.TableLayoutPanel25 = New gTLP()
+        Me.tlp_BoxPublish_Old_Net_params = New gTLP()
+        Me.gmpAnalogGOOSE = New gPanelManager.Controls.gManagedPanel()
+        Me.cglAnalogGoose = New gCollapsableGroupBox.gCollapsableGroupBoxList()
+        Me.GCollapsableGroupBox22 = New gCollapsableGroupBox.gCollapsableGroupBox()
+        Me.cmbAnIpMultiplier = New ComboBox()
+        Me.Label35 = New Label()
+        Me.GCollapsableGroupBox23 = New gCollapsableGroupBox.gCollapsableGroupBox()
+        Me.GTLP9 = New gTLP()
+        Me.txtAnIpSrcPath = New gWatermarkTextBox.WatermarkTextbox()
+        Me.txtAnIpGosID = New TextBox()
+        Me.Label52 = New Label()
+        Me.numAnIpConfRev = New NumericUpDown()
+        Me.Label53 = New Label()
+        Me.Label54 = New Label()
+        Me.txtAnIpDSRef = New TextBox()
+        Me.Label55 = New Label()
+        Me.btnAnIpQuickPick = New Button()
+        Me.lblAnIpDataIdx = New Label()
+        Me.GCollapsableGroupBox24 = New gCollapsableGroupBox.gCollapsableGroupBox()
+        Me.GTLP10 = New gTLP()
+        Me.macAnIpMACAddr = New MyControlLib.MACAddressControl()
+        Me.Label57 = New Label()
+        Me.Label58 = New Label()
+        Me.Label59 = New Label()
+        Me.cmbAnIpSIUnit = New ComboBox()
+        Me.TableLayoutPanel26 = New gTLP()
+        Me.lblPublishGName = New Label()
+        Me.txtPublishGName = New TextBox()
+        Me.DataGridViewTextBoxColumn1 = New DataGridViewTextBoxColumn()
+        Me.DataGridViewTextBoxColumn2 = New DataGridViewTextBoxColumn()
+        Me.DataGridViewTextBoxColumn3 = New DataGridViewTextBoxColumn()
+        Me.DataGridViewTextBoxColumn4 = New DataGridViewTextBoxColumn()
+        Me.DataGridViewTextBoxColumn5 = New DataGridViewTextBoxColumn()
+        Me.DataGridViewTextBoxColumn6 = New DataGridViewTextBoxColumn()
+        Me.DataGridViewTextBoxColumn7 = New DataGridViewTextBoxColumn()
+        Me.DataGridViewIPAddressColumn1 = New DataGridViewIPAddressColumn()
+        Me.DataGridViewIPAddressColumn2 = New DataGridViewIPAddressColumn()
+        Me.DataGridViewIPAddressColumn3 = New DataGridViewIPAddressColumn()
+        Me.numEthernetDBLockTimeout = New NumericUpDownBase()
+        Me.numEthernetTCPKeepAlive = New NumericUpDownBase()
+        Me.numExtRefTargetValue = New NumericUpDownBase()
+        Me.numExtRefDataIndex = New NumericUpDownBase()
+        Me.numExtRefAppID = New NumericUpDownBase()
+        Me.numExtRefConfigRev = New NumericUpDownBase()
+        Me.numPublishConfigRev = New NumericUpDownBase()
+        Me.numPublishIncrement = New NumericUpDownBase()
+        Me.numPublishMaxTime = New NumericUpDownBase()
+        Me.numPublishMinTime = New NumericUpDownBase()
+        Me.NumericUpDown1 = New NumericUpDownBase()
+        Me.NumericUpDown2 = New NumericUpDownBase()
+        Me.NumericUpDown3 = New NumericUpDownBase()
+        Me.numControl_sboTimeout = New NumericUpDownBase()
+        Me.numControls_DataIndex = New NumericUpDownBase()
+        Me.numControls_AppID = New NumericUpDownBase()
+        Me.numExtRefQualObjIdx = New NumericUpDownBase()
+        Me.numSNTPPollRate = New NumericUpDownBase()
+        Me.numMeas_Deadband = New NumericUpDownBase()
+        Me.lblMissing_Deadband = New Label()
+        Me.numAnIpDataIdx = New NumericUpDownBase()
+        Me.numAnIpAppID = New NumericUpDownBase()
+        Me.numExtRefQualElmIdx = New NumericUpDownBase()
+        Me.numExtRefElmIndex = New NumericUpDownBase()
+        Me.numAnIpElmIdx = New NumericUpDownBase()
+        Me.numCtrlElmIndex = New NumericUpDownBase()
+        Me.ethInterface1Control = New EthernetInterfaceControl()
+        Me.ctxDeadband_SetAllDbMenuItem = New ToolStripMenuItem()
+        Me.gmpGOOSESubCombined_Summary = New gPanelManager.Controls.gManagedPanel()
+        Me.gtlpGOOSESubCombinedSummary = New gTLP()
+        Me.lvGOOSESubCmb_UnMapped = New ListView()
+        Me.ColumnHeader11 = New ColumnHeader()
+        Me.lvGOOSESubCmb_Mapped = New ListView()
+        Me.ColumnHeader12 = New ColumnHeader()
+        Me.cglGOOSESubCombined_Summary = New gCollapsableGroupBox.gCollapsableGroupBoxList()
+        Me.gmpGOOSESub_Unmapped = New gPanelManager.Controls.gManagedPanel()
+        Me.cglGOOSESub_Unmapped = New gCollapsableGroupBox.gCollapsableGroupBoxList()
+        Me.GCollapsableGroupBox11 = New gCollapsableGroupBox.gCollapsableGroupBox()
+        Me.GTLP3 = New gTLP()
+        Me.Label38 = New Label()
+        Me.Label36 = New Label()
+        Me.txtGSEUnmapped_LD = New TextBox()
+        Me.cmbGSEUnmapped_assignment = New ComboBox()
+        Me.cmdGSEUnmapped_Assign = New Button()
+        Me.ExtRef_UnmapButton = New Button()
+        Me.UpdateConfigurationTemplateToolStripMenuItem = New ToolStripMenuItem()
+        Me.ToolStripSeparator7 = New ToolStripSeparator()
+        Me.gmpMeas = New gPanelManager.Controls.gManagedPanel()
+        Me.cglMeas = New gCollapsableGroupBox.gCollapsableGroupBoxList()
+        Me.GCollapsableGroupBox19 = New gCollapsableGroupBox.gCollapsableGroupBox()
+        Me.GTLP5 = New gTLP()
+        Me.cmbMeas_Multiplier = New ComboBox()
+        Me.Label39 = New Label()
+        Me.GCollapsableGroupBox12 = New gCollapsableGroupBox.gCollapsableGroupBox()
+        Me.GTLP4 = New gTLP()
+        Me.Label29 = New Label()
+        Me.Label40 = New Label()
+        Me.Label37 = New Label()
+        Me.Label41 = New Label()
+        Me.numMeas_max = New NumericUpDownEx()
+        Me.numMeas_min = New NumericUpDownEx()
+        Me.GCollapsableGroupBox20 = New gCollapsableGroupBox.gCollapsableGroupBox()
+        Me.GTLP6 = New gTLP()
+        Me.cmdMeas_SetDeadband = New Button()
+        Me.gmpMeas_Summary = New gPanelManager.Controls.gManagedPanel()
+        Me.cglMeas_Summary = New gCollapsableGroupBox.gCollapsableGroupBoxList()
+        Me.GTLP7 = New gTLP()
+        Me.lvMeas_Summary = New ListView()
+        Me.ColumnHeader13 = New ColumnHeader()
+        Me.ctxDeadband_SetAllRangeMenuItem = New ToolStripMenuItem()
+        Me.ToolStripSeparator8 = New ToolStripSeparator()
+        Me.ctxDeadband_SetAllDbRngMenuItem = New ToolStripMenuItem()
+        Me.ColumnHeader14 = New ColumnHeader()
+        Me.ColumnHeader15 = New ColumnHeader()
+        Me.ColumnHeader16 = New ColumnHeader()
+        Me.gseSubSepBar = New ToolStripSeparator()
+        Me.ClearMappingToolStripMenuItem = New ToolStripMenuItem()
+        Me.ClearToolStripMenuItem = New ToolStripMenuItem()
+        Me.ClearAllMappingsToolStripMenuItem = New ToolStripMenuItem()
+        Me.UnmapMappingToolStripMenuItem = New ToolStripMenuItem()
+        Me.UnmapSelectedToolStripMenuItem = New ToolStripMenuItem()
+        Me.ethInterface2Control = New EthernetInterfaceControl()
+        Me.txtExtRefSrcCbName = New TextBox()
+        Me.lblExtRefSrcCbName = New Label()
+        Me.txtControls_SrcPath = New gWatermarkTextBox.WatermarkTextbox()
+        Me.txtUniqueID = New TextBox()
+        Me.lblUniqueID = New Label()
+        Me.chkExtRef_AssignQuality = New CheckBox()
+        Me.agpExtRefQual = New BlueActivity.Controls.AlphaGradientPanel()
+        Me.lblErrorText = New Label()
+        Me.ColorWithAlpha1 = New BlueActivity.Controls.ColorWithAlpha()
+        Me.ColorWithAlpha2 = New BlueActivity.Controls.ColorWithAlpha()
+        Me.VIQual_Goose_QuickPick_button = New Button()
+        Me.lblExtRefQualBits = New Label()
+        Me.chkExtRef_QualOpBlocked = New CheckBox()
+        Me.chkExtRef_QualTest = New CheckBox()
+        Me.chkExtRef_QualSource = New CheckBox()
+        Me.chkExtRef_QualInvalid = New CheckBox()
+        Me.ExtRef_QualDetailButton = New Button()
+        Me.agpExtRefQualDetail = New BlueActivity.Controls.AlphaGradientPanel()
+        Me.lblQualDetail = New Label()
+        Me.txtExtRefQual_BitString = New TextBox()
+        Me.ColorWithAlpha3 = New BlueActivity.Controls.ColorWithAlpha()
+        Me.ColorWithAlpha4 = New BlueActivity.Controls.ColorWithAlpha()
+        Me.txtSCLSchemaVersion = New TextBox()
+        Me.lblSCL_SchemaVersion = New Label()
+        Me.MyHelpProvider = New HelpProvider()
+        Me.gmpDataset = New gPanelManager.Controls.gManagedPanel()
+        Me.cglDataset = New gCollapsableGroupBox.gCollapsableGroupBoxList()
+        Me.GCollapsableGroupBox15 = New gCollapsableGroupBox.gCollapsableGroupBox()
+        Me.TableLayoutPanel9 = New gTLP()
+        Me.txtDatset_Location = New TextBox()
+        Me.Label1 = New Label()
+        Me.DatSetLocation_Button = New Button()
+        Me.txtDatSet_Name = New TextBox()
+        Me.Label2 = New Label()
+        Me.Label5 = New Label()
+        Me.lvDatSet_FCDA = New ListView()
+        Me.colFCDA_Name = New ColumnHeader()
+        Me.imgDataset = New ImageList(Me.components)
+        Me.TableLayoutPanel24 = New gTLP()
+        Me.gBarDataSet_GOOSE_Capacity2 = New gBAR.ProgressBar()
+        Me.Label14 = New Label()
+        Me.Dataset_AddFCDA_MenuItem = New ToolStripMenuItem()
+        Me.TableLayoutPanel2 = New gTLP()
+        Me.lvDatasetSummary = New ListView()
+        Me.ColumnHeader7 = New ColumnHeader()
+        Me.DatasetToolStrip = New ToolStrip()
+        Me.FCDA_MoveUp_ToolStripButton = New ToolStripButton()
+        Me.FCDA_MoveDown_ToolStripButton = New ToolStripButton()
+        Me.ToolStripSeparator4 = New ToolStripSeparator()
+        Me.FCDA_Add_ToolStripButton = New ToolStripButton()
+        Me.SuspendLayout()
+        Me.mnuMain.Items.Add(Me.mnuMain_Edit)
+        Me.mnuMain_Edit.Text = "Edit"
+        Me.mnuMain_Edit.DropDownItems.Add(Me.mnuMain_Edit_Copy)
+        Me.mnuMain_Edit_Copy.Text = "Copy"
+        Me.mnuMain_Edit.DropDownItems.Add(Me.mnuMain_Edit_Paste)
+        Me.mnuMain_Edit_Paste.Text = "Paste"
+        Me.mnuMain.Items.Add(Me.mnuMain_Configuration)
+        Me.mnuMain_Configuration.Text = "Configuration"
+        Me.mnuMain_Configuration.DropDownItems.Add(Me.mnuMain_Device_Download)
+        Me.mnuMain_Device_Download.Text = "Download"
+        Me.mnuMain.Items.Add(Me.mnuMain_File)
+        Me.mnuMain_File.Text = "File"
+        Me.mnuMain_File.DropDownItems.Add(Me.FileMain_Save_Seperator)
+        Me.mnuMain_File.DropDownItems.Add(Me.mnuMain_File_Save)
+        Me.mnuMain_File_Save.Text = "Save"
+        Me.tbrToolBar.Items.Add(Me.tbrToolBar_Save)
+        Me.tbrToolBar_Save.Text = "Save"
+        Me.tbrToolBar.Items.Add(Me.tbrToolBar_Cut)
+        Me.tbrToolBar_Cut.Text = "Cut"
+        Me.tbrToolBar.Items.Add(Me.tbrToolBar_Copy)
+        Me.tbrToolBar_Copy.Text = "Copy"
+        Me.tbrToolBar.Items.Add(Me.tbrToolBar_Paste)
+        Me.tbrToolBar_Paste.Text = "Paste"
+        Me.mnuMain_File.DropDownItems.Add(Me.mnuMain_File_SaveAs)
+        Me.mnuMain_File_SaveAs.Text = "Save as"
+        Me.tbrToolBar.Items.Add(Me.tbrToolBar_Download)
+        Me.tbrToolBar_Download.Text = "Download"
+        Me.mnuMain.Items.Add(Me.mnuMain_View)
+        Me.mnuMain_View.Text = "View"
+        Me.mnuMain_Configuration.DropDownItems.Add(Me.mnuMain_Device_Validate)
+        Me.mnuMain_Device_Validate.Text = "Validate"
+        Me.tbrToolBar.Items.Add(Me.tbrToolBar_Validate)
+        Me.tbrToolBar_Validate.Text = "Validate"
+        Me.tbrToolBar.Items.Add(Me.tbrToolBar_EnterManualMode)
+        Me.tbrToolBar_EnterManualMode.Text = "Enter manual mode"
+        Me.mnuMain_View.DropDownItems.Add(Me.mnuMain_View_EnterManualMode)
+        Me.mnuMain_View_EnterManualMode.Text = "Enter manual mode"
+        Me.mnuMain_Edit.DropDownItems.Add(Me.mnuMain_Edit_Cut)
+        Me.mnuMain_Edit_Cut.Text = "Cut"
+        Me.mnuMain_File.DropDownItems.Add(Me.ToolStripSeparator1)
+        Me.mnuMain_File.DropDownItems.Add(Me.mnuMain_File_Close)
+        Me.mnuMain_File_Close.Text = "Close"
+        Me.tbrToolBar.Items.Add(Me.tbrToolBar_Close)
+        Me.tbrToolBar_Close.Text = "Close"
+        Me.mnuMain.Items.Add(Me.mnuMain_Tools)
+        Me.mnuMain_Tools.Text = "Tools"
+        Me.mnuMain_Tools.DropDownItems.Add(Me.mnuMain_Tools_ExportConfigSummary)
+        Me.mnuMain_Tools_ExportConfigSummary.Text = "Export config summary"
+        Me.DatasetMenuStrip.Items.Add(Me.Dataset_AddNewDataset_MenuItem)
+        Me.Dataset_AddNewDataset_MenuItem.Text = ""
+        Me.DatasetMenuStrip.Items.Add(Me.Dataset_DeleteFCDA_MenuItem)
+        Me.Dataset_DeleteFCDA_MenuItem.Text = ""
+        Me.DatasetMenuStrip.Items.Add(Me.Dataset_DeleteDataset_MenuItem)
+        Me.Dataset_DeleteDataset_MenuItem.Text = ""
+        Me.DatasetMenuStrip.Items.Add(Me.Dataset_ExpandDataset_MenuItem)
+        Me.Dataset_ExpandDataset_MenuItem.Text = ""
+        Me.mnuMain_Tools.DropDownItems.Add(Me.mnuMain_Tools_ExportConfigSCL)
+        Me.mnuMain_Tools_ExportConfigSCL.Text = "Export config SCL"
+        Me.ctxMenuSummary.Items.Add(Me.OpenSummaryMenuItem)
+        Me.OpenSummaryMenuItem.Text = "Open summary"
+        Me.DatasetToolStrip.Items.Add(Me.FCDA_Delete_ToolStripButton)
+        Me.FCDA_Delete_ToolStripButton.Text = ""
+        Me.DatasetToolStrip.Items.Add(Me.ToolStripSeparator5)
+        Me.DatasetToolStrip.Items.Add(Me.FCDA_Expand_ToolStripButton)
+        Me.FCDA_Expand_ToolStripButton.Text = ""
+        Me.DatasetToolStrip.Items.Add(Me.FCDA_Refresh_ToolStripButton)
+        Me.FCDA_Refresh_ToolStripButton.Text = ""
+        Me.DatasetToolStrip.Items.Add(Me.FCDA_Count_ToolStripLabel)
+        Me.FCDA_Count_ToolStripLabel.Text = ""
+        Me.IEDMenuStrip.Items.Add(Me.Download_IEDMenuStrip)
+        Me.Download_IEDMenuStrip.Text = "IED menu strip"
+        Me.IEDMenuStrip.Items.Add(Me.Edit_IEDMenuStrip)
+        Me.Edit_IEDMenuStrip.Text = "IED menu strip"
+        Me.IEDMenuStrip.Items.Add(Me.ToolStripSeparator2)
+        Me.IEDMenuStrip.Items.Add(Me.ToolStripSeparator3)
+        Me.IEDMenuStrip.Items.Add(Me.Export_IEDMenuStrip)
+        Me.Export_IEDMenuStrip.Text = "IED menu strip"
+        Me.ctxCBDatset.Items.Add(Me.ctxCBDatset_EditDataset)
+        Me.ctxCBDatset_EditDataset.Text = "Edit dataset"
+        Me.ctxCBDatset.Items.Add(Me.ctxCBDatset_DeleteAssignment)
+        Me.ctxCBDatset_DeleteAssignment.Text = "Delete assignment"
+        Me.ctxCBDatset.Items.Add(Me.ctxCBDatset_CreateNew)
+        Me.ctxCBDatset_CreateNew.Text = "Create new"
+        Me.ctxCBDatset.Items.Add(Me.ToolStripSeparator6)
+        Me.ctxMenuSummary.Items.Add(Me.UnmapAllToolStripMenuItem)
+        Me.UnmapAllToolStripMenuItem.Text = "Unmap all"
+        Me.ctxMenuSummary.Items.Add(Me.gsePubSepBar)
+        Me.ctxMenuSummary.Items.Add(Me.ClearConfigurationToolStripMenuItem)
+        Me.ClearConfigurationToolStripMenuItem.Text = "Clear configuration"
+        Me.ctxMenuSummary.Items.Add(Me.ClearSelectedConfigurationToolStripMenuItem)
+        Me.ClearSelectedConfigurationToolStripMenuItem.Text = "Clear selected configuration"
+        Me.ctxMenuSummary.Items.Add(Me.ClearAllConfigurationToolStripMenuItem)
+        Me.ClearAllConfigurationToolStripMenuItem.Text = "Clear all configuration"
+        Me.ctxDeadband.Items.Add(Me.ctxDeadband_SetAllDbMenuItem)
+        Me.ctxDeadband_SetAllDbMenuItem.Text = "Set all db"
+        Me.ctxMenuSummary.Items.Add(Me.UpdateConfigurationTemplateToolStripMenuItem)
+        Me.UpdateConfigurationTemplateToolStripMenuItem.Text = "Update configuration template"
+        Me.ctxMenuSummary.Items.Add(Me.ToolStripSeparator7)
+        Me.ctxDeadband.Items.Add(Me.ctxDeadband_SetAllRangeMenuItem)
+        Me.ctxDeadband_SetAllRangeMenuItem.Text = "Set all range"
+        Me.ctxDeadband.Items.Add(Me.ToolStripSeparator8)
+        Me.ctxDeadband.Items.Add(Me.ctxDeadband_SetAllDbRngMenuItem)
+        Me.ctxDeadband_SetAllDbRngMenuItem.Text = "Set all db rng"
+        Me.ctxMenuSummary.Items.Add(Me.gseSubSepBar)
+        Me.ctxMenuSummary.Items.Add(Me.ClearMappingToolStripMenuItem)
+        Me.ClearMappingToolStripMenuItem.Text = "Clear mapping"
+        Me.ctxMenuSummary.Items.Add(Me.ClearToolStripMenuItem)
+        Me.ClearToolStripMenuItem.Text = "Clear"
+        Me.ctxMenuSummary.Items.Add(Me.ClearAllMappingsToolStripMenuItem)
+        Me.ClearAllMappingsToolStripMenuItem.Text = "Clear all mappings"
+        Me.ctxMenuSummary.Items.Add(Me.UnmapMappingToolStripMenuItem)
+        Me.UnmapMappingToolStripMenuItem.Text = "Unmap mapping"
+        Me.ctxMenuSummary.Items.Add(Me.UnmapSelectedToolStripMenuItem)
+        Me.UnmapSelectedToolStripMenuItem.Text = "Unmap selected"
+        Me.DatasetMenuStrip.Items.Add(Me.Dataset_AddFCDA_MenuItem)
+        Me.Dataset_AddFCDA_MenuItem.Text = ""
+        Me.DatasetToolStrip.Items.Add(Me.FCDA_MoveUp_ToolStripButton)
+        Me.FCDA_MoveUp_ToolStripButton.Text = ""
+        Me.DatasetToolStrip.Items.Add(Me.FCDA_MoveDown_ToolStripButton)
+        Me.FCDA_MoveDown_ToolStripButton.Text = ""
+        Me.DatasetToolStrip.Items.Add(Me.ToolStripSeparator4)
+        Me.DatasetToolStrip.Items.Add(Me.FCDA_Add_ToolStripButton)
+        Me.FCDA_Add_ToolStripButton.Text = ""
+        Me.lvSummary.View = System.Windows.Forms.View.Details
+        Me.lvSummary.FullRowSelect = True
+        Me.lvSummary.Columns.Add(Me.colMain)
+        Me.colMain.Width = 300
+        Me.lvSNTPSummary.View = System.Windows.Forms.View.Details
+        Me.lvSNTPSummary.FullRowSelect = True
+        Me.lvSNTPSummary.Columns.Add(Me.colSNTPSummary_Details)
+        Me.colSNTPSummary_Details.Width = 300
+        Me.ListView1.View = System.Windows.Forms.View.Details
+        Me.ListView1.FullRowSelect = True
+        Me.ListView1.Columns.Add(Me.ColumnHeader1)
+        Me.ColumnHeader1.Width = 300
+        Me.lvGOOSEPubSummary.View = System.Windows.Forms.View.Details
+        Me.lvGOOSEPubSummary.FullRowSelect = True
+        Me.lvGOOSEPubSummary.Columns.Add(Me.ColumnHeader2)
+        Me.ColumnHeader2.Width = 300
+        Me.lvGOOSESubSummary.View = System.Windows.Forms.View.Details
+        Me.lvGOOSESubSummary.FullRowSelect = True
+        Me.lvGOOSESubSummary.Columns.Add(Me.ColumnHeader3)
+        Me.ColumnHeader3.Width = 300
+        Me.lvRCBSummary.View = System.Windows.Forms.View.Details
+        Me.lvRCBSummary.FullRowSelect = True
+        Me.lvRCBSummary.Columns.Add(Me.ColumnHeader4)
+        Me.ColumnHeader4.Width = 300
+        Me.lvControlObjSummary.View = System.Windows.Forms.View.Details
+        Me.lvControlObjSummary.FullRowSelect = True
+        Me.lvControlObjSummary.Columns.Add(Me.ColumnHeader5)
+        Me.ColumnHeader5.Width = 300
+        Me.lvCtlOrdRunSummary.View = System.Windows.Forms.View.Details
+        Me.lvCtlOrdRunSummary.FullRowSelect = True
+        Me.lvCtlOrdRunSummary.Columns.Add(Me.ColumnHeader6)
+        Me.ColumnHeader6.Width = 300
+        Me.lvConfDA_Summary.View = System.Windows.Forms.View.Details
+        Me.lvConfDA_Summary.FullRowSelect = True
+        Me.lvConfDA_Summary.Columns.Add(Me.ColumnHeader8)
+        Me.ColumnHeader8.Width = 300
+        Me.lvCtlSummary_Objs.View = System.Windows.Forms.View.Details
+        Me.lvCtlSummary_Objs.FullRowSelect = True
+        Me.lvCtlSummary_Objs.Columns.Add(Me.ColumnHeader9)
+        Me.ColumnHeader9.Width = 300
+        Me.lvCtlSummary_OrdRun.View = System.Windows.Forms.View.Details
+        Me.lvCtlSummary_OrdRun.FullRowSelect = True
+        Me.lvCtlSummary_OrdRun.Columns.Add(Me.ColumnHeader10)
+        Me.ColumnHeader10.Width = 300
+        Me.lvGOOSESubCmb_UnMapped.View = System.Windows.Forms.View.Details
+        Me.lvGOOSESubCmb_UnMapped.FullRowSelect = True
+        Me.lvGOOSESubCmb_UnMapped.Columns.Add(Me.ColumnHeader11)
+        Me.ColumnHeader11.Width = 300
+        Me.lvGOOSESubCmb_Mapped.View = System.Windows.Forms.View.Details
+        Me.lvGOOSESubCmb_Mapped.FullRowSelect = True
+        Me.lvGOOSESubCmb_Mapped.Columns.Add(Me.ColumnHeader12)
+        Me.ColumnHeader12.Width = 300
+        Me.lvMeas_Summary.View = System.Windows.Forms.View.Details
+        Me.lvMeas_Summary.FullRowSelect = True
+        Me.lvMeas_Summary.Columns.Add(Me.ColumnHeader13)
+        Me.ColumnHeader13.Width = 300
+        Me.lvMeas_Summary.Columns.Add(Me.ColumnHeader14)
+        Me.ColumnHeader14.Width = 300
+        Me.lvMeas_Summary.Columns.Add(Me.ColumnHeader15)
+        Me.ColumnHeader15.Width = 300
+        Me.lvMeas_Summary.Columns.Add(Me.ColumnHeader16)
+        Me.ColumnHeader16.Width = 300
+        Me.lvDatSet_FCDA.View = System.Windows.Forms.View.Details
+        Me.lvDatSet_FCDA.FullRowSelect = True
+        Me.lvDatSet_FCDA.Columns.Add(Me.colFCDA_Name)
+        Me.colFCDA_Name.Width = 300
+        Me.lvDatasetSummary.View = System.Windows.Forms.View.Details
+        Me.lvDatasetSummary.FullRowSelect = True
+        Me.lvDatasetSummary.Columns.Add(Me.ColumnHeader7)
+        Me.ColumnHeader7.Width = 300
+        Me.MCLSplitContainer.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.tvPages.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.tvPages.HideSelection = False
+        Me.MCLSplitContainer.Panel1.Controls.Add(Me.tvPages)
+        Me._PanelManager.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.MCLSplitContainer.Panel2.Controls.Add(Me._PanelManager)
+        Me.lblEthernetDBLockTimeoutUnits.Text = "Ethernet DB lock timeout units"
+        Me.lblEthernetDBLockTimeoutUnits.AutoSize = True
+        Me.lblEthernetDBLockTimeoutUnits.Name = "lblEthernetDBLockTimeoutUnits"
+        Me.gmpBlank.Controls.Add(Me.lblEthernetDBLockTimeoutUnits)
+        Me.radEthernetCopper.Text = "Ethernet copper"
+        Me.radEthernetCopper.AutoSize = True
+        Me.radEthernetCopper.Name = "radEthernetCopper"
+        Me.gmpBlank.Controls.Add(Me.radEthernetCopper)
+        Me.radEthernetFibre.Text = "Ethernet fibre"
+        Me.radEthernetFibre.AutoSize = True
+        Me.radEthernetFibre.Name = "radEthernetFibre"
+        Me.gmpBlank.Controls.Add(Me.radEthernetFibre)
+        Me.lblEthernetDBLockTimeout.Text = "Ethernet DB lock timeout"
+        Me.lblEthernetDBLockTimeout.AutoSize = True
+        Me.lblEthernetDBLockTimeout.Name = "lblEthernetDBLockTimeout"
+        Me.gmpBlank.Controls.Add(Me.lblEthernetDBLockTimeout)
+        Me.chkVLANEnabled.Text = "VLAN enabled"
+        Me.chkVLANEnabled.AutoSize = True
+        Me.chkVLANEnabled.Name = "chkVLANEnabled"
+        Me.gmpBlank.Controls.Add(Me.chkVLANEnabled)
+        Me.chkPortAssignmentEnabled.Text = "Port assignment enabled"
+        Me.chkPortAssignmentEnabled.AutoSize = True
+        Me.chkPortAssignmentEnabled.Name = "chkPortAssignmentEnabled"
+        Me.gmpBlank.Controls.Add(Me.chkPortAssignmentEnabled)
+        Me.lblEthernetDefaultMedia.Text = "Ethernet default media"
+        Me.lblEthernetDefaultMedia.AutoSize = True
+        Me.lblEthernetDefaultMedia.Name = "lblEthernetDefaultMedia"
+        Me.gmpBlank.Controls.Add(Me.lblEthernetDefaultMedia)
+        Me.pnlEthernetVLANAndPortAssgignmentsCheckboxes.AutoSize = True
+        Me.pnlEthernetVLANAndPortAssgignmentsCheckboxes.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.pnlEthernetVLANAndPortAssgignmentsCheckboxes.Name = "pnlEthernetVLANAndPortAssgignmentsCheckboxes"
+        Me.gmpBlank.Controls.Add(Me.pnlEthernetVLANAndPortAssgignmentsCheckboxes)
+        Me.pnlEthernetFieldsLabels.AutoSize = True
+        Me.pnlEthernetFieldsLabels.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.pnlEthernetFieldsLabels.ColumnCount = 2
+        Me.pnlEthernetFieldsLabels.Name = "pnlEthernetFieldsLabels"
+        Me.gmpBlank.Controls.Add(Me.pnlEthernetFieldsLabels)
+        Me.lblEthernetGatewayAddress.Text = "Ethernet gateway address"
+        Me.lblEthernetGatewayAddress.AutoSize = True
+        Me.lblEthernetGatewayAddress.Name = "lblEthernetGatewayAddress"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblEthernetGatewayAddress)
+        Me.lblEthernetSubNetMask.Text = "Ethernet sub net mask"
+        Me.lblEthernetSubNetMask.AutoSize = True
+        Me.lblEthernetSubNetMask.Name = "lblEthernetSubNetMask"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblEthernetSubNetMask)
+        Me.lblVLANId.Text = "VLAN id"
+        Me.lblVLANId.AutoSize = True
+        Me.lblVLANId.Name = "lblVLANId"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblVLANId)
+        Me.lblEthernetIPAddress.Text = "Ethernet IP address"
+        Me.lblEthernetIPAddress.AutoSize = True
+        Me.lblEthernetIPAddress.Name = "lblEthernetIPAddress"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblEthernetIPAddress)
+        Me.lblSubstationVersion.Text = "Substation version"
+        Me.lblSubstationVersion.AutoSize = True
+        Me.lblSubstationVersion.Name = "lblSubstationVersion"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblSubstationVersion)
+        Me.txtSubstationVersion.Name = "txtSubstationVersion"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.txtSubstationVersion)
+        Me.txtSubstationID.Name = "txtSubstationID"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.txtSubstationID)
+        Me.lblSubstationID.Text = "Substation ID"
+        Me.lblSubstationID.AutoSize = True
+        Me.lblSubstationID.Name = "lblSubstationID"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblSubstationID)
+        Me.lblIEDSupportedModelNumbers.Text = "IED supported model numbers"
+        Me.lblIEDSupportedModelNumbers.AutoSize = True
+        Me.lblIEDSupportedModelNumbers.Name = "lblIEDSupportedModelNumbers"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblIEDSupportedModelNumbers)
+        Me.lblIEDDescription.Text = "IED description"
+        Me.lblIEDDescription.AutoSize = True
+        Me.lblIEDDescription.Name = "lblIEDDescription"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblIEDDescription)
+        Me.txtIEDDescription.Name = "txtIEDDescription"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.txtIEDDescription)
+        Me.lblIEDType.Text = "IED type"
+        Me.lblIEDType.AutoSize = True
+        Me.lblIEDType.Name = "lblIEDType"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblIEDType)
+        Me.txtIEDType.Name = "txtIEDType"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.txtIEDType)
+        Me.lblIEDConfigRev.Text = "IED config rev"
+        Me.lblIEDConfigRev.AutoSize = True
+        Me.lblIEDConfigRev.Name = "lblIEDConfigRev"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblIEDConfigRev)
+        Me.txtIEDConfigRev.Name = "txtIEDConfigRev"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.txtIEDConfigRev)
+        Me.txtIEDName.Name = "txtIEDName"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.txtIEDName)
+        Me.lblIEDName.Text = "IED name"
+        Me.lblIEDName.AutoSize = True
+        Me.lblIEDName.Name = "lblIEDName"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblIEDName)
+        Me.lblEthernetTCPKeepAliveUnits.Text = "Ethernet TCP keep alive units"
+        Me.lblEthernetTCPKeepAliveUnits.AutoSize = True
+        Me.lblEthernetTCPKeepAliveUnits.Name = "lblEthernetTCPKeepAliveUnits"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblEthernetTCPKeepAliveUnits)
+        Me.lblEthernetTCPKeepAlive.Text = "Ethernet TCP keep alive"
+        Me.lblEthernetTCPKeepAlive.AutoSize = True
+        Me.lblEthernetTCPKeepAlive.Name = "lblEthernetTCPKeepAlive"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblEthernetTCPKeepAlive)
+        Me.cmbExtRefDefault.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.cmbExtRefDefault.Name = "cmbExtRefDefault"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.cmbExtRefDefault)
+        Me.lblExtRefDefault.Text = "Ext ref default"
+        Me.lblExtRefDefault.AutoSize = True
+        Me.lblExtRefDefault.Name = "lblExtRefDefault"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblExtRefDefault)
+        Me.cmbExtRefExpression.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.cmbExtRefExpression.Name = "cmbExtRefExpression"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.cmbExtRefExpression)
+        Me.lblExtRefExpression.Text = "Ext ref expression"
+        Me.lblExtRefExpression.AutoSize = True
+        Me.lblExtRefExpression.Name = "lblExtRefExpression"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblExtRefExpression)
+        Me.lblExtRefSrcPath.Text = "Ext ref src path"
+        Me.lblExtRefSrcPath.AutoSize = True
+        Me.lblExtRefSrcPath.Name = "lblExtRefSrcPath"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblExtRefSrcPath)
+        Me.lblExtRefDataObjectIndex.Text = "Ext ref data object index"
+        Me.lblExtRefDataObjectIndex.AutoSize = True
+        Me.lblExtRefDataObjectIndex.Name = "lblExtRefDataObjectIndex"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblExtRefDataObjectIndex)
+        Me.cmbExtRefDataType.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.cmbExtRefDataType.Name = "cmbExtRefDataType"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.cmbExtRefDataType)
+        Me.lblExtRefAppID.Text = "Ext ref app ID"
+        Me.lblExtRefAppID.AutoSize = True
+        Me.lblExtRefAppID.Name = "lblExtRefAppID"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblExtRefAppID)
+        Me.txtExtRefDataset.Name = "txtExtRefDataset"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.txtExtRefDataset)
+        Me.lblExtRefDataset.Text = "Ext ref dataset"
+        Me.lblExtRefDataset.AutoSize = True
+        Me.lblExtRefDataset.Name = "lblExtRefDataset"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblExtRefDataset)
+        Me.lblExtRefConfigRev.Text = "Ext ref config rev"
+        Me.lblExtRefConfigRev.AutoSize = True
+        Me.lblExtRefConfigRev.Name = "lblExtRefConfigRev"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblExtRefConfigRev)
+        Me.txtExtRefGoID.Name = "txtExtRefGoID"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.txtExtRefGoID)
+        Me.lblExtRefGoID.Text = "Ext ref go ID"
+        Me.lblExtRefGoID.AutoSize = True
+        Me.lblExtRefGoID.Name = "lblExtRefGoID"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblExtRefGoID)
+        Me.lblPublishDataset.Text = "Publish dataset"
+        Me.lblPublishDataset.AutoSize = True
+        Me.lblPublishDataset.Name = "lblPublishDataset"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblPublishDataset)
+        Me.lblPublishConfigRev.Text = "Publish config rev"
+        Me.lblPublishConfigRev.AutoSize = True
+        Me.lblPublishConfigRev.Name = "lblPublishConfigRev"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblPublishConfigRev)
+        Me.txtPublishGoID.Name = "txtPublishGoID"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.txtPublishGoID)
+        Me.lblPublishGoID.Text = "Publish go ID"
+        Me.lblPublishGoID.AutoSize = True
+        Me.lblPublishGoID.Name = "lblPublishGoID"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblPublishGoID)
+        Me.macPubInterfaceMACAddress.Name = "macPubInterfaceMACAddress"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.macPubInterfaceMACAddress)
+        Me.macOldPubInterface1MACAddress.Name = "macOldPubInterface1MACAddress"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.macOldPubInterface1MACAddress)
+        Me.macOldPubInterface2MACAddress.Name = "macOldPubInterface2MACAddress"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.macOldPubInterface2MACAddress)
+        Me.numPubInterfaceVlanPriority.Maximum = 4294967295D
+        Me.numPubInterfaceVlanPriority.Name = "numPubInterfaceVlanPriority"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.numPubInterfaceVlanPriority)
+        Me.numOldPubInterface1VlanPriority.Maximum = 4294967295D
+        Me.numOldPubInterface1VlanPriority.Name = "numOldPubInterface1VlanPriority"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.numOldPubInterface1VlanPriority)
+        Me.numOldPubInterface2VlanPriority.Maximum = 4294967295D
+        Me.numOldPubInterface2VlanPriority.Name = "numOldPubInterface2VlanPriority"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.numOldPubInterface2VlanPriority)
+        Me.numPubInterfaceVlanId.Maximum = 4294967295D
+        Me.numPubInterfaceVlanId.Name = "numPubInterfaceVlanId"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.numPubInterfaceVlanId)
+        Me.numOldPubInterface1VlanId.Maximum = 4294967295D
+        Me.numOldPubInterface1VlanId.Name = "numOldPubInterface1VlanId"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.numOldPubInterface1VlanId)
+        Me.numOldPubInterface2VlanId.Maximum = 4294967295D
+        Me.numOldPubInterface2VlanId.Name = "numOldPubInterface2VlanId"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.numOldPubInterface2VlanId)
+        Me.numPubInterfaceAppID.Maximum = 4294967295D
+        Me.numPubInterfaceAppID.Name = "numPubInterfaceAppID"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.numPubInterfaceAppID)
+        Me.numOldPubInterface1AppID.Maximum = 4294967295D
+        Me.numOldPubInterface1AppID.Name = "numOldPubInterface1AppID"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.numOldPubInterface1AppID)
+        Me.numOldPubInterface2AppID.Maximum = 4294967295D
+        Me.numOldPubInterface2AppID.Name = "numOldPubInterface2AppID"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.numOldPubInterface2AppID)
+        Me.btnOldPubInterface1Copy.Text = "Old pub interface 1 copy"
+        Me.btnOldPubInterface1Copy.Name = "btnOldPubInterface1Copy"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.btnOldPubInterface1Copy)
+        Me.btnOldPubInterface2Copy.Text = "Old pub interface 2 copy"
+        Me.btnOldPubInterface2Copy.Name = "btnOldPubInterface2Copy"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.btnOldPubInterface2Copy)
+        Me.lblPubInterfaceVlanPriority.Text = "Pub interface vlan priority"
+        Me.lblPubInterfaceVlanPriority.AutoSize = True
+        Me.lblPubInterfaceVlanPriority.Name = "lblPubInterfaceVlanPriority"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblPubInterfaceVlanPriority)
+        Me.lblPubInterfaceVlanId.Text = "Pub interface vlan id"
+        Me.lblPubInterfaceVlanId.AutoSize = True
+        Me.lblPubInterfaceVlanId.Name = "lblPubInterfaceVlanId"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblPubInterfaceVlanId)
+        Me.lblPubInterfaceAppID.Text = "Pub interface app ID"
+        Me.lblPubInterfaceAppID.AutoSize = True
+        Me.lblPubInterfaceAppID.Name = "lblPubInterfaceAppID"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblPubInterfaceAppID)
+        Me.lblPubInterfaceMACAddress.Text = "Pub interface MAC address"
+        Me.lblPubInterfaceMACAddress.AutoSize = True
+        Me.lblPubInterfaceMACAddress.Name = "lblPubInterfaceMACAddress"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblPubInterfaceMACAddress)
+        Me.lblOldPubInterfaceVlanPriority.Text = "Old pub interface vlan priority"
+        Me.lblOldPubInterfaceVlanPriority.AutoSize = True
+        Me.lblOldPubInterfaceVlanPriority.Name = "lblOldPubInterfaceVlanPriority"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblOldPubInterfaceVlanPriority)
+        Me.lblOldPubInterface1.Text = "Old pub interface 1"
+        Me.lblOldPubInterface1.AutoSize = True
+        Me.lblOldPubInterface1.Name = "lblOldPubInterface1"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblOldPubInterface1)
+        Me.lblOldPubInterface2.Text = "Old pub interface 2"
+        Me.lblOldPubInterface2.AutoSize = True
+        Me.lblOldPubInterface2.Name = "lblOldPubInterface2"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblOldPubInterface2)
+        Me.lblOldPubInterfaceVlanId.Text = "Old pub interface vlan id"
+        Me.lblOldPubInterfaceVlanId.AutoSize = True
+        Me.lblOldPubInterfaceVlanId.Name = "lblOldPubInterfaceVlanId"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblOldPubInterfaceVlanId)
+        Me.lblOldPubInterfaceAppID.Text = "Old pub interface app ID"
+        Me.lblOldPubInterfaceAppID.AutoSize = True
+        Me.lblOldPubInterfaceAppID.Name = "lblOldPubInterfaceAppID"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblOldPubInterfaceAppID)
+        Me.lblOldPubInterfaceMACAddress.Text = "Old pub interface MAC address"
+        Me.lblOldPubInterfaceMACAddress.AutoSize = True
+        Me.lblOldPubInterfaceMACAddress.Name = "lblOldPubInterfaceMACAddress"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblOldPubInterfaceMACAddress)
+        Me.txtSNTPSubNetwork.Name = "txtSNTPSubNetwork"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.txtSNTPSubNetwork)
+        Me.lblSNTPSubNetwork.Text = "SNTP sub network"
+        Me.lblSNTPSubNetwork.AutoSize = True
+        Me.lblSNTPSubNetwork.Name = "lblSNTPSubNetwork"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblSNTPSubNetwork)
+        Me.txtSNTPAPName.Name = "txtSNTPAPName"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.txtSNTPAPName)
+        Me.lblSNTPAPName.Text = "SNTPAP name"
+        Me.lblSNTPAPName.AutoSize = True
+        Me.lblSNTPAPName.Name = "lblSNTPAPName"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblSNTPAPName)
+        Me.ipcSNTPIPAddress.Name = "ipcSNTPIPAddress"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.ipcSNTPIPAddress)
+        Me.lblSNTPIPAddress.Text = "SNTPIP address"
+        Me.lblSNTPIPAddress.AutoSize = True
+        Me.lblSNTPIPAddress.Name = "lblSNTPIPAddress"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblSNTPIPAddress)
+        Me.lblPublishIncrement.Text = "Publish increment"
+        Me.lblPublishIncrement.AutoSize = True
+        Me.lblPublishIncrement.Name = "lblPublishIncrement"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblPublishIncrement)
+        Me.lblPublishMaxTimeUnits.Text = "Publish max time units"
+        Me.lblPublishMaxTimeUnits.AutoSize = True
+        Me.lblPublishMaxTimeUnits.Name = "lblPublishMaxTimeUnits"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblPublishMaxTimeUnits)
+        Me.lblPublishMinTimeUnits.Text = "Publish min time units"
+        Me.lblPublishMinTimeUnits.AutoSize = True
+        Me.lblPublishMinTimeUnits.Name = "lblPublishMinTimeUnits"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblPublishMinTimeUnits)
+        Me.lblPublishMaxTime.Text = "Publish max time"
+        Me.lblPublishMaxTime.AutoSize = True
+        Me.lblPublishMaxTime.Name = "lblPublishMaxTime"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblPublishMaxTime)
+        Me.lblPublishMinTime.Text = "Publish min time"
+        Me.lblPublishMinTime.AutoSize = True
+        Me.lblPublishMinTime.Name = "lblPublishMinTime"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblPublishMinTime)
+        Me.cmbPublishDataset.Name = "cmbPublishDataset"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.cmbPublishDataset)
+        Me.TextBox1.Name = "TextBox1"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.TextBox1)
+        Me.Label6.AutoSize = True
+        Me.Label6.Name = "Label6"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.Label6)
+        Me.Label7.AutoSize = True
+        Me.Label7.Name = "Label7"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.Label7)
+        Me.ComboBox1.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.ComboBox1.Name = "ComboBox1"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.ComboBox1)
+        Me.Label8.AutoSize = True
+        Me.Label8.Name = "Label8"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.Label8)
+        Me.Label9.AutoSize = True
+        Me.Label9.Name = "Label9"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.Label9)
+        Me.TextBox2.Name = "TextBox2"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.TextBox2)
+        Me.Label10.AutoSize = True
+        Me.Label10.Name = "Label10"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.Label10)
+        Me.Label11.AutoSize = True
+        Me.Label11.Name = "Label11"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.Label11)
+        Me.TextBox3.Name = "TextBox3"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.TextBox3)
+        Me.Label12.AutoSize = True
+        Me.Label12.Name = "Label12"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.Label12)
+        Me.MCL_version_textbox.Name = "MCL_version_textbox"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.MCL_version_textbox)
+        Me.lblMCL_Version.Text = "Version"
+        Me.lblMCL_Version.AutoSize = True
+        Me.lblMCL_Version.Name = "lblMCL_Version"
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblMCL_Version)
+        Me.TableLayoutPanel1.AutoSize = True
+        Me.TableLayoutPanel1.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel1.ColumnCount = 2
+        Me.TableLayoutPanel1.Name = "TableLayoutPanel1"
+        Me.gmpBlank.Controls.Add(Me.TableLayoutPanel1)
+        Me.TableLayoutPanel4.AutoSize = True
+        Me.TableLayoutPanel4.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel4.ColumnCount = 2
+        Me.TableLayoutPanel4.Name = "TableLayoutPanel4"
+        Me.gmpBlank.Controls.Add(Me.TableLayoutPanel4)
+        Me.TableLayoutPanel8.AutoSize = True
+        Me.TableLayoutPanel8.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel8.ColumnCount = 2
+        Me.TableLayoutPanel8.Name = "TableLayoutPanel8"
+        Me.gmpBlank.Controls.Add(Me.TableLayoutPanel8)
+        Me.VI_Goose_QuickPick_button.Text = "Button"
+        Me.VI_Goose_QuickPick_button.Name = "VI_Goose_QuickPick_button"
+        Me.TableLayoutPanel8.Controls.Add(Me.VI_Goose_QuickPick_button)
+        Me.TableLayoutPanel14.AutoSize = True
+        Me.TableLayoutPanel14.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel14.ColumnCount = 2
+        Me.TableLayoutPanel14.Name = "TableLayoutPanel14"
+        Me.gmpBlank.Controls.Add(Me.TableLayoutPanel14)
+        Me.Label18.AutoSize = True
+        Me.Label18.Name = "Label18"
+        Me.TableLayoutPanel14.Controls.Add(Me.Label18)
+        Me.cmbControl_ctlModel.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.cmbControl_ctlModel.Name = "cmbControl_ctlModel"
+        Me.TableLayoutPanel14.Controls.Add(Me.cmbControl_ctlModel)
+        Me.Label20.AutoSize = True
+        Me.Label20.Name = "Label20"
+        Me.TableLayoutPanel14.Controls.Add(Me.Label20)
+        Me.Label19.AutoSize = True
+        Me.Label19.Name = "Label19"
+        Me.TableLayoutPanel14.Controls.Add(Me.Label19)
+        Me.TableLayoutPanel15.AutoSize = True
+        Me.TableLayoutPanel15.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel15.ColumnCount = 2
+        Me.TableLayoutPanel15.Name = "TableLayoutPanel15"
+        Me.gmpBlank.Controls.Add(Me.TableLayoutPanel15)
+        Me.lblCtrlDataIdx.Text = "Ctrl data idx"
+        Me.lblCtrlDataIdx.AutoSize = True
+        Me.lblCtrlDataIdx.Name = "lblCtrlDataIdx"
+        Me.TableLayoutPanel15.Controls.Add(Me.lblCtrlDataIdx)
+        Me.txtControls_GoID.Name = "txtControls_GoID"
+        Me.TableLayoutPanel15.Controls.Add(Me.txtControls_GoID)
+        Me.Label24.AutoSize = True
+        Me.Label24.Name = "Label24"
+        Me.TableLayoutPanel15.Controls.Add(Me.Label24)
+        Me.numControls_ConfigRev.Maximum = 4294967295D
+        Me.numControls_ConfigRev.Name = "numControls_ConfigRev"
+        Me.TableLayoutPanel15.Controls.Add(Me.numControls_ConfigRev)
+        Me.Label25.AutoSize = True
+        Me.Label25.Name = "Label25"
+        Me.TableLayoutPanel15.Controls.Add(Me.Label25)
+        Me.Label26.AutoSize = True
+        Me.Label26.Name = "Label26"
+        Me.TableLayoutPanel15.Controls.Add(Me.Label26)
+        Me.txtControls_Dataset.Name = "txtControls_Dataset"
+        Me.TableLayoutPanel15.Controls.Add(Me.txtControls_Dataset)
+        Me.Label27.AutoSize = True
+        Me.Label27.Name = "Label27"
+        Me.TableLayoutPanel15.Controls.Add(Me.Label27)
+        Me.Label28.AutoSize = True
+        Me.Label28.Name = "Label28"
+        Me.TableLayoutPanel15.Controls.Add(Me.Label28)
+        Me.Controls_Goose_QuickPick_button.Text = "Button"
+        Me.Controls_Goose_QuickPick_button.Name = "Controls_Goose_QuickPick_button"
+        Me.TableLayoutPanel15.Controls.Add(Me.Controls_Goose_QuickPick_button)
+        Me.Label23.AutoSize = True
+        Me.Label23.Name = "Label23"
+        Me.TableLayoutPanel15.Controls.Add(Me.Label23)
+        Me.macExtRefMACAddress.Name = "macExtRefMACAddress"
+        Me.TableLayoutPanel15.Controls.Add(Me.macExtRefMACAddress)
+        Me.maControlMACAddress.Name = "maControlMACAddress"
+        Me.TableLayoutPanel15.Controls.Add(Me.maControlMACAddress)
+        Me.Label31.AutoSize = True
+        Me.Label31.Name = "Label31"
+        Me.TableLayoutPanel15.Controls.Add(Me.Label31)
+        Me.TableLayoutPanel18.AutoSize = True
+        Me.TableLayoutPanel18.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel18.ColumnCount = 2
+        Me.TableLayoutPanel18.Name = "TableLayoutPanel18"
+        Me.gmpBlank.Controls.Add(Me.TableLayoutPanel18)
+        Me.lblSubNwk.Text = "Sub nwk"
+        Me.lblSubNwk.AutoSize = True
+        Me.lblSubNwk.Name = "lblSubNwk"
+        Me.TableLayoutPanel18.Controls.Add(Me.lblSubNwk)
+        Me.txtEthernetSubNetwork.Name = "txtEthernetSubNetwork"
+        Me.TableLayoutPanel18.Controls.Add(Me.txtEthernetSubNetwork)
+        Me.txtExtRefSrcPath.Name = "txtExtRefSrcPath"
+        Me.TableLayoutPanel18.Controls.Add(Me.txtExtRefSrcPath)
+        Me.txtIED_ICDTemplate.Name = "txtIED_ICDTemplate"
+        Me.TableLayoutPanel18.Controls.Add(Me.txtIED_ICDTemplate)
+        Me.Label33.AutoSize = True
+        Me.Label33.Name = "Label33"
+        Me.TableLayoutPanel18.Controls.Add(Me.Label33)
+        Me.cglGOOSESub.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.cglGOOSESub.Name = "cglGOOSESub"
+        Me.gmpBlank.Controls.Add(Me.cglGOOSESub)
+        Me.cglGOOSEPub.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.cglGOOSEPub.Name = "cglGOOSEPub"
+        Me.gmpBlank.Controls.Add(Me.cglGOOSEPub)
+        Me.lblNoteGCB.Text = "Note GCB"
+        Me.lblNoteGCB.AutoSize = True
+        Me.lblNoteGCB.Name = "lblNoteGCB"
+        Me.cglGOOSEPub.Controls.Add(Me.lblNoteGCB)
+        Me.cglSNTP.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.cglSNTP.Name = "cglSNTP"
+        Me.gmpSNTP.Controls.Add(Me.cglSNTP)
+        Me.cglComms.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.cglComms.Name = "cglComms"
+        Me.gmpBlank.Controls.Add(Me.cglComms)
+        Me.cTableLayoutPanel.AutoSize = True
+        Me.cTableLayoutPanel.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.cTableLayoutPanel.ColumnCount = 2
+        Me.cTableLayoutPanel.Name = "cTableLayoutPanel"
+        Me.cglComms.Controls.Add(Me.cTableLayoutPanel)
+        Me.cglIEDDetails.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.cglIEDDetails.Name = "cglIEDDetails"
+        Me.gmpBlank.Controls.Add(Me.cglIEDDetails)
+        Me.cglSMVChannelInformation.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.cglSMVChannelInformation.Name = "cglSMVChannelInformation"
+        Me.gmpBlank.Controls.Add(Me.cglSMVChannelInformation)
+        Me.cglDataset_Summary.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.cglDataset_Summary.Name = "cglDataset_Summary"
+        Me.gmpDataset_Summary.Controls.Add(Me.cglDataset_Summary)
+        Me.cglReports.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.cglReports.Name = "cglReports"
+        Me.gmpBlank.Controls.Add(Me.cglReports)
+        Me.cglCtlObj.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.cglCtlObj.Name = "cglCtlObj"
+        Me.gmpBlank.Controls.Add(Me.cglCtlObj)
+        Me.cgbSCLDetails.CaptionText = "Cgb SCL details"
+        Me.cgbSCLDetails.Name = "cgbSCLDetails"
+        Me.cglCtlObj.Controls.Add(Me.cgbSCLDetails)
+        Me.cgbSMVPanel.CaptionText = "Cgb SMV panel"
+        Me.cgbSMVPanel.Name = "cgbSMVPanel"
+        Me.cglCtlObj.Controls.Add(Me.cgbSMVPanel)
+        Me.cgbSMVMUInformation.CaptionText = "Cgb SMVMU information"
+        Me.cgbSMVMUInformation.Name = "cgbSMVMUInformation"
+        Me.cglCtlObj.Controls.Add(Me.cgbSMVMUInformation)
+        Me.cgBoxIED_Template_details.CaptionText = "Details"
+        Me.cgBoxIED_Template_details.Name = "cgBoxIED_Template_details"
+        Me.cglCtlObj.Controls.Add(Me.cgBoxIED_Template_details)
+        Me.GCollapsableGroupBox3.CaptionText = "G collapsable group box 3"
+        Me.GCollapsableGroupBox3.Name = "GCollapsableGroupBox3"
+        Me.cglCtlObj.Controls.Add(Me.GCollapsableGroupBox3)
+        Me.TableLayoutPanel28.AutoSize = True
+        Me.TableLayoutPanel28.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel28.ColumnCount = 2
+        Me.TableLayoutPanel28.Name = "TableLayoutPanel28"
+        Me.GCollapsableGroupBox3.Controls.Add(Me.TableLayoutPanel28)
+        Me.TableLayoutPanel27.AutoSize = True
+        Me.TableLayoutPanel27.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel27.ColumnCount = 2
+        Me.TableLayoutPanel27.Name = "TableLayoutPanel27"
+        Me.GCollapsableGroupBox3.Controls.Add(Me.TableLayoutPanel27)
+        Me.SMVMainControlPanel.AutoSize = True
+        Me.SMVMainControlPanel.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.SMVMainControlPanel.ColumnCount = 2
+        Me.SMVMainControlPanel.Name = "SMVMainControlPanel"
+        Me.GCollapsableGroupBox3.Controls.Add(Me.SMVMainControlPanel)
+        Me.GCBTableLayoutPanel.CaptionText = "GCB table layout panel"
+        Me.GCBTableLayoutPanel.Name = "GCBTableLayoutPanel"
+        Me.cglCtlObj.Controls.Add(Me.GCBTableLayoutPanel)
+        Me.CtrlMUConfiguration.Name = "CtrlMUConfiguration"
+        Me.GCBTableLayoutPanel.Controls.Add(Me.CtrlMUConfiguration)
+        Me.GCollapsableGroupBox2.CaptionText = "G collapsable group box 2"
+        Me.GCollapsableGroupBox2.Name = "GCollapsableGroupBox2"
+        Me.cglCtlObj.Controls.Add(Me.GCollapsableGroupBox2)
+        Me.GCollapsableGroupBox6.CaptionText = "G collapsable group box 6"
+        Me.GCollapsableGroupBox6.Name = "GCollapsableGroupBox6"
+        Me.cglCtlObj.Controls.Add(Me.GCollapsableGroupBox6)
+        Me.GCollapsableGroupBox5.CaptionText = "G collapsable group box 5"
+        Me.GCollapsableGroupBox5.Name = "GCollapsableGroupBox5"
+        Me.cglCtlObj.Controls.Add(Me.GCollapsableGroupBox5)
+        Me.cgBoxPublish_Net_params.CaptionText = "Params"
+        Me.cgBoxPublish_Net_params.Name = "cgBoxPublish_Net_params"
+        Me.cglCtlObj.Controls.Add(Me.cgBoxPublish_Net_params)
+        Me.cgBoxPublish_Old_Net_params.CaptionText = "Params"
+        Me.cgBoxPublish_Old_Net_params.Name = "cgBoxPublish_Old_Net_params"
+        Me.cglCtlObj.Controls.Add(Me.cgBoxPublish_Old_Net_params)
+        Me.GCollapsableGroupBox4.CaptionText = "G collapsable group box 4"
+        Me.GCollapsableGroupBox4.Name = "GCollapsableGroupBox4"
+        Me.cglCtlObj.Controls.Add(Me.GCollapsableGroupBox4)
+        Me.GCollapsableGroupBox10.CaptionText = "G collapsable group box 10"
+        Me.GCollapsableGroupBox10.Name = "GCollapsableGroupBox10"
+        Me.cglCtlObj.Controls.Add(Me.GCollapsableGroupBox10)
+        Me.GCollapsableGroupBox9.CaptionText = "G collapsable group box 9"
+        Me.GCollapsableGroupBox9.Name = "GCollapsableGroupBox9"
+        Me.cglCtlObj.Controls.Add(Me.GCollapsableGroupBox9)
+        Me.GCollapsableGroupBox8.CaptionText = "G collapsable group box 8"
+        Me.GCollapsableGroupBox8.Name = "GCollapsableGroupBox8"
+        Me.cglCtlObj.Controls.Add(Me.GCollapsableGroupBox8)
+        Me.cglDatasetSummary_Tasks.CaptionText = "Tasks"
+        Me.cglDatasetSummary_Tasks.Name = "cglDatasetSummary_Tasks"
+        Me.cglCtlObj.Controls.Add(Me.cglDatasetSummary_Tasks)
+        Me.GCollapsableGroupBox16.CaptionText = "G collapsable group box 16"
+        Me.GCollapsableGroupBox16.Name = "GCollapsableGroupBox16"
+        Me.cglCtlObj.Controls.Add(Me.GCollapsableGroupBox16)
+        Me.cgBoxExtRefSrcParams.CaptionText = "Cg box ext ref src params"
+        Me.cgBoxExtRefSrcParams.Name = "cgBoxExtRefSrcParams"
+        Me.cglCtlObj.Controls.Add(Me.cgBoxExtRefSrcParams)
+        Me.cgBoxExtRef_Net_params.CaptionText = "Params"
+        Me.cgBoxExtRef_Net_params.Name = "cgBoxExtRef_Net_params"
+        Me.cglCtlObj.Controls.Add(Me.cgBoxExtRef_Net_params)
+        Me.cgBoxControl_Net_params.CaptionText = "Params"
+        Me.cgBoxControl_Net_params.Name = "cgBoxControl_Net_params"
+        Me.cglCtlObj.Controls.Add(Me.cgBoxControl_Net_params)
+        Me.GCollapsableGroupBox17.CaptionText = "G collapsable group box 17"
+        Me.GCollapsableGroupBox17.Name = "GCollapsableGroupBox17"
+        Me.cglCtlObj.Controls.Add(Me.GCollapsableGroupBox17)
+        Me.TableLayoutPanel5.AutoSize = True
+        Me.TableLayoutPanel5.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel5.ColumnCount = 2
+        Me.TableLayoutPanel5.Name = "TableLayoutPanel5"
+        Me.GCollapsableGroupBox17.Controls.Add(Me.TableLayoutPanel5)
+        Me.gmpIED_Details.Name = "gmpIED_Details"
+        Me._PanelManager.ManagedPanels.Add(Me.gmpIED_Details)
+        Me.gmpSMV_ChannelInformation.Name = "gmpSMV_ChannelInformation"
+        Me._PanelManager.ManagedPanels.Add(Me.gmpSMV_ChannelInformation)
+        Me.gmpCommunications.Name = "gmpCommunications"
+        Me._PanelManager.ManagedPanels.Add(Me.gmpCommunications)
+        Me.gmpDataset_Summary.Name = "gmpDataset_Summary"
+        Me._PanelManager.ManagedPanels.Add(Me.gmpDataset_Summary)
+        Me.gmpGOOSEPublish.Name = "gmpGOOSEPublish"
+        Me._PanelManager.ManagedPanels.Add(Me.gmpGOOSEPublish)
+        Me.gmpSNTP.Name = "gmpSNTP"
+        Me._PanelManager.ManagedPanels.Add(Me.gmpSNTP)
+        Me.gmpReporting.Name = "gmpReporting"
+        Me._PanelManager.ManagedPanels.Add(Me.gmpReporting)
+        Me.gmpGOOSESubscribe.Name = "gmpGOOSESubscribe"
+        Me._PanelManager.ManagedPanels.Add(Me.gmpGOOSESubscribe)
+        Me.gmpControlObj.Name = "gmpControlObj"
+        Me._PanelManager.ManagedPanels.Add(Me.gmpControlObj)
+        Me.gmpControlUniqueness.Name = "gmpControlUniqueness"
+        Me._PanelManager.ManagedPanels.Add(Me.gmpControlUniqueness)
+        Me.gmpBlank.Name = "gmpBlank"
+        Me._PanelManager.ManagedPanels.Add(Me.gmpBlank)
+        Me.GCollapsableGroupBoxList10.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.GCollapsableGroupBoxList10.Name = "GCollapsableGroupBoxList10"
+        Me.gmpBlank.Controls.Add(Me.GCollapsableGroupBoxList10)
+        Me.gmpValidation.Name = "gmpValidation"
+        Me._PanelManager.ManagedPanels.Add(Me.gmpValidation)
+        Me.cglSummaryVal.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.cglSummaryVal.Name = "cglSummaryVal"
+        Me.gmpValidation.Controls.Add(Me.cglSummaryVal)
+        Me.GCollapsableGroupBox1.CaptionText = "G collapsable group box 1"
+        Me.GCollapsableGroupBox1.Name = "GCollapsableGroupBox1"
+        Me.cglSummaryVal.Controls.Add(Me.GCollapsableGroupBox1)
+        Me.GCollapsableGroupBox14.CaptionText = "G collapsable group box 14"
+        Me.GCollapsableGroupBox14.Name = "GCollapsableGroupBox14"
+        Me.cglSummaryVal.Controls.Add(Me.GCollapsableGroupBox14)
+        Me.ctlValidation.Name = "ctlValidation"
+        Me.GCollapsableGroupBox14.Controls.Add(Me.ctlValidation)
+        Me.lvSummary.Name = "lvSummary"
+        Me.GCollapsableGroupBox14.Controls.Add(Me.lvSummary)
+        Me.TableLayoutPanel7.AutoSize = True
+        Me.TableLayoutPanel7.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel7.ColumnCount = 2
+        Me.TableLayoutPanel7.Name = "TableLayoutPanel7"
+        Me.GCollapsableGroupBox14.Controls.Add(Me.TableLayoutPanel7)
+        Me.cglCtlUniqueness.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.cglCtlUniqueness.Name = "cglCtlUniqueness"
+        Me.gmpValidation.Controls.Add(Me.cglCtlUniqueness)
+        Me.SetAnyCastSNTP_Button.Text = ""
+        Me.SetAnyCastSNTP_Button.Name = "SetAnyCastSNTP_Button"
+        Me.cglCtlUniqueness.Controls.Add(Me.SetAnyCastSNTP_Button)
+        Me.gmpSNTP_Summary.Name = "gmpSNTP_Summary"
+        Me._PanelManager.ManagedPanels.Add(Me.gmpSNTP_Summary)
+        Me.cglSNTP_Summary.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.cglSNTP_Summary.Name = "cglSNTP_Summary"
+        Me.gmpSNTP_Summary.Controls.Add(Me.cglSNTP_Summary)
+        Me.txtSupportedModels.Name = "txtSupportedModels"
+        Me.cglSNTP_Summary.Controls.Add(Me.txtSupportedModels)
+        Me.tlpSNTP_Summary.AutoSize = True
+        Me.tlpSNTP_Summary.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.tlpSNTP_Summary.ColumnCount = 2
+        Me.tlpSNTP_Summary.Name = "tlpSNTP_Summary"
+        Me.cglSNTP_Summary.Controls.Add(Me.tlpSNTP_Summary)
+        Me.lvSNTPSummary.Name = "lvSNTPSummary"
+        Me.tlpSNTP_Summary.Controls.Add(Me.lvSNTPSummary)
+        Me.gmpGOOSEPublish_Summary.Name = "gmpGOOSEPublish_Summary"
+        Me._PanelManager.ManagedPanels.Add(Me.gmpGOOSEPublish_Summary)
+        Me.TableLayoutPanel11.AutoSize = True
+        Me.TableLayoutPanel11.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel11.ColumnCount = 2
+        Me.TableLayoutPanel11.Name = "TableLayoutPanel11"
+        Me.gmpGOOSEPublish_Summary.Controls.Add(Me.TableLayoutPanel11)
+        Me.ListView1.Name = "ListView1"
+        Me.TableLayoutPanel11.Controls.Add(Me.ListView1)
+        Me.cglGOOSEPub_Summary.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.cglGOOSEPub_Summary.Name = "cglGOOSEPub_Summary"
+        Me.gmpGOOSEPublish_Summary.Controls.Add(Me.cglGOOSEPub_Summary)
+        Me.TableLayoutPanel13.AutoSize = True
+        Me.TableLayoutPanel13.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel13.ColumnCount = 2
+        Me.TableLayoutPanel13.Name = "TableLayoutPanel13"
+        Me.cglGOOSEPub_Summary.Controls.Add(Me.TableLayoutPanel13)
+        Me.lvGOOSEPubSummary.Name = "lvGOOSEPubSummary"
+        Me.TableLayoutPanel13.Controls.Add(Me.lvGOOSEPubSummary)
+        Me.gmpGOOSESubscribe_Summary.Name = "gmpGOOSESubscribe_Summary"
+        Me._PanelManager.ManagedPanels.Add(Me.gmpGOOSESubscribe_Summary)
+        Me.cglGOOSESub_Summary.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.cglGOOSESub_Summary.Name = "cglGOOSESub_Summary"
+        Me.gmpGOOSESubscribe_Summary.Controls.Add(Me.cglGOOSESub_Summary)
+        Me.TableLayoutPanel19.AutoSize = True
+        Me.TableLayoutPanel19.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel19.ColumnCount = 2
+        Me.TableLayoutPanel19.Name = "TableLayoutPanel19"
+        Me.cglGOOSESub_Summary.Controls.Add(Me.TableLayoutPanel19)
+        Me.lvGOOSESubSummary.Name = "lvGOOSESubSummary"
+        Me.TableLayoutPanel19.Controls.Add(Me.lvGOOSESubSummary)
+        Me.gmpRCB_Summary.Name = "gmpRCB_Summary"
+        Me._PanelManager.ManagedPanels.Add(Me.gmpRCB_Summary)
+        Me.cglRCB_Summary.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.cglRCB_Summary.Name = "cglRCB_Summary"
+        Me.gmpRCB_Summary.Controls.Add(Me.cglRCB_Summary)
+        Me.TableLayoutPanel20.AutoSize = True
+        Me.TableLayoutPanel20.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel20.ColumnCount = 2
+        Me.TableLayoutPanel20.Name = "TableLayoutPanel20"
+        Me.cglRCB_Summary.Controls.Add(Me.TableLayoutPanel20)
+        Me.lvRCBSummary.Name = "lvRCBSummary"
+        Me.TableLayoutPanel20.Controls.Add(Me.lvRCBSummary)
+        Me.gmpControlObj_Summary.Name = "gmpControlObj_Summary"
+        Me._PanelManager.ManagedPanels.Add(Me.gmpControlObj_Summary)
+        Me.cglCtlObj_Summary.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.cglCtlObj_Summary.Name = "cglCtlObj_Summary"
+        Me.gmpControlObj_Summary.Controls.Add(Me.cglCtlObj_Summary)
+        Me.TableLayoutPanel21.AutoSize = True
+        Me.TableLayoutPanel21.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel21.ColumnCount = 2
+        Me.TableLayoutPanel21.Name = "TableLayoutPanel21"
+        Me.cglCtlObj_Summary.Controls.Add(Me.TableLayoutPanel21)
+        Me.lvControlObjSummary.Name = "lvControlObjSummary"
+        Me.TableLayoutPanel21.Controls.Add(Me.lvControlObjSummary)
+        Me.gmpCtlOrdRun_Summary.Name = "gmpCtlOrdRun_Summary"
+        Me._PanelManager.ManagedPanels.Add(Me.gmpCtlOrdRun_Summary)
+        Me.cglCtlOrdRun_Summary.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.cglCtlOrdRun_Summary.Name = "cglCtlOrdRun_Summary"
+        Me.gmpCtlOrdRun_Summary.Controls.Add(Me.cglCtlOrdRun_Summary)
+        Me.TableLayoutPanel22.AutoSize = True
+        Me.TableLayoutPanel22.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel22.ColumnCount = 2
+        Me.TableLayoutPanel22.Name = "TableLayoutPanel22"
+        Me.cglCtlOrdRun_Summary.Controls.Add(Me.TableLayoutPanel22)
+        Me.lvCtlOrdRunSummary.Name = "lvCtlOrdRunSummary"
+        Me.TableLayoutPanel22.Controls.Add(Me.lvCtlOrdRunSummary)
+        Me.GCollapsableGroupBox18.CaptionText = "G collapsable group box 18"
+        Me.GCollapsableGroupBox18.Name = "GCollapsableGroupBox18"
+        Me.cglCtlOrdRun_Summary.Controls.Add(Me.GCollapsableGroupBox18)
+        Me.cmbControlOrdRun_Def_value.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.cmbControlOrdRun_Def_value.Name = "cmbControlOrdRun_Def_value"
+        Me.GCollapsableGroupBox18.Controls.Add(Me.cmbControlOrdRun_Def_value)
+        Me.Label3.AutoSize = True
+        Me.Label3.Name = "Label3"
+        Me.GCollapsableGroupBox18.Controls.Add(Me.Label3)
+        Me.AddDataset_Button.Text = ""
+        Me.AddDataset_Button.Name = "AddDataset_Button"
+        Me.GCollapsableGroupBox18.Controls.Add(Me.AddDataset_Button)
+        Me.DeleteDataset_Button.Text = ""
+        Me.DeleteDataset_Button.Name = "DeleteDataset_Button"
+        Me.GCollapsableGroupBox18.Controls.Add(Me.DeleteDataset_Button)
+        Me.DeleteAllDatasets_Button.Text = ""
+        Me.DeleteAllDatasets_Button.Name = "DeleteAllDatasets_Button"
+        Me.GCollapsableGroupBox18.Controls.Add(Me.DeleteAllDatasets_Button)
+        Me.cmbSNTP_Name.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.cmbSNTP_Name.Name = "cmbSNTP_Name"
+        Me.GCollapsableGroupBox18.Controls.Add(Me.cmbSNTP_Name)
+        Me.lblSNTPName.Text = "SNTP name"
+        Me.lblSNTPName.AutoSize = True
+        Me.lblSNTPName.Name = "lblSNTPName"
+        Me.GCollapsableGroupBox18.Controls.Add(Me.lblSNTPName)
+        Me.gmpConfDA.Name = "gmpConfDA"
+        Me._PanelManager.ManagedPanels.Add(Me.gmpConfDA)
+        Me.cglConfDA.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.cglConfDA.Name = "cglConfDA"
+        Me.gmpConfDA.Controls.Add(Me.cglConfDA)
+        Me.GCollapsableGroupBox7.CaptionText = "G collapsable group box 7"
+        Me.GCollapsableGroupBox7.Name = "GCollapsableGroupBox7"
+        Me.cglConfDA.Controls.Add(Me.GCollapsableGroupBox7)
+        Me.gtlpConfDA.AutoSize = True
+        Me.gtlpConfDA.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.gtlpConfDA.ColumnCount = 2
+        Me.gtlpConfDA.Name = "gtlpConfDA"
+        Me.GCollapsableGroupBox7.Controls.Add(Me.gtlpConfDA)
+        Me.Label4.AutoSize = True
+        Me.Label4.Name = "Label4"
+        Me.gtlpConfDA.Controls.Add(Me.Label4)
+        Me.Label17.AutoSize = True
+        Me.Label17.Name = "Label17"
+        Me.gtlpConfDA.Controls.Add(Me.Label17)
+        Me.txtConfDA_DataType.Name = "txtConfDA_DataType"
+        Me.gtlpConfDA.Controls.Add(Me.txtConfDA_DataType)
+        Me.gmpConfDA_Summary.Name = "gmpConfDA_Summary"
+        Me._PanelManager.ManagedPanels.Add(Me.gmpConfDA_Summary)
+        Me.cglConfDA_Summary.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.cglConfDA_Summary.Name = "cglConfDA_Summary"
+        Me.gmpConfDA_Summary.Controls.Add(Me.cglConfDA_Summary)
+        Me.GTLP1.AutoSize = True
+        Me.GTLP1.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.GTLP1.ColumnCount = 2
+        Me.GTLP1.Name = "GTLP1"
+        Me.cglConfDA_Summary.Controls.Add(Me.GTLP1)
+        Me.lvConfDA_Summary.Name = "lvConfDA_Summary"
+        Me.GTLP1.Controls.Add(Me.lvConfDA_Summary)
+        Me.gmpControl_Summary.Name = "gmpControl_Summary"
+        Me._PanelManager.ManagedPanels.Add(Me.gmpControl_Summary)
+        Me.cglControlSummary.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.cglControlSummary.Name = "cglControlSummary"
+        Me.gmpControl_Summary.Controls.Add(Me.cglControlSummary)
+        Me.gtlpCtlSummary.AutoSize = True
+        Me.gtlpCtlSummary.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.gtlpCtlSummary.ColumnCount = 2
+        Me.gtlpCtlSummary.Name = "gtlpCtlSummary"
+        Me.cglControlSummary.Controls.Add(Me.gtlpCtlSummary)
+        Me.lvCtlSummary_Objs.Name = "lvCtlSummary_Objs"
+        Me.gtlpCtlSummary.Controls.Add(Me.lvCtlSummary_Objs)
+        Me.lvCtlSummary_OrdRun.Name = "lvCtlSummary_OrdRun"
+        Me.gtlpCtlSummary.Controls.Add(Me.lvCtlSummary_OrdRun)
+        Me.gmpSNTP_General.Name = "gmpSNTP_General"
+        Me._PanelManager.ManagedPanels.Add(Me.gmpSNTP_General)
+        Me.cglSNTP_General.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.cglSNTP_General.Name = "cglSNTP_General"
+        Me.gmpSNTP_General.Controls.Add(Me.cglSNTP_General)
+        Me.cgBoxSNTP_GenCfg.CaptionText = "Gen cfg"
+        Me.cgBoxSNTP_GenCfg.Name = "cgBoxSNTP_GenCfg"
+        Me.cglSNTP_General.Controls.Add(Me.cgBoxSNTP_GenCfg)
+        Me.TableLayoutPanel17.AutoSize = True
+        Me.TableLayoutPanel17.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel17.ColumnCount = 2
+        Me.TableLayoutPanel17.Name = "TableLayoutPanel17"
+        Me.cgBoxSNTP_GenCfg.Controls.Add(Me.TableLayoutPanel17)
+        Me.cmbSNTP_Stratum.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.cmbSNTP_Stratum.Name = "cmbSNTP_Stratum"
+        Me.TableLayoutPanel17.Controls.Add(Me.cmbSNTP_Stratum)
+        Me.lblSNTPPollRate.Text = "SNTP poll rate"
+        Me.lblSNTPPollRate.AutoSize = True
+        Me.lblSNTPPollRate.Name = "lblSNTPPollRate"
+        Me.TableLayoutPanel17.Controls.Add(Me.lblSNTPPollRate)
+        Me.Label32.AutoSize = True
+        Me.Label32.Name = "Label32"
+        Me.TableLayoutPanel17.Controls.Add(Me.Label32)
+        Me.lblSNTP_IsClkSrc.Text = "Is clk src"
+        Me.lblSNTP_IsClkSrc.AutoSize = True
+        Me.lblSNTP_IsClkSrc.Name = "lblSNTP_IsClkSrc"
+        Me.TableLayoutPanel17.Controls.Add(Me.lblSNTP_IsClkSrc)
+        Me.chkSNTP_IsClockSrc.Text = "Is clock src"
+        Me.chkSNTP_IsClockSrc.AutoSize = True
+        Me.chkSNTP_IsClockSrc.Name = "chkSNTP_IsClockSrc"
+        Me.TableLayoutPanel17.Controls.Add(Me.chkSNTP_IsClockSrc)
+        Me.cgbSNTPServerOp.CaptionText = "Cgb SNTP server op"
+        Me.cgbSNTPServerOp.Name = "cgbSNTPServerOp"
+        Me.cglSNTP_General.Controls.Add(Me.cgbSNTPServerOp)
+        Me.GTLP2.AutoSize = True
+        Me.GTLP2.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.GTLP2.ColumnCount = 2
+        Me.GTLP2.Name = "GTLP2"
+        Me.cgbSNTPServerOp.Controls.Add(Me.GTLP2)
+        Me.Label21.AutoSize = True
+        Me.Label21.Name = "Label21"
+        Me.GTLP2.Controls.Add(Me.Label21)
+        Me.btnClearGOOSEPub.Text = "Clear GOOSE pub"
+        Me.btnClearGOOSEPub.Name = "btnClearGOOSEPub"
+        Me.GTLP2.Controls.Add(Me.btnClearGOOSEPub)
+        Me.TableLayoutPanel6.AutoSize = True
+        Me.TableLayoutPanel6.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel6.ColumnCount = 2
+        Me.TableLayoutPanel6.Name = "TableLayoutPanel6"
+        Me.cgbSNTPServerOp.Controls.Add(Me.TableLayoutPanel6)
+        Me.TableLayoutPanel16.AutoSize = True
+        Me.TableLayoutPanel16.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel16.ColumnCount = 2
+        Me.TableLayoutPanel16.Name = "TableLayoutPanel16"
+        Me.cgbSNTPServerOp.Controls.Add(Me.TableLayoutPanel16)
+        Me.Label34.AutoSize = True
+        Me.Label34.Name = "Label34"
+        Me.TableLayoutPanel16.Controls.Add(Me.Label34)
+        Me.txtEthernetAPName.Name = "txtEthernetAPName"
+        Me.TableLayoutPanel16.Controls.Add(Me.txtEthernetAPName)
+        Me.txtEthernetSubNetwork2.Name = "txtEthernetSubNetwork2"
+        Me.TableLayoutPanel16.Controls.Add(Me.txtEthernetSubNetwork2)
+        Me.lblSubNwk2.Text = "Sub nwk 2"
+        Me.lblSubNwk2.AutoSize = True
+        Me.lblSubNwk2.Name = "lblSubNwk2"
+        Me.TableLayoutPanel16.Controls.Add(Me.lblSubNwk2)
+        Me.pnlEthernet2.AutoSize = True
+        Me.pnlEthernet2.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.pnlEthernet2.Name = "pnlEthernet2"
+        Me.cgbSNTPServerOp.Controls.Add(Me.pnlEthernet2)
+        Me.pnlEthernet2VLANs.AutoSize = True
+        Me.pnlEthernet2VLANs.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.pnlEthernet2VLANs.ColumnCount = 2
+        Me.pnlEthernet2VLANs.Name = "pnlEthernet2VLANs"
+        Me.cgbSNTPServerOp.Controls.Add(Me.pnlEthernet2VLANs)
+        Me.pnlEthernet2VLANsNames.AutoSize = True
+        Me.pnlEthernet2VLANsNames.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.pnlEthernet2VLANsNames.ColumnCount = 2
+        Me.pnlEthernet2VLANsNames.Name = "pnlEthernet2VLANsNames"
+        Me.cgbSNTPServerOp.Controls.Add(Me.pnlEthernet2VLANsNames)
+        Me.pnlVLANsEthernet2.AutoSize = True
+        Me.pnlVLANsEthernet2.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.pnlVLANsEthernet2.Name = "pnlVLANsEthernet2"
+        Me.cgbSNTPServerOp.Controls.Add(Me.pnlVLANsEthernet2)
+        Me.lblEthernet2.Text = "Ethernet 2"
+        Me.lblEthernet2.AutoSize = True
+        Me.lblEthernet2.Name = "lblEthernet2"
+        Me.pnlVLANsEthernet2.Controls.Add(Me.lblEthernet2)
+        Me.pnlEthernet.AutoSize = True
+        Me.pnlEthernet.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.pnlEthernet.Name = "pnlEthernet"
+        Me.cgbSNTPServerOp.Controls.Add(Me.pnlEthernet)
+        Me.pnlEthernetVLANs.AutoSize = True
+        Me.pnlEthernetVLANs.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.pnlEthernetVLANs.ColumnCount = 2
+        Me.pnlEthernetVLANs.Name = "pnlEthernetVLANs"
+        Me.cgbSNTPServerOp.Controls.Add(Me.pnlEthernetVLANs)
+        Me.pnlEthernetVLANsNames.AutoSize = True
+        Me.pnlEthernetVLANsNames.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.pnlEthernetVLANsNames.ColumnCount = 2
+        Me.pnlEthernetVLANsNames.Name = "pnlEthernetVLANsNames"
+        Me.cgbSNTPServerOp.Controls.Add(Me.pnlEthernetVLANsNames)
+        Me.pnlVLANsEthernet.AutoSize = True
+        Me.pnlVLANsEthernet.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.pnlVLANsEthernet.Name = "pnlVLANsEthernet"
+        Me.cgbSNTPServerOp.Controls.Add(Me.pnlVLANsEthernet)
+        Me.lblEthernet.Text = "Ethernet"
+        Me.lblEthernet.AutoSize = True
+        Me.lblEthernet.Name = "lblEthernet"
+        Me.pnlVLANsEthernet.Controls.Add(Me.lblEthernet)
+        Me.pnlPubInterface.AutoSize = True
+        Me.pnlPubInterface.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.pnlPubInterface.Name = "pnlPubInterface"
+        Me.cgbSNTPServerOp.Controls.Add(Me.pnlPubInterface)
+        Me.pnlOldPubInterface1.AutoSize = True
+        Me.pnlOldPubInterface1.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.pnlOldPubInterface1.Name = "pnlOldPubInterface1"
+        Me.cgbSNTPServerOp.Controls.Add(Me.pnlOldPubInterface1)
+        Me.pnlOldPubInterface2.AutoSize = True
+        Me.pnlOldPubInterface2.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.pnlOldPubInterface2.Name = "pnlOldPubInterface2"
+        Me.cgbSNTPServerOp.Controls.Add(Me.pnlOldPubInterface2)
+        Me.pnlLabelsOldPubInterface.AutoSize = True
+        Me.pnlLabelsOldPubInterface.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.pnlLabelsOldPubInterface.ColumnCount = 2
+        Me.pnlLabelsOldPubInterface.Name = "pnlLabelsOldPubInterface"
+        Me.cgbSNTPServerOp.Controls.Add(Me.pnlLabelsOldPubInterface)
+        Me.lblPubInterfaceEnb.Text = "Pub interface enb"
+        Me.lblPubInterfaceEnb.AutoSize = True
+        Me.lblPubInterfaceEnb.Name = "lblPubInterfaceEnb"
+        Me.pnlLabelsOldPubInterface.Controls.Add(Me.lblPubInterfaceEnb)
+        Me.cmbPubInterfaceEnbInterface.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.cmbPubInterfaceEnbInterface.Name = "cmbPubInterfaceEnbInterface"
+        Me.pnlLabelsOldPubInterface.Controls.Add(Me.cmbPubInterfaceEnbInterface)
+        Me.TableLayoutPanel25.AutoSize = True
+        Me.TableLayoutPanel25.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel25.ColumnCount = 2
+        Me.TableLayoutPanel25.Name = "TableLayoutPanel25"
+        Me.cgbSNTPServerOp.Controls.Add(Me.TableLayoutPanel25)
+        Me.tlp_BoxPublish_Old_Net_params.AutoSize = True
+        Me.tlp_BoxPublish_Old_Net_params.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.tlp_BoxPublish_Old_Net_params.ColumnCount = 2
+        Me.tlp_BoxPublish_Old_Net_params.Name = "tlp_BoxPublish_Old_Net_params"
+        Me.cgbSNTPServerOp.Controls.Add(Me.tlp_BoxPublish_Old_Net_params)
+        Me.gmpAnalogGOOSE.Name = "gmpAnalogGOOSE"
+        Me._PanelManager.ManagedPanels.Add(Me.gmpAnalogGOOSE)
+        Me.cglAnalogGoose.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.cglAnalogGoose.Name = "cglAnalogGoose"
+        Me.gmpAnalogGOOSE.Controls.Add(Me.cglAnalogGoose)
+        Me.GCollapsableGroupBox22.CaptionText = "G collapsable group box 22"
+        Me.GCollapsableGroupBox22.Name = "GCollapsableGroupBox22"
+        Me.cglAnalogGoose.Controls.Add(Me.GCollapsableGroupBox22)
+        Me.cmbAnIpMultiplier.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.cmbAnIpMultiplier.Name = "cmbAnIpMultiplier"
+        Me.GCollapsableGroupBox22.Controls.Add(Me.cmbAnIpMultiplier)
+        Me.Label35.AutoSize = True
+        Me.Label35.Name = "Label35"
+        Me.GCollapsableGroupBox22.Controls.Add(Me.Label35)
+        Me.GCollapsableGroupBox23.CaptionText = "G collapsable group box 23"
+        Me.GCollapsableGroupBox23.Name = "GCollapsableGroupBox23"
+        Me.cglAnalogGoose.Controls.Add(Me.GCollapsableGroupBox23)
+        Me.GTLP9.AutoSize = True
+        Me.GTLP9.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.GTLP9.ColumnCount = 2
+        Me.GTLP9.Name = "GTLP9"
+        Me.GCollapsableGroupBox23.Controls.Add(Me.GTLP9)
+        Me.txtAnIpSrcPath.Name = "txtAnIpSrcPath"
+        Me.GTLP9.Controls.Add(Me.txtAnIpSrcPath)
+        Me.txtAnIpGosID.Name = "txtAnIpGosID"
+        Me.GTLP9.Controls.Add(Me.txtAnIpGosID)
+        Me.Label52.AutoSize = True
+        Me.Label52.Name = "Label52"
+        Me.GTLP9.Controls.Add(Me.Label52)
+        Me.numAnIpConfRev.Maximum = 4294967295D
+        Me.numAnIpConfRev.Name = "numAnIpConfRev"
+        Me.GTLP9.Controls.Add(Me.numAnIpConfRev)
+        Me.Label53.AutoSize = True
+        Me.Label53.Name = "Label53"
+        Me.GTLP9.Controls.Add(Me.Label53)
+        Me.Label54.AutoSize = True
+        Me.Label54.Name = "Label54"
+        Me.GTLP9.Controls.Add(Me.Label54)
+        Me.txtAnIpDSRef.Name = "txtAnIpDSRef"
+        Me.GTLP9.Controls.Add(Me.txtAnIpDSRef)
+        Me.Label55.AutoSize = True
+        Me.Label55.Name = "Label55"
+        Me.GTLP9.Controls.Add(Me.Label55)
+        Me.btnAnIpQuickPick.Text = "An ip quick pick"
+        Me.btnAnIpQuickPick.Name = "btnAnIpQuickPick"
+        Me.GTLP9.Controls.Add(Me.btnAnIpQuickPick)
+        Me.lblAnIpDataIdx.Text = "An ip data idx"
+        Me.lblAnIpDataIdx.AutoSize = True
+        Me.lblAnIpDataIdx.Name = "lblAnIpDataIdx"
+        Me.GTLP9.Controls.Add(Me.lblAnIpDataIdx)
+        Me.GCollapsableGroupBox24.CaptionText = "G collapsable group box 24"
+        Me.GCollapsableGroupBox24.Name = "GCollapsableGroupBox24"
+        Me.cglAnalogGoose.Controls.Add(Me.GCollapsableGroupBox24)
+        Me.GTLP10.AutoSize = True
+        Me.GTLP10.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.GTLP10.ColumnCount = 2
+        Me.GTLP10.Name = "GTLP10"
+        Me.GCollapsableGroupBox24.Controls.Add(Me.GTLP10)
+        Me.macAnIpMACAddr.Name = "macAnIpMACAddr"
+        Me.GTLP10.Controls.Add(Me.macAnIpMACAddr)
+        Me.Label57.AutoSize = True
+        Me.Label57.Name = "Label57"
+        Me.GTLP10.Controls.Add(Me.Label57)
+        Me.Label58.AutoSize = True
+        Me.Label58.Name = "Label58"
+        Me.GTLP10.Controls.Add(Me.Label58)
+        Me.Label59.AutoSize = True
+        Me.Label59.Name = "Label59"
+        Me.GTLP10.Controls.Add(Me.Label59)
+        Me.cmbAnIpSIUnit.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.cmbAnIpSIUnit.Name = "cmbAnIpSIUnit"
+        Me.GTLP10.Controls.Add(Me.cmbAnIpSIUnit)
+        Me.TableLayoutPanel26.AutoSize = True
+        Me.TableLayoutPanel26.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel26.ColumnCount = 2
+        Me.TableLayoutPanel26.Name = "TableLayoutPanel26"
+        Me.GCollapsableGroupBox24.Controls.Add(Me.TableLayoutPanel26)
+        Me.lblPublishGName.Text = "Publish G name"
+        Me.lblPublishGName.AutoSize = True
+        Me.lblPublishGName.Name = "lblPublishGName"
+        Me.TableLayoutPanel26.Controls.Add(Me.lblPublishGName)
+        Me.txtPublishGName.Name = "txtPublishGName"
+        Me.TableLayoutPanel26.Controls.Add(Me.txtPublishGName)
+        Me.numEthernetDBLockTimeout.Maximum = 4294967295D
+        Me.numEthernetDBLockTimeout.Name = "numEthernetDBLockTimeout"
+        Me.TableLayoutPanel26.Controls.Add(Me.numEthernetDBLockTimeout)
+        Me.numEthernetTCPKeepAlive.Maximum = 4294967295D
+        Me.numEthernetTCPKeepAlive.Name = "numEthernetTCPKeepAlive"
+        Me.TableLayoutPanel26.Controls.Add(Me.numEthernetTCPKeepAlive)
+        Me.numExtRefTargetValue.Maximum = 4294967295D
+        Me.numExtRefTargetValue.Name = "numExtRefTargetValue"
+        Me.TableLayoutPanel26.Controls.Add(Me.numExtRefTargetValue)
+        Me.numExtRefDataIndex.Maximum = 4294967295D
+        Me.numExtRefDataIndex.Name = "numExtRefDataIndex"
+        Me.TableLayoutPanel26.Controls.Add(Me.numExtRefDataIndex)
+        Me.numExtRefAppID.Maximum = 4294967295D
+        Me.numExtRefAppID.Name = "numExtRefAppID"
+        Me.TableLayoutPanel26.Controls.Add(Me.numExtRefAppID)
+        Me.numExtRefConfigRev.Maximum = 4294967295D
+        Me.numExtRefConfigRev.Name = "numExtRefConfigRev"
+        Me.TableLayoutPanel26.Controls.Add(Me.numExtRefConfigRev)
+        Me.numPublishConfigRev.Maximum = 4294967295D
+        Me.numPublishConfigRev.Name = "numPublishConfigRev"
+        Me.TableLayoutPanel26.Controls.Add(Me.numPublishConfigRev)
+        Me.numPublishIncrement.Maximum = 4294967295D
+        Me.numPublishIncrement.Name = "numPublishIncrement"
+        Me.TableLayoutPanel26.Controls.Add(Me.numPublishIncrement)
+        Me.numPublishMaxTime.Maximum = 4294967295D
+        Me.numPublishMaxTime.Name = "numPublishMaxTime"
+        Me.TableLayoutPanel26.Controls.Add(Me.numPublishMaxTime)
+        Me.numPublishMinTime.Maximum = 4294967295D
+        Me.numPublishMinTime.Name = "numPublishMinTime"
+        Me.TableLayoutPanel26.Controls.Add(Me.numPublishMinTime)
+        Me.NumericUpDown1.Maximum = 4294967295D
+        Me.NumericUpDown1.Name = "NumericUpDown1"
+        Me.TableLayoutPanel26.Controls.Add(Me.NumericUpDown1)
+        Me.NumericUpDown2.Maximum = 4294967295D
+        Me.NumericUpDown2.Name = "NumericUpDown2"
+        Me.TableLayoutPanel26.Controls.Add(Me.NumericUpDown2)
+        Me.NumericUpDown3.Maximum = 4294967295D
+        Me.NumericUpDown3.Name = "NumericUpDown3"
+        Me.TableLayoutPanel26.Controls.Add(Me.NumericUpDown3)
+        Me.numControl_sboTimeout.Maximum = 4294967295D
+        Me.numControl_sboTimeout.Name = "numControl_sboTimeout"
+        Me.TableLayoutPanel26.Controls.Add(Me.numControl_sboTimeout)
+        Me.numControls_DataIndex.Maximum = 4294967295D
+        Me.numControls_DataIndex.Name = "numControls_DataIndex"
+        Me.TableLayoutPanel26.Controls.Add(Me.numControls_DataIndex)
+        Me.numControls_AppID.Maximum = 4294967295D
+        Me.numControls_AppID.Name = "numControls_AppID"
+        Me.TableLayoutPanel26.Controls.Add(Me.numControls_AppID)
+        Me.numExtRefQualObjIdx.Maximum = 4294967295D
+        Me.numExtRefQualObjIdx.Name = "numExtRefQualObjIdx"
+        Me.TableLayoutPanel26.Controls.Add(Me.numExtRefQualObjIdx)
+        Me.numSNTPPollRate.Maximum = 4294967295D
+        Me.numSNTPPollRate.Name = "numSNTPPollRate"
+        Me.TableLayoutPanel26.Controls.Add(Me.numSNTPPollRate)
+        Me.numMeas_Deadband.Minimum = -1000000000D
+        Me.numMeas_Deadband.Maximum = 1000000000D
+        Me.numMeas_Deadband.DecimalPlaces = 3
+        Me.numMeas_Deadband.Name = "numMeas_Deadband"
+        Me.TableLayoutPanel26.Controls.Add(Me.numMeas_Deadband)
+        Me.lblMissing_Deadband.Text = "Deadband"
+        Me.lblMissing_Deadband.AutoSize = True
+        Me.lblMissing_Deadband.Name = "lblMissing_Deadband"
+        Me.TableLayoutPanel26.Controls.Add(Me.lblMissing_Deadband)
+        Me.numAnIpDataIdx.Maximum = 4294967295D
+        Me.numAnIpDataIdx.Name = "numAnIpDataIdx"
+        Me.TableLayoutPanel26.Controls.Add(Me.numAnIpDataIdx)
+        Me.numAnIpAppID.Maximum = 4294967295D
+        Me.numAnIpAppID.Name = "numAnIpAppID"
+        Me.TableLayoutPanel26.Controls.Add(Me.numAnIpAppID)
+        Me.numExtRefQualElmIdx.Maximum = 4294967295D
+        Me.numExtRefQualElmIdx.Name = "numExtRefQualElmIdx"
+        Me.TableLayoutPanel26.Controls.Add(Me.numExtRefQualElmIdx)
+        Me.numExtRefElmIndex.Maximum = 4294967295D
+        Me.numExtRefElmIndex.Name = "numExtRefElmIndex"
+        Me.TableLayoutPanel26.Controls.Add(Me.numExtRefElmIndex)
+        Me.numAnIpElmIdx.Maximum = 4294967295D
+        Me.numAnIpElmIdx.Name = "numAnIpElmIdx"
+        Me.TableLayoutPanel26.Controls.Add(Me.numAnIpElmIdx)
+        Me.numCtrlElmIndex.Maximum = 4294967295D
+        Me.numCtrlElmIndex.Name = "numCtrlElmIndex"
+        Me.TableLayoutPanel26.Controls.Add(Me.numCtrlElmIndex)
+        Me.ethInterface1Control.Name = "ethInterface1Control"
+        Me.TableLayoutPanel26.Controls.Add(Me.ethInterface1Control)
+        Me.gmpGOOSESubCombined_Summary.Name = "gmpGOOSESubCombined_Summary"
+        Me._PanelManager.ManagedPanels.Add(Me.gmpGOOSESubCombined_Summary)
+        Me.gtlpGOOSESubCombinedSummary.AutoSize = True
+        Me.gtlpGOOSESubCombinedSummary.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.gtlpGOOSESubCombinedSummary.ColumnCount = 2
+        Me.gtlpGOOSESubCombinedSummary.Name = "gtlpGOOSESubCombinedSummary"
+        Me.gmpGOOSESubCombined_Summary.Controls.Add(Me.gtlpGOOSESubCombinedSummary)
+        Me.lvGOOSESubCmb_UnMapped.Name = "lvGOOSESubCmb_UnMapped"
+        Me.gtlpGOOSESubCombinedSummary.Controls.Add(Me.lvGOOSESubCmb_UnMapped)
+        Me.lvGOOSESubCmb_Mapped.Name = "lvGOOSESubCmb_Mapped"
+        Me.gtlpGOOSESubCombinedSummary.Controls.Add(Me.lvGOOSESubCmb_Mapped)
+        Me.cglGOOSESubCombined_Summary.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.cglGOOSESubCombined_Summary.Name = "cglGOOSESubCombined_Summary"
+        Me.gmpGOOSESubCombined_Summary.Controls.Add(Me.cglGOOSESubCombined_Summary)
+        Me.gmpGOOSESub_Unmapped.Name = "gmpGOOSESub_Unmapped"
+        Me._PanelManager.ManagedPanels.Add(Me.gmpGOOSESub_Unmapped)
+        Me.cglGOOSESub_Unmapped.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.cglGOOSESub_Unmapped.Name = "cglGOOSESub_Unmapped"
+        Me.gmpGOOSESub_Unmapped.Controls.Add(Me.cglGOOSESub_Unmapped)
+        Me.GCollapsableGroupBox11.CaptionText = "G collapsable group box 11"
+        Me.GCollapsableGroupBox11.Name = "GCollapsableGroupBox11"
+        Me.cglGOOSESub_Unmapped.Controls.Add(Me.GCollapsableGroupBox11)
+        Me.GTLP3.AutoSize = True
+        Me.GTLP3.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.GTLP3.ColumnCount = 2
+        Me.GTLP3.Name = "GTLP3"
+        Me.GCollapsableGroupBox11.Controls.Add(Me.GTLP3)
+        Me.Label38.AutoSize = True
+        Me.Label38.Name = "Label38"
+        Me.GTLP3.Controls.Add(Me.Label38)
+        Me.Label36.AutoSize = True
+        Me.Label36.Name = "Label36"
+        Me.GTLP3.Controls.Add(Me.Label36)
+        Me.txtGSEUnmapped_LD.Name = "txtGSEUnmapped_LD"
+        Me.GTLP3.Controls.Add(Me.txtGSEUnmapped_LD)
+        Me.cmbGSEUnmapped_assignment.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.cmbGSEUnmapped_assignment.Name = "cmbGSEUnmapped_assignment"
+        Me.GTLP3.Controls.Add(Me.cmbGSEUnmapped_assignment)
+        Me.cmdGSEUnmapped_Assign.Text = "Assign"
+        Me.cmdGSEUnmapped_Assign.Name = "cmdGSEUnmapped_Assign"
+        Me.GTLP3.Controls.Add(Me.cmdGSEUnmapped_Assign)
+        Me.ExtRef_UnmapButton.Text = "Unmap"
+        Me.ExtRef_UnmapButton.Name = "ExtRef_UnmapButton"
+        Me.GTLP3.Controls.Add(Me.ExtRef_UnmapButton)
+        Me.gmpMeas.Name = "gmpMeas"
+        Me._PanelManager.ManagedPanels.Add(Me.gmpMeas)
+        Me.cglMeas.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.cglMeas.Name = "cglMeas"
+        Me.gmpMeas.Controls.Add(Me.cglMeas)
+        Me.GCollapsableGroupBox19.CaptionText = "G collapsable group box 19"
+        Me.GCollapsableGroupBox19.Name = "GCollapsableGroupBox19"
+        Me.cglMeas.Controls.Add(Me.GCollapsableGroupBox19)
+        Me.GTLP5.AutoSize = True
+        Me.GTLP5.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.GTLP5.ColumnCount = 2
+        Me.GTLP5.Name = "GTLP5"
+        Me.GCollapsableGroupBox19.Controls.Add(Me.GTLP5)
+        Me.cmbMeas_Multiplier.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.cmbMeas_Multiplier.Name = "cmbMeas_Multiplier"
+        Me.GTLP5.Controls.Add(Me.cmbMeas_Multiplier)
+        Me.Label39.AutoSize = True
+        Me.Label39.Name = "Label39"
+        Me.GTLP5.Controls.Add(Me.Label39)
+        Me.GCollapsableGroupBox12.CaptionText = "G collapsable group box 12"
+        Me.GCollapsableGroupBox12.Name = "GCollapsableGroupBox12"
+        Me.cglMeas.Controls.Add(Me.GCollapsableGroupBox12)
+        Me.GTLP4.AutoSize = True
+        Me.GTLP4.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.GTLP4.ColumnCount = 2
+        Me.GTLP4.Name = "GTLP4"
+        Me.GCollapsableGroupBox12.Controls.Add(Me.GTLP4)
+        Me.Label29.AutoSize = True
+        Me.Label29.Name = "Label29"
+        Me.GTLP4.Controls.Add(Me.Label29)
+        Me.Label40.AutoSize = True
+        Me.Label40.Name = "Label40"
+        Me.GTLP4.Controls.Add(Me.Label40)
+        Me.Label37.AutoSize = True
+        Me.Label37.Name = "Label37"
+        Me.GTLP4.Controls.Add(Me.Label37)
+        Me.Label41.AutoSize = True
+        Me.Label41.Name = "Label41"
+        Me.GTLP4.Controls.Add(Me.Label41)
+        Me.numMeas_max.Minimum = -1000000000D
+        Me.numMeas_max.Maximum = 1000000000D
+        Me.numMeas_max.DecimalPlaces = 3
+        Me.numMeas_max.Name = "numMeas_max"
+        Me.GTLP4.Controls.Add(Me.numMeas_max)
+        Me.numMeas_min.Minimum = -1000000000D
+        Me.numMeas_min.Maximum = 1000000000D
+        Me.numMeas_min.DecimalPlaces = 3
+        Me.numMeas_min.Name = "numMeas_min"
+        Me.GTLP4.Controls.Add(Me.numMeas_min)
+        Me.GCollapsableGroupBox20.CaptionText = "G collapsable group box 20"
+        Me.GCollapsableGroupBox20.Name = "GCollapsableGroupBox20"
+        Me.cglMeas.Controls.Add(Me.GCollapsableGroupBox20)
+        Me.GTLP6.AutoSize = True
+        Me.GTLP6.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.GTLP6.ColumnCount = 2
+        Me.GTLP6.Name = "GTLP6"
+        Me.GCollapsableGroupBox20.Controls.Add(Me.GTLP6)
+        Me.cmdMeas_SetDeadband.Text = "Set deadband"
+        Me.cmdMeas_SetDeadband.Name = "cmdMeas_SetDeadband"
+        Me.GTLP6.Controls.Add(Me.cmdMeas_SetDeadband)
+        Me.gmpMeas_Summary.Name = "gmpMeas_Summary"
+        Me._PanelManager.ManagedPanels.Add(Me.gmpMeas_Summary)
+        Me.cglMeas_Summary.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.cglMeas_Summary.Name = "cglMeas_Summary"
+        Me.gmpMeas_Summary.Controls.Add(Me.cglMeas_Summary)
+        Me.GTLP7.AutoSize = True
+        Me.GTLP7.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.GTLP7.ColumnCount = 2
+        Me.GTLP7.Name = "GTLP7"
+        Me.cglMeas_Summary.Controls.Add(Me.GTLP7)
+        Me.lvMeas_Summary.Name = "lvMeas_Summary"
+        Me.GTLP7.Controls.Add(Me.lvMeas_Summary)
+        Me.ethInterface2Control.Name = "ethInterface2Control"
+        Me.GTLP7.Controls.Add(Me.ethInterface2Control)
+        Me.txtExtRefSrcCbName.Name = "txtExtRefSrcCbName"
+        Me.GTLP7.Controls.Add(Me.txtExtRefSrcCbName)
+        Me.lblExtRefSrcCbName.Text = "Ext ref src cb name"
+        Me.lblExtRefSrcCbName.AutoSize = True
+        Me.lblExtRefSrcCbName.Name = "lblExtRefSrcCbName"
+        Me.GTLP7.Controls.Add(Me.lblExtRefSrcCbName)
+        Me.txtControls_SrcPath.Name = "txtControls_SrcPath"
+        Me.GTLP7.Controls.Add(Me.txtControls_SrcPath)
+        Me.txtUniqueID.Name = "txtUniqueID"
+        Me.GTLP7.Controls.Add(Me.txtUniqueID)
+        Me.lblUniqueID.Text = "Unique ID"
+        Me.lblUniqueID.AutoSize = True
+        Me.lblUniqueID.Name = "lblUniqueID"
+        Me.GTLP7.Controls.Add(Me.lblUniqueID)
+        Me.chkExtRef_AssignQuality.Text = "Assign quality"
+        Me.chkExtRef_AssignQuality.AutoSize = True
+        Me.chkExtRef_AssignQuality.Name = "chkExtRef_AssignQuality"
+        Me.GTLP7.Controls.Add(Me.chkExtRef_AssignQuality)
+        Me.agpExtRefQual.Name = "agpExtRefQual"
+        Me.GTLP7.Controls.Add(Me.agpExtRefQual)
+        Me.lblErrorText.Text = "Error text"
+        Me.lblErrorText.AutoSize = True
+        Me.lblErrorText.Name = "lblErrorText"
+        Me.GTLP7.Controls.Add(Me.lblErrorText)
+        Me.VIQual_Goose_QuickPick_button.Text = "Button"
+        Me.VIQual_Goose_QuickPick_button.Name = "VIQual_Goose_QuickPick_button"
+        Me.GTLP7.Controls.Add(Me.VIQual_Goose_QuickPick_button)
+        Me.lblExtRefQualBits.Text = "Ext ref qual bits"
+        Me.lblExtRefQualBits.AutoSize = True
+        Me.lblExtRefQualBits.Name = "lblExtRefQualBits"
+        Me.GTLP7.Controls.Add(Me.lblExtRefQualBits)
+        Me.chkExtRef_QualOpBlocked.Text = "Qual op blocked"
+        Me.chkExtRef_QualOpBlocked.AutoSize = True
+        Me.chkExtRef_QualOpBlocked.Name = "chkExtRef_QualOpBlocked"
+        Me.GTLP7.Controls.Add(Me.chkExtRef_QualOpBlocked)
+        Me.chkExtRef_QualTest.Text = "Qual test"
+        Me.chkExtRef_QualTest.AutoSize = True
+        Me.chkExtRef_QualTest.Name = "chkExtRef_QualTest"
+        Me.GTLP7.Controls.Add(Me.chkExtRef_QualTest)
+        Me.chkExtRef_QualSource.Text = "Qual source"
+        Me.chkExtRef_QualSource.AutoSize = True
+        Me.chkExtRef_QualSource.Name = "chkExtRef_QualSource"
+        Me.GTLP7.Controls.Add(Me.chkExtRef_QualSource)
+        Me.chkExtRef_QualInvalid.Text = "Qual invalid"
+        Me.chkExtRef_QualInvalid.AutoSize = True
+        Me.chkExtRef_QualInvalid.Name = "chkExtRef_QualInvalid"
+        Me.GTLP7.Controls.Add(Me.chkExtRef_QualInvalid)
+        Me.ExtRef_QualDetailButton.Text = "Qual detail"
+        Me.ExtRef_QualDetailButton.Name = "ExtRef_QualDetailButton"
+        Me.GTLP7.Controls.Add(Me.ExtRef_QualDetailButton)
+        Me.agpExtRefQualDetail.Name = "agpExtRefQualDetail"
+        Me.GTLP7.Controls.Add(Me.agpExtRefQualDetail)
+        Me.lblQualDetail.Text = "Qual detail"
+        Me.lblQualDetail.AutoSize = True
+        Me.lblQualDetail.Name = "lblQualDetail"
+        Me.GTLP7.Controls.Add(Me.lblQualDetail)
+        Me.txtExtRefQual_BitString.Name = "txtExtRefQual_BitString"
+        Me.GTLP7.Controls.Add(Me.txtExtRefQual_BitString)
+        Me.txtSCLSchemaVersion.Name = "txtSCLSchemaVersion"
+        Me.GTLP7.Controls.Add(Me.txtSCLSchemaVersion)
+        Me.lblSCL_SchemaVersion.Text = "Schema version"
+        Me.lblSCL_SchemaVersion.AutoSize = True
+        Me.lblSCL_SchemaVersion.Name = "lblSCL_SchemaVersion"
+        Me.GTLP7.Controls.Add(Me.lblSCL_SchemaVersion)
+        Me.gmpDataset.Name = "gmpDataset"
+        Me._PanelManager.ManagedPanels.Add(Me.gmpDataset)
+        Me.cglDataset.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.cglDataset.Name = "cglDataset"
+        Me.gmpDataset.Controls.Add(Me.cglDataset)
+        Me.GCollapsableGroupBox15.CaptionText = "G collapsable group box 15"
+        Me.GCollapsableGroupBox15.Name = "GCollapsableGroupBox15"
+        Me.cglDataset.Controls.Add(Me.GCollapsableGroupBox15)
+        Me.TableLayoutPanel9.AutoSize = True
+        Me.TableLayoutPanel9.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel9.ColumnCount = 2
+        Me.TableLayoutPanel9.Name = "TableLayoutPanel9"
+        Me.GCollapsableGroupBox15.Controls.Add(Me.TableLayoutPanel9)
+        Me.txtDatset_Location.Name = "txtDatset_Location"
+        Me.TableLayoutPanel9.Controls.Add(Me.txtDatset_Location)
+        Me.Label1.AutoSize = True
+        Me.Label1.Name = "Label1"
+        Me.TableLayoutPanel9.Controls.Add(Me.Label1)
+        Me.DatSetLocation_Button.Text = ""
+        Me.DatSetLocation_Button.Name = "DatSetLocation_Button"
+        Me.TableLayoutPanel9.Controls.Add(Me.DatSetLocation_Button)
+        Me.txtDatSet_Name.Name = "txtDatSet_Name"
+        Me.TableLayoutPanel9.Controls.Add(Me.txtDatSet_Name)
+        Me.Label2.AutoSize = True
+        Me.Label2.Name = "Label2"
+        Me.TableLayoutPanel9.Controls.Add(Me.Label2)
+        Me.Label5.AutoSize = True
+        Me.Label5.Name = "Label5"
+        Me.TableLayoutPanel9.Controls.Add(Me.Label5)
+        Me.lvDatSet_FCDA.Name = "lvDatSet_FCDA"
+        Me.TableLayoutPanel9.Controls.Add(Me.lvDatSet_FCDA)
+        Me.TableLayoutPanel24.AutoSize = True
+        Me.TableLayoutPanel24.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel24.ColumnCount = 2
+        Me.TableLayoutPanel24.Name = "TableLayoutPanel24"
+        Me.GCollapsableGroupBox15.Controls.Add(Me.TableLayoutPanel24)
+        Me.gBarDataSet_GOOSE_Capacity2.Name = "gBarDataSet_GOOSE_Capacity2"
+        Me.TableLayoutPanel24.Controls.Add(Me.gBarDataSet_GOOSE_Capacity2)
+        Me.Label14.AutoSize = True
+        Me.Label14.Name = "Label14"
+        Me.TableLayoutPanel24.Controls.Add(Me.Label14)
+        Me.TableLayoutPanel2.AutoSize = True
+        Me.TableLayoutPanel2.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel2.ColumnCount = 2
+        Me.TableLayoutPanel2.Name = "TableLayoutPanel2"
+        Me.GCollapsableGroupBox15.Controls.Add(Me.TableLayoutPanel2)
+        Me.lvDatasetSummary.Name = "lvDatasetSummary"
+        Me.TableLayoutPanel2.Controls.Add(Me.lvDatasetSummary)
+        Me.DatasetToolStrip.Name = "DatasetToolStrip"
+        Me.TableLayoutPanel2.Controls.Add(Me.DatasetToolStrip)
+        Me.cmbPubInterfaceEnbInterface.DisplayMember = "Value"
+        Me.cmbPubInterfaceEnbInterface.ValueMember = "Key"
+        Me.cmbPubInterfaceEnbInterface.DataSource = New List(Of KeyValuePair(Of Integer, String)) From {New KeyValuePair(Of Integer, String)(0, My.Resources.VALUE_NOT_CONFIGURED), New KeyValuePair(Of Integer, String)(1, My.Resources.VALUE_INTERFACE_1), New KeyValuePair(Of Integer, String)(2, My.Resources.VALUE_INTERFACE_2), New KeyValuePair(Of Integer, String)(3, My.Resources.VALUE_INTERFACE_1 & " + " & My.Resources.VALUE_INTERFACE_2)}
+        Me.mnuMain.Visible = False
+        Me.Controls.Add(Me.MCLSplitContainer)
+        Me.Controls.Add(Me.tbrToolBar)
+        Me.Controls.Add(Me.mnuMain)
+        Me.MainMenuStrip = Me.mnuMain
+        Me.ClientSize = New System.Drawing.Size(1000, 700)
+        Me.Name = "frmMCLEditor"
+        Me.ResumeLayout(False)
+        Me.PerformLayout()
+    End Sub
+
+End Class

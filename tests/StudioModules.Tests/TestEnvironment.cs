@@ -1,0 +1,80 @@
+using System;
+using System.IO;
+using System.Linq;
+using System.Windows.Forms;
+using Studio.Infrastructure;
+using Studio.Security;
+
+namespace StudioModules.Tests
+{
+    /// <summary>
+    /// Process-wide set-up: Mono's event log goes to a local folder, and the services the modules
+    /// get injected are registered once (the registry keeps the first registration). The password
+    /// manager keeps its file in a temp folder.
+    /// </summary>
+    internal static class TestEnvironment
+    {
+        public static readonly ApplicationController Controller = new ApplicationController();
+        public static readonly string PasswordFolder = NewTempFolder();
+        public static readonly PasswordManager Passwords = new PasswordManager(new FilePasswordProvider(PasswordFolder));
+
+        static TestEnvironment()
+        {
+            if (Environment.GetEnvironmentVariable("MONO_EVENTLOG_TYPE") == null)
+                Environment.SetEnvironmentVariable("MONO_EVENTLOG_TYPE", "local:" + NewTempFolder());
+            Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory;
+            ServicesManager.RegisterService(typeof(IApplicationController), Controller);
+            ServicesManager.RegisterService(typeof(IExtensionSiteManager), new ExtensionSiteManager());
+            ServicesManager.RegisterService(typeof(IPasswordManager), Passwords);
+            Studio.Settings.Properties.Settings.Default.ShowDisclaimer = false;
+        }
+
+        public static void Init()
+        {
+        }
+
+        public static string NewTempFolder()
+        {
+            string path = Path.Combine(Path.GetTempPath(), "StudioModulesTests-" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(path);
+            return path;
+        }
+
+        /// <summary>
+        /// Runs body while a timer created on this (UI) thread answers every modal dialog that opens:
+        /// answer gets the dialog first; a dialog still open two seconds later is closed.
+        /// </summary>
+        public static void WithModalAnswer(Action<Form> answer, Action body)
+        {
+            int ticks = 0;
+            using (Timer timer = new Timer { Interval = 100 })
+            {
+                timer.Tick += (sender, e) =>
+                {
+                    ticks++;
+                    foreach (Form form in Application.OpenForms.Cast<Form>().Where(f => f.Modal).ToList())
+                    {
+                        if (ticks % 20 == 0)
+                            form.Close();
+                        else
+                            answer(form);
+                    }
+                };
+                timer.Start();
+                try
+                {
+                    body();
+                }
+                finally
+                {
+                    timer.Stop();
+                }
+            }
+        }
+
+        public static T Find<T>(Control parent, string name) where T : Control
+        {
+            return (T)parent.Controls.Find(name, true).First();
+        }
+    }
+}

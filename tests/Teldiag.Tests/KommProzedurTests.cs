@@ -1,0 +1,131 @@
+using System;
+using System.Linq;
+using System.Text;
+using Xunit;
+
+namespace Teldiag.Tests
+{
+    /// <summary>
+    /// The IEC 60870-5-103 exchanges of KommProzedurType against a simulated device: the command
+    /// telegram built, the device's reply parsed.
+    /// </summary>
+    public class KommProzedurTests
+    {
+        private readonly SimulatedDevice device = new SimulatedDevice();
+
+        private readonly KommProzedurType komm;
+
+        public KommProzedurTests()
+        {
+            komm = new KommProzedurType(512, 10000000, 10000000, 0);
+            komm.GeraeteAdresse = SimulatedDevice.Address;
+            komm.IKommPtr = device;
+        }
+
+        [Fact]
+        public void ReadingACellSendsTheAddressAndReturnsTheDevicesValue()
+        {
+            device.Answer = cmd => SimulatedDevice.Reply(0x69, 42, cmd[10], cmd[11], 123, 0);
+
+            int result = komm.AdresseLesen(104, 63, 41);
+
+            Assert.Equal((int)KommProzedurType.NegativeMeldungEnum.GueltigeAntwort, result);
+            Assert.Equal(123, komm.GetEmpfTeleAuswertung().Wert);
+            byte[] command = device.Commands.Single();
+            Assert.Equal(new byte[] { 140, 0x81, 42, SimulatedDevice.Address, 104, 63 }, command.Skip(6).Take(6).ToArray());
+        }
+
+        [Theory]
+        [InlineData(40, (int)KommProzedurType.NegativeMeldungEnum.GueltigeAntwort)]
+        [InlineData(41, TelegrammType.CodeNegativ)]
+        public void WritingACellSendsTheValueAndReportsTheDevicesAnswer(byte cause, int expected)
+        {
+            device.Answer = cmd => SimulatedDevice.Reply(0x69, cause, cmd[10], cmd[11], cmd[12], cmd[13]);
+
+            int result = komm.AdresseSchreiben(104, 43, 2, 41);
+
+            Assert.Equal(expected, result);
+            byte[] command = device.Commands.Single();
+            Assert.Equal(232, command[6]);
+            Assert.Equal(new byte[] { 104, 43, 2, 0 }, command.Skip(10).Take(4).ToArray());
+        }
+
+        [Fact]
+        public void ReadingATextCellReturnsTheText()
+        {
+            device.Answer = cmd => SimulatedDevice.Reply(0xAB, 42, cmd[10], cmd[11], new byte[] { 5 }.Concat(Encoding.ASCII.GetBytes("Admin")).ToArray());
+
+            int result = komm.ReadTextParameter(180, 16);
+
+            Assert.True(result >= 0);
+            Assert.Equal("Admin", komm.GetEmpfTeleAuswertung().strText);
+            Assert.Equal((byte)'A', TelegrammPruefType.Daten[0]);
+            Assert.Equal(0, TelegrammPruefType.Daten[5]);
+        }
+
+        [Fact]
+        public void AReplyWithAWrongChecksumEndsTheRead()
+        {
+            device.Answer = cmd =>
+            {
+                byte[] reply = SimulatedDevice.Reply(0x69, 42, cmd[10], cmd[11], 1, 0);
+                reply[reply.Length - 2]++;
+                return reply;
+            };
+
+            int result = komm.AdresseLesen(104, 63, 41);
+
+            Assert.Equal(-117, result);
+            Assert.Equal(-3, komm.GetEmpfTeleAuswertung().ResultCode);
+        }
+
+        [Fact]
+        public void ALoginRequestWithoutALoginHandlerIsReportedAsLoginRequired()
+        {
+            device.Answer = cmd => SimulatedDevice.Reply(126, 42, cmd[10], cmd[11], 0x90, 0x80);
+
+            int result = komm.AdresseLesen(104, 43, 41);
+
+            Assert.Equal(KommProzedurType.UserLoginRequested, result);
+        }
+
+        [Fact]
+        public void AMemoryAreaIsReadInBlocksAndPutTogether()
+        {
+            byte[] memory = Enumerable.Range(0, 120).Select(i => (byte)(i * 7)).ToArray();
+            device.Answer = cmd =>
+            {
+                int offset = BitConverter.ToInt32(cmd, 12);
+                int count = cmd[18];
+                return SimulatedDevice.Reply(201, 42, 100, 127, cmd.Skip(12).Take(7).Concat(memory.Skip(offset).Take(count)).ToArray());
+            };
+            DumpElementType[] area = new DumpElementType[3];
+
+            int result = komm.SpeicherBereichLesen(0u, 1u, 120, area, 3, 0L);
+
+            Assert.Equal(120, result);
+            Assert.Equal(3, device.Commands.Count);
+            Assert.Equal(memory, area.SelectMany(e => e.Daten.Take(e.Anzahl)).ToArray());
+        }
+
+        [Fact]
+        public unsafe void ABlockTransferWritesTheBytesAtTheirOffset()
+        {
+            byte[] memory = new byte[100];
+            device.Answer = cmd =>
+            {
+                Array.Copy(cmd, 19, memory, BitConverter.ToInt32(cmd, 12), cmd[18]);
+                return SimulatedDevice.Reply(0x31, 40, 100, 127, 0, 0);
+            };
+            DumpElementType[] block = { new DumpElementType() };
+            byte[] data = Enumerable.Range(1, 30).Select(i => (byte)i).ToArray();
+            Array.Copy(data, block[0].Daten, 30);
+            int index = 0, written = 0;
+
+            komm.BlockTransferSchreiben(40u, 1u, 30, block, 1, &index, &written);
+
+            Assert.Equal(30, written);
+            Assert.Equal(data, memory.Skip(40).Take(30).ToArray());
+        }
+    }
+}
