@@ -64,5 +64,15 @@ public abstract class AErrorListWrapper : IErrorListWrapper, IDisposable
     ErrorListFromFile,
     ErrorListFromDnp3,
     ErrorListFromStudio,
+    // The sources the facade's workers name: events, extracted settings, IEC 61850 bank extraction, the connection test
+    ErrorListServices,
+    ExtractedSettingsFile,
+    Iec61850,
+    Download,
+    // The disturbance records worker's name for the list of the device's bridge
+    FromCID = ErrorListFromBridge,
+    // The device communication's list is the bridge's; the facade's own list is Studio's
+    Communication = ErrorListFromBridge,
+    Datafacade = ErrorListFromStudio,
   }
 }

@@ -116,5 +116,18 @@ namespace Studio.Data.Driver
         /// The device failed to carry out the operation.
         /// </summary>
         DeviceFailure = 20,
+
+        // The names the IEC 61850 bank extraction reports under
+        InitializeConnectionFailed = CommsInitialisationFailed,
+        OpeningConnectionFailed = ConnectionError,
+        DeviceNotReady = DeviceIsNotReady,
+        DeviceNotIEC61850 = DeviceNotCompatible,
+        DeviceNotResponding = NoResponseFromDevice,
+        GeneralFailure = DeviceFailure,
+        SwitchingBanksFailed = UnableToSwitchBanks,
+        UploadFailed = UploadFailure,
+        FailedCreatingCidFile = CannotCreateCidFile,
+        FailedCreatingBinaryFile = CannotCreateBinaryFile,
+        Failed = Failure,
     }
 }

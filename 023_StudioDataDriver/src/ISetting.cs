@@ -284,7 +284,38 @@ namespace Studio.Data.Driver
 			PROMPT_DNPSLAVEADDR,
 			PROMPT_DNPSTACKID,
 			PROMPT_DNPLASTRBELEVEL,
-			Readout
+			Readout,
+			// Names the Modbus driver uses: the types of its settings cells and its measure cells
+			eASCII,
+			eBinary,
+			eFloat,
+			eFloatWithSetting,
+			eHex,
+			eInt,
+			eIPAddress,
+			COMPOUND,
+			// Names the Courier transfer's setting check uses: the cell types of the Courier data
+			// models
+			DateISO,
+			TimeISO,
+			Password,
+			ASCII_UTF16,
+			StringEnum,
+			PrimTransf,
+			Dimension,
+			SecTransf,
+			None,
+			Channel,
+			Index,
+			Flags,
+			FlagEnum,
+			TimeStamp,
+			UnsignedWord,
+			SignedWord,
+			Time,
+			MultipleWords,
+			Double,
+			DT_Modbus_Measure = eModbusMeasure
 		}
 
 		#endregion

@@ -93,6 +93,7 @@ Public Class cValidateBanks
             If Not Inactive_bank_found Then Send_blank_MCL_bank(My.Resources.Mx70_INACTIVE_BANK)
         Catch
             Me.CommandFinished(False)
+            Exit Function
         End Try
         Me.CommandFinished(True)
     End Function

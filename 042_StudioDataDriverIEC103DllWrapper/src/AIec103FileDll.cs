@@ -675,6 +675,15 @@ namespace Studio.Data.Driver.IEC103DllWrapper
         public static extern int Iec103ShutBridge();
 
         [DllImport("studio.iec103bridge.dll", CallingConvention = CallingConvention.Cdecl)]
+        public static extern void Iec103SetMessageBoxCallback_P6MSG_M_BOOTLADER(IntPtr callback);
+
+        [DllImport("studio.iec103bridge.dll", CallingConvention = CallingConvention.Cdecl)]
+        public static extern void Iec103SetMessageBoxCallback_P6MSG_Q_ANLAUF(IntPtr callback);
+
+        [DllImport("studio.iec103bridge.dll", CallingConvention = CallingConvention.Cdecl)]
+        public static extern void Iec103SetIndicateActiveModemConnDisconnectedCallback(IntPtr callback);
+
+        [DllImport("studio.iec103bridge.dll", CallingConvention = CallingConvention.Cdecl)]
         public static extern int Iec103GetGlobalErrorListCount();
 
         [DllImport("studio.iec103bridge.dll", CallingConvention = CallingConvention.Cdecl)]

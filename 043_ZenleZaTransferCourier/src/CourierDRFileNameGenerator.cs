@@ -30,5 +30,17 @@ namespace ZenleZa.TransferCourier
         {
             return EstablishDRFileName(name);
         }
+
+        // The generator only names files: it reads no list from a device and saves the record
+        // the caller hands it as the context.
+        protected override bool OnLoadList()
+        {
+            return false;
+        }
+
+        protected override IDisturbance GetSingleDRObject()
+        {
+            return ContextObject as IDisturbance;
+        }
     }
 }

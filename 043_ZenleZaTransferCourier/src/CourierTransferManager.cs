@@ -867,7 +867,7 @@ namespace ZenleZa.TransferCourier
 
                 ASettingElement[] viewSettings = new ASettingElement[0];
                 // An empty array is passed, and the result is not used afterwards.
-                bool readAllSettings = sFile.ExtractSettingsBlock(viewSettings);
+                bool readAllSettings = sFile.ExtractSettingsBlock(viewSettings) == ErrorCode.NoError;
 
 
                  

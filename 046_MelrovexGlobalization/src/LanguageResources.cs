@@ -56,6 +56,14 @@ namespace Melrovex.Globalization
     public sealed class LanguageResources
     {
         /// <summary>
+        /// Priorités nommées (SetOrder) d'un jeu de langues : IGNORE garde la priorité par défaut (0).
+        /// </summary>
+        public static class entrySelectionPolicies
+        {
+            public const int IGNORE = 0;
+        }
+
+        /// <summary>
         /// Objet générique pour la définition des locks dans la classe.
         /// </summary>
         private static readonly object LockObject = typeof(LanguageResources);

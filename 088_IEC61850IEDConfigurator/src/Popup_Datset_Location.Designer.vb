@@ -67,7 +67,8 @@ Partial Class Popup_Datset_Location
         '
         'tvImageList
         '
-        Me.tvImageList.ImageStream = CType(resources.GetObject("tvImageList.ImageStream"), System.Windows.Forms.ImageListStreamer)
+        ' the list's pictures, in the order of its keys below
+        Me.tvImageList.Images.AddRange(New System.Drawing.Image() {My.Resources.SCLFile, My.Resources.SCLFile, My.Resources.SCLFile})
         Me.tvImageList.TransparentColor = System.Drawing.Color.Transparent
         Me.tvImageList.Images.SetKeyName(0, "IED")
         Me.tvImageList.Images.SetKeyName(1, "LD")

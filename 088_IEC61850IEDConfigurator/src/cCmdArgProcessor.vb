@@ -7,13 +7,14 @@ Public Class cCmdArgProcessor
 
     ''' <summary>
     ''' Each argument naming an existing file of a kind the edition opens is opened in an editor;
-    ''' anything else is reported as not supported.
+    ''' another existing file is reported as not supported, and what names no file is passed over.
     ''' </summary>
     Public Shared Sub ProcessCommandLineArgs(ByVal Args As ReadOnlyCollection(Of String), ByVal Proc As IMainForm)
         For Each Arg As String In Args
+            If Not IO.File.Exists(Arg) Then Continue For
             Dim SupportedFiles As New CSupportFileExtension(Arg, CSupportFileExtension.OPERATION.Open, My.Settings.IEC_Edition)
             SupportedFiles.Execute()
-            If SupportedFiles.IsSupported AndAlso IO.File.Exists(Arg) Then
+            If SupportedFiles.IsSupported Then
                 Dim OpenFile As New cOpenFile(Proc, Arg, String.Empty, Proc.TheRecentFileList)
                 OpenFile.Execute()
             Else

@@ -529,7 +529,8 @@ Public Class cOpenFile
             m_File = SCL_Filename
             m_Invalidity_reason = String.Empty
             m_Result = False
-            m_ApplicationPath = System.Windows.Forms.Application.StartupPath
+            ' the schema banks ship in Schemas beside the configurator's own files
+            m_ApplicationPath = Path.GetDirectoryName(GetType(cValidate_schema).Assembly.Location)
         End Sub
 
         Public Overrides Sub Execute()
@@ -550,7 +551,7 @@ Public Class cOpenFile
                     '
                     ' Check which schema is compatiable
                     '
-                    Dim sclBankPath As String = System.IO.Path.Combine(m_ApplicationPath, "Schemas\")
+                    Dim sclBankPath As String = System.IO.Path.Combine(m_ApplicationPath, "Schemas")
 
                     Dim binFile As String
 
@@ -653,7 +654,8 @@ Public Class cOpenFile
                 If Not String.IsNullOrEmpty(value) AndAlso Directory.Exists(value) Then
                     m_ApplicationPath = value
                 Else
-                    m_ApplicationPath = System.Windows.Forms.Application.StartupPath
+                    ' the schema banks ship in Schemas beside the configurator's own files
+            m_ApplicationPath = Path.GetDirectoryName(GetType(cValidate_schema).Assembly.Location)
                 End If
             End Set
         End Property

@@ -100,7 +100,8 @@ Partial Class ctlValidationLog
         '
         'LogImages
         '
-        Me.LogImages.ImageStream = CType(resources.GetObject("LogImages.ImageStream"), System.Windows.Forms.ImageListStreamer)
+        ' the list's pictures, in the order of its keys below
+        Me.LogImages.Images.AddRange(New System.Drawing.Image() {My.Resources.IconsError16, My.Resources.IconWarning16, My.Resources.IconInfo16})
         Me.LogImages.TransparentColor = System.Drawing.Color.Transparent
         Me.LogImages.Images.SetKeyName(0, "ERROR")
         Me.LogImages.Images.SetKeyName(1, "WARNING")

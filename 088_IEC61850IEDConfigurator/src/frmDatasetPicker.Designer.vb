@@ -98,7 +98,8 @@ Partial Class frmDatasetPicker
         '
         'imgNodes
         '
-        Me.imgNodes.ImageStream = CType(resources.GetObject("imgNodes.ImageStream"), System.Windows.Forms.ImageListStreamer)
+        ' the list's pictures, in the order of its keys below
+        Me.imgNodes.Images.AddRange(New System.Drawing.Image() {My.Resources.SCLFile, My.Resources.SCLFile, My.Resources.SCLFile, My.Resources.SCLFile, My.Resources.SCLFile})
         Me.imgNodes.TransparentColor = System.Drawing.Color.Transparent
         Me.imgNodes.Images.SetKeyName(0, frmDatasetPicker.IMG_IED)
         Me.imgNodes.Images.SetKeyName(1, frmDatasetPicker.IMG_LD)
@@ -182,7 +183,8 @@ Partial Class frmDatasetPicker
         '
         'imgState
         '
-        Me.imgState.ImageStream = CType(resources.GetObject("imgState.ImageStream"), System.Windows.Forms.ImageListStreamer)
+        ' the list's pictures, in the order of its keys below
+        Me.imgState.Images.AddRange(New System.Drawing.Image() {New System.Drawing.Bitmap(16, 16), My.Resources.Validate})
         Me.imgState.TransparentColor = System.Drawing.Color.Transparent
         Me.imgState.Images.SetKeyName(0, "Clear")
         Me.imgState.Images.SetKeyName(1, "Ok")

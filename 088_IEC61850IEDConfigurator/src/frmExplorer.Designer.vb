@@ -132,14 +132,16 @@ Partial Class frmExplorer
         '
         'imgLarge
         '
-        Me.imgLarge.ImageStream = CType(resources.GetObject("imgLarge.ImageStream"), System.Windows.Forms.ImageListStreamer)
+        ' the list's pictures, in the order of its keys below
+        Me.imgLarge.Images.AddRange(New System.Drawing.Image() {My.Resources.Validate, My.Resources.IconsError16})
         Me.imgLarge.TransparentColor = System.Drawing.Color.Transparent
         Me.imgLarge.Images.SetKeyName(0, "Supported")
         Me.imgLarge.Images.SetKeyName(1, "UnSupported")
         '
         'imgSmall
         '
-        Me.imgSmall.ImageStream = CType(resources.GetObject("imgSmall.ImageStream"), System.Windows.Forms.ImageListStreamer)
+        ' the list's pictures, in the order of its keys below
+        Me.imgSmall.Images.AddRange(New System.Drawing.Image() {My.Resources.Validate, My.Resources.IconsError16})
         Me.imgSmall.TransparentColor = System.Drawing.Color.Transparent
         Me.imgSmall.Images.SetKeyName(0, "Supported")
         Me.imgSmall.Images.SetKeyName(1, "UnSupported")

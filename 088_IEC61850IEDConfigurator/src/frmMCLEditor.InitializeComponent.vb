@@ -8,6 +8,8 @@ Partial Class frmMCLEditor
     ''' </summary>
     <System.Diagnostics.DebuggerStepThrough()>
     Private Sub InitializeComponent()
+        ' The controls' own set-up raises no change marks (their BeginInit does the same on Windows).
+        m_BlockChangeMarker = True
         Me.components = New System.ComponentModel.Container()
         Me.imgTabs = New ImageList(Me.components)
         Me.mnuMain = New MenuStrip()
@@ -420,6 +422,9 @@ Partial Class frmMCLEditor
         Me.numAnIpElmIdx = New NumericUpDownBase()
         Me.numCtrlElmIndex = New NumericUpDownBase()
         Me.ethInterface1Control = New EthernetInterfaceControl()
+        Me.TableLayoutPanel10 = New gTLP()
+        Me.TableLayoutPanel3 = New gTLP()
+        Me.TableLayoutPanel23 = New gTLP()
         Me.ctxDeadband_SetAllDbMenuItem = New ToolStripMenuItem()
         Me.gmpGOOSESubCombined_Summary = New gPanelManager.Controls.gManagedPanel()
         Me.gtlpGOOSESubCombinedSummary = New gTLP()
@@ -525,6 +530,7 @@ Partial Class frmMCLEditor
         Me.FCDA_MoveDown_ToolStripButton = New ToolStripButton()
         Me.ToolStripSeparator4 = New ToolStripSeparator()
         Me.FCDA_Add_ToolStripButton = New ToolStripButton()
+        Me.m_ToolTip = New gPopup.gToolTip()
         Me.SuspendLayout()
         Me.mnuMain.Items.Add(Me.mnuMain_Edit)
         Me.mnuMain_Edit.Text = "Edit"
@@ -719,6 +725,11 @@ Partial Class frmMCLEditor
         Me.lvDatasetSummary.FullRowSelect = True
         Me.lvDatasetSummary.Columns.Add(Me.ColumnHeader7)
         Me.ColumnHeader7.Width = 300
+        Me.MCLSplitContainer.Name = "MCLSplitContainer"
+        Me.tvPages.Name = "tvPages"
+        Me._PanelManager.Name = "_PanelManager"
+        Me.mnuMain.Name = "mnuMain"
+        Me.tbrToolBar.Name = "tbrToolBar"
         Me.MCLSplitContainer.Dock = System.Windows.Forms.DockStyle.Fill
         Me.tvPages.Dock = System.Windows.Forms.DockStyle.Fill
         Me.tvPages.HideSelection = False
@@ -759,7 +770,6 @@ Partial Class frmMCLEditor
         Me.gmpBlank.Controls.Add(Me.pnlEthernetVLANAndPortAssgignmentsCheckboxes)
         Me.pnlEthernetFieldsLabels.AutoSize = True
         Me.pnlEthernetFieldsLabels.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.pnlEthernetFieldsLabels.ColumnCount = 2
         Me.pnlEthernetFieldsLabels.Name = "pnlEthernetFieldsLabels"
         Me.gmpBlank.Controls.Add(Me.pnlEthernetFieldsLabels)
         Me.lblEthernetGatewayAddress.Text = "Ethernet gateway address"
@@ -1042,17 +1052,14 @@ Partial Class frmMCLEditor
         Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblMCL_Version)
         Me.TableLayoutPanel1.AutoSize = True
         Me.TableLayoutPanel1.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.TableLayoutPanel1.ColumnCount = 2
         Me.TableLayoutPanel1.Name = "TableLayoutPanel1"
         Me.gmpBlank.Controls.Add(Me.TableLayoutPanel1)
         Me.TableLayoutPanel4.AutoSize = True
         Me.TableLayoutPanel4.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.TableLayoutPanel4.ColumnCount = 2
         Me.TableLayoutPanel4.Name = "TableLayoutPanel4"
         Me.gmpBlank.Controls.Add(Me.TableLayoutPanel4)
         Me.TableLayoutPanel8.AutoSize = True
         Me.TableLayoutPanel8.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.TableLayoutPanel8.ColumnCount = 2
         Me.TableLayoutPanel8.Name = "TableLayoutPanel8"
         Me.gmpBlank.Controls.Add(Me.TableLayoutPanel8)
         Me.VI_Goose_QuickPick_button.Text = "Button"
@@ -1060,7 +1067,6 @@ Partial Class frmMCLEditor
         Me.TableLayoutPanel8.Controls.Add(Me.VI_Goose_QuickPick_button)
         Me.TableLayoutPanel14.AutoSize = True
         Me.TableLayoutPanel14.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.TableLayoutPanel14.ColumnCount = 2
         Me.TableLayoutPanel14.Name = "TableLayoutPanel14"
         Me.gmpBlank.Controls.Add(Me.TableLayoutPanel14)
         Me.Label18.AutoSize = True
@@ -1077,7 +1083,6 @@ Partial Class frmMCLEditor
         Me.TableLayoutPanel14.Controls.Add(Me.Label19)
         Me.TableLayoutPanel15.AutoSize = True
         Me.TableLayoutPanel15.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.TableLayoutPanel15.ColumnCount = 2
         Me.TableLayoutPanel15.Name = "TableLayoutPanel15"
         Me.gmpBlank.Controls.Add(Me.TableLayoutPanel15)
         Me.lblCtrlDataIdx.Text = "Ctrl data idx"
@@ -1121,7 +1126,6 @@ Partial Class frmMCLEditor
         Me.TableLayoutPanel15.Controls.Add(Me.Label31)
         Me.TableLayoutPanel18.AutoSize = True
         Me.TableLayoutPanel18.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.TableLayoutPanel18.ColumnCount = 2
         Me.TableLayoutPanel18.Name = "TableLayoutPanel18"
         Me.gmpBlank.Controls.Add(Me.TableLayoutPanel18)
         Me.lblSubNwk.Text = "Sub nwk"
@@ -1155,7 +1159,6 @@ Partial Class frmMCLEditor
         Me.gmpBlank.Controls.Add(Me.cglComms)
         Me.cTableLayoutPanel.AutoSize = True
         Me.cTableLayoutPanel.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.cTableLayoutPanel.ColumnCount = 2
         Me.cTableLayoutPanel.Name = "cTableLayoutPanel"
         Me.cglComms.Controls.Add(Me.cTableLayoutPanel)
         Me.cglIEDDetails.Dock = System.Windows.Forms.DockStyle.Fill
@@ -1190,17 +1193,14 @@ Partial Class frmMCLEditor
         Me.cglCtlObj.Controls.Add(Me.GCollapsableGroupBox3)
         Me.TableLayoutPanel28.AutoSize = True
         Me.TableLayoutPanel28.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.TableLayoutPanel28.ColumnCount = 2
         Me.TableLayoutPanel28.Name = "TableLayoutPanel28"
         Me.GCollapsableGroupBox3.Controls.Add(Me.TableLayoutPanel28)
         Me.TableLayoutPanel27.AutoSize = True
         Me.TableLayoutPanel27.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.TableLayoutPanel27.ColumnCount = 2
         Me.TableLayoutPanel27.Name = "TableLayoutPanel27"
         Me.GCollapsableGroupBox3.Controls.Add(Me.TableLayoutPanel27)
         Me.SMVMainControlPanel.AutoSize = True
         Me.SMVMainControlPanel.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.SMVMainControlPanel.ColumnCount = 2
         Me.SMVMainControlPanel.Name = "SMVMainControlPanel"
         Me.GCollapsableGroupBox3.Controls.Add(Me.SMVMainControlPanel)
         Me.GCBTableLayoutPanel.CaptionText = "GCB table layout panel"
@@ -1255,7 +1255,6 @@ Partial Class frmMCLEditor
         Me.cglCtlObj.Controls.Add(Me.GCollapsableGroupBox17)
         Me.TableLayoutPanel5.AutoSize = True
         Me.TableLayoutPanel5.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.TableLayoutPanel5.ColumnCount = 2
         Me.TableLayoutPanel5.Name = "TableLayoutPanel5"
         Me.GCollapsableGroupBox17.Controls.Add(Me.TableLayoutPanel5)
         Me.gmpIED_Details.Name = "gmpIED_Details"
@@ -1300,7 +1299,6 @@ Partial Class frmMCLEditor
         Me.GCollapsableGroupBox14.Controls.Add(Me.lvSummary)
         Me.TableLayoutPanel7.AutoSize = True
         Me.TableLayoutPanel7.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.TableLayoutPanel7.ColumnCount = 2
         Me.TableLayoutPanel7.Name = "TableLayoutPanel7"
         Me.GCollapsableGroupBox14.Controls.Add(Me.TableLayoutPanel7)
         Me.cglCtlUniqueness.Dock = System.Windows.Forms.DockStyle.Fill
@@ -1318,7 +1316,6 @@ Partial Class frmMCLEditor
         Me.cglSNTP_Summary.Controls.Add(Me.txtSupportedModels)
         Me.tlpSNTP_Summary.AutoSize = True
         Me.tlpSNTP_Summary.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.tlpSNTP_Summary.ColumnCount = 2
         Me.tlpSNTP_Summary.Name = "tlpSNTP_Summary"
         Me.cglSNTP_Summary.Controls.Add(Me.tlpSNTP_Summary)
         Me.lvSNTPSummary.Name = "lvSNTPSummary"
@@ -1327,7 +1324,6 @@ Partial Class frmMCLEditor
         Me._PanelManager.ManagedPanels.Add(Me.gmpGOOSEPublish_Summary)
         Me.TableLayoutPanel11.AutoSize = True
         Me.TableLayoutPanel11.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.TableLayoutPanel11.ColumnCount = 2
         Me.TableLayoutPanel11.Name = "TableLayoutPanel11"
         Me.gmpGOOSEPublish_Summary.Controls.Add(Me.TableLayoutPanel11)
         Me.ListView1.Name = "ListView1"
@@ -1337,7 +1333,6 @@ Partial Class frmMCLEditor
         Me.gmpGOOSEPublish_Summary.Controls.Add(Me.cglGOOSEPub_Summary)
         Me.TableLayoutPanel13.AutoSize = True
         Me.TableLayoutPanel13.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.TableLayoutPanel13.ColumnCount = 2
         Me.TableLayoutPanel13.Name = "TableLayoutPanel13"
         Me.cglGOOSEPub_Summary.Controls.Add(Me.TableLayoutPanel13)
         Me.lvGOOSEPubSummary.Name = "lvGOOSEPubSummary"
@@ -1349,7 +1344,6 @@ Partial Class frmMCLEditor
         Me.gmpGOOSESubscribe_Summary.Controls.Add(Me.cglGOOSESub_Summary)
         Me.TableLayoutPanel19.AutoSize = True
         Me.TableLayoutPanel19.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.TableLayoutPanel19.ColumnCount = 2
         Me.TableLayoutPanel19.Name = "TableLayoutPanel19"
         Me.cglGOOSESub_Summary.Controls.Add(Me.TableLayoutPanel19)
         Me.lvGOOSESubSummary.Name = "lvGOOSESubSummary"
@@ -1361,7 +1355,6 @@ Partial Class frmMCLEditor
         Me.gmpRCB_Summary.Controls.Add(Me.cglRCB_Summary)
         Me.TableLayoutPanel20.AutoSize = True
         Me.TableLayoutPanel20.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.TableLayoutPanel20.ColumnCount = 2
         Me.TableLayoutPanel20.Name = "TableLayoutPanel20"
         Me.cglRCB_Summary.Controls.Add(Me.TableLayoutPanel20)
         Me.lvRCBSummary.Name = "lvRCBSummary"
@@ -1373,7 +1366,6 @@ Partial Class frmMCLEditor
         Me.gmpControlObj_Summary.Controls.Add(Me.cglCtlObj_Summary)
         Me.TableLayoutPanel21.AutoSize = True
         Me.TableLayoutPanel21.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.TableLayoutPanel21.ColumnCount = 2
         Me.TableLayoutPanel21.Name = "TableLayoutPanel21"
         Me.cglCtlObj_Summary.Controls.Add(Me.TableLayoutPanel21)
         Me.lvControlObjSummary.Name = "lvControlObjSummary"
@@ -1385,7 +1377,6 @@ Partial Class frmMCLEditor
         Me.gmpCtlOrdRun_Summary.Controls.Add(Me.cglCtlOrdRun_Summary)
         Me.TableLayoutPanel22.AutoSize = True
         Me.TableLayoutPanel22.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.TableLayoutPanel22.ColumnCount = 2
         Me.TableLayoutPanel22.Name = "TableLayoutPanel22"
         Me.cglCtlOrdRun_Summary.Controls.Add(Me.TableLayoutPanel22)
         Me.lvCtlOrdRunSummary.Name = "lvCtlOrdRunSummary"
@@ -1425,7 +1416,6 @@ Partial Class frmMCLEditor
         Me.cglConfDA.Controls.Add(Me.GCollapsableGroupBox7)
         Me.gtlpConfDA.AutoSize = True
         Me.gtlpConfDA.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.gtlpConfDA.ColumnCount = 2
         Me.gtlpConfDA.Name = "gtlpConfDA"
         Me.GCollapsableGroupBox7.Controls.Add(Me.gtlpConfDA)
         Me.Label4.AutoSize = True
@@ -1443,7 +1433,6 @@ Partial Class frmMCLEditor
         Me.gmpConfDA_Summary.Controls.Add(Me.cglConfDA_Summary)
         Me.GTLP1.AutoSize = True
         Me.GTLP1.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.GTLP1.ColumnCount = 2
         Me.GTLP1.Name = "GTLP1"
         Me.cglConfDA_Summary.Controls.Add(Me.GTLP1)
         Me.lvConfDA_Summary.Name = "lvConfDA_Summary"
@@ -1455,7 +1444,6 @@ Partial Class frmMCLEditor
         Me.gmpControl_Summary.Controls.Add(Me.cglControlSummary)
         Me.gtlpCtlSummary.AutoSize = True
         Me.gtlpCtlSummary.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.gtlpCtlSummary.ColumnCount = 2
         Me.gtlpCtlSummary.Name = "gtlpCtlSummary"
         Me.cglControlSummary.Controls.Add(Me.gtlpCtlSummary)
         Me.lvCtlSummary_Objs.Name = "lvCtlSummary_Objs"
@@ -1472,7 +1460,6 @@ Partial Class frmMCLEditor
         Me.cglSNTP_General.Controls.Add(Me.cgBoxSNTP_GenCfg)
         Me.TableLayoutPanel17.AutoSize = True
         Me.TableLayoutPanel17.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.TableLayoutPanel17.ColumnCount = 2
         Me.TableLayoutPanel17.Name = "TableLayoutPanel17"
         Me.cgBoxSNTP_GenCfg.Controls.Add(Me.TableLayoutPanel17)
         Me.cmbSNTP_Stratum.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
@@ -1498,7 +1485,6 @@ Partial Class frmMCLEditor
         Me.cglSNTP_General.Controls.Add(Me.cgbSNTPServerOp)
         Me.GTLP2.AutoSize = True
         Me.GTLP2.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.GTLP2.ColumnCount = 2
         Me.GTLP2.Name = "GTLP2"
         Me.cgbSNTPServerOp.Controls.Add(Me.GTLP2)
         Me.Label21.AutoSize = True
@@ -1509,12 +1495,10 @@ Partial Class frmMCLEditor
         Me.GTLP2.Controls.Add(Me.btnClearGOOSEPub)
         Me.TableLayoutPanel6.AutoSize = True
         Me.TableLayoutPanel6.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.TableLayoutPanel6.ColumnCount = 2
         Me.TableLayoutPanel6.Name = "TableLayoutPanel6"
         Me.cgbSNTPServerOp.Controls.Add(Me.TableLayoutPanel6)
         Me.TableLayoutPanel16.AutoSize = True
         Me.TableLayoutPanel16.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.TableLayoutPanel16.ColumnCount = 2
         Me.TableLayoutPanel16.Name = "TableLayoutPanel16"
         Me.cgbSNTPServerOp.Controls.Add(Me.TableLayoutPanel16)
         Me.Label34.AutoSize = True
@@ -1534,12 +1518,10 @@ Partial Class frmMCLEditor
         Me.cgbSNTPServerOp.Controls.Add(Me.pnlEthernet2)
         Me.pnlEthernet2VLANs.AutoSize = True
         Me.pnlEthernet2VLANs.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.pnlEthernet2VLANs.ColumnCount = 2
         Me.pnlEthernet2VLANs.Name = "pnlEthernet2VLANs"
         Me.cgbSNTPServerOp.Controls.Add(Me.pnlEthernet2VLANs)
         Me.pnlEthernet2VLANsNames.AutoSize = True
         Me.pnlEthernet2VLANsNames.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.pnlEthernet2VLANsNames.ColumnCount = 2
         Me.pnlEthernet2VLANsNames.Name = "pnlEthernet2VLANsNames"
         Me.cgbSNTPServerOp.Controls.Add(Me.pnlEthernet2VLANsNames)
         Me.pnlVLANsEthernet2.AutoSize = True
@@ -1556,12 +1538,10 @@ Partial Class frmMCLEditor
         Me.cgbSNTPServerOp.Controls.Add(Me.pnlEthernet)
         Me.pnlEthernetVLANs.AutoSize = True
         Me.pnlEthernetVLANs.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.pnlEthernetVLANs.ColumnCount = 2
         Me.pnlEthernetVLANs.Name = "pnlEthernetVLANs"
         Me.cgbSNTPServerOp.Controls.Add(Me.pnlEthernetVLANs)
         Me.pnlEthernetVLANsNames.AutoSize = True
         Me.pnlEthernetVLANsNames.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.pnlEthernetVLANsNames.ColumnCount = 2
         Me.pnlEthernetVLANsNames.Name = "pnlEthernetVLANsNames"
         Me.cgbSNTPServerOp.Controls.Add(Me.pnlEthernetVLANsNames)
         Me.pnlVLANsEthernet.AutoSize = True
@@ -1586,7 +1566,6 @@ Partial Class frmMCLEditor
         Me.cgbSNTPServerOp.Controls.Add(Me.pnlOldPubInterface2)
         Me.pnlLabelsOldPubInterface.AutoSize = True
         Me.pnlLabelsOldPubInterface.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.pnlLabelsOldPubInterface.ColumnCount = 2
         Me.pnlLabelsOldPubInterface.Name = "pnlLabelsOldPubInterface"
         Me.cgbSNTPServerOp.Controls.Add(Me.pnlLabelsOldPubInterface)
         Me.lblPubInterfaceEnb.Text = "Pub interface enb"
@@ -1598,12 +1577,10 @@ Partial Class frmMCLEditor
         Me.pnlLabelsOldPubInterface.Controls.Add(Me.cmbPubInterfaceEnbInterface)
         Me.TableLayoutPanel25.AutoSize = True
         Me.TableLayoutPanel25.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.TableLayoutPanel25.ColumnCount = 2
         Me.TableLayoutPanel25.Name = "TableLayoutPanel25"
         Me.cgbSNTPServerOp.Controls.Add(Me.TableLayoutPanel25)
         Me.tlp_BoxPublish_Old_Net_params.AutoSize = True
         Me.tlp_BoxPublish_Old_Net_params.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.tlp_BoxPublish_Old_Net_params.ColumnCount = 2
         Me.tlp_BoxPublish_Old_Net_params.Name = "tlp_BoxPublish_Old_Net_params"
         Me.cgbSNTPServerOp.Controls.Add(Me.tlp_BoxPublish_Old_Net_params)
         Me.gmpAnalogGOOSE.Name = "gmpAnalogGOOSE"
@@ -1625,7 +1602,6 @@ Partial Class frmMCLEditor
         Me.cglAnalogGoose.Controls.Add(Me.GCollapsableGroupBox23)
         Me.GTLP9.AutoSize = True
         Me.GTLP9.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.GTLP9.ColumnCount = 2
         Me.GTLP9.Name = "GTLP9"
         Me.GCollapsableGroupBox23.Controls.Add(Me.GTLP9)
         Me.txtAnIpSrcPath.Name = "txtAnIpSrcPath"
@@ -1661,7 +1637,6 @@ Partial Class frmMCLEditor
         Me.cglAnalogGoose.Controls.Add(Me.GCollapsableGroupBox24)
         Me.GTLP10.AutoSize = True
         Me.GTLP10.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.GTLP10.ColumnCount = 2
         Me.GTLP10.Name = "GTLP10"
         Me.GCollapsableGroupBox24.Controls.Add(Me.GTLP10)
         Me.macAnIpMACAddr.Name = "macAnIpMACAddr"
@@ -1680,7 +1655,6 @@ Partial Class frmMCLEditor
         Me.GTLP10.Controls.Add(Me.cmbAnIpSIUnit)
         Me.TableLayoutPanel26.AutoSize = True
         Me.TableLayoutPanel26.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.TableLayoutPanel26.ColumnCount = 2
         Me.TableLayoutPanel26.Name = "TableLayoutPanel26"
         Me.GCollapsableGroupBox24.Controls.Add(Me.TableLayoutPanel26)
         Me.lblPublishGName.Text = "Publish G name"
@@ -1772,11 +1746,22 @@ Partial Class frmMCLEditor
         Me.TableLayoutPanel26.Controls.Add(Me.numCtrlElmIndex)
         Me.ethInterface1Control.Name = "ethInterface1Control"
         Me.TableLayoutPanel26.Controls.Add(Me.ethInterface1Control)
+        Me.TableLayoutPanel10.AutoSize = True
+        Me.TableLayoutPanel10.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel10.Name = "TableLayoutPanel10"
+        Me.GCollapsableGroupBox24.Controls.Add(Me.TableLayoutPanel10)
+        Me.TableLayoutPanel3.AutoSize = True
+        Me.TableLayoutPanel3.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel3.Name = "TableLayoutPanel3"
+        Me.GCollapsableGroupBox24.Controls.Add(Me.TableLayoutPanel3)
+        Me.TableLayoutPanel23.AutoSize = True
+        Me.TableLayoutPanel23.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel23.Name = "TableLayoutPanel23"
+        Me.GCollapsableGroupBox24.Controls.Add(Me.TableLayoutPanel23)
         Me.gmpGOOSESubCombined_Summary.Name = "gmpGOOSESubCombined_Summary"
         Me._PanelManager.ManagedPanels.Add(Me.gmpGOOSESubCombined_Summary)
         Me.gtlpGOOSESubCombinedSummary.AutoSize = True
         Me.gtlpGOOSESubCombinedSummary.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.gtlpGOOSESubCombinedSummary.ColumnCount = 2
         Me.gtlpGOOSESubCombinedSummary.Name = "gtlpGOOSESubCombinedSummary"
         Me.gmpGOOSESubCombined_Summary.Controls.Add(Me.gtlpGOOSESubCombinedSummary)
         Me.lvGOOSESubCmb_UnMapped.Name = "lvGOOSESubCmb_UnMapped"
@@ -1796,7 +1781,6 @@ Partial Class frmMCLEditor
         Me.cglGOOSESub_Unmapped.Controls.Add(Me.GCollapsableGroupBox11)
         Me.GTLP3.AutoSize = True
         Me.GTLP3.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.GTLP3.ColumnCount = 2
         Me.GTLP3.Name = "GTLP3"
         Me.GCollapsableGroupBox11.Controls.Add(Me.GTLP3)
         Me.Label38.AutoSize = True
@@ -1826,7 +1810,6 @@ Partial Class frmMCLEditor
         Me.cglMeas.Controls.Add(Me.GCollapsableGroupBox19)
         Me.GTLP5.AutoSize = True
         Me.GTLP5.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.GTLP5.ColumnCount = 2
         Me.GTLP5.Name = "GTLP5"
         Me.GCollapsableGroupBox19.Controls.Add(Me.GTLP5)
         Me.cmbMeas_Multiplier.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
@@ -1840,7 +1823,6 @@ Partial Class frmMCLEditor
         Me.cglMeas.Controls.Add(Me.GCollapsableGroupBox12)
         Me.GTLP4.AutoSize = True
         Me.GTLP4.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.GTLP4.ColumnCount = 2
         Me.GTLP4.Name = "GTLP4"
         Me.GCollapsableGroupBox12.Controls.Add(Me.GTLP4)
         Me.Label29.AutoSize = True
@@ -1870,7 +1852,6 @@ Partial Class frmMCLEditor
         Me.cglMeas.Controls.Add(Me.GCollapsableGroupBox20)
         Me.GTLP6.AutoSize = True
         Me.GTLP6.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.GTLP6.ColumnCount = 2
         Me.GTLP6.Name = "GTLP6"
         Me.GCollapsableGroupBox20.Controls.Add(Me.GTLP6)
         Me.cmdMeas_SetDeadband.Text = "Set deadband"
@@ -1883,7 +1864,6 @@ Partial Class frmMCLEditor
         Me.gmpMeas_Summary.Controls.Add(Me.cglMeas_Summary)
         Me.GTLP7.AutoSize = True
         Me.GTLP7.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.GTLP7.ColumnCount = 2
         Me.GTLP7.Name = "GTLP7"
         Me.cglMeas_Summary.Controls.Add(Me.GTLP7)
         Me.lvMeas_Summary.Name = "lvMeas_Summary"
@@ -1964,7 +1944,6 @@ Partial Class frmMCLEditor
         Me.cglDataset.Controls.Add(Me.GCollapsableGroupBox15)
         Me.TableLayoutPanel9.AutoSize = True
         Me.TableLayoutPanel9.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.TableLayoutPanel9.ColumnCount = 2
         Me.TableLayoutPanel9.Name = "TableLayoutPanel9"
         Me.GCollapsableGroupBox15.Controls.Add(Me.TableLayoutPanel9)
         Me.txtDatset_Location.Name = "txtDatset_Location"
@@ -1987,7 +1966,6 @@ Partial Class frmMCLEditor
         Me.TableLayoutPanel9.Controls.Add(Me.lvDatSet_FCDA)
         Me.TableLayoutPanel24.AutoSize = True
         Me.TableLayoutPanel24.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.TableLayoutPanel24.ColumnCount = 2
         Me.TableLayoutPanel24.Name = "TableLayoutPanel24"
         Me.GCollapsableGroupBox15.Controls.Add(Me.TableLayoutPanel24)
         Me.gBarDataSet_GOOSE_Capacity2.Name = "gBarDataSet_GOOSE_Capacity2"
@@ -1997,16 +1975,409 @@ Partial Class frmMCLEditor
         Me.TableLayoutPanel24.Controls.Add(Me.Label14)
         Me.TableLayoutPanel2.AutoSize = True
         Me.TableLayoutPanel2.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.TableLayoutPanel2.ColumnCount = 2
         Me.TableLayoutPanel2.Name = "TableLayoutPanel2"
         Me.GCollapsableGroupBox15.Controls.Add(Me.TableLayoutPanel2)
         Me.lvDatasetSummary.Name = "lvDatasetSummary"
         Me.TableLayoutPanel2.Controls.Add(Me.lvDatasetSummary)
         Me.DatasetToolStrip.Name = "DatasetToolStrip"
         Me.TableLayoutPanel2.Controls.Add(Me.DatasetToolStrip)
+        Me.pnlEthernetFieldsLabels.ColumnCount = 2
+        Me.pnlEthernetFieldsLabels.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.pnlEthernetFieldsLabels.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.pnlEthernetFieldsLabels.RowCount = 44
+        Me.pnlEthernetFieldsLabels.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.pnlEthernetFieldsLabels.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.pnlEthernetFieldsLabels.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.pnlEthernetFieldsLabels.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.pnlEthernetFieldsLabels.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.pnlEthernetFieldsLabels.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.pnlEthernetFieldsLabels.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.pnlEthernetFieldsLabels.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.pnlEthernetFieldsLabels.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.pnlEthernetFieldsLabels.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.pnlEthernetFieldsLabels.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.pnlEthernetFieldsLabels.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.pnlEthernetFieldsLabels.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.pnlEthernetFieldsLabels.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.pnlEthernetFieldsLabels.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.pnlEthernetFieldsLabels.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.pnlEthernetFieldsLabels.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.pnlEthernetFieldsLabels.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.pnlEthernetFieldsLabels.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.pnlEthernetFieldsLabels.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.pnlEthernetFieldsLabels.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.pnlEthernetFieldsLabels.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.pnlEthernetFieldsLabels.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.pnlEthernetFieldsLabels.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.pnlEthernetFieldsLabels.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.pnlEthernetFieldsLabels.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.pnlEthernetFieldsLabels.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.pnlEthernetFieldsLabels.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.pnlEthernetFieldsLabels.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.pnlEthernetFieldsLabels.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.pnlEthernetFieldsLabels.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.pnlEthernetFieldsLabels.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.pnlEthernetFieldsLabels.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.pnlEthernetFieldsLabels.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.pnlEthernetFieldsLabels.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.pnlEthernetFieldsLabels.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.pnlEthernetFieldsLabels.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.pnlEthernetFieldsLabels.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.pnlEthernetFieldsLabels.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.pnlEthernetFieldsLabels.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.pnlEthernetFieldsLabels.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.pnlEthernetFieldsLabels.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.pnlEthernetFieldsLabels.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.pnlEthernetFieldsLabels.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel1.ColumnCount = 2
+        Me.TableLayoutPanel1.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel1.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.TableLayoutPanel1.RowCount = 2
+        Me.TableLayoutPanel1.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel1.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel4.ColumnCount = 2
+        Me.TableLayoutPanel4.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel4.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.TableLayoutPanel4.RowCount = 2
+        Me.TableLayoutPanel4.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel4.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel8.ColumnCount = 2
+        Me.TableLayoutPanel8.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel8.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.TableLayoutPanel8.RowCount = 2
+        Me.TableLayoutPanel8.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel8.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel14.ColumnCount = 2
+        Me.TableLayoutPanel14.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel14.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.TableLayoutPanel14.RowCount = 3
+        Me.TableLayoutPanel14.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel14.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel14.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel15.ColumnCount = 2
+        Me.TableLayoutPanel15.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel15.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.TableLayoutPanel15.RowCount = 8
+        Me.TableLayoutPanel15.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel15.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel15.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel15.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel15.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel15.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel15.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel15.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel18.ColumnCount = 2
+        Me.TableLayoutPanel18.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel18.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.TableLayoutPanel18.RowCount = 4
+        Me.TableLayoutPanel18.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel18.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel18.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel18.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.cTableLayoutPanel.ColumnCount = 2
+        Me.cTableLayoutPanel.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.cTableLayoutPanel.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.cTableLayoutPanel.RowCount = 2
+        Me.cTableLayoutPanel.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.cTableLayoutPanel.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel28.ColumnCount = 2
+        Me.TableLayoutPanel28.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel28.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.TableLayoutPanel28.RowCount = 2
+        Me.TableLayoutPanel28.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel28.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel27.ColumnCount = 2
+        Me.TableLayoutPanel27.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel27.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.TableLayoutPanel27.RowCount = 2
+        Me.TableLayoutPanel27.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel27.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.SMVMainControlPanel.ColumnCount = 2
+        Me.SMVMainControlPanel.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.SMVMainControlPanel.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.SMVMainControlPanel.RowCount = 2
+        Me.SMVMainControlPanel.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.SMVMainControlPanel.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel5.ColumnCount = 2
+        Me.TableLayoutPanel5.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel5.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.TableLayoutPanel5.RowCount = 2
+        Me.TableLayoutPanel5.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel5.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel7.ColumnCount = 2
+        Me.TableLayoutPanel7.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel7.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.TableLayoutPanel7.RowCount = 2
+        Me.TableLayoutPanel7.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel7.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.tlpSNTP_Summary.ColumnCount = 2
+        Me.tlpSNTP_Summary.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.tlpSNTP_Summary.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.tlpSNTP_Summary.RowCount = 2
+        Me.tlpSNTP_Summary.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.tlpSNTP_Summary.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel11.ColumnCount = 2
+        Me.TableLayoutPanel11.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel11.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.TableLayoutPanel11.RowCount = 2
+        Me.TableLayoutPanel11.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel11.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel13.ColumnCount = 2
+        Me.TableLayoutPanel13.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel13.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.TableLayoutPanel13.RowCount = 2
+        Me.TableLayoutPanel13.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel13.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel19.ColumnCount = 2
+        Me.TableLayoutPanel19.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel19.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.TableLayoutPanel19.RowCount = 2
+        Me.TableLayoutPanel19.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel19.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel20.ColumnCount = 2
+        Me.TableLayoutPanel20.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel20.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.TableLayoutPanel20.RowCount = 2
+        Me.TableLayoutPanel20.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel20.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel21.ColumnCount = 2
+        Me.TableLayoutPanel21.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel21.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.TableLayoutPanel21.RowCount = 2
+        Me.TableLayoutPanel21.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel21.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel22.ColumnCount = 2
+        Me.TableLayoutPanel22.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel22.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.TableLayoutPanel22.RowCount = 2
+        Me.TableLayoutPanel22.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel22.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.gtlpConfDA.ColumnCount = 2
+        Me.gtlpConfDA.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.gtlpConfDA.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.gtlpConfDA.RowCount = 3
+        Me.gtlpConfDA.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.gtlpConfDA.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.gtlpConfDA.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP1.ColumnCount = 2
+        Me.GTLP1.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP1.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.GTLP1.RowCount = 2
+        Me.GTLP1.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP1.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.gtlpCtlSummary.ColumnCount = 2
+        Me.gtlpCtlSummary.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.gtlpCtlSummary.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.gtlpCtlSummary.RowCount = 2
+        Me.gtlpCtlSummary.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.gtlpCtlSummary.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel17.ColumnCount = 2
+        Me.TableLayoutPanel17.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel17.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.TableLayoutPanel17.RowCount = 4
+        Me.TableLayoutPanel17.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel17.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel17.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel17.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP2.ColumnCount = 2
+        Me.GTLP2.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP2.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.GTLP2.RowCount = 2
+        Me.GTLP2.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP2.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel6.ColumnCount = 2
+        Me.TableLayoutPanel6.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel6.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.TableLayoutPanel6.RowCount = 2
+        Me.TableLayoutPanel6.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel6.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel16.ColumnCount = 2
+        Me.TableLayoutPanel16.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel16.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.TableLayoutPanel16.RowCount = 3
+        Me.TableLayoutPanel16.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel16.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel16.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.pnlEthernet2VLANs.ColumnCount = 2
+        Me.pnlEthernet2VLANs.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.pnlEthernet2VLANs.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.pnlEthernet2VLANs.RowCount = 2
+        Me.pnlEthernet2VLANs.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.pnlEthernet2VLANs.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.pnlEthernet2VLANsNames.ColumnCount = 2
+        Me.pnlEthernet2VLANsNames.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.pnlEthernet2VLANsNames.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.pnlEthernet2VLANsNames.RowCount = 2
+        Me.pnlEthernet2VLANsNames.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.pnlEthernet2VLANsNames.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.pnlEthernetVLANs.ColumnCount = 2
+        Me.pnlEthernetVLANs.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.pnlEthernetVLANs.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.pnlEthernetVLANs.RowCount = 2
+        Me.pnlEthernetVLANs.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.pnlEthernetVLANs.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.pnlEthernetVLANsNames.ColumnCount = 2
+        Me.pnlEthernetVLANsNames.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.pnlEthernetVLANsNames.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.pnlEthernetVLANsNames.RowCount = 2
+        Me.pnlEthernetVLANsNames.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.pnlEthernetVLANsNames.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.pnlLabelsOldPubInterface.ColumnCount = 2
+        Me.pnlLabelsOldPubInterface.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.pnlLabelsOldPubInterface.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.pnlLabelsOldPubInterface.RowCount = 2
+        Me.pnlLabelsOldPubInterface.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.pnlLabelsOldPubInterface.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel25.ColumnCount = 2
+        Me.TableLayoutPanel25.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel25.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.TableLayoutPanel25.RowCount = 2
+        Me.TableLayoutPanel25.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel25.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.tlp_BoxPublish_Old_Net_params.ColumnCount = 2
+        Me.tlp_BoxPublish_Old_Net_params.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.tlp_BoxPublish_Old_Net_params.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.tlp_BoxPublish_Old_Net_params.RowCount = 2
+        Me.tlp_BoxPublish_Old_Net_params.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.tlp_BoxPublish_Old_Net_params.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP9.ColumnCount = 2
+        Me.GTLP9.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP9.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.GTLP9.RowCount = 6
+        Me.GTLP9.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP9.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP9.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP9.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP9.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP9.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP10.ColumnCount = 2
+        Me.GTLP10.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP10.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.GTLP10.RowCount = 4
+        Me.GTLP10.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP10.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP10.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP10.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel26.ColumnCount = 2
+        Me.TableLayoutPanel26.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel26.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.TableLayoutPanel26.RowCount = 16
+        Me.TableLayoutPanel26.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel26.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel26.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel26.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel26.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel26.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel26.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel26.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel26.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel26.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel26.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel26.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel26.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel26.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel26.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel26.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel10.ColumnCount = 2
+        Me.TableLayoutPanel10.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel10.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.TableLayoutPanel10.RowCount = 2
+        Me.TableLayoutPanel10.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel10.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel3.ColumnCount = 2
+        Me.TableLayoutPanel3.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel3.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.TableLayoutPanel3.RowCount = 2
+        Me.TableLayoutPanel3.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel3.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel23.ColumnCount = 2
+        Me.TableLayoutPanel23.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel23.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.TableLayoutPanel23.RowCount = 2
+        Me.TableLayoutPanel23.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel23.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.gtlpGOOSESubCombinedSummary.ColumnCount = 2
+        Me.gtlpGOOSESubCombinedSummary.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.gtlpGOOSESubCombinedSummary.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.gtlpGOOSESubCombinedSummary.RowCount = 2
+        Me.gtlpGOOSESubCombinedSummary.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.gtlpGOOSESubCombinedSummary.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP3.ColumnCount = 2
+        Me.GTLP3.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP3.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.GTLP3.RowCount = 4
+        Me.GTLP3.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP3.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP3.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP3.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP5.ColumnCount = 2
+        Me.GTLP5.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP5.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.GTLP5.RowCount = 2
+        Me.GTLP5.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP5.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP4.ColumnCount = 2
+        Me.GTLP4.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP4.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.GTLP4.RowCount = 4
+        Me.GTLP4.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP4.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP4.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP4.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP6.ColumnCount = 2
+        Me.GTLP6.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP6.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.GTLP6.RowCount = 2
+        Me.GTLP6.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP6.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP7.ColumnCount = 2
+        Me.GTLP7.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP7.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.GTLP7.RowCount = 12
+        Me.GTLP7.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP7.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP7.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP7.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP7.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP7.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP7.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP7.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP7.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP7.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP7.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP7.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel9.ColumnCount = 2
+        Me.TableLayoutPanel9.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel9.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.TableLayoutPanel9.RowCount = 5
+        Me.TableLayoutPanel9.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel9.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel9.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel9.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel9.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel24.ColumnCount = 2
+        Me.TableLayoutPanel24.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel24.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.TableLayoutPanel24.RowCount = 2
+        Me.TableLayoutPanel24.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel24.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel2.ColumnCount = 2
+        Me.TableLayoutPanel2.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel2.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.TableLayoutPanel2.RowCount = 2
+        Me.TableLayoutPanel2.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel2.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
         Me.cmbPubInterfaceEnbInterface.DisplayMember = "Value"
         Me.cmbPubInterfaceEnbInterface.ValueMember = "Key"
         Me.cmbPubInterfaceEnbInterface.DataSource = New List(Of KeyValuePair(Of Integer, String)) From {New KeyValuePair(Of Integer, String)(0, My.Resources.VALUE_NOT_CONFIGURED), New KeyValuePair(Of Integer, String)(1, My.Resources.VALUE_INTERFACE_1), New KeyValuePair(Of Integer, String)(2, My.Resources.VALUE_INTERFACE_2), New KeyValuePair(Of Integer, String)(3, My.Resources.VALUE_INTERFACE_1 & " + " & My.Resources.VALUE_INTERFACE_2)}
+        ' the page tree's pictures, one for each kind of page
+        For Each Key As String In New String() {"RELAY", "IEDDetails", "Communications", "SNTP", "SNTP_General", "SNTP_Server", "Datasets", "Dataset", "GOOSEPublish", "GoCB", "GOOSESubscribe", "VirtualInput", "VirtualInput_Unmapped", "Reporting", "RCB", "Controls", "Control", "Meas", "MeasObj", "ConfDA", "ConfDA_Item", "LN"}
+            Me.imgTabs.Images.Add(Key, My.Resources.SCLFile)
+            Me.imgTabLarge.Images.Add(Key, My.Resources.SCLFile)
+        Next
+        Me.imgTabLarge.ImageSize = New System.Drawing.Size(32, 32)
+        Me.imgBrowser_State.Images.AddRange(New System.Drawing.Image() {New System.Drawing.Bitmap(16, 16), My.Resources.Validate})
+        Me.tvPages.ImageList = Me.imgTabs
         Me.mnuMain.Visible = False
         Me.Controls.Add(Me.MCLSplitContainer)
         Me.Controls.Add(Me.tbrToolBar)
@@ -2014,6 +2385,7 @@ Partial Class frmMCLEditor
         Me.MainMenuStrip = Me.mnuMain
         Me.ClientSize = New System.Drawing.Size(1000, 700)
         Me.Name = "frmMCLEditor"
+        m_BlockChangeMarker = False
         Me.ResumeLayout(False)
         Me.PerformLayout()
     End Sub

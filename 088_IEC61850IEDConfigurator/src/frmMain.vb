@@ -450,6 +450,8 @@ Public Class frmMain
 
         ' The temp folder cleanup is tied to application exit rather than to this form's closing.
         AddHandler Application.ApplicationExit, AddressOf OnApplicationExit
+        ' The C# half (template dialog) reads the same settings as this half.
+        SettingsPropertyProxy.Settings = My.Settings
         'Initialize global exception handling functions.
         ErrorHandler.GlobalWin32ErrHandler.Install(AddressOf Exception_display_handler)
         ErrorHandler.GlobalWin32ErrHandler.Log_screenshot = True

@@ -243,7 +243,8 @@ Partial Class frmManageSchema
         '
         'imgIcons
         '
-        Me.imgIcons.ImageStream = CType(resources.GetObject("imgIcons.ImageStream"), System.Windows.Forms.ImageListStreamer)
+        ' the list's pictures, in the order of its keys below
+        Me.imgIcons.Images.AddRange(New System.Drawing.Image() {My.Resources.Add_Schema, My.Resources.Delete_Schema, My.Resources.SCLFile, My.Resources.SCLFile, My.Resources.SCLFile})
         Me.imgIcons.TransparentColor = System.Drawing.Color.Transparent
         Me.imgIcons.Images.SetKeyName(0, "Schema_Add")
         Me.imgIcons.Images.SetKeyName(1, "Schema_Remove")

@@ -17,7 +17,7 @@ Public Class frmManageSchema
 
 #Region "Form level events"
     Private Sub frmManageSchema_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        Dim schema_path As String = Application.StartupPath & "\Schemas\"
+        Dim schema_path As String = System.IO.Path.Combine(Application.StartupPath, "Schemas")
         Dim schema_File As String = Nothing
         If (m_SelectedEdition = 1) Then
             schema_File = IO.Path.Combine(schema_path, "SCL_Bank.bin")
@@ -241,7 +241,7 @@ Public Class frmManageSchema
         Dim selected_file As String = User_file_select.FileName
         If String.IsNullOrEmpty(selected_file) Then Exit Sub
 
-        Dim Scl_bank_path As String = Application.StartupPath & "\Schemas\"
+        Dim Scl_bank_path As String = System.IO.Path.Combine(Application.StartupPath, "Schemas")
 
         Dim scl_bank As String = IO.Path.Combine(Scl_bank_path, "SCL_Bank.bin")
         ' The chosen file is compared with SCL_Bank.bin in the Schemas folder as a path string,

@@ -522,7 +522,8 @@ Partial Class frmOptions
         '
         'ImageList1
         '
-        Me.ImageList1.ImageStream = CType(resources.GetObject("ImageList1.ImageStream"), System.Windows.Forms.ImageListStreamer)
+        ' the list's pictures, in the order of its keys below
+        Me.ImageList1.Images.AddRange(New System.Drawing.Image() {My.Resources.SCLFile})
         Me.ImageList1.TransparentColor = System.Drawing.Color.Transparent
         Me.ImageList1.Images.SetKeyName(0, "Config")
         '

@@ -432,7 +432,7 @@ Public Class frmOptions
   Private Function GetSchema() As SCLLib.cSchema
     ' Edition 1 uses SCL_Bank.bin and Edition 2 uses SCL_Bank_Ed2.bin. Any other edition leaves
     ' the path Nothing.
-    Dim StrPathSchema As String = m_ApplicationPath & "\Schemas\"
+    Dim StrPathSchema As String = IO.Path.Combine(m_ApplicationPath, "Schemas")
     Dim Str1 As String = Nothing
 
     If CInt(IEC61850EditionCombo.SelectedItem) = 1 Then
@@ -454,7 +454,7 @@ Public Class frmOptions
     Dim bVersionExists As Boolean = False
 
     Dim stSclVersion As String = My.Settings.SCL_SchemaVersion
-    Dim SoftwarePath As String = m_ApplicationPath & "\Schemas\"
+    Dim SoftwarePath As String = IO.Path.Combine(m_ApplicationPath, "Schemas")
     Dim FileStr As String = Nothing
     If CDbl(My.Settings.IEC_Edition) = 1 Then
       FileStr = IO.Path.Combine(SoftwarePath, "SCL_Bank.bin")

@@ -268,7 +268,7 @@ namespace IEC61850_IED_Configurator
 							// get newly added template
 							foreach (cTemplate template in m_Templates)
 							{
-								if (string.Equals(template.Template_filename, installed_template_file.Value))
+								if (string.Equals(template.Template_filename, installed_template_file.Value, StringComparison.OrdinalIgnoreCase))
 								{
 									m_Selected_template = template;
 									break;
@@ -1342,15 +1342,14 @@ namespace IEC61850_IED_Configurator
 			}
 
 			/// <summary>
-			/// Always returns the path in upper case. Template_filename values and installed paths
-			/// therefore compare equal regardless of the case on disk. Use OrginalValue when the
-			/// real casing is needed.
+			/// The path as given, so it names the file also where file names are case-sensitive;
+			/// template paths are compared ignoring case.
 			/// </summary>
 			public string Value
 			{
 				get
 				{
-					return m_FilePath.ToUpperInvariant();
+					return m_FilePath;
 				}
 				set
 				{
@@ -1780,7 +1779,8 @@ namespace IEC61850_IED_Configurator
 			// 
 			// IED_Images
 			// 
-			this.IED_Images.ImageStream = ((ImageListStreamer)(resources.GetObject("IED_Images.ImageStream")));
+			// the list's pictures (plain, one for each key below)
+			this.IED_Images.Images.AddRange(new Image[] { new Bitmap(16, 16), new Bitmap(16, 16) });
 			this.IED_Images.TransparentColor = Color.Transparent;
 			this.IED_Images.Images.SetKeyName(0, "Clear");
 			this.IED_Images.Images.SetKeyName(1, "IED");

@@ -150,7 +150,8 @@ namespace IEC61850_IED_Configurator
             // 
             // Images_tv
             // 
-            Images_tv.ImageStream = (System.Windows.Forms.ImageListStreamer)(resources.GetObject("Images_tv.ImageStream"));
+            // the list's pictures (plain, one for each key below)
+            Images_tv.Images.AddRange(new System.Drawing.Image[] { new System.Drawing.Bitmap(16, 16), new System.Drawing.Bitmap(16, 16), new System.Drawing.Bitmap(16, 16), new System.Drawing.Bitmap(16, 16), new System.Drawing.Bitmap(16, 16) });
             Images_tv.TransparentColor = System.Drawing.Color.Transparent;
             Images_tv.Images.SetKeyName(0, IMAGE_KEY_SUBNET);
             Images_tv.Images.SetKeyName(1, IMAGE_KEY_IED);

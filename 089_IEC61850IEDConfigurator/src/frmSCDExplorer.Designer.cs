@@ -387,13 +387,15 @@ namespace IEC61850_IED_Configurator
 			// 
 			// imgLarge
 			// 
-			this.imgLarge.ImageStream = ((System.Windows.Forms.ImageListStreamer)(resources.GetObject("imgLarge.ImageStream")));
+			// the list's pictures (plain, one for each key below)
+			this.imgLarge.Images.AddRange(new System.Drawing.Image[] { new System.Drawing.Bitmap(16, 16) });
 			this.imgLarge.TransparentColor = System.Drawing.Color.Transparent;
 			this.imgLarge.Images.SetKeyName(0, "relay");
 			// 
 			// imgSmall
 			// 
-			this.imgSmall.ImageStream = ((System.Windows.Forms.ImageListStreamer)(resources.GetObject("imgSmall.ImageStream")));
+			// the list's pictures (plain, one for each key below)
+			this.imgSmall.Images.AddRange(new System.Drawing.Image[] { new System.Drawing.Bitmap(16, 16) });
 			this.imgSmall.TransparentColor = System.Drawing.Color.Transparent;
 			this.imgSmall.Images.SetKeyName(0, "relay");
 			// 

@@ -178,7 +178,7 @@ namespace Studio.Data.Facade
         {
             try
             {
-                if (File.Exists(this.MRUFilePath))
+                if (System.IO.File.Exists(this.MRUFilePath))
                 {
                     MRUData[] mruData = null;
                     using (FileStream stream = new FileStream(this.MRUFilePath, FileMode.Open))

@@ -110,7 +110,7 @@ namespace Studio.Data.Facade
         {
             try
             {
-                if (File.Exists(this.MRUFilePath))
+                if (System.IO.File.Exists(this.MRUFilePath))
                 {
                     string[] mruData = null;
                     using (FileStream stream = new FileStream(this.MRUFilePath, FileMode.Open))

@@ -25,6 +25,8 @@ using Studio.Data.Model;
 using Studio.Data.Model.Configuration;
 
 using Element = Studio.Data.Library.IElementProxy;
+using ViewModule = Studio.View.Module.General.ViewModule;
+using Studio.MsgBox;
 
 namespace Studio.View.Panel.Explorer
 {
@@ -118,7 +120,7 @@ namespace Studio.View.Panel.Explorer
 
             // Sets the welcome layout before the presenter exists. SetViewState only touches
             // controls, so it does not need the presenter yet.
-            this.SetViewState(ViewState.eWELCOME);
+            this.SetViewState(ViewState.Progress);
 
             // The presenter is created after the menus and toolbars, because reading
             // ExplorerShowLines and the later handlers rely on it.
@@ -819,9 +821,9 @@ namespace Studio.View.Panel.Explorer
                 this.Invoke(del);
                 return;
             }
-            ViewState newState = ViewState.eWELCOME;
+            ViewState newState = ViewState.Progress;
             if (this.Presenter.DataFacade.IsInitialized)
-                newState = this.Presenter.DataFacade.MainContainer.Container.Elements.Count > 0 ? ViewState.eTREE : ViewState.eDOWNLOAD;
+                newState = this.Presenter.DataFacade.MainContainer.Container.Elements.Count > 0 ? ViewState.Tree : ViewState.Information;
             this.SetViewState(newState);
         }
 
@@ -842,7 +844,7 @@ namespace Studio.View.Panel.Explorer
                 this.mTreeListView.SuspendLayout();
                 switch (state)
                 {
-                    case ViewState.eDOWNLOAD:
+                    case ViewState.Information:
                         this.mSplitContainer.Panel1Collapsed = true;
                         this.mSplitContainer.Panel2Collapsed = false;
                         this.mInfoSplitContainer.Panel1Collapsed = true;
@@ -850,12 +852,12 @@ namespace Studio.View.Panel.Explorer
                         this.mToolStrip.Visible = false;
                         break;
                     // The info splitter is left as it was, because its whole panel is collapsed.
-                    case ViewState.eTREE:
+                    case ViewState.Tree:
                         this.mSplitContainer.Panel1Collapsed = false;
                         this.mSplitContainer.Panel2Collapsed = true;
                         this.mToolStrip.Visible = true;
                         break;
-                    case ViewState.eWELCOME:
+                    case ViewState.Progress:
                         this.mSplitContainer.Panel1Collapsed = true;
                         this.mSplitContainer.Panel2Collapsed = false;
                         this.mInfoSplitContainer.Panel1Collapsed = false;

@@ -89,7 +89,7 @@ namespace Studio.View.Panel.Explorer
 				var dialog = ProgressDialog.Create(
 						mMove ? LanguageResources.GetString("Move") : LanguageResources.GetString("Copy"),
 						mMove ? LanguageResources.GetString("DoYouWantToMoveIt") : LanguageResources.GetString("DoYouWantToCopyIt"),
-						BackgroundChoiceButtons.YESNO,
+						BackgroundChoiceButtons.YesNo,
 						worker,
 						true);
 				// Start runs the worker behind a Yes/No progress dialog. If the user answers No,
@@ -382,7 +382,7 @@ namespace Studio.View.Panel.Explorer
 		{
 			if (!DataFacade.IsInitialized)
 				return;
-			ViewInstance.SetViewState(ViewState.Busy);
+			ViewInstance.SetViewState(ViewState.Progress);
 		}
 
 		private void OnStorageOperation(object sender, OperationEventArgs e)

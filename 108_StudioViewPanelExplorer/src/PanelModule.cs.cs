@@ -7,7 +7,7 @@ using Studio.View.Library;
 using Studio.View.Library.Panel;
 using Studio.View.Library.Classes;
 using Studio.Infrastructure;
-using Studio.View.Infrastructure.Classes;
+using Studio.MsgBox;
 using Studio.View.Panel.Explorer.Properties;
 
 namespace Studio.View.Panel.Explorer

@@ -11,13 +11,12 @@ using Studio.Data.Facade.Workers.EProWorkers;
 using Studio.Data.Library;
 using Studio.Data.Library.Device;
 using Studio.Data.Library.Device.Connection;
-using Studio.Data.Library.Device.ExtendedPlatform;
-using Studio.Data.Library.Iec103;
 using Studio.Data.Model;
 using Studio.Data.Model.Configuration;
 using Studio.Data.Model.Configuration.Connection;
 using Studio.Infrastructure;
 using Studio.Logger;
+using Studio.MsgBox;
 using Studio.Security;
 using Studio.Settings.Properties;
 using Studio.View.Controls.Dialog;
@@ -559,12 +558,12 @@ namespace Studio.View.Module.Connection
                         conn.GlobalTransmit = dialog.ConnectionGlobalTransmitTime;
                         conn.IsDefault = connectionFolder.Elements.Count == 0;
                         conn.Name = dialog.ConnectionName;
-                        conn.Parity = (ParityEnum) dialog.ConnectionParity;
+                        conn.Parity = dialog.ConnectionParity;
                         conn.Password = dialog.ConnectionPassword;
                         conn.Port = dialog.ConnectionComPort;
                         conn.ResetResponse = dialog.ConnectionResetResponse;
                         conn.Response = dialog.ConnectionResponseTime;
-                        conn.StopBits = (StopBitsEnum) dialog.ConnectionStopBits;
+                        conn.StopBits = dialog.ConnectionStopBits;
                         conn.TransmitDelay = dialog.ConnectionTransmitDelayTime;
                         conn.TryCount = dialog.ConnectionTryCount;
                         conn.ActivateRTS = dialog.ConnectionActiveRTS;
@@ -649,11 +648,11 @@ namespace Studio.View.Module.Connection
                         conn.GlobalTransmit = dialog.ConnectionGlobalTransmitTime;
                         conn.IsDefault = connectionFolder.Elements.Count == 0;
                         conn.Name = dialog.ConnectionName;
-                        conn.Parity = (ParityEnum) dialog.ConnectionParity;
+                        conn.Parity = dialog.ConnectionParity;
                         conn.Port = dialog.ConnectionComPort;
                         conn.ResetResponse = dialog.ConnectionResetResponse;
                         conn.Response = dialog.ConnectionResponseTime;
-                        conn.StopBits = (StopBitsEnum) dialog.ConnectionStopBits;
+                        conn.StopBits = dialog.ConnectionStopBits;
                         conn.TransmitDelay = dialog.ConnectionTransmitDelayTime;
                         conn.TryCount = dialog.ConnectionTryCount;
                         conn.ActivateRTS = dialog.ConnectionActiveRTS;
@@ -704,12 +703,12 @@ namespace Studio.View.Module.Connection
                         cnn2.GlobalTransmit = dialog.ConnectionGlobalTransmitTime;
                         cnn2.IsDefault = connectionFolder.Elements.Count == 0;
                         cnn2.Name = dialog.ConnectionName;
-                        cnn2.Parity = (ParityEnum) dialog.ConnectionParity;
+                        cnn2.Parity = dialog.ConnectionParity;
                         cnn2.Password = dialog.ConnectionPassword;
                         cnn2.Port = dialog.ConnectionComPort;
                         cnn2.ResetResponse = dialog.ConnectionResetResponse;
                         cnn2.Response = dialog.ConnectionResponseTime;
-                        cnn2.StopBits = (StopBitsEnum) dialog.ConnectionStopBits;
+                        cnn2.StopBits = dialog.ConnectionStopBits;
                         cnn2.TransmitDelay = dialog.ConnectionTransmitDelayTime;
                         cnn2.TryCount = dialog.ConnectionTryCount;
                         cnn2.ActivateRTS = dialog.ConnectionActiveRTS;
@@ -931,7 +930,7 @@ namespace Studio.View.Module.Connection
             // Only a logged-on IEC 103 device proxy first goes through the logged-on delete
             // dialog. Its result is ignored, and hasLocalConnection is set even if the user closes
             // it.
-            if (iDeviceProxy != null && iDeviceProxy.IsLogOn && iDeviceProxy.TypedData.ProtocolType == (int) Protocol.IEC103)
+            if (iDeviceProxy != null && iDeviceProxy.IsLogOn && iDeviceProxy.TypedData.ProtocolType == (int) ProtocolTypeEnum.IEC103)
             {
                 using (var dlg = new DeleteLoggedOnDeviceDialog(DeviceConnectionManager, DataFacade, iDeviceProxy))
                 {

@@ -6,6 +6,7 @@ using Studio.Data.Facade;
 using Studio.Data.Model;
 using Studio.Data.Security;
 using Studio.Infrastructure;
+using DeviceAuthenticationDialog = CommunicationsLib.DeviceAuthenticationDialog;
 
 namespace Studio.View.Module.Connection
 {
@@ -66,7 +67,7 @@ namespace Studio.View.Module.Connection
 
         private bool ShowPasswordDialogCSEd1(bool allowOnlyAlphaCharacters, string warning, PasswordEventArgs eventArgs)
         {
-            using (DeviceAuthenticationDialog dialog = new DeviceAuthenticationDialog(allowOnlyAlphaCharacters, warning, eventArgs))
+            using (DeviceAuthenticationDialog dialog = new DeviceAuthenticationDialog(allowOnlyAlphaCharacters, warning, ToDialogArgs(eventArgs)))
             {
                 if (dialog.ShowDialog(ServicesManager.Get<IApplicationController>().GetActiveForm()) == DialogResult.OK)
                 {
@@ -93,16 +94,16 @@ namespace Studio.View.Module.Connection
             // Modes without a case leave the warning null, so the caller skips the dialog.
             switch (eventArgs.AuthentMode)
             {
-                case DeviceAuthenticationRequestHandler.AuthenticationMode.Unspecified:
+                case DeviceAuthenticationRequestHandler.AuthenticationMode.Success:
                     warning = string.Empty;
                     break;
-                case DeviceAuthenticationRequestHandler.AuthenticationMode.HigherPasswordRequired:
+                case DeviceAuthenticationRequestHandler.AuthenticationMode.Fail_Authorization:
                     warning = LanguageResources.GetString("HigherLevelPasswordIsRequired");
                     break;
-                case DeviceAuthenticationRequestHandler.AuthenticationMode.WrongPassword:
+                case DeviceAuthenticationRequestHandler.AuthenticationMode.Fail_BadPassword:
                     warning = LanguageResources.GetString("ThePasswordYouHaveEnteredIsNotValid");
                     break;
-                case DeviceAuthenticationRequestHandler.AuthenticationMode.UserNameHasBeenFoundAtWrongState:
+                case DeviceAuthenticationRequestHandler.AuthenticationMode.Fail_TooManyAttempts:
                     warning = LanguageResources.GetString("ThePasswordYouHaveEnteredIsNotValid");
 
                     // A value of -1 leaves out the attempts line. For example, 2 adds a second
@@ -112,11 +113,11 @@ namespace Studio.View.Module.Connection
                         warning = warning + Environment.NewLine + string.Format(LanguageResources.GetString("ThereAreXAttemptsRemaining"), eventArgs.RemainingAttempts);
                     }
                     break;
-                case DeviceAuthenticationRequestHandler.AuthenticationMode.BlockedDevice:
+                case DeviceAuthenticationRequestHandler.AuthenticationMode.Fail_UserBlockedPerBadCount:
                     // The blocked period comes from the device in minutes and is shown as it is.
                     warning = LanguageResources.GetString("TheNumberOfAllowablePasswordAttemptsHasBeenReached") + Environment.NewLine + string.Format(LanguageResources.GetString("EntryOfPasswordsIsBlockedForXMinutes"), eventArgs.BlockedMinutes);
                     break;
-                case DeviceAuthenticationRequestHandler.AuthenticationMode.BlockedUser:
+                case DeviceAuthenticationRequestHandler.AuthenticationMode.Fail_UserLocked:
                     warning = LanguageResources.GetString("TheNumberOfAllowablePasswordAttemptsHasBeenReached") + Environment.NewLine + LanguageResources.GetString("EntryOfPasswordsIsBlockedForThisUser");
                     break;
             }
@@ -148,7 +149,7 @@ namespace Studio.View.Module.Connection
 
         private bool ShowUsernameAndPasswordDialogCSEd2(string warning, UsernameAndPasswordEventArgs eventArgs)
         {
-            using (DeviceAuthenticationDialog dialog = new DeviceAuthenticationDialog(warning, eventArgs))
+            using (DeviceAuthenticationDialog dialog = new DeviceAuthenticationDialog(warning, ToDialogArgs(eventArgs)))
             {
                 if (dialog.ShowDialog(ServicesManager.Get<IApplicationController>().GetActiveForm()) == DialogResult.OK)
                 {
@@ -176,21 +177,21 @@ namespace Studio.View.Module.Connection
 
             switch (eventArgs.AuthentMode)
             {
-                case DeviceAuthenticationRequestHandler.AuthenticationMode.Unspecified:
+                case DeviceAuthenticationRequestHandler.AuthenticationMode.Success:
                     warning = string.Empty;
                     break;
-                case DeviceAuthenticationRequestHandler.AuthenticationMode.HigherPasswordRequired:
+                case DeviceAuthenticationRequestHandler.AuthenticationMode.Fail_Authorization:
                     // For this device type a higher-level request is shown as missing rights
                     // rather than as a higher password.
                     warning = LanguageResources.GetString("InsufficientAccessRights");
                     break;
-                case DeviceAuthenticationRequestHandler.AuthenticationMode.WrongPassword:
+                case DeviceAuthenticationRequestHandler.AuthenticationMode.Fail_BadPassword:
                 // CannotConnect is shown as an invalid password here. CSEd3 shows its own "try
                 // later" text instead.
-                case DeviceAuthenticationRequestHandler.AuthenticationMode.CannotConnect:
+                case DeviceAuthenticationRequestHandler.AuthenticationMode.Fail_UnableToLogin:
                     warning = LanguageResources.GetString("ThePasswordYouHaveEnteredIsNotValid");
                     break;
-                case DeviceAuthenticationRequestHandler.AuthenticationMode.UserNameHasBeenFoundAtWrongState:
+                case DeviceAuthenticationRequestHandler.AuthenticationMode.Fail_TooManyAttempts:
                     warning = LanguageResources.GetString("ThePasswordYouHaveEnteredIsNotValid");
 
                     if (eventArgs.RemainingAttempts != -1)
@@ -198,10 +199,10 @@ namespace Studio.View.Module.Connection
                         warning = warning + Environment.NewLine + string.Format(LanguageResources.GetString("ThereAreXAttemptsRemaining"), eventArgs.RemainingAttempts);
                     }
                     break;
-                case DeviceAuthenticationRequestHandler.AuthenticationMode.BlockedDevice:
+                case DeviceAuthenticationRequestHandler.AuthenticationMode.Fail_UserBlockedPerBadCount:
                     warning = LanguageResources.GetString("TheNumberOfAllowablePasswordAttemptsHasBeenReached") + Environment.NewLine + string.Format(LanguageResources.GetString("EntryOfPasswordsIsBlockedForXMinutes"), eventArgs.BlockedMinutes);
                     break;
-                case DeviceAuthenticationRequestHandler.AuthenticationMode.BlockedUser:
+                case DeviceAuthenticationRequestHandler.AuthenticationMode.Fail_UserLocked:
                     warning = LanguageResources.GetString("TheNumberOfAllowablePasswordAttemptsHasBeenReached") + Environment.NewLine + LanguageResources.GetString("EntryOfPasswordsIsBlockedForThisUser");
                     break;
             }
@@ -237,7 +238,7 @@ namespace Studio.View.Module.Connection
             // sees the remapped type and model.
             SetCorrespondingDeviceInformationFromDataModels(eventArgs.DeviceData);
 
-            using (DeviceAuthenticationDialog dialog = new DeviceAuthenticationDialog(warning, eventArgs))
+            using (DeviceAuthenticationDialog dialog = new DeviceAuthenticationDialog(warning, ToDialogArgs(eventArgs)))
             {
                 if (dialog.ShowDialog(ServicesManager.Get<IApplicationController>().GetActiveForm()) == DialogResult.OK)
                 {
@@ -264,19 +265,19 @@ namespace Studio.View.Module.Connection
 
             switch (eventArgs.AuthentMode)
             {
-                case DeviceAuthenticationRequestHandler.AuthenticationMode.Unspecified:
+                case DeviceAuthenticationRequestHandler.AuthenticationMode.Success:
                     warning = string.Empty;
                     break;
-                case DeviceAuthenticationRequestHandler.AuthenticationMode.HigherPasswordRequired:
+                case DeviceAuthenticationRequestHandler.AuthenticationMode.Fail_Authorization:
                     warning = LanguageResources.GetString("InsufficientAccessRights");
                     break;
-                case DeviceAuthenticationRequestHandler.AuthenticationMode.WrongPassword:
-                case DeviceAuthenticationRequestHandler.AuthenticationMode.LoginFailed:
+                case DeviceAuthenticationRequestHandler.AuthenticationMode.Fail_BadPassword:
+                case DeviceAuthenticationRequestHandler.AuthenticationMode.Fail_InvalidUser:
                     // These devices check a user name as well, so the text blames either the
                     // password or the user name.
                     warning = LanguageResources.GetString("ThePasswordOrUsernameYouHaveEnteredIsNotValid");
                     break;
-                case DeviceAuthenticationRequestHandler.AuthenticationMode.UserNameHasBeenFoundAtWrongState:
+                case DeviceAuthenticationRequestHandler.AuthenticationMode.Fail_TooManyAttempts:
                     warning = LanguageResources.GetString("ThePasswordOrUsernameYouHaveEnteredIsNotValid");
 
                     if (eventArgs.RemainingAttempts != -1)
@@ -284,15 +285,15 @@ namespace Studio.View.Module.Connection
                         warning = warning + Environment.NewLine + string.Format(LanguageResources.GetString("ThereAreXAttemptsRemaining"), eventArgs.RemainingAttempts);
                     }
                     break;
-                case DeviceAuthenticationRequestHandler.AuthenticationMode.CannotConnect:
+                case DeviceAuthenticationRequestHandler.AuthenticationMode.Fail_UnableToLogin:
                     // The two texts are joined with a literal "\n" and each ends with a period,
                     // giving "A.\nB.".
                     warning = string.Format("{0}.\n{1}.", LanguageResources.GetString("CannotLogInToTheDevice"), LanguageResources.GetString("PleaseTryLater"));
                     break;
-                case DeviceAuthenticationRequestHandler.AuthenticationMode.BlockedDevice:
+                case DeviceAuthenticationRequestHandler.AuthenticationMode.Fail_UserBlockedPerBadCount:
                     warning = LanguageResources.GetString("TheNumberOfAllowablePasswordAttemptsHasBeenReached") + Environment.NewLine + string.Format(LanguageResources.GetString("EntryOfPasswordsIsBlockedForXMinutes"), eventArgs.BlockedMinutes);
                     break;
-                case DeviceAuthenticationRequestHandler.AuthenticationMode.BlockedUser:
+                case DeviceAuthenticationRequestHandler.AuthenticationMode.Fail_UserLocked:
                     warning = LanguageResources.GetString("TheNumberOfAllowablePasswordAttemptsHasBeenReached") + Environment.NewLine + LanguageResources.GetString("EntryOfPasswordsIsBlockedForThisUser");
                     break;
             }
@@ -319,6 +320,25 @@ namespace Studio.View.Module.Connection
                 // dialog shows.
                 deviceInformation["modelValue"] = DeviceUtilities.ConstructIEC103DeviceModel(deviceInformation["typeValue"], deviceInformation["softwareVersionValue"]);
             }
+        }
+
+        // The dialog (CommunicationsLib) reads its own kinds of event args: these copy the
+        // request's values into them. The answer is read back from the dialog.
+        private static CommunicationsLib.PasswordEventArgs ToDialogArgs(PasswordEventArgs e)
+        {
+            return new CommunicationsLib.PasswordEventArgs((int)e.AuthentMode, e.DeviceData, e.IsCyberSecurity, e.MaxPasswordLength, e.BlockedMinutes, e.RemainingAttempts);
+        }
+
+        private static CommunicationsLib.UsernameAndPasswordEventArgs ToDialogArgs(UsernameAndPasswordEventArgs e)
+        {
+            return new CommunicationsLib.UsernameAndPasswordEventArgs((int)e.AuthentMode, e.DeviceData, e.MaxPasswordLength, e.AvailableUsernames, e.UserIndex, e.BlockedMinutes, e.RemainingAttempts);
+        }
+
+        private static CommunicationsLib.UsernameAndPasswordCSEd3EventArgs ToDialogArgs(UsernameAndPasswordCSEd3EventArgs e)
+        {
+            return new CommunicationsLib.UsernameAndPasswordCSEd3EventArgs((CommunicationsLib.AuthenticationMode)(int)e.AuthentMode, e.DeviceData, e.MaxPasswordLength, e.AvailableUsernames,
+                e.CurrentUsername, e.MaxUsernameLenght, e.BlockedMinutes, e.RemainingAttempts, e.AuthMode, e.FailedLoginCnt, e.LastSuccessfulLogin, e.LastFailedLogin,
+                e.ConfigDisabled.ToString(), e.DefaultPasswordAllowed.ToString(), e.SignatureKeysSupport);
         }
     }
 }

@@ -168,7 +168,7 @@ namespace Studio.View.Module.Connection
         private ComboBox boxFraming;
         private CheckBox checkRTSOnSend;
         private System.Windows.Forms.Label mLblIPAddress;
-        private Melrovex.Controls.IPAddressControl mIPAddress;
+        private IPAddressControlLib.IPAddressControl mIPAddress;
         private CheckBox mCBDeviceAttached;
         private ComboBox mBayAddress;
         private Label mLblBayAddress;
@@ -289,7 +289,7 @@ namespace Studio.View.Module.Connection
             this.mCBDeviceAttached = new System.Windows.Forms.CheckBox();
             this.mCBFixedPort = new System.Windows.Forms.CheckBox();
             this.mLblIPAddress = new System.Windows.Forms.Label();
-            this.mIPAddress = new Melrovex.Controls.IPAddressControl();
+            this.mIPAddress = new IPAddressControlLib.IPAddressControl();
             this.tabPageCredentials = new System.Windows.Forms.TabPage();
             this.tableLayoutPanel1 = new System.Windows.Forms.TableLayoutPanel();
             this.mLblCredentialsUsername = new System.Windows.Forms.Label();

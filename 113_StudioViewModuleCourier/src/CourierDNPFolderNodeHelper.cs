@@ -66,7 +66,7 @@ namespace Studio.View.Module.Courier
             {
                 // Gives a three-part key: the base type, a literal 6, and the Courier protocol
                 // number, all formatted with the invariant culture.
-                return string.Format(CultureInfo.InvariantCulture, "{0},{1},{2}", base.CompatibleType, 6, (int)ProtocolDef.EProtocol.KE_COURIER);
+                return string.Format(CultureInfo.InvariantCulture, "{0},{1},{2}", base.CompatibleType, 6, (int)Studio.Data.Model.ProtocolTypeEnum.Courier);
             }
         }
 
@@ -145,7 +145,7 @@ namespace Studio.View.Module.Courier
 
             if (proxy != null && IsCompatible(proxy.Data))
             {
-                bool isAccessible = Security.Tools.IsElementAccessible(proxy.Data);
+                bool isAccessible = Studio.Security.Tools.IsElementAccessible(proxy.Data);
                 bool isEditMode = IsBridgeInitialized(proxy);
 
                 DataDevice dataDevice = proxy.Data.GetFirstParentByType<DataDevice>();

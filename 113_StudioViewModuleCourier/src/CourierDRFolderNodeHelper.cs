@@ -34,7 +34,7 @@ namespace Studio.View.Module.Courier
                 // The compatible type is the base value, a comma, then the numeric Courier
                 // protocol value, formatted with the invariant culture so it never depends on
                 // locale.
-                return string.Format(CultureInfo.InvariantCulture, "{0},{1}", base.CompatibleType, (int)ProtocolDef.EProtocol.KE_COURIER);
+                return string.Format(CultureInfo.InvariantCulture, "{0},{1}", base.CompatibleType, (int)Studio.Data.Model.ProtocolTypeEnum.Courier);
             }
         }
 
@@ -94,7 +94,7 @@ namespace Studio.View.Module.Courier
             // Null or incompatible selections leave both items as they were.
             if (proxy != null && IsCompatible(proxy.Data))
             {
-                bool isAccessible = Security.Tools.IsElementAccessible(proxy.Data);
+                bool isAccessible = Studio.Security.Tools.IsElementAccessible(proxy.Data);
                 bool isEditMode = IsBridgeInitialized(proxy);
 
                 DataDevice dataDevice = proxy.Data.GetFirstParentByType<DataDevice>();

@@ -36,7 +36,7 @@ namespace Studio.View.Module.Courier
             {
                 // The numeric Courier protocol value is appended to the base key, formatted with
                 // the invariant culture.
-                return string.Format(CultureInfo.InvariantCulture, "{0},{1}", base.CompatibleType, (int)ProtocolDef.EProtocol.KE_COURIER);
+                return string.Format(CultureInfo.InvariantCulture, "{0},{1}", base.CompatibleType, (int)Studio.Data.Model.ProtocolTypeEnum.Courier);
             }
         }
 

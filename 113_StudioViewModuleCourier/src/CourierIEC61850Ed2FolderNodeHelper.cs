@@ -31,7 +31,7 @@ namespace Studio.View.Module.Courier
                 // The base compatible type gets the numeric Courier protocol value appended after
                 // a comma, formatted with the invariant culture so the key does not vary with the
                 // user's locale.
-                return string.Format(CultureInfo.InvariantCulture, "{0},{1}", base.CompatibleType, (int)ProtocolDef.EProtocol.KE_COURIER);
+                return string.Format(CultureInfo.InvariantCulture, "{0},{1}", base.CompatibleType, (int)Studio.Data.Model.ProtocolTypeEnum.Courier);
             }
         }
 

@@ -27,7 +27,7 @@ namespace Studio.View.Module.Courier
             {
                 // Adds the Courier protocol number to the base compatible type, using the
                 // invariant culture.
-                return string.Format(CultureInfo.InvariantCulture, "{0},{1}", base.CompatibleType, (int)ProtocolDef.EProtocol.KE_COURIER);
+                return string.Format(CultureInfo.InvariantCulture, "{0},{1}", base.CompatibleType, (int)Studio.Data.Model.ProtocolTypeEnum.Courier);
             }
         }
     }

@@ -65,7 +65,7 @@ namespace Studio.View.Module.Courier
             {
                 // Gives a three-part key: the base type, a literal 4, and the Courier protocol
                 // number, all formatted with the invariant culture.
-                return string.Format(CultureInfo.InvariantCulture, "{0},{1},{2}", base.CompatibleType, 4, (int)ProtocolDef.EProtocol.KE_COURIER);
+                return string.Format(CultureInfo.InvariantCulture, "{0},{1},{2}", base.CompatibleType, 4, (int)Studio.Data.Model.ProtocolTypeEnum.Courier);
             }
         }
 
@@ -138,7 +138,7 @@ namespace Studio.View.Module.Courier
 
             if (proxy != null && IsCompatible(proxy.Data))
             {
-                bool isAccessible = Security.Tools.IsElementAccessible(proxy.Data);
+                bool isAccessible = Studio.Security.Tools.IsElementAccessible(proxy.Data);
                 bool isEditMode = IsBridgeInitialized(proxy);
 
                 // Extraction is shown only when the proxy is a CourierPSLFolderProxy and a parent

@@ -63,7 +63,7 @@ namespace Studio.View.Module.Courier
         {
             get
             {
-                return string.Format(CultureInfo.InvariantCulture, "{0},{1}", base.CompatibleType, (int)ProtocolDef.EProtocol.KE_COURIER);
+                return string.Format(CultureInfo.InvariantCulture, "{0},{1}", base.CompatibleType, (int)Studio.Data.Model.ProtocolTypeEnum.Courier);
             }
         }
 
@@ -104,7 +104,7 @@ namespace Studio.View.Module.Courier
 
             if (proxy != null && IsCompatible(proxy.Data))
             {
-                bool isAccessible = Security.Tools.IsElementAccessible(proxy.Data);
+                bool isAccessible = Studio.Security.Tools.IsElementAccessible(proxy.Data);
                 bool isEditMode = IsBridgeInitialized(proxy);
                 bool isNotKiTZ201 = true;
                 bool isTemplate = false;

@@ -87,28 +87,28 @@ namespace Studio.View.Module.Courier
 
             // An editor is linked to a file type only when InstallFileType returns one, so a null
             // result just leaves that extension without this editor.
-            FileType fileType = FilesManager.InstallFileType(".set", (int)PROTOCOL_TYPES.PROTOCOL_COURIER, "Settings File");
+            FileType fileType = FilesManager.InstallFileType(".set", (int)ProtocolTypeEnum.Courier, "Settings File");
 
             if (fileType != null)
             {
                 fileType.RelatedEditors.Add(e1);
             }
 
-            fileType = FilesManager.InstallFileType(".evt", (int)PROTOCOL_TYPES.PROTOCOL_COURIER, "Events File");
+            fileType = FilesManager.InstallFileType(".evt", (int)ProtocolTypeEnum.Courier, "Events File");
 
             if (fileType != null)
             {
                 fileType.RelatedEditors.Add(e2);
             }
 
-            fileType = FilesManager.InstallFileType(".dnp", (int)PROTOCOL_TYPES.PROTOCOL_COURIER, "DNP3 File");
+            fileType = FilesManager.InstallFileType(".dnp", (int)ProtocolTypeEnum.Courier, "DNP3 File");
 
             if (fileType != null)
             {
                 fileType.RelatedEditors.Add(e3);
             }
 
-            fileType = FilesManager.InstallFileType(".lng", (int)PROTOCOL_TYPES.PROTOCOL_COURIER, "Device Text Language File");
+            fileType = FilesManager.InstallFileType(".lng", (int)ProtocolTypeEnum.Courier, "Device Text Language File");
 
             if (fileType != null)
             {
@@ -118,7 +118,7 @@ namespace Studio.View.Module.Courier
             IFileEditor e5 = new FileInternalEditor<CourierReadoutDocument>("Studio Courier Measurements Editor");
             FilesManager.Editors.Add(e5);
 
-            FileType readoutFileType = FilesManager.InstallFileType(".mea", (int)PROTOCOL_TYPES.PROTOCOL_COURIER, "Courier Measurements File");
+            FileType readoutFileType = FilesManager.InstallFileType(".mea", (int)ProtocolTypeEnum.Courier, "Courier Measurements File");
 
             if (readoutFileType != null)
             {
@@ -127,8 +127,8 @@ namespace Studio.View.Module.Courier
 
             // The comparators are registered only for settings and DNP3 files of the Courier
             // protocol.
-            FilesManager.Comparators.Add(new GenericFileComparator<CourierCompareDocument>(".set", (int)PROTOCOL_TYPES.PROTOCOL_COURIER));
-            FilesManager.Comparators.Add(new GenericFileComparator<CourierCompareDNPDocument>(".dnp", (int)PROTOCOL_TYPES.PROTOCOL_COURIER));
+            FilesManager.Comparators.Add(new GenericFileComparator<CourierCompareDocument>(".set", (int)ProtocolTypeEnum.Courier));
+            FilesManager.Comparators.Add(new GenericFileComparator<CourierCompareDNPDocument>(".dnp", (int)ProtocolTypeEnum.Courier));
         }
 
         private void InstallNodeHelpers()
@@ -343,7 +343,7 @@ namespace Studio.View.Module.Courier
 
             // Only ports using the Courier protocol handle this command. Others are ignored
             // without a message.
-            if (port.ProtocolType != (int)PROTOCOL_TYPES.PROTOCOL_COURIER)
+            if (port.ProtocolType != (int)ProtocolTypeEnum.Courier)
             {
                 return;
             }
@@ -387,7 +387,7 @@ namespace Studio.View.Module.Courier
                 return;
             }
 
-            if (port.ProtocolType != (int)PROTOCOL_TYPES.PROTOCOL_COURIER)
+            if (port.ProtocolType != (int)ProtocolTypeEnum.Courier)
             {
                 return;
             }
@@ -497,7 +497,7 @@ namespace Studio.View.Module.Courier
                 || folderOperArgs.Folder == null
                 || folderOperArgs.Folder.TypedData == null
                 || folderOperArgs.Folder.TypedData.FolderTypeId != (int)FOLDER_TYPE.DISTURBANCE
-                || folderOperArgs.Folder.TypedData.ProtocolType != (int)PROTOCOL_TYPES.PROTOCOL_COURIER)
+                || folderOperArgs.Folder.TypedData.ProtocolType != (int)ProtocolTypeEnum.Courier)
             {
                 return;
             }
@@ -616,7 +616,7 @@ namespace Studio.View.Module.Courier
                 return;
             }
 
-            if (sourceFileProxy.TypedData.ProtocolType != (int)PROTOCOL_TYPES.PROTOCOL_COURIER)
+            if (sourceFileProxy.TypedData.ProtocolType != (int)ProtocolTypeEnum.Courier)
             {
                 return;
             }
@@ -676,7 +676,7 @@ namespace Studio.View.Module.Courier
 
                     if (dlg.ShowDialog() == DialogResult.OK)
                     {
-                        IDriverManager driverManager = DataFacade.Drivers.GetManager((int)PROTOCOL_TYPES.PROTOCOL_COURIER);
+                        IDriverManager driverManager = DataFacade.Drivers.GetManager((int)ProtocolTypeEnum.Courier);
                         String dataModelFilename = string.Empty;
 
                         if (driverManager != null && !String.IsNullOrEmpty(wizard.DeviceType) && !String.IsNullOrEmpty(wizard.DeviceModel))
@@ -686,7 +686,7 @@ namespace Studio.View.Module.Courier
 
                         // A detached device description with id -1 that is never inserted. It only
                         // tells the workers the target type, model and data model.
-                        DataDevice destDevice = new DataDevice(-1L, (int)PROTOCOL_TYPES.PROTOCOL_COURIER,
+                        DataDevice destDevice = new DataDevice(-1L, (int)ProtocolTypeEnum.Courier,
                             string.Empty, string.Empty, wizard.DeviceType, wizard.DeviceModel, wizard.DeviceModelId,
                             wizard.DeviceIssue, wizard.DeviceLanguage, wizard.DeviceDataModel, string.Empty, string.Empty, 
                             string.Empty, string.Empty, string.Empty, string.Empty, dataModelFilename, (int)VISIBILITY.VISIBILITY_FULL, false, 
@@ -1137,7 +1137,7 @@ namespace Studio.View.Module.Courier
                 return;
             }
 
-            if (sourceFileProxy.TypedData.ProtocolType != (int)PROTOCOL_TYPES.PROTOCOL_COURIER)
+            if (sourceFileProxy.TypedData.ProtocolType != (int)ProtocolTypeEnum.Courier)
             {
                 return;
             }

@@ -1,3 +1,4 @@
+using Studio.MsgBox;
 using System;
 using System.Collections.Generic;
 using System.Collections.ObjectModel;

@@ -42,5 +42,22 @@ namespace Studio.View.Module.Document
 
 			return result;
 		}
-	}
+	
+		/// <summary>
+		/// The folder the device's telegrams are recorded in: its log folder, or an empty string
+		/// when it has none.
+		/// </summary>
+		/// <param name="facade">the facade</param>
+		/// <param name="dataDevice">The device</param>
+		/// <returns>The path of the log folder, or an empty string</returns>
+		public static String GetTelegramDirectory(IDataFacade facade, DataDevice dataDevice)
+		{
+			if (dataDevice == null)
+				return string.Empty;
+
+			var logFolder = dataDevice.GetAllChildrenByType<DataFileFolder>().Where(x => x.FolderTypeId == (Int32)FileFolderEnum.Log).FirstOrDefault();
+			IFileFolderProxy folderProxy = logFolder == null ? null : facade.Proxies[logFolder] as IFileFolderProxy;
+			return folderProxy == null ? string.Empty : folderProxy.Path;
+		}
+}
 }

@@ -30,9 +30,13 @@ namespace SevenZip
                     {
                         foreach (IArchiveEntry entry in archive.Entries.Where(e => !e.IsDirectory))
                         {
-                            if (wanted.Length == 0 || wanted.Contains(entry.Key.Replace('\\', '/'), StringComparer.OrdinalIgnoreCase))
+                            // As 7-Zip does, a leading separator of an entry's path is dropped (the path stays below the output folder).
+                            string key = entry.Key.Replace('\\', '/').TrimStart('/');
+                            if (wanted.Length == 0 || wanted.Contains(key, StringComparer.OrdinalIgnoreCase))
                             {
-                                entry.WriteToDirectory(output, new ExtractionOptions { ExtractFullPath = true, Overwrite = true });
+                                string target = Path.Combine(output, key);
+                                Directory.CreateDirectory(Path.GetDirectoryName(target));
+                                entry.WriteToFile(target, new ExtractionOptions { Overwrite = true });
                             }
                         }
                     }

@@ -1,16 +1,17 @@
 using System;
 using System.IO;
 using MCLLib;
+using Microsoft.Win32;
 using SCLLib;
-using Studio.Iec61850Bridge;
+using Studio.Data.Driver.Iec61850;
 using Studio.Iec61850Bridge.Interface;
 using Xunit;
 
 namespace Bridge.Tests
 {
     /// <summary>
-    /// The bridge's SCL job: an SCL file loaded through ASclWrapper, and an MCL and a CID made for
-    /// its IED, as the IEC 61850 driver asks for them.
+    /// The bridge's SCL job: the IEC 61850 driver loads the bridge by reflection and takes its SCL
+    /// wrapper, which loads an SCL file and makes an MCL and a CID for its IED.
     /// </summary>
     public class SclWrapperTests : IDisposable
     {
@@ -78,6 +79,8 @@ namespace Bridge.Tests
 
         private readonly string folder = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());
 
+        private const string ConfiguratorKey = @"SOFTWARE\Zallanex Electric\IED Configurator";
+
         public SclWrapperTests()
         {
             Directory.CreateDirectory(folder);
@@ -85,7 +88,21 @@ namespace Bridge.Tests
 
         public void Dispose()
         {
+            Registry.LocalMachine.DeleteSubKey(ConfiguratorKey, false);
             Directory.Delete(folder, true);
+        }
+
+        /// <summary>The bridge's SCL wrapper as the driver loads it, with the paths the installer sets.</summary>
+        private ISclWrapper LoadBridge()
+        {
+            using (RegistryKey key = Registry.LocalMachine.CreateSubKey(ConfiguratorKey))
+            {
+                key.SetValue("Data Path", folder);
+                key.SetValue("Data Path Ed-2", folder);
+                key.SetValue("Path", folder);
+            }
+            Assert.Equal(0, AIec61850Dll.SetDataModelsPath());
+            return AIec61850Dll.SclWrapper;
         }
 
         private string Write(string name, string content)
@@ -99,7 +116,7 @@ namespace Bridge.Tests
         public void CreatesAnMclForTheIedOfAnSclFile()
         {
             string icd = Write("p443.icd", Icd);
-            ASclWrapper wrapper = new ASclWrapper();
+            ISclWrapper wrapper = LoadBridge();
             int id = 0;
             Assert.True(wrapper.LoadSclFile(icd, ref id));
             Assert.Equal(1, wrapper.GetIedCount(id));
@@ -122,7 +139,7 @@ namespace Bridge.Tests
         public void CreatesACidForTheIedOfAnEdition2SclFile()
         {
             string icd = Write("p443ed2.icd", Icd.Replace(@"<SCL xmlns=""http://www.iec.ch/61850/2003/SCL"">", @"<SCL xmlns=""http://www.iec.ch/61850/2003/SCL"" version=""2007"" revision=""B"">"));
-            ASclWrapper wrapper = new ASclWrapper();
+            ISclWrapper wrapper = LoadBridge();
             int id = 0;
             Assert.True(wrapper.LoadSclFile(icd, ref id));
             ISclIed ied = wrapper.GetIed(id, 0);

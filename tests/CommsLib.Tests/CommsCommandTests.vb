@@ -16,6 +16,7 @@ Public Class CommsCommandTests
     Private ReadOnly m_Messages As New List(Of String)
     Private ReadOnly m_Shown As New List(Of String)
     Private m_Timer As Timer
+    Private m_Password As String = String.Empty
 
     Public Sub New()
         Directory.CreateDirectory(m_Local)
@@ -29,9 +30,9 @@ Public Class CommsCommandTests
 
     ''' <summary>
     ''' Answers the dialogs as the user does, on the test's thread (their modal loops run the
-    ''' timer): the IED type, the address, and OK on any message box. It records the forms it saw
-    ''' and the messages. After 40 s
-    ''' it closes whatever is open, so no test waits for ever.
+    ''' timer): the IED type, the address, the password, and OK on any message box. It records the
+    ''' forms it saw and the messages. After 40 s it closes whatever is open, so no test waits for
+    ''' ever.
     ''' </summary>
     Private Sub AnswerDialogs(address As String)
         Dim deadline As DateTime = DateTime.Now.AddSeconds(40)
@@ -40,13 +41,6 @@ Public Class CommsCommandTests
             Sub()
                 For Each form As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible).ToList()
                     m_Shown.Add(form.Name)
-                    If form.Opacity >= 1 Then
-                    Dim bmp As New Drawing.Bitmap(form.Width, form.Height)
-                    Drawing.Graphics.FromImage(bmp).CopyFromScreen(form.Location, Drawing.Point.Empty, form.Size)
-                    bmp.Save("/tmp/dlg_" & form.Name & ".png")
-                    Else
-                    Continue For
-                    End If
                     If DateTime.Now > deadline Then
                         form.Close()
                     ElseIf form.Name = "frmIdentifyDevice" Then
@@ -55,6 +49,9 @@ Public Class CommsCommandTests
                         SelectButton(form).PerformClick()
                     ElseIf form.Name = "frmAddress" Then
                         form.Controls.Find("AddressCtl", True)(0).Text = address
+                        SelectButton(form).PerformClick()
+                    ElseIf form.Name = "FTPPasswordDialog" Then
+                        form.Controls.Find("txtPassword", True)(0).Text = m_Password
                         SelectButton(form).PerformClick()
                     ElseIf TypeOf form IsNot CommonsLib.ProgressStatusDialog Then
                         m_Messages.Add(String.Join(" ", form.Controls.Find("lblMessage", True).Select(Function(c) c.Text)) & form.Text)
@@ -172,6 +169,18 @@ Public Class CommsCommandTests
     End Sub
 
     <Fact>
+    Public Sub ValidatingBanksFailsWhenTheDeviceCannotListThem()
+        File.WriteAllText(m_Device.Bank("relay_v1p1.icd"), "<SCL />")
+
+        Using comms As cCommsCommand = Connect()
+            Directory.Delete(Path.Combine(m_Device.Root, "BANKS"), True)
+            comms.Operation = cCommsCommand.eOperation.VALIDATE_BANKS
+            comms.Execute()
+            Assert.False(comms.OperationResult)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ExtractingTheIcdFetchesTheDevicesIcdFile()
         File.WriteAllText(m_Device.Bank("relay.icd"), "<SCL>relay</SCL>")
         Dim icd As String = Path.Combine(m_Local, "device.icd")
@@ -214,5 +223,15 @@ Public Class CommsCommandTests
             End Try
         End Using
         Assert.DoesNotContain("frmAddress", m_Shown)
+    End Sub
+    <Fact>
+    Public Sub ADeviceRefusingTheDefaultPasswordTakesTheOneTheUserTypes()
+        File.WriteAllText(m_Device.Bank("relay.icd"), "<SCL />")
+        m_Device.Password = "4711"
+        m_Password = "4711"
+
+        Using comms As cCommsCommand = Connect()
+        End Using
+        Assert.Contains("FTPPasswordDialog", m_Shown)
     End Sub
 End Class

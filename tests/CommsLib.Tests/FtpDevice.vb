@@ -11,9 +11,11 @@ Public Class FtpDevice
     Implements IDisposable
 
     Public ReadOnly Root As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
+    Public Password As String
     Private ReadOnly m_Listener As New TcpListener(IPAddress.Loopback, 21)
 
     Public Sub New(password As String)
+        Me.Password = password
         Directory.CreateDirectory(Path.Combine(Root, "BANKS"))
         m_Listener.Start()
         Dim accept As New Thread(
@@ -21,7 +23,7 @@ Public Class FtpDevice
                 Try
                     While True
                         Dim client As TcpClient = m_Listener.AcceptTcpClient()
-                        Dim session As New Thread(Sub() Serve(client, password)) With {.IsBackground = True}
+                        Dim session As New Thread(Sub() Serve(client)) With {.IsBackground = True}
                         session.Start()
                     End While
                 Catch ex As SocketException
@@ -34,7 +36,7 @@ Public Class FtpDevice
         Return Path.Combine(Root, "BANKS", name)
     End Function
 
-    Private Sub Serve(client As TcpClient, password As String)
+    Private Sub Serve(client As TcpClient)
         Dim cwd As String = "/"
         Dim renameFrom As String = Nothing
         Dim data As TcpListener = Nothing
@@ -51,7 +53,7 @@ Public Class FtpDevice
                     Dim arg As String = If(line.Length > verb.Length, line.Substring(verb.Length + 1), "")
                     Select Case verb
                         Case "USER" : writer.WriteLine("331 Password required")
-                        Case "PASS" : writer.WriteLine(If(arg = password, "230 Logged in", "530 Login incorrect"))
+                        Case "PASS" : writer.WriteLine(If(arg = Password, "230 Logged in", "530 Login incorrect"))
                         Case "TYPE" : writer.WriteLine("200 Type set")
                         Case "PWD" : writer.WriteLine("257 """ & cwd & """ is current")
                         Case "CWD"
@@ -68,6 +70,11 @@ Public Class FtpDevice
                             Dim port As Integer = CType(data.LocalEndpoint, IPEndPoint).Port
                             writer.WriteLine(String.Format("227 Entering Passive Mode (127,0,0,1,{0},{1})", port \ 256, port Mod 256))
                         Case "NLST", "LIST"
+                            If Not Directory.Exists(Local(cwd)) Then
+                                data.Stop()
+                                writer.WriteLine("550 No such directory")
+                                Continue While
+                            End If
                             writer.WriteLine("150 Listing")
                             Using channel As TcpClient = data.AcceptTcpClient(), out As New StreamWriter(channel.GetStream())
                                 For Each f As String In Directory.GetFileSystemEntries(Local(cwd))

@@ -80,6 +80,7 @@ namespace Facade.Tests
 
             Assert.Equal("Studio.Data.Driver.VelraBex.DriverManager", facade.Drivers.GetManager((int)ProtocolTypeEnum.M_Socket).GetType().FullName);
             Assert.IsType<TestDriverManager>(facade.Drivers.GetManager((int)ProtocolTypeEnum.Courier));
+            Assert.Equal("Studio.Data.Driver.Modbus.DriverManager", facade.Drivers.GetManager((int)ProtocolTypeEnum.Modbus).GetType().FullName);
             // The drivers' proxy factories join the facade's own.
             Assert.Contains(facade.ProxyFactories, f => f.GetType().Name == "NonMelrovexDeviceProxyFactory");
             Assert.IsType<StorageProxy>(facade.CreateProxy(storage));
@@ -123,6 +124,25 @@ namespace Facade.Tests
                 : System.IO.File.ReadAllText(path);
             Assert.Contains("Rated current", text);
             Assert.Contains("0.2", text);
+        }
+
+        [Theory]
+        [InlineData(ExportFormat.Csv, "csv", "CSV")]
+        [InlineData(ExportFormat.Cape, "cape", "CAPE")]
+        public void SettingsFileIsExportedByTheWorker(ExportFormat format, string extension, string fileType)
+        {
+            // As the Document module's settings export runs it.
+            string path = Path.Combine(folder, "export." + extension);
+            var worker = new ExportSettingsFileWorker(LoadDrivers(), settingsProxy, path, format, true, true, false);
+            Run(worker);
+
+            Assert.True(worker.Succeeded, worker.Message);
+            string text = System.IO.File.ReadAllText(path);
+            Assert.Contains("%FileType: " + fileType, text);
+            // The worker fills the header from the device and its protocol.
+            Assert.Contains("%RelayType: COURIER", text);
+            Assert.Contains("%SerialNumber: 4711", text);
+            Assert.Contains("Trip delay\", \"Setting\", \"0.2\"", text);
         }
 
         [Theory]

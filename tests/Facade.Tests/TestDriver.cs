@@ -16,9 +16,11 @@ namespace Facade.Tests
 {
     // A Courier driver for the tests: the NonMelrovex driver, answering for Courier with settings
     // files read from a plain text file ("column|row|name|value|unit|min|max|step|type" per line).
+    // The real Courier driver loads beside it under the Courier id; without its bridge it offers no
+    // feature, so the collection finds this one by protocol and feature.
     public class DriverModule : IDriverModule
     {
-        public DriverId Uid => new DriverId(ProtocolTypeEnum.Courier);
+        public DriverId Uid => new DriverId(ProtocolTypeEnum.Any);
         public IDriverManager GetManager() => new TestDriverManager();
     }
 

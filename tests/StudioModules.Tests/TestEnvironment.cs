@@ -41,8 +41,9 @@ namespace StudioModules.Tests
         }
 
         /// <summary>
-        /// Runs body while a timer created on this (UI) thread answers every modal dialog that opens:
-        /// answer gets the dialog first; a dialog still open two seconds later is closed.
+        /// Runs body while a timer created on this (UI) thread answers the topmost modal dialog:
+        /// answer gets it first (posted, so a dialog it opens does not stop the timer); a dialog
+        /// still open two seconds later is closed.
         /// </summary>
         public static void WithModalAnswer(Action<Form> answer, Action body)
         {
@@ -51,14 +52,14 @@ namespace StudioModules.Tests
             {
                 timer.Tick += (sender, e) =>
                 {
+                    Form form = Application.OpenForms.Cast<Form>().LastOrDefault(f => f.Modal && f.Visible);
+                    if (form == null)
+                        return;
                     ticks++;
-                    foreach (Form form in Application.OpenForms.Cast<Form>().Where(f => f.Modal).ToList())
-                    {
-                        if (ticks % 20 == 0)
-                            form.Close();
-                        else
-                            answer(form);
-                    }
+                    if (ticks % 20 == 0)
+                        form.Close();
+                    else
+                        form.BeginInvoke((Action)(() => answer(form)));
                 };
                 timer.Start();
                 try
@@ -70,6 +71,17 @@ namespace StudioModules.Tests
                     timer.Stop();
                 }
             }
+        }
+
+        public static T FirstOf<T>(Control parent) where T : Control
+        {
+            foreach (Control child in parent.Controls)
+            {
+                T found = child as T ?? FirstOf<T>(child);
+                if (found != null)
+                    return found;
+            }
+            return null;
         }
 
         public static T Find<T>(Control parent, string name) where T : Control

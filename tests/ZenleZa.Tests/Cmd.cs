@@ -31,8 +31,12 @@ namespace ZenleZa.Tests
             using (Process process = Process.Start(info))
             {
                 var error = process.StandardError.ReadToEndAsync();
-                output = process.StandardOutput.ReadToEnd() + error.Result;
+                var text = process.StandardOutput.ReadToEndAsync();
+                // A run that does not end within a minute is ended, so no test waits forever.
+                if (!process.WaitForExit(60000))
+                    process.Kill();
                 process.WaitForExit();
+                output = text.Result + error.Result;
                 return process.ExitCode;
             }
         }

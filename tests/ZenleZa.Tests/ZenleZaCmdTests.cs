@@ -52,7 +52,9 @@ namespace ZenleZa.Tests
         /// <summary>
         /// Each command reads the configuration, then hands each relay to the transfer manager of its
         /// family. The worker passes the relay's password through the native ZenleZa.Helper.dll
-        /// before the Courier manager opens the connection; without that DLL the run stops there.
+        /// before the Courier manager opens the connection; without that DLL the run stops there,
+        /// and the Courier manager, disposed on the way out, shuts the Courier driver's native
+        /// bridge (not here either), whose error is the one the run ends with.
         /// </summary>
         [Theory]
         [InlineData("--extract", "out.set")]
@@ -82,8 +84,9 @@ namespace ZenleZa.Tests
             string output;
             Assert.NotEqual(0, Cmd.Run(out output, args));
             Assert.Contains("Start of processing 'Relay1'...", Cmd.Log(folder));
-            Assert.Contains("DllNotFoundException: ZenleZa.Helper.dll", output);
-            Assert.Contains("Authorization.get_Password", output);
+            Assert.Contains("DllNotFoundException: Studio.CourierSARBridge.dll", output);
+            Assert.Contains("CourierTransferManager.Dispose", output);
+            Assert.DoesNotContain("Opening connection", Cmd.Log(folder));
         }
 
         [Fact]

@@ -179,6 +179,9 @@ public abstract class AFileDR : AFileTyped
     /// </summary>
     Format_2001 = 1999, // 0x000007CF
     Format_Draft7 = 2000, // 0x000007D0
+    // Names the Modbus driver uses
+    COMTRADE_1991 = Format_1991,
+    COMTRADE_DRAFT7 = Format_Draft7,
   }
 
   public enum Error

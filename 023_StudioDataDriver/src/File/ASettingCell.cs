@@ -133,6 +133,14 @@ namespace Studio.Data.Driver.File
         }
 
         /// <summary>
+        /// The address as four hex digits, column then row (e.g. "0A02").
+        /// </summary>
+        public string AddressAsHexString()
+        {
+            return Convert.ToInt32(this.m_address).ToString("X4");
+        }
+
+        /// <summary>
         /// Property to get and set the default value of the cell
         /// </summary>
         public string DefaultValue

@@ -28,5 +28,17 @@ namespace ZenleZa.TransferCourier.DriverDerivedClasses
 		}
 
 		#endregion
+
+		#region METHODS
+
+		/// <summary>
+		/// Reads the groups of the device for the transfer manager (the base keeps it protected).
+		/// </summary>
+		public new bool LoadGroups()
+		{
+			return base.LoadGroups();
+		}
+
+		#endregion
 	}
 }

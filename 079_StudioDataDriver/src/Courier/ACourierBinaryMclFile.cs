@@ -78,6 +78,24 @@ namespace Studio.Data.Driver.Courier
             return IEC61850OperationResult.Failure;
         }
 
+        /// <summary>
+        /// Switches the banks of the device: writes the switch index to the given cell of the
+        /// device. Returns the bridge's result (0 when done).
+        /// </summary>
+        public unsafe int SwitchCell(int cellAddress)
+        {
+            byte* data = stackalloc byte[4];
+            for (int i = 0; i < 4; i++)
+            {
+                data[i] = (byte)(MclSwitchActiveBankIndex >> (8 * i));
+            }
+            CourierValue courierValue = new CourierValue();
+            courierValue.type = CFWDataType.CFW_TYPE_VALUE_UDWORD;
+            courierValue.size = 4;
+            courierValue.data = data;
+            return ACourierFileDll.CFWSetOnlineValue(cellAddress, &courierValue, 1);
+        }
+
         #region File operations
 
         /// <summary>
@@ -87,6 +105,16 @@ namespace Studio.Data.Driver.Courier
         {
             Domain = (int)eCourierDomain.MCL;
             Subdomain = MclActiveBankSubdomain;
+            return ExtractFromDevice();
+        }
+
+        /// <summary>
+        /// Reads the inactive bank of the device into the file.
+        /// </summary>
+        public virtual int DownloadInactive()
+        {
+            Domain = (int)eCourierDomain.MCL;
+            Subdomain = MclInactiveBankSubdomain;
             return ExtractFromDevice();
         }
 

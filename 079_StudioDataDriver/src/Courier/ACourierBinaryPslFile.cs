@@ -54,6 +54,34 @@ namespace Studio.Data.Driver.Courier
             return SendToDevice();
         }
 
+        /// <summary>
+        /// Sends the file to the PSL of the group the subdomain names, with its reference and CRC
+        /// type. Returns the bridge's result (0 when done).
+        /// </summary>
+        public unsafe int UploadExt()
+        {
+            fixed (char* pFileName = FullFileName)
+            fixed (char* pReference = Reference ?? string.Empty)
+            fixed (int* pProgress = &m_iProgress)
+            fixed (int* pCancel = &m_iCancel) {
+                return ACourierFileDll.CFWUploadPSL(pFileName, Subdomain, pReference, CrcType, pProgress, pCancel);
+            }
+        }
+
+        /// <summary>
+        /// Reads the PSL of the group the subdomain names from the device into the file. Returns
+        /// the bridge's result (0 when done).
+        /// </summary>
+        public unsafe int DownloadExt()
+        {
+            fixed (char* pFileName = FullFileName)
+            fixed (char* pReference = Reference ?? string.Empty)
+            fixed (int* pProgress = &m_iProgress)
+            fixed (int* pCancel = &m_iCancel) {
+                return ACourierFileDll.CFWDownloadPSL(Subdomain, pReference, pFileName, pProgress, pCancel);
+            }
+        }
+
         [HandleProcessCorruptedStateExceptions]
         protected override void Dispose(bool disposing)
         {

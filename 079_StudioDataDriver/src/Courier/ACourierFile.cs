@@ -1,5 +1,6 @@
 using Studio.Data.Driver.File;
 using System;
+using System.Collections.Generic;
 using System.ComponentModel;
 using System.Diagnostics;
 using System.Runtime.ExceptionServices;
@@ -877,6 +878,166 @@ namespace Studio.Data.Driver.Courier
                 }
             }
         }
+
+        #region CELL LOCATIONS
+        /// <summary>
+        /// Reads the given cells (address: column &lt;&lt; 8 | row) from the device. The cells
+        /// the model does not hold are left out of the list (the caller tells them); null when the
+        /// device cannot be read.
+        /// </summary>
+        public List<ASettingCell> ExtractSettingCells(List<ASettingCell> cells, bool ignoreNotExistingCells)
+        {
+            List<ASettingCellEx> read = ExtractSettingCellsWithLimits(cells, ignoreNotExistingCells);
+            return read == null ? null : read.ConvertAll(x => (ASettingCell)x);
+        }
+
+        /// <summary>
+        /// Reads the given cells from the device with their type, limits, unit and index strings.
+        /// CheckLimitations is false where the model gives no range for the cell.
+        /// </summary>
+        public unsafe List<ASettingCellEx> ExtractSettingCellsWithLimits(List<ASettingCell> cells, bool ignoreNotExistingCells)
+        {
+            if (!OpenOnlineModel()) {
+                return null;
+            }
+            CourierMenuCellLocation[] locations = FindCellLocations(cells).ToArray();
+            int iResult = 0;
+            if (locations.Length > 0) {
+                fixed (CourierMenuCellLocation* pCells = locations)
+                fixed (int* pProgress = &m_iProgress)
+                fixed (int* pCancel = &m_iCancel) {
+                    iResult = ACourierFileDll.CFWExtractMenuCells(m_lFileId, pCells, locations.Length, pProgress, pCancel);
+                }
+            }
+            if (iResult != 0) {
+                m_lastError = new string(ACourierFileDll.CFWGetLastError());
+                return null;
+            }
+            List<ASettingCellEx> result = new List<ASettingCellEx>();
+            foreach (CourierMenuCellLocation location in locations) {
+                ACourierSetting setting = new ACourierSetting(m_lFileId, location.groupId, location.columnId, location.rowId);
+                ASettingCellEx cell = new ASettingCellEx(setting.Column, setting.Row);
+                cell.Name = setting.Name;
+                cell.Value = setting.Value;
+                cell.MinValue = setting.MinValue;
+                cell.MaxValue = setting.MaxValue;
+                cell.StepSize = setting.StepSize;
+                cell.Unit = setting.Unit;
+                cell.Type = setting.Type;
+                cell.Enabled = setting.Enabled;
+                cell.IndexStrings = setting.IndexStrings == null ? null : new List<string>(setting.IndexStrings).ToArray();
+                cell.CheckLimitations = !string.IsNullOrEmpty(cell.MinValue) || !string.IsNullOrEmpty(cell.MaxValue);
+                result.Add(cell);
+            }
+            return result;
+        }
+
+        /// <summary>
+        /// Sends the values of the given cells to the device: the settings together as one block,
+        /// each control input cell (a command) on its own. False when a cell is missing and
+        /// missing cells are not ignored, or when the device refuses.
+        /// </summary>
+        public unsafe bool SendSettingCells(List<ASettingCell> cells, bool ignoreNotExistingCells, List<int> controlInputAddresses)
+        {
+            if (!OpenOnlineModel()) {
+                return false;
+            }
+            List<CourierMenuCellLocation> locations = FindCellLocations(cells);
+            if (locations.Count < cells.Count && !ignoreNotExistingCells) {
+                m_lastError = "Some cells do not exist.";
+                return false;
+            }
+            List<CourierMenuCellLocation> settings = new List<CourierMenuCellLocation>();
+            foreach (CourierMenuCellLocation location in locations) {
+                ACourierSetting setting = new ACourierSetting(m_lFileId, location.groupId, location.columnId, location.rowId);
+                ASettingCell cell = cells.Find(x => Convert.ToInt32(x.Address) == (setting.Column << 8 | setting.Row));
+                setting.Value = cell.Value;
+                if (controlInputAddresses != null && controlInputAddresses.Contains(Convert.ToInt32(cell.Address))) {
+                    if (ACourierFileDll.CFWWriteOnlineValue(m_lFileId, location.groupId, location.columnId, location.rowId) != 0) {
+                        m_lastError = new string(ACourierFileDll.CFWGetLastError());
+                        return false;
+                    }
+                }
+                else {
+                    settings.Add(location);
+                }
+            }
+            if (settings.Count == 0) {
+                return true;
+            }
+            CourierMenuCellLocation[] array = settings.ToArray();
+            int iResult;
+            fixed (CourierMenuCellLocation* pCells = array)
+            fixed (int* pProgress = &m_iProgress)
+            fixed (int* pCancel = &m_iCancel) {
+                CourierLocations block = new CourierLocations();
+                block.cells = pCells;
+                block.cellsCount = array.Length;
+                iResult = ACourierFileDll.CFWSendLocations(m_lFileId, &block, pProgress, pCancel);
+            }
+            if (iResult != 0) {
+                m_lastError = new string(ACourierFileDll.CFWGetLastError());
+                return false;
+            }
+            return true;
+        }
+
+        /// <summary>
+        /// Makes the file for the model of the file or, when none is set, for the model online.
+        /// </summary>
+        private unsafe bool OpenOnlineModel()
+        {
+            if (IsOpened()) {
+                return true;
+            }
+            if (string.IsNullOrEmpty(Model)) {
+                if (ACourierFileDll.CFWReadOnlineInfo() != 0) {
+                    m_lastError = new string(ACourierFileDll.CFWGetLastError());
+                    return false;
+                }
+                Model = new string(ACourierFileDll.CFWGetOnlineRelayModelName());
+                fixed (char* pModel = Model) {
+                    Issue = new string(ACourierFileDll.CFWModelIssueFromModelNumber(pModel));
+                }
+            }
+            if (Create() != 0) {
+                m_lastError = new string(ACourierFileDll.CFWGetLastError());
+                return false;
+            }
+            return true;
+        }
+
+        /// <summary>
+        /// Where each cell stands in the file (the first group that holds it), in the cells' order;
+        /// cells the file does not hold are left out.
+        /// </summary>
+        private List<CourierMenuCellLocation> FindCellLocations(List<ASettingCell> cells)
+        {
+            List<CourierMenuCellLocation> locations = new List<CourierMenuCellLocation>();
+            foreach (ASettingCell cell in cells) {
+                int address = Convert.ToInt32(cell.Address);
+                bool found = false;
+                int groups = ACourierFileDll.CFWGetGroupsCount(m_lFileId);
+                for (int g = 0; g < groups && !found; g++) {
+                    int columns = ACourierFileDll.CFWGetColumnsCount(m_lFileId, g);
+                    for (int c = 0; c < columns && !found; c++) {
+                        int rows = ACourierFileDll.CFWGetColumnCellsCount(m_lFileId, g, c);
+                        for (int r = 0; r < rows && !found; r++) {
+                            if ((ACourierFileDll.CFWGetSettingColumn(m_lFileId, g, c, r) << 8 | ACourierFileDll.CFWGetSettingRow(m_lFileId, g, c, r)) == address) {
+                                CourierMenuCellLocation location = new CourierMenuCellLocation();
+                                location.groupId = g;
+                                location.columnId = c;
+                                location.rowId = r;
+                                locations.Add(location);
+                                found = true;
+                            }
+                        }
+                    }
+                }
+            }
+            return locations;
+        }
+        #endregion
 
         /// <summary>
         /// Values must match the codes that CFWReleaseData returns. Only OK means success.

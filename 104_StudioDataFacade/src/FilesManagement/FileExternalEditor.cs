@@ -225,7 +225,7 @@ namespace Studio.Data.Facade.FilesManagement
 		public bool IsFaultless
 		{
 			// This hits the file system on every read.
-			get { return File.Exists(ExpandedPath); }
+			get { return System.IO.File.Exists(ExpandedPath); }
 		}
 
         /// <summary>
@@ -288,7 +288,7 @@ namespace Studio.Data.Facade.FilesManagement
             // Resolution order is environment variables first, then each PATH folder, then the App
             // Paths registry key. The first existing file wins.
             string realPath = Environment.ExpandEnvironmentVariables(applicationPath);
-            bool exists = File.Exists(realPath);
+            bool exists = System.IO.File.Exists(realPath);
             try
             {
                 // next try - take as it is if executable is in PATH environment
@@ -305,7 +305,7 @@ namespace Studio.Data.Facade.FilesManagement
                         // variables of their own. A rooted realPath makes Combine ignore the
                         // folder.
                         string strCheckPath = System.IO.Path.Combine(Environment.ExpandEnvironmentVariables(strPath), realPath);
-                        exists = File.Exists(strCheckPath);
+                        exists = System.IO.File.Exists(strCheckPath);
                         if (exists)
                         {
                             realPath = strCheckPath;
@@ -334,7 +334,7 @@ namespace Studio.Data.Facade.FilesManagement
                             // Registry paths are often quoted. The quotes are trimmed so that
                             // File.Exists can see the file.
                             path = path.Trim(new char[] { '"' });
-                            exists = File.Exists(path);
+                            exists = System.IO.File.Exists(path);
                             if (exists)
                             {
                                 realPath = path;
@@ -436,7 +436,7 @@ namespace Studio.Data.Facade.FilesManagement
 
             // Only the resolved executable is checked. A missing program returns false before
             // anything is launched.
-            if (!File.Exists(ExpandedPath))
+            if (!System.IO.File.Exists(ExpandedPath))
             {
                 return false;
             }

@@ -76,8 +76,8 @@ namespace Studio.Data.Facade.Workers
                 {
                     // A read-only file does not block deletion; it only adds a warning to the
                     // confirmation prompt.
-                    if (File.Exists(lFile.Path) &&
-                        ((File.GetAttributes(lFile.Path) & FileAttributes.ReadOnly) == FileAttributes.ReadOnly))
+                    if (System.IO.File.Exists(lFile.Path) &&
+                        ((System.IO.File.GetAttributes(lFile.Path) & FileAttributes.ReadOnly) == FileAttributes.ReadOnly))
                     {
                         lReadOnlyFlag = true;
                     }
@@ -359,7 +359,7 @@ namespace Studio.Data.Facade.Workers
                     if (lFile != null)
                     {
                         string lFilePath = FileSystemAdapter.GetPath(lFile);
-                        if (!File.Exists(lFilePath))
+                        if (!System.IO.File.Exists(lFilePath))
                             return true;
 
                         // The data file itself is added to its related files so that all of them
@@ -410,7 +410,7 @@ namespace Studio.Data.Facade.Workers
             try
             {
                 // Opening in Append mode fails if another process holds the file.
-                File.Open(filePath, FileMode.Append).Close();
+                System.IO.File.Open(filePath, FileMode.Append).Close();
 
                 //At FENNOZA S1 Studio folder (newly created) there will be tmp folders and validation folders for import and export files validations purposes
                 string lTempFolder = Path.Combine(Path.Combine(Path.GetTempPath(), "Zallanex Electric"), "FennoZa S1 Studio");
@@ -420,8 +420,8 @@ namespace Studio.Data.Facade.Workers
                 lTempFolder = Path.Combine(lTempFolder, Path.GetRandomFileName());
                 
                 // Moving the file out and back detects holds that still allow Append.
-                File.Move(filePath, lTempFolder);
-                File.Move(lTempFolder, filePath);
+                System.IO.File.Move(filePath, lTempFolder);
+                System.IO.File.Move(lTempFolder, filePath);
             }
             catch (PathTooLongException)
             {
@@ -507,19 +507,19 @@ namespace Studio.Data.Facade.Workers
             foreach (var file in files)
             {
                 var dstFilePath = Path.Combine(dstFolder, Path.GetFileName(file));
-                if (File.Exists(dstFilePath))
+                if (System.IO.File.Exists(dstFilePath))
                 {
-                    if ((File.GetAttributes(dstFilePath) & FileAttributes.ReadOnly) != 0)
+                    if ((System.IO.File.GetAttributes(dstFilePath) & FileAttributes.ReadOnly) != 0)
                     {
                         // The read-only flag is cleared first, because File.Delete throws on
                         // read-only files.
-                        File.SetAttributes(dstFilePath, File.GetAttributes(dstFilePath) & ~FileAttributes.ReadOnly);
+                        System.IO.File.SetAttributes(dstFilePath, System.IO.File.GetAttributes(dstFilePath) & ~FileAttributes.ReadOnly);
                     }
 
-                    File.Delete(dstFilePath);
+                    System.IO.File.Delete(dstFilePath);
                 }
 
-                File.Copy(file, dstFilePath);
+                System.IO.File.Copy(file, dstFilePath);
             }
 
             string[] dirs = Directory.GetDirectories(srcFolder);
@@ -535,10 +535,10 @@ namespace Studio.Data.Facade.Workers
             string[] files = Directory.GetFiles(path);
             foreach (var file in files)
             {
-                var lAttributes = File.GetAttributes(file);
+                var lAttributes = System.IO.File.GetAttributes(file);
                 if ((lAttributes & FileAttributes.ReadOnly) == FileAttributes.ReadOnly)
                 {
-                    File.SetAttributes(file, lAttributes & ~FileAttributes.ReadOnly);
+                    System.IO.File.SetAttributes(file, lAttributes & ~FileAttributes.ReadOnly);
                 }
             }
 

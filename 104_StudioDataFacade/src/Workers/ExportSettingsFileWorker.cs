@@ -169,7 +169,7 @@ namespace Studio.Data.Facade.Workers {
             DataDevice deviceAsParent = ((AbstractElement)(this.mProxy.TypedData)).GetFirstParentByType<DataDevice>();
             DataFileFolder folderAsParent = ((AbstractElement)(this.mProxy.TypedData)).GetFirstParentByType<DataFileFolder>();
 
-            object wrapperObject = this.mDataFacade.Drivers.GetManager(this.mProxy.TypedData.ProtocolType).GetFileWrapper(this.mProxy.Path, deviceAsParent, (FileFolderEnum)folderAsParent.FolderTypeId, isReadOnlyMode: true);
+            object wrapperObject = this.mDataFacade.Drivers.GetManager(this.mProxy.TypedData.ProtocolType).GetFileWrapper(this.mProxy.Path, deviceAsParent, (FileFolderEnum)folderAsParent.FolderTypeId, true);
             if(wrapperObject == null) {
                 this.ChangeMessage(string.Format(LanguageResources.GetString("FileXDoesNotExist"), mProxy.Name));
                 this.Succeeded = false;
@@ -189,7 +189,7 @@ namespace Studio.Data.Facade.Workers {
             }
 
             if(this.mFormat == ExportFormat.Xrio) {
-                ReadOnlyCollection<string> languages = this.mDataFacade.GetAvailableLanguages(deviceAsParent.ProtocolType, (int)Studio.Data.Driver.ComponentEnum.SETTINGS, deviceAsParent.Type, deviceAsParent.Model);
+                ReadOnlyCollection<string> languages = this.mDataFacade.GetAvailableLanguages(deviceAsParent.ProtocolType, (int)FileFolderEnum.Settings, deviceAsParent.Type, deviceAsParent.Model);
                 bool languageIsAllowed = false;
                 // LCID 2057 is en-GB, and its parent culture's English name is "ENGLISH". Any
                 // available language whose name contains that text allows XRIO export.

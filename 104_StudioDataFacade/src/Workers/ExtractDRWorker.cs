@@ -317,7 +317,7 @@ namespace Studio.Data.Facade.Workers
     /// </summary>
     protected virtual bool OperateOnSaveDRResult(AFileDR file, bool writeSingleDRStatus, bool canceled)
     {
-      if (!File.Exists(Path.Combine(file.FilePath, file.FileName + ".cfg")))
+      if (!System.IO.File.Exists(Path.Combine(file.FilePath, file.FileName + ".cfg")))
       {
         if (!canceled)
         {
@@ -362,7 +362,7 @@ namespace Studio.Data.Facade.Workers
       {
         mFilesManager.DeleteRelatedFiles(filename, devProtocol);
 
-        File.Delete(filename);
+        System.IO.File.Delete(filename);
       }
     }
 
@@ -386,7 +386,7 @@ namespace Studio.Data.Facade.Workers
       string trytypath = Path.Combine(ResultPath, result);
 
       int j = 0;
-      while (File.Exists(string.Format("{0}{1}.cfg", trytypath, GetFileSufix(j))))
+      while (System.IO.File.Exists(string.Format("{0}{1}.cfg", trytypath, GetFileSufix(j))))
       {
         j++;
       }

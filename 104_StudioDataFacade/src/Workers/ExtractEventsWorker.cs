@@ -247,7 +247,7 @@ namespace Studio.Data.Facade.Workers {
 
             // A file left on disk is reported as a result even after a failure or a cancel, so
             // partial downloads still reach the caller.
-            if(File.Exists(Path.Combine(this.mFile.FilePath, this.mFile.FileName))) {
+            if(System.IO.File.Exists(Path.Combine(this.mFile.FilePath, this.mFile.FileName))) {
                 DataFile file = new DataFile(-1, this.mFile.FileName, this.mFolderProxy.Data);
                 this.mResultElements.Add(file);
             }

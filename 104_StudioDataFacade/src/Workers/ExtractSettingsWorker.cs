@@ -37,7 +37,9 @@ namespace Studio.Data.Facade.Workers
             mFolderProxy = folderProxy;
             mUseTemplates = useTemplates;
             InitErrorListWrapper(mFolderProxy, AErrorListWrapper.ErrorListSource.ExtractedSettingsFile);
-            Studio.Data.Driver.IEC103DllWrapper.AIec103FileDll.SetIEDTelegramDirectory(telegramDirectory);
+            IntPtr telegramDirectoryAnsi = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(telegramDirectory);
+            unsafe { Studio.Data.Driver.IEC103DllWrapper.AIec103FileDll.Iec103SetIEDTelegramDirectory((sbyte*)telegramDirectoryAnsi); }
+            System.Runtime.InteropServices.Marshal.FreeHGlobal(telegramDirectoryAnsi);
         }
         #endregion
 
@@ -218,8 +220,8 @@ namespace Studio.Data.Facade.Workers
                 {
                     // Deleting the partial file is best effort. A locked or missing file must not
                     // stop the deletion of related files that follows.
-                    if (File.Exists(dPath))
-                        File.Delete(dPath);
+                    if (System.IO.File.Exists(dPath))
+                        System.IO.File.Delete(dPath);
                 }
                 catch { }
 

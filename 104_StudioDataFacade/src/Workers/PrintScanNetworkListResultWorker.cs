@@ -125,10 +125,10 @@ namespace Studio.Data.Facade.Workers
             bool result = false;
             try
             {
-                if (File.Exists(fullDocFilePath))
-                    File.Delete(fullDocFilePath);
-                if (File.Exists(fullPdfFilePath))
-                    File.Delete(fullPdfFilePath);
+                if (System.IO.File.Exists(fullDocFilePath))
+                    System.IO.File.Delete(fullDocFilePath);
+                if (System.IO.File.Exists(fullPdfFilePath))
+                    System.IO.File.Delete(fullPdfFilePath);
                 result = true;
             }
             catch

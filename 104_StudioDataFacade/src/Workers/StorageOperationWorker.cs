@@ -294,7 +294,7 @@ namespace Studio.Data.Facade.Workers
                                 {
                                     try
                                     {
-                                        File.Delete(backupStorageFileName);
+                                        System.IO.File.Delete(backupStorageFileName);
                                     }
                                     catch (Exception)
                                     {
@@ -729,8 +729,8 @@ namespace Studio.Data.Facade.Workers
                     // A name can stand for a folder. Folders are deleted recursively.
                     if (Directory.Exists(fullPath) == true)
                         Directory.Delete(fullPath, true);
-                    else if (File.Exists(fullPath) == true)
-                        File.Delete(fullPath);
+                    else if (System.IO.File.Exists(fullPath) == true)
+                        System.IO.File.Delete(fullPath);
                 }
                 catch (Exception ex)
                 {
@@ -995,7 +995,7 @@ namespace Studio.Data.Facade.Workers
         {
             int i = 1;
             string tmpFileName = fileName;
-            while (File.Exists(tmpFileName) == true)
+            while (System.IO.File.Exists(tmpFileName) == true)
             {
                 tmpFileName = string.Format("{0}.{1}.backup", fileName, i++);
             }

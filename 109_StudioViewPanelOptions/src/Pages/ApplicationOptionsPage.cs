@@ -6,6 +6,8 @@ using Studio.Settings.Properties;
 
 namespace Studio.View.Panel.Options.Pages
 {
+    using Settings = Studio.Settings.Properties.Settings;
+
     /// <summary>
     /// Options page for the general settings and defaults of the application : start page, start system locations
     /// </summary>

@@ -2,9 +2,7 @@ using Melrovex.Globalization;
 using Studio.Data.Facade.FilesManagement;
 using Studio.Infrastructure;
 using Studio.MsgBox;
-using Studio.MsgBox.TortenorStyle.Factory;
 using Studio.View.Library;
-using Studio.View.Module.Connection.Text;
 using System.Windows.Forms;
 
 namespace Studio.View.Panel.Options.Pages

@@ -9,7 +9,7 @@ using System.Windows.Forms;
 using Melrovex.Globalization;
 
 using Studio.Data.Driver;
-using Studio.Data.Driver.IEC103DotNetDriver.Utils;
+using IEC103DotNetDriver.Utils;
 using Studio.Data.Model;
 using Studio.Logger;
 using Studio.View.Library;
@@ -81,7 +81,7 @@ namespace Studio.View.Panel.Options.Pages
                 }
                 mIsDriverInitialized = true;
 
-                IDriverManager mgr = mPresenter.DataFacade.Drivers.GetManager(ProtocolTypeEnum.IEC103);
+                IDriverManager mgr = mPresenter.DataFacade.Drivers.GetManager((int)ProtocolTypeEnum.IEC103);
                 if (mgr == null)
                 {
                     return;

@@ -6,8 +6,6 @@ using System.Collections.Generic;
 using System.Text;
 
 using Melrovex.Globalization;
-using Studio.Framework.Registry;
-using Studio.Framework.WinForms;
 using Studio.Infrastructure;
 using Studio.Logger;
 using Studio.View.Library.Panel;

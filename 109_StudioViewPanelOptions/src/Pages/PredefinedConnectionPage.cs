@@ -210,7 +210,7 @@ namespace Studio.View.Panel.Options.Pages
 				{
 					ConnectionParameters conn = null;
           var protoType = new int[] {dlgNewPredConn.Protocol};
-          var deviceType = new int[] {(int)DeviceTypeEnum.UnknownDevice};
+          var deviceType = new int[] {(int)DeviceTypeEnum.None};
           // The first default preset for the chosen protocol with an unknown device type becomes
           // the template for the new preset.
           var defaultConnectionsLst = mPresenter.ConnectionsManager.FindDefaultConnections(protoType, 0,  deviceType);

@@ -75,7 +75,7 @@ namespace Studio.View.Module.Connection.NodeHelper
 
             // Connect and disconnect appear only for IEC 103 devices. For any other device they
             // stay hidden, as the base left them.
-            if (connectionProxy != null && dataDevice != null && dataDevice.ProtocolType == (int)Studio.Data.Model.Configuration.ProtocalType.Iec103)
+            if (connectionProxy != null && dataDevice != null && dataDevice.ProtocolType == (int)Studio.Data.Model.ProtocolTypeEnum.IEC103)
             {
                 mConnectTSMI.Available = true;
                 mDisconnectTSMI.Available = true;

@@ -73,7 +73,7 @@ namespace Studio.View.Module.Connection.NodeHelper
             // up.
             DataDevice dataDevice = proxy.Data.GetFirstParentByType<DataDevice>();
             // For non-IEC 103 devices, connect and disconnect stay hidden as set by the base.
-            if (connectionProxy != null && dataDevice != null && dataDevice.ProtocolType == (int)Studio.Data.Model.Configuration.ProtocalType.Iec103)
+            if (connectionProxy != null && dataDevice != null && dataDevice.ProtocolType == (int)Studio.Data.Model.ProtocolTypeEnum.IEC103)
             {
                 //IEC103 S30 connection proxy is different from IEC103 com connection proxy 
                 //in that former is for showing connection condition only!

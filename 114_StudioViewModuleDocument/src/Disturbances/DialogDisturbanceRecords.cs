@@ -1,3 +1,4 @@
+using Studio.MsgBox;
 using Melrovex.Globalization;
 
 using Studio.Data.Driver;
@@ -566,10 +567,10 @@ namespace Studio.View.Module.Document.Disturbances {
             this.tableLayoutPanel.Location = new Point(0, 0);
             this.tableLayoutPanel.Name = "tableLayoutPanel";
             this.tableLayoutPanel.RowCount = 4;
-            this.tableLayoutPanel.RowStyles.Add(new RowStyle(SizeType.Absolute, 50F));
-            this.tableLayoutPanel.RowStyles.Add(new RowStyle(SizeType.Percent, 100F));
-            this.tableLayoutPanel.RowStyles.Add(new RowStyle());
-            this.tableLayoutPanel.RowStyles.Add(new RowStyle(SizeType.Absolute, 8F));
+            this.tableLayoutPanel.RowStyles.Add(new System.Windows.Forms.RowStyle(SizeType.Absolute, 50F));
+            this.tableLayoutPanel.RowStyles.Add(new System.Windows.Forms.RowStyle(SizeType.Percent, 100F));
+            this.tableLayoutPanel.RowStyles.Add(new System.Windows.Forms.RowStyle());
+            this.tableLayoutPanel.RowStyles.Add(new System.Windows.Forms.RowStyle(SizeType.Absolute, 8F));
             this.tableLayoutPanel.Size = new Size(549, 321);
             this.tableLayoutPanel.TabIndex = 3;
             // 

@@ -136,7 +136,7 @@ namespace Studio.View.Module.Document.ReadoutDocument
         }
         private void InitializeComponentEx()
         {
-            mDGVList.DefaultCellStyle = DataGridViewStyleHelper.GetStyle(RowStyle.Default);
+            mDGVList.DefaultCellStyle = DataGridViewStyleHelper.GetStyle(Document.RowStyle.Default);
         }
         #endregion
 
@@ -383,7 +383,7 @@ namespace Studio.View.Module.Document.ReadoutDocument
             // again, so style updates go to the first one.
             if (this.RowsCollection.Contains(row))
                 return;
-            row.DefaultCellStyle = DataGridViewStyleHelper.GetStyle(RowStyle.Disabled);
+            row.DefaultCellStyle = DataGridViewStyleHelper.GetStyle(Document.RowStyle.Disabled);
             this.RowsCollection.Add(row);
         }
         
@@ -400,7 +400,7 @@ namespace Studio.View.Module.Document.ReadoutDocument
             if (this.RowsCollection.Contains(row))
                 return;                
             this.RowsCollection.Add(row);
-            this.UpdateRowStyle(setting, RowStyle.NotReaded);
+            this.UpdateRowStyle(setting, Document.RowStyle.NotReaded);
         }
 
         protected virtual void OnSetViewState(bool enable, string message, bool theEnd)
@@ -839,7 +839,7 @@ namespace Studio.View.Module.Document.ReadoutDocument
             Presenter.LockCommunication = false;
             this.SetButtonsState(ButtonsModeEnum.ReadoutStoped);
         }
-        public void UpdateRowStyle(ISetting setting, RowStyle style)
+        public void UpdateRowStyle(ISetting setting, Document.RowStyle style)
         {
             if (setting == null)
                 return;
@@ -858,7 +858,7 @@ namespace Studio.View.Module.Document.ReadoutDocument
                 return;
             cell.Style = DataGridViewStyleHelper.GetStyle(style);
             // Only a successful read writes a new value; other styles just recolour the old one.
-            if(style == RowStyle.Readed)
+            if(style == Document.RowStyle.Readed)
             {
                 cell.Value = setting.ValuePresentation;
             }
@@ -1667,7 +1667,7 @@ namespace Studio.View.Module.Document.ReadoutDocument
 
         private delegate void DelegateRvoidPboolPstringPbool(bool param, string message, bool theEnd);
         private delegate void DelegateRvoidPISettingPInt(ISetting setting, Int32 status);
-        private delegate void DelegateRvoidPISettingPRowStyle(ISetting setting, RowStyle style);
+        private delegate void DelegateRvoidPISettingPRowStyle(ISetting setting, Document.RowStyle style);
 
         #endregion
     }

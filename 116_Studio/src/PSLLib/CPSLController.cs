@@ -8,7 +8,7 @@ using System.Text;
 using System.Windows.Forms;
 using System.Drawing;
 using Studio.View.Module.Document;
-using Studio.Data.Driver.ISetting;
+using static Studio.Data.Driver.ISetting;
 using Melrovex.Globalization;
 using Studio.View.Module.IEC103.Documents.Dialogs;
 using Studio.View.Module.IEC103;

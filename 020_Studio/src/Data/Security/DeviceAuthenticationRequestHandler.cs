@@ -23,6 +23,15 @@ namespace Studio.Data.Security
 
         #endregion
 
+        /// <summary>
+        /// The answer a driver gives its bridge's login callback.
+        /// </summary>
+        public enum LogOnResult
+        {
+            Logon,
+            Cancel
+        }
+
         public enum AuthenticationMode
         {
             Init,
@@ -52,6 +61,25 @@ namespace Studio.Data.Security
             Fail_InvalidUser = InvalidUsername,
             Fail_UnableToLogin = NoSettings,
             Fail_UserLocked = BlockedPermanentlyCyberSecurity,
+            // Error modes of the IEC 103 bridge's login prompt
+            NoneAuthenticationMode = PasswordChoiceRequest + 1,
+            EncryptionAlgorithmCouldNotBeFoundErrorMode,
+            UsernameNotProvidedErrorMode,
+            AccountPasswordNotActivatedErrorMode,
+            WrongUsernameOrPasswordErrorMode,
+            AccountLockedErrorMode,
+            AccountExpiredErrorMode,
+            OperationFailedErrorMode,
+            TemporaryAccountIsDisabledErrorMode,
+            // Error modes of the login of the IEC 103 driver's IEC 61850 bank switch
+            cbnoError,
+            cbinvalidUsername,
+            cbinvalidPassword,
+            cbuserLocked,
+            cbpasswordExpired,
+            cbdefaultPassword,
+            cbinvalidError,
+            cbtunnelClosed
         }
 
         public event PasswordRequiredCSEd1Delegate PasswordRequiredCSEd1;

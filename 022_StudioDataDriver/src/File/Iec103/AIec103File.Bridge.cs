@@ -72,6 +72,47 @@ namespace Studio.Data.Driver.File.Iec103
         }
 
         /// <summary>
+        /// The log directory of the bridge; empty when it cannot be read.
+        /// </summary>
+        public static unsafe string GetLogDir()
+        {
+            sbyte* buffer = stackalloc sbyte[MaxPathLength + 1];
+            buffer[0] = 0;
+            try
+            {
+                AIec103FileDll.Iec103GetLogDir(buffer, MaxPathLength);
+            }
+            catch (Exception ex)
+            {
+                Debug.WriteLine("Studio::Data::Driver::File::Iec103::AIec103File::GetLogDir(): " + ex.Message);
+            }
+            return new string(buffer);
+        }
+
+        /// <summary>
+        /// The model id a settings file names in its header; empty when it names none.
+        /// </summary>
+        public static unsafe string GetModelIdFromFileHeader(string filePath)
+        {
+            sbyte* buffer = stackalloc sbyte[MaxPathLength + 1];
+            buffer[0] = 0;
+            sbyte* pcFilePath = Module1.pw(filePath);
+            try
+            {
+                AIec103FileDll.Iec103GetModelIdFromFileHeader(pcFilePath, buffer);
+            }
+            catch (Exception ex)
+            {
+                Debug.WriteLine("Studio::Data::Driver::File::Iec103::AIec103File::GetModelIdFromFileHeader(): " + ex.Message);
+            }
+            finally
+            {
+                Module1.vz(pcFilePath);
+            }
+            return new string(buffer);
+        }
+
+        /// <summary>
         /// A new file of the data model of Type, Model and Language, with its settings tree. The
         /// external data model path, when set, is handed to the bridge first.
         /// </summary>

@@ -9,8 +9,9 @@ using Studio.Data.Driver.IEC103DllWrapper;
 namespace Studio.Data.Driver.Iec103.S30
 {
 	/// <summary>
-	/// The progress and cancel cells the bridge uses during an S30 transfer, the listing of a
-	/// station folder and the choice of the records not yet held locally.
+	/// The S30 transfers that need more than one call or converted strings: listing a folder,
+	/// extracting, deleting, changing folder, the choice of the records not yet held locally, and
+	/// the progress and cancel cells the bridge uses meanwhile.
 	/// </summary>
 	public partial class Iec103S30
 	{
@@ -43,6 +44,65 @@ namespace Studio.Data.Driver.Iec103.S30
 			}
 			System.Diagnostics.Debug.WriteLine("Studio::Data::Driver::Iec103::S30::Iec103S30::RetrieveFilesStructFile(): " + $"Leaving function [return statement code: '{result}'].");
 			return result;
+		}
+
+		/// <summary>
+		/// Copies a remote file to the target path, an SFD record converted to COMTRADE when
+		/// asked; returns the bridge's code.
+		/// </summary>
+		public static unsafe int ExtractFile(string szRemoteFilePath, string szTargetFilePath, bool bConvertSFDtoComtrade, string szStfDate, string szStfTime)
+		{
+			Thread thread = SetupProgressAndCancel();
+			sbyte* pcRemoteFilePath = Module1.pw(szRemoteFilePath);
+			sbyte* pcTargetFilePath = Module1.pw(szTargetFilePath);
+			sbyte* pcStfDate = Module1.pw(szStfDate);
+			sbyte* pcStfTime = Module1.pw(szStfTime);
+			int result;
+			try
+			{
+				result = AIec103FileDll.Iec103S30ExtractFile(pcRemoteFilePath, pcTargetFilePath, bConvertSFDtoComtrade, pcStfDate, pcStfTime);
+			}
+			finally
+			{
+				Module1.vz(pcRemoteFilePath);
+				Module1.vz(pcTargetFilePath);
+				Module1.vz(pcStfDate);
+				Module1.vz(pcStfTime);
+			}
+			s_iProgress = 100;
+			if (!thread.Join(2000))
+			{
+				System.Diagnostics.Debug.WriteLine("Aborting progressThread");
+				thread.Abort();
+			}
+			System.Diagnostics.Debug.WriteLine("Studio::Data::Driver::Iec103::S30::Iec103S30::ExtractFile(): " + $"Leaving function [return statement code: '{result}'].");
+			return result;
+		}
+
+		public static unsafe int ChangeDir(string strPath)
+		{
+			sbyte* pcPath = Module1.pw(strPath);
+			try
+			{
+				return AIec103FileDll.Iec103S30ChangeDir(pcPath);
+			}
+			finally
+			{
+				Module1.vz(pcPath);
+			}
+		}
+
+		public static unsafe int DeleteFile(string remoteFileName)
+		{
+			sbyte* pcRemoteFileName = Module1.pw(remoteFileName);
+			try
+			{
+				return AIec103FileDll.Iec103S30DeleteFile(pcRemoteFileName);
+			}
+			finally
+			{
+				Module1.vz(pcRemoteFileName);
+			}
 		}
 
 		/// <summary>

@@ -10,7 +10,10 @@ namespace Studio.Data.Facade.Connection.Restricted
       Unknown = 0,
       Failed = 1,
       Aborted = 2,
-      Succeeded = 3
+      Succeeded = 3,
+      // Ending the sessions before a new connection: at least one was ended, or there was none
+      Completed = 4,
+      Skipped = 5
     }
 
     public Status Result

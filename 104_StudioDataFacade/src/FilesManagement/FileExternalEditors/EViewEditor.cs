@@ -36,7 +36,7 @@ namespace Studio.Data.Facade.FilesManagement.FileExternalEditors
                 path = System.IO.Path.ChangeExtension(path, ext);
             }
             // Returns false instead of starting when the editor executable is missing.
-            if (!File.Exists(ExpandedPath))
+            if (!System.IO.File.Exists(ExpandedPath))
                 return false;
 
             argsList.Add(string.Format("\"{0}\"", path));

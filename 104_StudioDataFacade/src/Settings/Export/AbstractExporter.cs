@@ -442,11 +442,11 @@ namespace Studio.Data.Facade.Settings.Export
         /// </summary>
         protected virtual void CleanUpOnCancelled()
         {
-            if (File.Exists(this.properties.OutputFilePath))
+            if (System.IO.File.Exists(this.properties.OutputFilePath))
             {
                 try
                 {
-                    File.Delete(this.properties.OutputFilePath);
+                    System.IO.File.Delete(this.properties.OutputFilePath);
                 }
                 catch (Exception ex)
                 {

@@ -94,7 +94,7 @@ namespace Studio.Data.Facade.Settings.SettingsConvert
 
                 // An existing destination file is never silently replaced. The converter marks
                 // warnings and tries a suffixed name first.
-                if (File.Exists(dstFilePath))
+                if (System.IO.File.Exists(dstFilePath))
                 {
                     ConversionGeneratedWarnings = true;
 
@@ -103,13 +103,13 @@ namespace Studio.Data.Facade.Settings.SettingsConvert
                     ChangeMessage(String.Format("{0}: {1}", LanguageResources.GetString("FileAlreadyExistsInDestinationOutputFileRenamedTo"), Path.GetFileName(dstFilePath)));
                     
                     // Check if the file still exists
-                    if (File.Exists(dstFilePath))
+                    if (System.IO.File.Exists(dstFilePath))
                     {
                         ChangeMessage(String.Format("{0}...", LanguageResources.GetString("OverwritingFile")));
                     }
                 }
 
-                File.Copy(srcFilePath, dstFilePath, true);
+                System.IO.File.Copy(srcFilePath, dstFilePath, true);
 
                 // Related files are copied under the final, possibly renamed, destination name.
                 FilesManager.CopyRelatedFiles(srcFilePath, dstFilePath, protocolType);
@@ -135,7 +135,7 @@ namespace Studio.Data.Facade.Settings.SettingsConvert
             // and returns the last name it built.
             var newFilePath = Path.Combine(directory, $"{fileNameWoExt}_{index}{fileExt}");
 
-            while (File.Exists(newFilePath) && index <= 100)
+            while (System.IO.File.Exists(newFilePath) && index <= 100)
             {
                 newFilePath = Path.Combine(directory, $"{fileNameWoExt}_{index++}{fileExt}");
             }

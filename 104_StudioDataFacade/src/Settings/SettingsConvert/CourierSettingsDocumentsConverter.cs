@@ -225,7 +225,7 @@ namespace Studio.Data.Facade.Settings.SettingsConvert
                             // Only a write result of OK counts as success. Otherwise the temporary
                             // file is not copied.
                             var writeResult = targetFile.Write();
-                            if (writeResult != IFileResult.OK)
+                            if (writeResult != (int)ReturnValue.OK)
                             {
                                 ChangeMessage(LanguageResources.GetString("ErrorWhileWritingTargetFile"));
                                 return false;
@@ -254,7 +254,7 @@ namespace Studio.Data.Facade.Settings.SettingsConvert
             this.CancellationEventHandler += referenceFile.ActionCanceled;
 
             var readResult = referenceFile.Read();
-            if (readResult != IFileResult.OK)
+            if (readResult != (int)ReturnValue.OK)
             {
                 return false;
             }

@@ -73,11 +73,11 @@ namespace Studio.Data.Facade.Settings.SettingsConvert
                 var parentDevice = OriginalFile.GetFirstParentByType<DataDevice>();
 
                 // Get file relative path
-                var filePath = OriginalFile.Storage.Name + OriginalFile.GetElementStoragePath(".");
+                var filePath = OriginalFile.Storage.Name + StorageUtils.GetElementStoragePath(OriginalFile, ".");
 
                 // Log progress
                 var currentLogMessage = new StringBuilder();
-                currentLogMessage.AppendLine(LanguageResources.GetString("ConvertingFile") + ": " + OriginalFile.GetElementStoragePath("\\"));
+                currentLogMessage.AppendLine(LanguageResources.GetString("ConvertingFile") + ": " + StorageUtils.GetElementStoragePath(OriginalFile, "\\"));
                 currentLogMessage.AppendLine(LanguageResources.GetString("OriginalModelNumber") + ": " + parentDevice?.PresentedModel);
                 currentLogMessage.AppendLine(LanguageResources.GetString("TargetModelNumber") + ": " + TextRepresentation);
                 currentLogMessage.Append(LanguageResources.GetString("TargetFileName") + ": " + filePath + ".");
@@ -108,7 +108,7 @@ namespace Studio.Data.Facade.Settings.SettingsConvert
                     return false;
                 }
 
-                AIec103File.ConvertSettingsFile(OriginalFile.GetFullPath(), tempFilePath, tmpModelFileName);
+                AIec103File.ConvertSettingsFile(FileUtilities.GetFullPath(OriginalFile), tempFilePath, tmpModelFileName);
 
                 // Copy converted file from temporary path to final folder
                 var dstSettingsFilePath = Path.Combine(dstFolderPath, filePath);
@@ -121,7 +121,7 @@ namespace Studio.Data.Facade.Settings.SettingsConvert
 
                 // Warnings do not fail the conversion; they only set the flag and copy the log
                 // beside the output.
-                if (File.Exists(tmpWarningFilePath))
+                if (System.IO.File.Exists(tmpWarningFilePath))
                 {
                     ConversionGeneratedWarnings = true;
                     var dstWarningFilePath = dstSettingsFilePath + ".txt";
@@ -130,7 +130,7 @@ namespace Studio.Data.Facade.Settings.SettingsConvert
                     {
                         // A failed log copy is swallowed so the already copied settings file still
                         // counts as converted.
-                        File.Copy(tmpWarningFilePath, dstWarningFilePath);
+                        System.IO.File.Copy(tmpWarningFilePath, dstWarningFilePath);
                     }
                     catch
                     {

@@ -67,11 +67,11 @@ namespace Studio.Data.Facade.Settings.SettingsConvert
                 var parentDevice = OriginalFile.GetFirstParentByType<DataDevice>();
 
                 // Get file relative path
-                var filePath = OriginalFile.Storage.Name + OriginalFile.GetElementStoragePath(".");
+                var filePath = OriginalFile.Storage.Name + StorageUtils.GetElementStoragePath(OriginalFile, ".");
 
                 // Log progress
                 var mCurrentLogMessage = new StringBuilder();
-                mCurrentLogMessage.AppendLine(LanguageResources.GetString("ConvertingFile") + ": " + OriginalFile.GetElementStoragePath("\\"));
+                mCurrentLogMessage.AppendLine(LanguageResources.GetString("ConvertingFile") + ": " + StorageUtils.GetElementStoragePath(OriginalFile, "\\"));
                 mCurrentLogMessage.AppendLine(LanguageResources.GetString("OriginalModelNumber") + ": " + parentDevice?.PresentedModel);
                 mCurrentLogMessage.AppendLine(LanguageResources.GetString("TargetModelNumber") + ": " + TextRepresentation);
                 mCurrentLogMessage.Append(LanguageResources.GetString("TargetFileName") + ": " + filePath + ".");
@@ -91,7 +91,7 @@ namespace Studio.Data.Facade.Settings.SettingsConvert
                                  {
                                      Model = parentDevice?.Type,
                                      Type = parentDevice?.Model,
-                                     FilePath = Path.GetDirectoryName(OriginalFile.GetFullPath()),
+                                     FilePath = Path.GetDirectoryName(FileUtilities.GetFullPath(OriginalFile)),
                                      FileName = OriginalFile.Name
                                  };
 
@@ -116,7 +116,7 @@ namespace Studio.Data.Facade.Settings.SettingsConvert
 
                 // Only the existence of the ".txt" file marks that the conversion produced
                 // warnings.
-                if (File.Exists(tempWarningFilePath))
+                if (System.IO.File.Exists(tempWarningFilePath))
                 {
                     ConversionGeneratedWarnings = true;
                     var dstWarningFilePath = dstSettingsFilePath + ".txt";
@@ -125,7 +125,7 @@ namespace Studio.Data.Facade.Settings.SettingsConvert
                     {
                         // A failed log copy is ignored; the converted settings file is already in
                         // place.
-                        File.Copy(tempWarningFilePath, dstWarningFilePath);
+                        System.IO.File.Copy(tempWarningFilePath, dstWarningFilePath);
                     }
                     catch
                     {

@@ -41,7 +41,7 @@ namespace Studio.Data.Facade.Workers.EProWorkers
 
             // Checked before launching so a missing file is reported to the user rather than left
             // to the tool.
-            if(!File.Exists(mFilePath))
+            if(!System.IO.File.Exists(mFilePath))
             {
                 ChangeMessage(LanguageResources.GetString("FileNotExistOnDisk") + ": " + mFilePath + ".");
                 return; 

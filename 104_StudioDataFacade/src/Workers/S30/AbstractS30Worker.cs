@@ -35,7 +35,7 @@ namespace Studio.Data.Facade.Workers.S30
 			{
 				// With no connection the error list comes from the Iec103 driver manager instead
 				// of being tied to a connection.
-				IDriverManager driverManager = this.DataFacade.Drivers.GetManager(DeviceTypeEnum.Iec103);
+				IDriverManager driverManager = this.DataFacade.Drivers.GetManager((int)ProtocolTypeEnum.Iec103);
 				this.ErrorListWrapper = driverManager.GetErrorListWrapper(AErrorListWrapper.ErrorListSource.Communication);
 			}
         }

@@ -12,7 +12,18 @@ namespace Studio.Data.Library.Device.Command
 	{
 		Nothing = 0, Groups = 1, Commands = 2, DateAndTimeSetting = 4, Password = 8, PasswordControlLevel = 16,
 		DeviceAddress = 32, Breakers = 64, Properties = 128, SclCommands = 256, DisablingPorts = 512,
-		ControlInputs = 1024
+		ControlInputs = 1024,
+		// Names the Modbus driver uses
+		ONLINE_TIME_SYNC = DateAndTimeSetting,
+		BREAKER_CONTROL = Breakers,
+		READ_EVENT_RECORDS = 2048,
+		ONLINE_CONFIGURE = 4096,
+		WAVEFORM = 8192,
+		LED_CONTROL = 16384,
+		REMOTE_CONTROL = 32768,
+		NORMAL = 65536,
+		// Link kinds and operations of the IEC 103 cyber security devices
+		Serial = 131072, Ethernet = 262144, SwitchBank = 524288, DeviceAccessRightsControl = 1048576
 	}
 
 	/// <summary>
@@ -57,7 +68,15 @@ namespace Studio.Data.Library.Device.Command
         // Refusals of a new password that the drivers read back from the device
         DefaultPasswordNotAllowed = 10,
         PasswordTooShort = 11,
-        DlmsAddressIsSameAsDefault = 12
+        DlmsAddressIsSameAsDefault = 12,
+        // Names the Modbus driver uses
+        noError = OK,
+        unknownErrorDuringChange = Error,
+        notSupportedByRelay = NotSupported,
+        eUnsupprotedOperation = NotSupported,
+        // Ends of a password change the IEC 103 driver reads back from the bridge
+        UserCancel = 13,
+        TunnelClosedByDevice = 14
     }
 
 	/// <summary>

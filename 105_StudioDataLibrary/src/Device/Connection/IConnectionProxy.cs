@@ -129,7 +129,11 @@ namespace Studio.Data.Library.Device.Connection
 		Error = 0x0040,
 		InvalidPassword = 0x0080,
 		DataModelMissed = 0x0100,
-		ModemNotDefined = 0x0200
+		ModemNotDefined = 0x0200,
+		// The names the connection test maps onto its results: the port in use, a failed open, a link the connection policy refuses
+		CommunicationPortLocked = PortIsOpen,
+		CannotOpenConnection = Error,
+		RestrictedPermanentConnection = 0x0400
 	}
 
 	/// <summary>

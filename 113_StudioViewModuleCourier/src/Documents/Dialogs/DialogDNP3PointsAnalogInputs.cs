@@ -7,8 +7,8 @@ using System.Windows.Forms;
 using Melrovex.Globalization;
 
 using FW = Framework;
-using TLV = Framework.TreeListView;
-using TLV_Common = Framework.TLV.Common;
+using TLV = Melrovex.TreeListView;
+using TLV_Common = Melrovex.TLV.Tree;
 
 using Studio.Data.Driver.Courier;
 

@@ -5,7 +5,6 @@ using System.Drawing;
 using System.IO.Ports;
 using Studio.Data.Library;
 using Studio.View.Module.Device;
-using Studio.Data.Facade.Device;
 using Studio.Data.Model.Configuration;
 using Studio.MsgBox;
 

@@ -4,7 +4,6 @@ using System.IO;
 
 using MindFusion.Diagramming;
 
-using Studio.Data.Driver.Abstract;
 using Studio.Data.Driver.Iec103;
 
 namespace PSLLib.Symbols

@@ -38,7 +38,7 @@ namespace PSLLib.Symbols
         /// </summary>
         public override void ShowProperties()
         {
-            if (GetStatus(CPSLSymbol.SYMSTATUS.SYMSTATUS_READONLY))
+            if (GetStatus(SYMSTATUS.SYMSTATUS_READONLY))
             {
                 MessageBox.Show(LanguageResources.GetString("PSL_EDITOR_ThisSymbolIsReadOnly"), LanguageResources.GetString("PSL_EDITOR_Caption"), MessageBoxButtons.OK, MessageBoxIcon.Warning);
             }
@@ -100,11 +100,11 @@ namespace PSLLib.Symbols
 
             // The flag is set when no bad input was found, so SYMSTATUS_BADINPUT being set here
             // means every dependent passed the check above.
-            SetStatus(CPSLSymbol.SYMSTATUS.SYMSTATUS_BADINPUT, !foundBadInput);
-            SetStatus(CPSLSymbol.SYMSTATUS.SYMSTATUS_INCLUSTER, true);
+            SetStatus(SYMSTATUS.SYMSTATUS_BADINPUT, !foundBadInput);
+            SetStatus(SYMSTATUS.SYMSTATUS_INCLUSTER, true);
             // An index of -1, the value the constructor assigns, marks the composite as not yet
             // bound to a logic setting.
-            SetStatus(CPSLSymbol.SYMSTATUS.SYMSTATUS_DEFINED, !(m_index == -1));
+            SetStatus(SYMSTATUS.SYMSTATUS_DEFINED, !(m_index == -1));
 
             CPSLSymbol pTail = GetOutputSymbol() as CPSLSymbol;
             if (pTail != null)
@@ -196,7 +196,7 @@ namespace PSLLib.Symbols
                     CreateControlsForTree(setting, root, ref pExtSet);
 
                     // Any root operator other than logic AND is treated as OR.
-                    m_GatterType = (root.value == (int)IEC103DotNetDriver.Common.CUNION.CUNION_LOGIC_AND) ? GATE_TYPE.AND : GATE_TYPE.OR;
+                    m_GatterType = (root.value == CPSLLogicTree.GATTER_AND) ? GATE_TYPE.AND : GATE_TYPE.OR;
 
                     SetText(GetCaption());
                     CreateOutputSymbol(setting, ref pExtSet);
@@ -266,7 +266,7 @@ namespace PSLLib.Symbols
             List<CPSLLogicTree.LOG_OPERAND> temp = new List<CPSLLogicTree.LOG_OPERAND>();
 
             CPSLLogicTree.PSLNODE root = BuildLogicTree();
-            root.value = (m_GatterType == GATE_TYPE.AND) ? (int)IEC103DotNetDriver.Common.CUNION.CUNION_LOGIC_AND : (int)IEC103DotNetDriver.Common.CUNION.CUNION_LOGIC_OR;
+            root.value = (m_GatterType == GATE_TYPE.AND) ? CPSLLogicTree.GATTER_AND : CPSLLogicTree.GATTER_OR;
             // A root without children gives an empty operand list, which only matches an empty
             // device model tree.
             if (root.child != null) tree.Solve(root, ref temp);
@@ -298,7 +298,7 @@ namespace PSLLib.Symbols
         /// </summary>
         private CPSLLogicTree.PSLNODE BuildLogicTree()
         {
-            CPSLLogicTree.PSLNODE root = new CPSLLogicTree.PSLNODE((m_GatterType == GATE_TYPE.AND) ? (int)IEC103DotNetDriver.Common.CUNION.CUNION_LOGIC_AND : (int)IEC103DotNetDriver.Common.CUNION.CUNION_LOGIC_OR, null, null);
+            CPSLLogicTree.PSLNODE root = new CPSLLogicTree.PSLNODE((m_GatterType == GATE_TYPE.AND) ? CPSLLogicTree.GATTER_AND : CPSLLogicTree.GATTER_OR, null, null);
             try
             {
                 CPSLTreeTools.BuildLogicTree(root, this, null);

@@ -5,7 +5,6 @@ using System.Linq;
 using System.Drawing;
 using System.Windows.Forms;
 using System.IO;
-using PSLLib.Tree;
 using MindFusion.Drawing;
 using Studio.View.Module.Document;
 
@@ -185,7 +184,7 @@ namespace PSLLib.Symbols
             return symbol;
         }
 
-        public virtual CPSLSymbolComponent GetInputComponent(int index) // Entrée de la porte logique
+        public virtual CPSLSymbolComponent GetInputComponent(int index = 0) // Entrée de la porte logique
         {
             // Input indices are zero-based for callers, but port 0 is the output, so input n is
             // port n + 1.

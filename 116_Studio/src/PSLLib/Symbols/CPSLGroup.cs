@@ -1,7 +1,6 @@
 using System.Collections.Generic;
 using MindFusion.Diagramming;
 using System.Windows.Forms;
-using PSLLib.Tree;
 using MindFusion.Drawing;
 
 

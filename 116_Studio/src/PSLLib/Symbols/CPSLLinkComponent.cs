@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using MindFusion.Diagramming;
 using System.Drawing;
 using System.Windows.Forms;
-using PSLLib.Tree;
 using MindFusion.Drawing;
 using Studio.View.Module.IEC103.Documents;
 

@@ -6,6 +6,8 @@ using IEC103DotNetDriver.File.Iec103;
 using MindFusion.Diagramming;
 using MindFusion.Drawing;
 using System.Drawing;
+using Brush = System.Drawing.Brush;
+using SolidBrush = System.Drawing.SolidBrush;
 using Melrovex.Globalization;
 using System.Windows.Forms;
 using System.IO;

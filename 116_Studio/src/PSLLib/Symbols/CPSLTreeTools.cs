@@ -59,7 +59,7 @@ namespace PSLLib.Symbols
     CPSLLogicTree.PSLNODE pn1 = pn.next;
 
     OptimizeTree(ref pn, origVec);
-    bool gatter = (pn.value == (int)SYMCLSIDS.GATTER_AND || pn.value == (int)SYMCLSIDS.GATTER_OR);
+    bool gatter = (pn.value == CPSLLogicTree.GATTER_AND || pn.value == CPSLLogicTree.GATTER_OR);
     int v = pn.value;
 
     if (!gatter){
@@ -138,7 +138,7 @@ namespace PSLLib.Symbols
    bool hasGatter = false;
    CPSLLogicTree.PSLNODE p = pParent.child;
    for(;p!=null;p=p.next){
-    if (p.value == (int)SYMCLSIDS.GATTER_AND || p.value == (int)SYMCLSIDS.GATTER_OR) {
+    if (p.value == CPSLLogicTree.GATTER_AND || p.value == CPSLLogicTree.GATTER_OR) {
      hasGatter = true;
      // One gate of a different kind stops the loop with p not null, and the merge below is
      // skipped.
@@ -156,7 +156,7 @@ namespace PSLLib.Symbols
     p = pParent.child;
 
     for (; p != null; p = p.next) {
-     if (p.value == (int)SYMCLSIDS.GATTER_AND || p.value == (int)SYMCLSIDS.GATTER_OR) {
+     if (p.value == CPSLLogicTree.GATTER_AND || p.value == CPSLLogicTree.GATTER_OR) {
       removenode.Add(p);
       // Only the first child is stored, because AppendChild copies a whole sibling chain.
       childnode.Add(p.child);
@@ -178,13 +178,13 @@ namespace PSLLib.Symbols
    if (pParent.child != null){
     p = pParent.child;
     for (; p != null; p = p.next) {
-     if (p.value != (int)SYMCLSIDS.GATTER_AND && p.value != (int)SYMCLSIDS.GATTER_OR)
+     if (p.value != CPSLLogicTree.GATTER_AND && p.value != CPSLLogicTree.GATTER_OR)
       removenode.Add(p);
     }
 
     p = pParent.child;
     for (; p != null; p = p.next) {
-     if (p.value == (int)SYMCLSIDS.GATTER_AND || p.value == (int)SYMCLSIDS.GATTER_OR)
+     if (p.value == CPSLLogicTree.GATTER_AND || p.value == CPSLLogicTree.GATTER_OR)
       removenode.Add(p);
     }
 
@@ -214,7 +214,7 @@ namespace PSLLib.Symbols
 
    int count = 0;
    AIec103Setting setting = item.Tag as AIec103Setting;
-   List<string> indexedStrings = setting.IndexStrings;
+   List<string> indexedStrings = setting.IndexStrings.ToList();
 
    if (setting.ValueByLogicItemList.Count > 0) {
     for (int i = 0; i < setting.ValueByLogicItemList.Count; i++) {
@@ -224,26 +224,26 @@ namespace PSLLib.Symbols
 
      switch (setting.ValueByLogicItemList[i].Operator)
      {
-      case LogicOperators.Not:
+      case LogicOperators.NOT:
        attributes = Common.INPUT_INVERT_FLAG;
        break;
-      case LogicOperators.And:
+      case LogicOperators.AND:
        // Flags 2 and 1 are used for AND and OR; the inversion goes into the attribute bits of the
        // argument.
        flags = 2;
        break;
-      case LogicOperators.Or:
+      case LogicOperators.OR:
        flags = 1;
        break;
-      case LogicOperators.AndNot:
+      case LogicOperators.AND_NOT:
        flags = 2;
        attributes = Common.INPUT_INVERT_FLAG;
        break;
-      case LogicOperators.OrNot:
+      case LogicOperators.OR_NOT:
        flags = 1;
        attributes = Common.INPUT_INVERT_FLAG;
        break;
-      case LogicOperators.Undef:
+      case LogicOperators.None:
       default:
        break;
      }
@@ -342,11 +342,11 @@ namespace PSLLib.Symbols
 
    CPSLSymbolComponent ret;
 
-   if (node.value == (int)SYMCLSIDS.GATTER_AND || node.value == (int)SYMCLSIDS.GATTER_OR) {
+   if (node.value == CPSLLogicTree.GATTER_AND || node.value == CPSLLogicTree.GATTER_OR) {
     CPSLGatter gatter1;
     if (portNum == int.MaxValue)// Dummy
      gatter1 = pParent;
-    else if (node.value == (int)SYMCLSIDS.GATTER_AND)
+    else if (node.value == CPSLLogicTree.GATTER_AND)
      gatter1 = new CPSLGatter_AND(diag);
     else
      gatter1 = new CPSLGatter_OR(diag);
@@ -453,9 +453,9 @@ namespace PSLLib.Symbols
     if (pGatter is CPSLComposite)
      ;
     else if (pGatter is CPSLGatter_OR)
-     pNode.value = (int)SYMCLSIDS.GATTER_OR;
+     pNode.value = CPSLLogicTree.GATTER_OR;
     else
-     pNode.value = (int)SYMCLSIDS.GATTER_AND;
+     pNode.value = CPSLLogicTree.GATTER_AND;
    } else if (pComp is CPSLSymbol) {
     CPSLSymbol pSym = pComp as CPSLSymbol;
     if (pSym.IsInputSymbol()) {

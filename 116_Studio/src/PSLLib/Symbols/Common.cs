@@ -74,6 +74,10 @@ namespace PSLLib.Symbols
         public static int TIMER_WIDTH = 100;
         public static int TIMER_HEIGHT = 45;
 
+        // Size of a new text box, before it is fitted to its text.
+        public static int DefaultTextWidth = 100;
+        public static int DefaultTextHeight = 20;
+
         public static int PROPDLG_OUTPUT = 1;
         public static int PROPDLG_INPUT = 2;
         /// <summary>

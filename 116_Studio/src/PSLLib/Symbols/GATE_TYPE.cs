@@ -7,5 +7,6 @@ namespace PSLLib.Symbols
   {
     AND = 1,
     OR = 2,
+    BUFFER = 3,
   }
 }

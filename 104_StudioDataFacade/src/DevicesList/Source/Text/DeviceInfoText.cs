@@ -2,6 +2,8 @@ using Studio.Data.Facade.DevicesList.Utilities;
 
 namespace Studio.Data.Facade.DevicesList.Source.Text
 {
+    using DeviceInfo = Studio.Data.Facade.DevicesList.Utilities.DeviceInfo;
+
     internal class DeviceInfoText : SimpleText
     {
         private DeviceInfo deviceInfo;

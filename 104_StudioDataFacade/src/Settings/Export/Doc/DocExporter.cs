@@ -321,11 +321,11 @@ namespace Studio.Data.Facade.Settings.Export.Doc
        
         private void CleanUpOnCancelled()
         {
-            if (File.Exists(mFileName))
+            if (System.IO.File.Exists(mFileName))
             {
                 try
                 {
-                    File.Delete(mFileName);
+                    System.IO.File.Delete(mFileName);
                 }
                 catch (Exception ex)
                 {
@@ -369,7 +369,7 @@ namespace Studio.Data.Facade.Settings.Export.Doc
             try
             {
                 if (String.IsNullOrEmpty(settings.SettingsPrintHeaderImagePath) ||
-                    !File.Exists(settings.SettingsPrintHeaderImagePath))
+                    !System.IO.File.Exists(settings.SettingsPrintHeaderImagePath))
                 {
                     // Falls back to the embedded logo when no custom image is set or the file does
                     // not exist.

@@ -13,6 +13,8 @@ using System.Collections.Generic;
 
 namespace Studio.Data.Facade.DevicesList.Builders.Xls.Export
 {
+	using DeviceInfo = Studio.Data.Facade.DevicesList.Utilities.DeviceInfo;
+
 	/// <summary>
 	/// Represents builder for XLS-representation of the devices list.
 	/// </summary>

@@ -583,7 +583,7 @@ namespace Studio.Data.Facade.Workers
 
                     // The text file is only opened in the text editor when the save returned 0,
                     // the file really exists, and a text editor is configured.
-                    if (error == 0 && File.Exists(mSelectedFilePath))
+                    if (error == 0 && System.IO.File.Exists(mSelectedFilePath))
                     {
                         if (this.mFilesManager.CheckTextEditor())
                         {

@@ -1,20 +1,15 @@
 using System;
 using System.ComponentModel;
-using Studio.SystemError;
 using Studio.Data.Facade.Connection;
 using Studio.Data.Facade.FilesManagement;
 using Studio.Data.Library.Device;
 using Studio.Data.Library.Device.Connection;
 using Studio.Data.Driver;
+using Studio.Data.Driver.File;
 using Studio.Data.Driver.File.Iec103;
-using Studio.Data.Driver.File.Iec103.DataModel;
-using Studio.Data.Facade.Log;
 using Melrovex.Common;
 using Melrovex.Globalization;
-using Studio.Data.Library.Program.Log;
-using Studio.Logger.Severity;
 using Studio.View.Module.Device;
-using Studio.Data.Facade.Diagnostic;
 using Studio.Data.Model;
 using Studio.Data.Model.Configuration;
 

@@ -1,20 +1,16 @@
 using System;
 using System.ComponentModel;
 using System.IO;
-using Studio.SystemError;
-using Studio.Logger.Severity;
 
 using Melrovex.Globalization;
 
 using Studio.Data.Facade.FilesManagement;
+using Studio.Data.Library;
 using Studio.Data.Library.Device;
-using Studio.Data.Library.Program;
-using Studio.Data.Library.Program.Log;
 using Studio.Data.Driver;
 using Studio.Data.Driver.File;
 using Studio.Data.Driver.File.Iec103;
 using Studio.Data.Driver.Iec103;
-using Studio.Data.Facade.Log;
 using Studio.Data.Model.Configuration;
 
 using Studio.View.Module.Device;

@@ -144,7 +144,7 @@ namespace Studio.Data.Facade.Workers
                 int i = 0;
                 // Counts up from .000 until no file with that name exists, so existing downloads
                 // are never overwritten.
-                while (File.Exists(string.Format(path1, GetFileSufix(i))))
+                while (System.IO.File.Exists(string.Format(path1, GetFileSufix(i))))
                 {
                     i++;
                 };
@@ -417,7 +417,7 @@ namespace Studio.Data.Facade.Workers
                             // mDownloadResult is still -1.
                             if (mDownloadResult == 0 && !Canceled)
                             {
-                                if (File.Exists(Path.Combine(ResultPath, mFile.FileName)))
+                                if (System.IO.File.Exists(Path.Combine(ResultPath, mFile.FileName)))
                                 {
                                     DataFile importedFile = new DataFile(-1L, mFile.FileName, mFolderProxy.Data);
                                     mResultElements.Add(importedFile);
@@ -434,11 +434,11 @@ namespace Studio.Data.Facade.Workers
                                 }
 
                                 string path = Path.Combine(ResultPath, mFile.FileName);
-                                if (File.Exists(path))
+                                if (System.IO.File.Exists(path))
                                 {
                                     try
                                     {
-                                        File.Delete(path);
+                                        System.IO.File.Delete(path);
                                     }
                                     catch (Exception exp)
                                     {
@@ -501,7 +501,7 @@ namespace Studio.Data.Facade.Workers
                     {
                         if (Succeeded && !Canceled)
                         {
-                            if (File.Exists(Path.Combine(ResultPath, mFile.FileName)))
+                            if (System.IO.File.Exists(Path.Combine(ResultPath, mFile.FileName)))
                             {
                                 DataFile importedFile = new DataFile(-1L, mFile.FileName, mFolderProxy.Data);
                                 mResultElements.Add(importedFile);
@@ -510,11 +510,11 @@ namespace Studio.Data.Facade.Workers
                         else
                         {
                             string path = Path.Combine(ResultPath, mFile.FileName);
-                            if (File.Exists(path))
+                            if (System.IO.File.Exists(path))
                             {
                                 try
                                 {
-                                    File.Delete(path);
+                                    System.IO.File.Delete(path);
                                 }
                                 catch (Exception exp)
                                 {
@@ -566,7 +566,7 @@ namespace Studio.Data.Facade.Workers
             
             if (Succeeded && !Canceled)
             {
-                if (File.Exists(Path.Combine(ResultPath, mFile.FileName)))
+                if (System.IO.File.Exists(Path.Combine(ResultPath, mFile.FileName)))
                 {
                     DataFile importedFile = new DataFile(-1L, mFile.FileName, mFolderProxy.Data);
                     mResultElements.Add(importedFile);
@@ -575,11 +575,11 @@ namespace Studio.Data.Facade.Workers
             else
             {
                 string path = Path.Combine(ResultPath, mFile.FileName);
-                if (File.Exists(path))
+                if (System.IO.File.Exists(path))
                 {
                     try
                     {
-                        File.Delete(path);
+                        System.IO.File.Delete(path);
                     }
                     catch (Exception exp)
                     {

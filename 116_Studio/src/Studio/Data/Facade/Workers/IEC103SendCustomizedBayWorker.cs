@@ -4,6 +4,7 @@ using System.ComponentModel;
 using System.IO;
 using Melrovex.Globalization;
 using Studio.Data.Driver;
+using Studio.Data.Driver.File;
 using Studio.Data.Driver.File.Iec103;
 using Studio.Data.Library;
 using Studio.Data.Library.Device.Connection;

@@ -110,9 +110,9 @@ namespace Studio.Data.Facade.Workers
                 string tempFileName = Path.Combine(tempPath, fileName);
                 // Removes a copy left by an earlier run, so the File.Exists check after the
                 // download only sees this download.
-                if (File.Exists(tempFileName))
+                if (System.IO.File.Exists(tempFileName))
                 {
-                    File.Delete(tempFileName);
+                    System.IO.File.Delete(tempFileName);
                 }
 
                 base.ChangeMessage(String.Format("{0}...", LanguageResources.GetString("ExtractingLog")));
@@ -129,11 +129,11 @@ namespace Studio.Data.Facade.Workers
 
                         // If the user cancelled after the transfer, nothing is imported and
                         // Succeeded is not set.
-                        if (result && File.Exists(tempFileName) && !base.Canceled)
+                        if (result && System.IO.File.Exists(tempFileName) && !base.Canceled)
                         {
                             // Every "\n" becomes "\r\n", and the file is rewritten in place. The
                             // whole file is held in memory while this happens.
-                            File.WriteAllText(tempFileName, File.ReadAllText(tempFileName).Replace("\n", "\r\n"));
+                            System.IO.File.WriteAllText(tempFileName, System.IO.File.ReadAllText(tempFileName).Replace("\n", "\r\n"));
 
                             if (AddFileToSystem(tempFileName))
                             {
@@ -202,7 +202,7 @@ namespace Studio.Data.Facade.Workers
             {
                 // Overwrite is on, so a file on disk with this name that is not listed in the
                 // folder is replaced.
-                File.Copy(sourceFilePath, destinationFilePath, true);
+                System.IO.File.Copy(sourceFilePath, destinationFilePath, true);
                 DataFacade.MainContainer.Insert(new DataFile(-1, fileName, FolderProxy.Data), FolderProxy.Data);
                 added = true;
             }

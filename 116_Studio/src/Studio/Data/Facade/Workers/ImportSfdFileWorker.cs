@@ -276,7 +276,7 @@ namespace Studio.Data.Facade.Workers
                 string tempInputPath = Path.Combine(tempFolderPath, inputFileName);
                 // The converter works on a copy, so its output files land beside the copy rather
                 // than beside the source file.
-                File.Copy(inputPath, tempInputPath);
+                System.IO.File.Copy(inputPath, tempInputPath);
                 // The output path has no extension; the converter is expected to write the .cfg
                 // and its related files under this base name.
                 string tempOutputPath = Path.Combine(tempFolderPath, inputFileNameNoExt);
@@ -392,7 +392,7 @@ namespace Studio.Data.Facade.Workers
             try
             {
                 // copy the .cfg file
-                File.Copy(sourceFilePath, destinationFilePath, true);
+                System.IO.File.Copy(sourceFilePath, destinationFilePath, true);
 
                 // get other (related) files (every file with the same name as .cfg)
                 var relatedFilesList = this.mFilesManager.GetExistRelatedFiles(sourceFilePath, this.mFolderProxy.TypedData.ProtocolType);

@@ -153,9 +153,9 @@ namespace Studio.Data.Facade.Workers
             {
                 try
                 {
-                    if(File.Exists(mFileName))
+                    if(System.IO.File.Exists(mFileName))
                     {
-                        File.Delete(mFileName);
+                        System.IO.File.Delete(mFileName);
                     }
                 }
                 catch {}

@@ -7,12 +7,9 @@ using Studio.Data.Model;
 using Studio.Data.Facade;
 using Studio.Data.Model.Configuration;
 using Studio.Data.Driver.Iec103;
-using Studio.Data.Driver.Iec103.Base;
 using Studio.Infrastructure;
-using Studio.Data.Model.Description;
 using Studio.View.Library;
 using Studio.Data.Library;
-using Studio.View.Module.Document.Documents.DisturbanceRecords;
 using Studio.View.Module.Document;
 using Studio.Data.Library.Device;
 

@@ -8,7 +8,6 @@ using System.Globalization;
 using Studio.View.Module.General.NodeHelper;
 using Studio.Data.Model.Configuration;
 using Melrovex;
-using Melrovex.Data;
 using Melrovex.Globalization;
 using Studio.Data.Library;
 using Studio.Data.Library.Device;
@@ -17,8 +16,6 @@ using Studio.Data.Facade;
 using Studio.Data.Driver.Iec103;
 using Studio.View.Module.General.TLV;
 using Studio.View.Module.IEC103.TLV.Elements;
-using Studio.Data.Driver.Iec103.Base;
-using Studio.Data.Driver.Iec103.Device;
 using Studio.Settings;
 
 namespace Studio.View.Module.IEC103

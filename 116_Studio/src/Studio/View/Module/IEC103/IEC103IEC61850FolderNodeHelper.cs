@@ -1,4 +1,3 @@
-using Studio.Data.Driver.Abstract.Proxy;
 using Studio.Data.Library;
 using Studio.Data.Model;
 using Studio.View.Module.General;

@@ -1,5 +1,4 @@
 using System;
-using Aga.Controls.Tree.NodeControls;
 using System.Windows.Forms;
 using Studio.Data.Model;
 using Studio.View.Module.General.NodeHelper;

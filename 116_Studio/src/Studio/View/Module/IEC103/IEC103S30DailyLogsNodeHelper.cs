@@ -1,9 +1,6 @@
 using System.Windows.Forms;
-using Studio.Data.Driver.Abstract.Proxy;
 using Studio.Data.Driver.Iec103;
-using Studio.Data.Driver.Iec103.Proxy;
 using Studio.Data.Library;
-using Studio.Data.Library.Proxy;
 using Studio.Data.Model;
 using Studio.View.Module.General;
 using Studio.View.Module.General.NodeHelper;

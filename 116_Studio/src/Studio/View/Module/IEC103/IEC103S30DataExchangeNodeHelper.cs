@@ -1,19 +1,13 @@
 using System.Windows.Forms;
 using Studio.View.Module.IEC103;
-using Studio.Data.Driver.Abstract;
-using Studio.Data.Driver.Abstract.Proxy;
 using Studio.Data.Driver.Iec103;
-using Studio.Data.Driver.Iec103.Proxy;
 using Studio.Data.Facade;
 using Studio.Data.Library;
-using Studio.Data.Library.Proxy;
 using Studio.Data.Model;
 using Studio.View.Controls;
-using Studio.View.Library.UserControls;
 using Studio.View.Module.General;
 using Studio.View.Module.General.NodeHelper;
 using Studio.View.Module.General.TLV;
-using Studio.View.Library.EventArguments;
 using Studio.View.Module.IEC103.TLV.Elements;
 
 namespace Studio.View.Module.IEC103

@@ -14,7 +14,6 @@ using Studio.Data.Driver.Iec103;
 using Studio.Data.Driver.Iec103.ExtendedPlatform;
 using Studio.Data.Driver.Utilities;
 using Studio.Data.Facade;
-using Studio.Data.Facade.Dialogs;
 using Studio.Data.Facade.FilesManagement;
 using Studio.Data.Facade.Workers;
 using Studio.Data.Library;

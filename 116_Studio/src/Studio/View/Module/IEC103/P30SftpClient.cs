@@ -8,6 +8,8 @@ using Studio.Settings.Properties;
 
 namespace Studio.View.Module.IEC103
 {
+    using Settings = Studio.Settings.Properties.Settings;
+
     /// <summary>
     /// Opens an SFTP session to a device with a port and password taken from the encrypted
     /// connection string in the application settings, and downloads single files over it. Methods

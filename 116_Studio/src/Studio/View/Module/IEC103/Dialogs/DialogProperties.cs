@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.ComponentModel;
 using System.Windows.Forms;
+using RowStyle = System.Windows.Forms.RowStyle;
 
 using Melrovex.Globalization;
 using IEC103DotNetDriver.File;

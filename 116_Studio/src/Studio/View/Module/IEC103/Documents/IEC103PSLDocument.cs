@@ -5,7 +5,6 @@ using System.IO;
 using System.Linq;
 using System.Windows.Forms;
 using IEC103DotNetDriver.File.Iec103;
-using IEC103DotNetDriver.PSL;
 using MindFusion.Diagramming;
 using MindFusion.Drawing;
 using PSLLib;

@@ -6,7 +6,6 @@ using Studio.Data.Driver.File.Iec103;
 using Studio.Data.Facade;
 using Studio.Data.Facade.Workers;
 using Studio.Data.Library.Device.Connection;
-using Studio.View.Controls.Messages;
 using Melrovex.Common;
 using Studio.Data.Driver.File;
 

@@ -1,6 +1,6 @@
 using System;
 using System.Windows.Forms;
-using Studio.Data.Driver.Iec103;
+using Studio.Data.Driver.IEC103DllWrapper;
 using Studio.View.Module.Document.Dialogs;
 
 namespace Studio.View.Module.IEC103.Documents.Dialogs

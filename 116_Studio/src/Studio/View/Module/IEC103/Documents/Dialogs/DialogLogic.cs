@@ -2,7 +2,6 @@ using System;
 using System.ComponentModel;
 using System.Windows.Forms;
 
-using Melrovex.Windows.Forms;
 
 using IEC103DotNetDriver.File.Iec103;
 
@@ -108,30 +107,30 @@ namespace Studio.View.Module.IEC103.Documents.Dialogs
                 {
                     // The first row keeps only its negation. A plain OR or AND collapses to NONE,
                     // and OR NOT or AND NOT collapses to NOT.
-                    if (item.Operator == LogicOperators.OR || item.Operator == LogicOperators.AND || item.Operator == LogicOperators.NONE)
+                    if (item.Operator == LogicOperators.OR || item.Operator == LogicOperators.AND || item.Operator == LogicOperators.None)
                     {
-                        item.Operator = LogicOperators.NONE;
+                        item.Operator = LogicOperators.None;
                     }
-                    else if (item.Operator == LogicOperators.ORNOT || item.Operator == LogicOperators.ANDNOT || item.Operator == LogicOperators.NOT)
+                    else if (item.Operator == LogicOperators.OR_NOT || item.Operator == LogicOperators.AND_NOT || item.Operator == LogicOperators.NOT)
                     {
                         item.Operator = LogicOperators.NOT;
                     }
                     else
                     {
-                        item.Operator = LogicOperators.NONE;
+                        item.Operator = LogicOperators.None;
                     }
                 }
                 else
                 {
                     // A later row without a binary operator is joined by OR. NOT becomes OR NOT,
                     // so the negation is kept.
-                    if (item.Operator == LogicOperators.NONE)
+                    if (item.Operator == LogicOperators.None)
                     {
                         item.Operator = LogicOperators.OR;
                     }
                     else if (item.Operator == LogicOperators.NOT)
                     {
-                        item.Operator = LogicOperators.ORNOT;
+                        item.Operator = LogicOperators.OR_NOT;
                     }
                 }
             }
@@ -189,7 +188,7 @@ namespace Studio.View.Module.IEC103.Documents.Dialogs
             }
             else
             {
-                oper.Operator = LogicOperators.NONE;
+                oper.Operator = LogicOperators.None;
             }
 
             SetSelectedItemOperatorValue(true, oper.Operator);
@@ -238,7 +237,7 @@ namespace Studio.View.Module.IEC103.Documents.Dialogs
 
             if (r.Checked == true)
             {
-                LogicOperators oper = LogicOperators.ORNOT;
+                LogicOperators oper = LogicOperators.OR_NOT;
                 SetSelectedItemOperatorValue(r.Checked, oper);
             }
         }
@@ -253,7 +252,7 @@ namespace Studio.View.Module.IEC103.Documents.Dialogs
 
             if (r.Checked == true)
             {
-                LogicOperators oper = LogicOperators.ANDNOT;
+                LogicOperators oper = LogicOperators.AND_NOT;
                 SetSelectedItemOperatorValue(r.Checked, oper);
             }
         }
@@ -317,7 +316,7 @@ namespace Studio.View.Module.IEC103.Documents.Dialogs
                     mRadioButtonAND.Checked = true;
                     break;
 
-                case LogicOperators.ANDNOT:
+                case LogicOperators.AND_NOT:
                     mRadioButtonANDNOT.Checked = true;
                     break;
 
@@ -325,7 +324,7 @@ namespace Studio.View.Module.IEC103.Documents.Dialogs
                     mRadioButtonOR.Checked = true;
                     break;
 
-                case LogicOperators.ORNOT:
+                case LogicOperators.OR_NOT:
                     mRadioButtonORNOT.Checked = true;
                     break;
 

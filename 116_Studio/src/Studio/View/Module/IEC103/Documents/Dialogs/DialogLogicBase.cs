@@ -6,16 +6,13 @@ using System.Data;
 using System.Windows.Forms;
 
 using Melrovex.Common;
-using Melrovex.Propertygrid;
 
 using Studio.Data.Library;
-using Studio.Data.Model.IEC103;
 using Studio.View.Controls;
 using Studio.View.Library;
 using Studio.View.Module.Document.Dialogs;
 
 using IEC103DotNetDriver.File.Iec103;
-using Melrovex.Windows.Forms;
 
 namespace Studio.View.Module.IEC103.Documents.Dialogs
 {

@@ -16,7 +16,6 @@ using Studio.MsgBox;
 using Studio.View.Module.Document.MenuTextDocument;
 using Studio.View.Module.Document.MenuTextDocument.Controls;
 using Studio.View.Module.Document.MenuTextDocument.Model;
-using Studio.View.Module.IEC103.Documents.MenuText.Controls;
 using Studio.View.Module.IEC103.Documents.MenuText.Model;
 using Studio.View.Library;
 using Melrovex.Globalization;

@@ -1,15 +1,12 @@
 using Melrovex.Globalization;
-using Studio.Data.Driver.Abstract;
 using Studio.Data.Driver.File;
 using Studio.Data.Driver.File.Iec103;
 using Studio.Data.Library;
 using Studio.Data.Model;
 using Studio.Data.Model.Configuration;
-using Studio.Data.Model.Configuration.Types;
 using Studio.MsgBox;
 using Studio.View.Library;
 using Studio.View.Module.Document.ReadoutDocument;
-using Studio.View.Module.Document.ReadoutDocument.Iec103;
 using System;
 using System.Collections.Generic;
 using System.ComponentModel;

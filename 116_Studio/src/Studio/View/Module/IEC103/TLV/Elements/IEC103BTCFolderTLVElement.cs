@@ -1,12 +1,10 @@
 using System.Windows.Forms;
 
-using Studio.View.Module.IEC103.Resources;
 
 using Studio.Data.Library;
 using Studio.View.Library;
 using Studio.Data.Model.Configuration;
 
-using Studio.View.Module.General.TLV.Menus;
 using Studio.View.Module.General.TLV.Elements.FileFolder;
 
 namespace Studio.View.Module.IEC103.TLV.Elements

@@ -4,9 +4,7 @@ using Studio.Data.Library;
 using Studio.Data.Driver.Iec103;
 using Studio.View.Library;
 
-using Studio.View.Module.IEC103.Resources;
 using Studio.View.Module.General.TLV.Elements.DevicePort;
-using Studio.View.Module.General.TLV.Menus;
 
 namespace Studio.View.Module.IEC103.TLV.Elements
 {

@@ -3,15 +3,11 @@ using System.Windows.Forms;
 using Studio.Data.Driver.Iec103;
 using Studio.View.Library;
 using Studio.Data.Library;
-using Studio.View.Library.TLV;
-using Studio.View.Library.WorkerForms;
 using Studio.Data.Model;
 using Studio.Data.Facade.Workers;
 using Studio.Data.Model.Configuration;
 
-using Studio.View.Module.IEC103.Resources;
 using Studio.View.Module.IEC103.Workers;
-using Studio.View.Module.General.TLV.Menus;
 using Studio.View.Module.General.TLV.Elements.Device;
 
 namespace Studio.View.Module.IEC103.TLV.Elements

@@ -6,11 +6,8 @@ using Studio.Data.Library;
 using Studio.Data.Model.Configuration;
 using Studio.Data.Facade.Workers;
 using Studio.Data.Facade;
-using Studio.Data.Model.Enums;
 
-using Studio.View.Module.IEC103.Resources;
 using Studio.View.Module.IEC103.Workers;
-using Studio.View.Module.General.TLV.Menus;
 using Studio.View.Module.General.TLV.Elements.FileFolder;
 
 namespace Studio.View.Module.IEC103.TLV.Elements

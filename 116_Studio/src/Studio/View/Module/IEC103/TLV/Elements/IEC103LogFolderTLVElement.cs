@@ -1,12 +1,8 @@
 using System.Windows.Forms;
 
 using Studio.Data.Library;
-using Studio.View.Library.TLV;
-using Studio.View.Library.DataGridViewer;
 
-using Studio.View.Module.IEC103.Resources;
 using Studio.View.Module.General.TLV.Elements.FileFolder;
-using Studio.View.Module.General.TLV.Menus;
 
 namespace Studio.View.Module.IEC103.TLV.Elements
 {

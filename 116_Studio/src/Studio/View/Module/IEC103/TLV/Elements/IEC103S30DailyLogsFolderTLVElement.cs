@@ -3,23 +3,14 @@ using System.Windows.Forms;
 using Studio.Data.Library;
 using Studio.Data.Driver.Iec103;
 
-using Studio.Data.Model.Definitions.Protocol.Iec103;
 using Studio.Data.Model.Interface;
 using Studio.Data.Model.Configuration;
 using Studio.Data.Model;
-using Studio.Data.Driver.Iec103.Protocol;
-using Studio.Data.Model.XmlTools.OldFormat;
-using Studio.Data.Model.Enums;
 
 using Studio.View.Library;
-using Studio.View.Library.TLV;
-using Studio.View.Library.WorkerForms;
 using Studio.Settings.Properties;
-using Studio.View.Library.DataGridViewer;
 
-using Studio.View.Module.IEC103.Resources;
 using Studio.View.Module.IEC103.Workers;
-using Studio.View.Module.General.TLV.Menus;
 using Studio.View.Module.General.TLV.Elements.FileFolder;
 
 namespace Studio.View.Module.IEC103.TLV.Elements

@@ -3,12 +3,9 @@ using System.Windows.Forms;
 using Studio.Data.Library;
 using Studio.View.Library;
 using Studio.Data.Facade;
-using Studio.Data.Model.Enums;
 using Studio.Data.Model.Configuration;
 
-using Studio.View.Module.IEC103.Resources;
 using Studio.View.Module.IEC103.Workers;
-using Studio.View.Module.General.TLV.Menus;
 using Studio.View.Module.General.TLV.Elements.FileFolder;
 
 namespace Studio.View.Module.IEC103.TLV.Elements

@@ -1,7 +1,5 @@
-using Studio.View.Library.DataGridViewer;
 using Studio.Data.Library;
 
-using Studio.View.Module.IEC103.Resources;
 using Studio.View.Module.General.TLV.Elements.FileFolder;
 
 namespace Studio.View.Module.IEC103.TLV.Elements

@@ -5,19 +5,17 @@ using Studio.Data.Library;
 using Studio.Data.Facade;
 using  Studio.Data.Facade.Workers;
 using Studio.Data.Model;
-using Studio.Data.Model.Enums;
 using Studio.Data.Model.Configuration;
 
 using Studio.Settings.Properties;
 
-using Studio.View.Module.IEC103.TLV.Adapter;
-using Studio.View.Module.IEC103.Resources;
 using Studio.View.Module.IEC103.Workers;
-using Studio.View.Module.General.TLV.Menus;
 using Studio.View.Module.General.TLV.Elements.FileFolder;
 
 namespace Studio.View.Module.IEC103.TLV.Elements
 {
+    using Settings = Studio.Settings.Properties.Settings;
+
     /// <summary>
     /// Explorer node for a station folder. The label can be prefixed with "Station", and an
     /// inactive station is greyed out.

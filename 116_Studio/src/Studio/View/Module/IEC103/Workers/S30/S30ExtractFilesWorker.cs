@@ -1,5 +1,4 @@
 using Melrovex.Globalization;
-using Framework.Common;
 using Studio.Data.Facade;
 using Studio.Data.Facade.Workers.S30;
 using Studio.Data.Library;

@@ -1,0 +1,35 @@
+using System;
+using System.IO;
+using Studio.Data.Facade;
+using Studio.Data.Facade.FilesManagement;
+using Studio.Infrastructure;
+
+namespace Iec103Module.Tests
+{
+    /// <summary>
+    /// The shell services the modules get injected, registered once (as in GeneralModule.Tests): Mono
+    /// writes the event log into a local folder; no storage is open; the files manager is the real one.
+    /// </summary>
+    internal static class TestEnvironment
+    {
+        public static readonly string EventLogFolder = Path.Combine(Path.GetTempPath(), "Iec103ModuleTests-eventlog-" + Guid.NewGuid().ToString("N"));
+        public static readonly ExtensionSiteManager Sites = new ExtensionSiteManager();
+        public static readonly DataFacade Facade = new DataFacade();
+        public static readonly FilesManager Files = new FilesManager();
+
+        static TestEnvironment()
+        {
+            if (Environment.GetEnvironmentVariable("MONO_EVENTLOG_TYPE") == null)
+                Environment.SetEnvironmentVariable("MONO_EVENTLOG_TYPE", "local:" + EventLogFolder);
+            Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory;
+            ServicesManager.RegisterService(typeof(IApplicationController), new ApplicationController());
+            ServicesManager.RegisterService(typeof(IExtensionSiteManager), Sites);
+            ServicesManager.RegisterService(typeof(IDataFacade), Facade);
+            ServicesManager.RegisterService(typeof(IFilesManager), Files);
+        }
+
+        public static void Init()
+        {
+        }
+    }
+}
