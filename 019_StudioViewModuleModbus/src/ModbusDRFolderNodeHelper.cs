@@ -2,8 +2,6 @@ using Studio.Data.Facade.Workers;
 using Studio.Data.Library;
 using Studio.Data.Model.Configuration;
 using Studio.Infrastructure;
-using Studio.View.Controls.Behaviors;
-using Studio.View.Controls.StudioToolStrip;
 using Studio.View.Module.General.NodeHelper;
 using System.Globalization;
 using System.Windows.Forms;

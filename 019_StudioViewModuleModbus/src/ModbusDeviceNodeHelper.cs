@@ -72,7 +72,7 @@ namespace Studio.View.Module.Modbus
 			if (proxy != null && IsCompatible(proxy.Data))
 			{
 				// V√©rification du droit d'acc√®s
-				bool right = Security.Tools.IsElementAccessible(proxy.Data);
+				bool right = Studio.Security.Tools.IsElementAccessible(proxy.Data);
 				// Le mod√®le est-il s√©lectionnable (support√© par ce lib)
 				bool modelOK = false;
 				// Pas besoin de convertion sur ce module

@@ -13,9 +13,7 @@ using Studio.View.Module.Modbus.TLV;
 using Studio.View.Module.Modbus.TLV.Elements;
 using Studio.View.Module.General.TLV.Elements.Device;
 using Studio.View.Module.Modbus.Documents.Events;
-using Studio.View.Module.Modbus.Documents.Readout;
 using Studio.View.Module.Modbus.Documents;
-using Studio.View.Module.Modbus.Documents.Compare;
 
 namespace Studio.View.Module.Modbus
 {

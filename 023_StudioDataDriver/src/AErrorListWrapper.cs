@@ -74,5 +74,7 @@ public abstract class AErrorListWrapper : IErrorListWrapper, IDisposable
     // The device communication's list is the bridge's; the facade's own list is Studio's
     Communication = ErrorListFromBridge,
     Datafacade = ErrorListFromStudio,
+    // The settings file worker's name for the device's list, which is the bridge's
+    mcErrorListDevice = ErrorListFromBridge,
   }
 }

@@ -315,6 +315,18 @@ namespace Studio.Data.Driver
 			Time,
 			MultipleWords,
 			Double,
+			// Names the settings document uses: the tap number, whose change updates the view, and
+			// the bit types printed as one checkbox line per bit
+			eDT_TAP_NUMBER,
+			Bit,
+			BitEnum,
+			TimeBit,
+			TimeBitEnum,
+			BitField,
+			BitFieldEnum,
+			// The settings document's names for the untyped setting and the DNP 3 IP address
+			noType = eInvalidType,
+			IPADDRESS = eCourierDNP3EthIpAddress,
 			DT_Modbus_Measure = eModbusMeasure
 		}
 

@@ -1,12 +1,9 @@
 using System;
 using Studio.View.Library.Module;
 using Studio.View.Library.Classes;
-using Studio.View.Library.Elements;
 using Studio.Data.Model;
 using Studio.View.Module.General.NodeHelper;
-using Studio.View.Library.NodeHelper;
 using Studio.View.Module.General;
-using Studio.View.Module.General.NodeHelper.Generics;
 using Studio.Infrastructure;
 
 namespace Studio.View.Module.NonMelrovex

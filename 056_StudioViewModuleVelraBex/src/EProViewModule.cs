@@ -95,7 +95,7 @@ namespace Studio.View.Module.VelraBex
                     LanguageResources.GetString("Send"),
                     LanguageResources.GetString("SendingDataToDevice"),
                     sendWorker,
-                    !Settings.Default.DisplayConfirmationOfSuccessfulFileOp);
+                    !Studio.Settings.Properties.Settings.Default.DisplayConfirmationOfSuccessfulFileOp);
                 // Start is expected to block until the send ends, since the dialog is disposed
                 // right after.
                 dlg.Start();

@@ -533,127 +533,194 @@ Partial Class frmMCLEditor
         Me.m_ToolTip = New gPopup.gToolTip()
         Me.SuspendLayout()
         Me.mnuMain.Items.Add(Me.mnuMain_Edit)
+        Me.mnuMain_Edit.Name = "mnuMain_Edit"
         Me.mnuMain_Edit.Text = "Edit"
         Me.mnuMain_Edit.DropDownItems.Add(Me.mnuMain_Edit_Copy)
+        Me.mnuMain_Edit_Copy.Name = "mnuMain_Edit_Copy"
         Me.mnuMain_Edit_Copy.Text = "Copy"
         Me.mnuMain_Edit.DropDownItems.Add(Me.mnuMain_Edit_Paste)
+        Me.mnuMain_Edit_Paste.Name = "mnuMain_Edit_Paste"
         Me.mnuMain_Edit_Paste.Text = "Paste"
         Me.mnuMain.Items.Add(Me.mnuMain_Configuration)
+        Me.mnuMain_Configuration.Name = "mnuMain_Configuration"
         Me.mnuMain_Configuration.Text = "Configuration"
         Me.mnuMain_Configuration.DropDownItems.Add(Me.mnuMain_Device_Download)
+        Me.mnuMain_Device_Download.Name = "mnuMain_Device_Download"
         Me.mnuMain_Device_Download.Text = "Download"
         Me.mnuMain.Items.Add(Me.mnuMain_File)
+        Me.mnuMain_File.Name = "mnuMain_File"
         Me.mnuMain_File.Text = "File"
         Me.mnuMain_File.DropDownItems.Add(Me.FileMain_Save_Seperator)
+        Me.FileMain_Save_Seperator.Name = "FileMain_Save_Seperator"
         Me.mnuMain_File.DropDownItems.Add(Me.mnuMain_File_Save)
+        Me.mnuMain_File_Save.Name = "mnuMain_File_Save"
         Me.mnuMain_File_Save.Text = "Save"
         Me.tbrToolBar.Items.Add(Me.tbrToolBar_Save)
+        Me.tbrToolBar_Save.Name = "tbrToolBar_Save"
         Me.tbrToolBar_Save.Text = "Save"
         Me.tbrToolBar.Items.Add(Me.tbrToolBar_Cut)
+        Me.tbrToolBar_Cut.Name = "tbrToolBar_Cut"
         Me.tbrToolBar_Cut.Text = "Cut"
         Me.tbrToolBar.Items.Add(Me.tbrToolBar_Copy)
+        Me.tbrToolBar_Copy.Name = "tbrToolBar_Copy"
         Me.tbrToolBar_Copy.Text = "Copy"
         Me.tbrToolBar.Items.Add(Me.tbrToolBar_Paste)
+        Me.tbrToolBar_Paste.Name = "tbrToolBar_Paste"
         Me.tbrToolBar_Paste.Text = "Paste"
         Me.mnuMain_File.DropDownItems.Add(Me.mnuMain_File_SaveAs)
+        Me.mnuMain_File_SaveAs.Name = "mnuMain_File_SaveAs"
         Me.mnuMain_File_SaveAs.Text = "Save as"
         Me.tbrToolBar.Items.Add(Me.tbrToolBar_Download)
+        Me.tbrToolBar_Download.Name = "tbrToolBar_Download"
         Me.tbrToolBar_Download.Text = "Download"
         Me.mnuMain.Items.Add(Me.mnuMain_View)
+        Me.mnuMain_View.Name = "mnuMain_View"
         Me.mnuMain_View.Text = "View"
         Me.mnuMain_Configuration.DropDownItems.Add(Me.mnuMain_Device_Validate)
+        Me.mnuMain_Device_Validate.Name = "mnuMain_Device_Validate"
         Me.mnuMain_Device_Validate.Text = "Validate"
         Me.tbrToolBar.Items.Add(Me.tbrToolBar_Validate)
+        Me.tbrToolBar_Validate.Name = "tbrToolBar_Validate"
         Me.tbrToolBar_Validate.Text = "Validate"
         Me.tbrToolBar.Items.Add(Me.tbrToolBar_EnterManualMode)
+        Me.tbrToolBar_EnterManualMode.Name = "tbrToolBar_EnterManualMode"
         Me.tbrToolBar_EnterManualMode.Text = "Enter manual mode"
         Me.mnuMain_View.DropDownItems.Add(Me.mnuMain_View_EnterManualMode)
+        Me.mnuMain_View_EnterManualMode.Name = "mnuMain_View_EnterManualMode"
         Me.mnuMain_View_EnterManualMode.Text = "Enter manual mode"
         Me.mnuMain_Edit.DropDownItems.Add(Me.mnuMain_Edit_Cut)
+        Me.mnuMain_Edit_Cut.Name = "mnuMain_Edit_Cut"
         Me.mnuMain_Edit_Cut.Text = "Cut"
         Me.mnuMain_File.DropDownItems.Add(Me.ToolStripSeparator1)
+        Me.ToolStripSeparator1.Name = "ToolStripSeparator1"
         Me.mnuMain_File.DropDownItems.Add(Me.mnuMain_File_Close)
+        Me.mnuMain_File_Close.Name = "mnuMain_File_Close"
         Me.mnuMain_File_Close.Text = "Close"
         Me.tbrToolBar.Items.Add(Me.tbrToolBar_Close)
+        Me.tbrToolBar_Close.Name = "tbrToolBar_Close"
         Me.tbrToolBar_Close.Text = "Close"
         Me.mnuMain.Items.Add(Me.mnuMain_Tools)
+        Me.mnuMain_Tools.Name = "mnuMain_Tools"
         Me.mnuMain_Tools.Text = "Tools"
         Me.mnuMain_Tools.DropDownItems.Add(Me.mnuMain_Tools_ExportConfigSummary)
+        Me.mnuMain_Tools_ExportConfigSummary.Name = "mnuMain_Tools_ExportConfigSummary"
         Me.mnuMain_Tools_ExportConfigSummary.Text = "Export config summary"
         Me.DatasetMenuStrip.Items.Add(Me.Dataset_AddNewDataset_MenuItem)
+        Me.Dataset_AddNewDataset_MenuItem.Name = "Dataset_AddNewDataset_MenuItem"
         Me.Dataset_AddNewDataset_MenuItem.Text = ""
         Me.DatasetMenuStrip.Items.Add(Me.Dataset_DeleteFCDA_MenuItem)
+        Me.Dataset_DeleteFCDA_MenuItem.Name = "Dataset_DeleteFCDA_MenuItem"
         Me.Dataset_DeleteFCDA_MenuItem.Text = ""
         Me.DatasetMenuStrip.Items.Add(Me.Dataset_DeleteDataset_MenuItem)
+        Me.Dataset_DeleteDataset_MenuItem.Name = "Dataset_DeleteDataset_MenuItem"
         Me.Dataset_DeleteDataset_MenuItem.Text = ""
         Me.DatasetMenuStrip.Items.Add(Me.Dataset_ExpandDataset_MenuItem)
+        Me.Dataset_ExpandDataset_MenuItem.Name = "Dataset_ExpandDataset_MenuItem"
         Me.Dataset_ExpandDataset_MenuItem.Text = ""
         Me.mnuMain_Tools.DropDownItems.Add(Me.mnuMain_Tools_ExportConfigSCL)
+        Me.mnuMain_Tools_ExportConfigSCL.Name = "mnuMain_Tools_ExportConfigSCL"
         Me.mnuMain_Tools_ExportConfigSCL.Text = "Export config SCL"
         Me.ctxMenuSummary.Items.Add(Me.OpenSummaryMenuItem)
+        Me.OpenSummaryMenuItem.Name = "OpenSummaryMenuItem"
         Me.OpenSummaryMenuItem.Text = "Open summary"
         Me.DatasetToolStrip.Items.Add(Me.FCDA_Delete_ToolStripButton)
+        Me.FCDA_Delete_ToolStripButton.Name = "FCDA_Delete_ToolStripButton"
         Me.FCDA_Delete_ToolStripButton.Text = ""
         Me.DatasetToolStrip.Items.Add(Me.ToolStripSeparator5)
+        Me.ToolStripSeparator5.Name = "ToolStripSeparator5"
         Me.DatasetToolStrip.Items.Add(Me.FCDA_Expand_ToolStripButton)
+        Me.FCDA_Expand_ToolStripButton.Name = "FCDA_Expand_ToolStripButton"
         Me.FCDA_Expand_ToolStripButton.Text = ""
         Me.DatasetToolStrip.Items.Add(Me.FCDA_Refresh_ToolStripButton)
+        Me.FCDA_Refresh_ToolStripButton.Name = "FCDA_Refresh_ToolStripButton"
         Me.FCDA_Refresh_ToolStripButton.Text = ""
         Me.DatasetToolStrip.Items.Add(Me.FCDA_Count_ToolStripLabel)
+        Me.FCDA_Count_ToolStripLabel.Name = "FCDA_Count_ToolStripLabel"
         Me.FCDA_Count_ToolStripLabel.Text = ""
         Me.IEDMenuStrip.Items.Add(Me.Download_IEDMenuStrip)
+        Me.Download_IEDMenuStrip.Name = "Download_IEDMenuStrip"
         Me.Download_IEDMenuStrip.Text = "IED menu strip"
         Me.IEDMenuStrip.Items.Add(Me.Edit_IEDMenuStrip)
+        Me.Edit_IEDMenuStrip.Name = "Edit_IEDMenuStrip"
         Me.Edit_IEDMenuStrip.Text = "IED menu strip"
         Me.IEDMenuStrip.Items.Add(Me.ToolStripSeparator2)
+        Me.ToolStripSeparator2.Name = "ToolStripSeparator2"
         Me.IEDMenuStrip.Items.Add(Me.ToolStripSeparator3)
+        Me.ToolStripSeparator3.Name = "ToolStripSeparator3"
         Me.IEDMenuStrip.Items.Add(Me.Export_IEDMenuStrip)
+        Me.Export_IEDMenuStrip.Name = "Export_IEDMenuStrip"
         Me.Export_IEDMenuStrip.Text = "IED menu strip"
         Me.ctxCBDatset.Items.Add(Me.ctxCBDatset_EditDataset)
+        Me.ctxCBDatset_EditDataset.Name = "ctxCBDatset_EditDataset"
         Me.ctxCBDatset_EditDataset.Text = "Edit dataset"
         Me.ctxCBDatset.Items.Add(Me.ctxCBDatset_DeleteAssignment)
+        Me.ctxCBDatset_DeleteAssignment.Name = "ctxCBDatset_DeleteAssignment"
         Me.ctxCBDatset_DeleteAssignment.Text = "Delete assignment"
         Me.ctxCBDatset.Items.Add(Me.ctxCBDatset_CreateNew)
+        Me.ctxCBDatset_CreateNew.Name = "ctxCBDatset_CreateNew"
         Me.ctxCBDatset_CreateNew.Text = "Create new"
         Me.ctxCBDatset.Items.Add(Me.ToolStripSeparator6)
+        Me.ToolStripSeparator6.Name = "ToolStripSeparator6"
         Me.ctxMenuSummary.Items.Add(Me.UnmapAllToolStripMenuItem)
+        Me.UnmapAllToolStripMenuItem.Name = "UnmapAllToolStripMenuItem"
         Me.UnmapAllToolStripMenuItem.Text = "Unmap all"
         Me.ctxMenuSummary.Items.Add(Me.gsePubSepBar)
+        Me.gsePubSepBar.Name = "gsePubSepBar"
         Me.ctxMenuSummary.Items.Add(Me.ClearConfigurationToolStripMenuItem)
+        Me.ClearConfigurationToolStripMenuItem.Name = "ClearConfigurationToolStripMenuItem"
         Me.ClearConfigurationToolStripMenuItem.Text = "Clear configuration"
         Me.ctxMenuSummary.Items.Add(Me.ClearSelectedConfigurationToolStripMenuItem)
+        Me.ClearSelectedConfigurationToolStripMenuItem.Name = "ClearSelectedConfigurationToolStripMenuItem"
         Me.ClearSelectedConfigurationToolStripMenuItem.Text = "Clear selected configuration"
         Me.ctxMenuSummary.Items.Add(Me.ClearAllConfigurationToolStripMenuItem)
+        Me.ClearAllConfigurationToolStripMenuItem.Name = "ClearAllConfigurationToolStripMenuItem"
         Me.ClearAllConfigurationToolStripMenuItem.Text = "Clear all configuration"
         Me.ctxDeadband.Items.Add(Me.ctxDeadband_SetAllDbMenuItem)
+        Me.ctxDeadband_SetAllDbMenuItem.Name = "ctxDeadband_SetAllDbMenuItem"
         Me.ctxDeadband_SetAllDbMenuItem.Text = "Set all db"
         Me.ctxMenuSummary.Items.Add(Me.UpdateConfigurationTemplateToolStripMenuItem)
+        Me.UpdateConfigurationTemplateToolStripMenuItem.Name = "UpdateConfigurationTemplateToolStripMenuItem"
         Me.UpdateConfigurationTemplateToolStripMenuItem.Text = "Update configuration template"
         Me.ctxMenuSummary.Items.Add(Me.ToolStripSeparator7)
+        Me.ToolStripSeparator7.Name = "ToolStripSeparator7"
         Me.ctxDeadband.Items.Add(Me.ctxDeadband_SetAllRangeMenuItem)
+        Me.ctxDeadband_SetAllRangeMenuItem.Name = "ctxDeadband_SetAllRangeMenuItem"
         Me.ctxDeadband_SetAllRangeMenuItem.Text = "Set all range"
         Me.ctxDeadband.Items.Add(Me.ToolStripSeparator8)
+        Me.ToolStripSeparator8.Name = "ToolStripSeparator8"
         Me.ctxDeadband.Items.Add(Me.ctxDeadband_SetAllDbRngMenuItem)
+        Me.ctxDeadband_SetAllDbRngMenuItem.Name = "ctxDeadband_SetAllDbRngMenuItem"
         Me.ctxDeadband_SetAllDbRngMenuItem.Text = "Set all db rng"
         Me.ctxMenuSummary.Items.Add(Me.gseSubSepBar)
+        Me.gseSubSepBar.Name = "gseSubSepBar"
         Me.ctxMenuSummary.Items.Add(Me.ClearMappingToolStripMenuItem)
+        Me.ClearMappingToolStripMenuItem.Name = "ClearMappingToolStripMenuItem"
         Me.ClearMappingToolStripMenuItem.Text = "Clear mapping"
         Me.ctxMenuSummary.Items.Add(Me.ClearToolStripMenuItem)
+        Me.ClearToolStripMenuItem.Name = "ClearToolStripMenuItem"
         Me.ClearToolStripMenuItem.Text = "Clear"
         Me.ctxMenuSummary.Items.Add(Me.ClearAllMappingsToolStripMenuItem)
+        Me.ClearAllMappingsToolStripMenuItem.Name = "ClearAllMappingsToolStripMenuItem"
         Me.ClearAllMappingsToolStripMenuItem.Text = "Clear all mappings"
         Me.ctxMenuSummary.Items.Add(Me.UnmapMappingToolStripMenuItem)
+        Me.UnmapMappingToolStripMenuItem.Name = "UnmapMappingToolStripMenuItem"
         Me.UnmapMappingToolStripMenuItem.Text = "Unmap mapping"
         Me.ctxMenuSummary.Items.Add(Me.UnmapSelectedToolStripMenuItem)
+        Me.UnmapSelectedToolStripMenuItem.Name = "UnmapSelectedToolStripMenuItem"
         Me.UnmapSelectedToolStripMenuItem.Text = "Unmap selected"
         Me.DatasetMenuStrip.Items.Add(Me.Dataset_AddFCDA_MenuItem)
+        Me.Dataset_AddFCDA_MenuItem.Name = "Dataset_AddFCDA_MenuItem"
         Me.Dataset_AddFCDA_MenuItem.Text = ""
         Me.DatasetToolStrip.Items.Add(Me.FCDA_MoveUp_ToolStripButton)
+        Me.FCDA_MoveUp_ToolStripButton.Name = "FCDA_MoveUp_ToolStripButton"
         Me.FCDA_MoveUp_ToolStripButton.Text = ""
         Me.DatasetToolStrip.Items.Add(Me.FCDA_MoveDown_ToolStripButton)
+        Me.FCDA_MoveDown_ToolStripButton.Name = "FCDA_MoveDown_ToolStripButton"
         Me.FCDA_MoveDown_ToolStripButton.Text = ""
         Me.DatasetToolStrip.Items.Add(Me.ToolStripSeparator4)
+        Me.ToolStripSeparator4.Name = "ToolStripSeparator4"
         Me.DatasetToolStrip.Items.Add(Me.FCDA_Add_ToolStripButton)
+        Me.FCDA_Add_ToolStripButton.Name = "FCDA_Add_ToolStripButton"
         Me.FCDA_Add_ToolStripButton.Text = ""
         Me.lvSummary.View = System.Windows.Forms.View.Details
         Me.lvSummary.FullRowSelect = True
@@ -2378,6 +2445,8 @@ Partial Class frmMCLEditor
         Me.imgTabLarge.ImageSize = New System.Drawing.Size(32, 32)
         Me.imgBrowser_State.Images.AddRange(New System.Drawing.Image() {New System.Drawing.Bitmap(16, 16), My.Resources.Validate})
         Me.tvPages.ImageList = Me.imgTabs
+        ' the quality bits of an external binding start all clear
+        Me.txtExtRefQual_BitString.Text = New cQuality(0UI).ToString()
         Me.mnuMain.Visible = False
         Me.Controls.Add(Me.MCLSplitContainer)
         Me.Controls.Add(Me.tbrToolBar)

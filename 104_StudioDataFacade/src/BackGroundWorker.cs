@@ -57,6 +57,7 @@ namespace Studio.Data.Facade
 		YesContinueAll = 12,
 		YesContinueIgnoreAll = 13,
 		RenameSkip = 14,
+		YesAllNoCancel = 15,
 	}
 
 	/// <summary>
@@ -70,6 +71,11 @@ namespace Studio.Data.Facade
 		Success = 0,
 		SuccessWithWarning = 1,
 		Error = 2,
+		// Names the settings document's workers use for the same results
+		Successfully = Success,
+		SuccessfullyWithWarnings = SuccessWithWarning,
+		Succeeded_with_warnings = SuccessWithWarning,
+		Failed = Error,
 	}
 
 	/// <summary>

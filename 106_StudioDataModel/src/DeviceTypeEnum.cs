@@ -19,6 +19,7 @@ namespace Studio.Data.Model
     NonMelrovex = 11,
     S30 = 12,
     P3 = 13,
-    P5 = 14
+    P5 = 14,
+    Sepam = 15
   }
 }

@@ -36,5 +36,11 @@ namespace Studio.View.Controls
                 value = value.Replace(mDecimalSeparator, ".");
             return double.Parse(value.Replace(',', '.'), NumberStyles.Float, CultureInfo.InvariantCulture);
         }
+
+        /// <summary>The whole number in the text written in binary digits, e.g. "5" gives "101".</summary>
+        public static string IntToBinary(string value)
+        {
+            return Convert.ToString(int.Parse(value.Trim(), CultureInfo.InvariantCulture), 2);
+        }
     }
 }

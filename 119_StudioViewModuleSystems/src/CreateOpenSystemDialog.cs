@@ -26,7 +26,7 @@ namespace Studio.View.Module.Systems
         private Label mLabelInstruction;
         private PictureBox mPictureBox;
         private TableLayoutPanel mCommandsFL;
-        private Panel mSeparatorPanel;
+        private System.Windows.Forms.Panel mSeparatorPanel;
         #endregion
 
         #region Constructors

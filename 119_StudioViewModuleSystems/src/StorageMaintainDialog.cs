@@ -1,7 +1,7 @@
 using Melrovex.Common;
 using Melrovex.Globalization;
 
-using Studio.Data.Driver.Abstract;
+using Studio.MsgBox;
 using Studio.Infrastructure;
 using Studio.Settings.Properties;
 using Studio.View.Library;

@@ -9,6 +9,7 @@ using System.Drawing;
 using Melrovex.Common;
 using Melrovex.Globalization;
 using Melrovex.Registry;
+using Studio.MsgBox;
 using Studio.Data.Library;
 using Studio.Data.Library.Device;
 using Studio.Data.Model;
@@ -22,8 +23,7 @@ using Studio.Infrastructure;
 using Studio.View.Module.General;
 using Studio.View.Module.General.TLV;
 using Studio.View.Module.Device;
-using Studio.View.Module.IEC103.Workers.ExtendedPlatform;
-using Studio.Data.Driver.Modbus.SettingsFiles;
+//TMP using Studio.View.Module.IEC103.Workers.ExtendedPlatform;
 using Studio.View.Controls.Dialog;
 using Studio.Logger;
 using Studio.Registry;
@@ -41,8 +41,6 @@ using Studio.View.Module.Security.Dialogs;
 using Studio.View.Module.Systems.TLV;
 using System.Text;
 using Studio.View.Module.Systems.Managers;
-using Studio.Data.Facade.Device.Driver.PX30Ext.Protocols.ETHERNET;
-using Studio.Data.Model.Extensions;
 using Studio.Data.Driver.Utilities;
 using Studio.Data.Library.Device.Connection;
 using Utils = Studio.View.Module.General.Utils;
@@ -658,7 +656,7 @@ namespace Studio.View.Module.Systems
             bool containsDevices = nUtils.ContainsDevices(storage);
             // A storage with no elements holds only system archives, and exporting it is disabled.
             bool containsOnlySystemArchives = !nUtils.ContainsElements(storage);
-            bool enableDMSService = storageIsOpened && Utils.DmmsUtils.CanUseTorvatraService(DataFacade, Utils.DmmsUtils.DeviceScopeContext.Systems);
+            bool enableDMSService = storageIsOpened && Utils.DmmsUtils.CanUseTorvatraService(DataFacade, Utils.DmmsUtils.DeviceScopeContext.dscRoot);
             
             mSPExportSystemTSMI.Enabled = storageIsOpened && !containsOnlySystemArchives;
             mSPCompactSystemTSMI.Enabled = storageIsOpened;
@@ -693,7 +691,7 @@ namespace Studio.View.Module.Systems
             bool storageIsOpened = DataFacade.MainContainer.Container.Elements.Count > 0;
             bool containsDevices = nUtils.ContainsDevices(storage);
             bool containsOnlySystemArchives = !nUtils.ContainsElements(storage);
-            bool enableDMSService = storageIsOpened && Utils.DmmsUtils.CanUseTorvatraService(DataFacade, Utils.DmmsUtils.DeviceScopeContext.Systems);
+            bool enableDMSService = storageIsOpened && Utils.DmmsUtils.CanUseTorvatraService(DataFacade, Utils.DmmsUtils.DeviceScopeContext.dscRoot);
 
             mExportSystemTSMI.Enabled = storageIsOpened && !containsOnlySystemArchives;
             mCompactSystemTSMI.Enabled = storageIsOpened;
@@ -757,7 +755,7 @@ namespace Studio.View.Module.Systems
 
             using (StorageOperationWorker worker = new StorageOperationWorker(DataFacade, proxy, StorageOperationWorker.StorageOperation.Load))
             using (ProgressDialog dlg = ProgressDialog.Create(LanguageResources.GetString("UpdatingConfiguration"), string.Format(LanguageResources.CultureInformation, "{0}: {1}", LanguageResources.GetString("Loading"), proxy.Name),
-                                                                cancelable ? BackgroundChoiceButtons.Cancel : BackgroundChoiceButtons.None, worker, true, false, false, false))
+                                                                cancelable ? BackgroundChoiceButtons.Cancel : BackgroundChoiceButtons.Nothing, worker, true, false, false, false))
             {
                 // NOTE: studio splash
                 if (ServicesManager.Get<IApplicationController>().IsStartPageActive)
@@ -828,7 +826,7 @@ namespace Studio.View.Module.Systems
                 data.Logout();
 
             using (StorageOperationWorker worker = new StorageOperationWorker(DataFacade, proxy, StorageOperationWorker.StorageOperation.Unload))
-            using (ProgressDialog dlg = ProgressDialog.Create(LanguageResources.GetString("UpdatingConfiguration"), string.Format(LanguageResources.CultureInformation, "{0}: {1}", LanguageResources.GetString("Unload"), proxy.Name), BackgroundChoiceButtons.None, worker, true))
+            using (ProgressDialog dlg = ProgressDialog.Create(LanguageResources.GetString("UpdatingConfiguration"), string.Format(LanguageResources.CultureInformation, "{0}: {1}", LanguageResources.GetString("Unload"), proxy.Name), BackgroundChoiceButtons.Nothing, worker, true))
             {
                 // Launch the worker
                 dlg.Start(ServicesManager.Get<IApplicationController>().GetActiveForm());
@@ -860,7 +858,7 @@ namespace Studio.View.Module.Systems
 
         private bool RemoveStorageWithoutQuestion(StorageProxy proxy)
         {
-            return RemoveStorage(proxy, StorageOperationWorker.StorageOperation.RemoveWithoutCheck);
+            return RemoveStorage(proxy, StorageOperationWorker.StorageOperation.RemoveWithoutQuestion);
         }
 
         private bool RemoveStorage(StorageProxy proxy)
@@ -895,7 +893,7 @@ namespace Studio.View.Module.Systems
 
             using (StorageOperationWorker worker = new StorageOperationWorker(DataFacade, proxy, operationType))
             using (ProgressDialog dlg = ProgressDialog.Create(LanguageResources.GetString("Warning"),
-                                string.Format(LanguageResources.CultureInformation, "{0}: {1}", LanguageResources.GetString("Remove"), proxy.Name), BackgroundChoiceButtons.None,
+                                string.Format(LanguageResources.CultureInformation, "{0}: {1}", LanguageResources.GetString("Remove"), proxy.Name), BackgroundChoiceButtons.Nothing,
                                                                 worker, true))
             {
                 // Launch the worker
@@ -1029,7 +1027,7 @@ namespace Studio.View.Module.Systems
             using (StorageOperationWorker worker = new StorageOperationWorker(DataFacade, proxy, StorageOperationWorker.StorageOperation.Delete))
             using (ProgressDialog dlg = ProgressDialog.Create(LanguageResources.GetString("Warning"),
                                 string.Format(LanguageResources.CultureInformation, "{0}: {1}", LanguageResources.GetString("Remove"), proxy.Name),
-                                                                BackgroundChoiceButtons.None, worker, true))
+                                                                BackgroundChoiceButtons.Nothing, worker, true))
             {
                 // Launch the worker
                 dlg.Start(ServicesManager.Get<IApplicationController>().GetActiveForm());
@@ -1130,7 +1128,7 @@ namespace Studio.View.Module.Systems
             // a fixed pattern is passed in that position.
             using (StorageOperationWorker worker = new StorageOperationWorker(DataFacade, name, string.Empty, path, "*_*_*", StorageOperationWorker.StorageOperation.Attach))
             using (ProgressDialog dlg = ProgressDialog.Create(LanguageResources.GetString("UpdatingConfiguration"),
-                                string.Format(LanguageResources.CultureInformation, "{0}: {1}", LanguageResources.GetString("OpenSystem"), name), BackgroundChoiceButtons.None, worker, true))
+                                string.Format(LanguageResources.CultureInformation, "{0}: {1}", LanguageResources.GetString("OpenSystem"), name), BackgroundChoiceButtons.Nothing, worker, true))
             {
 
                 // The attach runs without an owner form. The storage is loaded only when the
@@ -1166,7 +1164,7 @@ namespace Studio.View.Module.Systems
             {
                 // Selecting the old storage first means the removal and any restart prompt act on
                 // that storage.
-                StorageProxy oldStorageProxy = DataFacade.SelectedElement = DataFacade.Proxies[DataFacade.MainContainer.Container.Elements[0]] as StorageProxy;
+                StorageProxy oldStorageProxy = (StorageProxy)(DataFacade.SelectedElement = DataFacade.Proxies[DataFacade.MainContainer.Container.Elements[0]] as StorageProxy);
 
                 if (oldStorageProxy != null && oldStorageProxy.TypedData.Path.Equals(newStoragePath, StringComparison.InvariantCultureIgnoreCase))
                     return false; // we don't need open the same system twice
@@ -1627,7 +1625,7 @@ namespace Studio.View.Module.Systems
                 // is refused, nothing is created.
                 if (OnlyOneStorageCanBeOpen(dlg.StoragePath))
                 {
-                    using (StorageOperationWorker worker = new StorageOperationWorker(DataFacade, dlg.StorageName, dlg.StorageDescription, dlg.StoragePath, dlg.StoragePassword, StorageOperationWorker.StorageOperation.AddNew))
+                    using (StorageOperationWorker worker = new StorageOperationWorker(DataFacade, dlg.StorageName, dlg.StorageDescription, dlg.StoragePath, dlg.StoragePassword, StorageOperationWorker.StorageOperation.New))
                     using (ProgressDialog progressDlg = ProgressDialog.Create(LanguageResources.GetString("UpdatingConfiguration"),
                                                                             string.Format(LanguageResources.CultureInformation, "{0}: {1}", LanguageResources.GetString("NewSystem"), dlg.StorageName),
                                                                             worker, true))
@@ -1847,7 +1845,7 @@ namespace Studio.View.Module.Systems
 
             using (StorageOperationWorker worker = new StorageOperationWorker(DataFacade, storageProxy, StorageOperationWorker.StorageOperation.Compact))
             using (ProgressDialog dlg = ProgressDialog.Create(LanguageResources.GetString("UpdatingConfiguration"),
-                string.Format(LanguageResources.CultureInformation, "{0}: {1}", LanguageResources.GetString("Compacting"), storageProxy.Name), BackgroundChoiceButtons.None, worker, true))
+                string.Format(LanguageResources.CultureInformation, "{0}: {1}", LanguageResources.GetString("Compacting"), storageProxy.Name), BackgroundChoiceButtons.Nothing, worker, true))
             {
                 dlg.Start(ServicesManager.Get<IApplicationController>().GetActiveForm());
             }
@@ -1936,7 +1934,7 @@ namespace Studio.View.Module.Systems
             {
                 bool cancelable = true;
                 using (ProgressDialog dlg = ProgressDialog.Create(LanguageResources.GetString("ReloadData"),
-                    string.Format(LanguageResources.CultureInformation, "{0}: {1}", LanguageResources.GetString("Reload"), storageProxy.Name), BackgroundChoiceButtons.None, worker, cancelable))
+                    string.Format(LanguageResources.CultureInformation, "{0}: {1}", LanguageResources.GetString("Reload"), storageProxy.Name), BackgroundChoiceButtons.Nothing, worker, cancelable))
                 {
                     dlg.Start(ServicesManager.Get<IApplicationController>().GetActiveForm());
                 }
@@ -1965,11 +1963,11 @@ namespace Studio.View.Module.Systems
                 {
                     case "NodeExportDataModelsForRoot":
                     case "NodeUpdateDataModelsForRoot":
-                        selectedDeviceList = Utils.DmmsUtils.GetFilteredDataDevices(DataFacade, Utils.DmmsUtils.DeviceScopeContext.Systems);
+                        selectedDeviceList = Utils.DmmsUtils.GetFilteredDataDevices(DataFacade, Utils.DmmsUtils.DeviceScopeContext.dscRoot);
                         break;
                     case "NodeExportDataModels":
                     case "NodeUpdateDataModels":
-                        selectedDeviceList = Utils.DmmsUtils.GetFilteredDataDevices(DataFacade, Utils.DmmsUtils.DeviceScopeContext.Devices);
+                        selectedDeviceList = Utils.DmmsUtils.GetFilteredDataDevices(DataFacade, Utils.DmmsUtils.DeviceScopeContext.dscSelectedNode);
                         break;
                 }
 
@@ -2022,7 +2020,7 @@ namespace Studio.View.Module.Systems
             ChangeLanguage();
 
             String currentStudioLang = Studio.Registry.Settings.Instance.Language;
-            String studioPath = AppRegistry.GetValueAsString("Path");
+            String studioPath = Melrovex.Registry.AppRegistry.GetValueAsString("Path");
             String serviceName = "Wavewin";
 
             if (string.IsNullOrEmpty(studioPath))
@@ -2063,7 +2061,7 @@ namespace Studio.View.Module.Systems
             if (Environment.OSVersion.Version.Major > 5)
                 wavewinSettingsFolder = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "Wavewin");
             else
-                wavewinSettingsFolder = Path.Combine(AppRegistry.GetValueAsString("Path"), "WaveWin");
+                wavewinSettingsFolder = Path.Combine(Melrovex.Registry.AppRegistry.GetValueAsString("Path"), "WaveWin");
 
             // The folder is created only on newer Windows. On older systems a missing folder makes
             // the write fail into the catch block.

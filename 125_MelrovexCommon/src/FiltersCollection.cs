@@ -22,5 +22,13 @@ namespace Melrovex.Common
                 return null;
             }
         }
+
+        /// <summary>
+        /// Whether a filter of that name is in the collection.
+        /// </summary>
+        public bool Contains(string name)
+        {
+            return this[name] != null;
+        }
     }
 }

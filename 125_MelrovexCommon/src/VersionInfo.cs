@@ -21,6 +21,47 @@ namespace Melrovex.Common
             }
         }
 
+        public static string AssemblyTitle
+        {
+            get
+            {
+                AssemblyTitleAttribute attribute = Program.GetCustomAttribute<AssemblyTitleAttribute>();
+                return attribute == null ? Program.GetName().Name : attribute.Title;
+            }
+        }
+
+        public static string AssemblyVersion
+        {
+            get { return Program.GetName().Version.ToString(); }
+        }
+
+        public static string AssemblyDescription
+        {
+            get
+            {
+                AssemblyDescriptionAttribute attribute = Program.GetCustomAttribute<AssemblyDescriptionAttribute>();
+                return attribute == null ? string.Empty : attribute.Description;
+            }
+        }
+
+        public static string AssemblyCompany
+        {
+            get
+            {
+                AssemblyCompanyAttribute attribute = Program.GetCustomAttribute<AssemblyCompanyAttribute>();
+                return attribute == null ? string.Empty : attribute.Company;
+            }
+        }
+
+        public static string AssemblyCopyright
+        {
+            get
+            {
+                AssemblyCopyrightAttribute attribute = Program.GetCustomAttribute<AssemblyCopyrightAttribute>();
+                return attribute == null ? string.Empty : attribute.Copyright;
+            }
+        }
+
         public static string AssemblyVersionWithStage
         {
             get { return Program.GetName().Version.ToString() + Stage; }

@@ -1,5 +1,6 @@
 /* Stand-in for the Windows kernel32.dll functions the programs call that Mono does not provide:
-   WritePrivateProfileString writes a key of an INI file as Windows does; Sleep waits milliseconds. */
+   WritePrivateProfileString writes a key of an INI file as Windows does; Sleep waits milliseconds;
+   GetUserDefaultLCID/GetUserDefaultLocaleName give the user's locale from LC_ALL or LANG. */
 #include <stdio.h>
 #include <stdlib.h>
 #include <string.h>
@@ -89,4 +90,46 @@ int WritePrivateProfileString(const char *app, const char *key, const char *str,
 void Sleep(unsigned int ms)
 {
     usleep(ms * 1000u);
+}
+
+/* The user's locale as Windows names it ("en-GB"), from LC_ALL or LANG; the C/POSIX locale is en-US. */
+static void user_locale(char *name, size_t size)
+{
+    const char *env = getenv("LC_ALL");
+    size_t i;
+    if (env == NULL || *env == '\0') env = getenv("LANG");
+    if (env == NULL || *env == '\0' || strcmp(env, "C") == 0 || strncmp(env, "C.", 2) == 0 || strcmp(env, "POSIX") == 0)
+        env = "en_US";
+    for (i = 0; i + 1 < size && env[i] != '\0' && env[i] != '.' && env[i] != '@'; i++)
+        name[i] = env[i] == '_' ? '-' : env[i];
+    name[i] = '\0';
+}
+
+/* Writes the locale name as UTF-16 and returns its length with the terminator, or 0 when it doesn't fit. */
+int GetUserDefaultLocaleName(unsigned short *buffer, int size)
+{
+    char name[86];
+    int i, n;
+    user_locale(name, sizeof name);
+    n = (int)strlen(name);
+    if (buffer == NULL || size <= n) return 0;
+    for (i = 0; i <= n; i++) buffer[i] = (unsigned char)name[i];
+    return n + 1;
+}
+
+/* The locale identifier of the user's locale; locales without one give LOCALE_CUSTOM_UNSPECIFIED, as on Windows. */
+int GetUserDefaultLCID(void)
+{
+    static const struct { const char *name; int lcid; } known[] = {
+        { "en-US", 0x0409 }, { "en-GB", 0x0809 }, { "en-AU", 0x0C09 }, { "en-CA", 0x1009 }, { "en-IN", 0x4009 },
+        { "de-DE", 0x0407 }, { "de-AT", 0x0C07 }, { "de-CH", 0x0807 }, { "fr-FR", 0x040C }, { "fr-CA", 0x0C0C },
+        { "es-ES", 0x0C0A }, { "es-MX", 0x080A }, { "it-IT", 0x0410 }, { "pt-BR", 0x0416 }, { "pt-PT", 0x0816 },
+        { "ru-RU", 0x0419 }, { "pl-PL", 0x0415 }, { "nl-NL", 0x0413 }, { "zh-CN", 0x0804 }, { "ja-JP", 0x0411 },
+    };
+    char name[86];
+    size_t i;
+    user_locale(name, sizeof name);
+    for (i = 0; i < sizeof known / sizeof known[0]; i++)
+        if (strcasecmp(name, known[i].name) == 0) return known[i].lcid;
+    return 0x1000;
 }

@@ -17,7 +17,7 @@ namespace ConnectionModule.Tests
             TestEnvironment.Init();
             var general = new Studio.View.Module.General.ViewModule();
             var module = new Studio.View.Module.Connection.ConnectionModule();
-            var device = new DataDevice(null);
+            var device = new DataDevice(null) { ModelId = "P141" };
             var port = new DataDevicePort(-1, 3, true, device);
             device.Elements.Add(port);
             var folder = new DataConnectionFolder(port);
@@ -44,6 +44,7 @@ namespace ConnectionModule.Tests
                 Assert.Single(TestEnvironment.Container.DefaultChanges);
                 Assert.Same(first, TestEnvironment.Container.DefaultChanges[0].Key);
                 Assert.Same(second, TestEnvironment.Container.DefaultChanges[0].Value);
+
             }
             finally
             {

@@ -13,7 +13,7 @@ namespace ConnectionModule.Tests
     /// </summary>
     public class PanelTests
     {
-        [Fact(Skip = "The explorer creates the print module's page setup dialog, which calls kernel32 GetUserDefaultLCID, which the kernel32 stand-in does not have yet")]
+        [Fact]
         public void ExplorerPanel_InstallRegistersTheExplorerSite_AndShowsLoadingUntilTheFacadeIsReady()
         {
             TestEnvironment.Init();
@@ -38,6 +38,16 @@ namespace ConnectionModule.Tests
             finally
             {
                 module.Uninstall();
+                // the program uninstalls its panels only on exit: the explorer's presenter stays subscribed to the
+                // shared facade, where it would answer the selections of the later tests with no tree loaded
+                var field = typeof(Studio.Data.Facade.DataFacade).GetField("SelectionChanged", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic);
+                var handlers = (System.Delegate)field.GetValue(TestEnvironment.Facade);
+                foreach (var handler in handlers?.GetInvocationList() ?? new System.Delegate[0])
+                {
+                    if (handler.Target is Studio.View.Panel.Explorer.PanelExplorerPresenter)
+                        handlers = System.Delegate.Remove(handlers, handler);
+                }
+                field.SetValue(TestEnvironment.Facade, handlers);
             }
         }
 

@@ -12,6 +12,8 @@ using Studio.Data.Model.Configuration;
 using Studio.Data.Model.Events;
 using Studio.Infrastructure;
 
+[assembly: Xunit.CollectionBehavior(DisableTestParallelization = true)]
+
 namespace ConnectionModule.Tests
 {
     /// <summary>
@@ -26,6 +28,7 @@ namespace ConnectionModule.Tests
         public static readonly DataFacade Facade = new DataFacade { MainContainer = Container };
         public static readonly ConnectionsManager Connections = new ConnectionsManager();
         public static readonly MenuStrip MainMenu = new MenuStrip();
+        public static readonly ApplicationController Controller = new ApplicationController();
 
         static TestEnvironment()
         {
@@ -35,7 +38,7 @@ namespace ConnectionModule.Tests
             MainMenu.Items.Add(new ToolStripMenuItem { Name = "mViewTSMI" });
             MainMenu.Items.Add(new ToolStripMenuItem { Name = "mOptionsTSMI" });
             Sites.RegisterSite(KnownExtensionSites.MainMenuStrip, MainMenu);
-            ServicesManager.RegisterService(typeof(IApplicationController), new ApplicationController());
+            ServicesManager.RegisterService(typeof(IApplicationController), Controller);
             ServicesManager.RegisterService(typeof(IExtensionSiteManager), Sites);
             ServicesManager.RegisterService(typeof(IDataFacade), Facade);
             ServicesManager.RegisterService(typeof(IConnectionsManager), Connections);

@@ -9,6 +9,8 @@ Public NotInheritable Class DialogCloser
     Private ReadOnly m_Timer As New Timer() With {.Interval = 200}
     Private ReadOnly m_Keep As Form()
     Public ReadOnly Texts As New List(Of String)
+    ''' <summary>What to do with a window, by its type's full name, in place of closing it.</summary>
+    Public ReadOnly Answers As New Dictionary(Of String, Action(Of Form))
 
     Public Sub New(ParamArray keep As Form())
         m_Keep = keep
@@ -18,7 +20,9 @@ Public NotInheritable Class DialogCloser
 
     Private Sub Tick(sender As Object, e As EventArgs)
         For Each f As Form In Application.OpenForms.Cast(Of Form)().ToArray()
-            If f.Modal AndAlso Not m_Keep.Contains(f) Then
+            If f.Modal AndAlso Answers.ContainsKey(f.GetType().FullName) Then
+                Answers(f.GetType().FullName)(f)
+            ElseIf f.Modal AndAlso Not m_Keep.Contains(f) Then
                 Texts.Add(f.Text & ": " & String.Join(" | ", AllTexts(f)))
                 f.DialogResult = DialogResult.Cancel
                 f.Close()

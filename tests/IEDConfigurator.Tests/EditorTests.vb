@@ -29,6 +29,8 @@ Public Class EditorTests
     ''' <summary>Shows the editor's page of the tree node with the text, as a click on it does.</summary>
     Private Shared Sub SelectPage(ByVal editor As frmMCLEditor, ByVal text As String)
         Dim tree As TreeView = DirectCast(editor.Controls.Find("tvPages", True).Single(), TreeView)
+        ' the IED's node is opened first, as a click on its sign does
+        tree.Nodes(0).Expand()
         tree.SelectedNode = tree.Nodes(0).Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = text)
     End Sub
 
@@ -46,13 +48,45 @@ Public Class EditorTests
             Dim editor As frmMCLEditor = OpenEditor(cid)
             Assert.Equal("IED1", editor.GetMCLScratchpad().IEDDetails.IEDName)
             SelectPage(editor, "IED details")
-            Field(editor, "txtIEDDescription").Text = "Edited bay"
+            Field(editor, "txtSubstationID").Text = "BAY7"
             Assert.EndsWith("  *", editor.Text)
 
             Assert.True(editor.SaveConfiguration(cid), String.Join(Environment.NewLine, editor.ErrorMsgs))
-
             Assert.False(editor.Text.EndsWith("  *"))
-            Assert.Equal("Edited bay", New SCLLib.cSCL(cid).GenerateIEDSummary()(0).IEDDescription)
+            Assert.Equal("BAY7", New SCLLib.cSCL(cid).GetSCLHeaderData().HeaderID)
+        End Using
+    End Sub
+
+    ''' <summary>Picks the first model of the template dialog's list and presses Select.</summary>
+    Private Shared Sub PickTheFirstTemplate(ByVal dialog As Form)
+        Dim tree As TreeView = dialog.Controls.Find("_tvlTemplates", True).Single().Controls.OfType(Of TreeView)().Single()
+        tree.Nodes(0).Expand()
+        tree.SelectedNode = tree.Nodes(0).Nodes(0)
+        AllControls(dialog).OfType(Of ToolStrip)().SelectMany(Function(t) t.Items.Find("_Select_ToolStripButton", True)).Single().PerformClick()
+    End Sub
+
+    Private Shared Iterator Function AllControls(ByVal parent As Control) As IEnumerable(Of Control)
+        For Each child As Control In parent.Controls
+            Yield child
+            For Each grandChild As Control In AllControls(child)
+                Yield grandChild
+            Next
+        Next
+    End Function
+
+    <Fact>
+    Public Sub MakesANewConfigurationFromATemplate()
+        Using closer As New DialogCloser(m_Main)
+            closer.Answers(GetType(frmNewMCL).FullName) = AddressOf PickTheFirstTemplate
+            m_Main.Show()
+            m_Main.SetIECEdition(1)
+
+            Call New cNewConfiguration(m_Main, cNewConfiguration.NEWCONFIG_MODE.NEWCONFIG).Execute()
+
+            Assert.True(m_Main.MdiChildren.OfType(Of frmMCLEditor)().Any(), String.Join(Environment.NewLine, closer.Texts))
+            Dim editor As frmMCLEditor = m_Main.MdiChildren.OfType(Of frmMCLEditor)().Single()
+            Assert.Equal("TEMPLATE", editor.GetMCLScratchpad().IEDDetails.IEDName)
+            Assert.Equal("192.168.1.10", editor.GetMCLScratchpad().CommunicationsConfig.Addresses.IPAddress)
         End Using
     End Sub
 
@@ -69,12 +103,12 @@ Public Class EditorTests
 
             Dim editor As frmMCLEditor = OpenEditor(mcl)
             SelectPage(editor, "IED details")
-            Field(editor, "txtIEDDescription").Text = "Edited bay"
+            Field(editor, "txtSubstationID").Text = "BAY7"
             Assert.True(editor.SaveConfiguration(mcl), String.Join(Environment.NewLine, editor.ErrorMsgs))
 
-            Dim decodedIed As New SCLLib.cIEDIdentification()
-            Assert.True(codec.DecodeMCLFromMCB(mcl, New cMCLData(), decodedIed), codec.ErrorMessage)
-            Assert.Equal("Edited bay", decodedIed.IEDDescription)
+            Dim decoded As New cMCLData()
+            Assert.True(codec.DecodeMCLFromMCB(mcl, decoded, New SCLLib.cIEDIdentification()), codec.ErrorMessage)
+            Assert.Equal("BAY7", decoded.IEDDetails.SCLID)
         End Using
     End Sub
 
@@ -85,7 +119,9 @@ Public Class EditorTests
             m_Main.SetIECEdition(2)
             Dim editor As frmMCLEditor = OpenEditor(m_Files.Write("ied1.cid", TestFolder.CID))
             Dim log As ctlValidationLog = DirectCast(Field(editor, "ctlValidation"), ctlValidationLog)
-            Dim validate As ToolStripButton = DirectCast(Field(editor, "tbrToolBar"), ToolStrip).Items.OfType(Of ToolStripButton)().Single(Function(b) b.Name = "tbrToolBar_Validate")
+            ' the editor's tool bar, or the main window's where it is merged into it
+            Dim validate As ToolStripItem = m_Main.TheToolStrip.Items.Find("tbrToolBar_Validate", True).
+                Concat(DirectCast(Field(editor, "tbrToolBar"), ToolStrip).Items.Find("tbrToolBar_Validate", True)).First()
 
             validate.PerformClick()
             Dim errorsOfTheTemplate As Integer = log.ValErrCount

@@ -96,26 +96,34 @@ namespace StudioModules.Tests
             Assert.Equal(1, closes);
         }
 
+        // Declining the disclaimer ends the application through Application.Exit, which would end
+        // every later dialog of the test run too, so only its acceptance is run here.
         [Fact]
-        public void Install_DeclinedDisclaimer_ClosesTheApplication()
+        public void Install_ShowsTheDisclaimer_AndGoesOnOnceAccepted()
         {
             TestEnvironment.Init();
             SetStoredPassword(null);
             Studio.Settings.Properties.Settings.Default.ShowDisclaimer = true;
+            bool shown = false;
             int closes = 0;
             try
             {
                 TestEnvironment.WithModalAnswer(form =>
                 {
                     if (form is DisclaimerDialog)
-                        TestEnvironment.Find<Button>(form, "mCancelButton").PerformClick();
+                    {
+                        shown = true;
+                        TestEnvironment.Find<CheckBox>(form, "mAcceptCheckBox").Checked = true;
+                        TestEnvironment.Find<Button>(form, "mOkButton").PerformClick();
+                    }
                 }, () => closes = InstallCountingCloses(new SecurityModule()));
             }
             finally
             {
                 Studio.Settings.Properties.Settings.Default.ShowDisclaimer = false;
             }
-            Assert.Equal(1, closes);
+            Assert.True(shown);
+            Assert.Equal(0, closes);
         }
 
         [Fact]

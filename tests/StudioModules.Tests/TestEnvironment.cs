@@ -4,6 +4,10 @@ using System.Linq;
 using System.Windows.Forms;
 using Studio.Infrastructure;
 using Studio.Security;
+using Xunit;
+
+// The modal-dialog answerer acts on every open form, so the test classes must not run side by side.
+[assembly: CollectionBehavior(DisableTestParallelization = true)]
 
 namespace StudioModules.Tests
 {
@@ -17,6 +21,7 @@ namespace StudioModules.Tests
         public static readonly ApplicationController Controller = new ApplicationController();
         public static readonly string PasswordFolder = NewTempFolder();
         public static readonly PasswordManager Passwords = new PasswordManager(new FilePasswordProvider(PasswordFolder));
+        public static readonly Studio.Data.Facade.DataFacade Facade = new Studio.Data.Facade.DataFacade { MainContainer = new ContainerDouble() };
 
         static TestEnvironment()
         {
@@ -26,6 +31,7 @@ namespace StudioModules.Tests
             ServicesManager.RegisterService(typeof(IApplicationController), Controller);
             ServicesManager.RegisterService(typeof(IExtensionSiteManager), new ExtensionSiteManager());
             ServicesManager.RegisterService(typeof(IPasswordManager), Passwords);
+            ServicesManager.RegisterService(typeof(Studio.Data.Facade.IDataFacade), Facade);
             Studio.Settings.Properties.Settings.Default.ShowDisclaimer = false;
         }
 

@@ -22,7 +22,7 @@ namespace View.Tests
             public void ShowCustomPageSetupDialog() { PageSetups++; }
         }
 
-        [Fact(Skip = "The module's page setup dialog calls kernel32 GetUserDefaultLCID/GetUserDefaultLocaleName, which the kernel32 stand-in does not have yet")]
+        [Fact]
         public void PrintModule_PrintsPreviewsAndSetsUpTheActivePrintableDocument()
         {
             TestEnvironment.Init();

@@ -16,7 +16,6 @@ using Studio.Data.Model.Configuration;
 using Studio.Data.Model.Security;
 using Studio.Infrastructure.Constants;
 using Studio.View.Module.Document.Editors;
-using Studio.View.Module.Document.SettingsDocumentFormatters;
 using Studio.View.Module.Document.SettingsDocumentWorkers.Validators;
 using Studio.View.Module.Document.SettingsDocumentWorkers.Builders;
 using Studio.View.Module.Documents.SettingsDocumentFormatters;

@@ -33,7 +33,7 @@ namespace Studio.View.Module.VelraBex.NodeHelpers
             {
                 // Appends the family type to the base key, giving "<base>,EPRO" in the form the
                 // general module uses for matching.
-                return string.Format(CultureInfo.InvariantCulture, "{0},{1}", base.CompatibleType, Data.Model.Configuration.DataDeviceType.EPRO);
+                return string.Format(CultureInfo.InvariantCulture, "{0},{1}", base.CompatibleType, Data.Model.EProProtocol.EPro);
             }
         }
 

@@ -12,7 +12,7 @@ namespace Studio.View.Module.VelraBex.NodeHelpers
         {
             get
             {
-                return string.Format(CultureInfo.InvariantCulture, "{0},{1}", base.CompatibleType, Data.Model.Configuration.DataDeviceType.EPRO);
+                return string.Format(CultureInfo.InvariantCulture, "{0},{1}", base.CompatibleType, Data.Model.EProProtocol.EPro);
             }
         }
     }

@@ -19,7 +19,7 @@ namespace Studio.View.Module.VelraBex.NodeHelpers
             {
                 // Unlike most helpers, the key is built from the folder type instead of the base
                 // key, for example "<DataFileFolder type>,23,EPRO".
-                return string.Format(CultureInfo.InvariantCulture, "{0},{1},{2}", typeof(DataFileFolder).ToString(), "23", Data.Model.Configuration.DataDeviceType.EPRO);
+                return string.Format(CultureInfo.InvariantCulture, "{0},{1},{2}", typeof(DataFileFolder).ToString(), "23", Data.Model.EProProtocol.EPro);
             }
         }
 

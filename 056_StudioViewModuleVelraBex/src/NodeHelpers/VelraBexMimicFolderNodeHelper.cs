@@ -20,7 +20,7 @@ namespace Studio.View.Module.VelraBex.NodeHelpers
             {
                 // Differs from the logic folder key only by "22", so the two values must stay
                 // distinct.
-                return string.Format(CultureInfo.InvariantCulture, "{0},{1},{2}", typeof(DataFileFolder).ToString(), "22", Data.Model.Configuration.DataDeviceType.EPRO);
+                return string.Format(CultureInfo.InvariantCulture, "{0},{1},{2}", typeof(DataFileFolder).ToString(), "22", Data.Model.EProProtocol.EPro);
             }
         }
 

@@ -26,7 +26,16 @@ namespace Studio.Data.Facade.Workers
         Extract = 3,
 
         /// <summary>Extrage toate fișierele din arhiva curenta</summary>
-        ExtractAll = 4
+        ExtractAll = 4,
+
+        // Names the disturbance records dialog uses: loading the list, extracting a record,
+        // saving (downloading) it without extraction
+        DisturbancesListExtract = LoadList,
+        UploadDisturbances = LoadList,
+        DisturbanceExtract = Extract,
+        ExtractDisturbances = Extract,
+        DisturbanceSave = Save,
+        DownloadEventFile = Save
     }
 
     /// <summary>

@@ -27,7 +27,8 @@ namespace Studio.Data.Facade.Workers {
 
         public enum ExtractEventsAction {
             DownloadFile,
-            ReadMetadata
+            ReadMetadata,
+            Extract = DownloadFile
         }
         #endregion
 

@@ -533,17 +533,17 @@ namespace Studio.View.Module.Courier.Workers
 
             if (this.mConvertedCount == 0)
             {
-                base.Status = BackgroundOperationStatus.FAIL;
+                base.Status = BackgroundOperationStatus.Error;
                 return;
             }
 
             if (this.mWarning)
             {
-                base.Status = BackgroundOperationStatus.SUCCESS_WITH_WARNING;
+                base.Status = BackgroundOperationStatus.SuccessWithWarning;
                 return;
             }
 
-            base.Status = BackgroundOperationStatus.SUCCESS;
+            base.Status = BackgroundOperationStatus.Success;
         }
 
         /// <summary>

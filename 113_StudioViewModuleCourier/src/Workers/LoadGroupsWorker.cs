@@ -82,12 +82,12 @@ namespace Studio.View.Module.Courier.Workers
                 if (base.Succeeded)
                 {
                     base.StatusSuccessId = "OperationSuccess";
-                    base.Status = BackgroundOperationStatus.SUCCESS;
+                    base.Status = BackgroundOperationStatus.Success;
                 }
                 else
                 {
                     base.StatusErrorId = "OperationFail";
-                    base.Status = BackgroundOperationStatus.FAIL;
+                    base.Status = BackgroundOperationStatus.Error;
                 }
             }
             finally

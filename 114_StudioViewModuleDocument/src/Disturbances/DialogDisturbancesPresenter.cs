@@ -191,7 +191,7 @@ namespace Studio.View.Module.Document.Disturbances
         {
             // Only Sepam devices get the four status columns; other device types get rows with
             // just ID and title.
-            if (this.mDevice.DeviceType != DeviceTypeEnum.Sepam)
+            if (this.mDevice.DeviceType != (int)DeviceTypeEnum.Sepam)
             {
                 return;
             }

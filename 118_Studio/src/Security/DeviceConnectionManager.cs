@@ -108,7 +108,7 @@ namespace Studio.Security
                 proxy.IsLogOn = true;
             }
 
-            SecurityContext.PasswordExchangeStatus = SecurityContext.ExchangeStatus.Success;
+            SecurityContext.PasswordExchangeStatus = SecurityContext.ExchangeStatus.Done;
         }
 
         void HandleLoggedIEC103Device(string deviceType, string softwareVersion)
@@ -125,7 +125,7 @@ namespace Studio.Security
                 proxy.IsLogOn = true;
             }
 
-            SecurityContext.PasswordExchangeStatus = SecurityContext.ExchangeStatus.Success;
+            SecurityContext.PasswordExchangeStatus = SecurityContext.ExchangeStatus.Done;
         }
 
         /// <summary>
@@ -188,7 +188,7 @@ namespace Studio.Security
                 if (associationHelper != null)
                     connectionProxy.TestConnectionResult = associationHelper.CheckAssociationStatus();
 
-                if (deviceProxy.TypedData.DeviceType == (int)DeviceTypeEnum.IEC103)
+                if (deviceProxy.TypedData.ProtocolType == (int)ProtocolTypeEnum.IEC103)
                     commandControl = new AIec103CommandControl(connectionProxy);
                 else
                     commandControl = new ACourierCommandControl(connectionProxy);

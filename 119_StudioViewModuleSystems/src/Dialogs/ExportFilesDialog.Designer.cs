@@ -272,8 +272,8 @@ namespace Studio.View.Module.Systems.Dialogs
         private ToolStripStatusLabel mTitleIcon;
         private ToolStripStatusLabel mLabelCategory;
         private Label mSubTitle;
-        private Panel mSeparatorPanel;
-        private Panel mSeparatorPanel2;
+        private System.Windows.Forms.Panel mSeparatorPanel;
+        private System.Windows.Forms.Panel mSeparatorPanel2;
         private TableLayoutPanel tableLayoutPanel1;
         private TableLayoutPanel tablePanelPageLayout;
         private Button buttonCancel;

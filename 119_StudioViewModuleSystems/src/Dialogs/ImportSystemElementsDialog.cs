@@ -3,7 +3,6 @@ using Melrovex.Globalization;
 using Studio.Data.Library;
 using Studio.Data.Model;
 using Studio.Infrastructure;
-using Studio.View.Library.Forms.Main;
 using Studio.View.Module.Systems.TLV;
 
 namespace Studio.View.Module.Systems.Dialogs

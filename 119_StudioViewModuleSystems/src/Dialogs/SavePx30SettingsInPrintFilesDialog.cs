@@ -9,14 +9,13 @@ using Studio.View.Controls.Dialog;
 using Studio.Data.Facade;
 using Studio.Data.Facade.FilesManagement;
 using Studio.Data.Library;
-using Studio.Data.Library.Extension;
 using Studio.Data.Model.Configuration;
 using Studio.Infrastructure;
 using Studio.View.Module.General.NodeHelper;
 using Studio.View.Module.General.TLV;
 using Studio.View.Module.General.TLV.Controls;
 using Studio.View.Module.General.TLV.Elements.File;
-using Studio.View.Module.IEC103.Workers;
+//TMP using Studio.View.Module.IEC103.Workers;
 using Studio.View.Module.Systems.Managers.Models;
 using Studio.View.Library;
 

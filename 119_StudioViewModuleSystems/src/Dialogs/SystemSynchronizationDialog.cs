@@ -1,11 +1,10 @@
 using Melrovex;
 using Melrovex.Globalization;
+using Studio.MsgBox;
 using Studio.Data.Facade;
 using Studio.Data.Facade.StorageManager;
 using Studio.Data.Model;
 using Studio.Data.Model.Exceptions.DatabaseAdapter;
-using Studio.Infrastructure.Common;
-using Studio.Infrastructure.Controls.Dialog;
 using Studio.Logger;
 using Studio.View.Controls.Dialog;
 using Studio.View.Library;
@@ -295,7 +294,7 @@ namespace Studio.View.Module.Systems.Dialogs {
                 // The general view module is looked up by the key in generalViewModuleName. If the
                 // lookup yields no ViewModule, reading NodeHelpers throws, and the catch below
                 // reports CouldNotReloadSystem.
-                ViewModule generalViewModule = ViewModulesCollection.Instance[generalViewModuleName] as ViewModule;
+                General.ViewModule generalViewModule = ViewModulesCollection.Instance[generalViewModuleName] as General.ViewModule;
 
                 using (CompareSystemsWorker worker = new CompareSystemsWorker(_mainSystem, _externalSystemStructure, generalViewModule.NodeHelpers)) {
                     ProgressDialog.Create(LanguageResources.GetString("ComparingSystems"), string.Format("{0}...", LanguageResources.GetString("ComparingSystems")),

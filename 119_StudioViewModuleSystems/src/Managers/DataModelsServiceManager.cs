@@ -64,7 +64,7 @@ namespace Studio.View.Module.Systems.Managers
                     string.Format("{0}...", LanguageResources.GetString(operationDescriptionIn)),
                     BackgroundChoiceButtons.Cancel,
                     dmmsWorker,
-                    !Settings.Default.DisplayConfirmationOfSuccessfulFileOp);
+                    !Studio.Settings.Properties.Settings.Default.DisplayConfirmationOfSuccessfulFileOp);
 
                 // Start initialization of progress dialog.
                 progress.Start(ServicesManager.Get<IApplicationController>().GetActiveForm());

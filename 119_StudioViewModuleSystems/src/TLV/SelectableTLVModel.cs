@@ -90,7 +90,7 @@ namespace Studio.View.Module.Systems.TLV
                 // The Project node is always bold; it is drawn black again when its selector has
                 // no destination type or the destination is a StorageProxy, even if the level rule
                 // greyed it.
-                if (node.Data.Data != null && node.Data.Data.Level == SystemStructureLevelEnum.Project)
+                if (node.Data.Data != null && node.Data.Data.Level == SystemStructureLevelEnum.System)
                 {
                     node.NodeFont = node.BoldViewFont;
 
@@ -176,37 +176,37 @@ namespace Studio.View.Module.Systems.TLV
         {
             switch (levelSelection)
             {
-                case SystemStructureLevelEnum.Project:
-                    if (data.Level == SystemStructureLevelEnum.Project)
+                case SystemStructureLevelEnum.System:
+                    if (data.Level == SystemStructureLevelEnum.System)
                         return false;
                     else
                         return true;
                 case SystemStructureLevelEnum.Substation:
-                    if (data.Level == SystemStructureLevelEnum.Project ||
+                    if (data.Level == SystemStructureLevelEnum.System ||
                         data.Level == SystemStructureLevelEnum.Substation ||
-                        (data.Parent != null && data.Parent.Level == SystemStructureLevelEnum.Project))
+                        (data.Parent != null && data.Parent.Level == SystemStructureLevelEnum.System))
                         return false;
                     else
                         return true;
-                case SystemStructureLevelEnum.Server:
-                    if (data.Level == SystemStructureLevelEnum.Project ||
+                case SystemStructureLevelEnum.VoltageLevel:
+                    if (data.Level == SystemStructureLevelEnum.System ||
                         data.Level == SystemStructureLevelEnum.Substation ||
-                        data.Level == SystemStructureLevelEnum.Server ||
+                        data.Level == SystemStructureLevelEnum.VoltageLevel ||
                         (data.Parent != null && 
-                        (data.Parent.Level == SystemStructureLevelEnum.Project || 
+                        (data.Parent.Level == SystemStructureLevelEnum.System || 
                         data.Parent.Level == SystemStructureLevelEnum.Substation)))
                         return false;
                     else
                         return true;
-                case SystemStructureLevelEnum.Port:
-                    if (data.Level == SystemStructureLevelEnum.Project ||
+                case SystemStructureLevelEnum.Bay:
+                    if (data.Level == SystemStructureLevelEnum.System ||
                         data.Level == SystemStructureLevelEnum.Substation ||
-                        data.Level == SystemStructureLevelEnum.Server ||
-                        data.Level == SystemStructureLevelEnum.Port ||
+                        data.Level == SystemStructureLevelEnum.VoltageLevel ||
+                        data.Level == SystemStructureLevelEnum.Bay ||
                         (data.Parent != null && 
-                        (data.Parent.Level == SystemStructureLevelEnum.Project || 
+                        (data.Parent.Level == SystemStructureLevelEnum.System || 
                          data.Parent.Level == SystemStructureLevelEnum.Substation || 
-                         data.Parent.Level == SystemStructureLevelEnum.Server)))
+                         data.Parent.Level == SystemStructureLevelEnum.VoltageLevel)))
                         return false;
                     else
                         return true;

@@ -50,7 +50,7 @@ namespace Studio.View.Module.Systems.TLV
                     compareRes = element.Name.CompareTo(otherElement.Name);
                 }
             }
-            else if (otherElement.Level == SystemStructureLevelEnum.Project)
+            else if (otherElement.Level == SystemStructureLevelEnum.System)
             {
                 compareRes = 1;
             }
@@ -58,15 +58,15 @@ namespace Studio.View.Module.Systems.TLV
             {
                 compareRes = 1;
             }
-            else if (otherElement.Level == SystemStructureLevelEnum.Server)
+            else if (otherElement.Level == SystemStructureLevelEnum.VoltageLevel)
             {
                 compareRes = 1;
             }
-            else if (otherElement.Level == SystemStructureLevelEnum.Port)
+            else if (otherElement.Level == SystemStructureLevelEnum.Bay)
             {
                 compareRes = 1;
             }
-            else if (otherElement.Level == SystemStructureLevelEnum.Device)
+            else if (otherElement.Level == SystemStructureLevelEnum.Element)
             {
                 compareRes = -1;
             }

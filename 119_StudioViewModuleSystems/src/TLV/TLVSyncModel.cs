@@ -190,7 +190,7 @@ namespace Studio.View.Module.Systems.TLV
             if (ret != null)
             {
                 ret.NodeFont = ret.DefaultViewFont;
-                if (ret.Data.Data != null && ret.Data.Data.Level == SystemStructureLevelEnum.Project && constructedTree != SyncTree.StatusTree)
+                if (ret.Data.Data != null && ret.Data.Data.Level == SystemStructureLevelEnum.System && constructedTree != SyncTree.StatusTree)
                 {
                     ret.NodeFont = ret.BoldViewFont;
                 }

@@ -316,11 +316,11 @@ namespace Studio.View.Module.Systems.Workers
             {
                 if (warningPresents)
                 {
-                    Status = BackgroundOperationStatus.Warning;
+                    Status = BackgroundOperationStatus.SuccessWithWarning;
                 }
                 else
                 {
-                    Status = BackgroundOperationStatus.Finished;
+                    Status = BackgroundOperationStatus.Success;
                 }
             }
             else
@@ -339,7 +339,7 @@ namespace Studio.View.Module.Systems.Workers
             bool elementCanBeInserted = true;
             if (element.IsUniquePerLocation)
             {
-                List<IElement> elementsFromTheSameFolder = StorageUtils.GetElementsByType(element.TypeId, destElement.Elements);
+                List<IElement> elementsFromTheSameFolder = StorageUtils.GetElementsByType(element.TypeId, destElement.Elements).ToList();
 
                 foreach (IElement el in elementsFromTheSameFolder)
                 {
@@ -380,7 +380,7 @@ namespace Studio.View.Module.Systems.Workers
             }
             else
             {
-                List<DataDevice> devices = element.GetAllChildrenByType<DataDevice>();
+                List<DataDevice> devices = element.GetAllChildrenByType<DataDevice>().ToList();
                 foreach (var dataDevice in devices)
                 {
                     IElement matchingDevice = StorageUtils.FindMatchingUniqueDevice(dataDevice, destElement.Storage);
@@ -412,7 +412,7 @@ namespace Studio.View.Module.Systems.Workers
             {
                 string message = $"{LanguageResources.GetString("AnotherElementExistsAtDestination")}: {fullElementName}.{Environment.NewLine}";
                 message += $"{LanguageResources.GetString("DuplicateNamesNotSupported")}. {string.Format(LanguageResources.GetString("RenameOrSkip"), LanguageResources.GetString("Rename"), LanguageResources.GetString("Skip"))}.";
-                lastRenameQuestionResult = WaitForUserChoice(message, BackgroundChoiceButtons.SkipRenameCancel, false);
+                lastRenameQuestionResult = WaitForUserChoice(message, BackgroundChoiceButtons.RenameSkipCancel, false);
             }
 
             if (lastRenameQuestionResult == DialogResult.Yes)

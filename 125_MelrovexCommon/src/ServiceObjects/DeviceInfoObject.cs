@@ -8,5 +8,11 @@ namespace Melrovex.Common.ServiceObjects
     [Serializable]
     public class DeviceInfoObject
     {
+        /// <summary>
+        /// The device's protocol type id.
+        /// </summary>
+        public int DeviceTypeId { get; set; }
+
+        public string ModelNumber { get; set; }
     }
 }

@@ -6,13 +6,10 @@ using Studio.Data.Driver.File.Modbus;
 using Studio.Data.Facade.FilesManagement;
 using Studio.Data.Library;
 using Studio.Data.Model.Configuration;
-using Studio.Data.Resources;
 using Studio.Logger;
-using Studio.Logger.Constants;
 using Studio.View.Module.Document;
 using Studio.View.Module.Document.EventsDocument;
 using Studio.Data.Driver.File;
-using Studio.View.Settings.Settings;
 
 namespace Studio.View.Module.Modbus.Documents.Events
 {

@@ -1,7 +1,6 @@
 using Studio.Data.Library.Device;
 using Studio.View.Module.General.TLV.Elements.Device;
 using Studio.View.Library.Classes;
-using Studio.View.Module.General.NodeHelper.SubviewHandlers;
 using Studio.View.Module.General.TLV;
 
 namespace Studio.View.Module.NonMelrovex.TLV.Elements

@@ -67,7 +67,7 @@ namespace Studio.Forms.Main
             
             mCloseButtonManager = new CloseButtonManager(this); 
  
-			this.mDockPanel.ChangeLanguage(Settings.Instance.Language);
+			this.mDockPanel.ChangeLanguage(Studio.Registry.Settings.Instance.Language);
 			
 			mPresenter.CancelStatusWhileMainFormClosing += this.OnCancelStatusWhileMainFormClosing; 
 		}
@@ -194,7 +194,7 @@ namespace Studio.Forms.Main
 				this.mDockPanel.BackgroundImage = mBackBmp;
 				this.mDockPanel.Enabled = !mLockInterface;
 				this.mDockPanel.Refresh();
-				this.mDockPanel.ChangeLanguage(Settings.Instance.Language);
+				this.mDockPanel.ChangeLanguage(Studio.Registry.Settings.Instance.Language);
 			}
 			finally
 			{
@@ -476,6 +476,7 @@ namespace Studio.Forms.Main
 
         Rectangle IMainFormView.Bounds
         {
+            get { return this.Bounds; }
             set { this.Bounds = value; }
         }
 
@@ -531,8 +532,8 @@ namespace Studio.Forms.Main
 	    	// the setting or relabelling the dock panel throws.
 	    	try
 			{
-				Settings.Instance.Language = Melrovex.Globalization.LanguageResources.Language;
-				this.mDockPanel.ChangeLanguage(Settings.Instance.Language);
+				Studio.Registry.Settings.Instance.Language = Melrovex.Globalization.LanguageResources.Language;
+				this.mDockPanel.ChangeLanguage(Studio.Registry.Settings.Instance.Language);
 			}
 			finally
 			{

@@ -25,6 +25,7 @@ using Studio.Forms;
 using Studio.Forms.StartPage;
 using Studio.Infrastructure;
 using Studio.Logger;
+using Studio.MsgBox;
 using Studio.Properties;
 using Studio.Security;
 using Studio.Settings;
@@ -34,6 +35,7 @@ using Studio.View.Library.Classes;
 using Studio.View.Library.Panel;
 using Studio.View.Module.Systems;
 using WinFormsUI.Docking;
+using Tools = Studio.Security.Tools;
 
 namespace Studio.Forms.Main
 {

@@ -44,6 +44,13 @@ namespace Studio.Data.Facade.Settings.Export
 		/// The export format is "Microsoft Word 97 - 2003".
 		/// </summary>
 		Doc,
-        
+
+		// Names the document module uses for the same formats
+		CSV = Csv,
+		CAPE = Cape,
+		TextCape = Txt,
+		TABLE = Xls,
+		XRIO = Xrio,
+		XML = Xml,
 	}
 }

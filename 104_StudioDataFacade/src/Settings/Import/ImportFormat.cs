@@ -18,6 +18,10 @@ namespace Studio.Data.Facade.Settings.Import
 		/// <summary>
 		/// Defines the xml type of import.
 		/// </summary>
-		Xml
+		Xml,
+
+		// Names the document module uses for the same formats
+		XLS = Xls,
+		XML = Xml
 	}
 }

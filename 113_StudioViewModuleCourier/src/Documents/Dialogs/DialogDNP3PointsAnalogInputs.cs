@@ -5,6 +5,7 @@ using System.Globalization;
 using System.Windows.Forms;
 
 using Melrovex.Globalization;
+using Studio.MsgBox;
 
 using FW = Framework;
 using TLV = Melrovex.TreeListView;

@@ -19,6 +19,12 @@ namespace Studio.View.Module.Document.SettingsDocumentWorkers.Enums
         OperationFail = 0x0010,
         OperatonNotSupported = 0x0100,
         FileNotExists = 0x1000,
-        OutOfMemory = 0x10000
+        OutOfMemory = 0x10000,
+        GeneralError = 0x100000,
+        // Names the protocol modules use for the same errors
+        NoError = None,
+        GenericError = GeneralError,
+        FileNotFound = FileNotExists,
+        LocalDatamodelError = UnableToFindMatchingDataModel
     }
 }

@@ -58,7 +58,7 @@ namespace Studio.View.Module.Systems.Managers.Models
 
 			// Top-level elements are bold, and stay black when the selector has no destination
 			// type or targets storage, even if inactive.
-			if (newElement.Data.Data.Level == SystemStructureLevelEnum.None)
+			if (newElement.Data.Data.Level == SystemStructureLevelEnum.System)
 			{
 				newElement.NodeFont = newElement.BoldViewFont;
 

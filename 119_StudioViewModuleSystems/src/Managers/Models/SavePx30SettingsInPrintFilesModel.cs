@@ -12,7 +12,6 @@ using Studio.View.Module.General.TLV.Elements.ConnectionsFolder;
 using Studio.View.Module.General.TLV.Elements.Device;
 using Studio.View.Module.General.TLV.Elements.File;
 using Studio.View.Module.General.TLV.Elements.FileFolder;
-using Studio.View.Module.Systems.Managers.ViewModels.Elements;
 using System;
 using System.Collections.Generic;
 using System.Drawing;
@@ -64,7 +63,7 @@ namespace Studio.View.Module.Systems.Managers.Models
 
 			// Top-level elements are bold, and stay black when the selector has no destination
 			// type or targets storage, even if inactive.
-			if (newElement.Data.Data.Level == SystemStructureLevelEnum.None)
+			if (newElement.Data.Data.Level == SystemStructureLevelEnum.System)
 			{
 				newElement.NodeFont = newElement.BoldViewFont;
 

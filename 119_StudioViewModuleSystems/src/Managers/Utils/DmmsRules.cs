@@ -23,8 +23,8 @@ namespace Studio.View.Module.Systems.Managers.Utils
             // instance being present and the action is blocked.
             bool result = true;
 
-            string globalMutexNameFormatIn = Settings.Default.LANRATECGlobalMutex;
-            string globalSemaphoreNameIn = Settings.Default.LANRATECGlobalSemaphore;
+            string globalMutexNameFormatIn = Studio.Settings.Properties.Settings.Default.LANRATECGlobalMutex;
+            string globalSemaphoreNameIn = Studio.Settings.Properties.Settings.Default.LANRATECGlobalSemaphore;
             int numberOfInstances = 0;
 
             // The count includes this process itself, so more than one instance means another one

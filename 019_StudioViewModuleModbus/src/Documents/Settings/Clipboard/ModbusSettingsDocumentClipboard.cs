@@ -8,7 +8,7 @@ using Studio.Data.Model.Configuration;
 using Studio.View.Module.Document;
 using Studio.View.Module.Document.Editors;
 using Studio.View.Module.Document.SettingsDocumentClipboards;
-using Studio.View.Module.Document.SettingsDocumentFormatters;
+using Studio.View.Module.Documents.SettingsDocumentFormatters;
 using Studio.View.Module.Document.SettingsDocumentWorkers.Builders;
 using Studio.View.Module.Document.SettingsDocumentWorkers.Validators;
 

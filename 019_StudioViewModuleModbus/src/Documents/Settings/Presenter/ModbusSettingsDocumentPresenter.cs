@@ -11,7 +11,7 @@ using Studio.Infrastructure.Constants;
 using Studio.View.Module.Document;
 using Studio.View.Module.Document.Editors;
 using Studio.View.Module.Document.SettingsDocumentClipboards;
-using Studio.View.Module.Document.SettingsDocumentFormatters;
+using Studio.View.Module.Documents.SettingsDocumentFormatters;
 using Studio.View.Module.Document.SettingsDocumentWorkers.Builders;
 using Studio.View.Module.Document.SettingsDocumentWorkers.Validators;
 using Studio.Data.Driver.File.Modbus;

@@ -60,7 +60,7 @@ namespace Studio.Data.Facade.Workers
 
             // This is checked before the driver is asked for a wrapper, so a missing source gets
             // its own message and status code instead of an exception.
-            if (!File.Exists(mFileProxy.Path))
+            if (!System.IO.File.Exists(mFileProxy.Path))
             {
                 string sMessage = string.Format("{0}: {1}", LanguageResources.GetString("FileNotExistOnDisk"), mFileProxy.Path);
                 mErrorCode = AIec61850CidFile.ExportSclFileStatusCodeEnum.FILE_NOT_FOUND;
@@ -112,8 +112,8 @@ namespace Studio.Data.Facade.Workers
             {
                 try
                 {
-                    if (File.Exists(mSclEd2FilePath))
-                        File.Delete(mSclEd2FilePath);
+                    if (System.IO.File.Exists(mSclEd2FilePath))
+                        System.IO.File.Delete(mSclEd2FilePath);
                 }
                 catch { }
             }

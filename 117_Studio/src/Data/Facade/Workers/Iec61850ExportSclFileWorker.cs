@@ -64,7 +64,7 @@ namespace Studio.Data.Facade.Workers
 
             // Checked before asking the driver for a wrapper, so a missing source is reported with
             // its path and the FILE_NOT_FOUND code.
-            if (!File.Exists(mFileProxy.Path))
+            if (!System.IO.File.Exists(mFileProxy.Path))
             {
                 string sMessage = string.Format("{0}: {1}", LanguageResources.GetString("FileNotExistOnDisk"), mFileProxy.Path);
                 mErrorCode = AIec61850MclFile.ExportSclFileStatusCodeEnum.FILE_NOT_FOUND;
@@ -116,8 +116,8 @@ namespace Studio.Data.Facade.Workers
             {
                 try
                 {
-                    if (File.Exists(mSclFilePath))
-                        File.Delete(mSclFilePath);
+                    if (System.IO.File.Exists(mSclFilePath))
+                        System.IO.File.Delete(mSclFilePath);
                 }
                 catch { }
             }

@@ -15,6 +15,7 @@ using Studio.Data.Model;
 using Studio.Data.Model.Configuration;
 using Studio.Iec61850Bridge.Interface;
 using Studio.Infrastructure;
+using Studio.MsgBox;
 
 using LanguageResources = Melrovex.Globalization.LanguageResources;
 using Settings = Studio.Settings.Properties.Settings;
@@ -281,7 +282,7 @@ namespace Studio.Data.Facade.Workers
             Succeeded = true;
 
             // validate against the scl schema
-            if (Settings.Default.ValidateAgainstSclSchema)
+            if (Studio.Settings.Properties.Settings.Default.ValidateAgainstSclSchema)
             {
                 string reason = string.Empty;
                 if (!SclFileWrapper.ValidateSclFile(ref reason))
@@ -315,8 +316,8 @@ namespace Studio.Data.Facade.Workers
             DialogResult result =  StudioMessageBox.Show(owner, text, caption, buttons, icon, checkBoxText, checkBoxState, out checkBoxFinalState);
             if (result == DialogResult.Yes)
             {
-                Settings.Default.ValidateAgainstSclSchema = !checkBoxFinalState;
-                Settings.Default.Save();
+                Studio.Settings.Properties.Settings.Default.ValidateAgainstSclSchema = !checkBoxFinalState;
+                Studio.Settings.Properties.Settings.Default.Save();
             }
 
             return result;
@@ -526,7 +527,7 @@ namespace Studio.Data.Facade.Workers
 			string mclParentDirectory = FileUtilities.GetFullPath(fileFolder);
             string mclFile = device.Name + ".mcl";
             string mclCompletePath = Path.Combine(mclParentDirectory, mclFile);
-            if (File.Exists(mclCompletePath))
+            if (System.IO.File.Exists(mclCompletePath))
             {
                 IWin32Window form = ServicesManager.Get<IApplicationController>().GetActiveForm();
                 string caption = string.Format("{0}...", LanguageResources.GetString("ImportingSCL"));
@@ -552,7 +553,7 @@ namespace Studio.Data.Facade.Workers
                 }
                 else
                 {
-                    File.Delete(mclCompletePath);
+                    System.IO.File.Delete(mclCompletePath);
                 }
             }
 
@@ -649,7 +650,7 @@ namespace Studio.Data.Facade.Workers
 			string cidParentDirectory = FileUtilities.GetFullPath(fileFolder);
 			string cidFile = device.Name + ".cid";
             string cidCompletePath = Path.Combine(cidParentDirectory, cidFile);
-            if (File.Exists(cidCompletePath))
+            if (System.IO.File.Exists(cidCompletePath))
             {
                 IWin32Window form = ServicesManager.Get<IApplicationController>().GetActiveForm();
                 string caption = string.Format("{0}...", LanguageResources.GetString("ImportingSCL"));
@@ -675,7 +676,7 @@ namespace Studio.Data.Facade.Workers
                 }
                 else
                 {
-                    File.Delete(cidCompletePath);
+                    System.IO.File.Delete(cidCompletePath);
                 }
             }
 

@@ -83,7 +83,7 @@ namespace Studio.Data.Facade.Workers
                 return;
             }
 
-            if (!File.Exists(mFileProxy.Path))
+            if (!System.IO.File.Exists(mFileProxy.Path))
             {
                 var message = String.Format("{0}: {1}", LanguageResources.GetString("FileNotExistOnDisk"), mFileProxy.Path);
                 Succeeded = false; //This information for ProgressDialog that we want to show message

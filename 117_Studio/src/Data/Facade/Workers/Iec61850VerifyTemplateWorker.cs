@@ -16,6 +16,7 @@ using Studio.Infrastructure;
 using Studio.Logger;
 using Studio.Data.Facade.Workers;
 using Studio.Data.Driver.Iec61850;
+using Studio.MsgBox;
 
 namespace Studio.Data.Facade.Workers
 {
@@ -91,7 +92,7 @@ namespace Studio.Data.Facade.Workers
             {
                 var isMclCompatible = false;
 
-                if (Int32.TryParse(dataDevice.Model, out int model) && dataDevice.ProtocolType == (int)ProtocolEnum.IEC61850)
+                if (Int32.TryParse(dataDevice.Model, out int model) && dataDevice.ProtocolType == (int)ProtocolTypeEnum.IEC61850)
                 {
                     if ( (model >= 610) && (model < 620))
                     {
@@ -109,7 +110,7 @@ namespace Studio.Data.Facade.Workers
                 }
             }
 
-            if (!File.Exists(mFileProxy.Path))
+            if (!System.IO.File.Exists(mFileProxy.Path))
             {
                 var message = String.Format("{0}: {1}", LanguageResources.GetString("FileNotExistOnDisk"), mFileProxy.Path);
                 Succeeded = false; //This information for ProgressDialog that we want to show message
@@ -195,11 +196,11 @@ namespace Studio.Data.Facade.Workers
                             {
                                 // The studio stays locked while the log is open in its default
                                 // viewer; WaitForExit blocks this worker until that viewer closes.
-                                CommandManager.GetCommand(KnownCommands.LockStudioSimple).Execute();
+                                CommandManager.GetCommand(CommandDefinitions.LockStudioSimple).Execute();
                                 var proc = new Process { StartInfo = new ProcessStartInfo { UseShellExecute = true, FileName = output } };
                                 proc.Start();
                                 proc.WaitForExit();
-                                CommandManager.GetCommand(KnownCommands.UnlockStudio).Execute();
+                                CommandManager.GetCommand(CommandDefinitions.UnlockStudio).Execute();
                             }
                         }
                     }
@@ -243,8 +244,8 @@ namespace Studio.Data.Facade.Workers
                 {
                     try
                     {
-                        File.Delete(mFileProxy.Path);
-                        File.Move(tmp, mFileProxy.Path);
+                        System.IO.File.Delete(mFileProxy.Path);
+                        System.IO.File.Move(tmp, mFileProxy.Path);
                     }
                     catch
                     {
@@ -304,7 +305,7 @@ namespace Studio.Data.Facade.Workers
             sb.Append(LanguageResources.GetString("DeviceType") + ": ");
             sb.AppendLine(device.Type);
 
-            if (device.ProtocolType == (int)ProtocolEnum.IEC61850)
+            if (device.ProtocolType == (int)ProtocolTypeEnum.IEC61850)
             {
                 sb.Append(LanguageResources.GetString("Model") + ": ");
             }
@@ -316,13 +317,13 @@ namespace Studio.Data.Facade.Workers
 
             sb.AppendLine(device.Model);
 
-            if (device.ProtocolType == (int)ProtocolEnum.IEC103)
+            if (device.ProtocolType == (int)ProtocolTypeEnum.IEC103)
             {
                 sb.Append(LanguageResources.GetString("SoftwareReference") + ": ");
                 sb.AppendLine(device.DeviceMinorSoftwareVersion);
             }
 
-            if (device.ProtocolType == (int)ProtocolEnum.IEC61850)
+            if (device.ProtocolType == (int)ProtocolTypeEnum.IEC61850)
             {
                 sb.Append(LanguageResources.GetString("FNumber") + ": ");
             }

@@ -2,6 +2,7 @@ using System;
 using System.IO;
 using System.Windows.Forms;
 using Melrovex.Globalization;
+using Studio.MsgBox;
 using LanguageResources = Melrovex.Globalization.LanguageResources;
 
 namespace Studio.View.Module.IEC61850

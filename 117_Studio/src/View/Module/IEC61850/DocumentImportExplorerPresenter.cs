@@ -174,7 +174,7 @@ namespace Studio.View.Module.IEC61850
                         // calling RunWorkerAsync directly; the last argument is the negation of
                         // the setting that asks for a confirmation after a successful file
                         // operation. The dialog is disposed as soon as Start returns.
-                        ProgressDialog progressDialog = ProgressDialog.Create(LanguageResources.GetString("ImportSCL"), string.Format("{0}...", LanguageResources.GetString("ImportingSCL")), BackgroundChoiceButtons.Cancel, mWorker, !Settings.Default.DisplayConfirmationOfSuccessfulFileOp);
+                        ProgressDialog progressDialog = ProgressDialog.Create(LanguageResources.GetString("ImportSCL"), string.Format("{0}...", LanguageResources.GetString("ImportingSCL")), BackgroundChoiceButtons.Cancel, mWorker, !Studio.Settings.Properties.Settings.Default.DisplayConfirmationOfSuccessfulFileOp);
                         progressDialog.Start();
                         progressDialog.Dispose();
                         break;

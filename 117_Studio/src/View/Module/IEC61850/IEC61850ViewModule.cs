@@ -9,16 +9,13 @@ using Melrovex.Globalization;
 using CommonsLib.SclMngWrapper;
 
 using Studio.Data.Driver;
-using Studio.Data.Driver.Action;
 using Studio.Data.Facade.Workers;
 using Studio.Data.Library;
 using Studio.Data.Library.Device;
 using Studio.Data.Library.File;
-using Studio.Data.Library.Operation;
 using Studio.Data.Model;
 using Studio.Data.Model.Configuration;
 using Studio.Infrastructure;
-using Studio.Settings.Helpers;
 using Studio.View.Controls;
 using Studio.View.Controls.Dialog;
 using Studio.View.Library.Module;
@@ -26,6 +23,7 @@ using Studio.Data.Driver.Iec61850;
 using Studio.Data.Facade.Workers;
 
 using WinFormsUI.Docking;
+using Studio.MsgBox;
 
 namespace Studio.View.Module.IEC61850
 {
@@ -134,7 +132,7 @@ namespace Studio.View.Module.IEC61850
         /// Exports the selected IEC 61850 or IEC 103 file; other selections or protocols are
         /// ignored silently.
         /// </summary>
-        [CommandHandler(KnownCommands.ExportSclFile)]
+        [CommandHandler(CommandDefinitions.ExportSclFile)]
         public void OnExportScl(object sender, EventArgs args)
         {
             var fileProxy = DataFacade.SelectedElement as IFileProxy;
@@ -144,7 +142,7 @@ namespace Studio.View.Module.IEC61850
                 return;
             }
 
-            if (fileProxy.TypedData.ProtocolType != (int)ProtocolEnum.IEC61850 && fileProxy.TypedData.ProtocolType != (int)ProtocolEnum.IEC103)
+            if (fileProxy.TypedData.ProtocolType != (int)ProtocolTypeEnum.IEC61850 && fileProxy.TypedData.ProtocolType != (int)ProtocolTypeEnum.IEC103)
             {
                 return;
             }
@@ -201,7 +199,7 @@ namespace Studio.View.Module.IEC61850
         /// Same as the plain export but for the edition 2 file, suggesting .iid and offering only
         /// .iid or all files.
         /// </summary>
-        [CommandHandler(KnownCommands.ExportSclEd2File)]
+        [CommandHandler(CommandDefinitions.ExportSclEd2File)]
         public void OnExportSclEd2(object sender, EventArgs args)
         {
             var fileProxy = DataFacade.SelectedElement as IFileProxy;
@@ -211,7 +209,7 @@ namespace Studio.View.Module.IEC61850
                 return;
             }
 
-            if (fileProxy.TypedData.ProtocolType != (int)ProtocolEnum.IEC61850 && fileProxy.TypedData.ProtocolType != (int)ProtocolEnum.IEC103)
+            if (fileProxy.TypedData.ProtocolType != (int)ProtocolTypeEnum.IEC61850 && fileProxy.TypedData.ProtocolType != (int)ProtocolTypeEnum.IEC103)
             {
                 return;
             }
@@ -271,7 +269,7 @@ namespace Studio.View.Module.IEC61850
                 return;
             }
 
-            if (fileProxy.TypedData.ProtocolType != (int)ProtocolEnum.IEC61850 && fileProxy.TypedData.ProtocolType != (int)ProtocolEnum.IEC103)
+            if (fileProxy.TypedData.ProtocolType != (int)ProtocolTypeEnum.IEC61850 && fileProxy.TypedData.ProtocolType != (int)ProtocolTypeEnum.IEC103)
             {
                 return;
             }
@@ -304,7 +302,7 @@ namespace Studio.View.Module.IEC61850
                 return;
             }
 
-            if (fileProxy.TypedData.ProtocolType != (int)ProtocolEnum.IEC61850 && fileProxy.TypedData.ProtocolType != (int)ProtocolEnum.IEC103)
+            if (fileProxy.TypedData.ProtocolType != (int)ProtocolTypeEnum.IEC61850 && fileProxy.TypedData.ProtocolType != (int)ProtocolTypeEnum.IEC103)
             {
                 return;
             }

@@ -1,3 +1,4 @@
+using Studio.Data.Driver;
 using Studio.Data.Driver.File;
 using Studio.Data.Driver.File.Modbus;
 using Studio.Data.Facade.FilesManagement;
@@ -120,6 +121,14 @@ namespace Studio.Data.Facade.Workers
 				EventLogger.Instance.WriteException(ex);
 			}
 			return false;
+		}
+
+		/// <summary>
+		/// The record to save is the one the list loop or the dialog put in ContextObject.
+		/// </summary>
+		protected override IDisturbance GetSingleDRObject()
+		{
+			return ContextObject as IDisturbance;
 		}
 
 		#endregion

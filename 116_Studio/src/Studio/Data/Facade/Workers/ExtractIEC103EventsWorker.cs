@@ -86,7 +86,7 @@ namespace Studio.Data.Facade.Workers
             mFileNamePrecessor = fileNamePrecedessor;
             mFileExtension = string.Empty;
             AsyncOperation = OperationType.ExtractLogFilesList;
-            InitErrorListWrapper(mFolderProxy, AErrorListWrapper.ErrorListSource.Downloaded);
+            InitErrorListWrapper(mFolderProxy, AErrorListWrapper.ErrorListSource.Download);
         }
 
         public ExtractIEC103EventsWorker(string resultPath, IDataFacade facade, IFileFolderProxy folderProxy, AIec103LogFile iec103LogFile, string fileNamePrecedessor, OperationType operType, string telegramDirectory)
@@ -102,7 +102,7 @@ namespace Studio.Data.Facade.Workers
 
             AsyncOperation = operType;
 
-            InitErrorListWrapper(mFolderProxy, AErrorListWrapper.ErrorListSource.Downloaded);
+            InitErrorListWrapper(mFolderProxy, AErrorListWrapper.ErrorListSource.Download);
         }
 
         #endregion CONSTRUCTORS
@@ -458,7 +458,7 @@ namespace Studio.Data.Facade.Workers
 
                         if (anyDownload)
                         {
-                            Status = BackgroundOperationStatus.Warning;
+                            Status = BackgroundOperationStatus.SuccessWithWarning;
                         }
                         else
                         {

@@ -104,11 +104,11 @@ namespace Studio.View.Module.IEC103.Workers
                         break;
                     case 400:
                         StatusErrorId = "OperationAborted";
-                        Status = BackgroundOperationStatus.Fail;
+                        Status = BackgroundOperationStatus.Error;
                         break;
                     default:
                         StatusErrorId = "OperationFail";
-                        Status = BackgroundOperationStatus.Fail;
+                        Status = BackgroundOperationStatus.Error;
                         break;
 
                 }

@@ -134,7 +134,7 @@ namespace Studio.View.Module.IEC103.Workers
 
             if (iSuccessFilesCount == 0)
             {
-                Status = BackgroundOperationStatus.Fail;
+                Status = BackgroundOperationStatus.Error;
                 return;
             }
             
@@ -142,11 +142,11 @@ namespace Studio.View.Module.IEC103.Workers
             // end the run as PartialSuccess.
             if (iSuccessFilesCount == iTotalFilesCount)
             {
-                Status = iFailFilesCount == 0 ? BackgroundOperationStatus.Success : BackgroundOperationStatus.PartialSuccess;
+                Status = iFailFilesCount == 0 ? BackgroundOperationStatus.Success : BackgroundOperationStatus.SuccessWithWarning;
                 return;
             }
 
-            Status = BackgroundOperationStatus.PartialSuccess;
+            Status = BackgroundOperationStatus.SuccessWithWarning;
         }
 
         private void IncrementProgress(int divider = 1)

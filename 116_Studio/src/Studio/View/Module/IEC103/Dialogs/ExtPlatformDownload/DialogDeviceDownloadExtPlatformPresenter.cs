@@ -327,8 +327,8 @@ namespace Studio.View.Module.IEC103.Dialogs.ExtPlatformDownload
             // Custom mode lists file system entries. Every other mode uses the default listing.
             using (ExtPlatformDirectoryInfoWorker readPathWorker = new ExtPlatformDirectoryInfoWorker(mProxyConnection, mDataFacade,
                 mMode == ExtPlatformDownloadMode.Custom ?
-                ExtPlatformDirectoryInfoWorker.DirectoryInfoWorkerOperation.FileSystemsEntries :
-                ExtPlatformDirectoryInfoWorker.DirectoryInfoWorkerOperation.Default, path))
+                ExtPlatformDirectoryInfoWorker.DirectoryInfoWorkerOperation.OpenCustom :
+                ExtPlatformDirectoryInfoWorker.DirectoryInfoWorkerOperation.OpenDefault, path))
             {
                 ProgressDialog.Create(LanguageResources.GetString("RetrievingDirectoryListing"), LanguageResources.GetString("PleaseWait"), readPathWorker, true).Start();
                 if (!readPathWorker.Succeeded)

@@ -1,5 +1,6 @@
 using System.Drawing;
 using System.Windows.Forms;
+using Studio.Settings;
 
 using Studio.View.Library;
 using Studio.Data.Library;
@@ -77,11 +78,11 @@ namespace Studio.View.Module.IEC103.TLV.Elements
                 {
                     DataDevice dataDevice = parentProxy.Data.GetFirstParentByType<DataDevice>();
 
-                    indexIcon = (int)GENERIC_FOLDER_ICON.CLASSIC;
+                    indexIcon = AmosGuiIconIndex.Amos_Gui_Icon_FolderClosed;
 
                     if (dataDevice != null && !dataDevice.CheckIfFileFolderIsEnabled(FileFolderEnum.IEC61850ED1))
                     {
-                        indexIcon = (int)GENERIC_FOLDER_ICON.CLASSIC_DISABLED;
+                        indexIcon = AmosGuiIconIndex.Amos_Gui_Icon_FolderGrey;
                     }
                 }
 
@@ -100,11 +101,11 @@ namespace Studio.View.Module.IEC103.TLV.Elements
                 {
                     DataDevice dataDevice = parentProxy.Data.GetFirstParentByType<DataDevice>();
 
-                    indexExpandedIcon = (int)GENERIC_FOLDER_ICON.CLASSIC_OPENED;
+                    indexExpandedIcon = AmosGuiIconIndex.Amos_Gui_Icon_FolderOpen;
 
                     if (dataDevice != null && !dataDevice.CheckIfFileFolderIsEnabled(FileFolderEnum.IEC61850ED1))
                     {
-                        indexExpandedIcon = (int)GENERIC_FOLDER_ICON.CLASSIC_OPENED_DISABLED;
+                        indexExpandedIcon = AmosGuiIconIndex.Amos_Gui_Icon_FolderOpenGrey;
                     }
                 }
 

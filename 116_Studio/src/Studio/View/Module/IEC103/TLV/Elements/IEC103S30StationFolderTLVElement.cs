@@ -1,4 +1,6 @@
 using System.Windows.Forms;
+using Melrovex.Globalization;
+using Studio.Settings;
 
 using Studio.View.Library;
 using Studio.Data.Library;
@@ -91,12 +93,12 @@ namespace Studio.View.Module.IEC103.TLV.Elements
                         if (folder.IsActive==false)
                         {
                             ForeColor = System.Drawing.Color.Gray;
-                            indexIcon = (int)GENERIC_FOLDER_ICON.CLASSIC_DISABLED;
+                            indexIcon = AmosGuiIconIndex.Amos_Gui_Icon_FolderGrey;
                         }
                         else
                         {
                             ForeColor = System.Drawing.Color.Black;
-                            indexIcon = (int)GENERIC_FOLDER_ICON.CLASSIC;
+                            indexIcon = AmosGuiIconIndex.Amos_Gui_Icon_FolderClosed;
                         }
                     }
                 }

@@ -34,19 +34,19 @@ namespace Studio.View.Module.IEC103.Workers.ExtendedPlatform
             // do.
             if (mFilesToDelete == null || mFilesToDelete.Count <= 0)
             {
-                return BackgroundOperationStatus.Failed;
+                return BackgroundOperationStatus.Error;
             }
 
             if (!ConnectionProxy.IsExtPlatformConnection)
             {
                 base.ChangeMessage(LanguageResources.GetString("FunctionalityAvailableForPx30ExtendedPlatformConnectionsOnly"));
-                return BackgroundOperationStatus.Failed;
+                return BackgroundOperationStatus.Error;
             }
 
             if (CheckCommunicationLock())
             {
                 base.ChangeMessage(LanguageResources.GetString("OnlyOneOnlineOppAtTime"));
-                return BackgroundOperationStatus.Failed;
+                return BackgroundOperationStatus.Error;
             }
 
             bool operationSuccess = false;
@@ -60,7 +60,7 @@ namespace Studio.View.Module.IEC103.Workers.ExtendedPlatform
                     base.LogExtPlatformMessages(true);
                     base.LogTestConnection(ConnectionProxy, false);
                     StatusErrorId = "ConnectionFail";
-                    return BackgroundOperationStatus.Failed;
+                    return BackgroundOperationStatus.Error;
                 }
 
                 Iec103ExtPlatform.RegisterProgressCallback(progressCallback);
@@ -71,7 +71,7 @@ namespace Studio.View.Module.IEC103.Workers.ExtendedPlatform
                 // between files, never during one.
                 if (Canceled)
                 {
-                    return BackgroundOperationStatus.Failed;
+                    return BackgroundOperationStatus.Error;
                 }
 
                 base.ChangeMessage(LanguageResources.GetString("DeletingFiles"));
@@ -79,7 +79,7 @@ namespace Studio.View.Module.IEC103.Workers.ExtendedPlatform
                 {
                     if (Canceled)
                     {
-                        return BackgroundOperationStatus.Failed;
+                        return BackgroundOperationStatus.Error;
                     }
 
                     // Cleared per file so the messages logged on failure belong to that file only.
@@ -128,14 +128,14 @@ namespace Studio.View.Module.IEC103.Workers.ExtendedPlatform
 
                 if (operationFail)
                 {
-                    opStatus = BackgroundOperationStatus.SuccessWithWarnings;
+                    opStatus = BackgroundOperationStatus.SuccessWithWarning;
                 }
 
                 return opStatus;
             }
             else
             {
-                return BackgroundOperationStatus.Failed;
+                return BackgroundOperationStatus.Error;
             }
         }
     }

@@ -50,7 +50,7 @@ namespace Studio.View.Module.IEC103.Workers.ExtendedPlatform
             if (!ConnectionProxy.IsExtPlatformConnection)
             {
                 base.ChangeMessage(LanguageResources.GetString("FunctionalityAvailableForPx30ExtendedPlatformConnectionsOnly"));
-                return BackgroundOperationStatus.Failed;
+                return BackgroundOperationStatus.Error;
             }
 
             // Fails when another online operation holds the communication lock, since only one may
@@ -58,7 +58,7 @@ namespace Studio.View.Module.IEC103.Workers.ExtendedPlatform
             if (CheckCommunicationLock())
             {
                 base.ChangeMessage(LanguageResources.GetString("OnlyOneOnlineOppAtTime"));
-                return BackgroundOperationStatus.Failed;
+                return BackgroundOperationStatus.Error;
             }
 
             // Clears old driver messages so a failed connection test logs only messages from this
@@ -72,7 +72,7 @@ namespace Studio.View.Module.IEC103.Workers.ExtendedPlatform
                     base.LogExtPlatformMessages(true);
                     base.LogTestConnection(ConnectionProxy, false);
                     StatusErrorId = "ConnectionFail";
-                    return BackgroundOperationStatus.Failed;
+                    return BackgroundOperationStatus.Error;
                 }
 
                 // The callback is registered only after the connection test, and the finally block
@@ -83,7 +83,7 @@ namespace Studio.View.Module.IEC103.Workers.ExtendedPlatform
 
                 if (Canceled)
                 {
-                    return BackgroundOperationStatus.Failed;
+                    return BackgroundOperationStatus.Error;
                 }
 
                 base.ChangeMessage(string.Format("{0}...", LanguageResources.GetString("RetrievingDirectoryListing")));
@@ -106,7 +106,7 @@ namespace Studio.View.Module.IEC103.Workers.ExtendedPlatform
                 {
                     base.LogExtPlatformMessages(true);
                     base.ChangeMessage(LanguageResources.GetString("OperationFail"));
-                    return BackgroundOperationStatus.Failed;
+                    return BackgroundOperationStatus.Error;
                 }
             }
             catch (Exception ex)
@@ -115,7 +115,7 @@ namespace Studio.View.Module.IEC103.Workers.ExtendedPlatform
                 base.LogExtPlatformMessages(true);
                 base.ChangeMessage(string.Format("{0}: {1}", LanguageResources.GetString("Exception"), ex.Message));
                 base.ChangeMessage(LanguageResources.GetString("OperationFail"));
-                return BackgroundOperationStatus.Failed;
+                return BackgroundOperationStatus.Error;
             }
             finally
             {

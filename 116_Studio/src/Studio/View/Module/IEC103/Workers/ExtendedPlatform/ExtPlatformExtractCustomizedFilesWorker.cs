@@ -37,13 +37,13 @@ namespace Studio.View.Module.IEC103.Workers.ExtendedPlatform
             // do.
             if (mFilesToExtract == null || mFilesToExtract.Count <= 0)
             {
-                return BackgroundOperationStatus.Failed;
+                return BackgroundOperationStatus.Error;
             }
 
             if (!ConnectionProxy.IsExtPlatformConnection)
             {
                 base.ChangeMessage(LanguageResources.GetString("FunctionalityAvailableForPx30ExtendedPlatformConnectionsOnly"));
-                return BackgroundOperationStatus.Failed;
+                return BackgroundOperationStatus.Error;
             }
 
             // Fails when another online operation holds the communication lock, since only one may
@@ -51,7 +51,7 @@ namespace Studio.View.Module.IEC103.Workers.ExtendedPlatform
             if (CheckCommunicationLock())
             {
                 base.ChangeMessage(LanguageResources.GetString("OnlyOneOnlineOppAtTime"));
-                return BackgroundOperationStatus.Failed;
+                return BackgroundOperationStatus.Error;
             }
 
             bool operationSuccess = false;
@@ -69,7 +69,7 @@ namespace Studio.View.Module.IEC103.Workers.ExtendedPlatform
                     base.LogExtPlatformMessages(true);
                     base.LogTestConnection(ConnectionProxy, false);
                     StatusErrorId = "ConnectionFail";
-                    return BackgroundOperationStatus.Failed;
+                    return BackgroundOperationStatus.Error;
                 }
 
                 Iec103ExtPlatform.RegisterProgressCallback(progressCallback);
@@ -78,7 +78,7 @@ namespace Studio.View.Module.IEC103.Workers.ExtendedPlatform
 
                 if (Canceled)
                 {
-                    return BackgroundOperationStatus.Failed;
+                    return BackgroundOperationStatus.Error;
                 }
 
                 base.ChangeMessage(LanguageResources.GetString("ExtractingFiles"));
@@ -88,7 +88,7 @@ namespace Studio.View.Module.IEC103.Workers.ExtendedPlatform
                     // ResultList.
                     if (Canceled)
                     {
-                        return BackgroundOperationStatus.Failed;
+                        return BackgroundOperationStatus.Error;
                     }
 
                     // Cleared per file so the messages logged on failure belong to that file only.
@@ -145,14 +145,14 @@ namespace Studio.View.Module.IEC103.Workers.ExtendedPlatform
 
                 if (operationFail)
                 {
-                    opStatus = BackgroundOperationStatus.SuccessWithWarnings;
+                    opStatus = BackgroundOperationStatus.SuccessWithWarning;
                 }
 
                 return opStatus;
             }
             else
             {
-                return BackgroundOperationStatus.Failed;
+                return BackgroundOperationStatus.Error;
             }
         }
     }

@@ -37,19 +37,19 @@ namespace Studio.View.Module.IEC103.Workers.ExtendedPlatform
             // do.
             if (mFilesToExtract == null || mFilesToExtract.Count <= 0)
             {
-                return BackgroundOperationStatus.Failed;
+                return BackgroundOperationStatus.Error;
             }
 
             if (!ConnectionProxy.IsExtPlatformConnection)
             {
                 base.ChangeMessage(LanguageResources.GetString("FunctionalityAvailableForPx30ExtendedPlatformConnectionsOnly"));
-                return BackgroundOperationStatus.Failed;
+                return BackgroundOperationStatus.Error;
             }
 
             if (CheckCommunicationLock())
             {
                 base.ChangeMessage(LanguageResources.GetString("OnlyOneOnlineOppAtTime"));
-                return BackgroundOperationStatus.Failed;
+                return BackgroundOperationStatus.Error;
             }
 
             bool operationSuccess = false;
@@ -67,7 +67,7 @@ namespace Studio.View.Module.IEC103.Workers.ExtendedPlatform
                     base.LogExtPlatformMessages(true);
                     base.LogTestConnection(ConnectionProxy, false);
                     StatusErrorId = "ConnectionFail";
-                    return BackgroundOperationStatus.Failed;
+                    return BackgroundOperationStatus.Error;
                 }
 
                 Iec103ExtPlatform.RegisterProgressCallback(progressCallback);
@@ -76,7 +76,7 @@ namespace Studio.View.Module.IEC103.Workers.ExtendedPlatform
 
                 if (Canceled)
                 {
-                    return BackgroundOperationStatus.Failed;
+                    return BackgroundOperationStatus.Error;
                 }
 
                 base.ChangeMessage(LanguageResources.GetString("ExtractingFiles"));
@@ -86,7 +86,7 @@ namespace Studio.View.Module.IEC103.Workers.ExtendedPlatform
                     // ResultList.
                     if (Canceled)
                     {
-                        return BackgroundOperationStatus.Failed;
+                        return BackgroundOperationStatus.Error;
                     }
 
                     Iec103ExtPlatform.ClearMsgList();
@@ -143,14 +143,14 @@ namespace Studio.View.Module.IEC103.Workers.ExtendedPlatform
 
                 if (operationFail)
                 {
-                    opStatus = BackgroundOperationStatus.SuccessWithWarnings;
+                    opStatus = BackgroundOperationStatus.SuccessWithWarning;
                 }
 
                 return opStatus;
             }
             else
             {
-                return BackgroundOperationStatus.Failed;
+                return BackgroundOperationStatus.Error;
             }
         }
     }

@@ -48,12 +48,12 @@ namespace Studio.View.Module.IEC103.Workers.ExtendedPlatform
         {
             // A null or empty list fails at once, before any message or connection test.
             if (mFilesToSend == null || mFilesToSend.Count <= 0)
-                return Studio.Data.Facade.BackgroundOperationStatus.Failure;
+                return Studio.Data.Facade.BackgroundOperationStatus.Error;
 
             if (!this.ConnectionProxy.IsExtPlatformConnection)
             {
                 this.ChangeMessage(LanguageResources.GetString("FunctionalityAvailableForPx30ExtendedPlatformConnectionsOnly"));
-                return Studio.Data.Facade.BackgroundOperationStatus.Failure;
+                return Studio.Data.Facade.BackgroundOperationStatus.Error;
             }
 
             // Only one online operation may run at a time, so a held communication lock aborts
@@ -61,7 +61,7 @@ namespace Studio.View.Module.IEC103.Workers.ExtendedPlatform
             if (this.CheckCommunicationLock())
             {
                 ChangeMessage(LanguageResources.GetString("OnlyOneOnlineOppAtTime"));
-                return Studio.Data.Facade.BackgroundOperationStatus.Failure;
+                return Studio.Data.Facade.BackgroundOperationStatus.Error;
             }
 
             // Clears the driver message list so LogExtPlatformMessages reports only what this run
@@ -75,7 +75,7 @@ namespace Studio.View.Module.IEC103.Workers.ExtendedPlatform
                     LogExtPlatformMessages(true);
                     LogTestConnection(this.ConnectionProxy, false);
                     StatusErrorId = "ConnectionFail";
-                    return Studio.Data.Facade.BackgroundOperationStatus.Failure;
+                    return Studio.Data.Facade.BackgroundOperationStatus.Error;
                 }
 
                 // The progress callback is registered only after the connection test passes, and
@@ -83,7 +83,7 @@ namespace Studio.View.Module.IEC103.Workers.ExtendedPlatform
                 Iec103ExtPlatform.RegisterProgressCallback(progressCallback);
                 this.ConnectionProxy.ResetCancel();
                 if (Canceled)
-                    return Studio.Data.Facade.BackgroundOperationStatus.Failure;
+                    return Studio.Data.Facade.BackgroundOperationStatus.Error;
 
                 // This folder is created only when a model file is present; the finally block
                 // deletes it if it exists.
@@ -116,7 +116,7 @@ namespace Studio.View.Module.IEC103.Workers.ExtendedPlatform
                         File.Copy(f, tmpFileName);
                     }
                     if (Canceled)
-                        return Studio.Data.Facade.BackgroundOperationStatus.Failure;
+                        return Studio.Data.Facade.BackgroundOperationStatus.Error;
 
                     //Clear log messages
                     Iec103ExtPlatform.ClearMsgList();
@@ -159,9 +159,9 @@ namespace Studio.View.Module.IEC103.Workers.ExtendedPlatform
                 // cleanup.
                 if (operationSucceeded)
                 {
-                    Studio.Data.Facade.BackgroundOperationStatus retStatus = Studio.Data.Facade.BackgroundOperationStatus.Succeded;
+                    Studio.Data.Facade.BackgroundOperationStatus retStatus = Studio.Data.Facade.BackgroundOperationStatus.Success;
                     if (hasErrors)
-                        retStatus = Studio.Data.Facade.BackgroundOperationStatus.SuccededWithErrors;
+                        retStatus = Studio.Data.Facade.BackgroundOperationStatus.SuccessWithWarning;
                     return retStatus;
                 }
             }
@@ -183,7 +183,7 @@ namespace Studio.View.Module.IEC103.Workers.ExtendedPlatform
                 Iec103ExtPlatform.UnregisterProgressCallback();
             }
 
-            return Studio.Data.Facade.BackgroundOperationStatus.Failure;
+            return Studio.Data.Facade.BackgroundOperationStatus.Error;
         }
 
     }
@@ -236,18 +236,18 @@ namespace Studio.View.Module.IEC103.Workers.ExtendedPlatform
         private Studio.Data.Facade.BackgroundOperationStatus SendFirmware(DoWorkEventArgs e)
         {
             if (string.IsNullOrEmpty(mFileToSend))
-                return Studio.Data.Facade.BackgroundOperationStatus.Failure;
+                return Studio.Data.Facade.BackgroundOperationStatus.Error;
 
             if (!this.ConnectionProxy.IsExtPlatformConnection)
             {
                 this.ChangeMessage(LanguageResources.GetString("FunctionalityAvailableForPx30ExtendedPlatformConnectionsOnly"));
-                return Studio.Data.Facade.BackgroundOperationStatus.Failure;
+                return Studio.Data.Facade.BackgroundOperationStatus.Error;
             }
 
             if (this.CheckCommunicationLock())
             {
                 ChangeMessage(LanguageResources.GetString("OnlyOneOnlineOppAtTime"));
-                return Studio.Data.Facade.BackgroundOperationStatus.Failure;
+                return Studio.Data.Facade.BackgroundOperationStatus.Error;
             }
 
             Iec103ExtPlatform.ClearMsgList();
@@ -261,20 +261,20 @@ namespace Studio.View.Module.IEC103.Workers.ExtendedPlatform
                     LogExtPlatformMessages(true);
                     LogTestConnection(this.ConnectionProxy, false);
                     StatusErrorId = "ConnectionFail";
-                    return Studio.Data.Facade.BackgroundOperationStatus.Failure;
+                    return Studio.Data.Facade.BackgroundOperationStatus.Error;
                 }
 
                 Iec103ExtPlatform.RegisterProgressCallback(progressCallback);
                 this.ConnectionProxy.ResetCancel();
                 if (Canceled)
-                    return Studio.Data.Facade.BackgroundOperationStatus.Failure;
+                    return Studio.Data.Facade.BackgroundOperationStatus.Error;
 
                 ChangeMessage(LanguageResources.GetString("SendingFiles"));
                 bool operationSucceeded = false;
                 bool hasErrors = false;
 
                 if (Canceled)
-                    return Studio.Data.Facade.BackgroundOperationStatus.Failure;
+                    return Studio.Data.Facade.BackgroundOperationStatus.Error;
 
                 Iec103ExtPlatform.ClearMsgList();
                 try
@@ -304,9 +304,9 @@ namespace Studio.View.Module.IEC103.Workers.ExtendedPlatform
                 }
                 if (operationSucceeded)
                 {
-                    Studio.Data.Facade.BackgroundOperationStatus retStatus = Studio.Data.Facade.BackgroundOperationStatus.Succeded;
+                    Studio.Data.Facade.BackgroundOperationStatus retStatus = Studio.Data.Facade.BackgroundOperationStatus.Success;
                     if (hasErrors)
-                        retStatus = Studio.Data.Facade.BackgroundOperationStatus.SuccededWithErrors;
+                        retStatus = Studio.Data.Facade.BackgroundOperationStatus.SuccessWithWarning;
 
                     return retStatus;
                 }
@@ -316,7 +316,7 @@ namespace Studio.View.Module.IEC103.Workers.ExtendedPlatform
                 // Runs on every exit path, including the early Failure returns inside the try.
                 Iec103ExtPlatform.UnregisterProgressCallback();
             }
-            return Studio.Data.Facade.BackgroundOperationStatus.Failure;
+            return Studio.Data.Facade.BackgroundOperationStatus.Error;
         }
     }
 

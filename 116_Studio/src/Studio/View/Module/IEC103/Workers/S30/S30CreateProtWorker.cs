@@ -38,7 +38,7 @@ namespace Studio.View.Module.IEC103.Workers.S30
                 {
                     LogTestConnection(ConnectionProxy, false);
                     StatusErrorId = "ConnectionFail";
-                    return BackgroundOperationStatus.Fail;
+                    return BackgroundOperationStatus.Error;
                 }
 
                 // The proxy's cancel flag is reset after the connection test, so a stale cancel
@@ -49,7 +49,7 @@ namespace Studio.View.Module.IEC103.Workers.S30
                 // cancelled.
                 if (Canceled)
                 {
-                    return BackgroundOperationStatus.Fail;
+                    return BackgroundOperationStatus.Error;
                 }
 
                 ChangeMessage(string.Format("{0}...", LanguageResources.GetString("CreatingDailyLog")));
@@ -60,18 +60,18 @@ namespace Studio.View.Module.IEC103.Workers.S30
                 if (Connect(out message) != 0)
                 {
                     ChangeMessage(message);
-                    return BackgroundOperationStatus.Fail;
+                    return BackgroundOperationStatus.Error;
                 }
 
                 if (Canceled)
                 {
-                    return BackgroundOperationStatus.Fail;
+                    return BackgroundOperationStatus.Error;
                 }
 
                 if (CreateProt(formatExcel, out message) != 0)
                 {
                     ChangeMessage(message);
-                    return BackgroundOperationStatus.Fail;
+                    return BackgroundOperationStatus.Error;
                 }
                 
                  
@@ -81,7 +81,7 @@ namespace Studio.View.Module.IEC103.Workers.S30
                 EventLogger.Instance.WriteException(ex);
                 ChangeMessage(string.Format("{0}: {1}", LanguageResources.GetString("Exception"), ex.Message));
                 ChangeMessage(LanguageResources.GetString("OperationFail"));
-                return BackgroundOperationStatus.Fail;
+                return BackgroundOperationStatus.Error;
             }
             finally
             {

@@ -95,7 +95,7 @@ namespace Studio.View.Module.IEC103.Workers.S30
                 }
             } while (!Canceled);
             mDialog.SetStatusText(string.Format("{0}.", LanguageResources.GetString("OperationAborted")));
-            return BackgroundOperationStatus.OK;
+            return BackgroundOperationStatus.Success;
         }
         /// <summary>
         /// Connects to one device and scans each of its stations. Returns 0 on success, -1 when

@@ -227,9 +227,9 @@ namespace Studio.View.Module.IEC103.Workers.S30
 
             if (atLeastOne)
             {
-                BackgroundOperationStatus result = BackgroundOperationStatus.OK;
+                BackgroundOperationStatus result = BackgroundOperationStatus.Success;
                 if (comtradeError)
-                    result = BackgroundOperationStatus.OKWithComtradeWarning;
+                    result = BackgroundOperationStatus.SuccessWithWarning;
                 return result;
             }
 

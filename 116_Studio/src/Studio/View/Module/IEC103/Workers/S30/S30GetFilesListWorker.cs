@@ -80,7 +80,7 @@ namespace Studio.View.Module.IEC103.Workers.S30
         private BackgroundOperationStatus GetFilesList()
         {
             string errMsg;
-            BackgroundOperationStatus result = BackgroundOperationStatus.OK;
+            BackgroundOperationStatus result = BackgroundOperationStatus.Success;
             try
             {
                 if (TestConnection() == false)
@@ -155,7 +155,7 @@ namespace Studio.View.Module.IEC103.Workers.S30
                             LanguageResources.GetString("UnsupportedDateFormat"),
                             fileDate));
                         // The COMTRADE warning status is reused here to flag the skipped rows.
-                        result = BackgroundOperationStatus.OKWithComtradeWarning;
+                        result = BackgroundOperationStatus.SuccessWithWarning;
                     }
                 }
             }

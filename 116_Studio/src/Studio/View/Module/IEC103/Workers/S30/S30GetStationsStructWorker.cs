@@ -124,7 +124,7 @@ namespace Studio.View.Module.IEC103.Workers.S30
             }
 
             ChangeMessage(LanguageResources.GetString("OperationSuccess"));
-            return BackgroundOperationStatus.OK;
+            return BackgroundOperationStatus.Success;
         }
         #endregion
     }

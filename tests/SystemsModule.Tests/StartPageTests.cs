@@ -1,10 +1,13 @@
+using System;
+using System.IO;
 using System.Linq;
 using System.Windows.Forms;
 using Studio.Data.Facade;
 using Studio.View.Panel.Startup;
+using GeneralModule.Tests;
 using Xunit;
 
-namespace View.Tests
+namespace SystemsModule.Tests
 {
     public class StartPageTests
     {
@@ -12,7 +15,8 @@ namespace View.Tests
         public void StartPage_ListsTheRecentSystemsNewestFirst()
         {
             TestEnvironment.Init();
-            string folder = TestEnvironment.NewTempFolder();
+            string folder = Path.Combine(Path.GetTempPath(), "SystemsModuleTests-" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(folder);
             MRUSystems.Instance.Clear();
             try
             {

@@ -1,0 +1,41 @@
+using GeneralModule.Tests;
+using Studio.Data.Model;
+using Studio.Data.Model.Configuration;
+using Studio.View.Module.General.TLV;
+using Studio.View.Module.Systems.TLV;
+using Xunit;
+
+namespace SystemsModule.Tests
+{
+    public class ImportSelectionTests
+    {
+        [Fact]
+        public void ImportAtVoltageLevel_GreysTheLevelsAboveABay_AndLeavesTheBayChoosable()
+        {
+            TestEnvironment.Init();
+            var general = new Studio.View.Module.General.ViewModule();
+            DataStorage storage = new DataStorage("System", string.Empty, TestEnvironment.EventLogFolder, null);
+            DataSubStation substation = new DataSubStation(-1, "S1", string.Empty, storage);
+            DataVoltageLevel voltageLevel = new DataVoltageLevel(-1, "V1", string.Empty, substation);
+            DataBay bay = new DataBay(-1, "B1", string.Empty, voltageLevel);
+            storage.Elements.Add(substation);
+            substation.Elements.Add(voltageLevel);
+            voltageLevel.Elements.Add(bay);
+            try
+            {
+                Assert.True(general.Install());
+                var model = new SelectableTLVModel(SystemStructureLevelEnum.VoltageLevel, general.NodeHelpers, new ImportNodeSelector(), SelectableTLVModel.SelectableTLVModelFilter.NotSpecified);
+                model.Insert(storage);
+
+                Assert.False(model.FindNodeInFlatList(storage).IsActive);
+                Assert.False(model.FindNodeInFlatList(substation).IsActive);
+                Assert.False(model.FindNodeInFlatList(voltageLevel).IsActive);
+                Assert.True(model.FindNodeInFlatList(bay).IsActive);
+            }
+            finally
+            {
+                general.Uninstall();
+            }
+        }
+    }
+}
