@@ -1,7 +1,5 @@
 using System.Reflection;
 using System.Windows.Forms;
-using Studio.Data.Driver.File.Events;
-using Studio.Data.Driver.File.Readout;
 using Studio.Data.Facade;
 using Studio.Data.Facade.FilesManagement;
 using Studio.Data.Facade.Workers;
@@ -14,13 +12,11 @@ using Studio.Data.Model.Configuration;
 using Studio.Data.Model.Events;
 using Studio.Data.Security;
 using Studio.Infrastructure;
-using Studio.View.Controls.Behaviors;
 using Studio.View.Controls.Dialog;
 using Studio.View.Library.Classes;
 using Studio.View.Library.Module;
 using Studio.View.Library.Properties;
 using Studio.View.Module.Document.Disturbances;
-using Studio.View.Module.Document.Settings;
 using Studio.View.Module.General;
 using Studio.View.Module.Modbus.Documents;
 using Studio.View.Module.Modbus.Documents.Disturbances;
@@ -29,6 +25,7 @@ using Studio.View.Module.Modbus.Documents.Readout;
 using Studio.View.Module.Modbus.Documents.Compare;
 using Studio.View.Module.Modbus.Dialogs;
 using Melrovex.Globalization;
+using Studio.MsgBox;
 
 namespace Studio.View.Module.Modbus
 {

@@ -69,6 +69,8 @@ public abstract class AErrorListWrapper : IErrorListWrapper, IDisposable
     ExtractedSettingsFile,
     Iec61850,
     Download,
+    // The extended platform's restart worker
+    RestartDevice,
     // The disturbance records worker's name for the list of the device's bridge
     FromCID = ErrorListFromBridge,
     // The device communication's list is the bridge's; the facade's own list is Studio's
@@ -76,5 +78,7 @@ public abstract class AErrorListWrapper : IErrorListWrapper, IDisposable
     Datafacade = ErrorListFromStudio,
     // The settings file worker's name for the device's list, which is the bridge's
     mcErrorListDevice = ErrorListFromBridge,
+    // The readout's name for the list of the file library
+    CFGLib = ErrorListFromFile,
   }
 }

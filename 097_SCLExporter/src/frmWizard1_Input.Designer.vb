@@ -47,7 +47,7 @@ Partial Class frmWizard1_Input
         '
         'imgPages
         '
-        Me.imgPages.ImageStream = CType(resources.GetObject("imgPages.ImageStream"), System.Windows.Forms.ImageListStreamer)
+        Me.imgPages.Images.AddRange(New System.Drawing.Image() {My.Resources.SCL_App_icon.ToBitmap()})
         Me.imgPages.TransparentColor = System.Drawing.Color.Transparent
         Me.imgPages.Images.SetKeyName(0, "MCL")
         '

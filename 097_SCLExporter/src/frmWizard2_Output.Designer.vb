@@ -120,7 +120,7 @@ Partial Class frmWizard2_Output
         '
         'imgPages
         '
-        Me.imgPages.ImageStream = CType(resources.GetObject("imgPages.ImageStream"), System.Windows.Forms.ImageListStreamer)
+        Me.imgPages.Images.AddRange(New System.Drawing.Image() {My.Resources.SCL_App_icon.ToBitmap()})
         Me.imgPages.TransparentColor = System.Drawing.Color.Transparent
         Me.imgPages.Images.SetKeyName(0, "SCL")
         '

@@ -264,7 +264,7 @@ namespace Studio.View.Module.Document
 
             TestConnectionWorker = new TestConnectionWorker(TemplateFileProxy.Data, DataFacade);
 
-            ProgressDialog dialog = ProgressDialog.Create(ViewInstance, LanguageResources.GetString("TestConnection"),
+            ProgressDialog dialog = ProgressDialog.Create(ViewInstance as IWin32Window, LanguageResources.GetString("TestConnection"),
                  string.Format(CultureInfo.InvariantCulture, "{0}...", LanguageResources.GetString("ConnectionTest")),
                  TestConnectionWorker, true, true);
 

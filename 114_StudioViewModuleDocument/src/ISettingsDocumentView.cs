@@ -29,7 +29,7 @@ namespace Studio.View.Module.Document
     /// </summary>
     public enum OutputValue
     {
-        WithoutAUnit,
+        WithOutItsUnit,
         WithItsUnit
     }
 
@@ -64,7 +64,10 @@ namespace Studio.View.Module.Document
         Default,
         Reading,
         Readed,
-        NotReaded
+        NotReaded,
+        // The readout's names: the value read matches the instrument, or not
+        EquivalentToTheInstrument = Readed,
+        NotEquivalentToTheInstrument = NotReaded
     }
     
     /// <summary>

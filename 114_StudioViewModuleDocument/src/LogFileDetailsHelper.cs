@@ -78,7 +78,7 @@ namespace Studio.View.Module.Document
         }
 
         /// <summary>
-        /// Null and "0" both mean WithItsUnit; any other text, including "", means WithoutAUnit.
+        /// Null and "0" both mean WithItsUnit; any other text, including "", means WithOutItsUnit.
         /// </summary>
         public static OutputValue String2OutputValue(string value)
         {
@@ -86,7 +86,7 @@ namespace Studio.View.Module.Document
                 return OutputValue.WithItsUnit;
             if (value.Equals("0"))
                 return OutputValue.WithItsUnit;
-            return OutputValue.WithoutAUnit;
+            return OutputValue.WithOutItsUnit;
         }
 
         /// <summary>

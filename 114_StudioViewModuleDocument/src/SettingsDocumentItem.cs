@@ -24,7 +24,12 @@ namespace Studio.View.Module.Document
         public ISetting Setting { get; private set; }
 
         #region internal members
-        internal SettingsDocumentItem(SettingsDocumentBaseItem parent, ISetting setting, ICellAddressFormatter cellAddressFormatter, ICellValueFormatter cellValueFormatter)
+        protected internal SettingsDocumentItem(SettingsDocumentBaseItem parent, ISetting setting, ICellAddressFormatter cellAddressFormatter)
+            : this(parent, setting, cellAddressFormatter, null)
+        {
+        }
+
+        protected internal SettingsDocumentItem(SettingsDocumentBaseItem parent, ISetting setting, ICellAddressFormatter cellAddressFormatter, ICellValueFormatter cellValueFormatter)
             : base(parent, setting)
         {
             Setting = setting;

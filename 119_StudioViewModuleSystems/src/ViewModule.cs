@@ -23,7 +23,7 @@ using Studio.Infrastructure;
 using Studio.View.Module.General;
 using Studio.View.Module.General.TLV;
 using Studio.View.Module.Device;
-//TMP using Studio.View.Module.IEC103.Workers.ExtendedPlatform;
+using Studio.View.Module.IEC103.Workers.ExtendedPlatform;
 using Studio.View.Controls.Dialog;
 using Studio.Logger;
 using Studio.Registry;

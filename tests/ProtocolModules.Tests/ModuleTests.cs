@@ -83,7 +83,7 @@ namespace ProtocolModules.Tests
         }
 
         /// <summary>
-        /// ModbusViewModule is not built yet (its documents wait for 114), so the Modbus helpers join
+        /// ModbusViewModule is not built yet (it waits for members of 114, 023, 104 and 105), so the Modbus helpers join
         /// the general tree as its InstallNodeHelpers adds them; each is found under its element's type id.
         /// </summary>
         [Fact]
@@ -93,8 +93,7 @@ namespace ProtocolModules.Tests
             var general = new Studio.View.Module.General.ViewModule();
             try
             {
-                try { Studio.Infrastructure.ServicesManager.InjectService(general); Studio.Infrastructure.CommandManager.RegisterHandlers(general); typeof(Studio.View.Module.General.ViewModule).GetMethod("OnInstall", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).Invoke(general, null); }
-                catch (Exception ex) { System.IO.File.WriteAllText("/tmp/pm_diag.txt", ex.ToString()); throw; }
+                Assert.True(general.Install());
                 NodeHelperCollection helpers = general.NodeHelpers;
                 helpers.Add(new ModbusDeviceNodeHelper());
                 helpers.Add(new ModbusDevicePortNodeHelper());

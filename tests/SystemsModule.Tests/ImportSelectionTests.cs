@@ -1,3 +1,4 @@
+using System.Drawing;
 using GeneralModule.Tests;
 using Studio.Data.Model;
 using Studio.Data.Model.Configuration;
@@ -27,9 +28,9 @@ namespace SystemsModule.Tests
                 var model = new SelectableTLVModel(SystemStructureLevelEnum.VoltageLevel, general.NodeHelpers, new ImportNodeSelector(), SelectableTLVModel.SelectableTLVModelFilter.NotSpecified);
                 model.Insert(storage);
 
-                Assert.False(model.FindNodeInFlatList(storage).IsActive);
-                Assert.False(model.FindNodeInFlatList(substation).IsActive);
-                Assert.False(model.FindNodeInFlatList(voltageLevel).IsActive);
+                Assert.Equal(Color.Gray, model.FindNodeInFlatList(substation).ForeColor);
+                Assert.Equal(Color.Gray, model.FindNodeInFlatList(voltageLevel).ForeColor);
+                Assert.Equal(Color.Black, model.FindNodeInFlatList(bay).ForeColor);
                 Assert.True(model.FindNodeInFlatList(bay).IsActive);
             }
             finally

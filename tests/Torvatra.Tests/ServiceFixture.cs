@@ -1,10 +1,13 @@
 using System;
+using System.Collections.Generic;
 using System.Diagnostics;
 using System.IO;
+using System.Linq;
 using System.Threading;
 using Melrovex.Common;
 using Microsoft.Win32;
 using TORVATRA.Driver.Common;
+using TORVATRA.Driver.Interface;
 using TORVATRA.Driver.ServiceClasses;
 using TORVATRA.Driver.ServiceSharedClasses;
 using TORVATRA.EnterpriseServices;
@@ -26,7 +29,10 @@ namespace Torvatra.Tests
             DataFolder = Path.Combine(Root, "data");
             ModelsFolder = Path.Combine(Root, "models");
             Directory.CreateDirectory(DataFolder);
-            Directory.CreateDirectory(ModelsFolder);
+            // An installed product holds files at the top of a protocol's data-model folder; the wizard offers Remove and
+            // Export only then.
+            Directory.CreateDirectory(Path.Combine(ModelsFolder, "Courier"));
+            File.WriteAllText(Path.Combine(ModelsFolder, "Courier", "shared.txt"), string.Empty);
             // The installed models are listed from the (here empty) indexes the installer leaves.
             Directory.CreateDirectory(Path.Combine(DataFolder, "Index"));
             File.WriteAllText(Path.Combine(DataFolder, "Index", "index.xml"), EmptyIndex);
@@ -74,7 +80,7 @@ namespace Torvatra.Tests
             }
         }
 
-        private const string EmptyIndex = "<?xml version=\"1.0\" encoding=\"utf-8\"?>\n<Types Version=\"3.2.1.0\">\n</Types>";
+        private const string EmptyIndex = "<?xml version=\"1.0\" encoding=\"utf-8\"?>\n<Types Version=\"5.1.0.0\">\n</Types>";
 
         public string Root { get; }
 
@@ -112,6 +118,16 @@ namespace Torvatra.Tests
         }
 
         /// <summary>
+        /// Waits for the operation and checks that it ended well (else gives its messages).
+        /// </summary>
+        public void Succeeds(string operationId)
+        {
+            OperationState? state = Wait(operationId);
+            Assert.True(state == OperationState.FinishedWithSuccess,
+                state + ": " + string.Join("; ", Facade.GetOperationMessages(operationId)));
+        }
+
+        /// <summary>
         /// Waits until no operation runs in the service (one a client left behind ends by itself).
         /// </summary>
         public void WaitUntilIdle()
@@ -120,6 +136,36 @@ namespace Torvatra.Tests
             {
                 Thread.Sleep(50);
             }
+        }
+
+        /// <summary>
+        /// A Courier model tree with an English and a French menu file, indexed by the service.
+        /// </summary>
+        public string IndexedTree(string name)
+        {
+            string tree = Path.Combine(Root, Guid.NewGuid().ToString("N"));
+            string type = Path.Combine(tree, "Courier", name);
+            Directory.CreateDirectory(type);
+            File.WriteAllText(Path.Combine(type, name + "EN.LNG"), "Model: " + name + "\nLanguage: English\n\nmenu text");
+            File.WriteAllText(Path.Combine(type, name + "FR.LNG"), "Model: " + name + "\nLanguage: French\n\ntexte");
+
+            string operationId = Facade.IndexRemoteDataModels("en-GB", tree);
+            Succeeds(operationId);
+            return tree;
+        }
+
+        /// <summary>
+        /// Installs the model of the given name, in the given language, from a tree of its own.
+        /// </summary>
+        public void Install(string name, string language)
+        {
+            AuthData anonymous = new StdAuthData(TORVATRAAuth.AnonymousUser, string.Empty);
+            string operationId = Facade.GetRemoteIndex("en-GB", IndexedTree(name), anonymous, Path.Combine(Root, "download"), 1, false);
+            Succeeds(operationId);
+            IType type = (IType)Facade.GetModelsList(operationId).Single();
+            type.SetLanguageSelected(true, language);
+            operationId = Facade.InstallDataModels("en-GB", type.SelectedModelFilesAsReadOnly.ToList(), null, new List<string> { language }, Path.Combine(Root, "download"), 1, 2);
+            Succeeds(operationId);
         }
 
         public void Dispose()

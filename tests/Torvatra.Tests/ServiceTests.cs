@@ -38,7 +38,7 @@ namespace Torvatra.Tests
         [Fact]
         public void IndexesAModelTreeIntoItsIndexFile()
         {
-            string tree = IndexedTree("P141");
+            string tree = mService.IndexedTree("P141");
 
             XElement type = XDocument.Load(Path.Combine(tree, "Index", "index.xml")).Root.Element("Type");
             Assert.Equal("P141", (string)type.Attribute("Name"));
@@ -49,7 +49,7 @@ namespace Torvatra.Tests
         [Fact]
         public void ListsTheDataModelsOfASourceFolderIndex()
         {
-            IType type = ListSource(IndexedTree("P443"));
+            IType type = ListSource(mService.IndexedTree("P443"));
 
             Assert.Equal(new[] { "en", "fr" }, type.AvalibleLanguagesAsReadOnlyStrings.OrderBy(l => l));
             Assert.Equal(2, type.ModelFiles.Count);
@@ -58,7 +58,7 @@ namespace Torvatra.Tests
         [Fact]
         public void InstallsTheModelsOfTheChosenLanguageAndListsThemInstalled()
         {
-            Install(ListSource(IndexedTree("P143")), "en");
+            Install(ListSource(mService.IndexedTree("P143")), "en");
 
             Assert.True(File.Exists(ModelFile("P143", "EN")));
             Assert.False(File.Exists(ModelFile("P143", "FR")));
@@ -68,7 +68,7 @@ namespace Torvatra.Tests
         [Fact]
         public void DownloadsAndInstallsFromAnHttpServer()
         {
-            string tree = IndexedTree("P543");
+            string tree = mService.IndexedTree("P543");
             using (HttpFolderServer server = new HttpFolderServer(tree))
             {
                 Install(ListSource(server.Url), "fr");
@@ -81,7 +81,7 @@ namespace Torvatra.Tests
         [Fact]
         public void UninstallsAnInstalledModel()
         {
-            Install(ListSource(IndexedTree("P145")), "en");
+            Install(ListSource(mService.IndexedTree("P145")), "en");
             IModelFile installed = Installed("P145").ModelFiles.Single();
             installed.Selected = true;
 
@@ -94,7 +94,7 @@ namespace Torvatra.Tests
         [Fact]
         public void ExportsInstalledModelsToAnArchiveAndReadsItBack()
         {
-            Install(ListSource(IndexedTree("P746")), "en");
+            Install(ListSource(mService.IndexedTree("P746")), "en");
             string archive = Path.Combine(mService.Root, Guid.NewGuid().ToString("N") + ".sdma");
             // The wizard leaves the user's comment in the index folder for the export to take.
             File.WriteAllText(Path.Combine(mService.DataFolder, "Index", "comment.txt"), "exported by the test");
@@ -121,24 +121,7 @@ namespace Torvatra.Tests
 
         private void Succeeds(string operationId)
         {
-            OperationState? state = mService.Wait(operationId);
-            Assert.True(state == OperationState.FinishedWithSuccess,
-                state + ": " + string.Join("; ", mService.Facade.GetOperationMessages(operationId)));
-        }
-
-        /// <summary>
-        /// A Courier model tree with an English and a French menu file, indexed by the service.
-        /// </summary>
-        private string IndexedTree(string name)
-        {
-            string tree = Path.Combine(mService.Root, Guid.NewGuid().ToString("N"));
-            string type = Path.Combine(tree, "Courier", name);
-            Directory.CreateDirectory(type);
-            File.WriteAllText(Path.Combine(type, name + "EN.LNG"), "Model: " + name + "\nLanguage: English\n\nmenu text");
-            File.WriteAllText(Path.Combine(type, name + "FR.LNG"), "Model: " + name + "\nLanguage: French\n\ntexte");
-
-            Succeeds(mService.Facade.IndexRemoteDataModels(Language, tree));
-            return tree;
+            mService.Succeeds(operationId);
         }
 
         private IType ListSource(string source)

@@ -2,7 +2,6 @@ using System.Collections.Generic;
 using System.ComponentModel;
 using System.Threading;
 using Melrovex.Common;
-using TORVATRA.Logger;
 
 namespace TORVATRA.Workers
 {
@@ -74,7 +73,7 @@ namespace TORVATRA.Workers
         }
 
         /// <summary>
-        /// Reports the messages (the driver's progress texts, which it posts as Info, as status lines, written to the log too); gives the first error.
+        /// Reports the messages (the driver's progress texts, which it posts as Info, as status lines and log lines); gives the first error.
         /// </summary>
         private ServiceMessage Report(int progress, List<ServiceMessage> messages)
         {
@@ -95,7 +94,9 @@ namespace TORVATRA.Workers
                     case ServiceMessageImportance.Info:
                         if (!string.IsNullOrEmpty(message.Message))
                         {
-                            TORVATRALog.Info(message.Message);
+                            // Logged by the presenter on the wizard's thread: the progress page's log appender waits for
+                            // that thread, so a log call from here could deadlock with one from there.
+                            ReportProgress(progress, new ServiceMessage(message.Message, ServiceMessageImportance.Debug));
                         }
                         ReportProgress(progress, new ServiceMessage(message.Message, ServiceMessageImportance.Message));
                         break;

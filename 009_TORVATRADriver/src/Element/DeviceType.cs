@@ -17,6 +17,7 @@ namespace TORVATRA.Driver.Element
         private List<IGroupDescription> mGroups = new List<IGroupDescription>();
         private List<IModelFile> mModelFiles = new List<IModelFile>();
         private Dictionary<string, List<IModelFile>> mVersionList = new Dictionary<string, List<IModelFile>>();
+        private bool mSelected;
 
         public DeviceType(string name, string protocol)
         {
@@ -43,7 +44,19 @@ namespace TORVATRA.Driver.Element
 
         public string Suppliers { get; set; }
 
-        public bool Selected { get; set; }
+        /// <summary>
+        /// Selecting or deselecting the type does the same to its languages and model files.
+        /// </summary>
+        public bool Selected
+        {
+            get { return mSelected; }
+            set
+            {
+                mSelected = value;
+                mLanguages.ForEach(l => l.Selected = value);
+                mModelFiles.ForEach(m => m.Selected = value);
+            }
+        }
 
         public bool SelectedForTemplate { get; set; }
 

@@ -536,7 +536,7 @@ namespace TORVATRA.Driver.Properties
         }
 
         [global::System.Configuration.ApplicationScopedSettingAttribute()]
-        [global::System.Configuration.DefaultSettingValueAttribute("3.2.1.0")]
+        [global::System.Configuration.DefaultSettingValueAttribute("5.1.0.0")]
         public string ExportIndexVersion
         {
             get

@@ -13,17 +13,12 @@ using Studio.Data.Driver.File;
 using Studio.Data.Driver.File.Modbus;
 using Studio.Data.Model;
 using Studio.Data.Model.Configuration;
-using Studio.Data.Model.Security;
-using Studio.Infrastructure.Constants;
 using Studio.View.Module.Document.Editors;
 using Studio.View.Module.Document.SettingsDocumentWorkers.Validators;
-using Studio.View.Module.Document.SettingsDocumentWorkers.Builders;
 using Studio.View.Module.Documents.SettingsDocumentFormatters;
-using Studio.View.Settings.Settings;
 using System.IO;
 using Studio.View.Module.Document;
 using Studio.Data.Driver;
-using Studio.Data.Driver.Manager;
 using Studio.View.Module.Document.Dialogs;
 using Studio.View.Module.Modbus.Dialogs;
 

@@ -9,7 +9,7 @@ namespace Studio.Data.Driver.Utilities
         /// <summary>
         /// True when the file exists and another process holds it; a missing file is not locked.
         /// </summary>
-        private static bool FileLocked(string filePath)
+        public static bool FileLocked(string filePath)
         {
             if (!File.Exists(filePath))
             {

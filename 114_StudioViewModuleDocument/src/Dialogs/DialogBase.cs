@@ -11,6 +11,8 @@ namespace Studio.View.Module.Document.Dialogs
     /// </summary>
     public class DialogBase : Form
     {
+        protected Panel mPanelTop;
+        protected Label mLabelHint;
         protected Panel mPanelMain;
         protected Button mButtonOK;
         protected Button mButtonCancel;
@@ -24,8 +26,14 @@ namespace Studio.View.Module.Document.Dialogs
             mButtonsPanel = new FlowLayoutPanel { Dock = DockStyle.Bottom, FlowDirection = FlowDirection.RightToLeft, Height = 36, Padding = new Padding(4) };
             mButtonsPanel.Controls.Add(mButtonCancel);
             mButtonsPanel.Controls.Add(mButtonOK);
+            // The top panel shows the dialog's hint, and only while there is one.
+            mLabelHint = new Label { Dock = DockStyle.Fill, Padding = new Padding(8, 4, 8, 4) };
+            mPanelTop = new Panel { Dock = DockStyle.Top, Height = 50, Visible = false };
+            mPanelTop.Controls.Add(mLabelHint);
+            mLabelHint.TextChanged += (sender, e) => mPanelTop.Visible = !string.IsNullOrEmpty(mLabelHint.Text);
             Controls.Add(mPanelMain);
             Controls.Add(mButtonsPanel);
+            Controls.Add(mPanelTop);
 
             mButtonOK.Click += (sender, e) => OnOk();
             mButtonCancel.Click += (sender, e) => OnCancel();
@@ -39,6 +47,13 @@ namespace Studio.View.Module.Document.Dialogs
             ShowInTaskbar = false;
             ClientSize = new Size(360, 160);
             OnChangeLanguage(null);
+        }
+
+        /// <summary>The hint shown above the dialog's main panel.</summary>
+        public string BaseHint
+        {
+            get { return mLabelHint.Text; }
+            set { mLabelHint.Text = value; }
         }
 
         protected virtual void OnChangeLanguage(IResourceManager rm)

@@ -14,6 +14,7 @@ namespace Studio.View.Module.Document.ReadoutDocument
     using Studio.Data.Facade.FilesManagement;
     using Studio.Data.Library;
     using Studio.Infrastructure;
+    using Studio.MsgBox;
     using Studio.Settings.Properties;
     using Studio.View.Controls;
     using Studio.View.Library;

@@ -15,7 +15,7 @@ using Studio.View.Module.General.NodeHelper;
 using Studio.View.Module.General.TLV;
 using Studio.View.Module.General.TLV.Controls;
 using Studio.View.Module.General.TLV.Elements.File;
-//TMP using Studio.View.Module.IEC103.Workers;
+using Studio.View.Module.IEC103.Workers;
 using Studio.View.Module.Systems.Managers.Models;
 using Studio.View.Library;
 

@@ -87,7 +87,7 @@ namespace Studio.View.Module.Systems.TLV
                 node.IsActive = isActive;
                 node.ForeColor = isActive ? Color.Black : Color.Gray;
 
-                // The Project node is always bold; it is drawn black again when its selector has
+                // The System node is always bold; it is drawn black again when its selector has
                 // no destination type or the destination is a StorageProxy, even if the level rule
                 // greyed it.
                 if (node.Data.Data != null && node.Data.Data.Level == SystemStructureLevelEnum.System)
@@ -168,8 +168,8 @@ namespace Studio.View.Module.Systems.TLV
 
         /// <summary>
         /// False greys the element out: anything at or above the chosen level, or whose parent is
-        /// above it, is inactive. Example: with Server chosen, a Substation or a direct child of a
-        /// Substation is inactive. Levels not listed, Device among them, leave every element
+        /// above it, is inactive. Example: with VoltageLevel chosen, a Substation or a direct child of a
+        /// Substation is inactive. Levels not listed, Element among them, leave every element
         /// active.
         /// </summary>
         private bool GetElementActivity(IElement data, SystemStructureLevelEnum levelSelection)

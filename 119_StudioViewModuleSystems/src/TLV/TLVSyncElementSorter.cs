@@ -32,8 +32,8 @@ namespace Studio.View.Module.Systems.TLV
 
         /// <summary>
         /// Same level sorts by name, except a user data folder on the right sorts before x.
-        /// Otherwise the result follows only the other element's level: Project to Port give 1,
-        /// Device gives -1, anything else 0.
+        /// Otherwise the result follows only the other element's level: System to Bay give 1,
+        /// Element gives -1, anything else 0.
         /// </summary>
         private int Compare(IElement element, IElement otherElement)
         {

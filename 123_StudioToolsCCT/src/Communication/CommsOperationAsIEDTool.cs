@@ -409,7 +409,7 @@ namespace Studio.Tools.CCT.Communication
       {
         if (CourierInstance != null)
         {
-          return CourierInstance.C32CSInstance;
+          return CourierInstance.d;
         }
 
         return null;
@@ -428,7 +428,7 @@ namespace Studio.Tools.CCT.Communication
         CourierInstance = new cCourierInstance();
         try
         {
-          CourierInstance.Execute(CommSettings);
+          CourierInstance.Execute();
         }
         catch (Exception ex)
         {
@@ -497,7 +497,7 @@ namespace Studio.Tools.CCT.Communication
     #endregion
 
     #region ICommsOperationExtended Support
-    public void Execute()
+    public override void Execute()
     {
       OperationResult = eResponseCode.RESPONSE_SHOULD_NOT_RESPOND;
 

@@ -2,9 +2,6 @@ using CommunicationsLib;
 using System;
 using System.Windows.Forms;
 using Studio.Tools.CCT.Data;
-using Studio.Tools.CCT.Helpers;
-using Studio.Tools.CCT.Models.ParameterMdls.CurveMdls;
-using Studio.Tools.CCT.Utilities.Connection;
 
 namespace Studio.Tools.CCT.Communication
 {

@@ -10,7 +10,6 @@ namespace Studio.Tools.CCT.Communication
     using Studio.Tools.CCT.Data;
     using Studio.Tools.CCT.Interface;
     using Studio.Tools.CCT.View.Commands;
-    using Studio.Tools.CCT.utilities;
     using Studio.Tools.CCT.View.GraphView;
 	using System.IO;
     using CCTCommunicationsLib;

@@ -1,8 +1,6 @@
 using System;
-using Studio.Tools.CCT.Exceptions;
 using CommunicationsLib;
 using System.Windows.Forms;
-using Framework.WinForms.Controls;
 using c32cs_net_wrapper;
 using System.Threading;
 

@@ -21,5 +21,21 @@ namespace Studio.Tools.CCT.Properties
             get { return (string)this["AppLanguagePrefered"]; }
             set { this["AppLanguagePrefered"] = value; }
         }
+
+        [UserScopedSetting]
+        [DefaultSettingValue("0")]
+        public int ConnectionType
+        {
+            get { return (int)this["ConnectionType"]; }
+            set { this["ConnectionType"] = value; }
+        }
+
+        [UserScopedSetting]
+        [DefaultSettingValue("1")]
+        public int DeviceAddress
+        {
+            get { return (int)this["DeviceAddress"]; }
+            set { this["DeviceAddress"] = value; }
+        }
     }
 }

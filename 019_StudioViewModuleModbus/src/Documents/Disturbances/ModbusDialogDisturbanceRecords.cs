@@ -1,10 +1,8 @@
 using System.ComponentModel;
-using Melrovex.Common.Interfaces;
 using Melrovex.Globalization;
 using Studio.Data.Facade.Workers;
 using Studio.Data.Model.Configuration;
 using Studio.View.Module.Document.Disturbances;
-using Studio.Data.Driver.Manager;
 
 namespace Studio.View.Module.Modbus.Documents.Disturbances
 {

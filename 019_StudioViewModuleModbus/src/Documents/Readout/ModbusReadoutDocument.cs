@@ -3,24 +3,14 @@ using System.Windows.Forms;
 using Melrovex.Common;
 using Studio.Data.Driver;
 using Studio.Data.Driver.File;
-using Studio.Data.Driver.File.DopplerTransactions;
 using Studio.Data.Driver.File.Modbus;
-using Studio.Data.Driver.File.Readout;
-using Studio.Data.Driver.File.RelayTest;
 using Studio.Data.Library;
 using Studio.Data.Model.Configuration;
-using Studio.Data.Resources;
-using Studio.Logger.Constants;
 using Studio.View.Module.Document;
-using Studio.View.Module.Document.NodesAndColumns;
 using Studio.View.Module.Document.ReadoutDocument;
-using Studio.View.Module.Modbus.Documents.Settings.View;
-using Studio.View.Module.Document.FrrTuningDocument;
-using Studio.Data.DataStore;
 using System.IO;
-using Studio.View.Settings.Settings;
-using Status = Studio.Data.Driver.File.Status;
 using System;
+using Studio.Data.Model;
 
 namespace Studio.View.Module.Modbus.Documents.Readout
 {

@@ -734,6 +734,23 @@ namespace Studio.Data.Driver.File.Iec103
         }
 
         /// <summary>
+        /// Loads the file with the given external data model.
+        /// </summary>
+        public int Read(string path)
+        {
+            SetExternalDatamodelPath(path);
+            return Read();
+        }
+
+        /// <summary>
+        /// Writes the whole file (no element selected) into a print file.
+        /// </summary>
+        public int SaveInPrintFile(string path, string userNote)
+        {
+            return SaveInPrintFile(null, path, userNote);
+        }
+
+        /// <summary>
         /// Matching ignores case through ToUpper, so "english" gives 44. An unknown name gives -1.
         /// The argument must not be null. SetLanguage only calls this for a non-empty string.
         /// </summary>

@@ -1,3 +1,6 @@
+using System;
+using System.Collections;
+using System.Collections.Generic;
 using System.Drawing;
 using System.Windows.Forms;
 
@@ -49,6 +52,65 @@ namespace Melrovex.Controls
         public void EndUpdate()
         {
             ResumeLayout();
+        }
+
+        private readonly List<int> mSortColumns = new List<int>();
+
+        /// <summary>
+        /// Sorting on several columns: the grid's own sorting is turned off, and a click on a column
+        /// header makes that column the first sort key.
+        /// </summary>
+        public void NSortSupport()
+        {
+            mSortColumns.Clear();
+            foreach (DataGridViewColumn column in Columns)
+                column.SortMode = DataGridViewColumnSortMode.Programmatic;
+            ColumnHeaderMouseClick -= OnNSortHeaderClick;
+            ColumnHeaderMouseClick += OnNSortHeaderClick;
+        }
+
+        /// <summary>Adds a column as the next sort key, after those already added.</summary>
+        public void AddColumnToSort(int columnIndex)
+        {
+            mSortColumns.Remove(columnIndex);
+            mSortColumns.Add(columnIndex);
+        }
+
+        /// <summary>Sorts the rows by the text of the key columns, in the order they were added.</summary>
+        public void NSort()
+        {
+            if (mSortColumns.Count > 0 && Rows.Count > 1)
+                Sort(new NSortComparer(mSortColumns));
+        }
+
+        private void OnNSortHeaderClick(object sender, DataGridViewCellMouseEventArgs e)
+        {
+            mSortColumns.Remove(e.ColumnIndex);
+            mSortColumns.Insert(0, e.ColumnIndex);
+            NSort();
+        }
+
+        private class NSortComparer : IComparer
+        {
+            private readonly List<int> mColumns;
+
+            public NSortComparer(List<int> columns)
+            {
+                mColumns = columns;
+            }
+
+            public int Compare(object x, object y)
+            {
+                DataGridViewRow first = (DataGridViewRow)x;
+                DataGridViewRow second = (DataGridViewRow)y;
+                foreach (int column in mColumns)
+                {
+                    int result = string.Compare(Convert.ToString(first.Cells[column].Value), Convert.ToString(second.Cells[column].Value), StringComparison.CurrentCultureIgnoreCase);
+                    if (result != 0)
+                        return result;
+                }
+                return first.Index.CompareTo(second.Index);
+            }
         }
     }
 }

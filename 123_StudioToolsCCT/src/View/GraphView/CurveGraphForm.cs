@@ -1,4 +1,3 @@
-using Communications.Services;
 using Studio.Tools.CCT.Communication;
 using Studio.Tools.CCT.Data;
 using Studio.Tools.CCT.Data.FileOperations;
@@ -17,7 +16,6 @@ using System.Drawing;
 using System.IO;
 using System.Resources;
 using System.Windows.Forms;
-using UserCurveTool.Communications.Commands;
 using UserCurveTool.Languages;
 using WinFormsUI.Docking;
 using ZedGraph;

@@ -41,7 +41,8 @@ namespace TORVATRA.Wizard.Pages.ImportExport
             InitializeComponent();
             SetControlsTextInCurentLanguage();
 
-            mNextPages.Add("ImportSelectMode", false);
+            // The archive is read on the progress page, which then goes on to the import options.
+            mNextPages.Add("OperationProgress", false);
         }
 
         #endregion
@@ -114,7 +115,7 @@ namespace TORVATRA.Wizard.Pages.ImportExport
 
         public override string Next
         {
-            get { return "ImportSelectMode"; }
+            get { return "OperationProgress"; }
         }
 
         public override void ResetPage()

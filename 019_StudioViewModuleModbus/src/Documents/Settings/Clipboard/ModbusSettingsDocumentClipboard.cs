@@ -1,5 +1,4 @@
 using Studio.Data.Driver;
-using Studio.Data.Driver.Manager;
 using Studio.Data.Facade;
 using Studio.Data.Facade.Workers;
 using Studio.Data.Library;
@@ -9,7 +8,6 @@ using Studio.View.Module.Document;
 using Studio.View.Module.Document.Editors;
 using Studio.View.Module.Document.SettingsDocumentClipboards;
 using Studio.View.Module.Documents.SettingsDocumentFormatters;
-using Studio.View.Module.Document.SettingsDocumentWorkers.Builders;
 using Studio.View.Module.Document.SettingsDocumentWorkers.Validators;
 
 namespace Studio.View.Module.Modbus.Documents.Settings.Clipboard

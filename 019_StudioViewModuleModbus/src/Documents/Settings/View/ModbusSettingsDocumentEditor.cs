@@ -7,16 +7,9 @@ using Melrovex.Globalization;
 using Studio.Data.Driver;
 using Studio.Data.Model;
 using Studio.Data.Model.Configuration;
-using Studio.Infrastructure.Constants;
 using Studio.View.Module.Document.Dialogs;
-using Studio.View.Module.Document.Dialogs.BinaryDialog;
-using Studio.View.Module.Document.Dialogs.ElementList;
-using Studio.View.Module.Document.Dialogs.Numerics;
 using Studio.View.Module.Document.Editors;
-using Studio.View.Settings.Constants;
 using Studio.Logger;
-using Studio.MsgBox.Constants;
-using Studio.View.Settings.Settings;
 using Studio.View.Module.Document;
 using Studio.View.Module.Modbus.Dialogs;
 
