@@ -71,6 +71,13 @@ public abstract class AErrorListWrapper : IErrorListWrapper, IDisposable
     Download,
     // The extended platform's restart worker
     RestartDevice,
+    // The IEC 61850 verify workers' list of the file conversion
+    Conversion,
+    // The IEC 103 device-view workers' list of the interface driver, and the customized bay upload's list
+    InterfaceDriver,
+    Uploaded,
+    // The SCL export workers' name for the IEC 61850 list
+    IEC61850_5 = Iec61850,
     // The disturbance records worker's name for the list of the device's bridge
     FromCID = ErrorListFromBridge,
     // The device communication's list is the bridge's; the facade's own list is Studio's

@@ -252,6 +252,11 @@ namespace Studio.Data.Driver
 			tagDataType_Button = eIec103DPReset,
 			tagDataType_Enum = eIec103DPBitStream,
 			tagDataType_String = eIec103DPText,
+			// Names the IEC 103 settings clipboard uses
+			ConfigTab = eIec103DPConfigTab,
+			LogicItem = eIec103DPLogic,
+			LogicORItem = eIec103DPLogicOred,
+			FourLogicItem = eIec103DPLogicDNP,
 			// Names the Courier driver uses: the invalid type, the storage types of the settings
 			// bridge, the DNP 3 prompt types and the readout cells
 			INVALID_TYPE = eInvalidType,
@@ -324,6 +329,34 @@ namespace Studio.Data.Driver
 			TimeBitEnum,
 			BitField,
 			BitFieldEnum,
+			// Names the Modbus settings editor and compare document use: the kinds of value a cell is
+			// edited as, and the index type whose cells are left out of the compare
+			MBErr_Index,
+			eString,
+			ePassword,
+			eMACAddress,
+			ePath,
+			eDateISO,
+			eSubnetMask,
+			eFixedLength,
+			eIndex,
+			eIndexEditable,
+			eSignalDependingOfMark,
+			eBinaryFlagsIndex,
+			eIec870TimesDate,
+			eMillisecTimes,
+			eFloatWithScaleFactors,
+			eUdtFloatWithScaleFactors,
+			eIntWithScaleFactors,
+			eIntWithoutScaleFactorsVectorUnit2,
+			eBinaryFlagsNumeric,
+			eObjectSize,
+			eFloatWithMultipliersVectorParity,
+			eBinaryFlagsWithMultivalue,
+			eBinaryFlagsWithMultivalueIndexEditable,
+			// The Modbus settings item's names for its binary types: bit ranges and the driver's binary cells
+			STL2_TYPE_BITSETRANGE,
+			STL2_TYPE_BIN = eBinary,
 			// The settings document's names for the untyped setting and the DNP 3 IP address
 			noType = eInvalidType,
 			IPADDRESS = eCourierDNP3EthIpAddress,

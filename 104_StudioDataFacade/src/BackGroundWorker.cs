@@ -74,6 +74,7 @@ namespace Studio.Data.Facade
 		// Names the settings document's workers use for the same results
 		Successfully = Success,
 		SuccessfullyWithWarnings = SuccessWithWarning,
+		Warning = SuccessWithWarning,
 		Succeeded_with_warnings = SuccessWithWarning,
 		Failed = Error,
 	}

@@ -5,7 +5,7 @@ namespace Studio.Data.Library
     /// <summary>
     /// The int operation passed to IsOperationSupported is compared against these values.
     /// </summary>
-    public enum FileFolderOperationEnum { None, Send, Extract, ExtractAll, AddNew, Open = ExtractAll };
+    public enum FileFolderOperationEnum { None, Send, Extract, ExtractAll, AddNew, Open = ExtractAll, extractDR = ExtractAll };
 
     /// <summary>
     /// A view of one element of the data tree, giving its display names and the edit operations it

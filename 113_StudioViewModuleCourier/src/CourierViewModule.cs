@@ -1,9 +1,7 @@
 using Melrovex.Globalization;
 using Melrovex.Registry;
-using Framework.WinForms.Text;
 using Microsoft.Win32;
 using Studio.Data.Driver;
-using Studio.Data.Driver.Abstract;
 using Studio.Data.Driver.Utilities;
 using Studio.Data.Facade;
 using Studio.Data.Facade.FilesManagement;

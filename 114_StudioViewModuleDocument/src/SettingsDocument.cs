@@ -39,6 +39,7 @@ namespace Studio.View.Module.Document
                 BaseLoadDataFinished,
                 FullRefreshStarted,
                 FullRefreshFinished,
+                Open,
             }
 
             // <summary> The list of timing's results </summary>

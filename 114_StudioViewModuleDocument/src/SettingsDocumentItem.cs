@@ -23,6 +23,9 @@ namespace Studio.View.Module.Document
 
         public ISetting Setting { get; private set; }
 
+        // Whether the setting is enabled, as read by ReadItemValues.
+        protected bool mIsEnabled;
+
         #region internal members
         protected internal SettingsDocumentItem(SettingsDocumentBaseItem parent, ISetting setting, ICellAddressFormatter cellAddressFormatter)
             : this(parent, setting, cellAddressFormatter, null)
@@ -35,11 +38,20 @@ namespace Studio.View.Module.Document
             Setting = setting;
             mCellAddressFormatter = cellAddressFormatter;
             mCellValueFormatter = cellValueFormatter;
-            Name = setting.Name;
-            Address = mCellAddressFormatter != null ? mCellAddressFormatter.FormatCellAddress(setting.Column, setting.Row) : string.Empty;
-            UpdateValues();
+            ReadItemValues();
         }
         #endregion
+
+        /// <summary>
+        /// Reads the name, address and value of the setting; called from the constructor.
+        /// </summary>
+        protected virtual void ReadItemValues()
+        {
+            Name = Setting.Name;
+            mIsEnabled = Setting.Enabled;
+            Address = mCellAddressFormatter != null ? mCellAddressFormatter.FormatCellAddress(Setting.Column, Setting.Row) : string.Empty;
+            UpdateValues();
+        }
 
         #region public overided methods
         public override bool IsEditable

@@ -84,7 +84,7 @@ namespace CourierModule.Tests
         /// The events viewer lists one node per Courier event (time stamp, header) with its detail
         /// lines below it; each event type is a filter, and switching one off hides its events.
         /// </summary>
-        [Fact(Skip = "114's AbstractDocument has no AbstractDocument.resx ($this.Icon), so no 114 document can be created yet")]
+        [Fact]
         public void CourierEventDocument_ShowsEventsWithTheirDetails_AndFiltersThemByType()
         {
             TestEnvironment.Init();

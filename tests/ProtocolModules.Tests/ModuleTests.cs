@@ -83,25 +83,15 @@ namespace ProtocolModules.Tests
         }
 
         /// <summary>
-        /// ModbusViewModule is not built yet (it waits for members of 114, 023, 104 and 105), so the Modbus helpers join
-        /// the general tree as its InstallNodeHelpers adds them; each is found under its element's type id.
+        /// The Modbus module adds its six helpers to the general tree, each found under its element's type id, and
+        /// installs its settings, events and measurements editors for their file types and its settings comparator.
         /// </summary>
         [Fact]
-        public void ModbusNodeHelpers_AreFoundUnderTheTypeIdsOfModbusElements()
+        public void ModbusModule_Install_RegistersItsHelpersEditorsAndComparator()
         {
-            TestEnvironment.Init();
-            var general = new Studio.View.Module.General.ViewModule();
-            try
+            WithInstalled(new ModbusViewModule(), (helpers, before) =>
             {
-                Assert.True(general.Install());
-                NodeHelperCollection helpers = general.NodeHelpers;
-                helpers.Add(new ModbusDeviceNodeHelper());
-                helpers.Add(new ModbusDevicePortNodeHelper());
-                helpers.Add(new ModbusSettingsFolderNodeHelper());
-                helpers.Add(new ModbusReadoutFolderNodeHelper());
-                helpers.Add(new ModbusEventsFolderNodeHelper());
-                helpers.Add(new ModbusDRFolderNodeHelper());
-
+                Assert.Equal(before + 6, helpers.Count);
                 const int modbus = (int)ProtocolTypeEnum.Modbus;
                 DataDevice device = new DataDevice(null) { ProtocolType = modbus };
                 DataDevicePort port = new DataDevicePort(-1, modbus, true, device);
@@ -111,11 +101,26 @@ namespace ProtocolModules.Tests
                 Assert.IsType<ModbusReadoutFolderNodeHelper>(helpers[Folder((int)FileFolderEnum.Readout, port).TypeId]);
                 Assert.IsType<ModbusEventsFolderNodeHelper>(helpers[Folder((int)FileFolderEnum.Events, port).TypeId]);
                 Assert.IsType<ModbusDRFolderNodeHelper>(helpers[Folder((int)FileFolderEnum.DR, port).TypeId]);
-            }
-            finally
-            {
-                general.Uninstall();
-            }
+
+                var files = TestEnvironment.Files;
+                foreach (var pair in new[] { new[] { ".set", "Studio Modbus S&R Editor" }, new[] { ".eve", "Studio Modbus Events Viewer" }, new[] { ".mea", "Studio Modbus Measurements Editor" } })
+                {
+                    Assert.True(files.Editors.Contains(pair[1]), pair[1]);
+                    Studio.Data.Facade.FilesManagement.FileType type = files.InstallFileType(pair[0], modbus, "x");
+                    Assert.Contains(files.Editors[pair[1]], type.RelatedEditors);
+                }
+                Assert.Contains(files.Comparators, c => c.ProtocolType == modbus && c.GetType().GetGenericArguments()[0] == typeof(Studio.View.Module.Modbus.Documents.Compare.ModbusCompareDocument));
+            });
+        }
+
+        /// <summary>
+        /// The IEC 61850 module works through its command handlers only: it installs with the shell's services and
+        /// adds no tree helpers.
+        /// </summary>
+        [Fact]
+        public void Iec61850Module_Install_SucceedsWithoutTreeHelpers()
+        {
+            WithInstalled(new Studio.View.Module.IEC61850.IEC61850ViewModule(), (helpers, before) => Assert.Equal(before, helpers.Count));
         }
     }
 }

@@ -35,7 +35,9 @@ namespace Studio.Data.Facade.Workers
         DisturbanceExtract = Extract,
         ExtractDisturbances = Extract,
         DisturbanceSave = Save,
-        DownloadEventFile = Save
+        DownloadEventFile = Save,
+        // The explorer's extraction of all records of a folder, without the records dialog
+        Silent = ExtractAll
     }
 
     /// <summary>

@@ -28,7 +28,8 @@ namespace Studio.Data.Facade.Workers {
         public enum ExtractEventsAction {
             DownloadFile,
             ReadMetadata,
-            Extract = DownloadFile
+            Extract = DownloadFile,
+            EXTRACT_EVENTS = DownloadFile
         }
         #endregion
 

@@ -7,13 +7,9 @@ namespace Studio.View.Module.Courier.Documents
     using Studio.Data.Driver.File;
     using Studio.Data.Facade.FilesManagement;
     using Studio.Data.Library;
-    using Studio.Data.Library.Resources;
     using Studio.Data.Model;
-    using Studio.Data.Model.Constants;
-    using Studio.View.Library.Dialogs;
     using Studio.View.Module.Courier.Documents.Dialogs;
     using Studio.View.Module.Document;
-    using Studio.View.Module.General.Resources;
     using System;
     using System.Collections.Generic;
     using System.ComponentModel;

@@ -117,6 +117,10 @@ namespace Studio.View.Module.Courier.Documents
             {
                 return FileProxy;
             }
+            set
+            {
+                FileProxy = value;
+            }
         }
         /// <summary>
         /// Docks the document into the given panel through the base Show.

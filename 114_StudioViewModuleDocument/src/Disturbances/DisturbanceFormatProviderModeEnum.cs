@@ -8,7 +8,8 @@ namespace Studio.View.Module.Document.Disturbances
     {
         NotSet,
         Compressed,
-        UnCompressed
+        UnCompressed,
+        InternalModule
     }
 
 }

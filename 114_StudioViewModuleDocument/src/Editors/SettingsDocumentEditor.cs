@@ -23,7 +23,11 @@ namespace Studio.View.Module.Document.Editors
             noSettingsRefresh = 0,
             allSettingsRefresh = 1,
             singleSettingRefresh = 2,
-            visiblilityChangedRefresh = 3
+            visiblilityChangedRefresh = 3,
+            // Names the Modbus settings editor uses
+            RefreshView_NoAction = noSettingsRefresh,
+            RefreshView_All = allSettingsRefresh,
+            RefreshView_Value = singleSettingRefresh
         }
 
         #region Fields (2)

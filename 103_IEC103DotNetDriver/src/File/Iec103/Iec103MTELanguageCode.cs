@@ -35,7 +35,8 @@ public enum Iec103MTELanguageCode {
   Slovenian,
   Czech,
   Belgian,
-  Greek
+  Greek,
+  None = 255
 }
 
 }

@@ -15,7 +15,8 @@ namespace IEC103DotNetDriver.File.Iec103 {
     Class0,
     Class1,
     Class2,
-    Class3
+    Class3,
+    NOT_SET = None
   }
 
   /// <summary>
@@ -27,7 +28,8 @@ namespace IEC103DotNetDriver.File.Iec103 {
     OR,
     AND,
     OR_NOT,
-    AND_NOT
+    AND_NOT,
+    EQAL
   }
 
 }

@@ -10,7 +10,6 @@ using Studio.View.Module.Document.MenuTextDocument.Model;
 using Melrovex.TLV.Tree;
 using Melrovex.TLV.Tree.NodeControls;
 using System.Collections.ObjectModel;
-using Studio.View.Module.Document.MenuTextDocument.Events;
 using Studio.Data.Library;
 using Studio.Data.Model;
 using Studio.Data.Model.Configuration;

@@ -1,4 +1,3 @@
-using Studio.Data.Driver.SettingsGCCS;
 using Studio.Data.Model;
 using Framework.WinForms.Specific;
 using Studio.View.Module.Documents.SettingsDocumentFormatters;

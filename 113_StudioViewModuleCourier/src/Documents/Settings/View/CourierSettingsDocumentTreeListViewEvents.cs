@@ -4,7 +4,6 @@ using Studio.Data.Driver;
 using Studio.Data.Driver.Courier;
 using Studio.Data.Driver.File;
 using Studio.Data.Library;
-using Studio.View.Library.BaseElements.BaseVisuals.BaseTreeListView;
 using Studio.View.Module.Document;
 using Studio.View.Module.Document.SettingsDocumentControlEvents;
 using Studio.View.Module.Document.SettingsDocumentTreeListViews;

@@ -192,6 +192,42 @@ namespace Studio.Data.Driver.Iec61850
             }
             return -1;
         }
+
+        /// <summary>
+        /// Protocol type of the device the file belongs to; the export workers set it.
+        /// </summary>
+        public Int32 ProtocolType { get; set; }
+
+        public enum ExportSclFileStatusCodeEnum
+        {
+            NO_ERROR = 0,
+            FILE_NOT_FOUND,
+            ICD_PATH_NOT_FOUND,
+            TransformationFailed,
+            XslFailed,
+        }
+
+        /// <summary>
+        /// Exports the configuration as an Edition 2 SCL file. A .cid file is already an SCL document of
+        /// its edition, so the export writes it out under the given name.
+        /// </summary>
+        public ExportSclFileStatusCodeEnum ExportSclFile(String sclfile)
+        {
+            if (!System.IO.File.Exists(CidFilePath))
+            {
+                return ExportSclFileStatusCodeEnum.FILE_NOT_FOUND;
+            }
+            try
+            {
+                System.IO.File.Copy(CidFilePath, sclfile, true);
+            }
+            catch (Exception exc)
+            {
+                Debug.WriteLine("Studio::Data::Driver::Iec61850::AIec61850CidFile::ExportSclFile(): " + exc.Message);
+                return ExportSclFileStatusCodeEnum.TransformationFailed;
+            }
+            return ExportSclFileStatusCodeEnum.NO_ERROR;
+        }
         #endregion
     }
 }

@@ -388,6 +388,14 @@ namespace Studio.Data.Driver.Iec61850
             SclTransformationNotSupported = 4,
             SclTransformationFailed = 5,
             SclPreparationTransformationFailed = 6,
+            // Names the export workers use.
+            NO_ERROR = Ok,
+            UNABLE_TO_READ_FILE = CannotReadFile,
+            ICD_NOT_FOUND = CannotFindIcdTemplate,
+            TransformationFailed = SclTransformationFailed,
+            XslFailed = SclTransformationNotSupported,
+            ICD_PATH_NOT_FOUND = SclPreparationTransformationFailed,
+            FILE_NOT_FOUND = 7,
         }
 
         public ExportSclFileStatusCodeEnum ExportSclFile(String sclfile)

@@ -20,7 +20,10 @@ namespace Studio.Data.Driver.Iec61850
         {
             Unknown = 0,
             Edition1 = 1,
-            Edition2 = 2
+            Edition2 = 2,
+            IEC61850Ed1 = Edition1,
+            IEC61850Ed2 = Edition2,
+            EdII = Edition2
         }
 
         #region Members

@@ -432,6 +432,11 @@ namespace Studio.Data.Facade.Workers
             return false;
            
         }
+
+        protected override IDisturbance GetSingleDRObject()
+        {
+            return ContextObject as IDisturbance;
+        }
     }
 
     public class ExtractPSLWorker : AbstractExtractWorker

@@ -359,7 +359,7 @@ namespace Studio.Data.Facade.Workers
         {
             // Both helpers quietly skip when there is no Iec103 driver manager or no error
             // wrapper, so a transfer still runs without error reporting.
-            var drvManager = DataFacade.Drivers.GetManager( DriverType.Iec103 );
+            var drvManager = DataFacade.Drivers.GetManager( (int)DriverType.Iec103 );
             if ( drvManager == null )
             {
                 return;
@@ -377,7 +377,7 @@ namespace Studio.Data.Facade.Workers
         // get error messages collected by internal driver wrapper, publish it as messages within this worker class
         private void PublishErrorsWrapperMessages()
         {
-            var drvManager = DataFacade.Drivers.GetManager( DriverType.Iec103 );
+            var drvManager = DataFacade.Drivers.GetManager( (int)DriverType.Iec103 );
             if ( drvManager == null )
             {
                 return;

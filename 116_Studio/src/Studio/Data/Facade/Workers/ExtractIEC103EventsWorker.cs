@@ -81,7 +81,9 @@ namespace Studio.Data.Facade.Workers
             : base(resultPath, facade)
         {
             mFile = iec103LogFile;
-            AIec103FileDll.SetIEDTelegramDirectory(telegramDirectory);
+            IntPtr telegramDirectoryAnsi = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(telegramDirectory);
+            unsafe { Studio.Data.Driver.IEC103DllWrapper.AIec103FileDll.Iec103SetIEDTelegramDirectory((sbyte*)telegramDirectoryAnsi); }
+            System.Runtime.InteropServices.Marshal.FreeHGlobal(telegramDirectoryAnsi);
             mFolderProxy = folderProxy;
             mFileNamePrecessor = fileNamePrecedessor;
             mFileExtension = string.Empty;
@@ -94,7 +96,9 @@ namespace Studio.Data.Facade.Workers
         {
             mFile = iec103LogFile;
 
-            AIec103FileDll.SetIEDTelegramDirectory(telegramDirectory);
+            IntPtr telegramDirectoryAnsi = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(telegramDirectory);
+            unsafe { Studio.Data.Driver.IEC103DllWrapper.AIec103FileDll.Iec103SetIEDTelegramDirectory((sbyte*)telegramDirectoryAnsi); }
+            System.Runtime.InteropServices.Marshal.FreeHGlobal(telegramDirectoryAnsi);
 
             mFolderProxy = folderProxy;
             mFileNamePrecessor = fileNamePrecedessor;
