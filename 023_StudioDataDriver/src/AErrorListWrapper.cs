@@ -83,6 +83,8 @@ public abstract class AErrorListWrapper : IErrorListWrapper, IDisposable
     // The device communication's list is the bridge's; the facade's own list is Studio's
     Communication = ErrorListFromBridge,
     Datafacade = ErrorListFromStudio,
+    // The IEC 103 data models worker's name for the list of the IEC 103 bridge
+    iec103_error_types = ErrorListFromBridge,
     // The settings file worker's name for the device's list, which is the bridge's
     mcErrorListDevice = ErrorListFromBridge,
     // The readout's name for the list of the file library

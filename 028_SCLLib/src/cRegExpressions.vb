@@ -42,10 +42,11 @@ Public Class cRegExpressions
     End Function
 
     ''' <summary>
-    ''' A schema bank version folder name: "V" and a number, with more numbers after "-", e.g. V5024 or V5025-0001.
+    ''' A schema bank version folder name: "V" and a number, with more numbers after "-", each number may be
+    ''' dotted, e.g. V5024, V5025-0001, V1.7 or V03.1-2011.02.22.
     ''' </summary>
     Public Shared Function IsVersionString(ByVal Value As String) As Boolean
-        Return Regex.IsMatch(Value, "^V[0-9]+(-[0-9]+)*$")
+        Return Regex.IsMatch(Value, "^V[0-9]+(\.[0-9]+)*(-[0-9]+(\.[0-9]+)*)*$")
     End Function
 
     ''' <summary>

@@ -46,11 +46,12 @@ namespace Studio.Data.Facade
 		#region Constructors
 
 		/// <summary>
-		/// Registers the proxy factories of the data library; the drivers add theirs on
-		/// Initialize.
+		/// Creates the main container and registers the proxy factories of the data library; the
+		/// drivers add theirs on Initialize.
 		/// </summary>
 		public DataFacade()
 		{
+			this.MainContainer = new ContainerFacade();
 			IElementProxyFactory[] factories =
 			{
 				new StorageProxyFactory(), new SubStationProxyFactory(), new VoltageLevelProxyFactory(), new BayProxyFactory(),

@@ -31,12 +31,12 @@ namespace Studio.View.Panel.Options
         {
             InitializeComponent();
 
-            // The editors page comes before the file types page, which reads it when it is created
-            // (the file types page is left out of the build for now, see the project file).
+            // The editors page comes before the file types page, which reads it when it is created.
             RegisterPanel(KnownOptionsPages.PanelApplicationOptions, new ApplicationOptionsPage(this));
             RegisterPanel(KnownOptionsPages.PanelExplorer, new ExplorerOptionsPage(this));
             RegisterPanel(KnownOptionsPages.PanelPrint, new PrintSetupPage(this));
             RegisterPanel(KnownOptionsPages.PanelEditors, new EditorsOptionsPage(this));
+            RegisterPanel(KnownOptionsPages.PanelFileTypes, new FileTypesOptionsPage(this));
             RegisterPanel(KnownOptionsPages.PanelDefaultConnectionOptions, new DefaultConnectionOptionsPage(this));
             RegisterPanel(KnownOptionsPages.PanelPredefinedConnectionsOptions, new PredefinedConnectionPage(this));
             RegisterPanel(KnownOptionsPages.PanelIEC103Options, new IEC103OptionsPage(this));

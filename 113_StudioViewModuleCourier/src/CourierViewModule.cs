@@ -487,14 +487,14 @@ namespace Studio.View.Module.Courier
             }
 
             // Several handlers share the "FileFolderOperation" command. Each one claims the event
-            // only if it is EXTRACT_ALL, not yet Processed, and aimed at its own folder type. It
+            // only if it is ExtractAll, not yet Processed, and aimed at its own folder type. It
             // then sets Processed so no other handler adds a worker as well.
-            if (folderOperArgs.Operation != FileFolderOperationEnum.EXTRACT_ALL
+            if (folderOperArgs.Operation != FileFolderOperationEnum.ExtractAll
                 || folderOperArgs.Processed
                 || folderOperArgs.Reporter == null
                 || folderOperArgs.Folder == null
                 || folderOperArgs.Folder.TypedData == null
-                || folderOperArgs.Folder.TypedData.FolderTypeId != (int)FOLDER_TYPE.DISTURBANCE
+                || folderOperArgs.Folder.TypedData.FolderTypeId != (int)FileFolderEnum.DR
                 || folderOperArgs.Folder.TypedData.ProtocolType != (int)ProtocolTypeEnum.Courier)
             {
                 return;
@@ -517,8 +517,8 @@ namespace Studio.View.Module.Courier
             }
 
             ExtractCourierDRWorker oper = new ExtractCourierDRWorker(folderProxy.Path, DataFacade, device, folderProxy, FilesManager);
-            // ALL_FILES makes the worker extract every record without asking the user to pick.
-            oper.WorkMode = DRWorkModeEnum.ALL_FILES;
+            // Silent makes the worker extract every record without asking the user to pick.
+            oper.WorkMode = DRWorkModeEnum.Silent;
             return oper;
         }
 
@@ -541,7 +541,7 @@ namespace Studio.View.Module.Courier
             using (LoadGroupsWorker worker = new LoadGroupsWorker(DataFacade, connectionProxy))
             {
                 ProgressDialog dlg = ProgressDialog.Create(LanguageResources.GetString("Extract"), LanguageResources.GetString("ExtractingDataFromDevice"),
-                   BackgroundChoiceButtons.BCB_CANCEL, worker, true);
+                   BackgroundChoiceButtons.Cancel, worker, true);
                 dlg.Start();
 
                 // On failure, the connection is closed before leaving. The progress dialog is
@@ -581,7 +581,7 @@ namespace Studio.View.Module.Courier
             using (ExtractPSLWorker oper = new ExtractPSLWorker(folderProxy.GetNextFileName(), DataFacade, folderProxy, connectionProxy, dialog.Group, dialog.CRCType))
             {
                 ProgressDialog pDialog = ProgressDialog.Create(LanguageResources.GetString("Extract"), LanguageResources.GetString("ExtractingPSLFromDevice"),
-                   BackgroundChoiceButtons.BCB_CANCEL, oper, !Studio.Settings.Properties.Settings.Default.DisplayConfirmationOfSuccessfulFileOp);
+                   BackgroundChoiceButtons.Cancel, oper, !Studio.Settings.Properties.Settings.Default.DisplayConfirmationOfSuccessfulFileOp);
 
                 pDialog.Start();
 
@@ -696,7 +696,7 @@ namespace Studio.View.Module.Courier
                         CreateDefaultFileWorker createOper = new CreateDefaultFileWorker(DataFacade, FilesManager, destDevice, dlg.FileName);
 
                         ProgressDialog pDialog = ProgressDialog.Create(LanguageResources.GetString("NewFile"), string.Format("{0}...", LanguageResources.GetString("NewFile")),
-                            BackgroundChoiceButtons.BCB_CANCEL, createOper, true);
+                            BackgroundChoiceButtons.Cancel, createOper, true);
 
                         pDialog.Start(ServicesManager.Get<IApplicationController>().GetActiveForm());
                         pDialog.Dispose();
@@ -709,7 +709,7 @@ namespace Studio.View.Module.Courier
 
                         ProgressDialog dlgConvert = ProgressDialog.Create(LanguageResources.GetString("ConvertingFile"),
                             string.Format("{0}...", LanguageResources.GetString("ConvertingFile")),
-                            BackgroundChoiceButtons.BCB_NONE, convertOper, false);
+                            BackgroundChoiceButtons.Nothing, convertOper, false);
                         dlgConvert.Start(ServicesManager.Get<IApplicationController>().GetActiveForm());
                         dlgConvert.Dispose();
 
@@ -777,9 +777,9 @@ namespace Studio.View.Module.Courier
 
             try
             {
-                // The worker runs twice. The first pass, EXTRACT_ALL, only reads the count and
+                // The worker runs twice. The first pass, ReadMetadata, only reads the count and
                 // date range. The second pass, after the Action is changed, produces the files.
-                using (ExtractEventsWorker oper = new ExtractEventsWorker(folderProxy.Path, DataFacade, folderProxy, ExtractEventsWorker.ExtractEventsAction.EXTRACT_ALL))
+                using (ExtractEventsWorker oper = new ExtractEventsWorker(folderProxy.Path, DataFacade, folderProxy, ExtractEventsWorker.ExtractEventsAction.ReadMetadata))
                 {
                     ProgressDialog pDialogPre = ProgressDialog.Create(LanguageResources.GetString("Extract"), LanguageResources.GetString("ExtractingEventsFromDevice"),
                        oper, true);
@@ -801,10 +801,10 @@ namespace Studio.View.Module.Courier
                     }
 
                     // An EventsCount of -1 skips the selection dialog. The second pass then runs
-                    // as EXTRACT_REQUESTED without calling SetExtractParameters.
+                    // as Extract without calling SetExtractParameters.
                     if (oper.EventsCount == -1)
                     {
-                        oper.Action = ExtractEventsWorker.ExtractEventsAction.EXTRACT_REQUESTED;
+                        oper.Action = ExtractEventsWorker.ExtractEventsAction.Extract;
                     }
                     else
                     {
@@ -823,7 +823,7 @@ namespace Studio.View.Module.Courier
                             return;
                         }
 
-                        oper.Action = ExtractEventsWorker.ExtractEventsAction.EXTRACT_REQUESTED;
+                        oper.Action = ExtractEventsWorker.ExtractEventsAction.Extract;
 
                         if (dialog.FilterByNumber)
                         {
@@ -900,7 +900,7 @@ namespace Studio.View.Module.Courier
             }
 
             // Only the device's edition flag changes here. Nothing is sent to the device.
-            device.IEC61850EditionMode = (int)VERSION_61850_NUMBER.VERSION_Ed1;
+            device.IEC61850EditionMode = (int)FileTransferMode.SpecificFileTransfer;
         }
 
         [CommandHandlerAttribute("CALVITECPx40SwitchToEdition2")]
@@ -913,7 +913,7 @@ namespace Studio.View.Module.Courier
                 return;
             }
 
-            device.IEC61850EditionMode = (int)VERSION_61850_NUMBER.VERSION_Ed2;
+            device.IEC61850EditionMode = (int)FileTransferMode.CIDEdition2FileTransfer;
         }
 
         [CommandHandlerAttribute("FileFolderOperation")]
@@ -933,12 +933,12 @@ namespace Studio.View.Module.Courier
                 return;
             }
 
-            if (folderOperArgs.Operation != FileFolderOperationEnum.EXTRACT_ALL
+            if (folderOperArgs.Operation != FileFolderOperationEnum.ExtractAll
                 || folderOperArgs.Processed
                 || folderOperArgs.Reporter == null
                 || folderOperArgs.Folder == null
                 || folderOperArgs.Folder.TypedData == null
-                || folderOperArgs.Folder.TypedData.FolderTypeId != (int)FOLDER_TYPE.DNP3_MASTER)
+                || folderOperArgs.Folder.TypedData.FolderTypeId != (int)FileFolderEnum.DNP)
             {
                 return;
             }
@@ -965,12 +965,12 @@ namespace Studio.View.Module.Courier
                 return;
             }
 
-            if (folderOperArgs.Operation != FileFolderOperationEnum.EXTRACT_ALL
+            if (folderOperArgs.Operation != FileFolderOperationEnum.ExtractAll
                 || folderOperArgs.Processed
                 || folderOperArgs.Reporter == null
                 || folderOperArgs.Folder == null
                 || folderOperArgs.Folder.TypedData == null
-                || folderOperArgs.Folder.TypedData.FolderTypeId != (int)FOLDER_TYPE.PSL)
+                || folderOperArgs.Folder.TypedData.FolderTypeId != (int)FileFolderEnum.PSL)
             {
                 return;
             }
@@ -1142,7 +1142,7 @@ namespace Studio.View.Module.Courier
 
             DataFileFolder parentFolder = sourceFileProxy.Data.Parent as DataFileFolder;
 
-            if (parentFolder == null || parentFolder.FolderTypeId != (int)FOLDER_TYPE.DNP3_MASTER)
+            if (parentFolder == null || parentFolder.FolderTypeId != (int)FileFolderEnum.DNP)
             {
                 return;
             }
@@ -1205,7 +1205,7 @@ namespace Studio.View.Module.Courier
 
                         ProgressDialog dlgConvert = ProgressDialog.Create(LanguageResources.GetString("ConvertingFile"),
                             string.Format("{0}...", LanguageResources.GetString("ConvertingFile")),
-                            BackgroundChoiceButtons.BCB_NONE, convertOper, false);
+                            BackgroundChoiceButtons.Nothing, convertOper, false);
                         dlgConvert.Start();
                         dlgConvert.Dispose();
 

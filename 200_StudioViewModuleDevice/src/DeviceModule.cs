@@ -13,6 +13,7 @@ using Studio.Infrastructure;
 using Studio.MsgBox;
 using Studio.View.Controls.Dialog;
 using Studio.View.Library.Module;
+using Studio.View.Module.Device.Workers;
 
 namespace Studio.View.Module.Device
 {
@@ -195,6 +196,37 @@ namespace Studio.View.Module.Device
 
 		#region Ports and devices
 
+		/// <summary>
+		/// Supervises the selected device: connects over its default connection, loads its driver's
+		/// command control and shows it in the supervision dialog.
+		/// </summary>
+		[CommandHandler("DeviceControl2")]
+		public void OnDeviceControl2(object sender, EventArgs e)
+		{
+			IElementProxy proxy = DataFacade.SelectedElement;
+			DataDevice device = proxy == null ? null : proxy.Data as DataDevice;
+			if (device == null)
+			{
+				return;
+			}
+
+			string title = LanguageResources.GetString("SuperviseDevice");
+			using (DeviceControlWorker worker = new DeviceControlWorker(DataFacade, device))
+			{
+				using (ProgressDialog dlg = ProgressDialog.Create(title, string.Format("{0}...", title), worker, true))
+				{
+					if (!dlg.Start() || worker.CommandControl == null)
+					{
+						return;
+					}
+				}
+				using (DeviceControlDialog dialog = new DeviceControlDialog(device.Name, worker.CommandControl))
+				{
+					dialog.ShowDialog(ApplicationController.GetActiveForm());
+				}
+			}
+		}
+
 		[CommandHandler("NodeSetDefaultPort")]
 		public void OnNodeSetDefaultPort(object sender, EventArgs e)
 		{
@@ -286,6 +318,63 @@ namespace Studio.View.Module.Device
 					}
 				}
 			}
+		}
+
+		/// <summary>
+		/// Merges the settings tagged as template in the selected template's default settings files
+		/// into the default settings file of the same folder type of each device bound to it.
+		/// </summary>
+		[CommandHandler("PropagateTemplateFiles")]
+		public void OnPropagateTemplateFiles(object sender, EventArgs e)
+		{
+			IElementProxy proxy = DataFacade.SelectedElement;
+			DataDevice template = proxy == null ? null : proxy.Data as DataDevice;
+			if (template == null || !template.IsTemplate || template.Storage == null)
+			{
+				return;
+			}
+
+			List<KeyValuePair<DataFile, DataFile>> files = new List<KeyValuePair<DataFile, DataFile>>();
+			foreach (DataFile source in GetDefaultSettingsFiles(template))
+			{
+				foreach (DataDevice device in template.Storage.GetAllChildrenByType<DataDevice>())
+				{
+					if (device.IsTemplate || !IsBound(device, template))
+					{
+						continue;
+					}
+					foreach (DataFile target in GetDefaultSettingsFiles(device))
+					{
+						if (target.GetFirstParentByType<DataFileFolder>().FolderTypeId == source.GetFirstParentByType<DataFileFolder>().FolderTypeId)
+						{
+							files.Add(new KeyValuePair<DataFile, DataFile>(source, target));
+						}
+					}
+				}
+			}
+
+			string title = LanguageResources.GetString("PropagateTemplates");
+			if (files.Count == 0)
+			{
+				StudioMessageBox.Show(LanguageResources.GetString("NothingToCopy"), title, MessageBoxButtons.OK, MessageBoxIcon.Information);
+				return;
+			}
+			using (PropagateTemplateFilesWorker worker = new PropagateTemplateFilesWorker(new SettingsTemplateMerger(DataFacade, FilesManager), files))
+			{
+				using (ProgressDialog dlg = ProgressDialog.Create(title, string.Format("{0}...", title), worker, true))
+				{
+					dlg.Start();
+				}
+			}
+		}
+
+		/// <summary>
+		/// The device's default settings files that have a proxy (those the merger can open).
+		/// </summary>
+		private DataFile[] GetDefaultSettingsFiles(DataDevice device)
+		{
+			return Array.FindAll(device.GetAllChildrenByType<DataFile>(), file => file.IsDefault && file.DataFileType == DataFileType.SettingsFile
+				&& file.GetFirstParentByType<DataFileFolder>() != null && DataFacade.Proxies.Contains(file));
 		}
 
 		private static bool IsBound(DataDevice device, DataDevice template)

@@ -1,3 +1,4 @@
+using System.ComponentModel;
 using System.Windows.Forms;
 
 namespace Melrovex.Controls
@@ -7,5 +8,25 @@ namespace Melrovex.Controls
     /// </summary>
     public class ExtTextBox : TextBox
     {
+        private const int WM_PASTE = 0x0302;
+
+        /// <summary>
+        /// Occurs before text is pasted into the box; setting Cancel stops the paste.
+        /// </summary>
+        public event CancelEventHandler Pasting;
+
+        protected override void WndProc(ref Message m)
+        {
+            if (m.Msg == WM_PASTE && Pasting != null)
+            {
+                CancelEventArgs e = new CancelEventArgs();
+                Pasting(this, e);
+                if (e.Cancel)
+                {
+                    return;
+                }
+            }
+            base.WndProc(ref m);
+        }
     }
 }

@@ -1,6 +1,8 @@
 /* Stand-in for the Windows kernel32.dll functions the programs call that Mono does not provide:
    WritePrivateProfileString writes a key of an INI file as Windows does; Sleep waits milliseconds;
-   GetUserDefaultLCID/GetUserDefaultLocaleName give the user's locale from LC_ALL or LANG. */
+   GetUserDefaultLCID/GetUserDefaultLocaleName give the user's locale from LC_ALL or LANG;
+   LoadLibrary/FreeLibrary load and release a native library by its path. */
+#include <dlfcn.h>
 #include <stdio.h>
 #include <stdlib.h>
 #include <string.h>
@@ -90,6 +92,16 @@ int WritePrivateProfileString(const char *app, const char *key, const char *str,
 void Sleep(unsigned int ms)
 {
     usleep(ms * 1000u);
+}
+
+void *LoadLibrary(const char *file)
+{
+    return dlopen(file, RTLD_NOW);
+}
+
+int FreeLibrary(void *module)
+{
+    return module != NULL && dlclose(module) == 0;
 }
 
 /* The user's locale as Windows names it ("en-GB"), from LC_ALL or LANG; the C/POSIX locale is en-US. */

@@ -1,5 +1,10 @@
+using System.Collections.Generic;
+using System.IO;
 using System.Linq;
+using System.Reflection;
 using System.Windows.Forms;
+using Melrovex.TLV.Tree;
+using Studio.Data.Facade.FilesManagement;
 using Studio.Infrastructure;
 using Studio.View.Module.General;
 using Studio.View.Panel.Options;
@@ -63,7 +68,7 @@ namespace ConnectionModule.Tests
                 var options = (PanelOptions)TestEnvironment.Sites[KnownExtensionSites.PanelOptions];
                 Assert.Same(module.Panel, options);
                 foreach (string page in new[] { KnownOptionsPages.PanelApplicationOptions, KnownOptionsPages.PanelExplorer,
-                    KnownOptionsPages.PanelPrint, KnownOptionsPages.PanelEditors, KnownOptionsPages.PanelDefaultConnectionOptions,
+                    KnownOptionsPages.PanelPrint, KnownOptionsPages.PanelEditors, KnownOptionsPages.PanelFileTypes, KnownOptionsPages.PanelDefaultConnectionOptions,
                     KnownOptionsPages.PanelPredefinedConnectionsOptions, KnownOptionsPages.PanelIEC103Options, KnownOptionsPages.PanelModules })
                 {
                     Assert.True(options.Contains(page), page);
@@ -95,6 +100,43 @@ namespace ConnectionModule.Tests
             finally
             {
                 module.Uninstall();
+            }
+        }
+    
+        [Fact]
+        public void FileTypesPage_ListsTheTypesByProtocol_AndItsEditDialogRenamesAndSavesAType()
+        {
+            TestEnvironment.Init();
+            var files = (FilesManager)ServicesManager.Get<IFilesManager>();
+            string folder = TestEnvironment.NewTempFolder();
+            files.InstallFileType(".set", 1, "Settings");
+            using (var form = new Form())
+            {
+                var page = new FileTypesOptionsPage(null);
+                form.Controls.Add(page);
+                // the protocol names the loaded drivers give (no driver is loaded here)
+                typeof(FileTypesOptionsPage).GetField("mProtocols", BindingFlags.NonPublic | BindingFlags.Instance)
+                    .SetValue(page, new Dictionary<string, int> { { "Courier", 1 } });
+                form.Show();
+                // the tree is built once the files manager has read its file types
+                files.Initialize(folder);
+
+                var tree = TestEnvironment.Find<TreeListView>(page, "mFilesListView");
+                TreeNodeAdv protocol = tree.Root.Children.Single();
+                protocol.Expand();
+                TreeNodeAdv type = protocol.Children.Single();
+                Assert.Equal("FileTypeItem", type.Tag.GetType().Name);
+
+                tree.SelectedNode = type;
+                bool answered = TestEnvironment.WithModal<Studio.View.Panel.Options.Dialogs.DialogFileTypeEdit>(dialog =>
+                {
+                    TestEnvironment.Find<TextBox>(dialog, "mTypeNameTextBox").Text = "Relay settings";
+                    TestEnvironment.Find<Button>(dialog, "mButtonOk").PerformClick();
+                }, () => TestEnvironment.Find<Button>(page, "mFilesEditButton").PerformClick());
+
+                Assert.True(answered);
+                Assert.Equal("Relay settings", files.Types.GetFileType(".set", 1).Name);
+                Assert.Contains("Relay settings", File.ReadAllText(Directory.GetFiles(folder).Single()));
             }
         }
     }

@@ -8,6 +8,17 @@ using Studio.Data.Driver.Courier;
 using Studio.Data.Library;
 using Studio.Data.Model;
 using Studio.Data.Model.Configuration;
+using Studio.Data.Facade.FilesManagement;
+using Studio.View.Library.Classes;
+using Studio.Infrastructure;
+using System.IO;
+using Studio.Data.Model.Configuration.Connection;
+using Melrovex.Globalization;
+using Studio.Data.Facade;
+using Studio.Data.Facade.Workers;
+using Studio.Data.Library.Container;
+using Studio.Data.Model.Events;
+using Studio.View.Module.Device;
 using Studio.View.Module.Courier;
 using Studio.View.Module.Courier.Documents.Dialogs;
 using Studio.View.Module.Courier.Documents.Events;
@@ -22,62 +33,167 @@ namespace CourierModule.Tests
         private const int Courier = (int)ProtocolTypeEnum.Courier;
 
         /// <summary>
-        /// The Courier helpers join the general tree the way CourierViewModule.InstallNodeHelpers adds
-        /// them; the explorer then finds each one under the type id of a Courier device, port or
-        /// folder, while the folders of another protocol keep the general helpers.
+        /// Installing the module adds its helpers to the general tree, where the explorer finds each one
+        /// under the type id of a Courier device, port or folder (the folders of another protocol keep
+        /// the general helpers), links its editors to the Courier file types and adds the .set and
+        /// .dnp comparators.
         /// </summary>
         [Fact]
-        public void CourierNodeHelpers_AreFoundUnderTheTypeIdsOfCourierElements()
+        public void Install_RegistersNodeHelpersEditorsAndComparators()
         {
             TestEnvironment.Init();
-            var general = new Studio.View.Module.General.ViewModule();
+            InstalledModules modules = TestEnvironment.InstallModules();
+            Assert.True(modules.GeneralInstalled);
+            Assert.True(modules.CourierInstalled);
+            NodeHelperCollection helpers = modules.General.NodeHelpers;
+            IFilesManager files = TestEnvironment.Files;
+            int helpersBefore = modules.HelpersBefore;
+            int comparatorsBefore = modules.ComparatorsBefore;
+
+            Assert.Equal(helpersBefore + 11, helpers.Count);
+            DataDevice device = new DataDevice(null) { ProtocolType = Courier };
+            DataDevicePort port = new DataDevicePort(-1, Courier, true, device);
+            Assert.IsType<CourierDeviceNodeHelper>(helpers[device.TypeId]);
+            Assert.IsType<CourierDevicePortNodeHelper>(helpers[port.TypeId]);
+
+            var expected = new Dictionary<FileFolderEnum, Type>
+            {
+                { FileFolderEnum.Settings, typeof(CourierSettingsFolderNodeHelper) },
+                { FileFolderEnum.DR, typeof(CourierDRFolderNodeHelper) },
+                { FileFolderEnum.Events, typeof(CourierEventsFolderNodeHelper) },
+                { FileFolderEnum.PSL, typeof(CourierPSLFolderNodeHelper) },
+                { FileFolderEnum.Menu, typeof(CourierMenuFolderNodeHelper) },
+                { FileFolderEnum.DNP, typeof(CourierDNPFolderNodeHelper) },
+                { FileFolderEnum.IEC61850, typeof(CourierIEC61850FolderNodeHelper) },
+                { FileFolderEnum.Readout, typeof(CourierReadoutFolderNodeHelper) },
+                { FileFolderEnum.IEC61850Ed2, typeof(CourierIEC61850Ed2FolderNodeHelper) },
+            };
+            foreach (var pair in expected)
+            {
+                DataFileFolder folder = new DataFileFolder(-1, (int)pair.Key, pair.Key.ToString(), pair.Key.ToString(), string.Empty, "*.*", port);
+                Assert.Equal(pair.Value, helpers[folder.TypeId].GetType());
+                Assert.True(helpers[folder.TypeId].IsCompatible(folder));
+            }
+
+            DataDevicePort modbusPort = new DataDevicePort(-1, (int)ProtocolTypeEnum.Modbus, true, null);
+            DataFileFolder modbusSettings = new DataFileFolder(-1, (int)FileFolderEnum.Settings, "Settings", "Settings", string.Empty, "*.*", modbusPort);
+            Assert.False(helpers.Contains(modbusSettings.TypeId));
+            Assert.False(new CourierSettingsFolderNodeHelper().IsCompatible(modbusSettings));
+
+            var editors = new Dictionary<string, string>
+            {
+                { ".set", "Studio Courier S&R Editor" },
+                { ".evt", "Studio Events Viewer" },
+                { ".dnp", "Studio Courier DNP3 Editor" },
+                { ".lng", "Studio Courier Device Text Language Editor" },
+                { ".mea", "Studio Courier Measurements Editor" },
+            };
+            foreach (var pair in editors)
+            {
+                FileType type = files.Types.GetFileType(pair.Key, Courier);
+                Assert.NotNull(type);
+                Assert.Contains(type.RelatedEditors, e => e.Name == pair.Value);
+                Assert.Contains(files.Editors.Cast<IFileEditor>(), e => e.Name == pair.Value);
+            }
+
+            Assert.Equal(comparatorsBefore + 2, files.Comparators.Count);
+            var comparators = files.Comparators.Cast<IFilesComparator>().Skip(comparatorsBefore).ToList();
+            Assert.Equal(new[] { ".set", ".dnp" }, comparators.Select(c => c.MatchingExtensionRegex));
+            Assert.All(comparators, c => Assert.Equal(Courier, c.ProtocolType));
+        }
+
+        /// <summary>
+        /// Switching a selected CALVITEC device (or a node below it) to edition 1 or 2 sets its edition
+        /// mode so that the explorer enables the IEC 61850 folder of that edition only.
+        /// </summary>
+        [Fact]
+        public void SwitchToEdition_EnablesTheIec61850FolderOfThatEdition()
+        {
+            TestEnvironment.Init();
+            Assert.True(TestEnvironment.InstallModules().CourierInstalled);
+            DataDevice device = new DataDevice(null) { ProtocolType = (int)ProtocolTypeEnum.IEC103 };
+            DataDevicePort port = new DataDevicePort(-1, (int)ProtocolTypeEnum.IEC103, true, device);
+            device.Elements.Add(port);
             try
             {
-                Assert.True(general.Install());
-                NodeHelperCollection helpers = general.NodeHelpers;
-                INodeHelper[] courierHelpers =
-                {
-                    new CourierDeviceNodeHelper(), new CourierDevicePortNodeHelper(), new CourierEventsFolderNodeHelper(),
-                    new CourierSettingsFolderNodeHelper(), new CourierReadoutFolderNodeHelper(), new CourierMenuFolderNodeHelper(),
-                    new CourierPSLFolderNodeHelper(), new CourierDNPFolderNodeHelper(), new CourierDRFolderNodeHelper(),
-                    new CourierIEC61850FolderNodeHelper(), new CourierIEC61850Ed2FolderNodeHelper(),
-                };
-                foreach (INodeHelper helper in courierHelpers)
-                    helpers.Add(helper);
+                TestEnvironment.Facade.SelectedElement = new GenericElementProxy<DataDevicePort>(port);
 
-                DataDevice device = new DataDevice(null) { ProtocolType = Courier };
-                DataDevicePort port = new DataDevicePort(-1, Courier, true, device);
-                Assert.IsType<CourierDeviceNodeHelper>(helpers[device.TypeId]);
-                Assert.IsType<CourierDevicePortNodeHelper>(helpers[port.TypeId]);
+                CommandManager.GetCommand("CALVITECPx40SwitchToEdition2").Execute();
+                Assert.True(device.CheckIfFileFolderIsEnabled(FileFolderEnum.IEC61850Ed2));
+                Assert.False(device.CheckIfFileFolderIsEnabled(FileFolderEnum.IEC61850));
 
-                var expected = new Dictionary<FileFolderEnum, Type>
-                {
-                    { FileFolderEnum.Settings, typeof(CourierSettingsFolderNodeHelper) },
-                    { FileFolderEnum.DR, typeof(CourierDRFolderNodeHelper) },
-                    { FileFolderEnum.Events, typeof(CourierEventsFolderNodeHelper) },
-                    { FileFolderEnum.PSL, typeof(CourierPSLFolderNodeHelper) },
-                    { FileFolderEnum.Menu, typeof(CourierMenuFolderNodeHelper) },
-                    { FileFolderEnum.DNP, typeof(CourierDNPFolderNodeHelper) },
-                    { FileFolderEnum.IEC61850, typeof(CourierIEC61850FolderNodeHelper) },
-                    { FileFolderEnum.Readout, typeof(CourierReadoutFolderNodeHelper) },
-                    { FileFolderEnum.IEC61850Ed2, typeof(CourierIEC61850Ed2FolderNodeHelper) },
-                };
-                foreach (var pair in expected)
-                {
-                    DataFileFolder folder = new DataFileFolder(-1, (int)pair.Key, pair.Key.ToString(), pair.Key.ToString(), string.Empty, "*.*", port);
-                    Assert.Equal(pair.Value, helpers[folder.TypeId].GetType());
-                    Assert.True(helpers[folder.TypeId].IsCompatible(folder));
-                }
-
-                DataDevicePort modbusPort = new DataDevicePort(-1, (int)ProtocolTypeEnum.Modbus, true, null);
-                DataFileFolder modbusSettings = new DataFileFolder(-1, (int)FileFolderEnum.Settings, "Settings", "Settings", string.Empty, "*.*", modbusPort);
-                Assert.False(helpers.Contains(modbusSettings.TypeId));
-                Assert.False(courierHelpers[3].IsCompatible(modbusSettings));
+                CommandManager.GetCommand("CALVITECPx40SwitchToEdition1").Execute();
+                Assert.True(device.CheckIfFileFolderIsEnabled(FileFolderEnum.IEC61850));
+                Assert.False(device.CheckIfFileFolderIsEnabled(FileFolderEnum.IEC61850Ed2));
             }
             finally
             {
-                general.Uninstall();
+                TestEnvironment.Facade.SelectedElement = null;
             }
+        }
+
+        /// <summary>
+        /// "Extract all" on the folders of a Courier port: the PSL folder gets one worker per chosen
+        /// group, each writing "NNN_Group&lt;n&gt;" with the same free number; the DNP3 and disturbance
+        /// folders get their extraction worker; each claims the operation so no other handler adds one.
+        /// </summary>
+        [Fact]
+        public void ExtractAll_AddsTheExtractionWorkersOfTheCourierFolders()
+        {
+            TestEnvironment.Init();
+            TestEnvironment.LoadDrivers();
+            Assert.True(TestEnvironment.InstallModules().CourierInstalled);
+            string root = Path.Combine(Path.GetTempPath(), "CourierExtractAll-" + Guid.NewGuid().ToString("N"));
+            DataStorage storage = new DataStorage("System", string.Empty, Path.Combine(root, "System.mdb"), null);
+            DataDevice device = new DataDevice(storage) { ProtocolType = Courier, Name = "Relay", ModelId = "P141" };
+            storage.Elements.Add(device);
+            DataDevicePort port = new DataDevicePort(-1, Courier, true, device);
+            device.Elements.Add(port);
+            DataConnectionFolder connections = new DataConnectionFolder(port);
+            port.Elements.Add(connections);
+            connections.Elements.Add(new DataSerialConnection(-1, "COM", string.Empty, connections) { IsDefault = true });
+            DataFileFolder psl = AddFolder(port, FileFolderEnum.PSL, "*.psl");
+            DataFileFolder dnp = AddFolder(port, FileFolderEnum.DNP, "*.dnp");
+            DataFileFolder dr = AddFolder(port, FileFolderEnum.DR, "*.*");
+            File.WriteAllText(Path.Combine(FileSystemAdapter.GetPath(psl), "000_" + LanguageResources.GetString("Group") + "3.psl"), string.Empty);
+            try
+            {
+                FolderOperationEventArgs pslArgs = ExtractAll(psl, new Dictionary<string, object> { { "Group1", true }, { "Group2", false }, { "Group3", true }, { "Group4", null } });
+                Assert.True(pslArgs.Processed);
+                string group = LanguageResources.GetString("Group");
+                Assert.Equal(new[] { "001_" + group + "1.psl", "001_" + group + "3.psl" },
+                    pslArgs.Workers.Cast<ExtractPSLWorker>().Select(w => Path.GetFileName(w.ResultPath)));
+
+                FolderOperationEventArgs dnpArgs = ExtractAll(dnp, null);
+                Assert.True(dnpArgs.Processed);
+                Assert.IsType<ExtractDNPWorker>(Assert.Single(dnpArgs.Workers));
+
+                FolderOperationEventArgs drArgs = ExtractAll(dr, null);
+                Assert.True(drArgs.Processed);
+                Assert.True(drArgs.ConnectionSupportOutside);
+                Assert.Equal(DRWorkModeEnum.Silent, Assert.IsType<ExtractCourierDRWorker>(Assert.Single(drArgs.Workers)).WorkMode);
+            }
+            finally
+            {
+                if (Directory.Exists(root))
+                    Directory.Delete(root, true);
+            }
+        }
+
+        private static DataFileFolder AddFolder(DataDevicePort port, FileFolderEnum type, string filter)
+        {
+            DataFileFolder folder = new DataFileFolder(-1, (int)type, type.ToString(), type.ToString(), string.Empty, filter, port);
+            port.Elements.Add(folder);
+            Directory.CreateDirectory(FileSystemAdapter.GetPath(folder));
+            return folder;
+        }
+
+        private static FolderOperationEventArgs ExtractAll(DataFileFolder folder, Dictionary<string, object> parameters)
+        {
+            IFileFolderProxy proxy = (IFileFolderProxy)TestEnvironment.Facade.CreateProxy(folder);
+            FolderOperationEventArgs args = new FolderOperationEventArgs(proxy, FileFolderOperationEnum.ExtractAll, new OperationReporter()) { Params = parameters };
+            CommandManager.GetCommand("FileFolderOperation").Execute(null, args);
+            return args;
         }
 
         /// <summary>

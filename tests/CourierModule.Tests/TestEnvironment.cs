@@ -2,17 +2,21 @@ using System;
 using System.Collections.Generic;
 using System.IO;
 using Studio.Data.Facade;
+using Studio.Data.Facade.FilesManagement;
 using Studio.Data.Library.Container;
 using Studio.Data.Model;
 using Studio.Data.Model.Configuration;
 using Studio.Data.Model.Events;
 using Studio.Infrastructure;
+using Studio.View.Library.Classes;
+using Studio.View.Module.Courier;
 
 namespace CourierModule.Tests
 {
     /// <summary>
     /// The shell services the modules get injected, registered once: Mono writes the event log into
-    /// a local folder, and the data facade's container is a recording double (no storage database here).
+    /// a local folder, the data facade's container is a recording double (no storage database here), the
+    /// files manager is the real one.
     /// </summary>
     internal static class TestEnvironment
     {
@@ -20,6 +24,7 @@ namespace CourierModule.Tests
         public static readonly ExtensionSiteManager Sites = new ExtensionSiteManager();
         public static readonly RecordingContainer Container = new RecordingContainer();
         public static readonly DataFacade Facade = new DataFacade { MainContainer = Container };
+        public static readonly FilesManager Files = new FilesManager();
 
         static TestEnvironment()
         {
@@ -29,11 +34,57 @@ namespace CourierModule.Tests
             ServicesManager.RegisterService(typeof(IApplicationController), new ApplicationController());
             ServicesManager.RegisterService(typeof(IExtensionSiteManager), Sites);
             ServicesManager.RegisterService(typeof(IDataFacade), Facade);
+            ServicesManager.RegisterService(typeof(IFilesManager), Files);
         }
 
         public static void Init()
         {
         }
+
+        private static bool sDriversLoaded;
+
+        /// <summary>
+        /// The facade loads the drivers found beside the program (the Courier driver among them), once.
+        /// </summary>
+        public static void LoadDrivers()
+        {
+            if (!sDriversLoaded)
+            {
+                Facade.Initialize(IntPtr.Zero, Path.GetTempPath());
+                sDriversLoaded = true;
+            }
+        }
+
+        private static InstalledModules sModules;
+
+        /// <summary>
+        /// The general and Courier modules, installed once as the program does (the Courier module's
+        /// editors stay registered with the files manager for the process).
+        /// </summary>
+        public static InstalledModules InstallModules()
+        {
+            if (sModules == null)
+            {
+                var modules = new InstalledModules();
+                ViewModulesCollection.Instance.Add(modules.General);
+                modules.GeneralInstalled = modules.General.Install();
+                modules.HelpersBefore = modules.General.NodeHelpers.Count;
+                modules.ComparatorsBefore = Files.Comparators.Count;
+                modules.CourierInstalled = modules.Courier.Install();
+                sModules = modules;
+            }
+            return sModules;
+        }
+    }
+
+    internal class InstalledModules
+    {
+        public readonly Studio.View.Module.General.ViewModule General = new Studio.View.Module.General.ViewModule();
+        public readonly CourierViewModule Courier = new CourierViewModule();
+        public bool GeneralInstalled;
+        public bool CourierInstalled;
+        public int HelpersBefore;
+        public int ComparatorsBefore;
     }
 
     /// <summary>Container double: records inserts and default changes.</summary>

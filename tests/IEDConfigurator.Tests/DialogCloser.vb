@@ -30,6 +30,26 @@ Public NotInheritable Class DialogCloser
         Next
     End Sub
 
+    ''' <summary>The type of Mono's own file dialog window.</summary>
+    Public Const FileDialogForm As String = "System.Windows.Forms.CommonDialog+DialogForm"
+
+    ''' <summary>Answers a save dialog with the file name and its Save button, as a user does.</summary>
+    Public Shared Function SaveAs(ByVal file As String) As Action(Of Form)
+        Return Sub(dialog As Form)
+                   AllControls(dialog).OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = file
+                   AllControls(dialog).OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = "Save").PerformClick()
+               End Sub
+    End Function
+
+    Private Shared Iterator Function AllControls(c As Control) As IEnumerable(Of Control)
+        For Each child As Control In c.Controls
+            Yield child
+            For Each grandChild As Control In AllControls(child)
+                Yield grandChild
+            Next
+        Next
+    End Function
+
     Private Shared Iterator Function AllTexts(c As Control) As IEnumerable(Of String)
         For Each child As Control In c.Controls
             If Not String.IsNullOrEmpty(child.Text) Then Yield child.Text

@@ -90,16 +90,23 @@ Public Class EditorTests
         End Using
     End Sub
 
+    ''' <summary>An MCL made from the template, as the configurator writes it.</summary>
+    Private Function MclOfTheTemplate() As String
+        Dim icd As String = Path.Combine(m_Files.Templates, "P443.icd")
+        Dim ied As SCLLib.cIEDIdentification = New SCLLib.cSCL(icd).GenerateIEDSummary()(0)
+        Dim mcl As String = m_Files.Write("p443.mcl", "")
+        Dim codec As New cMCB() With {.ShowMessages = False}
+        Assert.True(codec.EncodeMCLToMCB(New cMCL(icd).GenerateMCLFromSCL(ied), ied, mcl), codec.ErrorMessage)
+        Return mcl
+    End Function
+
     <Fact>
     Public Sub OpensAnMclOfATemplateAndSavesIt()
         Using closer As New DialogCloser(m_Main)
             m_Main.Show()
             m_Main.SetIECEdition(1)
-            Dim icd As String = Path.Combine(m_Files.Templates, "P443.icd")
-            Dim ied As SCLLib.cIEDIdentification = New SCLLib.cSCL(icd).GenerateIEDSummary()(0)
-            Dim mcl As String = m_Files.Write("p443.mcl", "")
+            Dim mcl As String = MclOfTheTemplate()
             Dim codec As New cMCB() With {.ShowMessages = False}
-            Assert.True(codec.EncodeMCLToMCB(New cMCL(icd).GenerateMCLFromSCL(ied), ied, mcl), codec.ErrorMessage)
 
             Dim editor As frmMCLEditor = OpenEditor(mcl)
             SelectPage(editor, "IED details")
@@ -109,6 +116,57 @@ Public Class EditorTests
             Dim decoded As New cMCLData()
             Assert.True(codec.DecodeMCLFromMCB(mcl, decoded, New SCLLib.cIEDIdentification()), codec.ErrorMessage)
             Assert.Equal("BAY7", decoded.IEDDetails.SCLID)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ExportsAnIcdOfATemplate()
+        Using closer As New DialogCloser(m_Main)
+            Dim exported As String = Path.Combine(m_Files.Folder, "relay.icd")
+            closer.Answers(GetType(frmNewMCL).FullName) = AddressOf PickTheFirstTemplate
+            closer.Answers(DialogCloser.FileDialogForm) = DialogCloser.SaveAs(exported)
+            m_Main.Show()
+            m_Main.SetIECEdition(1)
+
+            Call New cNewConfiguration(m_Main, cNewConfiguration.NEWCONFIG_MODE.EXPORTICD).Execute()
+
+            Assert.True(File.Exists(exported), String.Join(Environment.NewLine, closer.Texts))
+            Assert.Equal("P443", New SCLLib.cSCL(exported).GenerateIEDSummary()(0).IEDType)
+            Assert.True(File.Exists(Path.Combine(m_Files.Templates, "P443.icd")))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ExportsAnEdition1ConfigurationThroughTheSclExporter()
+        Using closer As New DialogCloser(m_Main), programs As New ProgramFolder(m_Files.Folder)
+            m_Main.Show()
+            m_Main.SetIECEdition(1)
+            Dim editor As frmMCLEditor = OpenEditor(MclOfTheTemplate())
+            editor.ShowMsgs = False
+            SelectPage(editor, "IED details")
+            Field(editor, "txtIEDName").Text = "FEEDER1"
+            Dim scl As String = Path.Combine(m_Files.Folder, "feeder1.cid")
+
+            editor.ExportConfiguration(scl)
+
+            Assert.True(File.Exists(scl), String.Join(Environment.NewLine, editor.ErrorMsgs.Concat(closer.Texts)))
+            Assert.Equal("FEEDER1", New SCLLib.cSCL(scl).GenerateIEDSummary()(0).IEDName)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ExportsAnEdition2ConfigurationOfTheSchemaInTheBank()
+        Using closer As New DialogCloser(m_Main)
+            m_Main.Show()
+            m_Main.SetIECEdition(2)
+            Dim editor As frmMCLEditor = OpenEditor(m_Files.Write("ied1.cid", TestFolder.CID))
+            editor.ShowMsgs = False
+            Dim iid As String = Path.Combine(m_Files.Folder, "ied1.iid")
+
+            editor.ExportConfiguration(iid)
+
+            Assert.True(File.Exists(iid), String.Join(Environment.NewLine, editor.ErrorMsgs.Concat(closer.Texts)))
+            Assert.Equal("IED1", New SCLLib.cSCL(iid).GenerateIEDSummary()(0).IEDName)
         End Using
     End Sub
 

@@ -19,6 +19,7 @@ namespace MelbeZo.Tests
         private readonly string dir = Path.Combine(Path.GetTempPath(), "mz" + Guid.NewGuid().ToString("N"));
         private Timer answerDialogs;
         private bool pickLastChoice;
+        private readonly System.Collections.Generic.List<string> messages = new System.Collections.Generic.List<string>();
 
         // a modal dialog nobody answers would block the whole run: end it instead
         private readonly System.Threading.Timer watchdog =
@@ -33,7 +34,7 @@ namespace MelbeZo.Tests
             BMP.InitBitmapCollection();
         }
 
-        /// <summary>A property dialog opened by a drop is accepted with what it offers first; the timer runs on the test's own UI thread.</summary>
+        /// <summary>A property dialog opened by a drop is accepted with what it offers first, a message box is noted and closed; the timer runs on the test's own UI thread.</summary>
         private void AnswerDialogs()
         {
             if (answerDialogs != null)
@@ -47,6 +48,10 @@ namespace MelbeZo.Tests
                 {
                     if (f.Modal && f.AcceptButton is Button)
                     {
+                        if (f.GetType().Name == "MessageBoxForm")
+                        {
+                            messages.Add((string)f.GetType().GetField("msgbox_text", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(f));
+                        }
                         foreach (Control c in AllControls(f))
                         {
                             ComboBox cbo = c as ComboBox;
@@ -184,6 +189,61 @@ namespace MelbeZo.Tests
         }
 
         [Fact]
+        public void LabelsEditedFromTheContextMenuAndUndone()
+        {
+            DesignForm form = NewScheme();
+            Drop(form, Palette(0), 0, new Point(120, 120));
+            Drop(form, Palette(2), 0, new Point(120, 300));
+            Group feeder = null;
+            foreach (Node node in form.Scheme.Model.Nodes)
+            {
+                if (Diagram_Wrapper.DW.GetNodeType(node) == Diagram_Wrapper.teNodeType.FdrGrpNodeType)
+                {
+                    feeder = (Group)node;
+                }
+            }
+            TextNode name = null;
+            for (int i = 0; i < feeder.ChildCount; i++)
+            {
+                if (feeder.GetChild(i).Name.StartsWith("FeederName"))
+                {
+                    name = (TextNode)feeder.GetChild(i);
+                }
+            }
+            string before = name.Text;
+
+            // the labels dialog has no accept button: each shown label gets an "x" and OK is pressed
+            Timer typeLabels = new Timer { Interval = 50 };
+            typeLabels.Tick += (s, e) =>
+            {
+                foreach (Form f in Application.OpenForms)
+                {
+                    if (f is MelbeZo.Scheme_Editor.EditLabelsDialog)
+                    {
+                        foreach (Control c in AllControls(f))
+                        {
+                            if (c is TextBox && c.Visible)
+                            {
+                                c.Text += "x";
+                            }
+                        }
+                        ((Button)typeof(MelbeZo.Scheme_Editor.EditLabelsDialog).GetField("btnOk", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(f)).PerformClick();
+                        return;
+                    }
+                }
+            };
+            typeLabels.Start();
+            form.Scheme.View.SelectionList.Clear();
+            form.Scheme.View.SelectionList.Add(feeder);
+            typeof(DesignForm).GetMethod("cxtItmEditLabels_Click", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(form, new object[] { null, EventArgs.Empty });
+            typeLabels.Dispose();
+
+            Assert.Equal(before + "x", name.Text);
+            form.Scheme.Model.HistoryManager.Undo();
+            Assert.Equal(before, name.Text);
+        }
+
+        [Fact]
         public void NewSchemeFromTheFileMenuHoldsTheChosenMode()
         {
             MelbeZo.Communication_Settings.Communication.InitCourierSettings();
@@ -198,6 +258,40 @@ namespace MelbeZo.Tests
             DesignForm scheme = (DesignForm)main.ActiveMdiChild;
             Assert.NotNull(scheme);
             Assert.Equal(1, Count(scheme.Scheme, Diagram_Wrapper.teNodeType.SchemeModeNode));
+            main.Close();
+        }
+
+        /// <summary>
+        /// Live view of a saved scheme: the device at 127.0.0.1 doesn't answer the Courier engine, so the
+        /// program says so and stays in the live mode without polling.
+        /// </summary>
+        [Fact]
+        public void LiveViewOfADeviceThatDoesNotAnswerShowsTheErrorAndDoesNotPoll()
+        {
+            MelbeZo.Communication_Settings.Communication.InitCourierSettings();
+            MelbeZo.Communication_Settings.Communication.InitCommunicationSettings();
+            MelbeZo.Communication_Settings.ActiveCommunicationSettings.gActiveCommType = MelbeZo.Communication_Settings.CommunicationType.ETHERNET;
+            MelbeZo.Communication_Settings.CommunicationSettings.gEthernetSettingsPhaseA.strIpAddr = "127.0.0.1";
+            AnswerDialogs();
+            MainForm main = new MainForm(new MelbeZo.Splash_Screen.SplashScreen());
+            main.Show();
+            Func<string, Syncfusion.Windows.Forms.Tools.XPMenus.BarItem> menu = name => (Syncfusion.Windows.Forms.Tools.XPMenus.BarItem)typeof(MainForm)
+                .GetField(name, BindingFlags.Instance | BindingFlags.NonPublic).GetValue(main);
+            menu("mnuFileNew").PerformClick();
+            DesignForm scheme = (DesignForm)main.ActiveMdiChild;
+            Drop(scheme, Palette(0), 0, new Point(120, 120));
+            Drop(scheme, Palette(2), 0, new Point(120, 300));
+            scheme.SaveAsFile(Path.Combine(dir, "live.scheme"));
+
+            menu("mnuModeSwitchBwSeAndDs").PerformClick();
+            Assert.Equal("DynamicSynopticMode", typeof(MainForm).GetField("gActiveSchemeMode", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(main).ToString());
+            Assert.Empty(messages);
+            menu("mnuDeviceConnectToP746").PerformClick();
+
+            Assert.Equal(new[] { MSG.TCP_PORT_ERROR }, messages);
+            Assert.False(MelbeZo.Communication_Settings.Communication.gP746PhaseAConnectionStatus);
+            object poll = typeof(MainForm).GetField("gPollTmr", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(main);
+            Assert.False(((Timer)poll.GetType().GetField("tmrPollTimer", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(poll)).Enabled);
             main.Close();
         }
 

@@ -76,10 +76,10 @@ Public Class SclFileTests
 
     <Fact>
     Public Sub SchemaBankGivesItsLatestSchema()
-        ' A bank with two versions: the newest by number is the one extracted.
+        ' A bank with two versions named as the program names them: the newest by number is the one extracted.
         Dim bankFile As String = Path.Combine(m_Folder & cSchema.SCHEMAS_PATH, cSchema.SCL_SCHEMA_BANK_FILE_ED2)
         Directory.CreateDirectory(Path.GetDirectoryName(bankFile))
-        For Each version As String In {"V5024", "V5025-0001"}
+        For Each version As String In {"V1.7", "V03.1-2011.02.22"}
             Dim versionFolder As String = Path.Combine(m_Folder, "xsd", version)
             Directory.CreateDirectory(versionFolder)
             File.WriteAllText(Path.Combine(versionFolder, cSchema.SCL_SCHEMA_FILE), "<schema version=""" & version & """/>")
@@ -88,13 +88,13 @@ Public Class SclFileTests
         Dim bank As New cSchema(bankFile)
         bank.CreateBlankBank()
         bank.OpenBank()
-        bank.AddToBank(Path.Combine(m_Folder, "xsd", "V5024"))
-        bank.AddToBank(Path.Combine(m_Folder, "xsd", "V5025-0001"))
+        bank.AddToBank(Path.Combine(m_Folder, "xsd", "V1.7"))
+        bank.AddToBank(Path.Combine(m_Folder, "xsd", "V03.1-2011.02.22"))
         Assert.Throws(Of Exception)(Sub() bank.AddToBank(Path.Combine(m_Folder, "xsd")))
         bank.ApplyChanges()
         bank.CloseBank()
 
         Dim latest As String = cSchema.ExtractLatestSchema(2, m_Folder)
-        Assert.Contains("V5025-0001", File.ReadAllText(Path.Combine(latest, cSchema.SCL_SCHEMA_FILE)))
+        Assert.Contains("V03.1-2011.02.22", File.ReadAllText(Path.Combine(latest, cSchema.SCL_SCHEMA_FILE)))
     End Sub
 End Class

@@ -39,8 +39,11 @@ namespace View.Tests
             TestEnvironment.Init();
             StepsOperation operation = new StepsOperation();
             using (ProgressDialog dialog = ProgressDialog.Create("Test", "Working", operation, true))
+            using (System.Windows.Forms.Timer guard = new System.Windows.Forms.Timer { Interval = 10000 })
             {
-                // returns when the dialog closes by itself at the end
+                // returns when the dialog closes by itself at the end; the guard closes it if it doesn't
+                guard.Tick += (s, e) => { guard.Stop(); operation.Cancel(); dialog.Close(); };
+                guard.Start();
                 Assert.True(dialog.Start());
                 Assert.True(operation.IsCompleted);
                 Assert.Equal(100, operation.LastProgress);
@@ -59,14 +62,12 @@ namespace View.Tests
             using (ProgressDialog dialog = ProgressDialog.Create("Test", "Working", operation, true, true))
             {
                 System.Windows.Forms.Timer cancel = new System.Windows.Forms.Timer { Interval = 300 };
-                cancel.Tick += (s, e) =>
-                {
-                    cancel.Stop();
-                    ((Button)dialog.Controls.Find("mButtonCancel", true)[0]).PerformClick();
-                };
+                // clicks again on each tick until the dialog has closed
+                cancel.Tick += (s, e) => ((Button)dialog.Controls.Find("mButtonCancel", true)[0]).PerformClick();
                 cancel.Start();
 
                 Assert.False(dialog.Start());
+                cancel.Dispose();
                 Assert.True(operation.Canceled);
                 Assert.False(operation.IsBusy);
             }

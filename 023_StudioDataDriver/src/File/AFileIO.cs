@@ -14,6 +14,14 @@ namespace Studio.Data.Driver.File
     //==============================================================================
     public abstract class AFileIO : AFileProgressed 
     {
+        /// <summary>
+        /// Result of Read and Write: the file libraries return 0 on success.
+        /// </summary>
+        public enum tagError
+        {
+            ERR_OK = 0
+        }
+
         protected AFileIO() {}
         // Read data from file
         public abstract int Read();

@@ -8,6 +8,11 @@ namespace Melrovex.Print.Document
     /// </summary>
     public class BasePrintDocument : PrintDocument
     {
+        /// <summary>
+        /// Set by the print controller when printing could not start (no printer).
+        /// </summary>
+        public bool ExceptionRaised { get; set; }
+
         protected override void OnQueryPageSettings(QueryPageSettingsEventArgs e)
         {
             // Must be set before base handling so printing code sees the settings for this page.

@@ -358,6 +358,74 @@ namespace Studio.Data.Driver.Courier
 			Debug.Assert(result);
 		}
 
+		/// <summary>
+		/// The points of the data model this item can configure, each with its Mpi, description
+		/// and whether it fits the current model.
+		/// </summary>
+		public unsafe List<Dnp3Point> GetMasterPointsList()
+		{
+			List<Dnp3Point> list = new List<Dnp3Point>();
+			int count = ACourierDNPDll.CourierDnpGetMasterChildrenCount(mlItemId, mlFileId);
+			for (int ix = 0; ix < count; ix++)
+			{
+				int mpi = ACourierDNPDll.CourierDnpGetMasterChildIndex(ix, mlItemId, mlFileId);
+				Dnp3Point point = new Dnp3Point(mpi, ToString(ACourierDNPDll.CourierDnpGetMasterChildAtDesc(ix, mlItemId, mlFileId)));
+				CourierDnpBool unfitted = new CourierDnpBool();
+				if (ACourierDNPDll.CourierDnpIsMasterChildUnfitted(mpi, mlItemId, mlFileId, &unfitted) == 0)
+					point.Unfitted = unfitted.value != 0;
+				list.Add(point);
+			}
+			return list;
+		}
+
+		public List<Dnp3PointBinaryInput> GetBinaryInputPointsList()
+		{
+			return GetConfiguredPoints<Dnp3PointBinaryInput>();
+		}
+
+		public List<Dnp3PointBinaryOutput> GetBinaryOutputPointsList()
+		{
+			return GetConfiguredPoints<Dnp3PointBinaryOutput>();
+		}
+
+		public List<Dnp3PointCounter> GetCounterPointsList()
+		{
+			return GetConfiguredPoints<Dnp3PointCounter>();
+		}
+
+		public List<Dnp3PointAnalogInput> GetAnalogInputPointsList()
+		{
+			return GetConfiguredPoints<Dnp3PointAnalogInput>();
+		}
+
+		/// <summary>
+		/// Configures the master point under this item, before the configured point given (-1: at
+		/// the end); null when the library refuses it.
+		/// </summary>
+		public Dnp3PointConfigured CreatePoint(Dnp3Point master, int cpiBefore)
+		{
+			int cpi = ACourierDNPDll.CourierDnpInsertMasterItemAt(master.Mpi, mlItemId, cpiBefore, mlFileId);
+			if (cpi < 0)
+				return null;
+			return ReadPoint(cpi);
+		}
+
+		/// <summary>
+		/// Replaces the configured points of this item by the list, in its order.
+		/// </summary>
+		public void SetPoints(List<Dnp3PointConfigured> points)
+		{
+			RemoveAllPoints();
+			foreach (Dnp3PointConfigured point in points)
+				InsertPoint(point, -1);
+		}
+
+		public unsafe bool HasUnfittedPoints()
+		{
+			CourierDnpBool resp = new CourierDnpBool();
+			return ACourierDNPDll.CourierDnpHasUnfittedChildren(mlItemId, mlFileId, &resp) == 0 && resp.value != 0;
+		}
+
 		#endregion
 
 		#region ISetting Members
@@ -377,6 +445,63 @@ namespace Studio.Data.Driver.Courier
 		#endregion
 
 		#region private implementation
+
+		private List<T> GetConfiguredPoints<T>() where T : Dnp3PointConfigured
+		{
+			List<T> list = new List<T>();
+			for (int ix = 0; ; ix++)
+			{
+				int cpi = ACourierDNPDll.CourierDnpGetItemChildId(ix, mlItemId, mlFileId);
+				if (cpi < 0)
+					break;
+				T point = ReadPoint(cpi) as T;
+				if (point != null)
+					list.Add(point);
+			}
+			return list;
+		}
+
+		/// <summary>
+		/// The configured point of an item, of the kind this item's list holds.
+		/// </summary>
+		private unsafe Dnp3PointConfigured ReadPoint(int cpi)
+		{
+			CourierDnpItemDesc desc = new CourierDnpItemDesc();
+			ACourierDNPDll.CourierDnpGetItemDesc(cpi, mlFileId, &desc);
+			string name = ToString(desc.name);
+			string unit = ToString(desc.unit);
+			int mpi = ACourierDNPDll.CourierDnpGetMasterIndex(cpi, mlFileId);
+			string text = string.Empty;
+			CourierDnpItemValue itemValue = new CourierDnpItemValue();
+			if (GetItemValue(cpi, ref itemValue))
+			{
+				text = ToString(itemValue.text);
+				ACourierDNPDll.CourierDnpDestroyValueStr(&itemValue);
+			}
+			Dnp3PointConfigured point;
+			switch (Type)
+			{
+				case ISetting.tagDataType.eCourierDNP3NodeBinaryInputs:
+					point = new Dnp3PointBinaryInput(cpi, mpi, name, text);
+					break;
+				case ISetting.tagDataType.eCourierDNP3NodeBinaryOutputs:
+					point = new Dnp3PointBinaryOutput(cpi, mpi, name);
+					break;
+				case ISetting.tagDataType.eCourierDNP3NodeCounters:
+					point = new Dnp3PointCounter(cpi, mpi, name, unit);
+					break;
+				case ISetting.tagDataType.eCourierDNP3NodeAnalogInputs:
+					Dnp3PointAnalogInput analogInput = new Dnp3PointAnalogInput(cpi, mpi, name, unit, text);
+					analogInput.SetLimits(GetFloatFromString(ToString(desc.minValue)), GetFloatFromString(ToString(desc.maxValue)), GetFloatFromString(ToString(desc.step)));
+					point = analogInput;
+					break;
+				default:
+					point = new Dnp3PointConfigured(cpi, mpi, name);
+					break;
+			}
+			GetPoint(point);
+			return point;
+		}
 
 		private unsafe bool GetItemDesc(ref CourierDnpItemDesc desc)
 		{

@@ -195,6 +195,35 @@ namespace Studio.Data.Driver.Courier
 		}
 
 		/// <summary>
+		/// Asks the engine for the default (reference) menu text file of a device type, model,
+		/// issue and language; returns the engine's status (0 on success) and the path.
+		/// </summary>
+		public static unsafe Int32 GetDefaultFilePath(String type, String model, String issue, String language, ref String defaultFilePath)
+		{
+			sbyte* szType = Module1.ht(type ?? string.Empty);
+			sbyte* szModel = Module1.ht(model ?? string.Empty);
+			sbyte* szIssue = Module1.ht(issue ?? string.Empty);
+			sbyte* szLanguage = Module1.ht(language ?? string.Empty);
+			sbyte* szDefFileName = null;
+			try
+			{
+				Int32 num = CourierMTEGetDefFileName(szType, szModel, szIssue, szLanguage, &szDefFileName);
+				if (num == 0)
+				{
+					defaultFilePath = (szDefFileName == null) ? string.Empty : new string(szDefFileName);
+				}
+				return num;
+			}
+			finally
+			{
+				Module1.lj(szType);
+				Module1.lj(szModel);
+				Module1.lj(szIssue);
+				Module1.lj(szLanguage);
+			}
+		}
+
+		/// <summary>
 		/// Passes the culture name to the native engine and returns its status unchanged. A null or
 		/// empty name is sent as a null pointer.
 		/// </summary>

@@ -556,6 +556,37 @@ public class ACourierMTEFile : AFileTyped
 
 
 
+	/// <summary>
+	/// The text at the index, or null when the file is closed or the bridge fails (only logged).
+	/// </summary>
+	public virtual unsafe string GetString(int index)
+	{
+		if (IsOpened() == false)
+		{
+			Debug.WriteLine("Studio::Data::Driver::Courier::ACourierMTEFile::GetString(): " + "File is not opened - can't get item value.");
+			return null;
+		}
+		sbyte* pString = null;
+		int _ = 0;
+		try
+		{
+			_ = ACourierMTEDll.CourierMTEGetStringAt(index, FileId, &pString);
+		}
+		catch (Exception pExcp)
+		{
+			Debug.WriteLine("Studio::Data::Driver::Courier::ACourierMTEFile::GetString(): " + pExcp.Message);
+			return null;
+		}
+		if (0 != _)
+		{
+			Debug.WriteLine("Studio::Data::Driver::Courier::ACourierMTEFile::GetString(): " + "CourierMTEGetStringAt() failed [" + _.ToString() + "].");
+			return null;
+		}
+		return (pString == null) ? null : new string(pString);
+	}
+
+
+
 	public int MaxStringLength
 	{
 		get

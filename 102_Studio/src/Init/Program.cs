@@ -49,7 +49,14 @@ namespace Studio.Init
             applicationController.StartPageForm = StartPageForm.Instance;
             GlassForm.Instance.Size = MainForm.Instance.ClientSize;
 
-            Application.Run(MainForm.Instance);
+            // The main window is shown before the message loop starts: its first showing runs the
+            // queued initialisation, which may already close the program (no password file, the
+            // disclaimer declined), and Mono's loop never ends for a main form closed before it
+            // starts. The loop ends when the main window closes.
+            MainForm.Instance.FormClosed += (sender, e) => Application.ExitThread();
+            MainForm.Instance.Show();
+            if (!MainForm.Instance.IsDisposed)
+                Application.Run();
         }
 
         private static void OnThreadException(object sender, ThreadExceptionEventArgs e)

@@ -13,11 +13,16 @@ namespace Studio.Data.Library.Container
     public class FileSystemAdapter
     {
         /// <summary>
-        /// The folder of the storage's elements, beside its database file.
+        /// The folder of the storage's elements, beside its database file: "Site_ext" for a
+        /// current-format file "Site.ext", just "Site" for an old-format one.
         /// </summary>
         public static string GetStorageDataFolderPath(DataStorage storage)
         {
-            return Path.Combine(Path.GetDirectoryName(storage.Path), storage.Name);
+            string name = Path.GetFileNameWithoutExtension(storage.Path);
+            string extension = Path.GetExtension(storage.Path).Replace(".", "");
+            if (extension.Equals(Studio.Settings.Properties.Settings.Default.FileExtenstionSystem, System.StringComparison.CurrentCultureIgnoreCase))
+                name = string.Format("{0}_{1}", name, extension);
+            return Path.Combine(Path.GetDirectoryName(storage.Path), name);
         }
 
         /// <summary>
@@ -29,8 +34,10 @@ namespace Studio.Data.Library.Container
             if (storage == null)
                 throw new ConsistencyException("The element does not belong to a storage.");
 
-            // FullName starts with the storage's name, which is also the name of its folder.
-            return Path.Combine(Path.GetDirectoryName(storage.Path), element.FullName);
+            // FullName starts with the storage's name; the rest lies in the storage's folder.
+            string fullName = element.FullName;
+            int separator = fullName.IndexOf('\\');
+            return separator < 0 ? GetStorageDataFolderPath(storage) : GetStorageDataFolderPath(storage) + fullName.Substring(separator);
         }
 
         public bool Exists(IElement element)

@@ -31,7 +31,7 @@ namespace Studio.View.Module.Courier.Documents
             InitializeComponent();
             // The timestamp is taken after the designer setup, so the dock-activate interval
             // excludes only the base construction.
-            Timer.SaveCurrentTime(SettingsDocumentTimer.EventType.DockActivate);
+            Timer.SaveCurrentTime(SettingsDocumentTimer.EventType.InheritedConstructorFinished);
         }
         #endregion
 

@@ -44,7 +44,7 @@ namespace Studio.View.Module.Courier.Workers
             if (connectionSuccess)
             {
                 base.ChangeMessage(LanguageResources.GetString("ExtractingDataFromDevice") + "...");
-                ACourierCommandControl commandControl = new ACourierCommandControl(base.ConnectionProxy);
+                GroupsCommandControl commandControl = new GroupsCommandControl(base.ConnectionProxy);
 
 				// Loading counts as failed when the call fails or when it returns no groups at
 				// all.
@@ -74,6 +74,22 @@ namespace Studio.View.Module.Courier.Workers
                 base.LogTestConnection(base.ConnectionProxy, connectionSuccess);    
             }
     	}
+
+        /// <summary>
+        /// The driver's command control with its group loading (protected there) callable here.
+        /// </summary>
+        private class GroupsCommandControl : ACourierCommandControl
+        {
+            public GroupsCommandControl(IConnectionProxy connProxy)
+                : base(connProxy)
+            {
+            }
+
+            public new bool LoadGroups()
+            {
+                return base.LoadGroups();
+            }
+        }
 
     	protected override void OnRunWorkerCompleted(RunWorkerCompletedEventArgs e)
         {

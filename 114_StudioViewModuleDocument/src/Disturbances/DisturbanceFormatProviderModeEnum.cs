@@ -9,7 +9,9 @@ namespace Studio.View.Module.Document.Disturbances
         NotSet,
         Compressed,
         UnCompressed,
-        InternalModule
+        InternalModule,
+        // The IEC 103 records: every format can be read and written, whatever the record's compression
+        READ_WRITE
     }
 
 }

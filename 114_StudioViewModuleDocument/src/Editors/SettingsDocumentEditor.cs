@@ -27,7 +27,16 @@ namespace Studio.View.Module.Document.Editors
             // Names the Modbus settings editor uses
             RefreshView_NoAction = noSettingsRefresh,
             RefreshView_All = allSettingsRefresh,
-            RefreshView_Value = singleSettingRefresh
+            RefreshView_Value = singleSettingRefresh,
+            // Names the Courier settings editor uses: nothing, the whole tree, the edited row
+            NoRefresh = noSettingsRefresh,
+            TreeView = allSettingsRefresh,
+            ListView = singleSettingRefresh,
+            // Names the IEC 103 settings editor uses: nothing, the edited row, the whole tree
+            Not = noSettingsRefresh,
+            None = noSettingsRefresh,
+            Row = singleSettingRefresh,
+            All = allSettingsRefresh
         }
 
         #region Fields (2)

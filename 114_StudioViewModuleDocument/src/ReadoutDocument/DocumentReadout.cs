@@ -1661,7 +1661,11 @@ namespace Studio.View.Module.Document.ReadoutDocument
             UIFreez,
             DataLoad,
             ReadyToWork,
-            ItemSelected
+            ItemSelected,
+            // Names the IEC 103 readout uses: the toolbar frozen while another template file
+            // opens, and ready again once the template choice is kept
+            OpenFromFile = UIFreez,
+            ModifyFile = ReadyToWork
         }
         #endregion
         #region Delegates

@@ -1,6 +1,6 @@
 // Stand-in for MindFusion.Diagramming.WinForms.DiagramView (commercial, not served): a real Windows Forms
 // control that paints its diagram with GDI+, selects and double-clicks items, draws links between anchor
-// points by dragging, moves nodes and deletes the selection with the Delete key.
+// points by dragging, moves nodes, deletes the selection with the Delete key and zooms.
 using System;
 using System.Drawing;
 using System.IO;
@@ -16,6 +16,7 @@ namespace MindFusion.Diagramming.WinForms
         private PointF mDragOffset;
         private DiagramNode mLinkOrigin;
         private int mLinkOriginAnchor = -1;
+        private float mZoomFactor = 100;
 
         public DiagramView()
         {
@@ -42,6 +43,28 @@ namespace MindFusion.Diagramming.WinForms
             }
         }
 
+        /// <summary>
+        /// The scale the diagram is shown at, in percent (100 is one diagram unit per pixel).
+        /// </summary>
+        public float ZoomFactor
+        {
+            get { return mZoomFactor; }
+            set
+            {
+                mZoomFactor = Math.Max(1, value);
+                OnDiagramRepaint(this, EventArgs.Empty);
+            }
+        }
+
+        /// <summary>
+        /// Sets the zoom so that the whole diagram fits the visible area.
+        /// </summary>
+        public void ZoomToFit()
+        {
+            RectangleF bounds = mDiagram.Bounds;
+            ZoomFactor = 100 * Math.Min(ClientSize.Width / (bounds.Right + 10), ClientSize.Height / (bounds.Bottom + 10));
+        }
+
         public void SaveToStream(Stream stream, bool saveOnlyDiagram)
         {
             mDiagram.SaveToStream(stream);
@@ -57,7 +80,8 @@ namespace MindFusion.Diagramming.WinForms
             if (mDiagram != null)
             {
                 RectangleF bounds = mDiagram.Bounds;
-                AutoScrollMinSize = new Size((int)Math.Ceiling(bounds.Right) + 10, (int)Math.Ceiling(bounds.Bottom) + 10);
+                float scale = mZoomFactor / 100;
+                AutoScrollMinSize = new Size((int)Math.Ceiling((bounds.Right + 10) * scale), (int)Math.Ceiling((bounds.Bottom + 10) * scale));
             }
             Invalidate();
         }
@@ -69,8 +93,10 @@ namespace MindFusion.Diagramming.WinForms
             {
                 return;
             }
+            float scale = mZoomFactor / 100;
             e.Graphics.TranslateTransform(AutoScrollPosition.X, AutoScrollPosition.Y);
-            mDiagram.Draw(e.Graphics, new RectangleF(-AutoScrollPosition.X, -AutoScrollPosition.Y, ClientSize.Width, ClientSize.Height));
+            e.Graphics.ScaleTransform(scale, scale);
+            mDiagram.Draw(e.Graphics, new RectangleF(-AutoScrollPosition.X / scale, -AutoScrollPosition.Y / scale, ClientSize.Width / scale, ClientSize.Height / scale));
             foreach (DiagramItem item in mDiagram.Selection.Items)
             {
                 RectangleF r = item.GetBounds();
@@ -83,7 +109,8 @@ namespace MindFusion.Diagramming.WinForms
 
         public PointF ClientToDoc(Point point)
         {
-            return new PointF(point.X - AutoScrollPosition.X, point.Y - AutoScrollPosition.Y);
+            float scale = mZoomFactor / 100;
+            return new PointF((point.X - AutoScrollPosition.X) / scale, (point.Y - AutoScrollPosition.Y) / scale);
         }
 
         private int GetAnchorAt(DiagramNode node, PointF point)

@@ -18,11 +18,23 @@ namespace Studio.Data.Driver.File.Iec103
 		/// Reads the list of disturbance records from the device into Collection, through a file
 		/// of the device's data model; returns 0 when listed.
 		/// </summary>
-		public override unsafe int Download()
+		public override int Download()
 		{
 			DisposeEventSurvey();
-			Collection.Clear();
+			if (InitEventSurvey() != 0)
+			{
+				Collection.Clear();
+				return -1;
+			}
+			return ReadDisturbancesList();
+		}
 
+		/// <summary>
+		/// Opens a file of the device's data model and the bridge's event survey on it; returns 0
+		/// when the survey is ready.
+		/// </summary>
+		public unsafe int InitEventSurvey()
+		{
 			sbyte* pcType = Module1.pw(Type);
 			sbyte* pcModel = Module1.pw(Model);
 			sbyte* pcLanguage = Module1.pw(Language);
@@ -37,7 +49,7 @@ namespace Studio.Data.Driver.File.Iec103
 				}
 				if (m_iFileId <= 0)
 				{
-					Debug.WriteLine("Studio::Data::Driver::File::Iec103::AIec103DRFile::Download(): Iec103NewFile2C() failed [" + m_iFileId + "].");
+					Debug.WriteLine("Studio::Data::Driver::File::Iec103::AIec103DRFile::InitEventSurvey(): Iec103NewFile2C() failed [" + m_iFileId + "].");
 					m_iFileId = -1;
 					return -1;
 				}
@@ -46,7 +58,7 @@ namespace Studio.Data.Driver.File.Iec103
 				iResult = AIec103FileDll.Iec103CreateEventSurvey(m_iFileId, &pEventSurvey);
 				if (iResult != 0 || pEventSurvey == null)
 				{
-					Debug.WriteLine("Studio::Data::Driver::File::Iec103::AIec103DRFile::Download(): Iec103CreateEventSurvey() failed [" + iResult + "].");
+					Debug.WriteLine("Studio::Data::Driver::File::Iec103::AIec103DRFile::InitEventSurvey(): Iec103CreateEventSurvey() failed [" + iResult + "].");
 					AIec103FileDll.Iec103ReleaseData(m_iFileId);
 					m_iFileId = -1;
 					return -1;
@@ -61,10 +73,24 @@ namespace Studio.Data.Driver.File.Iec103
 				Module1.vz(pcDataModel);
 			}
 
-			iResult = AIec103FileDll.Iec103GetDisturbancesList(m_pEventSurvey);
+			return 0;
+		}
+
+		/// <summary>
+		/// Reads the list of disturbance records from the device into Collection through the event
+		/// survey; returns 0 when listed.
+		/// </summary>
+		public unsafe int ReadDisturbancesList()
+		{
+			Collection.Clear();
+			if (m_pEventSurvey == null)
+			{
+				return -1;
+			}
+			int iResult = AIec103FileDll.Iec103GetDisturbancesList(m_pEventSurvey);
 			if (iResult != 0)
 			{
-				Debug.WriteLine("Studio::Data::Driver::File::Iec103::AIec103DRFile::Download(): Iec103GetDisturbancesList() failed [" + iResult + "].");
+				Debug.WriteLine("Studio::Data::Driver::File::Iec103::AIec103DRFile::ReadDisturbancesList(): Iec103GetDisturbancesList() failed [" + iResult + "].");
 				return -1;
 			}
 

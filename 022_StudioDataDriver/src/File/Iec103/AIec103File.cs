@@ -26,6 +26,9 @@ namespace Studio.Data.Driver.File.Iec103
             OperationFailed = 3,
             FileNotOpened = 4,
             InvalidParameters = 5,
+            // Names the ICD export and MCL import workers compare with
+            Success = OK,
+            NoError = OK,
         }
 
         /// <summary>

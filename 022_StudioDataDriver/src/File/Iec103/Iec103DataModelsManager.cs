@@ -23,7 +23,11 @@ namespace Studio.Data.Driver.File.Iec103
 			InvalidParameters = 3,
 			NoConnection = 4,
 			OperationCanceled = 5,
-			InvalidModelOnDevice = 6
+			InvalidModelOnDevice = 6,
+			// Names the data models worker uses
+			Success = OK,
+			Conn_Fail = NoConnection,
+			Invalid_Model_On_Dev = InvalidModelOnDevice
 		}
 
 		public bool ForceSend
@@ -87,6 +91,104 @@ namespace Studio.Data.Driver.File.Iec103
 				System.Diagnostics.Debug.WriteLine("Studio::Data::Driver::File::Iec103::Iec103DataModelsManager::ReplaceDataModelText(): " + ex.Message);
 			}
 			return ((result != 0) ? Error.OperationFailed : Error.OK);
+		}
+
+		/// <summary>
+		/// Reads the data model of the connected device into the folder FilePath.
+		/// </summary>
+		public virtual unsafe Error Download()
+		{
+			if (!DriverManager.GetInstance().IEC103BridgeInitialized)
+			{
+				return Error.LibraryNotInitialized;
+			}
+			sbyte* pcFolder = Module1.pw(FilePath);
+			int result = -1;
+			try
+			{
+				fixed (int* pProgress = &m_iProgress, pCancel = &m_iCancel)
+				{
+					result = AIec103FileDll.Iec103ReadOnlineModel(pcFolder, pProgress, pCancel);
+				}
+			}
+			catch (Exception ex)
+			{
+				System.Diagnostics.Debug.WriteLine("Studio::Data::Driver::File::Iec103::Iec103DataModelsManager::Download(): " + ex.Message);
+			}
+			finally
+			{
+				Module1.vz(pcFolder);
+			}
+			return ToError(result);
+		}
+
+		/// <summary>
+		/// Sends the device's data model to the connected device (forced when ForceSend is set).
+		/// </summary>
+		public virtual unsafe Error Upload()
+		{
+			if (!DriverManager.GetInstance().IEC103BridgeInitialized)
+			{
+				return Error.LibraryNotInitialized;
+			}
+			int result = -1;
+			try
+			{
+				fixed (int* pProgress = &m_iProgress)
+				{
+					result = AIec103FileDll.Iec103WriteOnlineModel(ForceSend ? AIec103FileDll.Iec103Bool_t.Iec103Bool_tEnum.Iec103True : AIec103FileDll.Iec103Bool_t.Iec103Bool_tEnum.Iec103False, pProgress);
+				}
+			}
+			catch (Exception ex)
+			{
+				System.Diagnostics.Debug.WriteLine("Studio::Data::Driver::File::Iec103::Iec103DataModelsManager::Upload(): " + ex.Message);
+			}
+			return ToError(result);
+		}
+
+		/// <summary>
+		/// Sends the data model file FilePath\FileName (an MTE file) to the connected device.
+		/// </summary>
+		public virtual unsafe Error Upload(Studio.Data.Model.Configuration.DataDevice device)
+		{
+			if (!DriverManager.GetInstance().IEC103BridgeInitialized)
+			{
+				return Error.LibraryNotInitialized;
+			}
+			if (string.IsNullOrEmpty(FileName))
+			{
+				return Error.InvalidParameters;
+			}
+			sbyte* pcFile = Module1.pw(System.IO.Path.Combine(FilePath ?? string.Empty, FileName));
+			int result = -1;
+			try
+			{
+				fixed (int* pProgress = &m_iProgress)
+				{
+					result = AIec103FileDll.Iec103WriteOnlineModelC(ForceSend ? AIec103FileDll.Iec103Bool_t.Iec103Bool_tEnum.Iec103True : AIec103FileDll.Iec103Bool_t.Iec103Bool_tEnum.Iec103False, pcFile, pProgress);
+				}
+			}
+			catch (Exception ex)
+			{
+				System.Diagnostics.Debug.WriteLine("Studio::Data::Driver::File::Iec103::Iec103DataModelsManager::Upload(): " + ex.Message);
+			}
+			finally
+			{
+				Module1.vz(pcFile);
+			}
+			return ToError(result);
+		}
+
+		/// <summary>
+		/// A native 0 is OK; a cancelled transfer is OperationCanceled; anything else failed.
+		/// </summary>
+		private Error ToError(int result)
+		{
+			if (result == 0)
+			{
+				return Error.OK;
+			}
+			return m_iCancel > 0 ? Error.OperationCanceled : Error.OperationFailed;
 		}
 
 		public virtual bool IsReplaceDataModelTextStarted()

@@ -405,6 +405,57 @@ namespace Studio.Data.Driver.File.Iec103
 			return false;
 		}
 
+		/// <summary>
+		/// The numbers of the parameter subsets the file's data model holds, in ascending order; null
+		/// when the bridge cannot count them.
+		/// </summary>
+		public unsafe int[] GetSubsetsList()
+		{
+			int count = 0;
+			if (IEC103DotNetDriver.Bridge.AIec103DotNetFileDll.Iec103GetSubSetsNum(base.FileId, &count) != 0)
+			{
+				return null;
+			}
+			int[] subsets = new int[count];
+			for (int i = 0; i < count; i++)
+			{
+				int subset = -1;
+				IEC103DotNetDriver.Bridge.AIec103DotNetFileDll.Iec103GetSubSet(i, &subset);
+				subsets[i] = subset;
+			}
+			return subsets;
+		}
+
+		// The ICD export is the native bridge's, on the shadow file of the .NET file; the MCL import
+		// is the .NET bridge's.
+		public override List<string> GetICDModelsList()
+		{
+			return GetICDModelsList(IEC103DotNetDriver.Bridge.AIec103DotNetFileDll.GetShadowFileId(base.FileId));
+		}
+
+		public override Error ExportToICDFile(string modelFile, bool configured)
+		{
+			return ExportToICDFile(IEC103DotNetDriver.Bridge.AIec103DotNetFileDll.GetShadowFileId(base.FileId), modelFile, configured);
+		}
+
+		public override Error ImportFromMCLFile(string mclFile)
+		{
+			if (!IsOpened())
+			{
+				return Error.FileNotOpened;
+			}
+			if (string.IsNullOrEmpty(mclFile))
+			{
+				return Error.InvalidParameters;
+			}
+			if (progressPtr == null)
+			{
+				progressPtr = new IEC103DotNetDriver.Bridge.ProgressPtr();
+			}
+			int result = IEC103DotNetDriver.Bridge.AIec103DotNetFileDll.Iec103MCLImportFile(base.FileId, mclFile, progressPtr);
+			return result == 0 ? Error.OK : Error.OperationFailed;
+		}
+
 		public override void ReleaseDescriptor()
 		{
 			// Online descriptors belong to the base class. Offline ones are released through the

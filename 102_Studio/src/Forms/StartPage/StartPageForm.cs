@@ -62,7 +62,7 @@ namespace Studio.Forms.StartPage
                 mRecentSystemsHost = CreateRecentSystemsHost();
                 mContentLayout.Controls.Add(mRecentSystemsHost, 1, 0);
             }
-            catch (Exception)
+            catch (System.IO.FileNotFoundException)
             {
                 // WPF and its Windows Forms host are not there (Mono): the page goes on without
                 // the list.

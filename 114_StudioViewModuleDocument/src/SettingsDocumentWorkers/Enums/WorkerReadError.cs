@@ -21,6 +21,10 @@ namespace Studio.View.Module.Document.SettingsDocumentWorkers.Enums
         FileNotExists = 0x1000,
         OutOfMemory = 0x10000,
         GeneralError = 0x100000,
+        // The read was cancelled (the Courier settings file reports it with code 10)
+        OperationAborted = 0x1000000,
+        // The IEC 103 settings file reports with code -503 that the transmission threshold was hit
+        TransmissionTresholdHit = 0x10000000,
         // Names the protocol modules use for the same errors
         NoError = None,
         GenericError = GeneralError,

@@ -184,6 +184,25 @@ namespace Studio.View.Module.Courier.Documents.Settings.View
         }
 
         /// <summary>
+        /// The number of setting groups: the highest group number among the copyable groups at
+        /// the top of the document.
+        /// </summary>
+        private int GetGroupAmount(System.Collections.IEnumerable items)
+        {
+            int amount = 0;
+            foreach (object item in items)
+            {
+                SettingsDocumentBaseItem sdItem = item as SettingsDocumentBaseItem;
+                ACourierSettingsGroup group = (sdItem == null) ? null : sdItem.Data as ACourierSettingsGroup;
+                if (group != null && group.IsGroupAllowingCopy)
+                {
+                    amount = Math.Max(amount, group.GroupId);
+                }
+            }
+            return amount;
+        }
+
+        /// <summary>
         /// Changes context according specified language.
         /// </summary>
         /// <param name="rm">IResourceManager interface provide string by specific language.</param>

@@ -18,6 +18,7 @@ namespace Studio.Data.Facade.Workers
     using Studio.Data.Library;
     using Studio.Data.Driver.File;
     using Studio.Data.Driver.Courier;
+    using Studio.MsgBox;
 
 
 
@@ -42,6 +43,16 @@ namespace Studio.Data.Facade.Workers
 
         #endregion Private variables
 
+        public CourierSettingsDocumentReadFromFile(AFileSetting fileWrapper, ISettingsDocumentView viewInstance,
+            SettingsFileValidator settingsFileValidator, MarkAsNonModified markAsNonModified)
+            : base(fileWrapper, ((SettingsDocument)viewInstance).SetProgress)
+        {
+            mViewInstance = (SettingsDocument)viewInstance;
+            mViewInstance.SetupCancel(Cancel);
+            mSettingsFileValidator = settingsFileValidator;
+            markAsNonModifiedMethod = markAsNonModified;
+        }
+
 
         /// <summary>
         /// Runs on the worker thread. Validation and file reading only set flags in mWorkStatus,
@@ -49,7 +60,7 @@ namespace Studio.Data.Facade.Workers
         /// </summary>
         protected override void OnDoWork(DoWorkEventArgs e)
         {
-            mWorkStatus = WorkerReadError.NO_ERROR;
+            mWorkStatus = WorkerReadError.None;
             BindSettingsFileWithProgress(true);
 
             int res = -1;
@@ -64,11 +75,11 @@ namespace Studio.Data.Facade.Workers
                         // I/O problem.
                         if (res == 10)
                         {
-                            mWorkStatus |= WorkerReadError.OPERATION_ABORTED;
+                            mWorkStatus |= WorkerReadError.OperationAborted;
                         }
                         else
                         {
-                            mWorkStatus |= WorkerReadError.IO_PROBLEM;
+                            mWorkStatus |= WorkerReadError.OperationFail;
                         }
                     }
                 }
@@ -76,7 +87,7 @@ namespace Studio.Data.Facade.Workers
             catch (Exception ex)
             {   // last resort, no file opening...
                 // This overwrites any flags set earlier with IO_PROBLEM alone.
-                mWorkStatus |= mWorkStatus = WorkerReadError.IO_PROBLEM;
+                mWorkStatus |= mWorkStatus = WorkerReadError.OperationFail;
                 EventLogger.Instance.WriteException(ex);
             }
             finally
@@ -101,7 +112,7 @@ namespace Studio.Data.Facade.Workers
                 // Without errors this is the Read result, which is 0 only on success.
                 // mWorkerStatus == 0 is what SetViewState treats as success.
                 mWorkerStatus = (int)e.Result;
-                if (mWorkStatus != WorkerReadError.NO_ERROR)
+                if (mWorkStatus != WorkerReadError.None)
                 {
                     mWorkerMessage = StatusToMessage(mWorkStatus);
                 }
@@ -225,11 +236,11 @@ namespace Studio.Data.Facade.Workers
         }
 
         /// <summary>
-        /// Warning also counts as converted. Only NotConverted reports false.
+        /// Warning also counts as converted. Only Error (a failed conversion) reports false.
         /// </summary>
         public bool Converted
         {
-            get { return (Status != BackgroundOperationStatus.NotConverted); }
+            get { return (Status != BackgroundOperationStatus.Error); }
         }
 
         /// <summary>
@@ -441,6 +452,16 @@ namespace Studio.Data.Facade.Workers
 
     public class ExtractPSLWorker : AbstractExtractWorker
     {
+        /// <summary>
+        /// The CRC codes ACourierPSLFile.CrcType takes; NONE (0) is the file's default.
+        /// </summary>
+        public enum CRCTypes
+        {
+            NONE = 0,
+            LOGIC = 1,
+            FULL = 2
+        }
+
         private int mGroup;
         private int mCRCType;
         private IFileFolderProxy mFolderProxy;
@@ -454,7 +475,7 @@ namespace Studio.Data.Facade.Workers
             mFolderProxy = folderProxy;
             mGroup = group;
             mCRCType = crcType;
-            InitErrorListWrapper(mFolderProxy, AErrorListWrapper.ErrorListSource.DNP3);
+            InitErrorListWrapper(mFolderProxy, AErrorListWrapper.ErrorListSource.ErrorListFromDnp3);
         }
 
         private void AuthorizationCancelled()
@@ -462,7 +483,74 @@ namespace Studio.Data.Facade.Workers
             Cancel();
         }
 
+        /// <summary>
+        /// Extracts the PSL of the group (1 to 4, the device's subdomain group - 1) with the CRC
+        /// type into ResultPath; the file joins the results only when the whole extraction
+        /// succeeded, otherwise a partial file is removed.
+        /// </summary>
+        protected override void OnDoWork(DoWorkEventArgs e)
+        {
+            base.OnDoWork(e);
+            Succeeded = false;
+            if (string.IsNullOrEmpty(ResultPath) || ConnectionProxy == null)
+                return;
 
+            Studio.Data.Model.Configuration.DataDevice device = mFolderProxy.Data.GetFirstParentByType<Studio.Data.Model.Configuration.DataDevice>();
+            if (device == null)
+            {
+                ChangeMessage(string.Format("{0}.", LanguageResources.GetString("CannotFindParentDevice")));
+                return;
+            }
+
+            bool res = TestConnection();
+            if (!res)
+            {
+                LogTestConnection(ConnectionProxy, res);
+                return;
+            }
+
+            string path = ResultPath;
+            ChangeMessage(string.Format("{0} PSL...", LanguageResources.GetString("Extracting")));
+
+            ACourierBinaryPslFile file = new ACourierBinaryPslFile();
+            mFile = file;
+            try
+            {
+                file.ProgressChanged += new EventHandler<AProgressMonitorEventArgs>(OnFileProgressChanged);
+                file.Subdomain = mGroup - 1;
+                file.CrcType = mCRCType;
+                file.FileName = System.IO.Path.GetFileName(path);
+                file.FilePath = System.IO.Path.GetDirectoryName(path);
+                Studio.Data.Security.SecurityContext.DeviceContext = device;
+                Succeeded = (file.DownloadExt() == (int)AFileIO.tagError.ERR_OK);
+            }
+            catch (Exception except)
+            {
+                EventLogger.Instance.WriteException(except);
+                Succeeded = false;
+            }
+            finally
+            {
+                file.Dispose();
+                mFile = null;
+            }
+
+            if (Succeeded && !Canceled)
+            {
+                mResultElements.Add(new Studio.Data.Model.Configuration.DataFile(-1, System.IO.Path.GetFileName(path), mFolderProxy.Data));
+            }
+            else
+            {
+                try
+                {
+                    if (System.IO.File.Exists(path))
+                        System.IO.File.Delete(path);
+                }
+                catch
+                {
+                }
+            }
+        }
 
         /// <summary>
         /// Forwards the cancellation to the file being transferred, if there is one, before the
@@ -502,7 +590,7 @@ namespace Studio.Data.Facade.Workers
             mFilesManager = filesManager;
             mFolderProxy = folderProxy;
             
-            InitErrorListWrapper(mFolderProxy, AErrorListWrapper.ErrorListSource.DNP3);
+            InitErrorListWrapper(mFolderProxy, AErrorListWrapper.ErrorListSource.ErrorListFromDnp3);
 
         }
 

@@ -36,6 +36,9 @@ namespace Studio.Data.Facade.Workers
                 case WorkerReadError.OutOfMemory:
 					text = LanguageResources.GetString("OutOfMemory");
                     break;
+                case WorkerReadError.OperationAborted:
+					text = LanguageResources.GetString("OperationAborted");
+                    break;
                 case WorkerReadError.None:
 					break;
 				default:

@@ -11,6 +11,7 @@ using Studio.Data.Driver;
 using Studio.Data.Driver.File;
 using Studio.Data.Driver.File.Iec103;
 using Studio.Data.Driver.Iec103;
+using Studio.Data.Driver.IEC103DllWrapper;
 using Studio.Data.Model.Configuration;
 
 using Studio.View.Module.Device;
@@ -50,7 +51,9 @@ namespace Studio.Data.Facade.Workers
           
             // The telegram directory is set on the DLL through a static call, so it applies to the
             // whole process, not only to this worker.
-            AIec103FileDll.SetIEDTelegramDirectory( telegramDirectory );
+            IntPtr telegramDirectoryAnsi = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi( telegramDirectory );
+            unsafe { AIec103FileDll.Iec103SetIEDTelegramDirectory( (sbyte*)telegramDirectoryAnsi ); }
+            System.Runtime.InteropServices.Marshal.FreeHGlobal( telegramDirectoryAnsi );
 
             (mFile as AIec103DRFile).InitEventSurvey();
             (mFile as AIec103DRFile).SetExternalDatamodelPath( externalDMPath );

@@ -26,6 +26,15 @@ namespace Studio.Data.Facade.Workers
 
   private MarkAsNonModified markAsNonModifiedMethod;
 
+  public IEC103SettingsDocumentReadFromFile(AIec103File fileWrapper, ISettingsDocumentView viewInstance,
+   SettingsFileValidator settingsFileValidator, MarkAsNonModified markAsNonModified)
+   : base(fileWrapper, ((SettingsDocument)viewInstance).SetProgress)
+  {
+   mViewInstance = (SettingsDocument)viewInstance;
+   mViewInstance.SetupCancel(Cancel);
+   mSettingsFileValidator = settingsFileValidator;
+   markAsNonModifiedMethod = markAsNonModified;
+  }
 
   /// <summary>
   /// Runs on the worker thread and turns the Read result into WorkerReadError flags. The raw result
@@ -33,7 +42,7 @@ namespace Studio.Data.Facade.Workers
   /// </summary>
   protected override void OnDoWork(DoWorkEventArgs e)
   {
-   mWorkStatus = WorkerReadError.WorkerReadErrorOk;
+   mWorkStatus = WorkerReadError.None;
 
    this.BindSettingsFileWithProgress(true);
 
@@ -105,7 +114,7 @@ namespace Studio.Data.Facade.Workers
    int result = -1;
    var isCancelled = false;
    if (!e.Cancelled) {
-    if (mWorkStatus != WorkerReadError.WorkerReadErrorOk) {
+    if (mWorkStatus != WorkerReadError.None) {
      message = StatusToMessage(mWorkStatus);
     } else {
      IEC103SettingsFileSemaphore.WaitOne();

@@ -211,7 +211,7 @@ namespace Studio.Data.Facade.Workers
 
             var msg = string.Format(LanguageResources.GetString("FileHasUnknownExtensionMessage"), inputFilePath, extension);
             // An unknown extension is not fatal; the import goes on only if the user answers Yes.
-            return this.WaitForUserChoice(msg) == DialogResult.Yes;
+            return this.WaitForUserChoice(msg, BackgroundChoiceButtons.YesNo) == DialogResult.Yes;
         }
 
 

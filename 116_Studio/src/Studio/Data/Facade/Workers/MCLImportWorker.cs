@@ -62,7 +62,7 @@ namespace Studio.Data.Facade.Workers
             this.ChangeMessage(string.Format("{0}: {1}...", LanguageResources.GetString("MCLImport"), this.SettingFile.FileName));
             if (this.SettingFileAsIec103File.ImportFromMCLFile(this.ModelFile) == AIec103File.Error.NoError)
             {
-                if (this.SettingFile.Write() == AFileIO.Error.NoError)
+                if (this.SettingFile.Write() == (int)AFileIO.tagError.ERR_OK)
                 {
                     this.ChangeMessage(string.Format("{0}", LanguageResources.GetString("OperationSuccess")));
                     // Disposed only after the write returns NoError, so the saved result comes

@@ -51,6 +51,7 @@ using Studio.View.Module.IEC103.Workers.ExtendedPlatform;
 using Studio.View.Module.IEC103.Workers.S30;
 using Studio.Data.Facade.Connection;
 using Studio.Settings.Properties;
+using AppRegistry = Melrovex.Registry.AppRegistry;
 
 namespace Studio.View.Module.IEC103
 {
@@ -164,7 +165,7 @@ namespace Studio.View.Module.IEC103
 		{
 			IFileEditor fileEditor = new FileInternalEditorWithLanguage<Studio.View.Module.IEC103.Documents.IEC103SettingsDocument>("Studio IEC103 S&R Editor");
 			base.FilesManager.Editors.Add(fileEditor);
-			FileType fileType = base.FilesManager.InstallFileType(".x3v", FilePresentation.ProtocolTypeEnum.Iec103, "IEC103 Settings File");
+			FileType fileType = base.FilesManager.InstallFileType(".x3v", (int)ProtocolTypeEnum.Iec103, "IEC103 Settings File");
 			if (fileType != null)
 			{
 				fileType.RelatedEditors.Add(fileEditor);
@@ -172,14 +173,14 @@ namespace Studio.View.Module.IEC103
 			// The extension is given as a pattern between <^ and $> rather than as a literal. It
 			// matches a letter from the listed set, then a digit from 1 to 9, then v or V. For
 			// example, ".p3v" matches.
-			fileType = base.FilesManager.InstallFileType(".<^[dfkmpqrstuwDFKMPQRSTUW][1-9][vV]$>", FilePresentation.ProtocolTypeEnum.Iec103, "IEC103 PG89 & PG88 Settings File");
+			fileType = base.FilesManager.InstallFileType(".<^[dfkmpqrstuwDFKMPQRSTUW][1-9][vV]$>", (int)ProtocolTypeEnum.Iec103, "IEC103 PG89 & PG88 Settings File");
 			if (fileType != null)
 			{
 				fileType.RelatedEditors.Add(fileEditor);
 			}
 			IFileEditor fileEditor2 = new FileInternalEditor<IEC103ReadoutDocument>("Studio IEC103 Measurements Editor");
 			base.FilesManager.Editors.Add(fileEditor2);
-			FileType fileType2 = base.FilesManager.InstallFileType(".mea", FilePresentation.ProtocolTypeEnum.Iec103, "IEC103 Measurements File");
+			FileType fileType2 = base.FilesManager.InstallFileType(".mea", (int)ProtocolTypeEnum.Iec103, "IEC103 Measurements File");
 			if (fileType2 != null)
 			{
 				fileType2.RelatedEditors.Add(fileEditor2);
@@ -188,7 +189,7 @@ namespace Studio.View.Module.IEC103
 			// the digit 0, and it begins with "^." so that the leading dot is matched by any
 			// character. For example, ".x0v" can be compared but is not opened by the settings
 			// editor through that pattern.
-			base.FilesManager.Comparators.Add(new GenericFileComparator<IEC103CompareDocument>("^.[xdfkmpqrstuwXDFKMPQRSTUW][0-9][vV]$", FilePresentation.ProtocolTypeEnum.Iec103));
+			base.FilesManager.Comparators.Add(new GenericFileComparator<IEC103CompareDocument>("^.[xdfkmpqrstuwXDFKMPQRSTUW][0-9][vV]$", (int)ProtocolTypeEnum.Iec103));
 		}
 
 		private void InstallNodeHelpers()
@@ -366,7 +367,7 @@ namespace Studio.View.Module.IEC103
 			}
 			using (DVUpdateWorker backgroundOperation = new DVUpdateWorker(base.DataFacade, proxy, fileObject))
 			{
-				ProgressDialog progressDialog = ProgressDialog.Create(LanguageResources.GetString("Update"), LanguageResources.GetString("PleaseWait") + "...", backgroundOperation, showProgressOnly: false);
+				ProgressDialog progressDialog = ProgressDialog.Create(LanguageResources.GetString("Update"), LanguageResources.GetString("PleaseWait") + "...", backgroundOperation, false);
 				progressDialog.Start(ServicesManager.Get<IApplicationController>().GetActiveForm());
 				progressDialog.Dispose();
 			}
@@ -394,7 +395,7 @@ namespace Studio.View.Module.IEC103
 			}
 			string fileName = saveFileDialog.FileName;
 			using DVReportToLogFileWorker backgroundOperation = new DVReportToLogFileWorker(base.DataFacade, proxy, fileObject, fileName);
-			ProgressDialog progressDialog = ProgressDialog.Create(LanguageResources.GetString("LogFile") + "...", LanguageResources.GetString("PleaseWait") + "...", backgroundOperation, showProgressOnly: true);
+			ProgressDialog progressDialog = ProgressDialog.Create(LanguageResources.GetString("LogFile") + "...", LanguageResources.GetString("PleaseWait") + "...", backgroundOperation, true);
 			progressDialog.Start(ServicesManager.Get<IApplicationController>().GetActiveForm());
 			progressDialog.Dispose();
 			if (backgroundOperation.Status == BackgroundOperationStatus.Success)
@@ -418,7 +419,7 @@ namespace Studio.View.Module.IEC103
 			StationFolder[] readResultList;
 			using (S30StationListWorker s30StationListWorker = new S30StationListWorker(currentFolder))
 			{
-				ProgressDialog progressDialog = ProgressDialog.Create(LanguageResources.GetString("Update"), LanguageResources.GetString("PleaseWait") + "...", s30StationListWorker, showProgressOnly: true);
+				ProgressDialog progressDialog = ProgressDialog.Create(LanguageResources.GetString("Update"), LanguageResources.GetString("PleaseWait") + "...", s30StationListWorker, true);
 				progressDialog.Start();
 				progressDialog.Dispose();
 				// If the read fails or the dialog is cancelled, the command returns before the
@@ -439,7 +440,7 @@ namespace Studio.View.Module.IEC103
 				resultStationList = manageStationDialog.ResultStationList;
 			}
 			using S30StationFoldersUpdateWorker s30StationFoldersUpdateWorker = new S30StationFoldersUpdateWorker(base.DataFacade, currentFolder, readResultList, resultStationList);
-			ProgressDialog progressDialog2 = ProgressDialog.Create(LanguageResources.GetString("Update"), LanguageResources.GetString("PleaseWait") + "...", s30StationFoldersUpdateWorker, showProgressOnly: true);
+			ProgressDialog progressDialog2 = ProgressDialog.Create(LanguageResources.GetString("Update"), LanguageResources.GetString("PleaseWait") + "...", s30StationFoldersUpdateWorker, true);
 			progressDialog2.Start();
 			progressDialog2.Dispose();
 		}
@@ -466,8 +467,8 @@ namespace Studio.View.Module.IEC103
 			{
 				return;
 			}
-			using TestConnectionWorker testConnectionWorker = new TestConnectionWorker(proxy, base.DataFacade, test: true);
-			ProgressDialog progressDialog = ProgressDialog.Create(LanguageResources.GetString("TestConnection"), LanguageResources.GetString("ConnectionTest") + " '" + connection.Name + "'...", testConnectionWorker, showProgressOnly: true);
+			using TestConnectionWorker testConnectionWorker = new TestConnectionWorker(proxy, base.DataFacade, true);
+			ProgressDialog progressDialog = ProgressDialog.Create(LanguageResources.GetString("TestConnection"), LanguageResources.GetString("ConnectionTest") + " '" + connection.Name + "'...", testConnectionWorker, true);
 			progressDialog.Start();
 			progressDialog.Dispose();
 			if (testConnectionWorker.Succeeded)
@@ -487,7 +488,7 @@ namespace Studio.View.Module.IEC103
 				return;
 			}
 			using DeleteElementWorker deleteElementWorker = new DeleteElementWorker(base.DataFacade, base.FilesManager, selectedElement);
-			using ProgressDialog progressDialog = ProgressDialog.Create(LanguageResources.GetString("Delete"), LanguageResources.GetString("AreYouSureYouWantToDelete"), BackgroundChoiceButtons.Yes | BackgroundChoiceButtons.No, deleteElementWorker, showProgressOnly: true);
+			using ProgressDialog progressDialog = ProgressDialog.Create(LanguageResources.GetString("Delete"), LanguageResources.GetString("AreYouSureYouWantToDelete"), BackgroundChoiceButtons.YesNo, deleteElementWorker, true);
 			progressDialog.Start();
 		}
 
@@ -562,9 +563,9 @@ namespace Studio.View.Module.IEC103
 			{
 				return;
 			}
-			using (TestConnectionWorker testConnectionWorker = new TestConnectionWorker(connectionProxy, base.DataFacade, test: true))
+			using (TestConnectionWorker testConnectionWorker = new TestConnectionWorker(connectionProxy, base.DataFacade, true))
 			{
-				ProgressDialog progressDialog = ProgressDialog.Create(LanguageResources.GetString("TestConnection"), LanguageResources.GetString("ConnectionTest") + " '" + defaultConnection.Name + "'...", testConnectionWorker, showProgressOnly: true);
+				ProgressDialog progressDialog = ProgressDialog.Create(LanguageResources.GetString("TestConnection"), LanguageResources.GetString("ConnectionTest") + " '" + defaultConnection.Name + "'...", testConnectionWorker, true);
 				progressDialog.Start();
 				progressDialog.Dispose();
 				if (!testConnectionWorker.Succeeded)
@@ -602,7 +603,7 @@ namespace Studio.View.Module.IEC103
 					return;
 				}
 			}
-			ProgressDialog progressDialog2 = ProgressDialog.Create(LanguageResources.GetString("SendingFile"), LanguageResources.GetString("SendingFile"), backgroundOperation, showProgressOnly: false);
+			ProgressDialog progressDialog2 = ProgressDialog.Create(LanguageResources.GetString("SendingFile"), LanguageResources.GetString("SendingFile"), backgroundOperation, false);
 			progressDialog2.Start();
 			progressDialog2.Dispose();
 		}
@@ -673,7 +674,7 @@ namespace Studio.View.Module.IEC103
 			if (connectionProxy != null)
 			{
 				using ExtPlatformRestartDeviceWorker backgroundOperation = new ExtPlatformRestartDeviceWorker(connectionProxy, base.DataFacade);
-				ProgressDialog progressDialog = ProgressDialog.Create(LanguageResources.GetString("RestartDevice"), LanguageResources.GetString("DeviceRestartInProgress"), backgroundOperation, showProgressOnly: false);
+				ProgressDialog progressDialog = ProgressDialog.Create(LanguageResources.GetString("RestartDevice"), LanguageResources.GetString("DeviceRestartInProgress"), backgroundOperation, false);
 				progressDialog.Start();
 				progressDialog.Dispose();
 			}
@@ -696,7 +697,7 @@ namespace Studio.View.Module.IEC103
 			}
 			// Each log type gets a worker only if the device supports it. An unsupported type adds
 			// null, so AddWorker must tolerate null entries.
-			folderOperationEventArgs.AddWorker(GetExtractRecordsWorker(folderOperationEventArgs.Folder, new AIec103LogFileDiagnostic(recordsOnly: true), "DGR"));
+			folderOperationEventArgs.AddWorker(GetExtractRecordsWorker(folderOperationEventArgs.Folder, new AIec103LogFileDiagnostic(true), "DGR"));
 			folderOperationEventArgs.AddWorker(GetExtractRecordsWorker(folderOperationEventArgs.Folder, new AIec103LogFileGroundFault(), "GFR"));
 			folderOperationEventArgs.AddWorker(GetExtractRecordsWorker(folderOperationEventArgs.Folder, new AIec103LogFileMonitor(), "MNR"));
 			folderOperationEventArgs.AddWorker(GetExtractRecordsWorker(folderOperationEventArgs.Folder, new AIec103LogFileOperate(), "OPR"));
@@ -767,7 +768,7 @@ namespace Studio.View.Module.IEC103
 		[CommandHandler("FileIec103ConvertSettingsFile")]
 		public void OnConvertSettingsFile(object sender, EventArgs e)
 		{
-			if (!(base.DataFacade.SelectedElement is IFileProxy fileProxy) || fileProxy.TypedData.ProtocolType != FilePresentation.ProtocolTypeEnum.Iec103)
+			if (!(base.DataFacade.SelectedElement is IFileProxy fileProxy) || fileProxy.TypedData.ProtocolType != (int)ProtocolTypeEnum.Iec103)
 			{
 				return;
 			}
@@ -782,14 +783,14 @@ namespace Studio.View.Module.IEC103
 			{
 				return;
 			}
-			if (iFileProxy.TypedData.ProtocolType != FilePresentation.ProtocolTypeEnum.Iec103)
+			if (iFileProxy.TypedData.ProtocolType != (int)ProtocolTypeEnum.Iec103)
 			{
 				IApplicationController applicationController = ServicesManager.Get<IApplicationController>();
 				StudioMessageBox.Show(applicationController.GetActiveForm(), LanguageResources.GetString("SelectedObjectDoNotSupport") + " " + LanguageResources.GetString("ExportICD"), LanguageResources.GetString("Information"), MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
 				return;
 			}
 			using ExportSettingsFileToICDWorker backgroundOperation = new ExportSettingsFileToICDWorker(iFileProxy);
-			ProgressDialog progressDialog = ProgressDialog.Create(LanguageResources.GetString("ExportICD") + "...", LanguageResources.GetString("PleaseWait") + "...", backgroundOperation, showProgressOnly: true);
+			ProgressDialog progressDialog = ProgressDialog.Create(LanguageResources.GetString("ExportICD") + "...", LanguageResources.GetString("PleaseWait") + "...", backgroundOperation, true);
 			backgroundOperation.Mode = ExportSettingsFileToICDWorker.ModeEnum.Reading;
 			progressDialog.Start(ServicesManager.Get<IApplicationController>().GetActiveForm());
 			if (!backgroundOperation.Succeeded || backgroundOperation.Canceled)
@@ -830,7 +831,7 @@ namespace Studio.View.Module.IEC103
 			}
 			// Unlike the log-records handler, this one also requires the folder's protocol to be
 			// Iec103.
-			if (folderOperationEventArgs.Operation != FileFolderOperationEnum.ExtractAll || folderOperationEventArgs.Processed || folderOperationEventArgs.Reporter == null || folderOperationEventArgs.Folder == null || folderOperationEventArgs.Folder.TypedData == null || folderOperationEventArgs.Folder.TypedData.FolderTypeId != 2 || folderOperationEventArgs.Folder.TypedData.ProtocolType != FilePresentation.ProtocolTypeEnum.Iec103)
+			if (folderOperationEventArgs.Operation != FileFolderOperationEnum.ExtractAll || folderOperationEventArgs.Processed || folderOperationEventArgs.Reporter == null || folderOperationEventArgs.Folder == null || folderOperationEventArgs.Folder.TypedData == null || folderOperationEventArgs.Folder.TypedData.FolderTypeId != 2 || folderOperationEventArgs.Folder.TypedData.ProtocolType != (int)ProtocolTypeEnum.Iec103)
 			{
 				return;
 			}
@@ -849,7 +850,7 @@ namespace Studio.View.Module.IEC103
 			}
 			return new ExtractIEC103DRWorker(folderProxy.Path, base.DataFacade, firstParentByType, folderProxy, base.FilesManager, Document.Helper.GetTelegramDirectory(base.DataFacade, firstParentByType), Document.Helper.GetLocalDatamodelPath(base.DataFacade, firstParentByType))
 			{
-				WorkMode = DRWorkModeEnum.ExtractAllFiles
+				WorkMode = DRWorkModeEnum.ExtractAll
 			};
 		}
 
@@ -869,7 +870,7 @@ namespace Studio.View.Module.IEC103
 			{
 				return;
 			}
-			if (dataDevicePort.ProtocolType != FilePresentation.ProtocolTypeEnum.Iec103)
+			if (dataDevicePort.ProtocolType != (int)ProtocolTypeEnum.Iec103)
 			{
 				return;
 			}
@@ -898,7 +899,7 @@ namespace Studio.View.Module.IEC103
 			{
 				// This test uses the constructor without test: true, unlike the other connection
 				// tests in this file.
-				ProgressDialog.Create(LanguageResources.GetString("TestConnection"), string.Format(System.Globalization.CultureInfo.InvariantCulture, "{0} '{1}'...", LanguageResources.GetString("ConnectionTest"), defaultConnection.Name), testConnectionWorker, showProgressOnly: true).Start();
+				ProgressDialog.Create(LanguageResources.GetString("TestConnection"), string.Format(System.Globalization.CultureInfo.InvariantCulture, "{0} '{1}'...", LanguageResources.GetString("ConnectionTest"), defaultConnection.Name), testConnectionWorker, true).Start();
 				if (!testConnectionWorker.Succeeded)
 				{
 					return;
@@ -927,7 +928,7 @@ namespace Studio.View.Module.IEC103
 			{
 				return;
 			}
-			if (proxy.TypedData.ProtocolType != FilePresentation.ProtocolTypeEnum.Iec103)
+			if (proxy.TypedData.ProtocolType != (int)ProtocolTypeEnum.Iec103)
 			{
 				IApplicationController applicationController = ServicesManager.Get<IApplicationController>();
 				StudioMessageBox.Show(applicationController.GetActiveForm(), LanguageResources.GetString("SelectedObjectDoNotSupport") + " " + LanguageResources.GetString("CyclicReadout"), LanguageResources.GetString("Information"), MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
@@ -1000,16 +1001,16 @@ namespace Studio.View.Module.IEC103
 			}
 			else
 			{
-				if (dataDevicePort.ProtocolType != FilePresentation.ProtocolTypeEnum.Iec103)
+				if (dataDevicePort.ProtocolType != (int)ProtocolTypeEnum.Iec103)
 				{
 					return;
 				}
-				// Only Px30 and S40+ main file-transfer ports take the extended-platform send,
-				// which has no guideline prompt. Every other port first shows the send guidelines,
-				// which default to No.
-				if (dataDevicePort.DefaultConnection.PortType != PortTypeEnum.Px30MainFileTransfer && dataDevicePort.DefaultConnection.PortType != PortTypeEnum.MiCOMS40PlusExtendedMainFileTransfer)
+				// Only the extended platform's file-transfer ports (serial and SFTP) take the
+				// extended-platform send, which has no guideline prompt. Every other port first shows
+				// the send guidelines, which default to No.
+				if (dataDevicePort.DefaultConnection.PortType != PortTypeEnum.SerialExtPlatform && dataDevicePort.DefaultConnection.PortType != PortTypeEnum.SFTPExtPlatform)
 				{
-					if (StudioMessageBox.Show(LanguageResources.GetString("SendDataModelGuidelines"), LanguageResources.GetString("Guidelines"), MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2, MessageBoxOptions.None) == DialogResult.Yes)
+					if (StudioMessageBox.Show(LanguageResources.GetString("SendDataModelGuidelines"), LanguageResources.GetString("Guidelines"), MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2, (MessageBoxOptions)0) == DialogResult.Yes)
 					{
 						CallIec103FileUploadMenu(selectedElement, dataDevicePort);
 					}
@@ -1069,7 +1070,7 @@ namespace Studio.View.Module.IEC103
 			{
 				return;
 			}
-			if (iFileProxy.TypedData.ProtocolType != FilePresentation.ProtocolTypeEnum.Iec103)
+			if (iFileProxy.TypedData.ProtocolType != (int)ProtocolTypeEnum.Iec103)
 			{
 				IApplicationController applicationController = ServicesManager.Get<IApplicationController>();
 				StudioMessageBox.Show(applicationController.GetActiveForm(), LanguageResources.GetString("SelectedObjectDoNotSupport") + " " + LanguageResources.GetString("MCLImport"), LanguageResources.GetString("Information"), MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
@@ -1089,7 +1090,7 @@ namespace Studio.View.Module.IEC103
 			// MCL folder. For example, the name "a.mcl" in folder C:\X gives C:\X\a.mcl.
 			mIecSelectedModel = Path.Combine(proxy.Path, mIecSelectedModel);
 			using MCLImportWorker mCLImportWorker = new MCLImportWorker(base.DataFacade, iFileProxy);
-			ProgressDialog progressDialog = ProgressDialog.Create(LanguageResources.GetString("MCLImport") + "...", LanguageResources.GetString("PleaseWait") + "...", mCLImportWorker, showProgressOnly: false);
+			ProgressDialog progressDialog = ProgressDialog.Create(LanguageResources.GetString("MCLImport") + "...", LanguageResources.GetString("PleaseWait") + "...", mCLImportWorker, false);
 			mCLImportWorker.ModelFile = mIecSelectedModel;
 			if (string.IsNullOrEmpty(mCLImportWorker.ModelFile))
 			{
@@ -1111,7 +1112,7 @@ namespace Studio.View.Module.IEC103
 			}
 			progressDialog.Start(ServicesManager.Get<IApplicationController>().GetActiveForm());
 			progressDialog.Dispose();
-			if (!string.IsNullOrEmpty(path) && File.Exists(path) && StudioMessageBox.Show(string.Format(LanguageResources.GetString("DuringTransmissionAFileNamedWithNotes"), Path.GetFileName(path)), LanguageResources.GetString("Question"), MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1, MessageBoxOptions.None) == DialogResult.Yes)
+			if (!string.IsNullOrEmpty(path) && File.Exists(path) && StudioMessageBox.Show(string.Format(LanguageResources.GetString("DuringTransmissionAFileNamedWithNotes"), Path.GetFileName(path)), LanguageResources.GetString("Question"), MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1, (MessageBoxOptions)0) == DialogResult.Yes)
 			{
 				base.FilesManager.OpenTextFile(path, base.ExtenstionSites[KnownExtensionSites.DockPanel] as WinFormsUI.Docking.DockPanel);
 			}
@@ -1126,7 +1127,7 @@ namespace Studio.View.Module.IEC103
 		[CommandHandler("SendDataModelIec103")]
 		public void OnSendDataModelIec103Event(object sender, EventArgs e)
 		{
-			if (StudioMessageBox.Show(LanguageResources.GetString("SendDataModelGuidelines"), LanguageResources.GetString("Guidelines"), MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2, MessageBoxOptions.None) == DialogResult.Yes)
+			if (StudioMessageBox.Show(LanguageResources.GetString("SendDataModelGuidelines"), LanguageResources.GetString("Guidelines"), MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2, (MessageBoxOptions)0) == DialogResult.Yes)
 			{
 				CallIec103DataModelReadingSending(DataModelsManagerWorker.WorkerMode.SendingDataModel);
 			}
@@ -1135,7 +1136,7 @@ namespace Studio.View.Module.IEC103
 		[CommandHandler("SendCustomizedBayIec103")]
 		public void OnSendCustomizedBayIec103Event(object sender, EventArgs e)
 		{
-			if (StudioMessageBox.Show(LanguageResources.GetString("SendDataModelGuidelines"), LanguageResources.GetString("Guidelines"), MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2, MessageBoxOptions.None) == DialogResult.Yes)
+			if (StudioMessageBox.Show(LanguageResources.GetString("SendDataModelGuidelines"), LanguageResources.GetString("Guidelines"), MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2, (MessageBoxOptions)0) == DialogResult.Yes)
 			{
 				CallIec103SendCustomizedBay();
 			}
@@ -1215,7 +1216,7 @@ namespace Studio.View.Module.IEC103
 				using ImportSfdFileWorker fileObject = new ImportSfdFileWorker(base.DataFacade, base.FilesManager, iFileFolderProxy, openFileDialog.FileName);
 				// When the success-confirmation setting is off, the dialog is shown in
 				// progress-only mode.
-				ProgressDialog progressDialog = ProgressDialog.Create(LanguageResources.GetString("AddingAFile") + "...", LanguageResources.GetString("PleaseWait") + "...", BackgroundChoiceButtons.Yes | BackgroundChoiceButtons.No, fileObject, !Settings.Properties.Settings.Default.DisplayConfirmationOfSuccessfulFileOp);
+				ProgressDialog progressDialog = ProgressDialog.Create(LanguageResources.GetString("AddingAFile") + "...", LanguageResources.GetString("PleaseWait") + "...", BackgroundChoiceButtons.YesNo, fileObject, !Settings.Properties.Settings.Default.DisplayConfirmationOfSuccessfulFileOp);
 				progressDialog.Start(ServicesManager.Get<IApplicationController>().GetActiveForm());
 				progressDialog.Dispose();
 			}
@@ -1262,7 +1263,7 @@ namespace Studio.View.Module.IEC103
 				return;
 			}
 			using ExtPlatformBTCConversionWorker extPlatformBTCConversionWorker = new ExtPlatformBTCConversionWorker(base.DataFacade, iFileFolderProxy, fileProxy, converter);
-			ProgressDialog progressDialog = ProgressDialog.Create(LanguageResources.GetString("ConvertingToBinaryFile") + "...", LanguageResources.GetString("PleaseWait") + "...", BackgroundChoiceButtons.Yes | BackgroundChoiceButtons.No, extPlatformBTCConversionWorker, !Settings.Properties.Settings.Default.DisplayConfirmationOfSuccessfulFileOp);
+			ProgressDialog progressDialog = ProgressDialog.Create(LanguageResources.GetString("ConvertingToBinaryFile") + "...", LanguageResources.GetString("PleaseWait") + "...", BackgroundChoiceButtons.YesNo, extPlatformBTCConversionWorker, !Settings.Properties.Settings.Default.DisplayConfirmationOfSuccessfulFileOp);
 			progressDialog.Start(ServicesManager.Get<IApplicationController>().GetActiveForm());
 			progressDialog.Dispose();
 		}
@@ -1307,7 +1308,7 @@ namespace Studio.View.Module.IEC103
 				return;
 			}
 			using ExtPlatformBTCConversionWorker extPlatformBTCConversionWorker = new ExtPlatformBTCConversionWorker(base.DataFacade, iFileFolderProxy, fileProxy, converter);
-			ProgressDialog progressDialog = ProgressDialog.Create(LanguageResources.GetString("ConvertingToBinaryFile") + "...", LanguageResources.GetString("PleaseWait") + "...", BackgroundChoiceButtons.Yes | BackgroundChoiceButtons.No, extPlatformBTCConversionWorker, !Settings.Properties.Settings.Default.DisplayConfirmationOfSuccessfulFileOp);
+			ProgressDialog progressDialog = ProgressDialog.Create(LanguageResources.GetString("ConvertingToBinaryFile") + "...", LanguageResources.GetString("PleaseWait") + "...", BackgroundChoiceButtons.YesNo, extPlatformBTCConversionWorker, !Settings.Properties.Settings.Default.DisplayConfirmationOfSuccessfulFileOp);
 			progressDialog.Start(ServicesManager.Get<IApplicationController>().GetActiveForm());
 			progressDialog.Dispose();
 		}
@@ -1394,9 +1395,9 @@ namespace Studio.View.Module.IEC103
 					StudioMessageBox.Show(applicationController4.GetActiveForm(), LanguageResources.GetString("FunctionalityAvailableForPx30ExtendedPlatformConnectionsOnly"), LanguageResources.GetString("Information"), MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
 					return;
 				}
-				using (TestConnectionWorker testConnectionWorker = new TestConnectionWorker(connection, base.DataFacade, test: true))
+				using (TestConnectionWorker testConnectionWorker = new TestConnectionWorker(connection, base.DataFacade, true))
 				{
-					ProgressDialog progressDialog = ProgressDialog.Create(LanguageResources.GetString("TestConnection"), LanguageResources.GetString("ConnectionTest") + " '" + defaultConnection.Name + "'...", testConnectionWorker, showProgressOnly: true);
+					ProgressDialog progressDialog = ProgressDialog.Create(LanguageResources.GetString("TestConnection"), LanguageResources.GetString("ConnectionTest") + " '" + defaultConnection.Name + "'...", testConnectionWorker, true);
 					progressDialog.Start();
 					progressDialog.Dispose();
 					if (!testConnectionWorker.Succeeded)
@@ -1506,7 +1507,7 @@ namespace Studio.View.Module.IEC103
 			{
 				return;
 			}
-			if (iFileFolderProxy.TypedData.ProtocolType != FilePresentation.ProtocolTypeEnum.Iec103)
+			if (iFileFolderProxy.TypedData.ProtocolType != (int)ProtocolTypeEnum.Iec103)
 			{
 				return;
 			}
@@ -1727,7 +1728,7 @@ namespace Studio.View.Module.IEC103
 			}
 			using ExtractIEC103EventsWorker backgroundOperation = new ExtractIEC103EventsWorker(iFileFolderProxy.Path, base.DataFacade, iFileFolderProxy, records, fileNamePrecedessor, Document.Helper.GetTelegramDirectory(base.DataFacade, firstParentByType));
 			backgroundOperation.AsyncOperation = ExtractIEC103EventsWorker.OperationType.ExtractLogFilesList;
-			using (ProgressDialog progressDialog = ProgressDialog.Create(LanguageResources.GetString("ExtractingLogRecordsFromDevice"), LanguageResources.GetString("PleaseWait"), BackgroundChoiceButtons.Cancel, backgroundOperation, showProgressOnly: true, showCancelMessageOnCancel: false, showResultMessageOnFinish: true, showBackgroundPause: false))
+			using (ProgressDialog progressDialog = ProgressDialog.Create(LanguageResources.GetString("ExtractingLogRecordsFromDevice"), LanguageResources.GetString("PleaseWait"), BackgroundChoiceButtons.Cancel, backgroundOperation, true, false, true, false))
 			{
 				progressDialog.Start();
 			}
@@ -1765,7 +1766,7 @@ namespace Studio.View.Module.IEC103
 			{
 				return;
 			}
-			using (UserCommentDialog userCommentDialog = new UserCommentDialog(UserCommentDialog.FileType.DrWithoutOscilloFunction))
+			using (UserCommentDialog userCommentDialog = new UserCommentDialog(false, UserCommentDialog.FileType.DrWithoutOscilloFunction, null))
 			{
 				if (userCommentDialog.ShowDialog() == DialogResult.OK)
 				{
@@ -1779,7 +1780,7 @@ namespace Studio.View.Module.IEC103
 			}
 			if (backgroundOperation.Succeeded && backgroundOperation.ResultElements != null)
 			{
-				IElement[] resultElements = backgroundOperation.ResultElements;
+				IList<IElement> resultElements = backgroundOperation.ResultElements;
 				foreach (IElement element in resultElements)
 				{
 					IDatabaseElement databaseElement = element as IDatabaseElement;
@@ -1807,7 +1808,7 @@ namespace Studio.View.Module.IEC103
 			{
 				return false;
 			}
-			if (dataDevicePort.ProtocolType != FilePresentation.ProtocolTypeEnum.Iec103)
+			if (dataDevicePort.ProtocolType != (int)ProtocolTypeEnum.Iec103)
 			{
 				return false;
 			}
@@ -1829,7 +1830,7 @@ namespace Studio.View.Module.IEC103
 			}
 			using (TestConnectionWorker testConnectionWorker = new TestConnectionWorker(connectionProxy, base.DataFacade))
 			{
-				ProgressDialog progressDialog = ProgressDialog.Create(LanguageResources.GetString("TestConnection"), LanguageResources.GetString("ConnectionTest") + " '" + defaultConnection.Name + "'...", testConnectionWorker, showProgressOnly: true);
+				ProgressDialog progressDialog = ProgressDialog.Create(LanguageResources.GetString("TestConnection"), LanguageResources.GetString("ConnectionTest") + " '" + defaultConnection.Name + "'...", testConnectionWorker, true);
 				progressDialog.Start();
 				progressDialog.Dispose();
 				if (!testConnectionWorker.Succeeded)
@@ -1851,7 +1852,7 @@ namespace Studio.View.Module.IEC103
 			{
 				return;
 			}
-			if (iFileProxy.TypedData.ProtocolType != FilePresentation.ProtocolTypeEnum.Iec103)
+			if (iFileProxy.TypedData.ProtocolType != (int)ProtocolTypeEnum.Iec103)
 			{
 				IApplicationController applicationController = ServicesManager.Get<IApplicationController>();
 				StudioMessageBox.Show(applicationController.GetActiveForm(), LanguageResources.GetString("SelectedObjectDoNotSupport") + " " + LanguageResources.GetString("SaveInPrintFile"), LanguageResources.GetString("Information"), MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
@@ -1913,7 +1914,7 @@ namespace Studio.View.Module.IEC103
 			List<string> list = new List<string>();
 			list.Add(fileProxy.Path);
 			using ExtPlatformSendFilesWorker backgroundOperation = new ExtPlatformSendFilesWorker(proxy2, firstParentByType, base.DataFacade, list);
-			using ProgressDialog progressDialog = ProgressDialog.Create(LanguageResources.GetString("SendingFile") + "...", LanguageResources.GetString("PleaseWait") + "...", backgroundOperation, showProgressOnly: false);
+			using ProgressDialog progressDialog = ProgressDialog.Create(LanguageResources.GetString("SendingFile") + "...", LanguageResources.GetString("PleaseWait") + "...", backgroundOperation, false);
 			progressDialog.Start(ServicesManager.Get<IApplicationController>().GetActiveForm());
 		}
 
@@ -1959,7 +1960,7 @@ namespace Studio.View.Module.IEC103
 				}
 				text = LanguageResources.GetString("SendingFile");
 				dataModelsManagerWorker.ForceSend = false;
-				using ProgressDialog progressDialog = ProgressDialog.Create(text + "...", LanguageResources.GetString("PleaseWait") + "...", dataModelsManagerWorker, showProgressOnly: false);
+				using ProgressDialog progressDialog = ProgressDialog.Create(text + "...", LanguageResources.GetString("PleaseWait") + "...", dataModelsManagerWorker, false);
 				progressDialog.Start(ServicesManager.Get<IApplicationController>().GetActiveForm());
 			}
 		}
@@ -1968,7 +1969,7 @@ namespace Studio.View.Module.IEC103
 		{
 			using (OpeningSettingsFileWorker openingSettingsFileWorker = new OpeningSettingsFileWorker(base.DataFacade, proxy))
 			{
-				ProgressDialog progressDialog = ProgressDialog.Create(LanguageResources.GetString("OpeningSettingsFile"), LanguageResources.GetString("OpeningSettingsFile") + " '" + proxy.Name + "'...", openingSettingsFileWorker, showProgressOnly: true);
+				ProgressDialog progressDialog = ProgressDialog.Create(LanguageResources.GetString("OpeningSettingsFile"), LanguageResources.GetString("OpeningSettingsFile") + " '" + proxy.Name + "'...", openingSettingsFileWorker, true);
 				progressDialog.Start();
 				progressDialog.Dispose();
 				if (!openingSettingsFileWorker.Succeeded)
@@ -2015,7 +2016,7 @@ namespace Studio.View.Module.IEC103
 			{
 				return;
 			}
-			if (deviceProxy.TypedData.ProtocolType != FilePresentation.ProtocolTypeEnum.Iec103)
+			if (deviceProxy.TypedData.ProtocolType != (int)ProtocolTypeEnum.Iec103)
 			{
 				IApplicationController applicationController = ServicesManager.Get<IApplicationController>();
 				StudioMessageBox.Show(applicationController.GetActiveForm(), LanguageResources.GetString("SelectedObjectDoNotSupport") + " " + LanguageResources.GetString("ReadDataModel"), LanguageResources.GetString("Information"), MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
@@ -2031,7 +2032,7 @@ namespace Studio.View.Module.IEC103
 			// The flag stays true while the default data-model directory is used. The restart
 			// notice is shown only when reading into that directory, because the studio loads it.
 			bool flag = true;
-			driverManager = base.DataFacade.Drivers.GetManager(FilePresentation.ProtocolTypeEnum.Iec103);
+			driverManager = base.DataFacade.Drivers.GetManager((int)ProtocolTypeEnum.Iec103);
 			if (driverManager == null)
 			{
 				return;
@@ -2093,7 +2094,7 @@ namespace Studio.View.Module.IEC103
 			default:
 				return;
 			}
-			using ProgressDialog progressDialog = ProgressDialog.Create(empty + "...", LanguageResources.GetString("PleaseWait") + "...", dataModelsManagerWorker, showProgressOnly: false);
+			using ProgressDialog progressDialog = ProgressDialog.Create(empty + "...", LanguageResources.GetString("PleaseWait") + "...", dataModelsManagerWorker, false);
 			// The mode is set after the dialog is created and before Start.
 			dataModelsManagerWorker.Mode = workerMode;
 			progressDialog.Start(ServicesManager.Get<IApplicationController>().GetActiveForm());

@@ -63,7 +63,7 @@ namespace Studio.View.Module.Document.SettingsDocumentMenus
         {
             base.Refresh(treeListView, presenter);
 
-            // mDevice is only set by RunTask for an OpenEditElement command, so until then extract
+            // mDevice is only set by RunTask for an iccSetDevice command, so until then extract
             // and send keep the base state.
             if(mDevice != null)
             {
@@ -128,7 +128,7 @@ namespace Studio.View.Module.Document.SettingsDocumentMenus
             IEC103SettingsDocumentContextParams parameters = contextParams as IEC103SettingsDocumentContextParams;
             if (parameters != null)
             {
-                if (parameters.ContextCommand == SettingsDocumentContextCommand.OpenEditElement)
+                if (parameters.ContextCommand == IEC103SettingsDocumentContextParams.IEC103ContextCommand.iccSetDevice)
                 {
                     if (parameters.ContextParamsCollection.Count > 0)
                     {

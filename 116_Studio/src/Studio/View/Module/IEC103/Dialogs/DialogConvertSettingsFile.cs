@@ -161,7 +161,7 @@ namespace Studio.View.Module.IEC103.Dialogs
             }
             // The list is cleared only after the null checks pass, so an early return leaves any
             // previous entries in place.
-            ARelayModelCollection relayModelCollection = DataFacade.GetModels(DataFacade.GetSupoortedDeviceTypes(TreeNodeType.GenericTypes), Device.Type);
+            ARelayModelCollection relayModelCollection = DataFacade.GetModels(DataFacade.GetSupoortedDeviceTypes(1), Device.Type);
             DataModelsList.Clear();
             if (relayModelCollection != null)
             {
@@ -229,7 +229,7 @@ namespace Studio.View.Module.IEC103.Dialogs
                     file2.FileName = Path.GetFileName(strDstFilePath);
                     // Notes are carried over only if both the source and the converted file read
                     // successfully; otherwise no .dscp file is written.
-                    if (file.Read() == IO_ERROR.ERROR_SUCCESS && file2.Read() == IO_ERROR.ERROR_SUCCESS)
+                    if (file.Read() == (int)Studio.Data.Driver.File.AFileIO.tagError.ERR_OK && file2.Read() == (int)Studio.Data.Driver.File.AFileIO.tagError.ERR_OK)
                     {
                         Dictionary<KeyValuePair<int, int>, string> builder = new Dictionary<KeyValuePair<int, int>, string>();
                         CreateUserNotesMap(file.SettingsCollection, builder);

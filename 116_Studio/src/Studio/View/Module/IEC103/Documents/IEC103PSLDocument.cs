@@ -13,6 +13,7 @@ using Studio.Data.Driver;
 using Studio.Data.Facade.Workers;
 using Studio.Data.Library;
 using Studio.Infrastructure;
+using Studio.MsgBox;
 using Studio.View.Module.Document;
 using Studio.View.Module.Document.PSLDocumentToolbars;
 using Studio.View.Module.IEC103.Documents.Dialogs;
@@ -20,6 +21,8 @@ using Studio.View.Module.IEC103.PSL;
 
 namespace Studio.View.Module.IEC103.Documents
 {
+    using Common = PSLLib.Symbols.Common;
+
     public class IEC103PSLDocument : PSLDocument
     {
         private CPSLController mPSLController;
@@ -373,31 +376,31 @@ namespace Studio.View.Module.IEC103.Documents
             var symbolType = IOSYMBOL.IOSYMBOLID_UNKNOWN;
             switch (toolbarAction)
             {
-                case (PSLDocumentToolbar.ToolbarActions.Insert1N):
+                case (PSLDocumentToolbar.ToolbarActions.OneOutOfNSelection):
                     symbolType = IOSYMBOL.IOSYMBOLID_1N;
                     break;
-                case (PSLDocumentToolbar.ToolbarActions.InsertMN):
+                case (PSLDocumentToolbar.ToolbarActions.MOutOfNSelection):
                     symbolType = IOSYMBOL.IOSYMBOLID_MN;
                     break;
-                case (PSLDocumentToolbar.ToolbarActions.InsertLogic):
+                case (PSLDocumentToolbar.ToolbarActions.BooleanEquation):
                     symbolType = IOSYMBOL.IOSYMBOLID_LOGIK;
                     break;
                 case (PSLDocumentToolbar.ToolbarActions.InsertInput):
                     symbolType = IOSYMBOL.IOSYMBOLID_INPUT;
                     break;
-                case (PSLDocumentToolbar.ToolbarActions.InsertANDGate):
+                case (PSLDocumentToolbar.ToolbarActions.InsertAND):
                     symbolType = IOSYMBOL.IOSYMBOLID_GATTER_AND;
                     break;
                 case (PSLDocumentToolbar.ToolbarActions.InsertFlipFlop):
                     symbolType = IOSYMBOL.IOSYMBOLID_FLIP_FLOP;
                     break;
-                case (PSLDocumentToolbar.ToolbarActions.InsertORGate):
+                case (PSLDocumentToolbar.ToolbarActions.InsertOR):
                     symbolType = IOSYMBOL.IOSYMBOLID_GATTER_OR;
                     break;
                 case (PSLDocumentToolbar.ToolbarActions.InsertOutput):
                     symbolType = IOSYMBOL.IOSYMBOLID_OUTPUT;
                     break;
-                case (PSLDocumentToolbar.ToolbarActions.InsertTextbox):
+                case (PSLDocumentToolbar.ToolbarActions.PasteTextField):
                     symbolType = IOSYMBOL.IOSYMBOLID_TEXTBOX;
                     break;
             }

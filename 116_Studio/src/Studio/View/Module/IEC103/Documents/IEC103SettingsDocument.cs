@@ -6,6 +6,7 @@ using Studio.Data.Library;
 using Studio.View.Module.Document;
 using Studio.View.Module.Document.SettingsDocumentFactories;
 using Studio.View.Module.IEC103.Documents.Settings.Presenter;
+using Studio.View.Module.IEC103.Documents.Settings.View;
 
 namespace Studio.View.Module.IEC103.Documents
 {
@@ -23,7 +24,7 @@ namespace Studio.View.Module.IEC103.Documents
             : base(new IEC103SettingsDocumentFactory())
         {
             InitializeComponent();
-            Timer.SaveCurrentTime(SettingsDocumentTimer.EventType.DockActivate);
+            Timer.SaveCurrentTime(SettingsDocumentTimer.EventType.InheritedConstructorFinished);
         }
 
         private AIec103FileByDotNet Iec103File
@@ -80,6 +81,18 @@ namespace Studio.View.Module.IEC103.Documents
             {
                 BeginInvoke(new MethodInvoker(UpdateView));
             }
+        }
+
+        /// <summary>
+        /// Once the file is loaded, the context menu is told the file's device, whose file-transfer
+        /// mode disables extract and send.
+        /// </summary>
+        public override void LoadData(IFileProxy proxy)
+        {
+            base.LoadData(proxy);
+            ListTreeViewContextMenu.RunTask(new IEC103SettingsDocumentContextParams(
+                IEC103SettingsDocumentContextParams.IEC103ContextCommand.iccSetDevice,
+                proxy.Data != null ? proxy.Data.GetFirstParentByType<Studio.Data.Model.Configuration.DataDevice>() : null));
         }
 
         protected override void Dispose(bool disposing)

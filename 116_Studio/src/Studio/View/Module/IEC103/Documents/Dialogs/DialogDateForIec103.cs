@@ -1,6 +1,6 @@
 using System;
 using System.Windows.Forms;
-using Studio.Data.Driver.IEC103DllWrapper;
+using Studio.Data.Driver.Iec103;
 using Studio.View.Module.Document.Dialogs;
 
 namespace Studio.View.Module.IEC103.Documents.Dialogs
@@ -28,6 +28,9 @@ namespace Studio.View.Module.IEC103.Documents.Dialogs
 			// range cannot be chosen.
 			dateTimePicker.MinDate = new DateTime(1997,1,1);
 			dateTimePicker.MaxDate = new DateTime(2096,10,31);
+			// The current text is in the device's own date format, which the base dialog does not
+			// read, so the picker and the format postfix are set from it here.
+			StringDate = currentText;
 		}
         
 		/// <summary>

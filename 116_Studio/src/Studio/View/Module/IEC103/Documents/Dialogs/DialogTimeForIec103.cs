@@ -1,5 +1,5 @@
 using System;
-using Studio.Data.Driver.IEC103DllWrapper;
+using Studio.Data.Driver.Iec103;
 using Studio.View.Module.Document.Dialogs;
 
 namespace Studio.View.Module.IEC103.Documents.Dialogs

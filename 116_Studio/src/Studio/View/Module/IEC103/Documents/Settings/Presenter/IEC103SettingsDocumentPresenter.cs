@@ -5,6 +5,7 @@ namespace Studio.View.Module.IEC103.Documents.Settings.Presenter
     using System.Windows.Forms;
     using Melrovex.Globalization;
     using Studio.Infrastructure;
+    using Studio.MsgBox;
     using Studio.Data.Driver;
     using Studio.Data.Driver.File.Iec103;
     using Studio.Data.Facade.Workers;

@@ -11,7 +11,7 @@ namespace Studio.View.Controls.Dialog
     /// Asks for a new name of an element whose name is already taken at its destination; OK is
     /// offered only for a name that is not empty, not too long and not already used there.
     /// </summary>
-    internal class ElementRenameDialog : Form
+    public class ElementRenameDialog : Form
     {
         private readonly TextBox mNameTextBox = new TextBox();
         private readonly Button mOkButton = new Button();
