@@ -24,7 +24,7 @@ namespace DataLibrary.Tests
         public ContainerFacadeTests()
         {
             Directory.CreateDirectory(mFolder);
-            mStorage = mFacade.AttachStorage("Sys", "system", Path.Combine(mFolder, "Sys.mda"), "*_*_*");
+            mStorage = mFacade.AttachStorage("Sys", "system", Path.Combine(mFolder, "Sys.s1s"), "*_*_*");
             mFacade.ElementInserting += (s, e) => mEvents.Add("Inserting " + e.Content.Name);
             mFacade.ElementInserted += (s, e) => mEvents.Add("Inserted " + e.Content.Name + (e.Canceled ? " canceled" : ""));
             mFacade.ElementDeleting += (s, e) => mEvents.Add("Deleting " + e.Content.Name);
@@ -40,7 +40,7 @@ namespace DataLibrary.Tests
         private string DataPath(string relative)
         {
             // The element paths are built with backslashes (MONO_IOMAP maps them on Linux).
-            return Path.Combine(mFolder, @"Sys\" + relative);
+            return Path.Combine(mFolder, @"Sys_s1s\" + relative);
         }
 
         private DataFileFolder NewUserDataFolder(string name)
@@ -55,14 +55,14 @@ namespace DataLibrary.Tests
             mFacade.StorageCreated += (s, e) => created.Add(e.Content);
             mFacade.RemoveStorage(mStorage);
 
-            DataStorage storage = mFacade.AttachStorage("Sys", "system", Path.Combine(mFolder, "Sys.mda"), "*_*_*");
+            DataStorage storage = mFacade.AttachStorage("Sys", "system", Path.Combine(mFolder, "Sys.s1s"), "*_*_*");
 
             Assert.Same(storage, Assert.Single(mFacade.Container.Elements));
             Assert.Same(mFacade.Container, storage.Parent);
             Assert.False(storage.IsLoaded);
             Assert.Equal(new IElement[] { storage }, created);
-            Assert.Throws<ElementExistException>(() => mFacade.AttachStorage("SYS", "", Path.Combine(mFolder, "Other.mda"), "*_*_*"));
-            Assert.Throws<FileExistException>(() => mFacade.AttachStorage("Other", "", Path.Combine(mFolder, "Sys.mda"), "*_*_*"));
+            Assert.Throws<ElementExistException>(() => mFacade.AttachStorage("SYS", "", Path.Combine(mFolder, "Other.s1s"), "*_*_*"));
+            Assert.Throws<FileExistException>(() => mFacade.AttachStorage("Other", "", Path.Combine(mFolder, "Sys.s1s"), "*_*_*"));
         }
 
         [Fact]
@@ -87,7 +87,7 @@ namespace DataLibrary.Tests
             mFacade.RemoveStorage(mStorage);
             Assert.Empty(mFacade.Container.Elements);
 
-            DataStorage other = mFacade.AttachStorage("Other", "", Path.Combine(mFolder, "Other.mda"), "*_*_*");
+            DataStorage other = mFacade.AttachStorage("Other", "", Path.Combine(mFolder, "Other.s1s"), "*_*_*");
             mFacade.Clear();
 
             Assert.Empty(mFacade.Container.Elements);
@@ -241,19 +241,19 @@ namespace DataLibrary.Tests
 
             Assert.True(mFacade.RenameStorage(mStorage, "Plant"));
 
-            Assert.Equal(Path.Combine(mFolder, "Plant.mda"), mStorage.Path);
+            Assert.Equal(Path.Combine(mFolder, "Plant.s1s"), mStorage.Path);
             Assert.Equal("Plant", mStorage.Name);
             Assert.True(File.Exists(mStorage.Path));
-            Assert.True(Directory.Exists(Path.Combine(mFolder, @"Plant\S1")));
+            Assert.True(Directory.Exists(Path.Combine(mFolder, @"Plant_s1s\S1")));
 
             // the folder can't follow: a folder of the new name is there already
-            Directory.CreateDirectory(Path.Combine(mFolder, "Taken"));
+            Directory.CreateDirectory(Path.Combine(mFolder, "Taken_s1s"));
             Assert.False(mFacade.RenameStorage(mStorage, "Taken"));
 
-            Assert.Equal(Path.Combine(mFolder, "Plant.mda"), mStorage.Path);
+            Assert.Equal(Path.Combine(mFolder, "Plant.s1s"), mStorage.Path);
             Assert.Equal("Plant", mStorage.Name);
             Assert.True(File.Exists(mStorage.Path));
-            Assert.False(File.Exists(Path.Combine(mFolder, "Taken.mda")));
+            Assert.False(File.Exists(Path.Combine(mFolder, "Taken.s1s")));
         }
 
         [Fact]

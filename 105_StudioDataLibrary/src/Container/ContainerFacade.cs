@@ -459,7 +459,9 @@ namespace Studio.Data.Library.Container
                     // A change of letter case alone never renames on disk.
                     if (!string.Equals(elementShadow.Name, element.Name, StringComparison.OrdinalIgnoreCase))
                     {
-                        mFileAdapter.Rename(elementShadow, element.Name);
+                        // A storage's folder is named after its database file, not its label.
+                        DataStorage storage = element as DataStorage;
+                        mFileAdapter.Rename(elementShadow, storage == null ? element.Name : Path.GetFileName(FileSystemAdapter.GetStorageDataFolderPath(storage)));
                     }
 
                     if (adapter != null)
