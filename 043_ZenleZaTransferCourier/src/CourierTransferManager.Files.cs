@@ -45,11 +45,7 @@ namespace ZenleZa.TransferCourier
                 file.FilePath = Path.GetDirectoryName(pathToFile);
                 file.ProgressChanged += new EventHandler<AProgressMonitorEventArgs>(TransferProgressChanged);
                 for (int i = 0; i < Math.Max(tryCount, 1) && ret != ErrorCode.NoError; i++)
-                {
                     ret = file.Upload();
-                    if (ret != ErrorCode.NoError)
-                        Logger.Warning(string.Format("Sending '{0}' failed ({1}).", file.FileName, ret), true, false);
-                }
                 file.ProgressChanged -= new EventHandler<AProgressMonitorEventArgs>(TransferProgressChanged);
             }
             return ret == ErrorCode.NoError;

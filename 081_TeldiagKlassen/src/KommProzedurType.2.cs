@@ -44,7 +44,7 @@ public partial class KommProzedurType
     /// <summary>
     /// Bytes of one memory block telegram.
     /// </summary>
-    const int SPEICHER_BLOCK_BYTES = 50;
+    public const int SPEICHER_BLOCK_BYTES = 50;
 
     /// <summary>
     /// Login handler's answer when it supplied a user name and password.

@@ -7,11 +7,6 @@ using System.IO;
 /// </summary>
 public partial class SpeicherDumpDlg
 {
-	/// <summary>
-	/// Bytes read per memory telegram.
-	/// </summary>
-	private const int BLOCK_BYTES = 50;
-
 	public SpeicherDumpDlg(KommProzedurType KommProc, int MclVersion)
 	{
 		KommProcPtr = KommProc;
@@ -67,7 +62,7 @@ public partial class SpeicherDumpDlg
 				KommProcPtr.CloseCom();
 				throw new OperationCancelledException();
 			}
-			int anzahl = System.Math.Min(BLOCK_BYTES, size - ByteGelesen);
+			int anzahl = System.Math.Min(KommProzedurType.SPEICHER_BLOCK_BYTES, size - ByteGelesen);
 			int status = KommProcPtr.SpeicherBereichLesen((uint)(OffsetAdresse + ByteGelesen), (uint)SelectorAdresse, anzahl, bereich, 1, 0L);
 			if (status < 0)
 			{

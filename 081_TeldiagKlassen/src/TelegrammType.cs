@@ -20,8 +20,6 @@ public class TelegrammType : IDisposable
 	protected const int FALSE = 0;
 
 	// Frame characters.
-	public const byte EinzelZeichen = 229;
-
 	public const byte FesteLaengeStart = 16;
 
 	public const byte VariableLaengeStart = 104;
@@ -101,8 +99,6 @@ public class TelegrammType : IDisposable
 	public const byte TypErrorliste = 162;
 
 	// Causes of transmission.
-	public const byte UrsacheSpontan = 1;
-
 	public const byte UrsacheRuecksetzenFcb = 3;
 
 	public const byte UrsacheRuecksetzenKe = 4;

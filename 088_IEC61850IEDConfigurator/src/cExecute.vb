@@ -655,7 +655,7 @@ Public Class cOpenFile
                     m_ApplicationPath = value
                 Else
                     ' the schema banks ship in Schemas beside the configurator's own files
-            m_ApplicationPath = Path.GetDirectoryName(GetType(cValidate_schema).Assembly.Location)
+                    m_ApplicationPath = Path.GetDirectoryName(GetType(cValidate_schema).Assembly.Location)
                 End If
             End Set
         End Property

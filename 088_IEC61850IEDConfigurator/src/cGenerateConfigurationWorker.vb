@@ -13,20 +13,14 @@ Public Class cGenerateConfigurationWorker
 
     Private ReadOnly m_IEDs As List(Of cIEDIdentification)
     Private ReadOnly m_OutputFolder As String
-    Private ReadOnly m_OriginalSCDFileFolder As String
-    Private ReadOnly m_ParentForm As IMainForm
     Private ReadOnly m_SCLFile As String
-    Private ReadOnly m_SchemaVersion As String
     Private ReadOnly m_SchemaError As String
 
     Public Sub New(ByVal IEDs As List(Of cIEDIdentification), ByVal OutputFolder As String, ByVal OriginalSCDFileFolder As String,
                    ByVal ParentForm As IMainForm, ByVal SCLFile As String, ByVal SchemaVersion As String, ByVal SchemaError As String)
         m_IEDs = IEDs
         m_OutputFolder = OutputFolder
-        m_OriginalSCDFileFolder = OriginalSCDFileFolder
-        m_ParentForm = ParentForm
         m_SCLFile = SCLFile
-        m_SchemaVersion = SchemaVersion
         m_SchemaError = SchemaError
     End Sub
 

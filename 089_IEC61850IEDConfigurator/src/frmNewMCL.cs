@@ -1279,9 +1279,9 @@ namespace IEC61850_IED_Configurator
 			foreach (string Dir in Directory.GetDirectories(CTemplateFromRegistry.GetTemplateFromRegistry(SettingsPropertyProxy.IEC_Edition, false)))
 			{
 				cFilePath F = new cFilePath(Dir);
-				// The folder name is upper-cased through Value, so the prefix test ignores case.
+				// The prefix test ignores case.
 				// The first matching folder wins, and "" is returned when none matches.
-				if (F.Value.Substring(F.Value.LastIndexOf(@"\") + 1).StartsWith(Model_number.ToUpperInvariant()))
+				if (F.Value.Substring(F.Value.LastIndexOf(@"\") + 1).StartsWith(Model_number, StringComparison.OrdinalIgnoreCase))
 				{
 					Template_directory.Value = F.Value;
 					break;
@@ -1325,7 +1325,7 @@ namespace IEC61850_IED_Configurator
 		}
 
 		/// <summary>
-		/// Holds a path that reads back upper-cased through Value. It is passed by ref so the
+		/// Holds a path. It is passed by ref so the
 		/// install helpers can hand back the installed path.
 		/// </summary>
 		private class cFilePath

@@ -118,14 +118,6 @@ namespace Studio.View.Panel.Options
         #endregion
 
         /// <summary>
-        /// The page shown now.
-        /// </summary>
-        public IOptionsPage CurrentPage
-        {
-            get { return mCurrentPage; }
-        }
-
-        /// <summary>
         /// Shows the page registered under the name.
         /// </summary>
         public void ShowPage(string name)

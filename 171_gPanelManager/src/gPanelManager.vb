@@ -77,12 +77,6 @@ Namespace Controls
             Return New List(Of gManagedPanel)(Me).GetEnumerator()
         End Function
 
-        Public Sub AddRange(ByVal Panels As gManagedPanel())
-            For Each Panel As gManagedPanel In Panels
-                Add(Panel)
-            Next
-        End Sub
-
     End Class
 
 End Namespace

@@ -24,5 +24,7 @@ namespace Studio.Iec61850Bridge.Interface
         bool ConvertBinaryToCID(string binaryFilePath, string cidFilePath);
 
         bool ConvertCIDToBinary(string cidFilePath, string binaryFilePath);
+
+        int ExportSclFile(string cidFile, string sclFile, int protocolType);
     }
 }

@@ -47,17 +47,6 @@ namespace Studio.View.Module.Device
 			}
 		}
 
-		public void SetChecked(DataDevice device, bool value)
-		{
-			for (int i = 0; i < mDevicesList.Items.Count; i++)
-			{
-				if (((DeviceItem)mDevicesList.Items[i]).Device == device)
-				{
-					mDevicesList.SetItemChecked(i, value);
-				}
-			}
-		}
-
 		private void OnItemCheck(object sender, ItemCheckEventArgs e)
 		{
 			if (!mSingleChoice || e.NewValue != CheckState.Checked)

@@ -31,7 +31,6 @@ namespace MindFusion.Diagramming
             Theme = new Theme();
             ShowGrid = true;
             AdjustmentHandlesSize = 2;
-            BackBrush = new Drawing.SolidBrush(Color.White);
         }
 
         public DiagramNodeCollection Nodes { get; }
@@ -60,8 +59,6 @@ namespace MindFusion.Diagramming
 
         public float AdjustmentHandlesSize { get; set; }
 
-        public Drawing.Brush BackBrush { get; set; }
-
         /// <summary>
         /// The union of all item bounds (at least the origin).
         /// </summary>
@@ -80,7 +77,6 @@ namespace MindFusion.Diagramming
 
         public event EventHandler<NodeEventArgs> NodeDoubleClicked;
         public event EventHandler<NodeValidationEventArgs> NodeDeleting;
-        public event EventHandler<NodeEventArgs> NodeDeleted;
         public event EventHandler<LinkEventArgs> LinkCreated;
         public event EventHandler<LinkValidationEventArgs> LinkCreating;
         public event EventHandler<LinkValidationEventArgs> LinkDeleting;
@@ -110,11 +106,6 @@ namespace MindFusion.Diagramming
             mRouterSuspended++;
         }
 
-        public void ResumeLinkRouter()
-        {
-            ResumeLinkRouter(true);
-        }
-
         public void ResumeLinkRouter(bool routeAll)
         {
             if (mRouterSuspended > 0)
@@ -125,11 +116,6 @@ namespace MindFusion.Diagramming
             {
                 RouteAllLinks();
             }
-        }
-
-        public bool LinkRouterSuspended
-        {
-            get { return mRouterSuspended > 0; }
         }
 
         public void RouteAllLinks()
@@ -172,11 +158,6 @@ namespace MindFusion.Diagramming
             Repaint?.Invoke(this, EventArgs.Empty);
         }
 
-        public void Invalidate(RectangleF rect)
-        {
-            Invalidate();
-        }
-
         public DiagramNode GetNodeAt(PointF point)
         {
             for (int i = Nodes.Count - 1; i >= 0; i--)
@@ -206,10 +187,7 @@ namespace MindFusion.Diagramming
         /// </summary>
         public void Draw(Graphics graphics, RectangleF clip)
         {
-            using (System.Drawing.Brush back = BackBrush.CreateGdiBrush())
-            {
-                graphics.FillRectangle(back, clip);
-            }
+            graphics.FillRectangle(Brushes.White, clip);
             IGraphics g = new GdiGraphics(graphics);
             RenderOptions options = new RenderOptions();
             foreach (DiagramLink link in Links.ToList())
@@ -237,7 +215,6 @@ namespace MindFusion.Diagramming
                 return false;
             }
             Nodes.Remove(node);
-            NodeDeleted?.Invoke(this, new NodeEventArgs(node));
             return true;
         }
 
@@ -456,7 +433,6 @@ namespace MindFusion.Diagramming
     /// </summary>
     public class RenderOptions
     {
-        public bool EnableShadows { get; set; }
     }
 
     public class Selection
@@ -477,11 +453,6 @@ namespace MindFusion.Diagramming
         public IList<DiagramNode> Nodes
         {
             get { return mItems.OfType<DiagramNode>().ToList(); }
-        }
-
-        public IList<DiagramLink> Links
-        {
-            get { return mItems.OfType<DiagramLink>().ToList(); }
         }
 
         public void Clear()

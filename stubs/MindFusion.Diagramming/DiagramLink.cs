@@ -80,16 +80,6 @@ namespace MindFusion.Diagramming
 
         public PointCollection ControlPoints { get; set; }
 
-        public PointF StartPoint
-        {
-            get { return ControlPoints.Count > 0 ? ControlPoints[0] : PointF.Empty; }
-        }
-
-        public PointF EndPoint
-        {
-            get { return ControlPoints.Count > 0 ? ControlPoints[ControlPoints.Count - 1] : PointF.Empty; }
-        }
-
         public override RectangleF GetBounds()
         {
             if (ControlPoints.Count == 0)

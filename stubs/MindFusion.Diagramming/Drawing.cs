@@ -59,11 +59,7 @@ namespace MindFusion.Drawing
 
         void DrawLines(System.Drawing.Pen pen, Point[] points);
 
-        void DrawLines(System.Drawing.Pen pen, PointF[] points);
-
         void DrawRectangle(System.Drawing.Pen pen, Rectangle rect);
-
-        void DrawRectangle(System.Drawing.Pen pen, float x, float y, float width, float height);
 
         void DrawString(string text, Font font, System.Drawing.Brush brush, PointF point);
 
@@ -76,8 +72,6 @@ namespace MindFusion.Drawing
         void FillPolygon(System.Drawing.Brush brush, Point[] points);
 
         void FillRectangle(System.Drawing.Brush brush, Rectangle rect);
-
-        void FillRectangle(System.Drawing.Brush brush, RectangleF rect);
 
         SizeF MeasureString(string text, Font font);
     }
@@ -109,19 +103,9 @@ namespace MindFusion.Drawing
             Graphics.DrawLines(pen, points);
         }
 
-        public void DrawLines(System.Drawing.Pen pen, PointF[] points)
-        {
-            Graphics.DrawLines(pen, points);
-        }
-
         public void DrawRectangle(System.Drawing.Pen pen, Rectangle rect)
         {
             Graphics.DrawRectangle(pen, rect);
-        }
-
-        public void DrawRectangle(System.Drawing.Pen pen, float x, float y, float width, float height)
-        {
-            Graphics.DrawRectangle(pen, x, y, width, height);
         }
 
         public void DrawString(string text, Font font, System.Drawing.Brush brush, PointF point)
@@ -150,11 +134,6 @@ namespace MindFusion.Drawing
         }
 
         public void FillRectangle(System.Drawing.Brush brush, Rectangle rect)
-        {
-            Graphics.FillRectangle(brush, rect);
-        }
-
-        public void FillRectangle(System.Drawing.Brush brush, RectangleF rect)
         {
             Graphics.FillRectangle(brush, rect);
         }

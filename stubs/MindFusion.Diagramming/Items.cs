@@ -55,8 +55,6 @@ namespace MindFusion.Diagramming
 
         public bool Visible { get; set; }
 
-        public bool Locked { get; set; }
-
         public string Text { get; set; } = "";
 
         public Font Font { get; set; }
@@ -101,7 +99,6 @@ namespace MindFusion.Diagramming
         protected virtual void SaveTo(BinaryWriter writer, PersistContext context)
         {
             writer.Write(Visible);
-            writer.Write(Locked);
             writer.Write(Text ?? "");
         }
 
@@ -109,7 +106,6 @@ namespace MindFusion.Diagramming
         {
             Parent = context.Diagram;
             Visible = reader.ReadBoolean();
-            Locked = reader.ReadBoolean();
             Text = reader.ReadString();
         }
 
@@ -165,7 +161,7 @@ namespace MindFusion.Diagramming
         /// <summary>
         /// The container node this node was put in, if any.
         /// </summary>
-        public ContainerNode Container { get; internal set; }
+        public ContainerNode Container { get; }
 
         public AdjustmentHandles EnabledHandles { get; set; } = AdjustmentHandles.All;
 
@@ -176,11 +172,6 @@ namespace MindFusion.Diagramming
         public DiagramLinkCollection IncomingLinks
         {
             get { return new DiagramLinkCollection(Parent?.Links.Where(l => l.Destination == this)); }
-        }
-
-        public DiagramLinkCollection OutgoingLinks
-        {
-            get { return new DiagramLinkCollection(Parent?.Links.Where(l => l.Origin == this)); }
         }
 
         public override RectangleF GetBounds()
@@ -200,11 +191,6 @@ namespace MindFusion.Diagramming
         public override void Move(double x, double y)
         {
             Bounds = new RectangleF((float)x, (float)y, mBounds.Width, mBounds.Height);
-        }
-
-        public void Resize(float width, float height)
-        {
-            Bounds = new RectangleF(mBounds.X, mBounds.Y, width, height);
         }
 
         public PointF GetCenter()
@@ -343,8 +329,6 @@ namespace MindFusion.Diagramming
         {
         }
 
-        public Drawing.Brush TextBrush { get; set; }
-
         /// <summary>
         /// The node's rotation in degrees; the node's own drawing reads it.
         /// </summary>
@@ -391,7 +375,7 @@ namespace MindFusion.Diagramming
                 return;
             }
             Font font = Font ?? SystemFonts.DefaultFont;
-            using (System.Drawing.Brush brush = TextBrush != null ? TextBrush.CreateGdiBrush() : new System.Drawing.SolidBrush(Color.Black))
+            using (System.Drawing.Brush brush = new System.Drawing.SolidBrush(Color.Black))
             {
                 graphics.Graphics.DrawString(Text, font, brush, Bounds, TextFormat);
             }
@@ -403,32 +387,7 @@ namespace MindFusion.Diagramming
     /// </summary>
     public class ContainerNode : ShapeNode
     {
-        public ContainerNode()
-        {
-        }
-
-        public ContainerNode(Diagram parent) : base(parent)
-        {
-        }
-
         public List<DiagramNode> Children { get; } = new List<DiagramNode>();
-
-        public void Add(DiagramNode node)
-        {
-            if (!Children.Contains(node))
-            {
-                Children.Add(node);
-                node.Container = this;
-            }
-        }
-
-        public void Remove(DiagramNode node)
-        {
-            if (Children.Remove(node))
-            {
-                node.Container = null;
-            }
-        }
     }
 
     public class AnchorPoint : IPersists

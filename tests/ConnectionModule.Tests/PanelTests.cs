@@ -78,23 +78,23 @@ namespace ConnectionModule.Tests
                 ToolStripItem preferences = optionsMenu.DropDownItems["mToolStripButtonOptions"];
                 Assert.NotNull(preferences);
 
-                IOptionsPage firstShown = null;
-                IOptionsPage selected = null;
-                bool selectedVisible = false;
+                Control first = (Control)options[KnownOptionsPages.PanelApplicationOptions];
+                Control iec103 = (Control)options[KnownOptionsPages.PanelIEC103Options];
+                bool firstShown = false, firstHidden = false, selectedShown = false;
                 bool shown = TestEnvironment.WithModal<PanelOptions>(form =>
                 {
-                    firstShown = form.CurrentPage;
+                    firstShown = first.Visible;
                     TreeView tree = TestEnvironment.Find<TreeView>(form, "mCategoriesTreeView");
                     tree.SelectedNode = tree.Nodes["Protocols"].Nodes["IEC103"];
-                    selected = form.CurrentPage;
-                    selectedVisible = ((Control)selected).Visible;
+                    firstHidden = !first.Visible;
+                    selectedShown = iec103.Visible;
                     TestEnvironment.Find<Button>(form, "mCancelButton").PerformClick();
                 }, () => preferences.PerformClick());
 
                 Assert.True(shown);
-                Assert.Same(options[KnownOptionsPages.PanelApplicationOptions], firstShown);
-                Assert.Same(options[KnownOptionsPages.PanelIEC103Options], selected);
-                Assert.True(selectedVisible);
+                Assert.True(firstShown);
+                Assert.True(firstHidden);
+                Assert.True(selectedShown);
                 Assert.False(options.Visible);
             }
             finally

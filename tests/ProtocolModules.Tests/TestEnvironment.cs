@@ -13,14 +13,13 @@ namespace ProtocolModules.Tests
 {
     /// <summary>
     /// The shell services the modules get injected, registered once: Mono writes the event log into
-    /// a local folder, and the data facade's container is a recording double (no storage database here); the files manager is the real one.
+    /// a local folder, and the data facade's container is the real one, with no storage; the files manager is the real one.
     /// </summary>
     internal static class TestEnvironment
     {
         public static readonly string EventLogFolder = Path.Combine(Path.GetTempPath(), "ProtocolModulesTests-eventlog-" + Guid.NewGuid().ToString("N"));
         public static readonly ExtensionSiteManager Sites = new ExtensionSiteManager();
-        public static readonly RecordingContainer Container = new RecordingContainer();
-        public static readonly DataFacade Facade = new DataFacade { MainContainer = Container };
+        public static readonly DataFacade Facade = new DataFacade { MainContainer = new ContainerFacade() };
         public static readonly FilesManager Files = new FilesManager();
 
         static TestEnvironment()
@@ -37,57 +36,5 @@ namespace ProtocolModules.Tests
         public static void Init()
         {
         }
-    }
-
-    /// <summary>Container double: records inserts and default changes.</summary>
-    internal class RecordingContainer : IContainerFacade
-    {
-        public readonly List<KeyValuePair<IElement, IElement>> Inserted = new List<KeyValuePair<IElement, IElement>>();
-        public readonly List<KeyValuePair<IElement, IElement>> DefaultChanges = new List<KeyValuePair<IElement, IElement>>();
-
-        public string AppVersion { get; set; }
-        public DataContainer Container { get; } = new DataContainer();
-        public string ValidationSchema { get; set; }
-#pragma warning disable 67
-        public event EventHandler<OperationEventArgs> ElementCopying;
-        public event EventHandler<OperationEventArgs> ElementDeleted;
-        public event EventHandler<OperationEventArgs> ElementDeleting;
-        public event EventHandler<ElementExistsEventArgs> ElementExists;
-        public event EventHandler<OperationEventArgs> ElementInserted;
-        public event EventHandler<OperationEventArgs> ElementInserting;
-        public event EventHandler<UpdateOperationEventArgs> ElementUpdated;
-        public event EventHandler<UpdateOperationEventArgs> ElementUpdating;
-        public event EventHandler<PasswordEventArgs> PasswordNeeded;
-        public event EventHandler<OperationEventArgs> StorageCreated;
-        public event EventHandler<OperationEventArgs> StorageLoaded;
-        public event EventHandler<OperationEventArgs> StorageLoading;
-        public event EventHandler<OperationEventArgs> StorageRemoved;
-        public event EventHandler<OperationEventArgs> StorageUnloaded;
-        public event EventHandler<OperationEventArgs> StorageUnloading;
-#pragma warning restore 67
-        public bool HasElementExistsHandler { get { return ElementExists != null; } }
-        public DataStorage AttachStorage(string name, string description, string path, string password) { throw new NotSupportedException(); }
-        public bool ChangeDefaultElement(IElement oldDefault, IElement newDefault) { DefaultChanges.Add(new KeyValuePair<IElement, IElement>(oldDefault, newDefault)); return true; }
-        public IElement GetDefaultElement(IElement element) { throw new NotSupportedException(); }
-        public IElement GetNextDefaultElement(IElement element) { throw new NotSupportedException(); }
-        public void Clear() { }
-        public bool Contains(IElement element) { return false; }
-        public IElement Copy(IDatabaseElement element, IElement newParent) { throw new NotSupportedException(); }
-        public DataStorage CreateStorage(string name, string description, string path, string password) { throw new NotSupportedException(); }
-        public DataStorage CreateStorageDB(DataStorage storage) { throw new NotSupportedException(); }
-        public void Delete(IElement element, bool removeFromDisk = true) { }
-        public void DeleteStorage(DataStorage storage) { }
-        public IElement FindByPath(string path) { return null; }
-        public string GetFullPath(IElement element) { return null; }
-        public void Insert(IDatabaseElement element, IElement parent) { Inserted.Add(new KeyValuePair<IElement, IElement>(element, parent)); }
-        public void LoadStorage(DataStorage storage) { }
-        public void LoginStorage(DataStorage storage, ACUser acuser) { }
-        public IElement Move(IDatabaseElement element, IElement newParent) { throw new NotSupportedException(); }
-        public void RaiseUpdateEvent(IElement element) { }
-        public void RemoveStorage(DataStorage storage) { }
-        public void UnloadStorage(DataStorage storage) { }
-        public bool RenameStorage(DataStorage storage, string newLabel) { return false; }
-        public void Update(IElement elementShadow, IElement element) { }
-        public void UpdateAsync(IElement elementShadow, IElement element) { }
     }
 }

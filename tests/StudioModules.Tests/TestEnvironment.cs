@@ -21,7 +21,7 @@ namespace StudioModules.Tests
         public static readonly ApplicationController Controller = new ApplicationController();
         public static readonly string PasswordFolder = NewTempFolder();
         public static readonly PasswordManager Passwords = new PasswordManager(new FilePasswordProvider(PasswordFolder));
-        public static readonly Studio.Data.Facade.DataFacade Facade = new Studio.Data.Facade.DataFacade { MainContainer = new ContainerDouble() };
+        public static readonly Studio.Data.Facade.DataFacade Facade = new Studio.Data.Facade.DataFacade { MainContainer = new Studio.Data.Library.Container.ContainerFacade() };
 
         static TestEnvironment()
         {

@@ -159,13 +159,26 @@ namespace Torvatra.Tests
         /// </summary>
         public void Install(string name, string language)
         {
+            Install(ListSource(IndexedTree(name)), language);
+        }
+
+        /// <summary>
+        /// The one model type a source (an index folder or a server) lists.
+        /// </summary>
+        public IType ListSource(string source)
+        {
+            // The wizard hands the server's credentials in; an anonymous user here.
             AuthData anonymous = new StdAuthData(TORVATRAAuth.AnonymousUser, string.Empty);
-            string operationId = Facade.GetRemoteIndex("en-GB", IndexedTree(name), anonymous, Path.Combine(Root, "download"), 1, false);
+            string operationId = Facade.GetRemoteIndex("en-GB", source, anonymous, Path.Combine(Root, "download"), 1, false);
             Succeeds(operationId);
-            IType type = (IType)Facade.GetModelsList(operationId).Single();
-            type.SetLanguageSelected(true, language);
-            operationId = Facade.InstallDataModels("en-GB", type.SelectedModelFilesAsReadOnly.ToList(), null, new List<string> { language }, Path.Combine(Root, "download"), 1, 2);
-            Succeeds(operationId);
+            return Assert.IsAssignableFrom<IType>(Assert.Single(Facade.GetModelsList(operationId)));
+        }
+
+        public void Install(IType type, string language)
+        {
+            Assert.True(type.SetLanguageSelected(true, language));
+            List<IModelFile> files = type.SelectedModelFilesAsReadOnly.ToList();
+            Succeeds(Facade.InstallDataModels("en-GB", files, null, new List<string> { language }, Path.Combine(Root, "download"), 1, 2));
         }
 
         public void Dispose()

@@ -49,7 +49,7 @@ namespace Torvatra.Tests
         [Fact]
         public void ListsTheDataModelsOfASourceFolderIndex()
         {
-            IType type = ListSource(mService.IndexedTree("P443"));
+            IType type = mService.ListSource(mService.IndexedTree("P443"));
 
             Assert.Equal(new[] { "en", "fr" }, type.AvalibleLanguagesAsReadOnlyStrings.OrderBy(l => l));
             Assert.Equal(2, type.ModelFiles.Count);
@@ -58,7 +58,7 @@ namespace Torvatra.Tests
         [Fact]
         public void InstallsTheModelsOfTheChosenLanguageAndListsThemInstalled()
         {
-            Install(ListSource(mService.IndexedTree("P143")), "en");
+            mService.Install("P143", "en");
 
             Assert.True(File.Exists(ModelFile("P143", "EN")));
             Assert.False(File.Exists(ModelFile("P143", "FR")));
@@ -71,7 +71,7 @@ namespace Torvatra.Tests
             string tree = mService.IndexedTree("P543");
             using (HttpFolderServer server = new HttpFolderServer(tree))
             {
-                Install(ListSource(server.Url), "fr");
+                mService.Install(mService.ListSource(server.Url), "fr");
             }
 
             Assert.True(File.Exists(ModelFile("P543", "FR")));
@@ -81,7 +81,7 @@ namespace Torvatra.Tests
         [Fact]
         public void UninstallsAnInstalledModel()
         {
-            Install(ListSource(mService.IndexedTree("P145")), "en");
+            mService.Install("P145", "en");
             IModelFile installed = Installed("P145").ModelFiles.Single();
             installed.Selected = true;
 
@@ -94,7 +94,7 @@ namespace Torvatra.Tests
         [Fact]
         public void ExportsInstalledModelsToAnArchiveAndReadsItBack()
         {
-            Install(ListSource(mService.IndexedTree("P746")), "en");
+            mService.Install("P746", "en");
             string archive = Path.Combine(mService.Root, Guid.NewGuid().ToString("N") + ".sdma");
             // The wizard leaves the user's comment in the index folder for the export to take.
             File.WriteAllText(Path.Combine(mService.DataFolder, "Index", "comment.txt"), "exported by the test");
@@ -122,22 +122,6 @@ namespace Torvatra.Tests
         private void Succeeds(string operationId)
         {
             mService.Succeeds(operationId);
-        }
-
-        private IType ListSource(string source)
-        {
-            // The wizard hands the server's credentials in; an anonymous user here.
-            AuthData anonymous = new StdAuthData(TORVATRAAuth.AnonymousUser, string.Empty);
-            string operationId = mService.Facade.GetRemoteIndex(Language, source, anonymous, Path.Combine(mService.Root, "download"), 1, false);
-            Succeeds(operationId);
-            return Assert.IsAssignableFrom<IType>(Assert.Single(mService.Facade.GetModelsList(operationId)));
-        }
-
-        private void Install(IType type, string language)
-        {
-            Assert.True(type.SetLanguageSelected(true, language));
-            List<IModelFile> files = type.SelectedModelFilesAsReadOnly.ToList();
-            Succeeds(mService.Facade.InstallDataModels(Language, files, null, new List<string> { language }, Path.Combine(mService.Root, "download"), 1, 2));
         }
     }
 }

@@ -97,46 +97,14 @@ namespace Studio.Data.Driver.Iec103
 		}
 
 		/// <summary>
-		/// The .NET date of an IEC 103 date text: the date in the first 8 characters, its format
-		/// (e.g. "dd.mm.yy") from index 9, which is kept as DateFormatPostfix. A format that does
-		/// not fit gives the current date; day and month are clamped into range.
+		/// The .NET date of an IEC 103 date text, as the .NET bridge reads it; the format part of
+		/// the text is kept as DateFormatPostfix.
 		/// </summary>
 		public static DateTime Iec103StringDateToDotNETDataTime(string value)
 		{
-			mDateFormatPostfix = value.Substring(9);
-			string szDateFmt = mDateFormatPostfix.Trim();
-			string szDateDat = value.Substring(0, 8).Trim();
-			int nDay = 0;
-			int nMonth = 0;
-			int nYear = 0;
-			if (szDateFmt.Length != 8 || szDateFmt.Length != szDateDat.Length)
-			{
-				return DateTime.Now;
-			}
-			szDateFmt = Iec103GetDateFormat(szDateFmt);
-			// Three 2-character fields at 0, 3 and 6, each followed by one separator.
-			for (int i = 0; i < 3; i++)
-			{
-				int nIndex = 3 * i;
-				string szFmt = szDateFmt.Substring(nIndex, 2);
-				if (szFmt.CompareTo(formatDay) == 0)
-				{
-					nDay = Convert.ToInt32(szDateDat.Substring(nIndex, 2));
-				}
-				else if (szFmt.CompareTo(formatMonth) == 0)
-				{
-					nMonth = Convert.ToInt32(szDateDat.Substring(nIndex, 2));
-				}
-				else if (szFmt.CompareTo(formatYear) == 0)
-				{
-					nYear = Convert.ToInt32(szDateDat.Substring(nIndex, 2));
-				}
-			}
-			// Two-digit years from 97 are 1997-1999, the others 2000-2096.
-			nYear += (nYear >= 97) ? 1900 : 2000;
-			nMonth = Math.Min(Math.Max(nMonth, 1), 12);
-			nDay = Math.Min(Math.Max(nDay, 1), DateTime.DaysInMonth(nYear, nMonth));
-			return new DateTime(nYear, nMonth, nDay);
+			DateTime date = IEC103DotNetDriver.Utils.Iec103Utilities.Iec103StringDateToDotNETDataTime(value);
+			mDateFormatPostfix = IEC103DotNetDriver.Utils.Iec103Utilities.DateFormatPostfix;
+			return date;
 		}
 
 		public static string Iec103GetTimeFormat(string format)

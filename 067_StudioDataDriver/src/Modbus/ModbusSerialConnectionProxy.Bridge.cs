@@ -70,9 +70,8 @@ namespace Studio.Data.Driver.Modbus
                 }
                 if (IsCommunicationLibraryLoaded)
                 {
-                    this.SetParam(null, null);
-                    ErrorCode = AModbusDll.ModbusConnSetParams(m_pConnectionParameters);
-                    if (AModbusErrorList.OK == ErrorCode || AModbusErrorList.CONN_DEVICE_NOT_CONNECTED == ErrorCode)
+                    ErrorCode = Setup();
+                    if ((int)Error.OK == ErrorCode)
                     {
                         ErrorCode = AModbusDll.ModbusDeviceConnectToEquipment(null);
                     }

@@ -27,11 +27,6 @@ namespace TeldiagKlassen
         public static int MPA_LOW_DM_MCL_ALTERNATIVE_ID = 66;
         public static int MPA_LOW_DM_MCL_ALTERNATIVE_VERSION = 65;
 
-        /// <summary>
-        /// Bytes of the MCL file per block-transfer telegram (BlockTransferSchreiben takes 1 to 50).
-        /// </summary>
-        private const int MCL_BLOCK_BYTES = 50;
-
         private const int TELEGRAM_LENGTH = 512;
 
         /// <summary>
@@ -164,7 +159,7 @@ namespace TeldiagKlassen
                         e.Cancel = true;
                         throw new OperationCancelledException();
                     }
-                    int anzahl = Math.Min(MCL_BLOCK_BYTES, datei.Length - geschrieben);
+                    int anzahl = Math.Min(KommProzedurType.SPEICHER_BLOCK_BYTES, datei.Length - geschrieben);
                     DumpElementType[] block = new DumpElementType[1] { new DumpElementType() };
                     Buffer.BlockCopy(datei, geschrieben, block[0].Daten, 0, anzahl);
                     block[0].Anzahl = anzahl;

@@ -117,13 +117,6 @@ namespace Studio.View.Module.Document.Properties {
             }
         }
         
-        internal static System.Drawing.Bitmap Filter {
-            get {
-                object obj = ResourceManager.GetObject("Filter", resourceCulture);
-                return ((System.Drawing.Bitmap)(obj));
-            }
-        }
-        
         internal static System.Drawing.Bitmap Filter2HS {
             get {
                 object obj = ResourceManager.GetObject("Filter2HS", resourceCulture);

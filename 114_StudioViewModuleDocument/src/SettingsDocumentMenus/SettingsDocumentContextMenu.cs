@@ -340,8 +340,6 @@ namespace Studio.View.Module.Document.SettingsDocumentMenus
             // The tooltip explains the block match when the target holds more than one item, and
             // the single match otherwise. It is shown only while Paste is disabled.
             string tooltip = presenter.Clipboard.GetPasteToolTip((copyCollection.Count > 1 ? blockItemMatch : singleItemMatch));
-            // Single paste requires the Match status and block paste requires Matching. OnPaste
-            // accepts Match for both, so this menu and the handler may disagree.
             this.mElementTSIPaste.Enabled = (singleItemMatch == SettingsDocumentClipboard.ClipboardSelectionMatchStatus.Matching ||
                 blockItemMatch == SettingsDocumentClipboard.ClipboardSelectionMatchStatus.Matching);
             this.mElementTSIPaste.ToolTipText = (this.mElementTSIPaste.Enabled ? string.Empty : tooltip);

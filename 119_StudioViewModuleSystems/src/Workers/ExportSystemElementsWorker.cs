@@ -4,7 +4,6 @@ using System.ComponentModel;
 using System.IO;
 using System.Linq;
 using Melrovex.Globalization;
-using SevenZip;
 using Studio.Data.Facade;
 using Studio.Data.Facade.StorageManager;
 using Studio.Data.Library;
@@ -80,19 +79,7 @@ namespace Studio.View.Module.Systems.Workers
                 if (Canceled) return;
 
                 ChangeMessage(string.Format("{0}: {1}...", LanguageResources.GetString("Export"), mDstArchivePath));
-                SevenZipCompressor compress = new SevenZipCompressor();
-                compress.ArchiveFormat = OutArchiveFormat.Zip;
-                compress.CompressionMode = CompressionMode.Create;
-                compress.IncludeEmptyDirectories = true;
-                compress.PreserveDirectoryRoot = true;
-                compress.CompressFiles(mDstArchivePath, databasePath);
-                if (Directory.Exists(dataFolder))
-                {
-                    compress.CompressionMode = CompressionMode.Append;
-                    compress.CompressDirectory(dataFolder, mDstArchivePath);
-                }
-
-                Succeeded = true;
+                Succeeded = StorageUtils.ZipStorage(mDstArchivePath, dataFolder, storage.DatabaseName);
             }
             catch (Exception ex)
             {

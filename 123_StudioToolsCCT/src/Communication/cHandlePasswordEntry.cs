@@ -17,7 +17,6 @@ namespace CommunicationsLib
     private readonly int mIEDAddress;
     private readonly Form mOwner;
     private readonly Dictionary<string, string> mDeviceInfo;
-    private readonly List<string> mUserList;
     private readonly AutoResetEvent mWait = new AutoResetEvent(false);
     private bool mAccepted;
 
@@ -34,7 +33,6 @@ namespace CommunicationsLib
       mIEDAddress = iedAddress;
       mOwner = owner;
       mDeviceInfo = deviceInfo;
-      mUserList = userList;
       PasswordEntryResult = eResponseCode.RESPONSE_SHOULD_NOT_RESPOND;
     }
 

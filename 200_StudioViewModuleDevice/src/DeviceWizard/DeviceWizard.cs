@@ -88,21 +88,14 @@ namespace Studio.View.Module.Device.DeviceWizard
 			ValidateInput();
 		}
 
-		public WizardModeEnum Mode
-		{
-			get { return mMode; }
-		}
-
 		public string DeviceName
 		{
 			get { return mTextBoxName.Text.Trim(); }
-			set { mTextBoxName.Text = value; }
 		}
 
 		public string DeviceDescription
 		{
 			get { return mTextBoxDescription.Text; }
-			set { mTextBoxDescription.Text = value; }
 		}
 
 		public int DeviceProtocolType
@@ -155,12 +148,6 @@ namespace Studio.View.Module.Device.DeviceWizard
 		/// </summary>
 		public string[] Models
 		{
-			get
-			{
-				string[] models = new string[mComboBoxModel.Items.Count];
-				mComboBoxModel.Items.CopyTo(models, 0);
-				return models;
-			}
 			set
 			{
 				string text = mComboBoxModel.Text;

@@ -28,9 +28,6 @@ namespace Studio.View.Module.Device
 	/// </summary>
 	public class DialogUpload : Form, IDialogUploadView
 	{
-		protected DataDevice mDevice;
-		protected DataDevicePort mDevicePort;
-
 		protected SplitContainer mSplit;
 		protected TableLayoutPanel mTableLayoutPanelFiles;
 		protected Label mLabelHint;
@@ -38,16 +35,9 @@ namespace Studio.View.Module.Device
 		protected Button mCancelButton;
 		private FlowLayoutPanel mButtonsPanel;
 
-		protected DialogUpload()
+		public DialogUpload(DataDevice device, DataDevicePort devicePort)
 		{
 			InitializeComponent();
-		}
-
-		public DialogUpload(DataDevice device, DataDevicePort devicePort)
-			: this()
-		{
-			mDevice = device;
-			mDevicePort = devicePort;
 		}
 
 		public void ChangeLanguage(IResourceManager rm)

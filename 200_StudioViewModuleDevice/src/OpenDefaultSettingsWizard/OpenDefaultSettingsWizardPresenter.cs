@@ -14,7 +14,6 @@ namespace Studio.View.Module.Device.OpenDefaultSettingsWizard
 
 		public string[] Models
 		{
-			get { return mView.Models; }
 			set { mView.Models = value; }
 		}
 	}

@@ -152,7 +152,7 @@ namespace MindFusion.Diagramming.WinForms
                 }
                 mDiagram.ActiveItem = node;
                 mDiagram.Selection.AddItem(node);
-                if (!node.Locked && (node.EnabledHandles & AdjustmentHandles.Move) != 0)
+                if ((node.EnabledHandles & AdjustmentHandles.Move) != 0)
                 {
                     mDragNode = node;
                     mDragOffset = new PointF(point.X - node.Bounds.X, point.Y - node.Bounds.Y);

@@ -198,7 +198,7 @@ namespace Studio.Data.Driver.Command.Modbus
         /// </summary>
         public override unsafe bool SetDateTime(ValueType pDateTime)
         {
-            if (!DriverManager.GetInstance().ModbusBridgeInitialized || !(pDateTime is DateTime))
+            if (!DriverManager.GetInstance().ModbusBridgeInitialized)
             {
                 return false;
             }

@@ -14,7 +14,7 @@ namespace Melrovex.Controls
     public class DGVListControl : DataGridView
     {
         /// <summary>
-        /// Fonts per column for new rows; a null array or entry keeps the grid's font.
+        /// Fonts per column, set by the designer.
         /// </summary>
         public Font[] CellFonts { get; set; }
 
@@ -33,14 +33,6 @@ namespace Melrovex.Controls
             DataGridViewRow row = new DataGridViewRow();
             row.CreateCells(this, values);
             row.Tag = tag;
-            if (CellFonts != null)
-            {
-                for (int i = 0; i < CellFonts.Length && i < row.Cells.Count; i++)
-                {
-                    if (CellFonts[i] != null)
-                        row.Cells[i].Style.Font = CellFonts[i];
-                }
-            }
             return row;
         }
 

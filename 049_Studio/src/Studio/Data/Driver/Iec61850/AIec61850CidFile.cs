@@ -208,8 +208,7 @@ namespace Studio.Data.Driver.Iec61850
         }
 
         /// <summary>
-        /// Exports the configuration as an Edition 2 SCL file. A .cid file is already an SCL document of
-        /// its edition, so the export writes it out under the given name.
+        /// Exports the configuration as an Edition 2 SCL file through the bridge's CID export.
         /// </summary>
         public ExportSclFileStatusCodeEnum ExportSclFile(String sclfile)
         {
@@ -217,16 +216,27 @@ namespace Studio.Data.Driver.Iec61850
             {
                 return ExportSclFileStatusCodeEnum.FILE_NOT_FOUND;
             }
+            Int32 retVal;
             try
             {
-                System.IO.File.Copy(CidFilePath, sclfile, true);
+                retVal = AIec61850Dll.CidWrapper.ExportSclFile(CidFilePath, sclfile, ProtocolType);
             }
             catch (Exception exc)
             {
                 Debug.WriteLine("Studio::Data::Driver::Iec61850::AIec61850CidFile::ExportSclFile(): " + exc.Message);
                 return ExportSclFileStatusCodeEnum.TransformationFailed;
             }
-            return ExportSclFileStatusCodeEnum.NO_ERROR;
+            switch (retVal)
+            {
+                case 0:
+                    return ExportSclFileStatusCodeEnum.NO_ERROR;
+                case -2:
+                    return ExportSclFileStatusCodeEnum.ICD_PATH_NOT_FOUND;
+                case -4:
+                    return ExportSclFileStatusCodeEnum.XslFailed;
+                default:
+                    return ExportSclFileStatusCodeEnum.TransformationFailed;
+            }
         }
         #endregion
     }
