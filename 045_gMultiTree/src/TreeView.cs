@@ -122,9 +122,8 @@ namespace gMultiTree
 				base.OnKeyUp(e);
 				if ((m_Multi_mode != MultiSelectionMode.None))
 				{
-					// Ctrl+A adds every node at every depth without checking for ones already in
-					// the list, so pressing it twice stores duplicates. No added events are
-					// raised.
+					// Ctrl+A offers every node at every depth that is not yet in the list to the
+					// added handlers, as a click does, and adds those they don't cancel.
 					if (e.Control && (e.KeyCode == Keys.A))
 					{
 						Select_all_nodes(Nodes);
@@ -366,7 +365,18 @@ namespace gMultiTree
 			{
 				foreach (TreeNode Node in Parent_nodes)
 				{
-					Add_multiselect_node(Node);
+					if (!m_SelectedNodes.Contains(Node))
+					{
+						Multiselect_node_EventArgs After_node = new Multiselect_node_EventArgs(Node);
+						if ((Multiselect_Node_addedEvent != null))
+						{
+							Multiselect_Node_addedEvent((this), ref After_node);
+						}
+						if ((!After_node.Cancel))
+						{
+							Add_multiselect_node(Node);
+						}
+					}
 					if ((Node.Nodes.Count > 0))
 					{
 						Select_all_nodes(Node.Nodes, false);

@@ -1,0 +1,28 @@
+using System.Linq;
+using System.Windows.Forms;
+using Xunit;
+using MultiTree = gMultiTree.gMultiTree.TreeView;
+
+namespace TLV.Tests
+{
+    public class MultiTreeTests
+    {
+        private class Tree : MultiTree
+        {
+            public void PressCtrlA() => OnKeyUp(new KeyEventArgs(Keys.Control | Keys.A));
+        }
+
+        [Fact]
+        public void CtrlAAddsEachNodeTheHandlerTakesOnce()
+        {
+            var tree = new Tree { MultiSelectMode = MultiTree.MultiSelectionMode.With_FontHighlighting };
+            tree.Nodes.Add("Bay 1").Nodes.Add("IED1");
+            tree.Multiselect_Node_added += (object s, ref MultiTree.Multiselect_node_EventArgs e) => e.Cancel = e.Node.Level == 0;
+
+            tree.PressCtrlA();
+            tree.PressCtrlA();
+
+            Assert.Equal(new[] { "IED1" }, tree.SelectedNodes.Cast<TreeNode>().Select(n => n.Text));
+        }
+    }
+}
