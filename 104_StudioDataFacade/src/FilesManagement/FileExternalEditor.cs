@@ -590,10 +590,8 @@ namespace Studio.Data.Facade.FilesManagement
         /// <returns>True, when external application started successfuly, else false</returns>
         public static bool StartProcess(string pathApp, List<string> cmdParameters, string workDirectory, bool singleInstanceAllowed)
         {
-            // Quoting the executable keeps paths that contain spaces together.
-            // GetFileNameWithoutExtension uses the unquoted path as the name for the
-            // running-instance check.
-            string appPath = string.Format("\"{0}\"", pathApp);
+            // The executable is passed unquoted: the process start quotes a path with spaces
+            // itself on Windows, and Mono would take added quotes as part of the name.
             string appName = System.IO.Path.GetFileNameWithoutExtension(pathApp);
 
             StringBuilder sB = new StringBuilder();
@@ -607,7 +605,7 @@ namespace Studio.Data.Facade.FilesManagement
 
             string cmdOptions = sB.ToString();
 
-            ProcessStartInfo processStartInfo = new ProcessStartInfo(appPath);
+            ProcessStartInfo processStartInfo = new ProcessStartInfo(pathApp);
             if (!string.IsNullOrEmpty(cmdOptions))
             {
                 processStartInfo.Arguments = cmdOptions;
@@ -674,7 +672,6 @@ namespace Studio.Data.Facade.FilesManagement
 		/// <returns>Return is start over.</returns>
 		public static bool StartProcess(string pathApp, string pathFile, string options, string workDirectory, bool singleInstanceAllowed)
 		{
-		    string appPath = string.Format("\"{0}\"", pathApp);
             string appName = System.IO.Path.GetFileNameWithoutExtension(pathApp);
 
             StringBuilder sB = new StringBuilder();
@@ -692,7 +689,7 @@ namespace Studio.Data.Facade.FilesManagement
 
 		    string cmdOptions = sB.ToString();
 
-            ProcessStartInfo processStartInfo = new ProcessStartInfo(appPath);
+            ProcessStartInfo processStartInfo = new ProcessStartInfo(pathApp);
             if (!string.IsNullOrEmpty(cmdOptions))
             {
                 processStartInfo.Arguments = cmdOptions;
