@@ -802,6 +802,19 @@ namespace Studio.View.Module.Document
 
                     dialog.Start(ServicesManager.Get<IApplicationController>().GetActiveForm());
                     dialog.Dispose();
+
+                    // A new file joins the folder; one that was overwritten is there already.
+                    if (worker.Succeeded)
+                    {
+                        foreach (IElement element in worker.ResultElements)
+                        {
+                            IDatabaseElement dbElement = element as IDatabaseElement;
+                            if (dbElement != null && !folder.Elements.Contains(element))
+                            {
+                                DataFacade.MainContainer.Insert(dbElement, folder);
+                            }
+                        }
+                    }
                 }
             }
         }

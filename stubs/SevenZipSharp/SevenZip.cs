@@ -1,8 +1,8 @@
 // Stand-in for SevenZipSharp (the 7z.dll wrapper, not served): the members the logic-project
 // archiver and the Studio storage export/import call. Extraction reads 7z, zip, tar and gzip
 // archives through SharpCompress. SharpCompress cannot write 7z, so the compressor writes a zip
-// archive, with LZMA compression unless Deflate is asked for (the extractor reads both back);
-// no native 7z.dll is loaded.
+// archive: LZMA through SharpCompress, Deflate or stored through the framework's zip writer (the
+// extractor reads both back); no native 7z.dll is loaded.
 using System;
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
@@ -153,6 +153,23 @@ namespace SevenZip
 
             var type = CompressionMethod == CompressionMethod.Deflate ? CompressionType.Deflate
                 : CompressionMethod == CompressionMethod.Copy ? CompressionType.None : CompressionType.LZMA;
+            if (type != CompressionType.LZMA)
+            {
+                // SharpCompress's zip writer drops the closing '/' of a folder entry, which would
+                // come back as an empty file; the framework's zip writer keeps it.
+                using (var archive = new System.IO.Compression.ZipArchive(File.Create(archiveName), System.IO.Compression.ZipArchiveMode.Create))
+                {
+                    var level = type == CompressionType.None ? System.IO.Compression.CompressionLevel.NoCompression : System.IO.Compression.CompressionLevel.Optimal;
+                    foreach (var entry in kept.Concat(entries.Select(e => new KeyValuePair<string, byte[]>(e.Key, e.Value == null ? new byte[0] : File.ReadAllBytes(e.Value)))))
+                    {
+                        using (var stream = archive.CreateEntry(entry.Key, level).Open())
+                        {
+                            stream.Write(entry.Value, 0, entry.Value.Length);
+                        }
+                    }
+                }
+                return;
+            }
             using (var stream = File.Create(archiveName))
             using (var writer = new ZipWriter(stream, new ZipWriterOptions(type)))
             {

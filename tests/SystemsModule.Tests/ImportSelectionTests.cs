@@ -1,5 +1,4 @@
 using System.Drawing;
-using GeneralModule.Tests;
 using Studio.Data.Model;
 using Studio.Data.Model.Configuration;
 using Studio.View.Module.General.TLV;
@@ -14,7 +13,6 @@ namespace SystemsModule.Tests
         public void ImportAtVoltageLevel_GreysTheLevelsAboveABay_AndLeavesTheBayChoosable()
         {
             TestEnvironment.Init();
-            var general = new Studio.View.Module.General.ViewModule();
             DataStorage storage = new DataStorage("System", string.Empty, TestEnvironment.EventLogFolder, null);
             DataSubStation substation = new DataSubStation(-1, "S1", string.Empty, storage);
             DataVoltageLevel voltageLevel = new DataVoltageLevel(-1, "V1", string.Empty, substation);
@@ -22,21 +20,13 @@ namespace SystemsModule.Tests
             storage.Elements.Add(substation);
             substation.Elements.Add(voltageLevel);
             voltageLevel.Elements.Add(bay);
-            try
-            {
-                Assert.True(general.Install());
-                var model = new SelectableTLVModel(SystemStructureLevelEnum.VoltageLevel, general.NodeHelpers, new ImportNodeSelector(), SelectableTLVModel.SelectableTLVModelFilter.NotSpecified);
-                model.Insert(storage);
+            var model = new SelectableTLVModel(SystemStructureLevelEnum.VoltageLevel, TestEnvironment.General.NodeHelpers, new ImportNodeSelector(), SelectableTLVModel.SelectableTLVModelFilter.NotSpecified);
+            model.Insert(storage);
 
-                Assert.Equal(Color.Gray, model.FindNodeInFlatList(substation).ForeColor);
-                Assert.Equal(Color.Gray, model.FindNodeInFlatList(voltageLevel).ForeColor);
-                Assert.Equal(Color.Black, model.FindNodeInFlatList(bay).ForeColor);
-                Assert.True(model.FindNodeInFlatList(bay).IsActive);
-            }
-            finally
-            {
-                general.Uninstall();
-            }
+            Assert.Equal(Color.Gray, model.FindNodeInFlatList(substation).ForeColor);
+            Assert.Equal(Color.Gray, model.FindNodeInFlatList(voltageLevel).ForeColor);
+            Assert.Equal(Color.Black, model.FindNodeInFlatList(bay).ForeColor);
+            Assert.True(model.FindNodeInFlatList(bay).IsActive);
         }
     }
 }

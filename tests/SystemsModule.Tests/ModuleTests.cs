@@ -1,7 +1,6 @@
 using System.Collections.Generic;
 using System.Linq;
 using System.Windows.Forms;
-using GeneralModule.Tests;
 using Studio.Infrastructure;
 using Studio.Settings.Properties;
 using Studio.View.Module.Systems;

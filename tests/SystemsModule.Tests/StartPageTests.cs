@@ -4,7 +4,6 @@ using System.Linq;
 using System.Windows.Forms;
 using Studio.Data.Facade;
 using Studio.View.Panel.Startup;
-using GeneralModule.Tests;
 using Xunit;
 
 namespace SystemsModule.Tests

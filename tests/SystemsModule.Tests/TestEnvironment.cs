@@ -1,0 +1,142 @@
+using System;
+using System.IO;
+using System.Linq;
+using System.Threading;
+using System.Windows.Forms;
+using Microsoft.Win32;
+using Studio.Data.Facade;
+using Studio.Data.Facade.Connection;
+using Studio.Data.Facade.FilesManagement;
+using Studio.Infrastructure;
+using Studio.Security;
+using Xunit;
+
+// The modal-dialog answerer acts on every open form, so the test classes must not run side by side.
+[assembly: CollectionBehavior(DisableTestParallelization = true)]
+
+namespace SystemsModule.Tests
+{
+    /// <summary>
+    /// The shell services as Studio.exe registers them (Program.Main), once: Mono writes the event
+    /// log into a local folder; the IEC 103 data model of Iec103/ is registered where the IEC 103
+    /// driver reads it before the drivers beside the tests load.
+    /// </summary>
+    internal static class TestEnvironment
+    {
+        public static readonly string EventLogFolder = NewTempFolder();
+        public static readonly ExtensionSiteManager Sites = new ExtensionSiteManager();
+        public static readonly DataFacade Facade = new DataFacade();
+        public static readonly FilesManager Files = new FilesManager();
+        public static readonly string Iec103Folder = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Iec103");
+
+        /// <summary>
+        /// The general module (the system tree's node helpers), installed once as the shell does:
+        /// uninstalling it releases the facade's drivers.
+        /// </summary>
+        public static readonly Studio.View.Module.General.ViewModule General = new Studio.View.Module.General.ViewModule();
+
+        private const string StudioKey = @"SOFTWARE\Zallanex Electric\FennoZa S1 Studio\";
+
+        static TestEnvironment()
+        {
+            if (Environment.GetEnvironmentVariable("MONO_EVENTLOG_TYPE") == null)
+                Environment.SetEnvironmentVariable("MONO_EVENTLOG_TYPE", "local:" + EventLogFolder);
+            Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory;
+            ServicesManager.RegisterService(typeof(IApplicationController), new ApplicationController());
+            ServicesManager.RegisterService(typeof(IExtensionSiteManager), Sites);
+            ServicesManager.RegisterService(typeof(IDataFacade), Facade);
+            ServicesManager.RegisterService(typeof(IFilesManager), Files);
+            ServicesManager.RegisterService(typeof(IConnectionsManager), new ConnectionsManager());
+            ServicesManager.RegisterService(typeof(IInternalClipboard), new InternalClipboard());
+            DeviceConnectionManager devices = new DeviceConnectionManager();
+            ServicesManager.InjectService(devices);
+            ServicesManager.RegisterService(typeof(IDeviceConnectionManager), devices);
+            Studio.Settings.Properties.Settings.Default.DisplayConfirmationOfSuccessfulFileOp = false;
+            General.Install();
+        }
+
+        public static void Init()
+        {
+        }
+
+        private static bool sDriversInitialized;
+
+        /// <summary>
+        /// Loads the drivers beside the tests as the main window does once it is shown, with the
+        /// IEC 103 data model folder and the files manager's settings folder set first.
+        /// </summary>
+        public static void InitDrivers()
+        {
+            if (sDriversInitialized)
+                return;
+            sDriversInitialized = true;
+            using (RegistryKey key = Registry.LocalMachine.CreateSubKey(StudioKey + "IEC103 Data Models"))
+                key.SetValue("InstallDir", Iec103Folder);
+            using (RegistryKey key = Registry.LocalMachine.CreateSubKey(StudioKey + @"PSL Editor (Px30)\Directories"))
+                key.SetValue("LogDir", NewTempFolder());
+            Facade.MainContainer.AppVersion = "5.1.0.0";
+            Facade.Initialize(IntPtr.Zero, NewTempFolder());
+            Files.Initialize(NewTempFolder());
+        }
+
+        public static string NewTempFolder()
+        {
+            string path = Path.Combine(Path.GetTempPath(), "SystemsModuleTests-" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(path);
+            return path;
+        }
+
+        /// <summary>
+        /// Runs a worker as the progress dialog does and waits for its end; returns the messages
+        /// the dialog would list.
+        /// </summary>
+        public static string Run(BackgroundOperation worker)
+        {
+            System.Text.StringBuilder messages = new System.Text.StringBuilder();
+            worker.MessageChanged += (sender, e) => messages.AppendLine(e.Content);
+            worker.RunWorkerAsync();
+            while (worker.IsBusy)
+            {
+                Application.DoEvents();
+                Thread.Sleep(10);
+            }
+            // The system archive's packer goes back to the program's folder, which is the test
+            // host's here; the drivers read their files from the tests' folder.
+            Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory;
+            return messages.ToString();
+        }
+
+        /// <summary>
+        /// Runs body while a timer created on this (UI) thread answers the topmost modal dialog:
+        /// answer gets it first (posted, so a dialog it opens does not stop the timer); a dialog
+        /// still open two seconds later is closed.
+        /// </summary>
+        public static void WithModalAnswer(Action<Form> answer, Action body)
+        {
+            int ticks = 0;
+            using (System.Windows.Forms.Timer timer = new System.Windows.Forms.Timer { Interval = 100 })
+            {
+                timer.Tick += (sender, e) =>
+                {
+                    Form form = Application.OpenForms.Cast<Form>().LastOrDefault(f => f.Modal && f.Visible);
+                    if (form == null)
+                        return;
+                    ticks++;
+                    if (ticks % 20 == 0)
+                        form.Close();
+                    else
+                        form.BeginInvoke((Action)(() => answer(form)));
+                };
+                timer.Start();
+                try
+                {
+                    body();
+                }
+                finally
+                {
+                    timer.Stop();
+                }
+            }
+        }
+    }
+}
