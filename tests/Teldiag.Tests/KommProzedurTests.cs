@@ -23,6 +23,23 @@ namespace Teldiag.Tests
         }
 
         [Fact]
+        public unsafe void ResettingTheLinkReadsTheDataModelVersionFromTheDevicesIdentification()
+        {
+            // The timeouts a user sets (milliseconds of the C runtime's clock).
+            KommProzedurType link = new KommProzedurType(512, 2000, 2000, 0);
+            link.GeraeteAdresse = SimulatedDevice.Address;
+            link.IKommPtr = device;
+            byte[] identification = new byte[] { 2 }.Concat(Encoding.ASCII.GetBytes("P433    ")).Concat(new byte[] { 0xB1, 0x01, 0x08, 0x02 }).ToArray();
+            device.Answer = cmd => SimulatedDevice.Reply(5, 3, 160, 3, identification);
+
+            int result = link.NormFcb();
+
+            Assert.Equal(115, result);
+            Assert.Equal(0x47, device.Commands[0][1]);
+            Assert.Equal("520", new string(GeraeteType.DatModVersion));
+        }
+
+        [Fact]
         public void ReadingACellSendsTheAddressAndReturnsTheDevicesValue()
         {
             device.Answer = cmd => SimulatedDevice.Reply(0x69, 42, cmd[10], cmd[11], 123, 0);

@@ -6,8 +6,8 @@ namespace Teldiag.Tests
 {
     /// <summary>
     /// A protection device at the other end of the link: it checks every telegram the master sends,
-    /// acknowledges a command with "class 1 data waiting" and hands the answer that Answer builds
-    /// for it to the next class 1 poll.
+    /// acknowledges a command or a reset of the link with "class 1 data waiting" and hands the
+    /// answer that Answer builds for it to the next class 1 poll.
     /// </summary>
     internal class SimulatedDevice : IKomm
     {
@@ -41,7 +41,13 @@ namespace Teldiag.Tests
                 {
                     throw new IOException("broken telegram " + BitConverter.ToString(frame));
                 }
-                if ((frame[1] & 0x0F) == 10 && pending != null)
+                if ((frame[1] & 0x0F) == 7)
+                {
+                    Commands.Add(frame);
+                    pending = Answer(frame);
+                    Send(Fixed(0x20));
+                }
+                else if ((frame[1] & 0x0F) == 10 && pending != null)
                 {
                     Send(pending);
                     pending = null;

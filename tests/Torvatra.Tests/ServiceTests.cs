@@ -109,6 +109,15 @@ namespace Torvatra.Tests
             Assert.Equal("exported by the test", mService.Facade.GetCurrentFolderDriverUserComment());
         }
 
+        [Fact]
+        public void CredentialsForANetworkShareThatCannotBeReachedAreNotAccepted()
+        {
+            string operationId = mService.Facade.SetServiceUsernameAndPassword(Language, "engineer", "secret", @"\\fileserver\models");
+
+            Succeeds(operationId);
+            Assert.False(mService.Facade.GetAccessResultByOperationId(operationId));
+        }
+
         private string ModelFile(string name, string language)
         {
             return Path.Combine(mService.ModelsFolder, "Courier", name, name + language + ".LNG");
