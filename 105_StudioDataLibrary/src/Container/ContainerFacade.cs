@@ -86,7 +86,8 @@ namespace Studio.Data.Library.Container
         {
             CheckStorageIsNew(name, path);
 
-            DataStorage storage = CreateStorageDB(new DataStorage(name, description, path, password, null));
+            // The container is its parent already, as the storage record's update asks for one.
+            DataStorage storage = CreateStorageDB(new DataStorage(name, description, path, password, mContainer));
             mContainer.Elements.Add(storage);
 
             Raise(StorageCreated, new OperationEventArgs(storage));

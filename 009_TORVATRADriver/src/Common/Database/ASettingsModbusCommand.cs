@@ -19,10 +19,10 @@ namespace TORVATRA.Driver.Common.Database
         /// </summary>
         /// <param name="connection">The connection.</param>
         /// <returns>Returns the <code>OleDbDataAdapter</code>.</returns>
-        public static System.Data.OleDb.OleDbDataAdapter CreateSelectEquipmentsAdapter(System.Data.OleDb.OleDbConnection connection)
+        public static OleDbDataAdapter CreateSelectEquipmentsAdapter(OleDbConnection connection)
         {
-            return new System.Data.OleDb.OleDbDataAdapter(
-                new System.Data.OleDb.OleDbCommand(SELECT_ALL_EQUIPENTS_QUERY, connection));
+            return new OleDbDataAdapter(
+                new OleDbCommand(SELECT_ALL_EQUIPENTS_QUERY, connection));
         }
     }
 }

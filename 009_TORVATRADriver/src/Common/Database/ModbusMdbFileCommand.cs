@@ -21,10 +21,10 @@ namespace TORVATRA.Driver.Common.Database
         /// </summary>
         /// <param name="connection">The connection.</param>
         /// <returns>Returns the <code>OleDbDataAdapter</code>.</returns>
-        public static System.Data.OleDb.OleDbDataAdapter CreateSelectEquipmentsAdapter(System.Data.OleDb.OleDbConnection connection)
+        public static OleDbDataAdapter CreateSelectEquipmentsAdapter(OleDbConnection connection)
         {
-            return new System.Data.OleDb.OleDbDataAdapter(
-                new System.Data.OleDb.OleDbCommand(SELECT_ALL_EQUIPENTS_QUERY, connection));
+            return new OleDbDataAdapter(
+                new OleDbCommand(SELECT_ALL_EQUIPENTS_QUERY, connection));
         }
 
         /// <summary>
@@ -32,7 +32,7 @@ namespace TORVATRA.Driver.Common.Database
         /// </summary>
         /// <param name="connection">the connection</param>
         /// <returns>Returns true if exist</returns>
-        public static bool CheckIfEquipmentTableExist(System.Data.OleDb.OleDbConnection connection)
+        public static bool CheckIfEquipmentTableExist(OleDbConnection connection)
         {
             return CheckIfTableExist(connection, EQUIPMENT_TABLE);
         }
@@ -43,7 +43,7 @@ namespace TORVATRA.Driver.Common.Database
         /// <param name="connection">the connection</param>
         /// <param name="tableName">name of the table</param>
         /// <returns>Returns true if exist</returns>
-        public static bool CheckIfTableExist(System.Data.OleDb.OleDbConnection connection, string tableName)
+        public static bool CheckIfTableExist(OleDbConnection connection, string tableName)
         {
             // The restriction array is catalog, schema, table name and table type, so only user
             // tables with this exact name count and views do not.

@@ -1,7 +1,6 @@
 namespace Studio.Data.Library.Storage.DatabaseVisitors
 {
     using System.Data;
-    using System.Data.OleDb;
     using Studio.Data.Model;
     using Studio.Data.Model.Exceptions.DatabaseAdapter;
     using Studio.Data.Model.Configuration;

@@ -1,0 +1,50 @@
+// Stand-in for COM activation on Windows (Type.GetTypeFromProgID and Marshal.ReleaseComObject of a
+// created object), which Mono lacks ("Unmanaged activation is not supported"): a ProgID names the
+// class of the program whose ProgId attribute or full name it is, so the stand-ins of COM classes
+// plug in. The callers' project files alias Type/Marshal to it where their code goes through COM.
+using System;
+using System.Reflection;
+using System.Runtime.InteropServices;
+
+namespace Jet.OleDb
+{
+    public static class ComActivation
+    {
+        /// <summary>The class registered under the ProgID among the loaded assemblies, else null.</summary>
+        public static Type GetTypeFromProgID(string progID)
+        {
+            foreach (Assembly assembly in AppDomain.CurrentDomain.GetAssemblies())
+            {
+                Type[] types;
+                try
+                {
+                    types = assembly.IsDynamic ? Type.EmptyTypes : assembly.GetExportedTypes();
+                }
+                catch (Exception)
+                {
+                    continue;
+                }
+                foreach (Type type in types)
+                {
+                    ProgIdAttribute attribute = type.GetCustomAttribute<ProgIdAttribute>();
+                    if (type.FullName == progID || (attribute != null && attribute.Value == progID))
+                    {
+                        return type;
+                    }
+                }
+            }
+            return null;
+        }
+
+        /// <summary>Lets go of a created object: nothing else holds it, so its count is 0.</summary>
+        public static int ReleaseComObject(object o)
+        {
+            IDisposable disposable = o as IDisposable;
+            if (disposable != null)
+            {
+                disposable.Dispose();
+            }
+            return 0;
+        }
+    }
+}
