@@ -49,14 +49,15 @@ namespace Studio.Data.Facade
 		/// </summary>
 		RenameSkipCancel = 7,
 
-		// The further button sets the progress dialog offers, named by their captions
+		// The names the progress dialog reads for the sets above (the buttons it shows for each),
+		// then the further sets it offers
+		CancelOk = YesNoCancel,
+		CancelYesNo = YesNoIgnoreCancel,
+		YesContinue = YesNo,
+		YesContinueAll = YesNoEx,
+		YesContinueIgnoreAll = Ignore,
+		RenameSkip = RenameSkipCancel,
 		YesIgnore = 8,
-		CancelOk = 9,
-		CancelYesNo = 10,
-		YesContinue = 11,
-		YesContinueAll = 12,
-		YesContinueIgnoreAll = 13,
-		RenameSkip = 14,
 		YesAllNoCancel = 15,
 	}
 
