@@ -11,8 +11,8 @@ using Xunit;
 namespace DataLibrary.Tests
 {
     /// <summary>
-    /// The container's jobs on an attached storage: its database can't be opened here (Jet), so the
-    /// storage stays unloaded and the element operations keep memory and disk in step without it.
+    /// The container's jobs on an attached storage that is not loaded: the element operations keep
+    /// memory and disk in step without its database (SystemDatabaseTests opens one).
     /// </summary>
     public class ContainerFacadeTests : IDisposable
     {

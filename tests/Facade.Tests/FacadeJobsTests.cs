@@ -202,6 +202,45 @@ namespace Facade.Tests
         }
 
         [Fact]
+        public void SystemIsCreatedCompactedReloadedAndDeletedByTheStorageWorker()
+        {
+            // As File > New System, Compact System, and Delete System run it, on the template beside the program.
+            DataFacade facade = LoadDrivers();
+            facade.MainContainer.AppVersion = "5.1.0.0";
+            string path = Path.Combine(folder, "Site.s1s");
+            var create = new StorageOperationWorker(facade, "Site", "North grid", path, "*_*_*", StorageOperationWorker.StorageOperation.New);
+            Run(create);
+            Assert.True(create.Succeeded, create.Message);
+            // The explorer makes the new system's proxy.
+            var proxy = (StorageProxy)facade.CreateProxy(create.Storage);
+            Run(new StorageOperationWorker(facade, proxy, StorageOperationWorker.StorageOperation.Load));
+            Assert.True(create.Storage.IsLoaded);
+            // Stations added and taken away again leave free space in the file.
+            for (int i = 0; i < 40; i++)
+                facade.MainContainer.Insert(new DataSubStation(-1, "S" + i, new string('x', 200), null), create.Storage);
+            foreach (IElement station in create.Storage.Elements.ToList().Skip(1))
+                facade.MainContainer.Delete(station);
+            long size = new FileInfo(path).Length;
+
+            var compact = new StorageOperationWorker(facade, proxy, StorageOperationWorker.StorageOperation.Compact);
+            Run(compact);
+
+            Assert.True(compact.Succeeded, compact.Message);
+            Assert.True(new FileInfo(path).Length < size);
+            Assert.Equal(new[] { path }, Directory.GetFiles(folder, "Site.s1s*"));
+            Run(new StorageOperationWorker(facade, proxy, StorageOperationWorker.StorageOperation.Reload));
+            Assert.Equal("S0", Assert.Single(create.Storage.Elements).Name);
+
+            var delete = new StorageOperationWorker(facade, proxy, StorageOperationWorker.StorageOperation.Delete);
+            delete.WaitingForUserChoice += (s, e) => delete.ChoiceResult = DialogResult.Yes;
+            Run(delete);
+
+            Assert.True(delete.Succeeded, delete.Message);
+            Assert.False(System.IO.File.Exists(path));
+            Assert.False(Directory.Exists(Path.Combine(folder, "Site_s1s")));
+        }
+
+        [Fact]
         public void RecentSystemsAreSavedAndReadBack()
         {
             string system = Path.Combine(folder, "Plant.mdb");

@@ -57,6 +57,12 @@ namespace Tools.Tests
         {
             Directory.SetCurrentDirectory(AppDomain.CurrentDomain.BaseDirectory);
             string zip = Path.Combine(Tool.NewFolder(), "Report.zip");
+            // The installed program's system database template, which the storage collector opens.
+            string install = Tool.NewFolder();
+            string template = Path.Combine(install, "Studio", "Database", "empty.mdb");
+            Directory.CreateDirectory(Path.GetDirectoryName(template));
+            File.Copy(Path.Combine("Database", "empty.mdb"), template);
+            using var installed = new InstallPath(install);
 
             using (InquiryForm form = new InquiryForm())
             {
@@ -91,6 +97,39 @@ namespace Tools.Tests
             Assert.Equal("Jane Doe", Value(report, "Contact", "Name:"));
             Assert.Null(report.SelectSingleNode("//InfoGroup[GroupName='Contact']/Element[Name='E-mail:']"));
             Assert.Equal(Environment.MachineName, Value(report, "System Preferences", "Machine name"));
+            Assert.StartsWith("SOURCES_NAME=Microsoft.Jet.OLEDB.4.0;", Value(report, "OLE DB Providers", "0"));
+            Assert.Equal(new FileInfo(template).Length.ToString(), Value(report, "Storage Template Information", "Default Storage Template size"));
+            // The collector opens the template with a default password of its own, which is not the
+            // template's (that of every system, *_*_*): Jet refuses it and the report gives its error.
+            Assert.Equal("3031", Value(report, "Storage Template Information", "Default Storage Template OleDbError SQL State"));
+        }
+
+        /// <summary>
+        /// Points the installed program's folder (HKLM Path) at the given one until disposed.
+        /// </summary>
+        private sealed class InstallPath : IDisposable
+        {
+            private readonly object mPrevious;
+
+            public InstallPath(string path)
+            {
+                using (RegistryKey key = Registry.LocalMachine.CreateSubKey(@"Software\Zallanex Electric\FennoZa S1 Studio"))
+                {
+                    mPrevious = key.GetValue("Path");
+                    key.SetValue("Path", path);
+                }
+            }
+
+            public void Dispose()
+            {
+                using (RegistryKey key = Registry.LocalMachine.CreateSubKey(@"Software\Zallanex Electric\FennoZa S1 Studio"))
+                {
+                    if (mPrevious == null)
+                        key.DeleteValue("Path");
+                    else
+                        key.SetValue("Path", mPrevious);
+                }
+            }
         }
 
         private static XmlDocument ReadReport(string zip, string reportName, string styleSheetName)

@@ -109,6 +109,38 @@ namespace Torvatra.Tests
             Assert.Equal("exported by the test", mService.Facade.GetCurrentFolderDriverUserComment());
         }
 
+        [Fact]
+        public void IndexesAModbusTreeWithTheModelNumbersItsDatabasesName()
+        {
+            // The supported models (ASettings.mdb: equipment id and model number) and a data model whose
+            // equipment table names two of them, as the driver's SQL reads them.
+            string tree = Path.Combine(mService.Root, Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(Path.Combine(tree, "Modbus", "M300"));
+            Database(Path.Combine(tree, "Modbus", "ASettings.mdb"), "CREATE TABLE EQUIPMENTS (Id LONG, Name TEXT(50))",
+                "INSERT INTO EQUIPMENTS VALUES (1, 'M310')", "INSERT INTO EQUIPMENTS VALUES (2, 'M320')", "INSERT INTO EQUIPMENTS VALUES (3, 'M330')");
+            Database(Path.Combine(tree, "Modbus", "M300", "M300EN.mdb"), "CREATE TABLE EQUIPMENT (Id LONG)",
+                "INSERT INTO EQUIPMENT VALUES (1)", "INSERT INTO EQUIPMENT VALUES (3)");
+
+            Succeeds(mService.Facade.IndexRemoteDataModels(Language, tree));
+
+            XDocument index = XDocument.Load(Path.Combine(tree, "Index", "Modbus", "M300.xml"));
+            Assert.Equal(new[] { "M310", "M330" }, index.Descendants("ModelNumber").Select(n => n.Value));
+        }
+
+        /// <summary>
+        /// A Jet database of the given tables (an empty file is an empty database to the Jet stand-in).
+        /// </summary>
+        private static void Database(string path, params string[] statements)
+        {
+            File.WriteAllBytes(path, new byte[0]);
+            using (var connection = new Jet.OleDb.OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" + path))
+            {
+                connection.Open();
+                foreach (string statement in statements)
+                    new Jet.OleDb.OleDbCommand(statement, connection).ExecuteNonQuery();
+            }
+        }
+
         private string ModelFile(string name, string language)
         {
             return Path.Combine(mService.ModelsFolder, "Courier", name, name + language + ".LNG");
