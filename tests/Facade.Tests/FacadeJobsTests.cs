@@ -202,7 +202,7 @@ namespace Facade.Tests
         }
 
         [Fact]
-        public void SystemIsCreatedCompactedReloadedAndDeletedByTheStorageWorker()
+        public void SystemIsCreatedCompactedReloadedReadAndDeletedByTheStorageWorker()
         {
             // As File > New System, Compact System, and Delete System run it, on the template beside the program.
             DataFacade facade = LoadDrivers();
@@ -230,6 +230,12 @@ namespace Facade.Tests
             Assert.Equal(new[] { path }, Directory.GetFiles(folder, "Site.s1s*"));
             Run(new StorageOperationWorker(facade, proxy, StorageOperationWorker.StorageOperation.Reload));
             Assert.Equal("S0", Assert.Single(create.Storage.Elements).Name);
+            // Closed, it is read by the storage manager as another system is (import, synchronisation).
+            Run(new StorageOperationWorker(facade, proxy, StorageOperationWorker.StorageOperation.Unload));
+            var manager = new Studio.Data.Facade.StorageManager.StorageManager(path);
+            manager.InitializeConnection();
+            Assert.Equal("S0", Assert.Single(manager.GetSystemStructure().Elements).Name);
+            manager.CloseConnection();
 
             var delete = new StorageOperationWorker(facade, proxy, StorageOperationWorker.StorageOperation.Delete);
             delete.WaitingForUserChoice += (s, e) => delete.ChoiceResult = DialogResult.Yes;
