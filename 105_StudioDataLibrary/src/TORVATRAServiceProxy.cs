@@ -44,7 +44,7 @@ namespace Studio.Data.Library
 				{
 					// Any failure to resolve the ProgID, including the type not being registered,
 					// is reported as false instead of being thrown.
-					result = Type.GetTypeFromProgID("TORVATRA.EnterpriseServices.IndexReaderCOMService.SE", true).IsVisible;
+					result = Jet.OleDb.ComActivation.GetTypeFromProgID("TORVATRA.EnterpriseServices.IndexReaderCOMService.SE").IsVisible;
 				}
 				catch
 				{
@@ -67,7 +67,7 @@ namespace Studio.Data.Library
 			object result;
 			try
 			{
-				Type typeFromProgID = Type.GetTypeFromProgID("TORVATRA.EnterpriseServices.IndexReaderCOMService.SE", true);
+				Type typeFromProgID = Jet.OleDb.ComActivation.GetTypeFromProgID("TORVATRA.EnterpriseServices.IndexReaderCOMService.SE");
 				object obj = Activator.CreateInstance(typeFromProgID);
 				// GetMethod matches by name only, so an overloaded service method would throw
 				// here, and that would end up as a logged null.
@@ -90,7 +90,7 @@ namespace Studio.Data.Library
 			object result;
 			try
 			{
-				Type typeFromProgID = Type.GetTypeFromProgID("TORVATRA.EnterpriseServices.IndexReaderCOMService.SE", true);
+				Type typeFromProgID = Jet.OleDb.ComActivation.GetTypeFromProgID("TORVATRA.EnterpriseServices.IndexReaderCOMService.SE");
 				object obj = Activator.CreateInstance(typeFromProgID);
 				result = typeFromProgID.GetProperty(propertyName).GetValue(obj, null);
 			}

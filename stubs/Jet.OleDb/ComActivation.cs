@@ -3,6 +3,9 @@
 // class of the program whose ProgId attribute or full name it is, so the stand-ins of COM classes
 // plug in. The callers' project files alias Type/Marshal to it where their code goes through COM.
 using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
 using System.Reflection;
 using System.Runtime.InteropServices;
 
@@ -10,10 +13,21 @@ namespace Jet.OleDb
 {
     public static class ComActivation
     {
-        /// <summary>The class registered under the ProgID among the loaded assemblies, else null.</summary>
+        /// <summary>The class registered under the ProgID among the loaded assemblies, then those of the
+        /// program's folder (where the registered COM servers of the install lie), else null.</summary>
         public static Type GetTypeFromProgID(string progID)
         {
-            foreach (Assembly assembly in AppDomain.CurrentDomain.GetAssemblies())
+            return Find(progID, AppDomain.CurrentDomain.GetAssemblies())
+                ?? Find(progID, Directory.GetFiles(AppDomain.CurrentDomain.BaseDirectory, "*.dll").Select(file =>
+                   {
+                       try { return Assembly.LoadFrom(file); }
+                       catch (Exception) { return null; }
+                   }).Where(assembly => assembly != null));
+        }
+
+        private static Type Find(string progID, IEnumerable<Assembly> assemblies)
+        {
+            foreach (Assembly assembly in assemblies)
             {
                 Type[] types;
                 try

@@ -110,6 +110,18 @@ namespace Torvatra.Tests
         }
 
         [Fact]
+        public void StudioImportsAnExportedArchiveThroughItsServiceProxy()
+        {
+            mService.Install("P746", "en");
+            string archive = Path.Combine(mService.Root, Guid.NewGuid().ToString("N") + ".sdma");
+            File.WriteAllText(Path.Combine(mService.DataFolder, "Index", "comment.txt"), string.Empty);
+            Succeeds(mService.Facade.ExportDataModels(Language, Installed("P746").ModelFiles, archive, false));
+
+            // Studio's systems module (119) reaches the service by its ProgID through 105's proxy.
+            Succeeds(Studio.Data.Library.TORVATRAServiceProxy.Instance.ImportStudioDataModels(Language, archive));
+        }
+
+        [Fact]
         public void CredentialsForANetworkShareThatCannotBeReachedAreNotAccepted()
         {
             string operationId = mService.Facade.SetServiceUsernameAndPassword(Language, "engineer", "secret", @"\\fileserver\models");
