@@ -1,5 +1,5 @@
 using System.Reflection;
 
-// The storage manager takes this file's product version as the application version it checks a
-// system database's minimum application version against; it is the product's (Studio.exe's).
+// The product's version (as Studio.exe's), which the storage manager reads from this assembly as the
+// application's version when it opens a system and checks the system's minimum application version.
 [assembly: AssemblyFileVersion("5.1.0.0")]
