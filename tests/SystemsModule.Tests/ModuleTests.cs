@@ -59,7 +59,7 @@ namespace SystemsModule.Tests
             }
         }
 
-        private static MenuStrip NewMenuWithFileMenu()
+        internal static MenuStrip NewMenuWithFileMenu()
         {
             ToolStripMenuItem file = new ToolStripMenuItem { Name = "mFileTSMI" };
             file.DropDownItems.Add(new ToolStripSeparator { Name = "mExitTSS" });

@@ -102,6 +102,7 @@ namespace SystemsModule.Tests
                 foreach (DataFileFolder folder in TestEnvironment.Facade.Drivers.GetManager(device.ProtocolType).PrepareDevicePortFolders(port))
                     Container.Insert(folder, port);
             }
+            CreateProxies(device);
             return device;
         }
 
@@ -119,7 +120,16 @@ namespace SystemsModule.Tests
                 foreach (IDatabaseElement element in worker.ResultElements)
                     Container.Insert(element, folder.TypedData);
             }
+            CreateProxies(folder.TypedData);
             return folder.TypedData.Elements.OfType<DataFile>().Single(f => f.Name == name);
+        }
+
+        /// <summary>The proxies of the element and those below it, as the explorer's tree makes them.</summary>
+        public static void CreateProxies(IElement element)
+        {
+            TestEnvironment.Facade.CreateProxy(element);
+            foreach (IElement child in element.Elements)
+                CreateProxies(child);
         }
 
         public static DataFileFolder SettingsFolder(DataDevice device)

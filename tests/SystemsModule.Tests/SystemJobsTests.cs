@@ -1,10 +1,13 @@
+using System.Collections.Generic;
 using System.IO;
 using System.Linq;
 using System.Windows.Forms;
+using Studio.Data.Facade.StorageManager;
 using Studio.Data.Facade.Workers;
 using Studio.Data.Model;
 using Studio.Data.Model.Configuration;
 using Studio.View.Module.General.TLV;
+using Studio.View.Module.Systems.Managers.Compare;
 using Studio.View.Module.Systems.TLV;
 using Studio.View.Module.Systems.Workers;
 using Syncfusion.XlsIO;
@@ -48,62 +51,206 @@ namespace SystemsModule.Tests
         }
     
 
+        /// <summary>
+        /// NodeExportSystem: the system as a check-box tree, the element checked, the checked
+        /// part packed into a system archive.
+        /// </summary>
+        private static string ExportSystemElement(SystemFixture system, IElement element)
+        {
+            string archive = Path.Combine(TestEnvironment.NewTempFolder(), element.Name + "." + Studio.Settings.Properties.Settings.Default.FileExtenstionSystemArchive);
+            SelectableTLVModel model;
+            using (LoadSelectableSystemWorker load = new LoadSelectableSystemWorker(system.StorageProxy, SystemStructureLevelEnum.System, system.General.NodeHelpers, new ExportNodeSelector()) { Filter = SelectableTLVModel.SelectableTLVModelFilter.ExportSystemElements })
+            {
+                TestEnvironment.Run(load);
+                Assert.True(load.Succeeded);
+                model = load.Model;
+            }
+            model.FindNodeInFlatList(element).IsSelected = CheckState.Checked;
+            using (ExportSystemElementsWorker export = new ExportSystemElementsWorker(model, archive))
+            {
+                string messages = TestEnvironment.Run(export);
+                Assert.True(export.Succeeded, messages);
+            }
+            return archive;
+        }
+
+        /// <summary>
+        /// Import system elements into the system at path (closed, as the handler closes it): the
+        /// archive read into a check-box tree, all of it checked and written into the system's
+        /// file; a question is answered with choice.
+        /// </summary>
+        private static string ImportSystemElements(string archive, string path, out bool succeeded, DialogResult choice = DialogResult.None)
+        {
+            SelectableTLVModel model;
+            using (LoadSelectableSystemWorker load = new LoadSelectableSystemWorker(archive, TestEnvironment.NewTempFolder(), SystemStructureLevelEnum.System, TestEnvironment.General.NodeHelpers, TestEnvironment.Facade.Drivers, new ImportNodeSelector()) { Filter = SelectableTLVModel.SelectableTLVModelFilter.ImportSystemElements })
+            {
+                string messages = TestEnvironment.Run(load);
+                Assert.True(load.Succeeded, messages);
+                model = load.Model;
+            }
+            model.Root.IsSelected = CheckState.Checked;
+            using (ImportSystemElementsWorker import = new ImportSystemElementsWorker(model, string.Empty, path, false))
+            {
+                import.WaitingForUserChoice += (sender, e) => import.ChoiceResult = choice;
+                string messages = TestEnvironment.Run(import);
+                succeeded = import.Succeeded;
+                return messages;
+            }
+        }
+
         [Fact]
-        public void ExportSelectedElements_ThenImportThemIntoAnotherSystem_CopiesTheBayWithItsDeviceAndFiles()
+        public void ExportSelectedElements_ThenImportThemIntoAnotherSystem_CopiesTheSubstationWithItsDeviceAndFiles()
         {
             string archive;
             using (SystemFixture system = new SystemFixture())
             {
                 DataBay bay = system.AddBay("North", "110kV", "Feeder 1");
-                DataDevice device = system.AddIec103Device(bay, "Relay A");
-                SystemFixture.AddSettingsFile(device, "Feeder A.k3v");
+                SystemFixture.AddSettingsFile(system.AddIec103Device(bay, "Relay A"), "Feeder A.k3v");
                 system.AddBay("South", "20kV", "Feeder 9");
-                archive = Path.Combine(system.Folder, "North." + Studio.Settings.Properties.Settings.Default.FileExtenstionSystemArchive);
-
-                // NodeExportSystem: the system as a check-box tree, the North substation checked.
-                SelectableTLVModel model;
-                using (LoadSelectableSystemWorker load = new LoadSelectableSystemWorker(system.StorageProxy, SystemStructureLevelEnum.System, system.General.NodeHelpers, new ExportNodeSelector()) { Filter = SelectableTLVModel.SelectableTLVModelFilter.ExportSystemElements })
-                {
-                    TestEnvironment.Run(load);
-                    Assert.True(load.Succeeded);
-                    model = load.Model;
-                }
-                model.FindNodeInFlatList(bay.Parent.Parent).IsSelected = CheckState.Checked;
-                using (ExportSystemElementsWorker export = new ExportSystemElementsWorker(model, archive))
-                {
-                    string messages = TestEnvironment.Run(export);
-                    Assert.True(export.Succeeded, messages);
-                }
+                archive = ExportSystemElement(system, bay.Parent.Parent);
             }
 
             using (SystemFixture other = new SystemFixture("Other"))
             {
                 string path = other.Storage.Path;
-                // Import system elements: the open system is closed, the archive read into a
-                // check-box tree, the checked elements written into the system's file.
                 SystemFixture.Container.RemoveStorage(other.Storage);
-                SelectableTLVModel model;
-                using (LoadSelectableSystemWorker load = new LoadSelectableSystemWorker(archive, TestEnvironment.NewTempFolder(), SystemStructureLevelEnum.System, other.General.NodeHelpers, TestEnvironment.Facade.Drivers, new ImportNodeSelector()) { Filter = SelectableTLVModel.SelectableTLVModelFilter.ImportSystemElements })
-                {
-                    string messages = TestEnvironment.Run(load);
-                    Assert.True(load.Succeeded, messages);
-                    model = load.Model;
-                }
-                Assert.Equal(new[] { "North" }, model.Root.Data.Data.Elements.Cast<IElement>().Select(e => e.Name));
-                model.Root.IsSelected = CheckState.Checked;
-                using (ImportSystemElementsWorker import = new ImportSystemElementsWorker(model, string.Empty, path, false))
-                {
-                    string messages = TestEnvironment.Run(import);
-                    Assert.True(import.Succeeded, messages);
-                }
+                bool succeeded;
+                string messages = ImportSystemElements(archive, path, out succeeded);
+                Assert.True(succeeded, messages);
 
                 DataStorage reopened = SystemFixture.Reopen(path);
+                Assert.Equal(new[] { "North" }, reopened.Elements.Cast<IElement>().Select(e => e.Name));
                 DataDevice device = reopened.GetAllChildrenByType<DataDevice>().Single();
                 Assert.Equal("Relay A", device.Name);
                 Assert.Equal("Feeder 1", device.Parent.Name);
                 DataFile file = device.GetAllChildrenByType<DataFile>().Single();
                 Assert.True(File.Exists(Studio.Data.Library.FileUtilities.GetFullPath(file)));
             }
+        }
+
+        [Fact]
+        public void ImportSystemElements_ANameThatExistsAtTheDestination_IsSkippedWithTheProgramsMessage()
+        {
+            using (SystemFixture system = new SystemFixture())
+            {
+                DataBay bay = system.AddBay("North", "110kV", "Feeder 1");
+                system.AddIec103Device(bay, "Relay A");
+                string archive = ExportSystemElement(system, bay.Parent.Parent);
+                SystemFixture.Container.Delete(system.Storage.GetAllChildrenByType<DataDevice>().Single());
+                string path = system.Storage.Path;
+                SystemFixture.Container.RemoveStorage(system.Storage);
+
+                bool succeeded;
+                string messages = ImportSystemElements(archive, path, out succeeded, DialogResult.No);
+
+                Assert.Contains(Melrovex.Globalization.LanguageResources.GetString("AnotherElementExistsAtDestination") + ": Plant\\North", messages);
+                Assert.Contains(Melrovex.Globalization.LanguageResources.GetString("ElementHasBeenSkippedDuringImport"), messages);
+                Assert.Empty(SystemFixture.Reopen(path).GetAllChildrenByType<DataDevice>());
+            }
+        }
+
+        [Fact]
+        public void SynchronizeSystem_CopyAllDifferences_BringsTheComparedSystemsDeviceAndFileIntoTheMainSystem()
+        {
+            string comparedPath;
+            using (SystemFixture compared = new SystemFixture("Site"))
+            {
+                DataBay bay = compared.AddBay("North", "110kV", "Feeder 1");
+                SystemFixture.AddSettingsFile(compared.AddIec103Device(bay, "Relay A"), "Feeder B.k3v");
+                compared.AddIec103Device(bay, "Relay B");
+                comparedPath = compared.Storage.Path;
+            }
+            using (SystemFixture system = new SystemFixture())
+            {
+                system.AddIec103Device(system.AddBay("North", "110kV", "Feeder 1"), "Relay A");
+                string path = system.Storage.Path;
+                // SynchronizeSystem closes the open system; its dialog opens the system's file and
+                // reads the other system into a temporary folder, compares them and copies all
+                // differences (the root entry) into the system's file.
+                SystemFixture.Container.RemoveStorage(system.Storage);
+                StorageManager main = new StorageManager(path);
+                Assert.True(main.InitializeConnection());
+                IElement other;
+                using (LoadSystemWorker load = new LoadSystemWorker(comparedPath, TestEnvironment.NewTempFolder(), TestEnvironment.Facade.Drivers))
+                {
+                    string messages = TestEnvironment.Run(load);
+                    Assert.True(load.Succeeded, messages);
+                    other = load.StorageElement;
+                }
+                CompareEntry root;
+                using (CompareSystemsWorker compare = new CompareSystemsWorker(main, other, system.General.NodeHelpers))
+                {
+                    TestEnvironment.Run(compare);
+                    Assert.True(compare.Succeeded);
+                    root = (CompareEntry)compare.MainSystemModel.Root.Tag;
+                }
+                Assert.Equal(CompareStatus.NestedDiff, root.Status);
+                using (SynchronizeSystemsWorker sync = new SynchronizeSystemsWorker(new List<CompareEntry> { root }, main))
+                {
+                    string messages = TestEnvironment.Run(sync);
+                    Assert.True(sync.Succeeded, messages);
+                }
+                main.CloseConnection();
+
+                DataStorage reopened = SystemFixture.Reopen(path);
+                Assert.Equal(new[] { "Relay A", "Relay B" }, reopened.GetAllChildrenByType<DataDevice>().Select(d => d.Name).OrderBy(n => n));
+                DataFile file = reopened.GetAllChildrenByType<DataFile>().Single();
+                Assert.Equal("Feeder B.k3v", file.Name);
+                Assert.True(File.Exists(Studio.Data.Library.FileUtilities.GetFullPath(file)));
+            }
+        }
+
+        [Fact]
+        public void ExportFiles_CopiesTheChosenFilesUnderTheirPlaceInTheSystem()
+        {
+            using (SystemFixture system = new SystemFixture())
+            {
+                DataDevice device = system.AddIec103Device(system.AddBay("North", "110kV", "Feeder 1"), "Relay A");
+                DataFile file = SystemFixture.AddSettingsFile(device, "Feeder A.k3v");
+                string destination = TestEnvironment.NewTempFolder();
+
+                using (ExportFilesWorker worker = new ExportFilesWorker(new[] { file }, destination, false, TestEnvironment.Files))
+                {
+                    string messages = TestEnvironment.Run(worker);
+                    Assert.True(worker.Succeeded, messages);
+                }
+
+                string exported = Directory.GetFiles(destination, "*.k3v", SearchOption.AllDirectories).Single();
+                Assert.Equal(File.ReadAllBytes(Path.Combine(TestEnvironment.Iec103Folder, "Feeder A.k3v")), File.ReadAllBytes(exported));
+                Assert.Contains(Path.Combine("North", "110kV", "Feeder 1", "Relay A"), exported);
+            }
+        }
+
+        [Fact]
+        public void ConvertSettingsFiles_OfASystemWithoutSettingsFiles_IsRefusedWithTheProgramsMessage()
+        {
+            MenuStrip mainMenu = ModuleTests.NewMenuWithFileMenu();
+            TestEnvironment.Sites.RegisterSite(Studio.Infrastructure.KnownExtensionSites.MainMenuStrip, mainMenu);
+            TestEnvironment.Sites.RegisterSite(Studio.Infrastructure.KnownExtensionSites.StartPageMainMenuStrip, ModuleTests.NewMenuWithFileMenu());
+            var module = new Studio.View.Module.Systems.ViewModule();
+            List<string> shown = new List<string>();
+            try
+            {
+                Assert.True(module.Install());
+                using (SystemFixture system = new SystemFixture())
+                {
+                    system.AddIec103Device(system.AddBay("North", "110kV", "Feeder 1"), "Relay A");
+                    Assert.NotNull(system.StorageProxy);
+
+                    TestEnvironment.WithModalAnswer(form =>
+                    {
+                        shown.Add(string.Join("|", form.Controls.Find("mTextLabel", true).Select(c => c.Text)));
+                        form.Close();
+                    }, () => Studio.Infrastructure.CommandManager.GetCommand("ConvertSettingsFiles").Execute());
+                }
+            }
+            finally
+            {
+                module.Uninstall();
+                TestEnvironment.Sites.UnregisterSite(Studio.Infrastructure.KnownExtensionSites.MainMenuStrip);
+                TestEnvironment.Sites.UnregisterSite(Studio.Infrastructure.KnownExtensionSites.StartPageMainMenuStrip);
+            }
+            Assert.Equal(new[] { Melrovex.Globalization.LanguageResources.GetString("ConvertNoSettingsFiles") + "." }, shown);
         }
     }
 }

@@ -9,6 +9,7 @@ using Studio.Data.Facade.Connection;
 using Studio.Data.Facade.FilesManagement;
 using Studio.Infrastructure;
 using Studio.Security;
+using Studio.View.Library.Classes;
 using Xunit;
 
 // The modal-dialog answerer acts on every open form, so the test classes must not run side by side.
@@ -52,7 +53,8 @@ namespace SystemsModule.Tests
             ServicesManager.InjectService(devices);
             ServicesManager.RegisterService(typeof(IDeviceConnectionManager), devices);
             Studio.Settings.Properties.Settings.Default.DisplayConfirmationOfSuccessfulFileOp = false;
-            General.Install();
+            ViewModulesCollection.Instance.Add(General);
+            ViewModulesCollection.Instance.Install();
         }
 
         public static void Init()
