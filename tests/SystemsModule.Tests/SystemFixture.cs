@@ -68,6 +68,14 @@ namespace SystemsModule.Tests
             }
         }
 
+        /// <summary>Closes a system and opens its file again.</summary>
+        public static DataStorage Reopen(DataStorage storage)
+        {
+            TestEnvironment.Facade.SelectedElement = null;
+            Container.RemoveStorage(storage);
+            return Reopen(storage.Path);
+        }
+
         public static void Select(IElement element)
         {
             TestEnvironment.Facade.SelectedElement = TestEnvironment.Facade.CreateProxy(element);
@@ -87,8 +95,11 @@ namespace SystemsModule.Tests
         /// <summary>An IEC 103 relay of the data model in Iec103/ (series PK 431, model 601).</summary>
         public DataDevice AddIec103Device(IElement parent, string name)
         {
-            DataDevice device = new DataDevice(-1, (int)ProtocolTypeEnum.Iec103, name, string.Empty, "PK 431", "601", "601", string.Empty, "English", string.Empty, string.Empty, string.Empty, string.Empty, string.Empty, parent);
+            DataDevice device = new DataDevice(-1, (int)ProtocolTypeEnum.Iec103, name, string.Empty, "PK 431", "601", "601", string.Empty, "/", string.Empty, string.Empty, string.Empty, string.Empty, string.Empty, parent);
             Select(parent);
+            // The explorer makes the new device's proxy as it shows it; the worker then marks it
+            // validated (supported type and model).
+            TestEnvironment.Facade.CreateProxy(device);
             using (DeviceOperationWorker worker = new DeviceOperationWorker(TestEnvironment.Facade, device, null, DeviceOperationWorker.DeviceOperation.AddDevice))
             {
                 string messages = TestEnvironment.Run(worker);

@@ -140,5 +140,56 @@ namespace SystemsModule.Tests
                 }
             }
         }
+
+        /// <summary>
+        /// Answers Mono's open or save file dialog with a path; other dialogs are left alone.
+        /// </summary>
+        public static void AnswerFileDialog(Form form, string path)
+        {
+            Control[] controls = form.Controls.Cast<Control>().ToArray();
+            ComboBox fileName = controls.OfType<ComboBox>().FirstOrDefault(c => c.DropDownStyle == ComboBoxStyle.DropDown && !(c.GetType().Name == "DirComboBox"));
+            Button accept = controls.OfType<Button>().FirstOrDefault(b => b.Text == "Open" || b.Text == "Save");
+            if (fileName == null || accept == null)
+                return;
+            fileName.Text = path;
+            accept.PerformClick();
+        }
+
+        /// <summary>Clicks a dialog's Yes or OK button (the first list entry stays chosen).</summary>
+        public static void Accept(Form form)
+        {
+            string[] texts = { "Yes", "&Yes", "OK", "&OK", Melrovex.Globalization.LanguageResources.GetString("Yes"), Melrovex.Globalization.LanguageResources.GetString("OK") };
+            Button button = AllControls(form).OfType<Button>().FirstOrDefault(b => b.Visible && b.Enabled && texts.Contains(b.Text));
+            if (button != null)
+                button.PerformClick();
+        }
+
+        private static System.Collections.Generic.IEnumerable<Control> AllControls(Control parent)
+        {
+            foreach (Control child in parent.Controls)
+            {
+                yield return child;
+                foreach (Control grandChild in AllControls(child))
+                    yield return grandChild;
+            }
+        }
+
+        /// <summary>Lets the window messages run until the condition holds (at most 20 seconds).</summary>
+        public static void WaitFor(Func<bool> condition, string what)
+        {
+            DateTime end = DateTime.Now.AddSeconds(20);
+            while (!condition() && DateTime.Now < end)
+            {
+                Application.DoEvents();
+                Thread.Sleep(20);
+            }
+            Assert.True(condition(), what);
+        }
+
+        /// <summary>The texts of a window's controls, one a line.</summary>
+        public static string Texts(Control control)
+        {
+            return control.Text + Environment.NewLine + string.Concat(control.Controls.Cast<Control>().Select(Texts));
+        }
     }
 }

@@ -63,7 +63,7 @@ namespace IEC103DotNetDriver.File.Iec103.TypedSettings
         {
             get
             {
-                return new String(ValueStructCache.dpAnalog.unit);
+                return NativeMethods.TrimEndNullChar(ValueStructCache.dpAnalog.unit);
             }
         }
 

@@ -1,0 +1,146 @@
+using System;
+using System.IO;
+using System.Linq;
+using System.Windows.Forms;
+using Studio.Data.Library;
+using Studio.Data.Model;
+using Studio.Data.Model.Configuration;
+using Studio.Infrastructure;
+using WinFormsUI.Docking;
+using Xunit;
+
+namespace SystemsModule.Tests
+{
+    /// <summary>
+    /// The file jobs of the document module (114) on an IEC 103 relay's settings files, through
+    /// the command handlers the explorer's menus run, with the IEC 103 module's editor and
+    /// comparator installed and the main window's dock panel registered.
+    /// </summary>
+    public class FileJobsTests
+    {
+        private static readonly DockPanel sDockPanel = new DockPanel { Dock = DockStyle.Fill };
+
+        static FileJobsTests()
+        {
+            TestEnvironment.InitDrivers();
+            Form mainWindow = new Form { Size = new System.Drawing.Size(800, 600) };
+            mainWindow.Controls.Add(sDockPanel);
+            mainWindow.Show();
+            TestEnvironment.Sites.RegisterSite(KnownExtensionSites.DockPanel, sDockPanel);
+            Studio.View.Library.Classes.ViewModulesCollection.Instance.Add(new Studio.View.Module.IEC103.IEC103ViewModule());
+            Studio.View.Library.Classes.ViewModulesCollection.Instance.Add(new Studio.View.Module.Document.DocumentModule());
+            Studio.View.Library.Classes.ViewModulesCollection.Instance.Install();
+        }
+
+        private static IFileProxy Proxy(DataFile file)
+        {
+            return (IFileProxy)TestEnvironment.Facade.CreateProxy(file);
+        }
+
+        [Fact]
+        public void AddExistingFile_CopiesTheChosenFileIntoTheFolderAndTheSystem()
+        {
+            using (SystemFixture system = new SystemFixture())
+            {
+                DataDevice device = system.AddIec103Device(system.AddBay("North", "110kV", "Feeder 1"), "Relay A");
+                DataFileFolder folder = SystemFixture.SettingsFolder(device);
+                SystemFixture.Select(folder);
+
+                TestEnvironment.WithModalAnswer(
+                    form => TestEnvironment.AnswerFileDialog(form, Path.Combine(TestEnvironment.Iec103Folder, "Feeder A.k3v")),
+                    () => CommandManager.GetCommand("NodeAddExistingFile").Execute());
+
+                DataFile file = Assert.Single(folder.Elements.OfType<DataFile>());
+                Assert.Equal("Feeder A.k3v", file.Name);
+                Assert.Equal(File.ReadAllBytes(Path.Combine(TestEnvironment.Iec103Folder, "Feeder A.k3v")), File.ReadAllBytes(FileUtilities.GetFullPath(file)));
+                Assert.Equal("Feeder A.k3v", SystemFixture.Reopen(system.Storage).GetAllChildrenByType<DataFile>().Single().Name);
+            }
+        }
+
+        /// <summary>
+        /// Runs a command whose questions are all answered Yes or OK: the IEC 103 editor asks for
+        /// the data model's language when the device's is not among the installed ones (the bridge
+        /// stand-in gives the languages no names).
+        /// </summary>
+        private static void RunAnswered(string command)
+        {
+            TestEnvironment.WithModalAnswer(TestEnvironment.Accept, () => CommandManager.GetCommand(command).Execute());
+        }
+
+        /// <summary>The name and value of each setting the editor shows.</summary>
+        private static string[] Settings(Form document)
+        {
+            var tree = ((Studio.View.Module.Document.SettingsDocument)document).TreeListViewAdv;
+            return tree.AllNodes.Select(n => n.Tag).OfType<Studio.View.Module.Document.SettingsDocumentItem>()
+                .Select(i => i.Name.Trim() + " = " + i.Value.Trim()).ToArray();
+        }
+
+        private static Form OpenDocument(DataFile file)
+        {
+            SystemFixture.Select(file);
+            RunAnswered("NodeOpen");
+            TestEnvironment.WaitFor(() => TestEnvironment.Files.OpenFiles.ContainsKey(Proxy(file)), "the file's editor opens");
+            Form document = TestEnvironment.Files.OpenFiles[Proxy(file)];
+            TestEnvironment.WaitFor(() => Settings(document).Length > 0, "the editor shows the settings: " + TestEnvironment.Texts(document));
+            return document;
+        }
+
+        [Fact]
+        public void OpenFile_ShowsTheSettingsOfTheDataModelWithTheFilesValuesInTheEditor()
+        {
+            using (SystemFixture system = new SystemFixture())
+            {
+                DataDevice device = system.AddIec103Device(system.AddBay("North", "110kV", "Feeder 1"), "Relay A");
+                DataFile file = SystemFixture.AddSettingsFile(device, "Feeder A.k3v");
+
+                Form document = OpenDocument(file);
+                try
+                {
+                    Assert.IsType<Studio.View.Module.IEC103.Documents.IEC103SettingsDocument>(document);
+                    Assert.Contains(document, sDockPanel.Contents.Cast<object>());
+                    Assert.Equal(new[] { "Nominal current = 1.00 A", "Trip delay = 0.50 s", "Protection = On", "Pick-up ratio = 95 %" }, Settings(document));
+                }
+                finally
+                {
+                    document.Close();
+                }
+            }
+        }
+
+        [Fact]
+        public void CompareSettingsFiles_ListsTheSettingsWhoseValuesDiffer()
+        {
+            using (SystemFixture system = new SystemFixture())
+            {
+                DataDevice device = system.AddIec103Device(system.AddBay("North", "110kV", "Feeder 1"), "Relay A");
+                DataFile fileA = SystemFixture.AddSettingsFile(device, "Feeder A.k3v");
+                DataFile fileB = SystemFixture.AddSettingsFile(device, "Feeder B.k3v");
+
+                SystemFixture.Select(fileA);
+                RunAnswered("CompareSettingsFileTo");
+                SystemFixture.Select(fileB);
+                string shown = string.Empty;
+                Studio.View.Module.Document.DocumentCompare document = null;
+                TestEnvironment.WithModalAnswer(form => { shown += TestEnvironment.Texts(form); TestEnvironment.Accept(form); }, () =>
+                {
+                    CommandManager.GetCommand("CompareSettingsFiles").Execute();
+                    document = (Studio.View.Module.Document.DocumentCompare)sDockPanel.Contents.Single(c => c is Studio.View.Module.Document.DocumentCompare);
+                    TestEnvironment.WaitFor(() => document.GetDataForPrint(true).Count > 0 || shown.Length > 0, "the comparison shows rows");
+                });
+                try
+                {
+                    Assert.True(shown.Length == 0, shown);
+                    var rows = document.GetDataForPrint(true).Select(r => (Studio.View.Module.Document.CompareInfo)r.Tag).ToList();
+                    Assert.Equal(new[] { "Nominal current", "Trip delay", "Protection", "Pick-up ratio" }, rows.Select(r => r.NameA));
+                    Assert.Equal(new[] { "Nominal current", "Protection" }, rows.Where(r => r.IsConflict).Select(r => r.NameA));
+                    Assert.Equal(new[] { "1.00 A", "2.50 A" }, new[] { rows[0].ValueA, rows[0].ValueB });
+                    Assert.Equal(new[] { "On", "Off" }, new[] { rows[2].ValueA, rows[2].ValueB });
+                }
+                finally
+                {
+                    document.Close();
+                }
+            }
+        }
+    }
+}
