@@ -142,5 +142,81 @@ namespace SystemsModule.Tests
                 }
             }
         }
+
+        /// <summary>
+        /// Runs a command whose dialogs are answered: the option named choice is chosen, a file
+        /// dialog gets path, any other question Yes or OK; returns what the dialogs said.
+        /// </summary>
+        private static string RunWithFile(string command, string choice, string path)
+        {
+            string shown = string.Empty;
+            TestEnvironment.WithModalAnswer(form =>
+            {
+                shown += TestEnvironment.Texts(form);
+                RadioButton option = TestEnvironment.AllControls(form).OfType<RadioButton>().FirstOrDefault(r => r.Text == choice);
+                if (option != null)
+                    option.Checked = true;
+                TestEnvironment.AnswerFileDialog(form, path);
+                TestEnvironment.Accept(form);
+            }, () => CommandManager.GetCommand(command).Execute());
+            return shown;
+        }
+
+        [Fact]
+        public void ExportSettings_AsCsvAndAsXml_ListsEachSetting()
+        {
+            using (SystemFixture system = new SystemFixture())
+            {
+                DataDevice device = system.AddIec103Device(system.AddBay("North", "110kV", "Feeder 1"), "Relay A");
+                SystemFixture.Select(SystemFixture.AddSettingsFile(device, "Feeder A.k3v"));
+                string csv = Path.Combine(system.Folder, "Feeder A.csv");
+                string xml = Path.Combine(system.Folder, "Feeder A.xml");
+
+                string shown = RunWithFile("SettingsFileExport", "CSV", csv) + RunWithFile("SettingsFileExport", "XML", xml);
+
+                Assert.True(File.Exists(csv) && File.Exists(xml), shown);
+                string[] rows = File.ReadAllLines(csv);
+                Assert.Contains("%RelayType: IEC60870-103", rows);
+                Assert.Equal(new[] { "010.001", "010.002", "010.003", "010.004" }, rows.Where(r => r.StartsWith("\"0")).Select(r => r.Substring(1, 7)));
+                var settings = System.Xml.Linq.XDocument.Load(xml).Descendants("Parameter").ToDictionary(p => (string)p.Attribute("Name"));
+                Assert.Equal(new[] { "Nominal current", "Trip delay", "Protection", "Pick-up ratio" }, settings.Keys);
+                Assert.Equal("1 A", (string)settings["Nominal current"].Element("ValuePresentation"));
+                Assert.Equal("MAIN", (string)settings["Nominal current"].Parent.Attribute("Name"));
+                Assert.Contains("On", settings["Protection"].ToString());
+            }
+        }
+
+        [Fact]
+        public void OpenWithExternalEditor_StartsTheEditorProgramOnTheFile()
+        {
+            using (SystemFixture system = new SystemFixture())
+            {
+                DataDevice device = system.AddIec103Device(system.AddBay("North", "110kV", "Feeder 1"), "Relay A");
+                DataFile file = SystemFixture.AddSettingsFile(device, "Feeder A.k3v");
+                // An editor program in a folder with a space, as on Windows under Program Files:
+                // it writes the arguments it gets.
+                string folder = Path.Combine(system.Folder, "Text Editor");
+                Directory.CreateDirectory(folder);
+                string program = Path.Combine(folder, "edit.sh");
+                string received = Path.Combine(system.Folder, "arguments.txt");
+                File.WriteAllText(program, "#!/bin/sh\nprintf '%s\\n' \"$@\" > '" + received + "'\n");
+                System.Diagnostics.Process.Start("chmod", "+x \"" + program + "\"").WaitForExit();
+                var editor = new Studio.Data.Facade.FilesManagement.FileExternalEditor("Text editor", program, string.Empty, false);
+                TestEnvironment.Files.Editors.Add(editor);
+                try
+                {
+                    SystemFixture.Select(file);
+                    ToolStripMenuItem openWith = new ToolStripMenuItem { Tag = new object[] { editor, string.Empty } };
+                    CommandManager.GetCommand("NodeOpenWith").Execute(openWith, EventArgs.Empty);
+
+                    TestEnvironment.WaitFor(() => File.Exists(received) && File.ReadAllText(received).Length > 0, "the editor program ran");
+                    Assert.Equal(FileUtilities.GetFullPath(file).Replace('\\', '/'), File.ReadAllText(received).Trim().Replace('\\', '/'));
+                }
+                finally
+                {
+                    TestEnvironment.Files.Editors.Remove(editor);
+                }
+            }
+        }
     }
 }

@@ -155,16 +155,19 @@ namespace SystemsModule.Tests
             accept.PerformClick();
         }
 
-        /// <summary>Clicks a dialog's Yes or OK button (the first list entry stays chosen).</summary>
+        /// <summary>
+        /// Clicks a dialog's Yes or OK button (the first list entry stays chosen), or the Close
+        /// button of a progress dialog whose work has ended.
+        /// </summary>
         public static void Accept(Form form)
         {
-            string[] texts = { "Yes", "&Yes", "OK", "&OK", Melrovex.Globalization.LanguageResources.GetString("Yes"), Melrovex.Globalization.LanguageResources.GetString("OK") };
+            string[] texts = { "Yes", "&Yes", "OK", "&OK", Melrovex.Globalization.LanguageResources.GetString("Yes"), Melrovex.Globalization.LanguageResources.GetString("OK"), Melrovex.Globalization.LanguageResources.GetString("Close") };
             Button button = AllControls(form).OfType<Button>().FirstOrDefault(b => b.Visible && b.Enabled && texts.Contains(b.Text));
             if (button != null)
                 button.PerformClick();
         }
 
-        private static System.Collections.Generic.IEnumerable<Control> AllControls(Control parent)
+        public static System.Collections.Generic.IEnumerable<Control> AllControls(Control parent)
         {
             foreach (Control child in parent.Controls)
             {

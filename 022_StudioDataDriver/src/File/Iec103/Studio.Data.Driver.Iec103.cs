@@ -604,7 +604,7 @@ namespace Studio.Data.Driver.File.Iec103
 			foreach (IEC103DotNetDriver.Bridge.Iec103GroupDescByDotNet item in (List<IEC103DotNetDriver.Bridge.Iec103GroupDescByDotNet>)iec103GroupDescByDotNetVecPtr)
 			{
 				current = item;
-				aIec103SettingsGroup = new AIec103SettingsGroupByDotNet(new string(current.name), base.FileId, (int)current.id, 0);
+				aIec103SettingsGroup = new AIec103SettingsGroupByDotNet(new string(current.name).TrimEnd((char)0), base.FileId, (int)current.id, 0);
 				num2 = 0u;
 				if (0u < current.settingCount)
 				{
