@@ -897,6 +897,7 @@ namespace Studio.Forms.Main
             ViewModulesCollection.Instance.Add(new Studio.View.Module.Systems.ViewModule());
             ViewModulesCollection.Instance.Add(new Studio.View.Module.Print.ViewModule());
             ViewModulesCollection.Instance.Add(new Studio.View.Module.VelraBex.EProViewModule());
+            ViewModulesCollection.Instance.Add(new Studio.View.Module.SafeRepository.SafeRepositoryModule());
             ViewModulesCollection.Instance.Install();
         }
 

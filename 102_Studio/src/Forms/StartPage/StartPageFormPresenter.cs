@@ -177,7 +177,7 @@ namespace Studio.Forms.StartPage
                 // If the command lookup or its execution throws, the exception is swallowed and
                 // the click has no visible effect. The same applies to the other link handlers
                 // below.
-                var command = CommandManager.GetCommand("QuickConnect");
+                var command = CommandManager.GetCommand("ShowCreateOpenStorageQuickConnectDialog");
                 command.Execute();
             }
             catch (Exception) { }
@@ -187,7 +187,7 @@ namespace Studio.Forms.StartPage
         {
             try
             {
-                var command = CommandManager.GetCommand("ScanNetwork");
+                var command = CommandManager.GetCommand("ShowCreateOpenStorageScanNetworkDialog");
                 command.Execute();
             }
             catch (Exception) { }

@@ -18,7 +18,7 @@ namespace Studio.Data.Facade.Workers.AddExistingFileWorkers
         /// </summary>
         private void DoWork(string srcFullPath, string dstFullPath)
         {
-            if (!this.CheckAbortingOperationConditions(srcFullPath))
+            if (this.CheckAbortingOperationConditions(srcFullPath))
             {
                 this.ChangeMessage(string.Format("{0}.", LanguageResources.GetString(AreLanguageTerms.OperationFail)));
                 this.Succeeded = false;

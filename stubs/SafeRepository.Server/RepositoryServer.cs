@@ -8,30 +8,55 @@ using System.Threading;
 using Newtonsoft.Json;
 using Newtonsoft.Json.Linq;
 
-namespace Repository.Tests
+// Stand-in for the safe repository web server (the maker's online document service, which can't be
+// had): a small HTTP server on 127.0.0.1 answering the calls of the repository client (033) that the
+// program makes: log in, the user, the token check, a product's document list and tags, upload and
+// download. One user, given on the command line; documents kept in memory; every call but the login
+// needs the token the login handed out.
+namespace SafeRepository.Server
 {
-    /// <summary>
-    /// A small repository web server on 127.0.0.1 (the address App.config gives the client): one user,
-    /// documents kept in memory, every call but the login needs the token the login handed out.
-    /// </summary>
-    internal sealed class RepositoryServer : IDisposable
+    public sealed class RepositoryServer : IDisposable
     {
-        public const string Prefix = "http://127.0.0.1:52817/sr/";
+        /// <summary>
+        /// Serves until the process ends: mono SafeRepository.Server.exe &lt;port&gt; &lt;login&gt; &lt;password&gt;
+        /// </summary>
+        public static int Main(string[] args)
+        {
+            int port;
+            if (args.Length != 3 || !int.TryParse(args[0], out port))
+            {
+                Console.Error.WriteLine("usage: mono SafeRepository.Server.exe <port> <login> <password>");
+                return 1;
+            }
+            using (RepositoryServer server = new RepositoryServer(port, args[1], args[2]))
+            {
+                Console.WriteLine("Safe repository on " + server.Prefix + " (the client's SafeRepositoryWebAPIUrl: " + server.Prefix.TrimEnd('/') + ")");
+                Thread.Sleep(Timeout.Infinite);
+            }
+            return 0;
+        }
+
+        public readonly string Prefix;
 
         private class Document
         {
             public string Id, ProductRef, Serial, Name;
             public string[] Tags;
             public byte[] Bytes;
+            public DateTime Created;
         }
 
         private readonly HttpListener listener = new HttpListener();
         private readonly List<Document> documents = new List<Document>();
         private readonly Thread thread;
+        private readonly string login, password;
         private string token;
 
-        public RepositoryServer()
+        public RepositoryServer(int port, string login, string password)
         {
+            this.login = login;
+            this.password = password;
+            Prefix = "http://127.0.0.1:" + port + "/sr/";
             listener.Prefixes.Add(Prefix);
             listener.Start();
             thread = new Thread(Serve) { IsBackground = true };
@@ -58,6 +83,7 @@ namespace Repository.Tests
                 }
                 try
                 {
+                    Console.WriteLine(context.Request.HttpMethod + " " + context.Request.Url.PathAndQuery);
                     Handle(context.Request, context.Response);
                 }
                 catch (Exception ex)
@@ -79,8 +105,8 @@ namespace Repository.Tests
 
             if (route == "Auth/Login" && request.HttpMethod == "POST")
             {
-                var login = JObject.Parse(Encoding.UTF8.GetString(body));
-                if ((string)login["Login"] != "jdoe" || (string)login["Password"] != "secret")
+                var given = JObject.Parse(Encoding.UTF8.GetString(body));
+                if ((string)given["Login"] != login || (string)given["Password"] != password)
                 {
                     Reply(response, HttpStatusCode.Unauthorized, "\"Bad credentials\"");
                     return;
@@ -97,14 +123,18 @@ namespace Repository.Tests
 
             var query = request.QueryString;
             string[] parts = route.Split('/');
-            if (route == "User/Get")
+            if (route == "Auth/IsTokenActive")
             {
-                Reply(response, HttpStatusCode.OK, JsonConvert.SerializeObject(new { FirstName = "Jane", LastName = "Doe", Email = "jdoe@example.org" }));
+                Reply(response, HttpStatusCode.OK, "true");
+            }
+            else if (route == "User/Get")
+            {
+                Reply(response, HttpStatusCode.OK, JsonConvert.SerializeObject(new { FirstName = login, LastName = string.Empty, Email = login }));
             }
             else if (route == "Document/ListSpecific")
             {
                 var found = documents.Where(d => d.ProductRef == query["productRef"] && d.Serial == query["productSerialNumber"])
-                    .Select(d => new { d.Id, d.Name, Extension = Path.GetExtension(d.Name), Size = d.Bytes.Length, Version = "1" });
+                    .Select(d => new { d.Id, d.Name, Extension = Path.GetExtension(d.Name), Size = d.Bytes.Length, Version = "1", CreationDate = d.Created, LastModificationDate = d.Created });
                 Reply(response, HttpStatusCode.OK, JsonConvert.SerializeObject(found));
             }
             else if (parts.Length == 3 && parts[0] == "Document" && parts[2] == "Tags")
@@ -118,7 +148,8 @@ namespace Repository.Tests
                     Id = Guid.NewGuid().ToString("N"),
                     ProductRef = query["productRef"],
                     Serial = query["productSerialNumber"],
-                    Tags = query.GetValues("tags") ?? new string[0]
+                    Tags = query.GetValues("tags") ?? new string[0],
+                    Created = DateTime.Now
                 };
                 ReadUploadedFile(request.ContentType, body, document);
                 documents.Add(document);
