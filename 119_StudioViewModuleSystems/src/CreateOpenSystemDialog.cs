@@ -66,10 +66,13 @@ namespace Studio.View.Module.Systems
 
         private void mCreateSystemLC_SelectLink(object sender, EventArgs e)
         {
-            // The dialog is hidden and pending messages are processed so it is off screen before
-            // the command runs. The finally block runs the command even if hiding throws.
+            // The dialog ends (its result set: under Mono hiding alone leaves its modal loop running
+            // and the program's windows disabled) and is hidden, and pending messages are processed so
+            // it is off screen before the command runs. The finally block runs the command even if
+            // hiding throws.
             try
             {
+                this.DialogResult = DialogResult.OK;
                 this.Hide();
                 Application.DoEvents();
             }
@@ -83,6 +86,7 @@ namespace Studio.View.Module.Systems
         {
             try
             {
+                this.DialogResult = DialogResult.OK;
                 this.Hide();
                 Application.DoEvents();
             }

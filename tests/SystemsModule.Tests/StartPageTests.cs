@@ -50,17 +50,20 @@ namespace SystemsModule.Tests
         }
 
         [Fact]
-        public void StartPage_QuickConnectAndScanNetworkOpenTheSystemsModulesSelectSystemDialog()
+        public void StartPage_QuickConnectAndScanNetworkOpenTheSystemsModulesSelectSystemDialog_ItsNewSystemLinkAsksForTheSystem()
         {
             TestEnvironment.Init();
             var module = new Studio.View.Module.Systems.ViewModule();
             List<string> instructions = new List<string>();
+            bool newSystemAsked = false, selectDialogRunning = false;
             try
             {
                 Assert.True(module.Install());
                 object presenter = typeof(StartPageForm).GetField("mPresenter", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(StartPageForm.Instance);
 
-                // each link's dialog is read and cancelled from this thread
+                // Quick connect's dialog takes its New system link, whose dialog (cancelled) comes once
+                // the select dialog has ended (else it would keep the program's windows disabled); Scan
+                // network's dialog is closed
                 using (Timer closer = new Timer { Interval = 50 })
                 {
                     closer.Tick += (s, e) =>
@@ -68,7 +71,20 @@ namespace SystemsModule.Tests
                         foreach (CreateOpenSystemDialog dialog in Application.OpenForms.OfType<CreateOpenSystemDialog>().Where(d => d.Visible).ToList())
                         {
                             instructions.Add(dialog.Controls.Find("mLabelInstruction", true).Single().Text);
-                            dialog.Close();
+                            if (instructions.Count > 1)
+                            {
+                                dialog.Close();
+                                continue;
+                            }
+                            Control newSystem = dialog.Controls.Find("mCreateSystemLC", true).Single();
+                            dialog.BeginInvoke((Action)(() => typeof(Control).GetMethod("OnMouseClick", BindingFlags.NonPublic | BindingFlags.Instance)
+                                .Invoke(newSystem, new object[] { new MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0) })));
+                        }
+                        foreach (StorageMaintainDialog dialog in Application.OpenForms.OfType<StorageMaintainDialog>().Where(d => d.Visible).ToList())
+                        {
+                            newSystemAsked = true;
+                            selectDialogRunning = Application.OpenForms.OfType<CreateOpenSystemDialog>().Any();
+                            dialog.DialogResult = DialogResult.Cancel;
                         }
                     };
                     closer.Start();
@@ -77,6 +93,8 @@ namespace SystemsModule.Tests
                 }
 
                 Assert.Equal(new[] { LanguageResources.GetString("PleaseSelectSystemForQuickConnect") + ":", LanguageResources.GetString("SelectSystemForScanNetwork") + ":" }, instructions);
+                Assert.True(newSystemAsked);
+                Assert.False(selectDialogRunning);
             }
             finally
             {
