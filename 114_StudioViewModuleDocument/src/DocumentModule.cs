@@ -802,6 +802,19 @@ namespace Studio.View.Module.Document
 
                     dialog.Start(ServicesManager.Get<IApplicationController>().GetActiveForm());
                     dialog.Dispose();
+
+                    // Link the added file; one that was overwritten is in the folder already
+                    if (worker.Succeeded)
+                    {
+                        foreach (IElement element in worker.ResultElements)
+                        {
+                            IDatabaseElement dbElement = element as IDatabaseElement;
+                            if (dbElement != null && !folder.Elements.Contains(dbElement))
+                            {
+                                DataFacade.MainContainer.Insert(dbElement, folder);
+                            }
+                        }
+                    }
                 }
             }
         }

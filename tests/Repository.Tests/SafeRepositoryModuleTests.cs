@@ -20,11 +20,11 @@ namespace Repository.Tests
 {
     /// <summary>
     /// The safe repository commands as the program runs them, against the repository stand-in on
-    /// 127.0.0.1:52817 (App.config): log in, send a device's files, browse them and add one back.
+    /// 127.0.0.1:52818 (App.config): log in, send a device's files, browse them and add one back.
     /// </summary>
     public class SafeRepositoryModuleTests
     {
-        private const int Port = 52817;
+        private const int Port = 52818;
 
         private static readonly SafeRepositoryModule Module = new SafeRepositoryModule();
 
