@@ -37,16 +37,25 @@ namespace CurveTool.Tests
         }
 
         /// <summary>
-        /// Runs the body with a Forms timer on this thread that closes any modal box the body raises.
+        /// Runs the body with a Forms timer on this thread that closes any modal box the body raises;
+        /// a file dialog (Mono's own window) is answered with the file name and Save, as a user does.
         /// </summary>
-        private static void WithBoxCloser(Action body)
+        private static void WithBoxCloser(Action body, string saveAs = null)
         {
             using (var timer = new Timer { Interval = 200 })
             {
                 timer.Tick += (s, e) =>
                 {
                     foreach (Form f in Application.OpenForms.Cast<Form>().Where(f => f.Modal).ToList())
-                        f.Close();
+                    {
+                        if (saveAs != null && f.GetType().FullName == "System.Windows.Forms.CommonDialog+DialogForm")
+                        {
+                            FindAll<ComboBox>(f).First(c => c.DropDownStyle == ComboBoxStyle.DropDown).Text = saveAs;
+                            FindAll<Button>(f).First(b => b.Text.Replace("&", "") == "Save").PerformClick();
+                        }
+                        else
+                            f.Close();
+                    }
                 };
                 timer.Start();
                 body();
@@ -136,14 +145,14 @@ namespace CurveTool.Tests
                     Curve product = MakeFormulaCurve(document);
                     SaveAndReopen(graph, document, product, "product.crv", eSaveMode.eAsProductCurve);
 
-                    product.FileDir = mFolder;
-                    product.FileName = "device.dcc";
+                    // a curve with no folder yet is saved through the Save As dialog
+                    product.FileDir = "";
                     Assert.Equal(0, graph.SaveCurve(product, eSaveMode.eAsDccFile));
                     product.LockRelease();
                     Assert.True(new FileInfo(Path.Combine(mFolder, "device.dcc")).Length > 0);
                     graph.Hide();
                 }
-            });
+            }, Path.Combine(mFolder, "device.dcc"));
         }
 
         [Fact]
