@@ -806,325 +806,332 @@ Partial Class frmMCLEditor
         Me.lblEthernetDBLockTimeoutUnits.Text = "Ethernet DB lock timeout units"
         Me.lblEthernetDBLockTimeoutUnits.AutoSize = True
         Me.lblEthernetDBLockTimeoutUnits.Name = "lblEthernetDBLockTimeoutUnits"
-        Me.gmpBlank.Controls.Add(Me.lblEthernetDBLockTimeoutUnits)
+        Me.cTableLayoutPanel.Controls.Add(Me.lblEthernetDBLockTimeoutUnits, 2, 6)
         Me.radEthernetCopper.Text = "Ethernet copper"
         Me.radEthernetCopper.AutoSize = True
         Me.radEthernetCopper.Name = "radEthernetCopper"
-        Me.gmpBlank.Controls.Add(Me.radEthernetCopper)
+        Me.cTableLayoutPanel.Controls.Add(Me.radEthernetCopper, 2, 4)
         Me.radEthernetFibre.Text = "Ethernet fibre"
         Me.radEthernetFibre.AutoSize = True
         Me.radEthernetFibre.Name = "radEthernetFibre"
-        Me.gmpBlank.Controls.Add(Me.radEthernetFibre)
+        Me.cTableLayoutPanel.Controls.Add(Me.radEthernetFibre, 1, 4)
         Me.lblEthernetDBLockTimeout.Text = "Ethernet DB lock timeout"
         Me.lblEthernetDBLockTimeout.AutoSize = True
         Me.lblEthernetDBLockTimeout.Name = "lblEthernetDBLockTimeout"
-        Me.gmpBlank.Controls.Add(Me.lblEthernetDBLockTimeout)
+        Me.cTableLayoutPanel.Controls.Add(Me.lblEthernetDBLockTimeout, 0, 6)
         Me.chkVLANEnabled.Text = "VLAN enabled"
         Me.chkVLANEnabled.AutoSize = True
         Me.chkVLANEnabled.Name = "chkVLANEnabled"
-        Me.gmpBlank.Controls.Add(Me.chkVLANEnabled)
+        Me.pnlEthernetVLANAndPortAssgignmentsCheckboxes.Controls.Add(Me.chkVLANEnabled)
         Me.chkPortAssignmentEnabled.Text = "Port assignment enabled"
         Me.chkPortAssignmentEnabled.AutoSize = True
         Me.chkPortAssignmentEnabled.Name = "chkPortAssignmentEnabled"
-        Me.gmpBlank.Controls.Add(Me.chkPortAssignmentEnabled)
+        Me.pnlEthernetVLANAndPortAssgignmentsCheckboxes.Controls.Add(Me.chkPortAssignmentEnabled)
         Me.lblEthernetDefaultMedia.Text = "Ethernet default media"
         Me.lblEthernetDefaultMedia.AutoSize = True
         Me.lblEthernetDefaultMedia.Name = "lblEthernetDefaultMedia"
-        Me.gmpBlank.Controls.Add(Me.lblEthernetDefaultMedia)
+        Me.cTableLayoutPanel.Controls.Add(Me.lblEthernetDefaultMedia, 0, 4)
         Me.pnlEthernetVLANAndPortAssgignmentsCheckboxes.AutoSize = True
         Me.pnlEthernetVLANAndPortAssgignmentsCheckboxes.Dock = System.Windows.Forms.DockStyle.Fill
         Me.pnlEthernetVLANAndPortAssgignmentsCheckboxes.Name = "pnlEthernetVLANAndPortAssgignmentsCheckboxes"
-        Me.gmpBlank.Controls.Add(Me.pnlEthernetVLANAndPortAssgignmentsCheckboxes)
+        Me.cTableLayoutPanel.Controls.Add(Me.pnlEthernetVLANAndPortAssgignmentsCheckboxes, 0, 5)
         Me.pnlEthernetFieldsLabels.AutoSize = True
         Me.pnlEthernetFieldsLabels.Dock = System.Windows.Forms.DockStyle.Fill
         Me.pnlEthernetFieldsLabels.Name = "pnlEthernetFieldsLabels"
-        Me.gmpBlank.Controls.Add(Me.pnlEthernetFieldsLabels)
+        Me.TableLayoutPanel6.Controls.Add(Me.pnlEthernetFieldsLabels, 0, 3)
         Me.lblEthernetGatewayAddress.Text = "Ethernet gateway address"
         Me.lblEthernetGatewayAddress.AutoSize = True
         Me.lblEthernetGatewayAddress.Name = "lblEthernetGatewayAddress"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblEthernetGatewayAddress)
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblEthernetGatewayAddress, 0, 3)
         Me.lblEthernetSubNetMask.Text = "Ethernet sub net mask"
         Me.lblEthernetSubNetMask.AutoSize = True
         Me.lblEthernetSubNetMask.Name = "lblEthernetSubNetMask"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblEthernetSubNetMask)
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblEthernetSubNetMask, 0, 2)
         Me.lblVLANId.Text = "VLAN id"
         Me.lblVLANId.AutoSize = True
         Me.lblVLANId.Name = "lblVLANId"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblVLANId)
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblVLANId, 0, 0)
         Me.lblEthernetIPAddress.Text = "Ethernet IP address"
         Me.lblEthernetIPAddress.AutoSize = True
         Me.lblEthernetIPAddress.Name = "lblEthernetIPAddress"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblEthernetIPAddress)
+        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblEthernetIPAddress, 0, 1)
         Me.lblSubstationVersion.Text = "Substation version"
         Me.lblSubstationVersion.AutoSize = True
         Me.lblSubstationVersion.Name = "lblSubstationVersion"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblSubstationVersion)
+        Me.TableLayoutPanel1.Controls.Add(Me.lblSubstationVersion, 0, 6)
         Me.txtSubstationVersion.Name = "txtSubstationVersion"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.txtSubstationVersion)
+        Me.txtSubstationVersion.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel1.Controls.Add(Me.txtSubstationVersion, 1, 6)
         Me.txtSubstationID.Name = "txtSubstationID"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.txtSubstationID)
+        Me.txtSubstationID.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel1.Controls.Add(Me.txtSubstationID, 1, 5)
         Me.lblSubstationID.Text = "Substation ID"
         Me.lblSubstationID.AutoSize = True
         Me.lblSubstationID.Name = "lblSubstationID"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblSubstationID)
+        Me.TableLayoutPanel1.Controls.Add(Me.lblSubstationID, 0, 5)
         Me.lblIEDSupportedModelNumbers.Text = "IED supported model numbers"
         Me.lblIEDSupportedModelNumbers.AutoSize = True
         Me.lblIEDSupportedModelNumbers.Name = "lblIEDSupportedModelNumbers"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblIEDSupportedModelNumbers)
+        Me.TableLayoutPanel4.Controls.Add(Me.lblIEDSupportedModelNumbers, 0, 1)
         Me.lblIEDDescription.Text = "IED description"
         Me.lblIEDDescription.AutoSize = True
         Me.lblIEDDescription.Name = "lblIEDDescription"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblIEDDescription)
+        Me.TableLayoutPanel1.Controls.Add(Me.lblIEDDescription, 0, 1)
         Me.txtIEDDescription.Name = "txtIEDDescription"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.txtIEDDescription)
+        Me.txtIEDDescription.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel1.Controls.Add(Me.txtIEDDescription, 1, 1)
         Me.lblIEDType.Text = "IED type"
         Me.lblIEDType.AutoSize = True
         Me.lblIEDType.Name = "lblIEDType"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblIEDType)
+        Me.TableLayoutPanel1.Controls.Add(Me.lblIEDType, 0, 2)
         Me.txtIEDType.Name = "txtIEDType"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.txtIEDType)
+        Me.txtIEDType.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel1.Controls.Add(Me.txtIEDType, 1, 2)
         Me.lblIEDConfigRev.Text = "IED config rev"
         Me.lblIEDConfigRev.AutoSize = True
         Me.lblIEDConfigRev.Name = "lblIEDConfigRev"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblIEDConfigRev)
+        Me.TableLayoutPanel1.Controls.Add(Me.lblIEDConfigRev, 0, 3)
         Me.txtIEDConfigRev.Name = "txtIEDConfigRev"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.txtIEDConfigRev)
+        Me.txtIEDConfigRev.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel1.Controls.Add(Me.txtIEDConfigRev, 1, 3)
         Me.txtIEDName.Name = "txtIEDName"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.txtIEDName)
+        Me.txtIEDName.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel1.Controls.Add(Me.txtIEDName, 1, 0)
         Me.lblIEDName.Text = "IED name"
         Me.lblIEDName.AutoSize = True
         Me.lblIEDName.Name = "lblIEDName"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblIEDName)
+        Me.TableLayoutPanel1.Controls.Add(Me.lblIEDName, 0, 0)
         Me.lblEthernetTCPKeepAliveUnits.Text = "Ethernet TCP keep alive units"
         Me.lblEthernetTCPKeepAliveUnits.AutoSize = True
         Me.lblEthernetTCPKeepAliveUnits.Name = "lblEthernetTCPKeepAliveUnits"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblEthernetTCPKeepAliveUnits)
+        Me.cTableLayoutPanel.Controls.Add(Me.lblEthernetTCPKeepAliveUnits, 2, 7)
         Me.lblEthernetTCPKeepAlive.Text = "Ethernet TCP keep alive"
         Me.lblEthernetTCPKeepAlive.AutoSize = True
         Me.lblEthernetTCPKeepAlive.Name = "lblEthernetTCPKeepAlive"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblEthernetTCPKeepAlive)
+        Me.cTableLayoutPanel.Controls.Add(Me.lblEthernetTCPKeepAlive, 0, 7)
         Me.cmbExtRefDefault.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.cmbExtRefDefault.Name = "cmbExtRefDefault"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.cmbExtRefDefault)
+        Me.gmpBlank.Controls.Add(Me.cmbExtRefDefault)
         Me.lblExtRefDefault.Text = "Ext ref default"
         Me.lblExtRefDefault.AutoSize = True
         Me.lblExtRefDefault.Name = "lblExtRefDefault"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblExtRefDefault)
+        Me.gmpBlank.Controls.Add(Me.lblExtRefDefault)
         Me.cmbExtRefExpression.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.cmbExtRefExpression.Name = "cmbExtRefExpression"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.cmbExtRefExpression)
+        Me.gmpBlank.Controls.Add(Me.cmbExtRefExpression)
         Me.lblExtRefExpression.Text = "Ext ref expression"
         Me.lblExtRefExpression.AutoSize = True
         Me.lblExtRefExpression.Name = "lblExtRefExpression"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblExtRefExpression)
+        Me.gmpBlank.Controls.Add(Me.lblExtRefExpression)
         Me.lblExtRefSrcPath.Text = "Ext ref src path"
         Me.lblExtRefSrcPath.AutoSize = True
         Me.lblExtRefSrcPath.Name = "lblExtRefSrcPath"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblExtRefSrcPath)
+        Me.gmpBlank.Controls.Add(Me.lblExtRefSrcPath)
         Me.lblExtRefDataObjectIndex.Text = "Ext ref data object index"
         Me.lblExtRefDataObjectIndex.AutoSize = True
         Me.lblExtRefDataObjectIndex.Name = "lblExtRefDataObjectIndex"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblExtRefDataObjectIndex)
+        Me.gmpBlank.Controls.Add(Me.lblExtRefDataObjectIndex)
         Me.cmbExtRefDataType.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.cmbExtRefDataType.Name = "cmbExtRefDataType"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.cmbExtRefDataType)
+        Me.gmpBlank.Controls.Add(Me.cmbExtRefDataType)
         Me.lblExtRefAppID.Text = "Ext ref app ID"
         Me.lblExtRefAppID.AutoSize = True
         Me.lblExtRefAppID.Name = "lblExtRefAppID"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblExtRefAppID)
+        Me.gmpBlank.Controls.Add(Me.lblExtRefAppID)
         Me.txtExtRefDataset.Name = "txtExtRefDataset"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.txtExtRefDataset)
+        Me.gmpBlank.Controls.Add(Me.txtExtRefDataset)
         Me.lblExtRefDataset.Text = "Ext ref dataset"
         Me.lblExtRefDataset.AutoSize = True
         Me.lblExtRefDataset.Name = "lblExtRefDataset"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblExtRefDataset)
+        Me.gmpBlank.Controls.Add(Me.lblExtRefDataset)
         Me.lblExtRefConfigRev.Text = "Ext ref config rev"
         Me.lblExtRefConfigRev.AutoSize = True
         Me.lblExtRefConfigRev.Name = "lblExtRefConfigRev"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblExtRefConfigRev)
+        Me.gmpBlank.Controls.Add(Me.lblExtRefConfigRev)
         Me.txtExtRefGoID.Name = "txtExtRefGoID"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.txtExtRefGoID)
+        Me.gmpBlank.Controls.Add(Me.txtExtRefGoID)
         Me.lblExtRefGoID.Text = "Ext ref go ID"
         Me.lblExtRefGoID.AutoSize = True
         Me.lblExtRefGoID.Name = "lblExtRefGoID"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblExtRefGoID)
+        Me.gmpBlank.Controls.Add(Me.lblExtRefGoID)
         Me.lblPublishDataset.Text = "Publish dataset"
         Me.lblPublishDataset.AutoSize = True
         Me.lblPublishDataset.Name = "lblPublishDataset"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblPublishDataset)
+        Me.gmpBlank.Controls.Add(Me.lblPublishDataset)
         Me.lblPublishConfigRev.Text = "Publish config rev"
         Me.lblPublishConfigRev.AutoSize = True
         Me.lblPublishConfigRev.Name = "lblPublishConfigRev"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblPublishConfigRev)
+        Me.gmpBlank.Controls.Add(Me.lblPublishConfigRev)
         Me.txtPublishGoID.Name = "txtPublishGoID"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.txtPublishGoID)
+        Me.gmpBlank.Controls.Add(Me.txtPublishGoID)
         Me.lblPublishGoID.Text = "Publish go ID"
         Me.lblPublishGoID.AutoSize = True
         Me.lblPublishGoID.Name = "lblPublishGoID"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblPublishGoID)
+        Me.gmpBlank.Controls.Add(Me.lblPublishGoID)
         Me.macPubInterfaceMACAddress.Name = "macPubInterfaceMACAddress"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.macPubInterfaceMACAddress)
+        Me.gmpBlank.Controls.Add(Me.macPubInterfaceMACAddress)
         Me.macOldPubInterface1MACAddress.Name = "macOldPubInterface1MACAddress"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.macOldPubInterface1MACAddress)
+        Me.gmpBlank.Controls.Add(Me.macOldPubInterface1MACAddress)
         Me.macOldPubInterface2MACAddress.Name = "macOldPubInterface2MACAddress"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.macOldPubInterface2MACAddress)
+        Me.gmpBlank.Controls.Add(Me.macOldPubInterface2MACAddress)
         Me.numPubInterfaceVlanPriority.Maximum = 4294967295D
         Me.numPubInterfaceVlanPriority.Name = "numPubInterfaceVlanPriority"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.numPubInterfaceVlanPriority)
+        Me.gmpBlank.Controls.Add(Me.numPubInterfaceVlanPriority)
         Me.numOldPubInterface1VlanPriority.Maximum = 4294967295D
         Me.numOldPubInterface1VlanPriority.Name = "numOldPubInterface1VlanPriority"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.numOldPubInterface1VlanPriority)
+        Me.gmpBlank.Controls.Add(Me.numOldPubInterface1VlanPriority)
         Me.numOldPubInterface2VlanPriority.Maximum = 4294967295D
         Me.numOldPubInterface2VlanPriority.Name = "numOldPubInterface2VlanPriority"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.numOldPubInterface2VlanPriority)
+        Me.gmpBlank.Controls.Add(Me.numOldPubInterface2VlanPriority)
         Me.numPubInterfaceVlanId.Maximum = 4294967295D
         Me.numPubInterfaceVlanId.Name = "numPubInterfaceVlanId"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.numPubInterfaceVlanId)
+        Me.gmpBlank.Controls.Add(Me.numPubInterfaceVlanId)
         Me.numOldPubInterface1VlanId.Maximum = 4294967295D
         Me.numOldPubInterface1VlanId.Name = "numOldPubInterface1VlanId"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.numOldPubInterface1VlanId)
+        Me.gmpBlank.Controls.Add(Me.numOldPubInterface1VlanId)
         Me.numOldPubInterface2VlanId.Maximum = 4294967295D
         Me.numOldPubInterface2VlanId.Name = "numOldPubInterface2VlanId"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.numOldPubInterface2VlanId)
+        Me.gmpBlank.Controls.Add(Me.numOldPubInterface2VlanId)
         Me.numPubInterfaceAppID.Maximum = 4294967295D
         Me.numPubInterfaceAppID.Name = "numPubInterfaceAppID"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.numPubInterfaceAppID)
+        Me.gmpBlank.Controls.Add(Me.numPubInterfaceAppID)
         Me.numOldPubInterface1AppID.Maximum = 4294967295D
         Me.numOldPubInterface1AppID.Name = "numOldPubInterface1AppID"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.numOldPubInterface1AppID)
+        Me.gmpBlank.Controls.Add(Me.numOldPubInterface1AppID)
         Me.numOldPubInterface2AppID.Maximum = 4294967295D
         Me.numOldPubInterface2AppID.Name = "numOldPubInterface2AppID"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.numOldPubInterface2AppID)
+        Me.gmpBlank.Controls.Add(Me.numOldPubInterface2AppID)
         Me.btnOldPubInterface1Copy.Text = "Old pub interface 1 copy"
         Me.btnOldPubInterface1Copy.Name = "btnOldPubInterface1Copy"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.btnOldPubInterface1Copy)
+        Me.gmpBlank.Controls.Add(Me.btnOldPubInterface1Copy)
         Me.btnOldPubInterface2Copy.Text = "Old pub interface 2 copy"
         Me.btnOldPubInterface2Copy.Name = "btnOldPubInterface2Copy"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.btnOldPubInterface2Copy)
+        Me.gmpBlank.Controls.Add(Me.btnOldPubInterface2Copy)
         Me.lblPubInterfaceVlanPriority.Text = "Pub interface vlan priority"
         Me.lblPubInterfaceVlanPriority.AutoSize = True
         Me.lblPubInterfaceVlanPriority.Name = "lblPubInterfaceVlanPriority"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblPubInterfaceVlanPriority)
+        Me.gmpBlank.Controls.Add(Me.lblPubInterfaceVlanPriority)
         Me.lblPubInterfaceVlanId.Text = "Pub interface vlan id"
         Me.lblPubInterfaceVlanId.AutoSize = True
         Me.lblPubInterfaceVlanId.Name = "lblPubInterfaceVlanId"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblPubInterfaceVlanId)
+        Me.gmpBlank.Controls.Add(Me.lblPubInterfaceVlanId)
         Me.lblPubInterfaceAppID.Text = "Pub interface app ID"
         Me.lblPubInterfaceAppID.AutoSize = True
         Me.lblPubInterfaceAppID.Name = "lblPubInterfaceAppID"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblPubInterfaceAppID)
+        Me.gmpBlank.Controls.Add(Me.lblPubInterfaceAppID)
         Me.lblPubInterfaceMACAddress.Text = "Pub interface MAC address"
         Me.lblPubInterfaceMACAddress.AutoSize = True
         Me.lblPubInterfaceMACAddress.Name = "lblPubInterfaceMACAddress"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblPubInterfaceMACAddress)
+        Me.gmpBlank.Controls.Add(Me.lblPubInterfaceMACAddress)
         Me.lblOldPubInterfaceVlanPriority.Text = "Old pub interface vlan priority"
         Me.lblOldPubInterfaceVlanPriority.AutoSize = True
         Me.lblOldPubInterfaceVlanPriority.Name = "lblOldPubInterfaceVlanPriority"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblOldPubInterfaceVlanPriority)
+        Me.gmpBlank.Controls.Add(Me.lblOldPubInterfaceVlanPriority)
         Me.lblOldPubInterface1.Text = "Old pub interface 1"
         Me.lblOldPubInterface1.AutoSize = True
         Me.lblOldPubInterface1.Name = "lblOldPubInterface1"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblOldPubInterface1)
+        Me.gmpBlank.Controls.Add(Me.lblOldPubInterface1)
         Me.lblOldPubInterface2.Text = "Old pub interface 2"
         Me.lblOldPubInterface2.AutoSize = True
         Me.lblOldPubInterface2.Name = "lblOldPubInterface2"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblOldPubInterface2)
+        Me.gmpBlank.Controls.Add(Me.lblOldPubInterface2)
         Me.lblOldPubInterfaceVlanId.Text = "Old pub interface vlan id"
         Me.lblOldPubInterfaceVlanId.AutoSize = True
         Me.lblOldPubInterfaceVlanId.Name = "lblOldPubInterfaceVlanId"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblOldPubInterfaceVlanId)
+        Me.gmpBlank.Controls.Add(Me.lblOldPubInterfaceVlanId)
         Me.lblOldPubInterfaceAppID.Text = "Old pub interface app ID"
         Me.lblOldPubInterfaceAppID.AutoSize = True
         Me.lblOldPubInterfaceAppID.Name = "lblOldPubInterfaceAppID"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblOldPubInterfaceAppID)
+        Me.gmpBlank.Controls.Add(Me.lblOldPubInterfaceAppID)
         Me.lblOldPubInterfaceMACAddress.Text = "Old pub interface MAC address"
         Me.lblOldPubInterfaceMACAddress.AutoSize = True
         Me.lblOldPubInterfaceMACAddress.Name = "lblOldPubInterfaceMACAddress"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblOldPubInterfaceMACAddress)
+        Me.gmpBlank.Controls.Add(Me.lblOldPubInterfaceMACAddress)
         Me.txtSNTPSubNetwork.Name = "txtSNTPSubNetwork"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.txtSNTPSubNetwork)
+        Me.gmpBlank.Controls.Add(Me.txtSNTPSubNetwork)
         Me.lblSNTPSubNetwork.Text = "SNTP sub network"
         Me.lblSNTPSubNetwork.AutoSize = True
         Me.lblSNTPSubNetwork.Name = "lblSNTPSubNetwork"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblSNTPSubNetwork)
+        Me.gmpBlank.Controls.Add(Me.lblSNTPSubNetwork)
         Me.txtSNTPAPName.Name = "txtSNTPAPName"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.txtSNTPAPName)
+        Me.gmpBlank.Controls.Add(Me.txtSNTPAPName)
         Me.lblSNTPAPName.Text = "SNTPAP name"
         Me.lblSNTPAPName.AutoSize = True
         Me.lblSNTPAPName.Name = "lblSNTPAPName"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblSNTPAPName)
+        Me.gmpBlank.Controls.Add(Me.lblSNTPAPName)
         Me.ipcSNTPIPAddress.Name = "ipcSNTPIPAddress"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.ipcSNTPIPAddress)
+        Me.gmpBlank.Controls.Add(Me.ipcSNTPIPAddress)
         Me.lblSNTPIPAddress.Text = "SNTPIP address"
         Me.lblSNTPIPAddress.AutoSize = True
         Me.lblSNTPIPAddress.Name = "lblSNTPIPAddress"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblSNTPIPAddress)
+        Me.gmpBlank.Controls.Add(Me.lblSNTPIPAddress)
         Me.lblPublishIncrement.Text = "Publish increment"
         Me.lblPublishIncrement.AutoSize = True
         Me.lblPublishIncrement.Name = "lblPublishIncrement"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblPublishIncrement)
+        Me.gmpBlank.Controls.Add(Me.lblPublishIncrement)
         Me.lblPublishMaxTimeUnits.Text = "Publish max time units"
         Me.lblPublishMaxTimeUnits.AutoSize = True
         Me.lblPublishMaxTimeUnits.Name = "lblPublishMaxTimeUnits"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblPublishMaxTimeUnits)
+        Me.gmpBlank.Controls.Add(Me.lblPublishMaxTimeUnits)
         Me.lblPublishMinTimeUnits.Text = "Publish min time units"
         Me.lblPublishMinTimeUnits.AutoSize = True
         Me.lblPublishMinTimeUnits.Name = "lblPublishMinTimeUnits"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblPublishMinTimeUnits)
+        Me.gmpBlank.Controls.Add(Me.lblPublishMinTimeUnits)
         Me.lblPublishMaxTime.Text = "Publish max time"
         Me.lblPublishMaxTime.AutoSize = True
         Me.lblPublishMaxTime.Name = "lblPublishMaxTime"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblPublishMaxTime)
+        Me.gmpBlank.Controls.Add(Me.lblPublishMaxTime)
         Me.lblPublishMinTime.Text = "Publish min time"
         Me.lblPublishMinTime.AutoSize = True
         Me.lblPublishMinTime.Name = "lblPublishMinTime"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblPublishMinTime)
+        Me.gmpBlank.Controls.Add(Me.lblPublishMinTime)
         Me.cmbPublishDataset.Name = "cmbPublishDataset"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.cmbPublishDataset)
+        Me.gmpBlank.Controls.Add(Me.cmbPublishDataset)
         Me.TextBox1.Name = "TextBox1"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.TextBox1)
+        Me.gmpBlank.Controls.Add(Me.TextBox1)
         Me.Label6.AutoSize = True
         Me.Label6.Name = "Label6"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.Label6)
+        Me.gmpBlank.Controls.Add(Me.Label6)
         Me.Label7.AutoSize = True
         Me.Label7.Name = "Label7"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.Label7)
+        Me.gmpBlank.Controls.Add(Me.Label7)
         Me.ComboBox1.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.ComboBox1.Name = "ComboBox1"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.ComboBox1)
+        Me.gmpBlank.Controls.Add(Me.ComboBox1)
         Me.Label8.AutoSize = True
         Me.Label8.Name = "Label8"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.Label8)
+        Me.gmpBlank.Controls.Add(Me.Label8)
         Me.Label9.AutoSize = True
         Me.Label9.Name = "Label9"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.Label9)
+        Me.gmpBlank.Controls.Add(Me.Label9)
         Me.TextBox2.Name = "TextBox2"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.TextBox2)
+        Me.gmpBlank.Controls.Add(Me.TextBox2)
         Me.Label10.AutoSize = True
         Me.Label10.Name = "Label10"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.Label10)
+        Me.gmpBlank.Controls.Add(Me.Label10)
         Me.Label11.AutoSize = True
         Me.Label11.Name = "Label11"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.Label11)
+        Me.gmpBlank.Controls.Add(Me.Label11)
         Me.TextBox3.Name = "TextBox3"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.TextBox3)
+        Me.gmpBlank.Controls.Add(Me.TextBox3)
         Me.Label12.AutoSize = True
         Me.Label12.Name = "Label12"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.Label12)
+        Me.gmpBlank.Controls.Add(Me.Label12)
         Me.MCL_version_textbox.Name = "MCL_version_textbox"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.MCL_version_textbox)
+        Me.MCL_version_textbox.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel1.Controls.Add(Me.MCL_version_textbox, 1, 7)
         Me.lblMCL_Version.Text = "Version"
         Me.lblMCL_Version.AutoSize = True
         Me.lblMCL_Version.Name = "lblMCL_Version"
-        Me.pnlEthernetFieldsLabels.Controls.Add(Me.lblMCL_Version)
+        Me.TableLayoutPanel1.Controls.Add(Me.lblMCL_Version, 0, 7)
         Me.TableLayoutPanel1.AutoSize = True
         Me.TableLayoutPanel1.Dock = System.Windows.Forms.DockStyle.Fill
         Me.TableLayoutPanel1.Name = "TableLayoutPanel1"
-        Me.gmpBlank.Controls.Add(Me.TableLayoutPanel1)
+        Me.cgbSCLDetails.Controls.Add(Me.TableLayoutPanel1)
         Me.TableLayoutPanel4.AutoSize = True
         Me.TableLayoutPanel4.Dock = System.Windows.Forms.DockStyle.Fill
         Me.TableLayoutPanel4.Name = "TableLayoutPanel4"
-        Me.gmpBlank.Controls.Add(Me.TableLayoutPanel4)
+        Me.cgBoxIED_Template_details.Controls.Add(Me.TableLayoutPanel4)
         Me.TableLayoutPanel8.AutoSize = True
         Me.TableLayoutPanel8.Dock = System.Windows.Forms.DockStyle.Fill
         Me.TableLayoutPanel8.Name = "TableLayoutPanel8"
@@ -1198,22 +1205,24 @@ Partial Class frmMCLEditor
         Me.lblSubNwk.Text = "Sub nwk"
         Me.lblSubNwk.AutoSize = True
         Me.lblSubNwk.Name = "lblSubNwk"
-        Me.TableLayoutPanel18.Controls.Add(Me.lblSubNwk)
+        Me.cTableLayoutPanel.Controls.Add(Me.lblSubNwk, 0, 0)
         Me.txtEthernetSubNetwork.Name = "txtEthernetSubNetwork"
-        Me.TableLayoutPanel18.Controls.Add(Me.txtEthernetSubNetwork)
+        Me.cTableLayoutPanel.Controls.Add(Me.txtEthernetSubNetwork, 1, 0)
         Me.txtExtRefSrcPath.Name = "txtExtRefSrcPath"
         Me.TableLayoutPanel18.Controls.Add(Me.txtExtRefSrcPath)
         Me.txtIED_ICDTemplate.Name = "txtIED_ICDTemplate"
-        Me.TableLayoutPanel18.Controls.Add(Me.txtIED_ICDTemplate)
+        Me.txtIED_ICDTemplate.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel4.Controls.Add(Me.txtIED_ICDTemplate, 1, 0)
+        Me.Label33.Text = "ICD template"
         Me.Label33.AutoSize = True
         Me.Label33.Name = "Label33"
-        Me.TableLayoutPanel18.Controls.Add(Me.Label33)
+        Me.TableLayoutPanel4.Controls.Add(Me.Label33, 0, 0)
         Me.cglGOOSESub.Dock = System.Windows.Forms.DockStyle.Fill
         Me.cglGOOSESub.Name = "cglGOOSESub"
-        Me.gmpBlank.Controls.Add(Me.cglGOOSESub)
+        Me.gmpGOOSESubscribe.Controls.Add(Me.cglGOOSESub)
         Me.cglGOOSEPub.Dock = System.Windows.Forms.DockStyle.Fill
         Me.cglGOOSEPub.Name = "cglGOOSEPub"
-        Me.gmpBlank.Controls.Add(Me.cglGOOSEPub)
+        Me.gmpGOOSEPublish.Controls.Add(Me.cglGOOSEPub)
         Me.lblNoteGCB.Text = "Note GCB"
         Me.lblNoteGCB.AutoSize = True
         Me.lblNoteGCB.Name = "lblNoteGCB"
@@ -1223,38 +1232,44 @@ Partial Class frmMCLEditor
         Me.gmpSNTP.Controls.Add(Me.cglSNTP)
         Me.cglComms.Dock = System.Windows.Forms.DockStyle.Fill
         Me.cglComms.Name = "cglComms"
-        Me.gmpBlank.Controls.Add(Me.cglComms)
+        Me.gmpCommunications.Controls.Add(Me.cglComms)
         Me.cTableLayoutPanel.AutoSize = True
-        Me.cTableLayoutPanel.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.cTableLayoutPanel.Dock = System.Windows.Forms.DockStyle.Top
         Me.cTableLayoutPanel.Name = "cTableLayoutPanel"
+        Me.cTableLayoutPanel.SetColumnSpan(Me.TableLayoutPanel6, 3)
+        Me.cTableLayoutPanel.SetColumnSpan(Me.pnlEthernetVLANAndPortAssgignmentsCheckboxes, 3)
         Me.cglComms.Controls.Add(Me.cTableLayoutPanel)
         Me.cglIEDDetails.Dock = System.Windows.Forms.DockStyle.Fill
         Me.cglIEDDetails.Name = "cglIEDDetails"
-        Me.gmpBlank.Controls.Add(Me.cglIEDDetails)
+        Me.gmpIED_Details.Controls.Add(Me.cglIEDDetails)
         Me.cglSMVChannelInformation.Dock = System.Windows.Forms.DockStyle.Fill
         Me.cglSMVChannelInformation.Name = "cglSMVChannelInformation"
-        Me.gmpBlank.Controls.Add(Me.cglSMVChannelInformation)
+        Me.gmpSMV_ChannelInformation.Controls.Add(Me.cglSMVChannelInformation)
         Me.cglDataset_Summary.Dock = System.Windows.Forms.DockStyle.Fill
         Me.cglDataset_Summary.Name = "cglDataset_Summary"
         Me.gmpDataset_Summary.Controls.Add(Me.cglDataset_Summary)
         Me.cglReports.Dock = System.Windows.Forms.DockStyle.Fill
         Me.cglReports.Name = "cglReports"
-        Me.gmpBlank.Controls.Add(Me.cglReports)
+        Me.gmpReporting.Controls.Add(Me.cglReports)
         Me.cglCtlObj.Dock = System.Windows.Forms.DockStyle.Fill
         Me.cglCtlObj.Name = "cglCtlObj"
-        Me.gmpBlank.Controls.Add(Me.cglCtlObj)
-        Me.cgbSCLDetails.CaptionText = "Cgb SCL details"
+        Me.gmpControlObj.Controls.Add(Me.cglCtlObj)
+        Me.cgbSCLDetails.CaptionText = "SCL details"
+        Me.cgbSCLDetails.Location = New System.Drawing.Point(20, 10)
+        Me.cgbSCLDetails.Height = 255
         Me.cgbSCLDetails.Name = "cgbSCLDetails"
-        Me.cglCtlObj.Controls.Add(Me.cgbSCLDetails)
+        Me.cglIEDDetails.Controls.Add(Me.cgbSCLDetails)
         Me.cgbSMVPanel.CaptionText = "Cgb SMV panel"
         Me.cgbSMVPanel.Name = "cgbSMVPanel"
-        Me.cglCtlObj.Controls.Add(Me.cgbSMVPanel)
+        Me.cglSMVChannelInformation.Controls.Add(Me.cgbSMVPanel)
         Me.cgbSMVMUInformation.CaptionText = "Cgb SMVMU information"
         Me.cgbSMVMUInformation.Name = "cgbSMVMUInformation"
-        Me.cglCtlObj.Controls.Add(Me.cgbSMVMUInformation)
+        Me.cglSMVChannelInformation.Controls.Add(Me.cgbSMVMUInformation)
         Me.cgBoxIED_Template_details.CaptionText = "Details"
+        Me.cgBoxIED_Template_details.Location = New System.Drawing.Point(20, 275)
+        Me.cgBoxIED_Template_details.Height = 130
         Me.cgBoxIED_Template_details.Name = "cgBoxIED_Template_details"
-        Me.cglCtlObj.Controls.Add(Me.cgBoxIED_Template_details)
+        Me.cglIEDDetails.Controls.Add(Me.cgBoxIED_Template_details)
         Me.GCollapsableGroupBox3.CaptionText = "G collapsable group box 3"
         Me.GCollapsableGroupBox3.Name = "GCollapsableGroupBox3"
         Me.cglCtlObj.Controls.Add(Me.GCollapsableGroupBox3)
@@ -1269,12 +1284,12 @@ Partial Class frmMCLEditor
         Me.SMVMainControlPanel.AutoSize = True
         Me.SMVMainControlPanel.Dock = System.Windows.Forms.DockStyle.Fill
         Me.SMVMainControlPanel.Name = "SMVMainControlPanel"
-        Me.GCollapsableGroupBox3.Controls.Add(Me.SMVMainControlPanel)
+        Me.cgbSMVPanel.Controls.Add(Me.SMVMainControlPanel)
         Me.GCBTableLayoutPanel.CaptionText = "GCB table layout panel"
         Me.GCBTableLayoutPanel.Name = "GCBTableLayoutPanel"
         Me.cglCtlObj.Controls.Add(Me.GCBTableLayoutPanel)
         Me.CtrlMUConfiguration.Name = "CtrlMUConfiguration"
-        Me.GCBTableLayoutPanel.Controls.Add(Me.CtrlMUConfiguration)
+        Me.cgbSMVMUInformation.Controls.Add(Me.CtrlMUConfiguration)
         Me.GCollapsableGroupBox2.CaptionText = "G collapsable group box 2"
         Me.GCollapsableGroupBox2.Name = "GCollapsableGroupBox2"
         Me.cglCtlObj.Controls.Add(Me.GCollapsableGroupBox2)
@@ -1286,10 +1301,10 @@ Partial Class frmMCLEditor
         Me.cglCtlObj.Controls.Add(Me.GCollapsableGroupBox5)
         Me.cgBoxPublish_Net_params.CaptionText = "Params"
         Me.cgBoxPublish_Net_params.Name = "cgBoxPublish_Net_params"
-        Me.cglCtlObj.Controls.Add(Me.cgBoxPublish_Net_params)
+        Me.cglGOOSEPub.Controls.Add(Me.cgBoxPublish_Net_params)
         Me.cgBoxPublish_Old_Net_params.CaptionText = "Params"
         Me.cgBoxPublish_Old_Net_params.Name = "cgBoxPublish_Old_Net_params"
-        Me.cglCtlObj.Controls.Add(Me.cgBoxPublish_Old_Net_params)
+        Me.cglGOOSEPub.Controls.Add(Me.cgBoxPublish_Old_Net_params)
         Me.GCollapsableGroupBox4.CaptionText = "G collapsable group box 4"
         Me.GCollapsableGroupBox4.Name = "GCollapsableGroupBox4"
         Me.cglCtlObj.Controls.Add(Me.GCollapsableGroupBox4)
@@ -1310,10 +1325,10 @@ Partial Class frmMCLEditor
         Me.cglCtlObj.Controls.Add(Me.GCollapsableGroupBox16)
         Me.cgBoxExtRefSrcParams.CaptionText = "Cg box ext ref src params"
         Me.cgBoxExtRefSrcParams.Name = "cgBoxExtRefSrcParams"
-        Me.cglCtlObj.Controls.Add(Me.cgBoxExtRefSrcParams)
+        Me.cglGOOSESub.Controls.Add(Me.cgBoxExtRefSrcParams)
         Me.cgBoxExtRef_Net_params.CaptionText = "Params"
         Me.cgBoxExtRef_Net_params.Name = "cgBoxExtRef_Net_params"
-        Me.cglCtlObj.Controls.Add(Me.cgBoxExtRef_Net_params)
+        Me.cglGOOSESub.Controls.Add(Me.cgBoxExtRef_Net_params)
         Me.cgBoxControl_Net_params.CaptionText = "Params"
         Me.cgBoxControl_Net_params.Name = "cgBoxControl_Net_params"
         Me.cglCtlObj.Controls.Add(Me.cgBoxControl_Net_params)
@@ -1379,8 +1394,11 @@ Partial Class frmMCLEditor
         Me.cglSNTP_Summary.Dock = System.Windows.Forms.DockStyle.Fill
         Me.cglSNTP_Summary.Name = "cglSNTP_Summary"
         Me.gmpSNTP_Summary.Controls.Add(Me.cglSNTP_Summary)
+        Me.txtSupportedModels.Multiline = True
+        Me.txtSupportedModels.Height = 60
         Me.txtSupportedModels.Name = "txtSupportedModels"
-        Me.cglSNTP_Summary.Controls.Add(Me.txtSupportedModels)
+        Me.txtSupportedModels.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel4.Controls.Add(Me.txtSupportedModels, 1, 1)
         Me.tlpSNTP_Summary.AutoSize = True
         Me.tlpSNTP_Summary.Dock = System.Windows.Forms.DockStyle.Fill
         Me.tlpSNTP_Summary.Name = "tlpSNTP_Summary"
@@ -1563,38 +1581,39 @@ Partial Class frmMCLEditor
         Me.TableLayoutPanel6.AutoSize = True
         Me.TableLayoutPanel6.Dock = System.Windows.Forms.DockStyle.Fill
         Me.TableLayoutPanel6.Name = "TableLayoutPanel6"
-        Me.cgbSNTPServerOp.Controls.Add(Me.TableLayoutPanel6)
+        Me.cTableLayoutPanel.Controls.Add(Me.TableLayoutPanel6, 0, 3)
         Me.TableLayoutPanel16.AutoSize = True
         Me.TableLayoutPanel16.Dock = System.Windows.Forms.DockStyle.Fill
         Me.TableLayoutPanel16.Name = "TableLayoutPanel16"
         Me.cgbSNTPServerOp.Controls.Add(Me.TableLayoutPanel16)
+        Me.Label34.Text = "Access point"
         Me.Label34.AutoSize = True
         Me.Label34.Name = "Label34"
-        Me.TableLayoutPanel16.Controls.Add(Me.Label34)
+        Me.cTableLayoutPanel.Controls.Add(Me.Label34, 0, 1)
         Me.txtEthernetAPName.Name = "txtEthernetAPName"
-        Me.TableLayoutPanel16.Controls.Add(Me.txtEthernetAPName)
+        Me.cTableLayoutPanel.Controls.Add(Me.txtEthernetAPName, 1, 1)
         Me.txtEthernetSubNetwork2.Name = "txtEthernetSubNetwork2"
-        Me.TableLayoutPanel16.Controls.Add(Me.txtEthernetSubNetwork2)
+        Me.cTableLayoutPanel.Controls.Add(Me.txtEthernetSubNetwork2, 1, 2)
         Me.lblSubNwk2.Text = "Sub nwk 2"
         Me.lblSubNwk2.AutoSize = True
         Me.lblSubNwk2.Name = "lblSubNwk2"
-        Me.TableLayoutPanel16.Controls.Add(Me.lblSubNwk2)
+        Me.cTableLayoutPanel.Controls.Add(Me.lblSubNwk2, 0, 2)
         Me.pnlEthernet2.AutoSize = True
         Me.pnlEthernet2.Dock = System.Windows.Forms.DockStyle.Fill
         Me.pnlEthernet2.Name = "pnlEthernet2"
-        Me.cgbSNTPServerOp.Controls.Add(Me.pnlEthernet2)
+        Me.TableLayoutPanel6.Controls.Add(Me.pnlEthernet2, 3, 3)
         Me.pnlEthernet2VLANs.AutoSize = True
         Me.pnlEthernet2VLANs.Dock = System.Windows.Forms.DockStyle.Fill
         Me.pnlEthernet2VLANs.Name = "pnlEthernet2VLANs"
-        Me.cgbSNTPServerOp.Controls.Add(Me.pnlEthernet2VLANs)
+        Me.TableLayoutPanel6.Controls.Add(Me.pnlEthernet2VLANs, 4, 3)
         Me.pnlEthernet2VLANsNames.AutoSize = True
         Me.pnlEthernet2VLANsNames.Dock = System.Windows.Forms.DockStyle.Fill
         Me.pnlEthernet2VLANsNames.Name = "pnlEthernet2VLANsNames"
-        Me.cgbSNTPServerOp.Controls.Add(Me.pnlEthernet2VLANsNames)
+        Me.TableLayoutPanel6.Controls.Add(Me.pnlEthernet2VLANsNames, 4, 2)
         Me.pnlVLANsEthernet2.AutoSize = True
         Me.pnlVLANsEthernet2.Dock = System.Windows.Forms.DockStyle.Fill
         Me.pnlVLANsEthernet2.Name = "pnlVLANsEthernet2"
-        Me.cgbSNTPServerOp.Controls.Add(Me.pnlVLANsEthernet2)
+        Me.TableLayoutPanel6.Controls.Add(Me.pnlVLANsEthernet2, 3, 0)
         Me.lblEthernet2.Text = "Ethernet 2"
         Me.lblEthernet2.AutoSize = True
         Me.lblEthernet2.Name = "lblEthernet2"
@@ -1602,19 +1621,19 @@ Partial Class frmMCLEditor
         Me.pnlEthernet.AutoSize = True
         Me.pnlEthernet.Dock = System.Windows.Forms.DockStyle.Fill
         Me.pnlEthernet.Name = "pnlEthernet"
-        Me.cgbSNTPServerOp.Controls.Add(Me.pnlEthernet)
+        Me.TableLayoutPanel6.Controls.Add(Me.pnlEthernet, 1, 3)
         Me.pnlEthernetVLANs.AutoSize = True
         Me.pnlEthernetVLANs.Dock = System.Windows.Forms.DockStyle.Fill
         Me.pnlEthernetVLANs.Name = "pnlEthernetVLANs"
-        Me.cgbSNTPServerOp.Controls.Add(Me.pnlEthernetVLANs)
+        Me.TableLayoutPanel6.Controls.Add(Me.pnlEthernetVLANs, 2, 3)
         Me.pnlEthernetVLANsNames.AutoSize = True
         Me.pnlEthernetVLANsNames.Dock = System.Windows.Forms.DockStyle.Fill
         Me.pnlEthernetVLANsNames.Name = "pnlEthernetVLANsNames"
-        Me.cgbSNTPServerOp.Controls.Add(Me.pnlEthernetVLANsNames)
+        Me.TableLayoutPanel6.Controls.Add(Me.pnlEthernetVLANsNames, 2, 2)
         Me.pnlVLANsEthernet.AutoSize = True
         Me.pnlVLANsEthernet.Dock = System.Windows.Forms.DockStyle.Fill
         Me.pnlVLANsEthernet.Name = "pnlVLANsEthernet"
-        Me.cgbSNTPServerOp.Controls.Add(Me.pnlVLANsEthernet)
+        Me.TableLayoutPanel6.Controls.Add(Me.pnlVLANsEthernet, 1, 0)
         Me.lblEthernet.Text = "Ethernet"
         Me.lblEthernet.AutoSize = True
         Me.lblEthernet.Name = "lblEthernet"
@@ -1732,10 +1751,10 @@ Partial Class frmMCLEditor
         Me.TableLayoutPanel26.Controls.Add(Me.txtPublishGName)
         Me.numEthernetDBLockTimeout.Maximum = 4294967295D
         Me.numEthernetDBLockTimeout.Name = "numEthernetDBLockTimeout"
-        Me.TableLayoutPanel26.Controls.Add(Me.numEthernetDBLockTimeout)
+        Me.cTableLayoutPanel.Controls.Add(Me.numEthernetDBLockTimeout, 1, 6)
         Me.numEthernetTCPKeepAlive.Maximum = 4294967295D
         Me.numEthernetTCPKeepAlive.Name = "numEthernetTCPKeepAlive"
-        Me.TableLayoutPanel26.Controls.Add(Me.numEthernetTCPKeepAlive)
+        Me.cTableLayoutPanel.Controls.Add(Me.numEthernetTCPKeepAlive, 1, 7)
         Me.numExtRefTargetValue.Maximum = 4294967295D
         Me.numExtRefTargetValue.Name = "numExtRefTargetValue"
         Me.TableLayoutPanel26.Controls.Add(Me.numExtRefTargetValue)
@@ -1812,7 +1831,7 @@ Partial Class frmMCLEditor
         Me.numCtrlElmIndex.Name = "numCtrlElmIndex"
         Me.TableLayoutPanel26.Controls.Add(Me.numCtrlElmIndex)
         Me.ethInterface1Control.Name = "ethInterface1Control"
-        Me.TableLayoutPanel26.Controls.Add(Me.ethInterface1Control)
+        Me.pnlEthernet.Controls.Add(Me.ethInterface1Control)
         Me.TableLayoutPanel10.AutoSize = True
         Me.TableLayoutPanel10.Dock = System.Windows.Forms.DockStyle.Fill
         Me.TableLayoutPanel10.Name = "TableLayoutPanel10"
@@ -1936,7 +1955,7 @@ Partial Class frmMCLEditor
         Me.lvMeas_Summary.Name = "lvMeas_Summary"
         Me.GTLP7.Controls.Add(Me.lvMeas_Summary)
         Me.ethInterface2Control.Name = "ethInterface2Control"
-        Me.GTLP7.Controls.Add(Me.ethInterface2Control)
+        Me.pnlEthernet2.Controls.Add(Me.ethInterface2Control)
         Me.txtExtRefSrcCbName.Name = "txtExtRefSrcCbName"
         Me.GTLP7.Controls.Add(Me.txtExtRefSrcCbName)
         Me.lblExtRefSrcCbName.Text = "Ext ref src cb name"
@@ -1946,11 +1965,12 @@ Partial Class frmMCLEditor
         Me.txtControls_SrcPath.Name = "txtControls_SrcPath"
         Me.GTLP7.Controls.Add(Me.txtControls_SrcPath)
         Me.txtUniqueID.Name = "txtUniqueID"
-        Me.GTLP7.Controls.Add(Me.txtUniqueID)
+        Me.txtUniqueID.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel1.Controls.Add(Me.txtUniqueID, 1, 4)
         Me.lblUniqueID.Text = "Unique ID"
         Me.lblUniqueID.AutoSize = True
         Me.lblUniqueID.Name = "lblUniqueID"
-        Me.GTLP7.Controls.Add(Me.lblUniqueID)
+        Me.TableLayoutPanel1.Controls.Add(Me.lblUniqueID, 0, 4)
         Me.chkExtRef_AssignQuality.Text = "Assign quality"
         Me.chkExtRef_AssignQuality.AutoSize = True
         Me.chkExtRef_AssignQuality.Name = "chkExtRef_AssignQuality"
@@ -1996,11 +2016,12 @@ Partial Class frmMCLEditor
         Me.txtExtRefQual_BitString.Name = "txtExtRefQual_BitString"
         Me.GTLP7.Controls.Add(Me.txtExtRefQual_BitString)
         Me.txtSCLSchemaVersion.Name = "txtSCLSchemaVersion"
-        Me.GTLP7.Controls.Add(Me.txtSCLSchemaVersion)
+        Me.txtSCLSchemaVersion.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel1.Controls.Add(Me.txtSCLSchemaVersion, 1, 8)
         Me.lblSCL_SchemaVersion.Text = "Schema version"
         Me.lblSCL_SchemaVersion.AutoSize = True
         Me.lblSCL_SchemaVersion.Name = "lblSCL_SchemaVersion"
-        Me.GTLP7.Controls.Add(Me.lblSCL_SchemaVersion)
+        Me.TableLayoutPanel1.Controls.Add(Me.lblSCL_SchemaVersion, 0, 8)
         Me.gmpDataset.Name = "gmpDataset"
         Me._PanelManager.ManagedPanels.Add(Me.gmpDataset)
         Me.cglDataset.Dock = System.Windows.Forms.DockStyle.Fill
@@ -2099,7 +2120,7 @@ Partial Class frmMCLEditor
         Me.TableLayoutPanel1.ColumnCount = 2
         Me.TableLayoutPanel1.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
         Me.TableLayoutPanel1.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
-        Me.TableLayoutPanel1.RowCount = 2
+        Me.TableLayoutPanel1.RowCount = 9
         Me.TableLayoutPanel1.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
         Me.TableLayoutPanel1.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
         Me.TableLayoutPanel4.ColumnCount = 2
@@ -2141,10 +2162,11 @@ Partial Class frmMCLEditor
         Me.TableLayoutPanel18.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
         Me.TableLayoutPanel18.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
         Me.TableLayoutPanel18.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.cTableLayoutPanel.ColumnCount = 2
+        Me.cTableLayoutPanel.ColumnCount = 3
+        Me.cTableLayoutPanel.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
         Me.cTableLayoutPanel.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
         Me.cTableLayoutPanel.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
-        Me.cTableLayoutPanel.RowCount = 2
+        Me.cTableLayoutPanel.RowCount = 8
         Me.cTableLayoutPanel.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
         Me.cTableLayoutPanel.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
         Me.TableLayoutPanel28.ColumnCount = 2
@@ -2252,10 +2274,8 @@ Partial Class frmMCLEditor
         Me.GTLP2.RowCount = 2
         Me.GTLP2.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
         Me.GTLP2.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel6.ColumnCount = 2
-        Me.TableLayoutPanel6.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel6.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
-        Me.TableLayoutPanel6.RowCount = 2
+        Me.TableLayoutPanel6.ColumnCount = 5
+        Me.TableLayoutPanel6.RowCount = 4
         Me.TableLayoutPanel6.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
         Me.TableLayoutPanel6.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
         Me.TableLayoutPanel16.ColumnCount = 2

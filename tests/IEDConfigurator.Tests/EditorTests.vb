@@ -48,6 +48,9 @@ Public Class EditorTests
             Dim editor As frmMCLEditor = OpenEditor(cid)
             Assert.Equal("IED1", editor.GetMCLScratchpad().IEDDetails.IEDName)
             SelectPage(editor, "IED details")
+            ' the page shows the IED's fields
+            Assert.True(Field(editor, "txtIEDName").Visible)
+            Assert.Equal("IED1", Field(editor, "txtIEDName").Text)
             Field(editor, "txtSubstationID").Text = "BAY7"
             Assert.EndsWith("  *", editor.Text)
 
