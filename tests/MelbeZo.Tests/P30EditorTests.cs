@@ -1,5 +1,6 @@
 using System;
 using System.IO;
+using System.Linq;
 using System.Reflection;
 using System.Windows.Forms;
 using CsDMod;
@@ -104,6 +105,95 @@ namespace MelbeZo.Tests
             }
             byte[] pdf = File.ReadAllBytes(strPdf);
             Assert.Equal("%PDF", System.Text.Encoding.ASCII.GetString(pdf, 0, 4));
+        }
+
+        private static System.Collections.Generic.IEnumerable<Control> allControls(Control parent)
+        {
+            foreach (Control c in parent.Controls)
+            {
+                yield return c;
+                foreach (Control inner in allControls(c)) yield return inner;
+            }
+        }
+
+        private static void click(Form form, string text)
+        {
+            allControls(form).OfType<Button>().First(b => b.Text.Replace("&", "") == text).PerformClick();
+        }
+
+        [System.Runtime.InteropServices.DllImport("__Internal")]
+        private static extern int mono_runtime_set_main_args(int argc, string[] argv);
+
+        [Fact]
+        public void SaveAsAsksAboutUnstoredChangesInAMovedMessageBoxAndWritesTheFile()
+        {
+            string strFile = DModFileBuilder.Write(m_strDir, "gpx63002.660");
+            string strSaved = Path.Combine(m_strDir, "gpx63002.661");
+            string strQuestion = null;
+            System.Drawing.Point boxAt = System.Drawing.Point.Empty, boxWanted = System.Drawing.Point.Empty;
+            string[] hostArgs = Environment.GetCommandLineArgs();
+            // the editor is started on the file, as "P30DModEditor.exe /DMod:<file>" does
+            mono_runtime_set_main_args(2, new[] { typeof(FORM_Main).Assembly.Location, "/DMod:" + strFile });
+            using (FORM_Main main = new FORM_Main())
+            using (Timer timer = new Timer { Interval = 300 })
+            {
+                int ticks = 0;
+                // the user answers as shown: accepts the guidelines, OK to the question, the new
+                // name in the file dialog, Save in the disclaimer
+                timer.Tick += (s, e) =>
+                {
+                    foreach (Form f in Application.OpenForms.Cast<Form>().Where(f => f.Modal).ToList())
+                    {
+                        if (ticks++ < 2)
+                            continue;
+                        if (f is FormGuidelines)
+                            click(f, "Accept");
+                        else if (f is FORM_SavingDisclaimer)
+                            click(f, "Save");
+                        else if (f.GetType().FullName == "System.Windows.Forms.CommonDialog+DialogForm")
+                        {
+                            allControls(f).OfType<ComboBox>().First(c => c.DropDownStyle == ComboBoxStyle.DropDown).Text = strSaved;
+                            click(f, "Save");
+                        }
+                        else
+                        {
+                            // the editor moves its message boxes over the middle of its window
+                            strQuestion = f.Text;
+                            boxAt = f.Location;
+                            boxWanted = new System.Drawing.Point(main.Location.X + (main.Width - 400) / 2, main.Location.Y + (main.Height - 150) / 2);
+                            click(f, "OK");
+                        }
+                        ticks = 0;
+                    }
+                };
+                timer.Start();
+                try
+                {
+                    main.Show();
+                    CDModGUI gui = (CDModGUI)field(main, "m_DModGUI");
+                    for (int i = 0; i < 100 && !gui.IsDModLoaded; i++)
+                    {
+                        Application.DoEvents();
+                        System.Threading.Thread.Sleep(50);
+                    }
+                    Assert.True(gui.IsDModLoaded);
+                    // a pending item edit (and no other dialogue open): the save asks first, in a
+                    // message box moved over the main window
+                    FORM_Main.bDialogueToClose = false;
+                    FORM_Main.iUnstoredChanges = 1;
+                    call(main, "SaveGfile", true);
+                }
+                finally
+                {
+                    FORM_Main.iUnstoredChanges = 0;
+                    mono_runtime_set_main_args(hostArgs.Length, hostArgs);
+                }
+            }
+            Assert.Equal("P30 Data Model Editor", strQuestion);
+            Assert.Equal(boxWanted, boxAt);
+            dataModel saved = new dataModel();
+            Assert.Equal(0, saved.readDMod(strSaved, 1));
+            Assert.Equal(3, saved.getAnzMP());
         }
 
         [Fact]
