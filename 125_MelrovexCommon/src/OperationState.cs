@@ -9,11 +9,12 @@ namespace Melrovex.Common
         Running,
         Interrupted,
         Canceled,
-        Complete,
         CompleteWithoutChanges,
         FinishedWithSuccess,
         FinishedWithWarning,
         FinishedWithError,
-        FinishedWithRequiredCancel
+        FinishedWithRequiredCancel,
+        // Studio's systems module (119) reads an operation that ended well under this name.
+        Complete = FinishedWithSuccess
     }
 }

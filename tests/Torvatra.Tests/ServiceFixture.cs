@@ -23,6 +23,8 @@ namespace Torvatra.Tests
     {
         private readonly Process mService;
 
+        private readonly HttpFolderServer mSourceServer;
+
         public ServiceFixture()
         {
             Root = Path.Combine(Path.GetTempPath(), "torvatra-tests-" + Guid.NewGuid().ToString("N"));
@@ -61,16 +63,18 @@ namespace Torvatra.Tests
             mService = Process.Start(start);
             mService.StandardOutput.ReadLine();
 
-            // The service reads its data-model server from its caching configuration; here a folder of the test.
+            // The service reads its data-model server (the address of its index file) from its caching configuration; here
+            // a folder of the test served over HTTP.
             SourceFolder = Path.Combine(Root, "source");
             Directory.CreateDirectory(SourceFolder);
+            mSourceServer = new HttpFolderServer(SourceFolder);
             string[] serviceFolders;
             for (int i = 0; (serviceFolders = Directory.GetDirectories(DataFolder, "Service", SearchOption.AllDirectories)).Length == 0 && i < 100; i++)
             {
                 Thread.Sleep(100);
             }
             string serviceFolder = serviceFolders[0];
-            new IndexCachingConfiguration { RemoteServerData = new SourceData("local", SourceFolder, new StdAuthData(string.Empty, string.Empty), SourceTypeEnum.Folder) }
+            new IndexCachingConfiguration { RemoteServerData = new SourceData("local", new Uri(mSourceServer.Url).Authority + "/models/Index/index.xml", new StdAuthData(TORVATRAAuth.AnonymousUser, string.Empty), SourceTypeEnum.Http) }
                 .SaveWithEncrypt(Path.Combine(serviceFolder, "caching.config"));
 
             Facade = new DataModelsManagerCOMService();
@@ -188,6 +192,7 @@ namespace Torvatra.Tests
             {
                 mService.Kill();
             }
+            mSourceServer.Dispose();
             Directory.Delete(Root, true);
         }
     }

@@ -4,6 +4,7 @@ using System.IO;
 using System.Linq;
 using System.Xml.Linq;
 using Melrovex.Common;
+using Melrovex.Common.ServiceObjects;
 using TORVATRA.Driver.Common;
 using TORVATRA.Driver.Interface;
 using TORVATRA.Driver.ServiceSharedClasses;
@@ -110,15 +111,57 @@ namespace Torvatra.Tests
         }
 
         [Fact]
+        public void StudioExportsTheDataModelsOfItsDevicesThroughItsServiceProxy()
+        {
+            mService.Install("P747", "en");
+            mService.Install("P748", "en");
+            string archive = Path.Combine(mService.Root, Guid.NewGuid().ToString("N") + ".sdma");
+
+            // Studio's systems module (119) reaches the service by its ProgID through 105's proxy, with the protocol
+            // (Courier) and model number of each device of the system.
+            Succeeds(Studio.Data.Library.TORVATRAServiceProxy.Instance.ExportStudioDataModels(Language, Devices("P747"), archive));
+
+            string operationId = mService.Facade.ImportDataModelsList(Language, archive, Path.Combine(mService.Root, "download"));
+            Succeeds(operationId);
+            IType type = Assert.IsAssignableFrom<IType>(Assert.Single(mService.Facade.GetModelsList(operationId)));
+            Assert.Equal("P747", type.Name);
+        }
+
+        [Fact]
         public void StudioImportsAnExportedArchiveThroughItsServiceProxy()
         {
             mService.Install("P746", "en");
             string archive = Path.Combine(mService.Root, Guid.NewGuid().ToString("N") + ".sdma");
-            File.WriteAllText(Path.Combine(mService.DataFolder, "Index", "comment.txt"), string.Empty);
-            Succeeds(mService.Facade.ExportDataModels(Language, Installed("P746").ModelFiles, archive, false));
+            Succeeds(Studio.Data.Library.TORVATRAServiceProxy.Instance.ExportStudioDataModels(Language, Devices("P746"), archive));
+            IType installed = Installed("P746");
+            installed.Selected = true;
+            Succeeds(mService.Facade.RemoveDataModels(Language, installed.ModelFiles.ToList(), new List<IModelFile>()));
 
-            // Studio's systems module (119) reaches the service by its ProgID through 105's proxy.
             Succeeds(Studio.Data.Library.TORVATRAServiceProxy.Instance.ImportStudioDataModels(Language, archive));
+
+            Assert.True(File.Exists(ModelFile("P746", "EN")));
+            Assert.Contains(Installed("P746").ModelFiles, m => m.FileSource.EndsWith("P746EN.LNG"));
+        }
+
+        [Fact]
+        public void StudioUpdatesTheDataModelsOfItsDevicesFromTheDataModelServer()
+        {
+            mService.Install("P749", "en");
+            // The data-model server holds a later menu file of the model.
+            string type = Path.Combine(mService.SourceFolder, "Courier", "P749");
+            Directory.CreateDirectory(type);
+            File.WriteAllText(Path.Combine(type, "P749EN.LNG"), "Model: P749\nLanguage: English\n\nnew menu text");
+            File.SetLastWriteTime(Path.Combine(type, "P749EN.LNG"), DateTime.Now.AddDays(1));
+            Succeeds(mService.Facade.IndexRemoteDataModels(Language, mService.SourceFolder));
+
+            // Studio first checks that it may reach the server, then updates.
+            Studio.Data.Library.TORVATRAServiceProxy studio = Studio.Data.Library.TORVATRAServiceProxy.Instance;
+            string access = studio.CheckAccessToAutoRemoteServer(Language);
+            Succeeds(access);
+            Assert.True(studio.GetAccessResultByOperationId(access));
+            Succeeds(studio.UpdateStudioDataModels(Language, Devices("P749")));
+
+            Assert.Contains("new menu text", File.ReadAllText(ModelFile("P749", "EN")));
         }
 
         [Fact]
@@ -160,6 +203,14 @@ namespace Torvatra.Tests
                 foreach (string statement in statements)
                     new Jet.OleDb.OleDbCommand(statement, connection).ExecuteNonQuery();
             }
+        }
+
+        /// <summary>
+        /// The devices of a system as Studio hands them to the service: Courier devices of the given model numbers.
+        /// </summary>
+        private static List<DeviceInfoObject> Devices(params string[] modelNumbers)
+        {
+            return modelNumbers.Select(m => new DeviceInfoObject { DeviceTypeId = 1, ModelNumber = m }).ToList();
         }
 
         private string ModelFile(string name, string language)

@@ -7,11 +7,13 @@ namespace TORVATRA.Driver.Common
     {
         public static bool CheckIndexVersion { get; set; }
 
-        public static int TryNumber { get; set; }
+        // A client that hands none (Studio's update) has the user's saved options, and downloads into the folder of the
+        // remote index cache as Studio's import does.
+        public static int TryNumber { get; set; } = DriverSettings.TryNumber;
 
-        public static string DownloadTempPath { get; set; }
+        public static string DownloadTempPath { get; set; } = DriverSettings.DefaultRemoteIndexCachePath;
 
-        public static int MaxParallelDownloadConnections { get; set; }
+        public static int MaxParallelDownloadConnections { get; set; } = DriverSettings.MaxParallelDownloadConnections;
 
         /// <summary>
         /// Where the remote index is cached: the path the listing reads from Commons.

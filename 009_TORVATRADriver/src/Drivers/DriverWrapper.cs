@@ -5,6 +5,7 @@ using System.Linq;
 using System.Xml.Linq;
 using Melrovex.Common;
 using Melrovex.Common.ServiceObjects;
+using TORVATRA.Driver.Abstract;
 using TORVATRA.Driver.Common;
 using TORVATRA.Driver.Interface;
 using TORVATRA.Driver.ServiceClasses;
@@ -40,12 +41,16 @@ namespace TORVATRA.Driver.Drivers
         /// </summary>
         public List<IElement> LocalList { get; private set; }
 
-        public void GetRemoteIndex(string operationId, string path, AuthData data)
+        /// <summary>
+        /// Lists the models of a source (with their states against the installed ones); the operation ends then, or goes on
+        /// with the step given.
+        /// </summary>
+        public void GetRemoteIndex(string operationId, string path, AuthData data, Action listed = null)
         {
             TORVATRAAuth.AuthObject = data;
             mFolderDriver = FolderDriver.Instance(mStatusMonitor, path);
             mFolderDriver.List = new List<IElement>();
-            mFolderDriver.Listed += (s, e) => End(operationId, e);
+            mFolderDriver.Listed += (s, e) => Next(operationId, e, listed);
             Run(operationId, mFolderDriver.Cancel, op => mFolderDriver.StartList(op, LocalList, DriverServiceSettings.CheckIndexVersion));
         }
 
@@ -181,9 +186,10 @@ namespace TORVATRA.Driver.Drivers
         }
 
         /// <summary>
-        /// Reads the list of models a compressed data-models file (.cdm) holds.
+        /// Reads the list of models a compressed data-models file (.cdm) holds; the operation ends then, or goes on with the
+        /// step given.
         /// </summary>
-        public void ImportDataModelsList(string operationId, string path)
+        public void ImportDataModelsList(string operationId, string path, Action read = null)
         {
             mFolderDriver = FolderDriver.Instance(mStatusMonitor, Path.GetDirectoryName(Path.GetFullPath(path)));
             FolderDriver folderDriver = mFolderDriver;
@@ -195,14 +201,19 @@ namespace TORVATRA.Driver.Drivers
                 {
                     mStatusMonitor.SetResultList(operationId, folderDriver.List);
                 }
-                End(operationId, e);
+                Next(operationId, e, read);
             };
             Run(operationId, folderDriver.Cancel, op => folderDriver.StartReadCDM(op, Path.GetFileName(path), LocalList));
         }
 
+        /// <summary>
+        /// Studio's import: reads a data-models archive (.sdma) against the installed models and installs all it holds,
+        /// as the wizard's import of a whole archive does.
+        /// </summary>
         public void ImportStudioDataModelsList(string operationId, string path)
         {
-            ImportDataModelsList(operationId, path);
+            Run(operationId, UserDriver.Instance(mStatusMonitor).Cancel, op => RefreshLocalList(operationId, () => ImportDataModelsList(operationId, path, () =>
+                InstallDataModels(operationId, Selected(mFolderDriver.List.OfType<IType>().SelectMany(t => t.ModelFiles.FindAll(Predicates.AllowToInstall()))), path, null, true))));
         }
 
         public string GetCurrentFolderDriverUserComment()
@@ -299,19 +310,47 @@ namespace TORVATRA.Driver.Drivers
         }
 
         /// <summary>
-        /// Not done here yet (the Studio storage job): the operation ends with this error.
+        /// Studio's export: lists the installed models and exports those the devices take into an archive, with an empty
+        /// comment (Studio asks for none).
         /// </summary>
         public void ExportStudioDataModels(string operationId, List<DeviceInfoObject> devicesInfo, string path)
         {
-            End(operationId, new OperationEventArgs(new NotSupportedException("Exporting Studio data models"), false));
+            UserDriver userDriver = UserDriver.Instance(mStatusMonitor);
+            Run(operationId, userDriver.Cancel, op => RefreshLocalList(operationId, () =>
+            {
+                File.WriteAllText(Path.Combine(Path.Combine(userDriver.LocalPath, Commons.IndexPath), Properties.Settings.Default.CommentFileName), string.Empty);
+                ExportDataModels(operationId, GetDevicesModelFiles(devicesInfo, LocalList), path, false);
+            }));
         }
 
         /// <summary>
-        /// Not done here yet (the Studio storage job): the operation ends with this error.
+        /// Studio's update: lists the installed models and those of the data-model server, then installs the server's
+        /// newer files of the models the devices take.
         /// </summary>
         public void UpdateStudioDataModels(string operationId, List<DeviceInfoObject> devicesInfo, string path, AuthData authObject)
         {
-            End(operationId, new OperationEventArgs(new NotSupportedException("Updating Studio data models"), false));
+            Run(operationId, UserDriver.Instance(mStatusMonitor).Cancel, op => RefreshLocalList(operationId, () => GetRemoteIndex(operationId, path, authObject, () =>
+                InstallDataModels(operationId, Selected(GetDevicesModelFiles(devicesInfo, mFolderDriver.List).FindAll(Predicates.ModelFileWithState(DataModelStateEnum.OutOfDate))), null, null, true))));
+        }
+
+        /// <summary>
+        /// Marks the files to install as selected, as the wizard's choice does: a download takes the selected files only.
+        /// </summary>
+        private static List<IModelFile> Selected(IEnumerable<IModelFile> files)
+        {
+            List<IModelFile> selected = files.ToList();
+            selected.ForEach(m => m.Selected = true);
+            return selected;
+        }
+
+        /// <summary>
+        /// The model files of a list that the devices take: the comparator of each device's protocol picks them by its
+        /// model number.
+        /// </summary>
+        private static List<IModelFile> GetDevicesModelFiles(List<DeviceInfoObject> devicesInfo, List<IElement> models)
+        {
+            return devicesInfo.SelectMany(d => DataFacade.DataFacade.Instance.GetComparatorForType(d.DeviceTypeId).GetCompatibileModelFiles(models, d.ModelNumber))
+                .Distinct().ToList();
         }
 
         public void CheckAccessToRemotePath(string operationId, string remotePath)
@@ -390,7 +429,10 @@ namespace TORVATRA.Driver.Drivers
             Step(operationId, () => userDriver.StartUpdate(new OperationDescription { OperationId = operationId, StartProgress = 90, EndProgress = 95 }, installed));
         }
 
-        private void RefreshLocalList(string operationId)
+        /// <summary>
+        /// Lists the installed models again; the operation ends then, or goes on with the step given.
+        /// </summary>
+        private void RefreshLocalList(string operationId, Action listed = null)
         {
             UserDriver userDriver = UserDriver.Instance(mStatusMonitor);
             userDriver.List = new List<IElement>();
@@ -400,7 +442,7 @@ namespace TORVATRA.Driver.Drivers
                 {
                     LocalList = userDriver.List;
                 }
-                End(operationId, e);
+                Next(operationId, e, listed);
             };
             Step(operationId, () => userDriver.StartList(new OperationDescription { OperationId = operationId, StartProgress = 90, EndProgress = 100 }));
         }
@@ -425,6 +467,19 @@ namespace TORVATRA.Driver.Drivers
             {
                 End(operationId, new OperationEventArgs(ex, false));
             }
+        }
+
+        /// <summary>
+        /// Goes on with the next step when the step that raised e ended well; else, or when no step follows, ends the operation.
+        /// </summary>
+        private void Next(string operationId, OperationEventArgs e, Action next)
+        {
+            if (next == null || e == null || e.Cancelled || !e.Result)
+            {
+                End(operationId, e);
+                return;
+            }
+            Step(operationId, next);
         }
 
         private void End(string operationId, OperationEventArgs e)
