@@ -4,6 +4,7 @@
 // answers CommsError, the engine's code when no device replies. Inputs are taken by value, as
 // callers pass them to the COM engine; what the engine hands back is by ref.
 using System.IO.Ports;
+using System.Runtime.InteropServices;
 
 namespace C32CSLib
 {
@@ -76,6 +77,8 @@ namespace C32CSLib
         event ProgressEventHandler Progress;
     }
 
+    /// <summary>The engine's COM class, ProgID SE.C32.</summary>
+    [ProgId("SE.C32")]
     public class C32Class : C32
     {
         /// <summary>The engine's code when no device replies.</summary>

@@ -231,8 +231,8 @@ namespace CourierModule.Tests
 
         /// <summary>
         /// The menu-text send dialog sends the file over the chosen parallel port into the chosen
-        /// language block; a send that fails (no device library here) is reported in the dialog,
-        /// which stays open with Send enabled again.
+        /// language block; with no relay attached the send gets no reply, which the dialog reports,
+        /// staying open with Send enabled again.
         /// </summary>
         [Fact]
         public void DialogMenuUpload_ReportsAFailedSendAndStaysOpen()
@@ -240,7 +240,9 @@ namespace CourierModule.Tests
             TestEnvironment.Init();
             DataDevice device = new DataDevice(null) { ProtocolType = Courier };
             DataDevicePort port = new DataDevicePort(-1, Courier, true, device);
-            IFileProxy proxy = new DummyFileProxy(System.IO.Path.Combine(System.IO.Path.GetTempPath(), "menu.lng"));
+            string menu = System.IO.Path.Combine(System.IO.Path.GetTempPath(), "menu.lng");
+            File.WriteAllText(menu, "menu texts");
+            IFileProxy proxy = new DummyFileProxy(menu);
             bool started = false, ended = false, open = false;
             string hintBefore = null, hintAfter = null;
             DialogResult result;
@@ -285,6 +287,7 @@ namespace CourierModule.Tests
             Assert.True(ended);
             Assert.True(open);
             Assert.NotEqual(hintBefore, hintAfter);
+            Assert.Equal(LanguageResources.GetString("OperationFailed"), hintAfter);
             Assert.NotEqual(DialogResult.OK, result);
         }
 

@@ -69,22 +69,25 @@ namespace ZenleZa.Tests
         }
 
         /// <summary>
-        /// Writes a configuration file with one Courier relay on Ethernet at 127.0.0.1; extra is
-        /// put inside its DeviceConfig element.
+        /// Writes a configuration file with Courier relays on Ethernet at 127.0.0.1, 127.0.0.2...
+        /// (Relay1, Relay2...); extra is put inside each DeviceConfig element.
         /// </summary>
-        public static string Config(string folder, string family = "Courier", string extra = "")
+        public static string Config(string folder, string family = "Courier", string extra = "", int relays = 1)
         {
             string file = Path.Combine(folder, "config.xml");
+            string devices = "";
+            for (int i = 1; i <= relays; i++)
+                devices +=
+                "    <DeviceConfig>\n" +
+                "      <DeviceName>Relay" + i + "</DeviceName>\n" +
+                "      <DeviceFamily>" + family + "</DeviceFamily>\n" + extra +
+                "      <Auth><Password>pw</Password><Username>Engineer</Username></Auth>\n" +
+                "      <Conn xsi:type=\"EthernetConnection\"><Protocol>Courier</Protocol><PortType>Ethernet</PortType><EthernetAddress>127.0.0." + i + "</EthernetAddress></Conn>\n" +
+                "    </DeviceConfig>\n";
             System.IO.File.WriteAllText(file,
                 "<?xml version=\"1.0\" encoding=\"utf-8\"?>\n" +
                 "<GlobalConfig xmlns:xsi=\"http://www.w3.org/2001/XMLSchema-instance\">\n" +
-                "  <DeviceConfigs>\n" +
-                "    <DeviceConfig>\n" +
-                "      <DeviceName>Relay1</DeviceName>\n" +
-                "      <DeviceFamily>" + family + "</DeviceFamily>\n" + extra +
-                "      <Auth><Password>pw</Password><Username>Engineer</Username></Auth>\n" +
-                "      <Conn xsi:type=\"EthernetConnection\"><Protocol>Courier</Protocol><PortType>Ethernet</PortType><EthernetAddress>127.0.0.1</EthernetAddress></Conn>\n" +
-                "    </DeviceConfig>\n" +
+                "  <DeviceConfigs>\n" + devices +
                 "  </DeviceConfigs>\n" +
                 "  <LogFolderPath>" + Path.Combine(folder, "log") + "</LogFolderPath>\n" +
                 "  <DataModelsFolderPath>" + folder + "</DataModelsFolderPath>\n" +

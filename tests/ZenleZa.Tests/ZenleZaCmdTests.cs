@@ -1,4 +1,8 @@
+using System;
 using System.IO;
+using System.Xml.Serialization;
+using Microsoft.Win32;
+using ZenleZa.Data;
 using Xunit;
 
 namespace ZenleZa.Tests
@@ -15,16 +19,24 @@ namespace ZenleZa.Tests
         }
 
         /// <summary>
-        /// The password is encrypted by the native ZenleZa.Helper.dll, which is not in the code
-        /// base: the program says so.
+        /// "-e" prints the password encrypted; a configuration holding that text gives the password
+        /// back when the relay's authorization is read.
         /// </summary>
         [Fact]
-        public void EncryptNeedsTheNativeHelper()
+        public void EncryptedPasswordIsDecryptedFromTheConfiguration()
         {
             string output;
-            Cmd.Run(out output, "-e", "secret");
-            Assert.Contains("[Error] ZenleZa.Helper.dll", output);
-            Assert.DoesNotContain("Encrypted data:", output);
+            Assert.Equal(0, Cmd.Run(out output, "-e", "Relay#1 pw"));
+            string encrypted = output.Substring(output.IndexOf("Encrypted data: ") + 16).Trim();
+            Assert.DoesNotContain("Relay", encrypted);
+
+            string config = Cmd.Config(Cmd.NewFolder());
+            File.WriteAllText(config, File.ReadAllText(config).Replace("<Password>pw</Password>", "<Password>" + encrypted + "</Password>"));
+            using (var reader = File.OpenRead(config))
+            {
+                var read = (GlobalConfig)new XmlSerializer(typeof(GlobalConfig)).Deserialize(reader);
+                Assert.Equal("Relay#1 pw", read.DeviceConfigs[0].Auth.Password);
+            }
 
             Cmd.Run(out output, "--encrypt");
             Assert.Contains("Invalid encryption command line.", output);
@@ -51,10 +63,9 @@ namespace ZenleZa.Tests
 
         /// <summary>
         /// Each command reads the configuration, then hands each relay to the transfer manager of its
-        /// family. The worker passes the relay's password through the native ZenleZa.Helper.dll
-        /// before the Courier manager opens the connection; without that DLL the run stops there,
-        /// and the Courier manager, disposed on the way out, shuts the Courier driver's native
-        /// bridge (not here either), whose error is the one the run ends with.
+        /// family, which opens the Ethernet link to the relay. No relay is attached: each link gets
+        /// no reply, which the code reports as a port it can't open, and the run goes on to the next
+        /// relay; the exit code counts the two errors of each relay.
         /// </summary>
         [Theory]
         [InlineData("--extract", "out.set")]
@@ -70,24 +81,42 @@ namespace ZenleZa.Tests
         [InlineData("--extractDisturbances", "dr", "--comtradeFormat", "2001", "--disturbanceID", "Latest", "2")]
         [InlineData("--extractEvents", "events.csv", "--latest", "10")]
         [InlineData("--extractEvents", "events.csv", "--dateFrom", "01.02.2024", "10:00:00", "--dateTo", "02.02.2024", "10:00:00")]
-        public void TransferCommandReachesTheRelayOfTheConfiguration(params string[] command)
+        public void TransferCommandEndsWithNoReplyFromEachRelay(params string[] command)
         {
             string folder = Cmd.NewFolder();
             foreach (string input in new[] { "in.set", "in.cid", "in.psl" })
                 File.WriteAllText(Path.Combine(folder, input), "");
             string[] args = new string[command.Length + 1];
-            args[0] = Cmd.Config(folder);
+            args[0] = Cmd.Config(folder, relays: 2);
             for (int i = 0; i < command.Length; i++)
                 args[i + 1] = command[i].EndsWith(".set") || command[i].Contains(".c") || command[i].EndsWith(".psl") || command[i].EndsWith(".mcl") || command[i] == "dr"
                     ? Path.Combine(folder, command[i]) : command[i];
 
             string output;
-            Assert.NotEqual(0, Cmd.Run(out output, args));
-            Assert.Contains("Start of processing 'Relay1'...", Cmd.Log(folder));
-            Assert.Contains("DllNotFoundException: Studio.CourierSARBridge.dll", output);
-            Assert.Contains("CourierTransferManager.Dispose", output);
-            Assert.DoesNotContain("Opening connection", Cmd.Log(folder));
+            using (RegistryKey key = Registry.LocalMachine.CreateSubKey(ConfiguratorKey))
+            {
+                // The IED Configurator's folders, which the installer sets and the Courier manager reads.
+                key.SetValue("Data Path", folder);
+                key.SetValue("Data Path Ed-2", folder);
+                key.SetValue("Path", Path.Combine(folder, "IEC61850_IED_Configurator.exe"));
+                key.Flush();
+            }
+            try
+            {
+                Assert.Equal(Cmd.Code(-4), Cmd.Run(out output, args));
+            }
+            finally
+            {
+                Registry.LocalMachine.DeleteSubKey(ConfiguratorKey, false);
+            }
+            string log = Cmd.Log(folder);
+            Assert.Contains("Opening connection to 'Relay1'...", log);
+            Assert.Contains("End of processing 'Relay2'.", log);
+            Assert.Equal(2, log.Split(new[] { "[Error] CannotOpenPort" }, StringSplitOptions.None).Length - 1);
+            Assert.DoesNotContain("Exception", output);
         }
+
+        private const string ConfiguratorKey = @"SOFTWARE\Zallanex Electric\IED Configurator";
 
         [Fact]
         public void RelayOfAnotherFamilyHasNoTransferManager()
