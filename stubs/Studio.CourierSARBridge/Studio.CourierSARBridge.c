@@ -28,10 +28,7 @@ static int unreadable_utf16(const char16 *path)
     return code;
 }
 
-static const char16 *empty_text(void)
-{
-    return kept_utf16(&text_slot, "");
-}
+static char16 empty_text[1];
 
 /* ---- set-up, errors and shut-down ---- */
 
@@ -209,11 +206,11 @@ char16 *CourierBreakerTextByID(int breakerID)
 }
 
 /* The relay's details stay empty: nothing was read. */
-char16 *CFWGetOnlineRelayDescription(void) { return (char16 *)empty_text(); }
-char16 *CFWGetOnlineRelayPlant(void) { return (char16 *)empty_text(); }
-char16 *CFWGetOnlineRelayModelName(void) { return (char16 *)empty_text(); }
-char16 *CFWGetOnlineRelayFirmware(void) { return (char16 *)empty_text(); }
-char16 *CFWGetOnlineRelaySerialNumber(void) { return (char16 *)empty_text(); }
+char16 *CFWGetOnlineRelayDescription(void) { return empty_text; }
+char16 *CFWGetOnlineRelayPlant(void) { return empty_text; }
+char16 *CFWGetOnlineRelayModelName(void) { return empty_text; }
+char16 *CFWGetOnlineRelayFirmware(void) { return empty_text; }
+char16 *CFWGetOnlineRelaySerialNumber(void) { return empty_text; }
 int CFWOnlineGroupsCount(void) { return 0; }
 int CFWOnlineGroupId(int iIndex) { return no_file(); }
 int CFWOnlineGroupName(char16 *dst, int iIndex) { return no_file(); }
@@ -299,7 +296,7 @@ int CFWIsIssueMatch(char16 *wOfflineModel, char16 *wOfflineIssue, char16 *wOnlin
 int CFWLoadData(char16 *wFileName, char16 *wDataModel, int *pProgress) { return unreadable_utf16(wFileName); }
 int CFWNewData(char16 *wModelName, char16 *wModelIssue, char16 *wLanguage, char16 *wDataModel, int *pProgress, int *pCancel) { return fail(BRIDGE_ERR_NO_DATA_MODEL, NULL); }
 int CFWReadOfflineInfo(char16 *wFileName) { return unreadable_utf16(wFileName); }
-char16 *CFWGetOfflineRelayModelName(void) { return (char16 *)empty_text(); }
+char16 *CFWGetOfflineRelayModelName(void) { return empty_text; }
 char16 *CFWGetLanguageFromFile(char16 *wFileName) { unreadable_utf16(wFileName); return NULL; }
 int CFWCreatePslFile(char16 *wFilePath, char16 *wModelNumber, char16 *wDefaultFilePath) { return unreadable_utf16(wDefaultFilePath); }
 int CFWReleaseData(int lFileId) { return no_file(); }
