@@ -12,7 +12,6 @@ using System.Collections.Generic;
 using System.Collections.ObjectModel;
 using System.Diagnostics;
 using System.IO;
-using System.Reflection;
 using System.Runtime.InteropServices;
 using System.Text;
 using System.Text.RegularExpressions;
@@ -786,9 +785,9 @@ namespace Studio.Data.Driver.Courier
       // try to check type
       try
       {
-        // First test: resolve the ProgID directly. There is no COM here: the ProgID names the
-        // class of the program that carries it, the C32CS engine's.
-        courierType = TypeFromProgId("SE.C32");
+        // First test: resolve the ProgID, through the COM activation stand-in (Mono has no COM);
+        // null when no class of the program carries it.
+        courierType = Jet.OleDb.ComActivation.GetTypeFromProgID("SE.C32");
         m_bCourierC32CSState = courierType != null;
         courierType = null;
       }
@@ -861,33 +860,6 @@ namespace Studio.Data.Driver.Courier
       }
 
       return m_bCourierC32CSState;
-    }
-
-    /// <summary>
-    /// The class whose ProgId is the given one, among the loaded assemblies and those of the
-    /// driver's folder; null when none has it.
-    /// </summary>
-    private static Type TypeFromProgId(string progId)
-    {
-      List<Assembly> assemblies = new List<Assembly>(AppDomain.CurrentDomain.GetAssemblies());
-      foreach (string file in Directory.GetFiles(Path.GetDirectoryName(typeof(DriverManager).Assembly.Location), "*.dll"))
-      {
-        try { assemblies.Add(Assembly.LoadFrom(file)); }
-        catch (Exception) { }
-      }
-      foreach (Assembly assembly in assemblies)
-      {
-        Type[] types;
-        try { types = assembly.GetExportedTypes(); }
-        catch (Exception) { continue; }
-        foreach (Type type in types)
-        {
-          ProgIdAttribute attribute = (ProgIdAttribute)Attribute.GetCustomAttribute(type, typeof(ProgIdAttribute));
-          if (attribute != null && attribute.Value == progId)
-            return type;
-        }
-      }
-      return null;
     }
 
     //******************
