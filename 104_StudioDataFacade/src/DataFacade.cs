@@ -315,12 +315,24 @@ namespace Studio.Data.Facade
 			}
 		}
 
+		/// <summary>
+		/// Also gives a new port its folders: the connection folder of a device (a template has
+		/// none) and the file folders the driver prepares for the port.
+		/// </summary>
 		public void AnalyzeDeviceFeatures(DataDevice device, DataDevicePort port)
 		{
 			IDriverManager manager = this.mDrivers.GetManager(port.ProtocolType) ?? this.mDrivers.GetManager(device.ProtocolType);
 			if (manager != null)
 			{
 				manager.AnalyzeDeviceFeatures(device);
+				if (!device.IsTemplate && !port.Elements.OfType<DataConnectionFolder>().Any())
+				{
+					this.MainContainer.Insert(new DataConnectionFolder(port), port);
+				}
+				foreach (DataFileFolder folder in manager.PrepareDevicePortFolders(port) ?? new ReadOnlyCollection<DataFileFolder>(new DataFileFolder[0]))
+				{
+					this.MainContainer.Insert(folder, port);
+				}
 			}
 		}
 

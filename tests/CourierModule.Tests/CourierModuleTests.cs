@@ -180,6 +180,42 @@ namespace CourierModule.Tests
             }
         }
 
+        /// <summary>
+        /// Adding a device analyses its new port's features: the port gets its connection folder and
+        /// the folders the Courier driver prepares for a P14x relay (the Courier bridges answer that
+        /// no data model says the model speaks DNP3 or IEC 61850), in a system's database.
+        /// </summary>
+        [Fact]
+        public void AnalyzeDeviceFeatures_GivesANewPortItsFolders()
+        {
+            TestEnvironment.Init();
+            TestEnvironment.LoadDrivers();
+            string root = Path.Combine(Path.GetTempPath(), "CourierPortFolders-" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(root);
+            IContainerFacade container = TestEnvironment.Facade.MainContainer;
+            DataStorage storage = container.CreateStorage("Site", string.Empty, Path.Combine(root, "Site.s1s"), "*_*_*");
+            container.LoadStorage(storage);
+            try
+            {
+                DataDevice device = new DataDevice(-1, Courier, "Relay", "", "P141", "P141311A1M0360J", "P141311A1M0360J", "A", "English", "", "", "", "", "", storage);
+                container.Insert(device, storage);
+                DataDevicePort port = new DataDevicePort(-1, Courier, true, device);
+                container.Insert(port, device);
+
+                TestEnvironment.Facade.AnalyzeDeviceFeatures(device, port);
+
+                Assert.Single(port.Elements.OfType<DataConnectionFolder>());
+                Assert.Equal(new[] { FileFolderEnum.Settings, FileFolderEnum.BinaryPsl, FileFolderEnum.MenuTemplates, FileFolderEnum.Events,
+                        FileFolderEnum.CourierCfg, FileFolderEnum.Readout, FileFolderEnum.PSL, FileFolderEnum.Menu }.Select(f => (int)f),
+                    port.Elements.OfType<DataFileFolder>().Select(f => f.FolderTypeId));
+            }
+            finally
+            {
+                container.UnloadStorage(storage);
+                Directory.Delete(root, true);
+            }
+        }
+
         private static DataFileFolder AddFolder(DataDevicePort port, FileFolderEnum type, string filter)
         {
             DataFileFolder folder = new DataFileFolder(-1, (int)type, type.ToString(), type.ToString(), string.Empty, filter, port);

@@ -15,14 +15,14 @@ namespace CourierModule.Tests
 {
     /// <summary>
     /// The shell services the modules get injected, registered once: Mono writes the event log into
-    /// a local folder, the data facade's container is the real one, with no storage, the
+    /// a local folder, the data facade's container is the real one (the product's version), the
     /// files manager is the real one.
     /// </summary>
     internal static class TestEnvironment
     {
         public static readonly string EventLogFolder = Path.Combine(Path.GetTempPath(), "CourierModuleTests-eventlog-" + Guid.NewGuid().ToString("N"));
         public static readonly ExtensionSiteManager Sites = new ExtensionSiteManager();
-        public static readonly DataFacade Facade = new DataFacade { MainContainer = new ContainerFacade() };
+        public static readonly DataFacade Facade = new DataFacade { MainContainer = new ContainerFacade { AppVersion = "5.1.0.0" } };
         public static readonly FilesManager Files = new FilesManager();
 
         static TestEnvironment()
