@@ -180,6 +180,42 @@ namespace CourierModule.Tests
             }
         }
 
+        /// <summary>
+        /// Adding a device analyses its new port's features: the port gets its connection folder and
+        /// the folders the Courier driver prepares for a P14x relay (the Courier bridges answer that
+        /// no data model says the model speaks DNP3 or IEC 61850), in a system's database.
+        /// </summary>
+        [Fact]
+        public void AnalyzeDeviceFeatures_GivesANewPortItsFolders()
+        {
+            TestEnvironment.Init();
+            TestEnvironment.LoadDrivers();
+            string root = Path.Combine(Path.GetTempPath(), "CourierPortFolders-" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(root);
+            IContainerFacade container = TestEnvironment.Facade.MainContainer;
+            DataStorage storage = container.CreateStorage("Site", string.Empty, Path.Combine(root, "Site.s1s"), "*_*_*");
+            container.LoadStorage(storage);
+            try
+            {
+                DataDevice device = new DataDevice(-1, Courier, "Relay", "", "P141", "P141311A1M0360J", "P141311A1M0360J", "A", "English", "", "", "", "", "", storage);
+                container.Insert(device, storage);
+                DataDevicePort port = new DataDevicePort(-1, Courier, true, device);
+                container.Insert(port, device);
+
+                TestEnvironment.Facade.AnalyzeDeviceFeatures(device, port);
+
+                Assert.Single(port.Elements.OfType<DataConnectionFolder>());
+                Assert.Equal(new[] { FileFolderEnum.Settings, FileFolderEnum.BinaryPsl, FileFolderEnum.MenuTemplates, FileFolderEnum.Events,
+                        FileFolderEnum.CourierCfg, FileFolderEnum.Readout, FileFolderEnum.PSL, FileFolderEnum.Menu }.Select(f => (int)f),
+                    port.Elements.OfType<DataFileFolder>().Select(f => f.FolderTypeId));
+            }
+            finally
+            {
+                container.UnloadStorage(storage);
+                Directory.Delete(root, true);
+            }
+        }
+
         private static DataFileFolder AddFolder(DataDevicePort port, FileFolderEnum type, string filter)
         {
             DataFileFolder folder = new DataFileFolder(-1, (int)type, type.ToString(), type.ToString(), string.Empty, filter, port);
@@ -231,8 +267,8 @@ namespace CourierModule.Tests
 
         /// <summary>
         /// The menu-text send dialog sends the file over the chosen parallel port into the chosen
-        /// language block; a send that fails (no device library here) is reported in the dialog,
-        /// which stays open with Send enabled again.
+        /// language block; with no relay attached the send gets no reply, which the dialog reports,
+        /// staying open with Send enabled again.
         /// </summary>
         [Fact]
         public void DialogMenuUpload_ReportsAFailedSendAndStaysOpen()
@@ -240,7 +276,9 @@ namespace CourierModule.Tests
             TestEnvironment.Init();
             DataDevice device = new DataDevice(null) { ProtocolType = Courier };
             DataDevicePort port = new DataDevicePort(-1, Courier, true, device);
-            IFileProxy proxy = new DummyFileProxy(System.IO.Path.Combine(System.IO.Path.GetTempPath(), "menu.lng"));
+            string menu = System.IO.Path.Combine(System.IO.Path.GetTempPath(), "menu.lng");
+            File.WriteAllText(menu, "menu texts");
+            IFileProxy proxy = new DummyFileProxy(menu);
             bool started = false, ended = false, open = false;
             string hintBefore = null, hintAfter = null;
             DialogResult result;
@@ -285,6 +323,7 @@ namespace CourierModule.Tests
             Assert.True(ended);
             Assert.True(open);
             Assert.NotEqual(hintBefore, hintAfter);
+            Assert.Equal(LanguageResources.GetString("OperationFailed"), hintAfter);
             Assert.NotEqual(DialogResult.OK, result);
         }
 
