@@ -81,6 +81,13 @@ namespace Framework.ServiceManagement
                 Trace.WriteLine(ex.ToString());
 
             }
+            catch (NotImplementedException ex)
+            {
+                // Mono has no service control manager to ask.
+                Trace.WriteLine("IsServiceRunning NotImplementedException:", "Framework.ServiceManagement");
+                Trace.WriteLine(ex.ToString());
+
+            }
 
             return isRunning;
         }

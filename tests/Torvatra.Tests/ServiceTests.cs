@@ -4,7 +4,8 @@ using System.IO;
 using System.Linq;
 using System.Xml.Linq;
 using Melrovex.Common;
-using Melrovex.Common.ServiceObjects;
+using Studio.Data.Model.Configuration;
+using Studio.View.Module.Systems.Managers.Utils;
 using TORVATRA.Driver.Common;
 using TORVATRA.Driver.Interface;
 using TORVATRA.Driver.ServiceSharedClasses;
@@ -111,15 +112,14 @@ namespace Torvatra.Tests
         }
 
         [Fact]
-        public void StudioExportsTheDataModelsOfItsDevicesThroughItsServiceProxy()
+        public void StudioExportsTheDataModelsOfItsDevices()
         {
             mService.Install("P747", "en");
             mService.Install("P748", "en");
             string archive = Path.Combine(mService.Root, Guid.NewGuid().ToString("N") + ".sdma");
 
-            // Studio's systems module (119) reaches the service by its ProgID through 105's proxy, with the protocol
-            // (Courier) and model number of each device of the system.
-            Succeeds(Studio.Data.Library.TORVATRAServiceProxy.Instance.ExportStudioDataModels(Language, Devices("P747"), archive));
+            // Studio's systems module (119) hands the service the system's devices through 105's proxy.
+            Assert.Equal(OperationResult.Success, Run(new DmmsExport(Devices("P747"), archive)));
 
             string operationId = mService.Facade.ImportDataModelsList(Language, archive, Path.Combine(mService.Root, "download"));
             Succeeds(operationId);
@@ -128,16 +128,16 @@ namespace Torvatra.Tests
         }
 
         [Fact]
-        public void StudioImportsAnExportedArchiveThroughItsServiceProxy()
+        public void StudioImportsTheArchiveItExported()
         {
             mService.Install("P746", "en");
             string archive = Path.Combine(mService.Root, Guid.NewGuid().ToString("N") + ".sdma");
-            Succeeds(Studio.Data.Library.TORVATRAServiceProxy.Instance.ExportStudioDataModels(Language, Devices("P746"), archive));
+            Assert.Equal(OperationResult.Success, Run(new DmmsExport(Devices("P746"), archive)));
             IType installed = Installed("P746");
             installed.Selected = true;
             Succeeds(mService.Facade.RemoveDataModels(Language, installed.ModelFiles.ToList(), new List<IModelFile>()));
 
-            Succeeds(Studio.Data.Library.TORVATRAServiceProxy.Instance.ImportStudioDataModels(Language, archive));
+            Assert.Equal(OperationResult.Success, Run(new DmmsImport(archive)));
 
             Assert.True(File.Exists(ModelFile("P746", "EN")));
             Assert.Contains(Installed("P746").ModelFiles, m => m.FileSource.EndsWith("P746EN.LNG"));
@@ -154,12 +154,7 @@ namespace Torvatra.Tests
             File.SetLastWriteTime(Path.Combine(type, "P749EN.LNG"), DateTime.Now.AddDays(1));
             Succeeds(mService.Facade.IndexRemoteDataModels(Language, mService.SourceFolder));
 
-            // Studio first checks that it may reach the server, then updates.
-            Studio.Data.Library.TORVATRAServiceProxy studio = Studio.Data.Library.TORVATRAServiceProxy.Instance;
-            string access = studio.CheckAccessToAutoRemoteServer(Language);
-            Succeeds(access);
-            Assert.True(studio.GetAccessResultByOperationId(access));
-            Succeeds(studio.UpdateStudioDataModels(Language, Devices("P749")));
+            Assert.Equal(OperationResult.Success, Run(new DmmsUpdate(Devices("P749"))));
 
             Assert.Contains("new menu text", File.ReadAllText(ModelFile("P749", "EN")));
         }
@@ -206,11 +201,22 @@ namespace Torvatra.Tests
         }
 
         /// <summary>
-        /// The devices of a system as Studio hands them to the service: Courier devices of the given model numbers.
+        /// Courier devices of a system, of the given model numbers.
         /// </summary>
-        private static List<DeviceInfoObject> Devices(params string[] modelNumbers)
+        private static DataDevice[] Devices(params string[] models)
         {
-            return modelNumbers.Select(m => new DeviceInfoObject { DeviceTypeId = 1, ModelNumber = m }).ToList();
+            return models.Select(m => new DataDevice(null) { ProtocolType = 1, Type = m, Model = m }).ToArray();
+        }
+
+        /// <summary>
+        /// Runs a data-model job of Studio as its worker does once the service answers: the access check (a local
+        /// file, or the data-model server), then the job.
+        /// </summary>
+        private static OperationResult Run(DmmsOperation operation)
+        {
+            operation.Init(null);
+            OperationResult access = operation.CheckAccess();
+            return access == OperationResult.Success ? operation.Run() : access;
         }
 
         private string ModelFile(string name, string language)
