@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
+using System.Text;
 using System.Xml.Linq;
 using Melrovex.Common;
 using Studio.Data.Model.Configuration;
@@ -115,16 +116,18 @@ namespace Torvatra.Tests
         public void StudioExportsTheDataModelsOfItsDevices()
         {
             mService.Install("P747", "en");
-            mService.Install("P748", "en");
+            mService.Install(mService.ListSource(Iec103Tree("P132", "601")), "en");
             string archive = Path.Combine(mService.Root, Guid.NewGuid().ToString("N") + ".sdma");
 
-            // Studio's systems module (119) hands the service the system's devices through 105's proxy.
-            Assert.Equal(OperationResult.Success, Run(new DmmsExport(Devices("P747"), archive)));
+            // Studio's systems module (119) hands the service the system's devices through 105's proxy: here an IEC 103
+            // device, its model number made of its type and model.
+            DataDevice device = new DataDevice(null) { ProtocolType = 3, Type = "P132", Model = "601" };
+            Assert.Equal(OperationResult.Success, Run(new DmmsExport(new[] { device }, archive)));
 
             string operationId = mService.Facade.ImportDataModelsList(Language, archive, Path.Combine(mService.Root, "download"));
             Succeeds(operationId);
             IType type = Assert.IsAssignableFrom<IType>(Assert.Single(mService.Facade.GetModelsList(operationId)));
-            Assert.Equal("P747", type.Name);
+            Assert.Equal("P132", type.Name);
         }
 
         [Fact]
@@ -217,6 +220,26 @@ namespace Torvatra.Tests
             operation.Init(null);
             OperationResult access = operation.CheckAccess();
             return access == OperationResult.Success ? operation.Run() : access;
+        }
+
+        /// <summary>
+        /// A tree holding an IEC 103 data model of the given device type and data revision (its headers as the driver
+        /// reads them) in the folder Studio's IEC 103 driver reads, indexed by the service.
+        /// </summary>
+        private string Iec103Tree(string type, string revision)
+        {
+            string tree = Path.Combine(mService.Root, Guid.NewGuid().ToString("N"));
+            string folder = Path.Combine(tree, "IEC870-5-103", "S&R-103", "DMOD");
+            Directory.CreateDirectory(folder);
+            // A skipped classification and revision, the device header (data revision at 12, device type at 80), the
+            // file header (language code at 40: English).
+            string device = new string(' ', 12) + revision.PadRight(68) + type.PadRight(20);
+            string file = new string(' ', 40) + "044 ";
+            byte[] content = new byte[] { 4, 0, 0, 0, 0, (byte)device.Length }.Concat(Encoding.ASCII.GetBytes(device))
+                .Concat(new[] { (byte)file.Length }).Concat(Encoding.ASCII.GetBytes(file)).ToArray();
+            File.WriteAllBytes(Path.Combine(folder, "gpx13212." + revision), content);
+            Succeeds(mService.Facade.IndexRemoteDataModels(Language, tree));
+            return tree;
         }
 
         private string ModelFile(string name, string language)

@@ -305,7 +305,7 @@ namespace Studio.Settings.Properties {
         
         [global::System.Configuration.ApplicationScopedSettingAttribute()]
         [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
-        [global::System.Configuration.DefaultSettingValueAttribute("{0} {1}")]
+        [global::System.Configuration.DefaultSettingValueAttribute("{0}-{1}")]
         public string IEC103PresentedTypeAndModelNameFormat {
             get {
                 return ((string)(this["IEC103PresentedTypeAndModelNameFormat"]));
