@@ -75,6 +75,8 @@ namespace Studio.View.Panel.Search
             this.mTSTBSearch.Font = new System.Drawing.Font("Tahoma", 8.25F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(238)));
             this.mTSTBSearch.Name = "mTSTBSearch";
             this.mTSTBSearch.Size = new System.Drawing.Size(200, 30);
+            // Mono lays a tool strip text box out at its text box's preferred width (0) unless a minimum is set.
+            this.mTSTBSearch.TextBox.MinimumSize = new System.Drawing.Size(200, 0);
             this.mTSTBSearch.KeyDown += new System.Windows.Forms.KeyEventHandler(this.OnKeyDown);
             this.mTSTBSearch.TextChanged += new System.EventHandler(this.mTSTBSearch_TextChanged);
             // 

@@ -1,8 +1,12 @@
 using System;
+using System.ComponentModel;
 using System.Windows.Forms;
 using Melrovex.Common;
 using Melrovex.Globalization;
 using Studio.Data.Library;
+using Studio.Data.Model;
+using Studio.View.Library.Classes;
+using Studio.View.Module.General;
 using Studio.Infrastructure;
 using Studio.View.Library.Panel;
 
@@ -13,6 +17,8 @@ namespace Studio.View.Panel.Properties
 	/// </summary>
 	public class PanelModule : AbstractPanelModule<PanelProperties>
 	{
+		private const string GeneralViewModuleName = "Studio.View.Module.General.ViewModule";
+
 		private ToolStripMenuItem mShortcutTSMI;
 
 		public PanelModule() : base(new PanelProperties())
@@ -38,6 +44,7 @@ namespace Studio.View.Panel.Properties
 			InstallViewShortcut(mShortcutTSMI);
 			DataFacade.SelectionChanged += OnSelectionChanged;
 			DataFacade.ElementNeedsRefresh += OnElementNeedsRefresh;
+			TypedPanel.PropertyGrid.PropertyValueChanged += OnPropertyValueChanged;
 			TypedPanel.SelectedObject = DataFacade.SelectedElement;
 		}
 
@@ -45,6 +52,7 @@ namespace Studio.View.Panel.Properties
 		{
 			DataFacade.SelectionChanged -= OnSelectionChanged;
 			DataFacade.ElementNeedsRefresh -= OnElementNeedsRefresh;
+			TypedPanel.PropertyGrid.PropertyValueChanged -= OnPropertyValueChanged;
 			ExtenstionSites.UnregisterSite(KnownExtensionSites.PanelProperties);
 			UninstallViewShortcut(mShortcutTSMI);
 			CommandManager.GetCommand(CommandDefinitions.PanelPropertiesShow).InvokerRemove(mShortcutTSMI);
@@ -66,6 +74,36 @@ namespace Studio.View.Panel.Properties
 			{
 				TypedPanel.PropertyGrid.Refresh();
 			}
+		}
+
+		/// <summary>
+		/// Saves an edited property: a new name or description goes through the general module's
+		/// UpdateNode (its checks, the folder rename), as the explorer's in-place rename does; any
+		/// other property is written to the system with the element's former state.
+		/// </summary>
+		private void OnPropertyValueChanged(object sender, PropertyValueChangedEventArgs e)
+		{
+			IElementProxy proxy = TypedPanel.SelectedObject as IElementProxy;
+			PropertyDescriptor property = e.ChangedItem.PropertyDescriptor;
+			if (proxy == null || proxy.Data == null || property == null)
+			{
+				return;
+			}
+			object value = property.GetValue(proxy);
+			property.SetValue(proxy, e.OldValue);
+			ViewModule general = ViewModulesCollection.Instance.Contains(GeneralViewModuleName) ? ViewModulesCollection.Instance[GeneralViewModuleName] as ViewModule : null;
+			if ((property.Name == "Name" || property.Name == "Description") && general != null)
+			{
+				general.UpdateNode(proxy, property.Name == "Name" ? (string)value : proxy.Data.Name,
+					property.Name == "Description" ? (string)value : proxy.Data.Description);
+			}
+			else
+			{
+				IElement shadow = (IElement)proxy.Data.Clone();
+				property.SetValue(proxy, value);
+				DataFacade.MainContainer.Update(shadow, proxy.Data);
+			}
+			TypedPanel.PropertyGrid.Refresh();
 		}
 
 		#region Command Handlers

@@ -33,6 +33,39 @@ namespace StudioModules.Tests
             ServicesManager.RegisterService(typeof(IPasswordManager), Passwords);
             ServicesManager.RegisterService(typeof(Studio.Data.Facade.IDataFacade), Facade);
             Studio.Settings.Properties.Settings.Default.ShowDisclaimer = false;
+            ServicesManager.RegisterService(typeof(Studio.Data.Facade.FilesManagement.IFilesManager), new Studio.Data.Facade.FilesManagement.FilesManager());
+            ServicesManager.RegisterService(typeof(Studio.Data.Facade.Connection.IConnectionsManager), new Studio.Data.Facade.Connection.ConnectionsManager());
+            ServicesManager.RegisterService(typeof(Studio.Data.Facade.IInternalClipboard), new Studio.Data.Facade.InternalClipboard());
+            ServicesManager.InjectService(Devices);
+            ServicesManager.RegisterService(typeof(IDeviceConnectionManager), Devices);
+        }
+
+        public static readonly DeviceConnectionManager Devices = new DeviceConnectionManager();
+
+        private static bool sDriversInitialized;
+
+        /// <summary>
+        /// Loads the drivers beside the tests as the shell does at start, once, with the IEC 103 data
+        /// models of DataModels registered first.
+        /// </summary>
+        public static void InitDrivers()
+        {
+            if (sDriversInitialized)
+                return;
+            sDriversInitialized = true;
+            DataModels.Register();
+            Facade.Initialize(IntPtr.Zero, NewTempFolder());
+        }
+
+        public static void WaitFor(Func<bool> condition)
+        {
+            DateTime end = DateTime.Now.AddSeconds(20);
+            while (!condition() && DateTime.Now < end)
+            {
+                Application.DoEvents();
+                System.Threading.Thread.Sleep(20);
+            }
+            Assert.True(condition());
         }
 
         public static void Init()

@@ -4,6 +4,7 @@ using System.Drawing;
 using System.Windows.Forms;
 using Melrovex.Globalization;
 using Studio.Data.Driver;
+using Studio.Data.Driver.File;
 using Studio.Data.Facade;
 using Studio.Data.Model;
 using Studio.Infrastructure;
@@ -12,11 +13,14 @@ namespace Studio.View.Module.Device.DeviceWizard
 {
 	/// <summary>
 	/// Asks for a device: its name and description (new devices only), protocol (one of the loaded
-	/// drivers' protocols), relay type, model, issue and language.
+	/// drivers' protocols), relay type, model, issue and language. The types, models and languages
+	/// the drivers read from their data models are offered; the boxes stay editable.
 	/// </summary>
 	public class DeviceWizard : Form
 	{
 		private readonly WizardModeEnum mMode;
+
+		private readonly IDataFacade mFacade;
 
 		private TableLayoutPanel mTable;
 
@@ -26,13 +30,13 @@ namespace Studio.View.Module.Device.DeviceWizard
 
 		private ComboBox mComboBoxProtocol;
 
-		private TextBox mTextBoxType;
+		private ComboBox mComboBoxType;
 
 		private ComboBox mComboBoxModel;
 
 		private TextBox mTextBoxIssue;
 
-		private TextBox mTextBoxLanguage;
+		private ComboBox mComboBoxLanguage;
 
 		private Button mButtonOK;
 
@@ -55,16 +59,16 @@ namespace Studio.View.Module.Device.DeviceWizard
 			AddRow("Name", mTextBoxName, newDevice);
 			AddRow("Description", mTextBoxDescription, newDevice);
 			AddRow("Protocol", mComboBoxProtocol, mode != WizardModeEnum.ConfigureSettingsOnly);
-			AddRow("Type", mTextBoxType, true);
+			AddRow("Type", mComboBoxType, true);
 			AddRow("Model", mComboBoxModel, true);
 			AddRow("Issue", mTextBoxIssue, true);
-			AddRow("Language", mTextBoxLanguage, true);
+			AddRow("Language", mComboBoxLanguage, true);
 
-			mTextBoxType.Text = deviceType ?? string.Empty;
+			mComboBoxType.Text = deviceType ?? string.Empty;
 			mComboBoxModel.Text = deviceModel ?? string.Empty;
 
 			// The callers that only convert a file pass no facade: the drivers come from the shell's.
-			IDataFacade facade = dataFacade ?? ServicesManager.Get<IDataFacade>();
+			IDataFacade facade = mFacade = dataFacade ?? ServicesManager.Get<IDataFacade>();
 			List<int> protocols = new List<int>();
 			if (facade != null && facade.Drivers != null)
 			{
@@ -109,7 +113,7 @@ namespace Studio.View.Module.Device.DeviceWizard
 
 		public string DeviceType
 		{
-			get { return mTextBoxType.Text.Trim(); }
+			get { return mComboBoxType.Text.Trim(); }
 		}
 
 		public string DeviceModel
@@ -132,7 +136,7 @@ namespace Studio.View.Module.Device.DeviceWizard
 
 		public string DeviceLanguage
 		{
-			get { return mTextBoxLanguage.Text.Trim(); }
+			get { return mComboBoxLanguage.Text.Trim(); }
 		}
 
 		/// <summary>
@@ -140,7 +144,15 @@ namespace Studio.View.Module.Device.DeviceWizard
 		/// </summary>
 		public string DeviceDataModel
 		{
-			get { return DeviceType.Length == 0 ? DeviceModel : DeviceType + " - " + DeviceModel; }
+			get
+			{
+				ALangDesc language = SelectedLanguage();
+				if (language != null && !string.IsNullOrEmpty(language.DataModel))
+				{
+					return language.DataModel;
+				}
+				return DeviceType.Length == 0 ? DeviceModel : DeviceType + " - " + DeviceModel;
+			}
 		}
 
 		/// <summary>
@@ -179,19 +191,129 @@ namespace Studio.View.Module.Device.DeviceWizard
 			ValidateInput();
 		}
 
+		/// <summary>
+		/// The relay types the drivers support (feature 1: settings) for the chosen protocol.
+		/// </summary>
+		private void OnProtocolChanged(object sender, EventArgs e)
+		{
+			string text = mComboBoxType.Text;
+			mComboBoxType.Items.Clear();
+			if (mFacade != null && mFacade.Drivers != null)
+			{
+				foreach (ARelayType type in mFacade.GetSupoortedDeviceTypes(1))
+				{
+					if (type.ProtocolType == DeviceProtocolType || mComboBoxProtocol.SelectedItem == null)
+					{
+						mComboBoxType.Items.Add(type.Name);
+					}
+				}
+			}
+			mComboBoxType.Text = text;
+			OnTypeChanged(sender, e);
+		}
+
+		/// <summary>
+		/// The models of the chosen relay type.
+		/// </summary>
+		private void OnTypeChanged(object sender, EventArgs e)
+		{
+			ARelayModelCollection models = RelayModels();
+			if (models == null)
+			{
+				return;
+			}
+			string text = mComboBoxModel.Text;
+			mComboBoxModel.Items.Clear();
+			foreach (ARelayModel model in models)
+			{
+				mComboBoxModel.Items.Add(model.Name);
+			}
+			mComboBoxModel.Text = text;
+		}
+
+		/// <summary>
+		/// The languages of the chosen model's data models.
+		/// </summary>
+		private void OnModelChanged(object sender, EventArgs e)
+		{
+			ARelayModelCollection models = RelayModels();
+			ARelayModel model = models == null || !models.Contains(DeviceModel) ? null : models[DeviceModel];
+			string text = mComboBoxLanguage.Text;
+			mComboBoxLanguage.Items.Clear();
+			if (model != null && model.Languages != null)
+			{
+				model.Languages.Load();
+				foreach (ALangDesc language in model.Languages)
+				{
+					mComboBoxLanguage.Items.Add(language.Name);
+				}
+			}
+			mComboBoxLanguage.Text = text;
+			if (mComboBoxLanguage.SelectedIndex < 0 && mComboBoxLanguage.Items.Count > 0)
+			{
+				mComboBoxLanguage.SelectedIndex = 0;
+			}
+		}
+
+		/// <summary>
+		/// A chosen data model gives its issue and data model name.
+		/// </summary>
+		private void OnLanguageChanged(object sender, EventArgs e)
+		{
+			ALangDesc language = SelectedLanguage();
+			if (language != null && !string.IsNullOrEmpty(language.Issue))
+			{
+				mTextBoxIssue.Text = language.Issue;
+			}
+		}
+
+		private ARelayModelCollection RelayModels()
+		{
+			if (mFacade == null || mFacade.Drivers == null)
+			{
+				return null;
+			}
+			ARelayModelCollection models = mFacade.GetModels(mFacade.GetSupoortedDeviceTypes(1), DeviceType);
+			if (models != null)
+			{
+				models.Load();
+			}
+			return models;
+		}
+
+		private ALangDesc SelectedLanguage()
+		{
+			ARelayModelCollection models = RelayModels();
+			ARelayModel model = models == null || !models.Contains(DeviceModel) ? null : models[DeviceModel];
+			if (model == null || model.Languages == null || !model.Languages.Contains(DeviceLanguage))
+			{
+				return null;
+			}
+			return model.Languages[DeviceLanguage];
+		}
+
 		private void InitializeComponent()
 		{
 			mTable = new TableLayoutPanel { Location = new Point(12, 12), AutoSize = true, ColumnCount = 2 };
 			mTextBoxName = new TextBox();
 			mTextBoxDescription = new TextBox();
 			mComboBoxProtocol = new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList };
-			mTextBoxType = new TextBox();
+			mComboBoxType = new ComboBox { DropDownStyle = ComboBoxStyle.DropDown };
 			mComboBoxModel = new ComboBox { DropDownStyle = ComboBoxStyle.DropDown };
 			mTextBoxIssue = new TextBox();
-			mTextBoxLanguage = new TextBox();
+			mComboBoxLanguage = new ComboBox { DropDownStyle = ComboBoxStyle.DropDown };
 			mButtonOK = new Button { Size = new Size(75, 23), DialogResult = DialogResult.OK, Anchor = AnchorStyles.Bottom | AnchorStyles.Right };
 			mButtonCancel = new Button { Size = new Size(75, 23), DialogResult = DialogResult.Cancel, Anchor = AnchorStyles.Bottom | AnchorStyles.Right };
+			mTextBoxName.Name = "mTextBoxName";
+			mComboBoxProtocol.Name = "mComboBoxProtocol";
+			mComboBoxType.Name = "mComboBoxType";
+			mComboBoxModel.Name = "mComboBoxModel";
+			mComboBoxLanguage.Name = "mComboBoxLanguage";
 			mComboBoxProtocol.SelectedIndexChanged += OnInputChanged;
+			mComboBoxProtocol.SelectedIndexChanged += OnProtocolChanged;
+			mComboBoxType.TextChanged += OnTypeChanged;
+			mComboBoxModel.TextChanged += OnModelChanged;
+			mComboBoxLanguage.SelectedIndexChanged += OnLanguageChanged;
 
 			SuspendLayout();
 			ClientSize = new Size(384, 260);
