@@ -721,21 +721,16 @@ namespace Studio.View.Controls.Dialog
 		{
 			// CancelYesNo sets yesNo, yesIgnore and cancel together, so Yes, No, Ignore and Cancel
 			// are all shown.
-			// The workers ask with the documented names (YesNo, YesNoCancel, ...), the dialog's own
-			// callers with its names (CancelYesNo, CancelOk, ...): both show the same buttons.
 			bool yesNo = (buttons == BackgroundChoiceButtons.CancelYesNo ||
-				buttons == BackgroundChoiceButtons.YesNo || buttons == BackgroundChoiceButtons.YesNoEx ||
-				buttons == BackgroundChoiceButtons.YesNoCancel || buttons == BackgroundChoiceButtons.YesNoIgnoreCancel ||
 				buttons == BackgroundChoiceButtons.CancelOk ||
 				buttons == BackgroundChoiceButtons.YesContinue ||
 				buttons == BackgroundChoiceButtons.YesContinueAll);
 
-			bool yesIgnore = (buttons == BackgroundChoiceButtons.CancelYesNo || buttons == BackgroundChoiceButtons.YesNoIgnoreCancel
+			bool yesIgnore = (buttons == BackgroundChoiceButtons.CancelYesNo
 				|| buttons == BackgroundChoiceButtons.YesContinueIgnoreAll);
 
-			bool cancel = (buttons == BackgroundChoiceButtons.Cancel || buttons == BackgroundChoiceButtons.CancelOk || buttons == BackgroundChoiceButtons.CancelYesNo || buttons == BackgroundChoiceButtons.RenameSkip
-				|| buttons == BackgroundChoiceButtons.YesNoCancel || buttons == BackgroundChoiceButtons.YesNoIgnoreCancel || buttons == BackgroundChoiceButtons.RenameSkipCancel);
-			bool renameSkip= buttons== BackgroundChoiceButtons.RenameSkip || buttons == BackgroundChoiceButtons.RenameSkipCancel;
+			bool cancel = (buttons == BackgroundChoiceButtons.Cancel || buttons == BackgroundChoiceButtons.CancelOk || buttons == BackgroundChoiceButtons.CancelYesNo || buttons == BackgroundChoiceButtons.RenameSkip);
+			bool renameSkip= buttons== BackgroundChoiceButtons.RenameSkip;
             bool hasChoice = yesNo || yesIgnore || renameSkip;
 			// Only yes/no sets wait for a choice; closing while waiting answers No in OnClosing.
 			mWaitingForChose = yesNo;
