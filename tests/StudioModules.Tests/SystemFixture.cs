@@ -26,7 +26,7 @@ namespace StudioModules.Tests
         public SystemFixture()
         {
             TestEnvironment.InitDrivers();
-            TestEnvironment.Facade.MainContainer = new ContainerFacade();
+            TestEnvironment.Facade.MainContainer = new ContainerFacade { AppVersion = "5.1.0.0" };
             mExplorer = new Studio.View.Panel.Explorer.PanelModule();
             mExplorer.Initialize();
             mExplorer.Install();
@@ -34,7 +34,8 @@ namespace StudioModules.Tests
             Studio.View.Library.Classes.ViewModulesCollection.Instance.Add(mGeneral);
             mGeneral.Install();
             mDevice.Install();
-            Storage = Container.CreateStorage("Plant", string.Empty, Path.Combine(mFolder, "Plant.s1s"), null);
+            Storage = Container.CreateStorage("Plant", string.Empty, Path.Combine(mFolder, "Plant.s1s"), "*_*_*");
+            Container.LoadStorage(Storage);
         }
 
         public IContainerFacade Container
@@ -69,7 +70,7 @@ namespace StudioModules.Tests
         public void Reopen()
         {
             TestEnvironment.Facade.SelectedElement = null;
-            return;
+            Container.UnloadStorage(Storage);
             Xunit.Assert.Empty(Storage.Elements);
             Container.LoadStorage(Storage);
         }
@@ -96,6 +97,8 @@ namespace StudioModules.Tests
             TestEnvironment.Facade.SelectedElement = null;
             mDevice.Uninstall();
             mGeneral.Uninstall();
+            // the shell keeps its one general module to the end; a collected one would release the shared facade
+            GC.SuppressFinalize(mGeneral);
             Studio.View.Library.Classes.ViewModulesCollection.Instance.Remove(mGeneral);
             Close(mExplorer);
             Container.RemoveStorage(Storage);

@@ -49,6 +49,8 @@ namespace StudioModules.Tests
         {
             mSystem.Select(mSystem.Storage);
             Assert.Equal(new[] { false, true }, Names("NodeAddSubstation", "", "S1"));
+            // the explorer selects each new element
+            mSystem.Select(mSystem.Storage);
             Assert.Equal(new[] { false, true }, Names("NodeAddSubstation", "s1", "S2"));
             DataSubStation s1 = mSystem.Storage.Elements.OfType<DataSubStation>().Single(s => s.Name == "S1");
 
@@ -150,26 +152,25 @@ namespace StudioModules.Tests
         {
             DataSubStation s1 = mSystem.AddSubstation("S1");
             DataSubStation s2 = mSystem.AddSubstation("S2");
+            DataSubStation s3 = mSystem.AddSubstation("S3");
             mSystem.Container.Insert(new DataVoltageLevel(-1, "V1", string.Empty, s1), s1);
-            {
-                mSystem.Select(s1.Elements.OfType<DataVoltageLevel>().Single());
-                CommandManager.GetCommand("CopyElement").Execute();
-                mSystem.Select(s2);
-                CommandManager.GetCommand("PasteElement").Execute();
-                TestEnvironment.WaitFor(() => s2.Elements.OfType<DataVoltageLevel>().Any());
 
-                mSystem.Select(s1.Elements.OfType<DataVoltageLevel>().Single());
-                CommandManager.GetCommand("CutElement").Execute();
-                mSystem.Select(mSystem.Storage);
-                mSystem.Select(s2.Elements.OfType<DataVoltageLevel>().Single());
-                CommandManager.GetCommand("PasteElement").Execute();
-                TestEnvironment.WaitFor(() => !s1.Elements.OfType<DataVoltageLevel>().Any());
-            }
+            mSystem.Select(s1.Elements.OfType<DataVoltageLevel>().Single());
+            CommandManager.GetCommand("CopyElement").Execute();
+            mSystem.Select(s2);
+            TestEnvironment.WithModalAnswer(form => { }, () => CommandManager.GetCommand("PasteElement").Execute());
+            Assert.Single(s2.Elements.OfType<DataVoltageLevel>());
+
+            mSystem.Select(s1.Elements.OfType<DataVoltageLevel>().Single());
+            CommandManager.GetCommand("CutElement").Execute();
+            mSystem.Select(s3);
+            TestEnvironment.WithModalAnswer(form => { }, () => CommandManager.GetCommand("PasteElement").Execute());
+            Assert.Empty(s1.Elements.OfType<DataVoltageLevel>());
 
             mSystem.Reopen();
-            Assert.Empty(mSystem.Find("S1").Elements.OfType<DataVoltageLevel>());
+            Assert.Empty(mSystem.Find("S1").Elements);
             Assert.Equal("V1", mSystem.Find("S2/V1").Name);
-            Assert.Equal("V1", mSystem.Find("S2/V1/V1").Name);
+            Assert.Equal("V1", mSystem.Find("S3/V1").Name);
         }
 
         [Fact]

@@ -35,7 +35,7 @@ namespace Studio.View.Module.General.Utils
             bool result = false;
 
             // A device with no device proxy is treated as not serviceable.
-            var proxy = dataFacade.Proxies[dataDevice] as IDeviceProxy;
+            var proxy = dataFacade.Proxies.Contains(dataDevice) ? dataFacade.Proxies[dataDevice] as IDeviceProxy : null;
             if (null != proxy)
             {
                 //Represent the factors that could prevent to get DTMS IP address
