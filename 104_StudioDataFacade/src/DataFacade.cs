@@ -315,12 +315,27 @@ namespace Studio.Data.Facade
 			}
 		}
 
+		/// <summary>
+		/// Analyzes the device and gives its new port the connection folder (not on a template)
+		/// and the file folders its driver prepares.
+		/// </summary>
 		public void AnalyzeDeviceFeatures(DataDevice device, DataDevicePort port)
 		{
 			IDriverManager manager = this.mDrivers.GetManager(port.ProtocolType) ?? this.mDrivers.GetManager(device.ProtocolType);
 			if (manager != null)
 			{
 				manager.AnalyzeDeviceFeatures(device);
+			}
+			if (!device.IsTemplate && !port.Elements.OfType<DataConnectionFolder>().Any())
+			{
+				this.MainContainer.Insert(new DataConnectionFolder(port), port);
+			}
+			if (manager != null)
+			{
+				foreach (DataFileFolder folder in manager.PrepareDevicePortFolders(port))
+				{
+					this.MainContainer.Insert(folder, port);
+				}
 			}
 		}
 

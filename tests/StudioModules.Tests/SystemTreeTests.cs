@@ -105,9 +105,14 @@ namespace StudioModules.Tests
             DataDevice device = s1.Elements.OfType<DataDevice>().Single();
             Assert.Equal(new[] { "Relay 1", "P132", "601" }, new[] { device.Name, device.Type, device.Model });
             Assert.Equal((int)ProtocolTypeEnum.IEC103, device.ProtocolType);
-            Assert.True(device.Elements.OfType<DataDevicePort>().Single().IsDefault);
+            DataDevicePort port = device.Elements.OfType<DataDevicePort>().Single();
+            Assert.True(port.IsDefault);
+            // the connection folder and the folders the IEC 103 driver prepares for a port
+            Assert.Single(port.Elements.OfType<DataConnectionFolder>());
+            Assert.Contains(port.Elements.OfType<DataFileFolder>(), f => f.FolderTypeId == (int)FileFolderEnum.Setting);
             mSystem.Reopen();
             Assert.Equal("601", ((DataDevice)mSystem.Find("S1/Relay 1")).Model);
+            Assert.Equal("Settings", mSystem.Find("S1/Relay 1/" + port.Name + "/Settings").Name);
         }
 
         [Fact]
