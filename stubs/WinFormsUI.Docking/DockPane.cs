@@ -1,5 +1,5 @@
 // Stand-in for WinFormsUI.Docking.DockPane (the program's renamed fork of DockPanelSuite): a tab control
-// holding the contents docked together in one place of a DockPanel; its context menu closes the front one.
+// holding the contents docked together in one place of a DockPanel; its tabs' context menu closes the front one.
 using System.Collections.Generic;
 using System.Linq;
 using System.Windows.Forms;
@@ -41,7 +41,12 @@ namespace WinFormsUI.Docking
                 if (content != null)
                     content.Close();
             };
-            mTabs.ContextMenuStrip = menu;
+            // On the tabs only: the contents' own right clicks (the explorer's menus) must not close them.
+            mTabs.MouseUp += delegate(object sender, MouseEventArgs e)
+            {
+                if (e.Button == MouseButtons.Right && Enumerable.Range(0, mTabs.TabCount).Any(i => mTabs.GetTabRect(i).Contains(e.Location)))
+                    menu.Show(mTabs, e.Location);
+            };
             Controls.Add(mTabs);
         }
 
@@ -89,6 +94,9 @@ namespace WinFormsUI.Docking
 
         internal void HideTab(DockContent content)
         {
+            // Mono's tab control reads its old selection while the last page (holding the focus) leaves.
+            if (mTabs.TabCount == 1 && mTabs.TabPages.Contains(content.TabPage))
+                mTabs.SelectedIndex = -1;
             mTabs.TabPages.Remove(content.TabPage);
         }
     }

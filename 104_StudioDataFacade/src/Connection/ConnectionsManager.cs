@@ -188,9 +188,14 @@ namespace Studio.Data.Facade.Connection
                 && (portTypes == null || portTypes.Length == 0 || portTypes.Contains(c.PortType))).ToList();
         }
 
+        // A user who has saved none reads the list shipped beside the program.
         private List<ConnectionParameters> Load(string fileName)
         {
             string path = Path.Combine(this.mFolder, fileName);
+            if (!System.IO.File.Exists(path))
+            {
+                path = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, fileName);
+            }
             if (!System.IO.File.Exists(path))
             {
                 return new List<ConnectionParameters>();
