@@ -947,7 +947,7 @@ namespace Studio.MsgBox
             System.ComponentModel.ComponentResourceManager resources = new System.ComponentModel.ComponentResourceManager(typeof(MessageBoxDialog));
             mContentPanel = new TableLayoutPanel();
             mPictureBox = new PictureBox();
-            mTextLabel = new LinkLabel();
+            mTextLabel = new Label();
             mCBPrompt = new CheckBox();
             mButtonsPanel = new ButtonsPanel();
             mButtonsTableLayoutPanel = new TableLayoutPanel();
@@ -1007,7 +1007,6 @@ namespace Studio.MsgBox
             // 
             mTextLabel.Dock = DockStyle.Fill;
             mTextLabel.Font = new Font("Tahoma", 9F, FontStyle.Regular, GraphicsUnit.Point, ((Byte)(238)));
-            mTextLabel.LinkArea = new LinkArea(0, 0);
             mTextLabel.Location = new Point(52, 7);
             mTextLabel.Margin = new Padding(0);
             mTextLabel.Name = "mTextLabel";
@@ -1200,7 +1199,7 @@ namespace Studio.MsgBox
         private Button mIgnoreButton;
         private Button mOkButton;
         private PictureBox mPictureBox;
-        private LinkLabel mTextLabel;
+        private Label mTextLabel;
         private TableLayoutPanel mButtonsTableLayoutPanel;
         private CheckBox mCBPrompt;
         #endregion

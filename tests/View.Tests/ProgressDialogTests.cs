@@ -54,6 +54,46 @@ namespace View.Tests
             }
         }
 
+        /// <summary>An operation that asks one short yes/no question, as closing a system does.</summary>
+        private class QuestionOperation : BackgroundOperation
+        {
+            public DialogResult Answer;
+
+            protected override void OnDoWork(DoWorkEventArgs e)
+            {
+                Answer = WaitForUserChoice("Close?", BackgroundChoiceButtons.YesNo);
+            }
+        }
+
+        [Fact]
+        public void ProgressDialog_ShortQuestion_ShowsItsButtonsWithinTheDialog()
+        {
+            TestEnvironment.Init();
+            QuestionOperation operation = new QuestionOperation();
+            using (ProgressDialog dialog = ProgressDialog.Create("Warning", "Remove: S", BackgroundChoiceButtons.Nothing, operation, true))
+            using (System.Windows.Forms.Timer answer = new System.Windows.Forms.Timer { Interval = 100 })
+            {
+                Button no = (Button)dialog.Controls.Find("mButtonNo", true)[0];
+                int noRight = -1;
+                answer.Tick += (s, e) =>
+                {
+                    if (!no.Visible)
+                        return;
+                    answer.Stop();
+                    // the No button's right edge in the dialog's client area
+                    noRight = no.Right;
+                    for (Control c = no.Parent; c != dialog; c = c.Parent)
+                        noRight += c.Left;
+                    no.PerformClick();
+                };
+                answer.Start();
+                dialog.Start();
+
+                Assert.Equal(DialogResult.No, operation.Answer);
+                Assert.InRange(noRight, no.Width, dialog.ClientSize.Width);
+            }
+        }
+
         [Fact]
         public void ProgressDialog_CancelStopsTheOperation()
         {

@@ -750,6 +750,9 @@ namespace Studio.View.Controls.Dialog
 
 			mButtonSkip.Visible = renameSkip;
 			mCheckBoxSkipChoice.Visible = renameSkip;
+			// The button row spans the message table up to its fixed 7-pixel last column, a span that
+			// Mono's table leaves out of its preferred width: the table is kept as wide as the row.
+			mMessageTLP.MinimumSize = new Size(Math.Max(mMessageTLP.MinimumSize.Width, mButtonsTLB.PreferredSize.Width), mMessageTLP.MinimumSize.Height);
 			
 			// Focus and the Esc button go to the first matching kind: Cancel, then No, then
 			// Ignore; with none, Esc does nothing and the wait cursor is shown.
