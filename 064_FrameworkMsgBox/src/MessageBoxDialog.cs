@@ -625,7 +625,7 @@ namespace Framework.MsgBox
             System.ComponentModel.ComponentResourceManager resources = new System.ComponentModel.ComponentResourceManager(typeof(MessageBoxDialog));
             this.mContentPanel = new System.Windows.Forms.TableLayoutPanel();
             this.mPictureBox = new System.Windows.Forms.PictureBox();
-            this.mTextLabel = new System.Windows.Forms.LinkLabel();
+            this.mTextLabel = new System.Windows.Forms.Label();
             this.mCBPrompt = new System.Windows.Forms.CheckBox();
             this.mButtonsPanel = new Framework.MsgBox.ButtonsPanel();
             this.mButtonsTableLayoutPanel = new System.Windows.Forms.TableLayoutPanel();
@@ -685,7 +685,6 @@ namespace Framework.MsgBox
             // 
             this.mTextLabel.Dock = System.Windows.Forms.DockStyle.Fill;
             this.mTextLabel.Font = new System.Drawing.Font("Tahoma", 9F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(238)));
-            this.mTextLabel.LinkArea = new System.Windows.Forms.LinkArea(0, 0);
             this.mTextLabel.Location = new System.Drawing.Point(52, 7);
             this.mTextLabel.Margin = new System.Windows.Forms.Padding(0);
             this.mTextLabel.Name = "mTextLabel";
@@ -880,7 +879,7 @@ namespace Framework.MsgBox
         private Button mOkButton;
         private TableLayoutPanel mContentPanel;
         private PictureBox mPictureBox;
-        private LinkLabel mTextLabel;
+        private Label mTextLabel;
         private TableLayoutPanel mButtonsTableLayoutPanel;
         private CheckBox mCBPrompt;
 
