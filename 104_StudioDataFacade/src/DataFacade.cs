@@ -316,8 +316,8 @@ namespace Studio.Data.Facade
 		}
 
 		/// <summary>
-		/// Analyzes the device and gives its new port the connection folder (not on a template)
-		/// and the file folders its driver prepares.
+		/// Also gives a new port its folders: the connection folder of a device (a template has
+		/// none) and the file folders the driver prepares for the port.
 		/// </summary>
 		public void AnalyzeDeviceFeatures(DataDevice device, DataDevicePort port)
 		{
@@ -325,14 +325,11 @@ namespace Studio.Data.Facade
 			if (manager != null)
 			{
 				manager.AnalyzeDeviceFeatures(device);
-			}
-			if (!device.IsTemplate && !port.Elements.OfType<DataConnectionFolder>().Any())
-			{
-				this.MainContainer.Insert(new DataConnectionFolder(port), port);
-			}
-			if (manager != null)
-			{
-				foreach (DataFileFolder folder in manager.PrepareDevicePortFolders(port))
+				if (!device.IsTemplate && !port.Elements.OfType<DataConnectionFolder>().Any())
+				{
+					this.MainContainer.Insert(new DataConnectionFolder(port), port);
+				}
+				foreach (DataFileFolder folder in manager.PrepareDevicePortFolders(port) ?? new ReadOnlyCollection<DataFileFolder>(new DataFileFolder[0]))
 				{
 					this.MainContainer.Insert(folder, port);
 				}

@@ -785,9 +785,9 @@ namespace Studio.Data.Driver.Courier
       // try to check type
       try
       {
-        // First test: resolve the ProgID directly. With throwOnError set to true, failure arrives
-        // as an exception rather than as null.
-        courierType = Type.GetTypeFromProgID("SE.C32", true);
+        // First test: resolve the ProgID, through the COM activation stand-in (Mono has no COM);
+        // null when no class of the program carries it.
+        courierType = Jet.OleDb.ComActivation.GetTypeFromProgID("SE.C32");
         m_bCourierC32CSState = courierType != null;
         courierType = null;
       }
