@@ -34,13 +34,17 @@ namespace StudioModules.Tests
             ServicesManager.RegisterService(typeof(Studio.Data.Facade.IDataFacade), Facade);
             Studio.Settings.Properties.Settings.Default.ShowDisclaimer = false;
             ServicesManager.RegisterService(typeof(Studio.Data.Facade.FilesManagement.IFilesManager), new Studio.Data.Facade.FilesManagement.FilesManager());
-            ServicesManager.RegisterService(typeof(Studio.Data.Facade.Connection.IConnectionsManager), new Studio.Data.Facade.Connection.ConnectionsManager());
+            // the program's connections manager, with the default connections beside the program
+            Connections.Initialize("5.1.0.0");
+            ServicesManager.RegisterService(typeof(Studio.Data.Facade.Connection.IConnectionsManager), Connections);
             ServicesManager.RegisterService(typeof(Studio.Data.Facade.IInternalClipboard), new Studio.Data.Facade.InternalClipboard());
             ServicesManager.InjectService(Devices);
             ServicesManager.RegisterService(typeof(IDeviceConnectionManager), Devices);
         }
 
         public static readonly DeviceConnectionManager Devices = new DeviceConnectionManager();
+
+        public static readonly Studio.Data.Facade.Connection.ConnectionsManager Connections = new Studio.Data.Facade.Connection.ConnectionsManager();
 
         private static bool sDriversInitialized;
 
