@@ -120,5 +120,32 @@ namespace StudioModules.Tests
             Assert.Equal(new object[] { "Front COM", true, 9600 }, new object[] { kept.Name, kept.IsDefault, kept.BaudRate });
             Assert.Empty(folder.Elements.OfType<DataEthernetConnection>());
         }
+
+        [Fact]
+        public void Exit_WithALoggedOnDevice_ListsItInTheCloseConnectionsPrompt_AndCancelKeepsTheProgramOpen()
+        {
+            DataDevice device = mFolder.GetFirstParentByType<DataDevice>();
+            var proxy = (Studio.Data.Library.Device.IDeviceProxy)TestEnvironment.Facade.CreateProxy(device);
+            // as the security module records a device whose password exchange succeeded
+            TestEnvironment.Devices.LogOnDeviceList.Add(proxy);
+            proxy.IsLogOn = true;
+            try
+            {
+                int listed = -1;
+                TestEnvironment.WithModalAnswer(form =>
+                {
+                    if (!(form is Studio.View.Module.Security.Dialogs.CloseConnectionDialog))
+                        return;
+                    listed = form.Controls.Find("mFlowPanel", true).Single().Controls.Count;
+                    TestEnvironment.Find<Button>(form, "mCancelButton").PerformClick();
+                }, () => Assert.True(TestEnvironment.Controller.Close()));
+                Assert.Equal(1, listed);
+                Assert.False(TestEnvironment.Controller.Closing);
+            }
+            finally
+            {
+                TestEnvironment.Devices.LogOnDeviceList.Clear();
+            }
+        }
     }
 }
