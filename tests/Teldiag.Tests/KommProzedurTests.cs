@@ -81,6 +81,21 @@ namespace Teldiag.Tests
         }
 
         [Fact]
+        public unsafe void AGeneralInterrogationCollectsTheDevicesTelegramsUntilItsEnd()
+        {
+            // a double point (on) of the VDEW function type, then the end of the interrogation
+            device.Answer = cmd => SimulatedDevice.Reply(1, 9, 160, 16, 2, 0, 0, 0, 0, 0);
+            device.Following.Enqueue(SimulatedDevice.Reply(8, 10, 255, 0, 0));
+            int received = 0;
+
+            int result = komm.VdewGaLesen(new byte[256], 10, &received);
+
+            Assert.Equal(TelegrammType.CodeGaEnde, result);
+            Assert.Equal(2, received);
+            Assert.Equal(new byte[] { 7, 0x81, 9, SimulatedDevice.Address, 255, 0 }, device.Commands.Single().Skip(6).Take(6).ToArray());
+        }
+
+        [Fact]
         public void AReplyWithAWrongChecksumEndsTheRead()
         {
             device.Answer = cmd =>

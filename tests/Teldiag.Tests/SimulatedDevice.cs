@@ -7,7 +7,8 @@ namespace Teldiag.Tests
     /// <summary>
     /// A protection device at the other end of the link: it checks every telegram the master sends,
     /// acknowledges a command or a reset of the link with "class 1 data waiting" and hands the
-    /// answer that Answer builds for it to the next class 1 poll.
+    /// answer that Answer builds for it to the next class 1 poll, then the Following replies, one a
+    /// poll, each telegram before them telling that more class 1 data waits.
     /// </summary>
     internal class SimulatedDevice : IKomm
     {
@@ -16,6 +17,8 @@ namespace Teldiag.Tests
         public readonly List<byte[]> Commands = new List<byte[]>();
 
         public Func<byte[], byte[]> Answer;
+
+        public readonly Queue<byte[]> Following = new Queue<byte[]>();
 
         private readonly Queue<byte> output = new Queue<byte>();
 
@@ -49,8 +52,14 @@ namespace Teldiag.Tests
                 }
                 else if ((frame[1] & 0x0F) == 10 && pending != null)
                 {
-                    Send(pending);
-                    pending = null;
+                    byte[] reply = pending;
+                    pending = Following.Count > 0 ? Following.Dequeue() : null;
+                    if (pending != null)
+                    {
+                        reply[4] |= 0x20;
+                        reply[4 + reply[1]] = Sum(reply, 4, reply[1]);
+                    }
+                    Send(reply);
                 }
                 else
                 {
