@@ -61,6 +61,7 @@ Partial Public Class frmMCLEditor
         If Service_entry.MaxTime.HasValue Then WriteNumberValue(numPublishMaxTime, Service_entry.MaxTime.Value, AddressOf ConvertMilliSecsToSecsAndRound)
         WriteNumberValue(numPublishIncrement, Service_entry.Increment)
 
+        txtPublishGName.Text = Service_entry.Name
         txtPublishGoID.Text = Service_entry.GoID
         If cmbPublishDataset.Items.Contains(Service_entry.DataSet) Then
             cmbPublishDataset.SelectedItem = Service_entry.DataSet
@@ -91,6 +92,7 @@ Partial Public Class frmMCLEditor
         WriteNumberValue(numExtRefAppID, ext_ref.AppID)
         txtExtRefGoID.Text = ext_ref.GoID
         m_ExtRefGooseName = ext_ref.GoName
+        txtExtRefSrcCbName.Text = ext_ref.GoName
         txtExtRefDataset.Text = ext_ref.DataSet
         WriteNumberValue(numExtRefConfigRev, ext_ref.ConfRev)
 

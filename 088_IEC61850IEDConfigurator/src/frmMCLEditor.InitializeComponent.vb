@@ -532,6 +532,226 @@ Partial Class frmMCLEditor
         Me.FCDA_Add_ToolStripButton = New ToolStripButton()
         Me.m_ToolTip = New gPopup.gToolTip()
         Me.SuspendLayout()
+        ' the columns and rows of the pages' tables, before their cells are filled
+        Me.TableLayoutPanel26.ColumnCount = 3
+        Me.TableLayoutPanel26.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel26.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel26.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.TableLayoutPanel26.RowCount = 9
+        Me.TableLayoutPanel26.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel26.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel26.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel26.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel26.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel26.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel26.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel26.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel26.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel25.ColumnCount = 2
+        Me.TableLayoutPanel25.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel25.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.TableLayoutPanel25.RowCount = 5
+        Me.TableLayoutPanel25.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel25.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel25.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel25.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel25.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.tlp_BoxPublish_Old_Net_params.ColumnCount = 3
+        Me.tlp_BoxPublish_Old_Net_params.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.tlp_BoxPublish_Old_Net_params.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 50.0!))
+        Me.tlp_BoxPublish_Old_Net_params.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 50.0!))
+        Me.tlp_BoxPublish_Old_Net_params.RowCount = 6
+        Me.tlp_BoxPublish_Old_Net_params.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.tlp_BoxPublish_Old_Net_params.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.tlp_BoxPublish_Old_Net_params.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.tlp_BoxPublish_Old_Net_params.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.tlp_BoxPublish_Old_Net_params.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.tlp_BoxPublish_Old_Net_params.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel10.ColumnCount = 5
+        Me.TableLayoutPanel10.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel10.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel10.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel10.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.TableLayoutPanel10.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel10.RowCount = 8
+        Me.TableLayoutPanel10.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel10.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel10.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel10.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel10.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel10.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel10.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel10.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel3.ColumnCount = 3
+        Me.TableLayoutPanel3.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel3.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.TableLayoutPanel3.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel3.RowCount = 7
+        Me.TableLayoutPanel3.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel3.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel3.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel3.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel3.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel3.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel3.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel23.ColumnCount = 4
+        Me.TableLayoutPanel23.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel23.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel23.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel23.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel23.RowCount = 1
+        Me.TableLayoutPanel23.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel18.ColumnCount = 2
+        Me.TableLayoutPanel18.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel18.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.TableLayoutPanel18.RowCount = 2
+        Me.TableLayoutPanel18.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel18.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP3.ColumnCount = 3
+        Me.GTLP3.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP3.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.GTLP3.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP3.RowCount = 2
+        Me.GTLP3.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP3.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP9.ColumnCount = 5
+        Me.GTLP9.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP9.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP9.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP9.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.GTLP9.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP9.RowCount = 5
+        Me.GTLP9.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP9.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP9.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP9.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP9.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP10.ColumnCount = 2
+        Me.GTLP10.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP10.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.GTLP10.RowCount = 2
+        Me.GTLP10.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP10.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel27.ColumnCount = 2
+        Me.TableLayoutPanel27.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel27.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.TableLayoutPanel27.RowCount = 2
+        Me.TableLayoutPanel27.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel27.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel14.ColumnCount = 3
+        Me.TableLayoutPanel14.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel14.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel14.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.TableLayoutPanel14.RowCount = 2
+        Me.TableLayoutPanel14.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel14.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel15.ColumnCount = 5
+        Me.TableLayoutPanel15.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel15.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel15.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel15.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.TableLayoutPanel15.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel15.RowCount = 6
+        Me.TableLayoutPanel15.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel15.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel15.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel15.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel15.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel15.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel5.ColumnCount = 2
+        Me.TableLayoutPanel5.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel5.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.TableLayoutPanel5.RowCount = 2
+        Me.TableLayoutPanel5.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel5.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel28.ColumnCount = 3
+        Me.TableLayoutPanel28.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel28.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.TableLayoutPanel28.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel28.RowCount = 4
+        Me.TableLayoutPanel28.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel28.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel28.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel28.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel17.ColumnCount = 2
+        Me.TableLayoutPanel17.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel17.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.TableLayoutPanel17.RowCount = 2
+        Me.TableLayoutPanel17.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel17.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP2.ColumnCount = 2
+        Me.GTLP2.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP2.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.GTLP2.RowCount = 1
+        Me.GTLP2.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel9.ColumnCount = 3
+        Me.TableLayoutPanel9.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel9.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.TableLayoutPanel9.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel9.RowCount = 5
+        Me.TableLayoutPanel9.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel9.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel9.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel9.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel9.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel2.ColumnCount = 1
+        Me.TableLayoutPanel2.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.TableLayoutPanel2.RowCount = 1
+        Me.TableLayoutPanel2.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel24.ColumnCount = 3
+        Me.TableLayoutPanel24.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel24.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel24.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TableLayoutPanel24.RowCount = 1
+        Me.TableLayoutPanel24.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP6.ColumnCount = 3
+        Me.GTLP6.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP6.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP6.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.GTLP6.RowCount = 1
+        Me.GTLP6.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.tlpSNTP_Summary.ColumnCount = 1
+        Me.tlpSNTP_Summary.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.tlpSNTP_Summary.RowCount = 1
+        Me.tlpSNTP_Summary.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.TableLayoutPanel13.ColumnCount = 1
+        Me.TableLayoutPanel13.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.TableLayoutPanel13.RowCount = 1
+        Me.TableLayoutPanel13.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.TableLayoutPanel19.ColumnCount = 1
+        Me.TableLayoutPanel19.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.TableLayoutPanel19.RowCount = 1
+        Me.TableLayoutPanel19.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.gtlpGOOSESubCombinedSummary.ColumnCount = 1
+        Me.gtlpGOOSESubCombinedSummary.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.gtlpGOOSESubCombinedSummary.RowCount = 2
+        Me.gtlpGOOSESubCombinedSummary.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 50.0!))
+        Me.gtlpGOOSESubCombinedSummary.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 50.0!))
+        Me.TableLayoutPanel20.ColumnCount = 1
+        Me.TableLayoutPanel20.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.TableLayoutPanel20.RowCount = 1
+        Me.TableLayoutPanel20.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.TableLayoutPanel21.ColumnCount = 1
+        Me.TableLayoutPanel21.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.TableLayoutPanel21.RowCount = 1
+        Me.TableLayoutPanel21.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.TableLayoutPanel22.ColumnCount = 1
+        Me.TableLayoutPanel22.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.TableLayoutPanel22.RowCount = 1
+        Me.TableLayoutPanel22.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.GTLP1.ColumnCount = 1
+        Me.GTLP1.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.GTLP1.RowCount = 1
+        Me.GTLP1.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.gtlpCtlSummary.ColumnCount = 1
+        Me.gtlpCtlSummary.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.gtlpCtlSummary.RowCount = 2
+        Me.gtlpCtlSummary.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 50.0!))
+        Me.gtlpCtlSummary.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 50.0!))
+        Me.GTLP7.ColumnCount = 1
+        Me.GTLP7.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.GTLP7.RowCount = 1
+        Me.GTLP7.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
         Me.mnuMain.Items.Add(Me.mnuMain_Edit)
         Me.mnuMain_Edit.Name = "mnuMain_Edit"
         Me.mnuMain_Edit.Text = "Edit"
@@ -607,16 +827,16 @@ Partial Class frmMCLEditor
         Me.mnuMain_Tools_ExportConfigSummary.Text = "Export config summary"
         Me.DatasetMenuStrip.Items.Add(Me.Dataset_AddNewDataset_MenuItem)
         Me.Dataset_AddNewDataset_MenuItem.Name = "Dataset_AddNewDataset_MenuItem"
-        Me.Dataset_AddNewDataset_MenuItem.Text = ""
+        Me.Dataset_AddNewDataset_MenuItem.Text = "New dataset"
         Me.DatasetMenuStrip.Items.Add(Me.Dataset_DeleteFCDA_MenuItem)
         Me.Dataset_DeleteFCDA_MenuItem.Name = "Dataset_DeleteFCDA_MenuItem"
-        Me.Dataset_DeleteFCDA_MenuItem.Text = ""
+        Me.Dataset_DeleteFCDA_MenuItem.Text = "Delete members"
         Me.DatasetMenuStrip.Items.Add(Me.Dataset_DeleteDataset_MenuItem)
         Me.Dataset_DeleteDataset_MenuItem.Name = "Dataset_DeleteDataset_MenuItem"
-        Me.Dataset_DeleteDataset_MenuItem.Text = ""
+        Me.Dataset_DeleteDataset_MenuItem.Text = "Delete dataset"
         Me.DatasetMenuStrip.Items.Add(Me.Dataset_ExpandDataset_MenuItem)
         Me.Dataset_ExpandDataset_MenuItem.Name = "Dataset_ExpandDataset_MenuItem"
-        Me.Dataset_ExpandDataset_MenuItem.Text = ""
+        Me.Dataset_ExpandDataset_MenuItem.Text = "Expand"
         Me.mnuMain_Tools.DropDownItems.Add(Me.mnuMain_Tools_ExportConfigSCL)
         Me.mnuMain_Tools_ExportConfigSCL.Name = "mnuMain_Tools_ExportConfigSCL"
         Me.mnuMain_Tools_ExportConfigSCL.Text = "Export config SCL"
@@ -625,15 +845,15 @@ Partial Class frmMCLEditor
         Me.OpenSummaryMenuItem.Text = "Open summary"
         Me.DatasetToolStrip.Items.Add(Me.FCDA_Delete_ToolStripButton)
         Me.FCDA_Delete_ToolStripButton.Name = "FCDA_Delete_ToolStripButton"
-        Me.FCDA_Delete_ToolStripButton.Text = ""
+        Me.FCDA_Delete_ToolStripButton.Text = "Delete"
         Me.DatasetToolStrip.Items.Add(Me.ToolStripSeparator5)
         Me.ToolStripSeparator5.Name = "ToolStripSeparator5"
         Me.DatasetToolStrip.Items.Add(Me.FCDA_Expand_ToolStripButton)
         Me.FCDA_Expand_ToolStripButton.Name = "FCDA_Expand_ToolStripButton"
-        Me.FCDA_Expand_ToolStripButton.Text = ""
+        Me.FCDA_Expand_ToolStripButton.Text = "Expand"
         Me.DatasetToolStrip.Items.Add(Me.FCDA_Refresh_ToolStripButton)
         Me.FCDA_Refresh_ToolStripButton.Name = "FCDA_Refresh_ToolStripButton"
-        Me.FCDA_Refresh_ToolStripButton.Text = ""
+        Me.FCDA_Refresh_ToolStripButton.Text = "Refresh"
         Me.DatasetToolStrip.Items.Add(Me.FCDA_Count_ToolStripLabel)
         Me.FCDA_Count_ToolStripLabel.Name = "FCDA_Count_ToolStripLabel"
         Me.FCDA_Count_ToolStripLabel.Text = ""
@@ -710,18 +930,18 @@ Partial Class frmMCLEditor
         Me.UnmapSelectedToolStripMenuItem.Text = "Unmap selected"
         Me.DatasetMenuStrip.Items.Add(Me.Dataset_AddFCDA_MenuItem)
         Me.Dataset_AddFCDA_MenuItem.Name = "Dataset_AddFCDA_MenuItem"
-        Me.Dataset_AddFCDA_MenuItem.Text = ""
+        Me.Dataset_AddFCDA_MenuItem.Text = "Add members"
         Me.DatasetToolStrip.Items.Add(Me.FCDA_MoveUp_ToolStripButton)
         Me.FCDA_MoveUp_ToolStripButton.Name = "FCDA_MoveUp_ToolStripButton"
-        Me.FCDA_MoveUp_ToolStripButton.Text = ""
+        Me.FCDA_MoveUp_ToolStripButton.Text = "Up"
         Me.DatasetToolStrip.Items.Add(Me.FCDA_MoveDown_ToolStripButton)
         Me.FCDA_MoveDown_ToolStripButton.Name = "FCDA_MoveDown_ToolStripButton"
-        Me.FCDA_MoveDown_ToolStripButton.Text = ""
+        Me.FCDA_MoveDown_ToolStripButton.Text = "Down"
         Me.DatasetToolStrip.Items.Add(Me.ToolStripSeparator4)
         Me.ToolStripSeparator4.Name = "ToolStripSeparator4"
         Me.DatasetToolStrip.Items.Add(Me.FCDA_Add_ToolStripButton)
         Me.FCDA_Add_ToolStripButton.Name = "FCDA_Add_ToolStripButton"
-        Me.FCDA_Add_ToolStripButton.Text = ""
+        Me.FCDA_Add_ToolStripButton.Text = "Add"
         Me.lvSummary.View = System.Windows.Forms.View.Details
         Me.lvSummary.FullRowSelect = True
         Me.lvSummary.Columns.Add(Me.colMain)
@@ -911,187 +1131,207 @@ Partial Class frmMCLEditor
         Me.cTableLayoutPanel.Controls.Add(Me.lblEthernetTCPKeepAlive, 0, 7)
         Me.cmbExtRefDefault.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.cmbExtRefDefault.Name = "cmbExtRefDefault"
-        Me.gmpBlank.Controls.Add(Me.cmbExtRefDefault)
-        Me.lblExtRefDefault.Text = "Ext ref default"
+        Me.cmbExtRefDefault.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel3.Controls.Add(Me.cmbExtRefDefault, 1, 2)
+        Me.lblExtRefDefault.Text = "Default value"
         Me.lblExtRefDefault.AutoSize = True
         Me.lblExtRefDefault.Name = "lblExtRefDefault"
-        Me.gmpBlank.Controls.Add(Me.lblExtRefDefault)
+        Me.TableLayoutPanel3.Controls.Add(Me.lblExtRefDefault, 0, 2)
         Me.cmbExtRefExpression.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.cmbExtRefExpression.Name = "cmbExtRefExpression"
-        Me.gmpBlank.Controls.Add(Me.cmbExtRefExpression)
-        Me.lblExtRefExpression.Text = "Ext ref expression"
+        Me.cmbExtRefExpression.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel3.Controls.Add(Me.cmbExtRefExpression, 1, 0)
+        Me.lblExtRefExpression.Text = "Expression"
         Me.lblExtRefExpression.AutoSize = True
         Me.lblExtRefExpression.Name = "lblExtRefExpression"
-        Me.gmpBlank.Controls.Add(Me.lblExtRefExpression)
-        Me.lblExtRefSrcPath.Text = "Ext ref src path"
+        Me.TableLayoutPanel3.Controls.Add(Me.lblExtRefExpression, 0, 0)
+        Me.lblExtRefSrcPath.Text = "Source"
         Me.lblExtRefSrcPath.AutoSize = True
         Me.lblExtRefSrcPath.Name = "lblExtRefSrcPath"
-        Me.gmpBlank.Controls.Add(Me.lblExtRefSrcPath)
-        Me.lblExtRefDataObjectIndex.Text = "Ext ref data object index"
+        Me.TableLayoutPanel10.Controls.Add(Me.lblExtRefSrcPath, 0, 0)
+        Me.lblExtRefDataObjectIndex.Text = "Data obj / elm index / type"
         Me.lblExtRefDataObjectIndex.AutoSize = True
         Me.lblExtRefDataObjectIndex.Name = "lblExtRefDataObjectIndex"
-        Me.gmpBlank.Controls.Add(Me.lblExtRefDataObjectIndex)
+        Me.TableLayoutPanel10.Controls.Add(Me.lblExtRefDataObjectIndex, 0, 5)
         Me.cmbExtRefDataType.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.cmbExtRefDataType.Name = "cmbExtRefDataType"
-        Me.gmpBlank.Controls.Add(Me.cmbExtRefDataType)
-        Me.lblExtRefAppID.Text = "Ext ref app ID"
+        Me.cmbExtRefDataType.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel10.Controls.Add(Me.cmbExtRefDataType, 3, 5)
+        Me.lblExtRefAppID.Text = "App ID"
         Me.lblExtRefAppID.AutoSize = True
         Me.lblExtRefAppID.Name = "lblExtRefAppID"
-        Me.gmpBlank.Controls.Add(Me.lblExtRefAppID)
+        Me.TableLayoutPanel18.Controls.Add(Me.lblExtRefAppID, 0, 1)
         Me.txtExtRefDataset.Name = "txtExtRefDataset"
-        Me.gmpBlank.Controls.Add(Me.txtExtRefDataset)
-        Me.lblExtRefDataset.Text = "Ext ref dataset"
+        Me.txtExtRefDataset.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel10.Controls.Add(Me.txtExtRefDataset, 1, 3)
+        Me.TableLayoutPanel10.SetColumnSpan(Me.txtExtRefDataset, 3)
+        Me.lblExtRefDataset.Text = "Dataset"
         Me.lblExtRefDataset.AutoSize = True
         Me.lblExtRefDataset.Name = "lblExtRefDataset"
-        Me.gmpBlank.Controls.Add(Me.lblExtRefDataset)
-        Me.lblExtRefConfigRev.Text = "Ext ref config rev"
+        Me.TableLayoutPanel10.Controls.Add(Me.lblExtRefDataset, 0, 3)
+        Me.lblExtRefConfigRev.Text = "Configuration revision"
         Me.lblExtRefConfigRev.AutoSize = True
         Me.lblExtRefConfigRev.Name = "lblExtRefConfigRev"
-        Me.gmpBlank.Controls.Add(Me.lblExtRefConfigRev)
+        Me.TableLayoutPanel10.Controls.Add(Me.lblExtRefConfigRev, 0, 4)
         Me.txtExtRefGoID.Name = "txtExtRefGoID"
-        Me.gmpBlank.Controls.Add(Me.txtExtRefGoID)
-        Me.lblExtRefGoID.Text = "Ext ref go ID"
+        Me.txtExtRefGoID.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel10.Controls.Add(Me.txtExtRefGoID, 1, 2)
+        Me.TableLayoutPanel10.SetColumnSpan(Me.txtExtRefGoID, 3)
+        Me.lblExtRefGoID.Text = "GoID"
         Me.lblExtRefGoID.AutoSize = True
         Me.lblExtRefGoID.Name = "lblExtRefGoID"
-        Me.gmpBlank.Controls.Add(Me.lblExtRefGoID)
-        Me.lblPublishDataset.Text = "Publish dataset"
+        Me.TableLayoutPanel10.Controls.Add(Me.lblExtRefGoID, 0, 2)
+        Me.lblPublishDataset.Text = "Dataset"
         Me.lblPublishDataset.AutoSize = True
         Me.lblPublishDataset.Name = "lblPublishDataset"
-        Me.gmpBlank.Controls.Add(Me.lblPublishDataset)
-        Me.lblPublishConfigRev.Text = "Publish config rev"
+        Me.TableLayoutPanel26.Controls.Add(Me.lblPublishDataset, 0, 2)
+        Me.lblPublishConfigRev.Text = "Configuration revision"
         Me.lblPublishConfigRev.AutoSize = True
         Me.lblPublishConfigRev.Name = "lblPublishConfigRev"
-        Me.gmpBlank.Controls.Add(Me.lblPublishConfigRev)
+        Me.TableLayoutPanel26.Controls.Add(Me.lblPublishConfigRev, 0, 3)
         Me.txtPublishGoID.Name = "txtPublishGoID"
-        Me.gmpBlank.Controls.Add(Me.txtPublishGoID)
-        Me.lblPublishGoID.Text = "Publish go ID"
+        Me.txtPublishGoID.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel26.Controls.Add(Me.txtPublishGoID, 1, 1)
+        Me.TableLayoutPanel26.SetColumnSpan(Me.txtPublishGoID, 2)
+        Me.lblPublishGoID.Text = "GoID"
         Me.lblPublishGoID.AutoSize = True
         Me.lblPublishGoID.Name = "lblPublishGoID"
-        Me.gmpBlank.Controls.Add(Me.lblPublishGoID)
+        Me.TableLayoutPanel26.Controls.Add(Me.lblPublishGoID, 0, 1)
         Me.macPubInterfaceMACAddress.Name = "macPubInterfaceMACAddress"
-        Me.gmpBlank.Controls.Add(Me.macPubInterfaceMACAddress)
+        Me.macPubInterfaceMACAddress.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel25.Controls.Add(Me.macPubInterfaceMACAddress, 1, 1)
         Me.macOldPubInterface1MACAddress.Name = "macOldPubInterface1MACAddress"
-        Me.gmpBlank.Controls.Add(Me.macOldPubInterface1MACAddress)
+        Me.macOldPubInterface1MACAddress.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.tlp_BoxPublish_Old_Net_params.Controls.Add(Me.macOldPubInterface1MACAddress, 1, 1)
         Me.macOldPubInterface2MACAddress.Name = "macOldPubInterface2MACAddress"
-        Me.gmpBlank.Controls.Add(Me.macOldPubInterface2MACAddress)
+        Me.macOldPubInterface2MACAddress.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.tlp_BoxPublish_Old_Net_params.Controls.Add(Me.macOldPubInterface2MACAddress, 2, 1)
         Me.numPubInterfaceVlanPriority.Maximum = 4294967295D
         Me.numPubInterfaceVlanPriority.Name = "numPubInterfaceVlanPriority"
-        Me.gmpBlank.Controls.Add(Me.numPubInterfaceVlanPriority)
+        Me.TableLayoutPanel25.Controls.Add(Me.numPubInterfaceVlanPriority, 1, 4)
         Me.numOldPubInterface1VlanPriority.Maximum = 4294967295D
         Me.numOldPubInterface1VlanPriority.Name = "numOldPubInterface1VlanPriority"
-        Me.gmpBlank.Controls.Add(Me.numOldPubInterface1VlanPriority)
+        Me.tlp_BoxPublish_Old_Net_params.Controls.Add(Me.numOldPubInterface1VlanPriority, 1, 4)
         Me.numOldPubInterface2VlanPriority.Maximum = 4294967295D
         Me.numOldPubInterface2VlanPriority.Name = "numOldPubInterface2VlanPriority"
-        Me.gmpBlank.Controls.Add(Me.numOldPubInterface2VlanPriority)
+        Me.tlp_BoxPublish_Old_Net_params.Controls.Add(Me.numOldPubInterface2VlanPriority, 2, 4)
         Me.numPubInterfaceVlanId.Maximum = 4294967295D
         Me.numPubInterfaceVlanId.Name = "numPubInterfaceVlanId"
-        Me.gmpBlank.Controls.Add(Me.numPubInterfaceVlanId)
+        Me.TableLayoutPanel25.Controls.Add(Me.numPubInterfaceVlanId, 1, 3)
         Me.numOldPubInterface1VlanId.Maximum = 4294967295D
         Me.numOldPubInterface1VlanId.Name = "numOldPubInterface1VlanId"
-        Me.gmpBlank.Controls.Add(Me.numOldPubInterface1VlanId)
+        Me.tlp_BoxPublish_Old_Net_params.Controls.Add(Me.numOldPubInterface1VlanId, 1, 3)
         Me.numOldPubInterface2VlanId.Maximum = 4294967295D
         Me.numOldPubInterface2VlanId.Name = "numOldPubInterface2VlanId"
-        Me.gmpBlank.Controls.Add(Me.numOldPubInterface2VlanId)
+        Me.tlp_BoxPublish_Old_Net_params.Controls.Add(Me.numOldPubInterface2VlanId, 2, 3)
         Me.numPubInterfaceAppID.Maximum = 4294967295D
         Me.numPubInterfaceAppID.Name = "numPubInterfaceAppID"
-        Me.gmpBlank.Controls.Add(Me.numPubInterfaceAppID)
+        Me.TableLayoutPanel25.Controls.Add(Me.numPubInterfaceAppID, 1, 2)
         Me.numOldPubInterface1AppID.Maximum = 4294967295D
         Me.numOldPubInterface1AppID.Name = "numOldPubInterface1AppID"
-        Me.gmpBlank.Controls.Add(Me.numOldPubInterface1AppID)
+        Me.tlp_BoxPublish_Old_Net_params.Controls.Add(Me.numOldPubInterface1AppID, 1, 2)
         Me.numOldPubInterface2AppID.Maximum = 4294967295D
         Me.numOldPubInterface2AppID.Name = "numOldPubInterface2AppID"
-        Me.gmpBlank.Controls.Add(Me.numOldPubInterface2AppID)
-        Me.btnOldPubInterface1Copy.Text = "Old pub interface 1 copy"
+        Me.tlp_BoxPublish_Old_Net_params.Controls.Add(Me.numOldPubInterface2AppID, 2, 2)
+        Me.btnOldPubInterface1Copy.Text = "Copy"
         Me.btnOldPubInterface1Copy.Name = "btnOldPubInterface1Copy"
-        Me.gmpBlank.Controls.Add(Me.btnOldPubInterface1Copy)
-        Me.btnOldPubInterface2Copy.Text = "Old pub interface 2 copy"
+        Me.tlp_BoxPublish_Old_Net_params.Controls.Add(Me.btnOldPubInterface1Copy, 1, 5)
+        Me.btnOldPubInterface2Copy.Text = "Copy"
         Me.btnOldPubInterface2Copy.Name = "btnOldPubInterface2Copy"
-        Me.gmpBlank.Controls.Add(Me.btnOldPubInterface2Copy)
-        Me.lblPubInterfaceVlanPriority.Text = "Pub interface vlan priority"
+        Me.tlp_BoxPublish_Old_Net_params.Controls.Add(Me.btnOldPubInterface2Copy, 2, 5)
+        Me.lblPubInterfaceVlanPriority.Text = "VLAN priority"
         Me.lblPubInterfaceVlanPriority.AutoSize = True
         Me.lblPubInterfaceVlanPriority.Name = "lblPubInterfaceVlanPriority"
-        Me.gmpBlank.Controls.Add(Me.lblPubInterfaceVlanPriority)
-        Me.lblPubInterfaceVlanId.Text = "Pub interface vlan id"
+        Me.TableLayoutPanel25.Controls.Add(Me.lblPubInterfaceVlanPriority, 0, 4)
+        Me.lblPubInterfaceVlanId.Text = "VLAN ID"
         Me.lblPubInterfaceVlanId.AutoSize = True
         Me.lblPubInterfaceVlanId.Name = "lblPubInterfaceVlanId"
-        Me.gmpBlank.Controls.Add(Me.lblPubInterfaceVlanId)
-        Me.lblPubInterfaceAppID.Text = "Pub interface app ID"
+        Me.TableLayoutPanel25.Controls.Add(Me.lblPubInterfaceVlanId, 0, 3)
+        Me.lblPubInterfaceAppID.Text = "App ID"
         Me.lblPubInterfaceAppID.AutoSize = True
         Me.lblPubInterfaceAppID.Name = "lblPubInterfaceAppID"
-        Me.gmpBlank.Controls.Add(Me.lblPubInterfaceAppID)
-        Me.lblPubInterfaceMACAddress.Text = "Pub interface MAC address"
+        Me.TableLayoutPanel25.Controls.Add(Me.lblPubInterfaceAppID, 0, 2)
+        Me.lblPubInterfaceMACAddress.Text = "MAC address"
         Me.lblPubInterfaceMACAddress.AutoSize = True
         Me.lblPubInterfaceMACAddress.Name = "lblPubInterfaceMACAddress"
-        Me.gmpBlank.Controls.Add(Me.lblPubInterfaceMACAddress)
-        Me.lblOldPubInterfaceVlanPriority.Text = "Old pub interface vlan priority"
+        Me.TableLayoutPanel25.Controls.Add(Me.lblPubInterfaceMACAddress, 0, 1)
+        Me.lblOldPubInterfaceVlanPriority.Text = "VLAN priority"
         Me.lblOldPubInterfaceVlanPriority.AutoSize = True
         Me.lblOldPubInterfaceVlanPriority.Name = "lblOldPubInterfaceVlanPriority"
-        Me.gmpBlank.Controls.Add(Me.lblOldPubInterfaceVlanPriority)
-        Me.lblOldPubInterface1.Text = "Old pub interface 1"
+        Me.tlp_BoxPublish_Old_Net_params.Controls.Add(Me.lblOldPubInterfaceVlanPriority, 0, 4)
+        Me.lblOldPubInterface1.Text = "Interface 1"
         Me.lblOldPubInterface1.AutoSize = True
         Me.lblOldPubInterface1.Name = "lblOldPubInterface1"
-        Me.gmpBlank.Controls.Add(Me.lblOldPubInterface1)
-        Me.lblOldPubInterface2.Text = "Old pub interface 2"
+        Me.tlp_BoxPublish_Old_Net_params.Controls.Add(Me.lblOldPubInterface1, 1, 0)
+        Me.lblOldPubInterface2.Text = "Interface 2"
         Me.lblOldPubInterface2.AutoSize = True
         Me.lblOldPubInterface2.Name = "lblOldPubInterface2"
-        Me.gmpBlank.Controls.Add(Me.lblOldPubInterface2)
-        Me.lblOldPubInterfaceVlanId.Text = "Old pub interface vlan id"
+        Me.tlp_BoxPublish_Old_Net_params.Controls.Add(Me.lblOldPubInterface2, 2, 0)
+        Me.lblOldPubInterfaceVlanId.Text = "VLAN ID"
         Me.lblOldPubInterfaceVlanId.AutoSize = True
         Me.lblOldPubInterfaceVlanId.Name = "lblOldPubInterfaceVlanId"
-        Me.gmpBlank.Controls.Add(Me.lblOldPubInterfaceVlanId)
-        Me.lblOldPubInterfaceAppID.Text = "Old pub interface app ID"
+        Me.tlp_BoxPublish_Old_Net_params.Controls.Add(Me.lblOldPubInterfaceVlanId, 0, 3)
+        Me.lblOldPubInterfaceAppID.Text = "App ID"
         Me.lblOldPubInterfaceAppID.AutoSize = True
         Me.lblOldPubInterfaceAppID.Name = "lblOldPubInterfaceAppID"
-        Me.gmpBlank.Controls.Add(Me.lblOldPubInterfaceAppID)
-        Me.lblOldPubInterfaceMACAddress.Text = "Old pub interface MAC address"
+        Me.tlp_BoxPublish_Old_Net_params.Controls.Add(Me.lblOldPubInterfaceAppID, 0, 2)
+        Me.lblOldPubInterfaceMACAddress.Text = "MAC address"
         Me.lblOldPubInterfaceMACAddress.AutoSize = True
         Me.lblOldPubInterfaceMACAddress.Name = "lblOldPubInterfaceMACAddress"
-        Me.gmpBlank.Controls.Add(Me.lblOldPubInterfaceMACAddress)
+        Me.tlp_BoxPublish_Old_Net_params.Controls.Add(Me.lblOldPubInterfaceMACAddress, 0, 1)
         Me.txtSNTPSubNetwork.Name = "txtSNTPSubNetwork"
-        Me.gmpBlank.Controls.Add(Me.txtSNTPSubNetwork)
-        Me.lblSNTPSubNetwork.Text = "SNTP sub network"
+        Me.txtSNTPSubNetwork.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel28.Controls.Add(Me.txtSNTPSubNetwork, 1, 3)
+        Me.TableLayoutPanel28.SetColumnSpan(Me.txtSNTPSubNetwork, 2)
+        Me.lblSNTPSubNetwork.Text = "Subnetwork"
         Me.lblSNTPSubNetwork.AutoSize = True
         Me.lblSNTPSubNetwork.Name = "lblSNTPSubNetwork"
-        Me.gmpBlank.Controls.Add(Me.lblSNTPSubNetwork)
+        Me.TableLayoutPanel28.Controls.Add(Me.lblSNTPSubNetwork, 0, 3)
         Me.txtSNTPAPName.Name = "txtSNTPAPName"
-        Me.gmpBlank.Controls.Add(Me.txtSNTPAPName)
-        Me.lblSNTPAPName.Text = "SNTPAP name"
+        Me.txtSNTPAPName.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel28.Controls.Add(Me.txtSNTPAPName, 1, 2)
+        Me.TableLayoutPanel28.SetColumnSpan(Me.txtSNTPAPName, 2)
+        Me.lblSNTPAPName.Text = "Access point"
         Me.lblSNTPAPName.AutoSize = True
         Me.lblSNTPAPName.Name = "lblSNTPAPName"
-        Me.gmpBlank.Controls.Add(Me.lblSNTPAPName)
+        Me.TableLayoutPanel28.Controls.Add(Me.lblSNTPAPName, 0, 2)
         Me.ipcSNTPIPAddress.Name = "ipcSNTPIPAddress"
-        Me.gmpBlank.Controls.Add(Me.ipcSNTPIPAddress)
-        Me.lblSNTPIPAddress.Text = "SNTPIP address"
+        Me.ipcSNTPIPAddress.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel28.Controls.Add(Me.ipcSNTPIPAddress, 1, 1)
+        Me.lblSNTPIPAddress.Text = "IP address"
         Me.lblSNTPIPAddress.AutoSize = True
         Me.lblSNTPIPAddress.Name = "lblSNTPIPAddress"
-        Me.gmpBlank.Controls.Add(Me.lblSNTPIPAddress)
-        Me.lblPublishIncrement.Text = "Publish increment"
+        Me.TableLayoutPanel28.Controls.Add(Me.lblSNTPIPAddress, 0, 1)
+        Me.lblPublishIncrement.Text = "Increment"
         Me.lblPublishIncrement.AutoSize = True
         Me.lblPublishIncrement.Name = "lblPublishIncrement"
-        Me.gmpBlank.Controls.Add(Me.lblPublishIncrement)
-        Me.lblPublishMaxTimeUnits.Text = "Publish max time units"
+        Me.TableLayoutPanel26.Controls.Add(Me.lblPublishIncrement, 0, 6)
+        Me.lblPublishMaxTimeUnits.Text = "s"
         Me.lblPublishMaxTimeUnits.AutoSize = True
         Me.lblPublishMaxTimeUnits.Name = "lblPublishMaxTimeUnits"
-        Me.gmpBlank.Controls.Add(Me.lblPublishMaxTimeUnits)
-        Me.lblPublishMinTimeUnits.Text = "Publish min time units"
+        Me.TableLayoutPanel26.Controls.Add(Me.lblPublishMaxTimeUnits, 2, 5)
+        Me.lblPublishMinTimeUnits.Text = "ms"
         Me.lblPublishMinTimeUnits.AutoSize = True
         Me.lblPublishMinTimeUnits.Name = "lblPublishMinTimeUnits"
-        Me.gmpBlank.Controls.Add(Me.lblPublishMinTimeUnits)
-        Me.lblPublishMaxTime.Text = "Publish max time"
+        Me.TableLayoutPanel26.Controls.Add(Me.lblPublishMinTimeUnits, 2, 4)
+        Me.lblPublishMaxTime.Text = "Maximum time"
         Me.lblPublishMaxTime.AutoSize = True
         Me.lblPublishMaxTime.Name = "lblPublishMaxTime"
-        Me.gmpBlank.Controls.Add(Me.lblPublishMaxTime)
-        Me.lblPublishMinTime.Text = "Publish min time"
+        Me.TableLayoutPanel26.Controls.Add(Me.lblPublishMaxTime, 0, 5)
+        Me.lblPublishMinTime.Text = "Minimum time"
         Me.lblPublishMinTime.AutoSize = True
         Me.lblPublishMinTime.Name = "lblPublishMinTime"
-        Me.gmpBlank.Controls.Add(Me.lblPublishMinTime)
+        Me.TableLayoutPanel26.Controls.Add(Me.lblPublishMinTime, 0, 4)
         Me.cmbPublishDataset.Name = "cmbPublishDataset"
-        Me.gmpBlank.Controls.Add(Me.cmbPublishDataset)
+        Me.cmbPublishDataset.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel26.Controls.Add(Me.cmbPublishDataset, 1, 2)
+        Me.TableLayoutPanel26.SetColumnSpan(Me.cmbPublishDataset, 2)
         Me.TextBox1.Name = "TextBox1"
         Me.gmpBlank.Controls.Add(Me.TextBox1)
         Me.Label6.AutoSize = True
         Me.Label6.Name = "Label6"
-        Me.gmpBlank.Controls.Add(Me.Label6)
+        Me.Label6.Text = "Target value"
+        Me.TableLayoutPanel3.Controls.Add(Me.Label6, 0, 1)
         Me.Label7.AutoSize = True
         Me.Label7.Name = "Label7"
         Me.gmpBlank.Controls.Add(Me.Label7)
@@ -1136,72 +1376,90 @@ Partial Class frmMCLEditor
         Me.TableLayoutPanel8.Dock = System.Windows.Forms.DockStyle.Fill
         Me.TableLayoutPanel8.Name = "TableLayoutPanel8"
         Me.gmpBlank.Controls.Add(Me.TableLayoutPanel8)
-        Me.VI_Goose_QuickPick_button.Text = "Button"
+        Me.VI_Goose_QuickPick_button.Text = "..."
         Me.VI_Goose_QuickPick_button.Name = "VI_Goose_QuickPick_button"
-        Me.TableLayoutPanel8.Controls.Add(Me.VI_Goose_QuickPick_button)
+        Me.TableLayoutPanel10.Controls.Add(Me.VI_Goose_QuickPick_button, 4, 0)
         Me.TableLayoutPanel14.AutoSize = True
         Me.TableLayoutPanel14.Dock = System.Windows.Forms.DockStyle.Fill
         Me.TableLayoutPanel14.Name = "TableLayoutPanel14"
-        Me.gmpBlank.Controls.Add(Me.TableLayoutPanel14)
+        Me.GCollapsableGroupBox3.Controls.Add(Me.TableLayoutPanel14)
         Me.Label18.AutoSize = True
         Me.Label18.Name = "Label18"
-        Me.TableLayoutPanel14.Controls.Add(Me.Label18)
+        Me.Label18.Text = "Control model"
+        Me.TableLayoutPanel14.Controls.Add(Me.Label18, 0, 0)
         Me.cmbControl_ctlModel.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.cmbControl_ctlModel.Name = "cmbControl_ctlModel"
-        Me.TableLayoutPanel14.Controls.Add(Me.cmbControl_ctlModel)
+        Me.cmbControl_ctlModel.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel14.Controls.Add(Me.cmbControl_ctlModel, 1, 0)
+        Me.TableLayoutPanel14.SetColumnSpan(Me.cmbControl_ctlModel, 2)
         Me.Label20.AutoSize = True
         Me.Label20.Name = "Label20"
-        Me.TableLayoutPanel14.Controls.Add(Me.Label20)
+        Me.Label20.Text = "ms"
+        Me.TableLayoutPanel14.Controls.Add(Me.Label20, 2, 1)
         Me.Label19.AutoSize = True
         Me.Label19.Name = "Label19"
-        Me.TableLayoutPanel14.Controls.Add(Me.Label19)
+        Me.Label19.Text = "SBO timeout"
+        Me.TableLayoutPanel14.Controls.Add(Me.Label19, 0, 1)
         Me.TableLayoutPanel15.AutoSize = True
         Me.TableLayoutPanel15.Dock = System.Windows.Forms.DockStyle.Fill
         Me.TableLayoutPanel15.Name = "TableLayoutPanel15"
-        Me.gmpBlank.Controls.Add(Me.TableLayoutPanel15)
-        Me.lblCtrlDataIdx.Text = "Ctrl data idx"
+        Me.GCollapsableGroupBox2.Controls.Add(Me.TableLayoutPanel15)
+        Me.lblCtrlDataIdx.Text = "Data obj / elm index"
         Me.lblCtrlDataIdx.AutoSize = True
         Me.lblCtrlDataIdx.Name = "lblCtrlDataIdx"
-        Me.TableLayoutPanel15.Controls.Add(Me.lblCtrlDataIdx)
+        Me.TableLayoutPanel15.Controls.Add(Me.lblCtrlDataIdx, 0, 4)
         Me.txtControls_GoID.Name = "txtControls_GoID"
-        Me.TableLayoutPanel15.Controls.Add(Me.txtControls_GoID)
+        Me.txtControls_GoID.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel15.Controls.Add(Me.txtControls_GoID, 1, 1)
+        Me.TableLayoutPanel15.SetColumnSpan(Me.txtControls_GoID, 3)
         Me.Label24.AutoSize = True
         Me.Label24.Name = "Label24"
-        Me.TableLayoutPanel15.Controls.Add(Me.Label24)
+        Me.Label24.Text = "Source"
+        Me.TableLayoutPanel15.Controls.Add(Me.Label24, 0, 0)
         Me.numControls_ConfigRev.Maximum = 4294967295D
         Me.numControls_ConfigRev.Name = "numControls_ConfigRev"
-        Me.TableLayoutPanel15.Controls.Add(Me.numControls_ConfigRev)
+        Me.TableLayoutPanel15.Controls.Add(Me.numControls_ConfigRev, 1, 3)
         Me.Label25.AutoSize = True
         Me.Label25.Name = "Label25"
-        Me.TableLayoutPanel15.Controls.Add(Me.Label25)
+        Me.Label25.Text = "GoID"
+        Me.TableLayoutPanel15.Controls.Add(Me.Label25, 0, 1)
         Me.Label26.AutoSize = True
         Me.Label26.Name = "Label26"
-        Me.TableLayoutPanel15.Controls.Add(Me.Label26)
+        Me.Label26.Text = "Dataset"
+        Me.TableLayoutPanel15.Controls.Add(Me.Label26, 0, 2)
         Me.txtControls_Dataset.Name = "txtControls_Dataset"
-        Me.TableLayoutPanel15.Controls.Add(Me.txtControls_Dataset)
+        Me.txtControls_Dataset.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel15.Controls.Add(Me.txtControls_Dataset, 1, 2)
+        Me.TableLayoutPanel15.SetColumnSpan(Me.txtControls_Dataset, 3)
         Me.Label27.AutoSize = True
         Me.Label27.Name = "Label27"
-        Me.TableLayoutPanel15.Controls.Add(Me.Label27)
+        Me.Label27.Text = "Configuration revision"
+        Me.TableLayoutPanel15.Controls.Add(Me.Label27, 0, 3)
         Me.Label28.AutoSize = True
         Me.Label28.Name = "Label28"
-        Me.TableLayoutPanel15.Controls.Add(Me.Label28)
-        Me.Controls_Goose_QuickPick_button.Text = "Button"
+        Me.Label28.Text = "MAC address"
+        Me.TableLayoutPanel5.Controls.Add(Me.Label28, 0, 0)
+        Me.Controls_Goose_QuickPick_button.Text = "..."
         Me.Controls_Goose_QuickPick_button.Name = "Controls_Goose_QuickPick_button"
-        Me.TableLayoutPanel15.Controls.Add(Me.Controls_Goose_QuickPick_button)
+        Me.TableLayoutPanel15.Controls.Add(Me.Controls_Goose_QuickPick_button, 4, 0)
         Me.Label23.AutoSize = True
         Me.Label23.Name = "Label23"
-        Me.TableLayoutPanel15.Controls.Add(Me.Label23)
+        Me.Label23.Text = "MAC address"
+        Me.TableLayoutPanel18.Controls.Add(Me.Label23, 0, 0)
         Me.macExtRefMACAddress.Name = "macExtRefMACAddress"
-        Me.TableLayoutPanel15.Controls.Add(Me.macExtRefMACAddress)
+        Me.macExtRefMACAddress.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel18.Controls.Add(Me.macExtRefMACAddress, 1, 0)
         Me.maControlMACAddress.Name = "maControlMACAddress"
-        Me.TableLayoutPanel15.Controls.Add(Me.maControlMACAddress)
+        Me.maControlMACAddress.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel5.Controls.Add(Me.maControlMACAddress, 1, 0)
         Me.Label31.AutoSize = True
         Me.Label31.Name = "Label31"
-        Me.TableLayoutPanel15.Controls.Add(Me.Label31)
+        Me.Label31.Text = "App ID"
+        Me.TableLayoutPanel5.Controls.Add(Me.Label31, 0, 1)
         Me.TableLayoutPanel18.AutoSize = True
         Me.TableLayoutPanel18.Dock = System.Windows.Forms.DockStyle.Fill
         Me.TableLayoutPanel18.Name = "TableLayoutPanel18"
-        Me.gmpBlank.Controls.Add(Me.TableLayoutPanel18)
+        Me.cgBoxExtRef_Net_params.Controls.Add(Me.TableLayoutPanel18)
         Me.lblSubNwk.Text = "Sub nwk"
         Me.lblSubNwk.AutoSize = True
         Me.lblSubNwk.Name = "lblSubNwk"
@@ -1209,7 +1467,9 @@ Partial Class frmMCLEditor
         Me.txtEthernetSubNetwork.Name = "txtEthernetSubNetwork"
         Me.cTableLayoutPanel.Controls.Add(Me.txtEthernetSubNetwork, 1, 0)
         Me.txtExtRefSrcPath.Name = "txtExtRefSrcPath"
-        Me.TableLayoutPanel18.Controls.Add(Me.txtExtRefSrcPath)
+        Me.txtExtRefSrcPath.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel10.Controls.Add(Me.txtExtRefSrcPath, 1, 0)
+        Me.TableLayoutPanel10.SetColumnSpan(Me.txtExtRefSrcPath, 3)
         Me.txtIED_ICDTemplate.Name = "txtIED_ICDTemplate"
         Me.txtIED_ICDTemplate.Dock = System.Windows.Forms.DockStyle.Fill
         Me.TableLayoutPanel4.Controls.Add(Me.txtIED_ICDTemplate, 1, 0)
@@ -1226,7 +1486,8 @@ Partial Class frmMCLEditor
         Me.lblNoteGCB.Text = "Note GCB"
         Me.lblNoteGCB.AutoSize = True
         Me.lblNoteGCB.Name = "lblNoteGCB"
-        Me.cglGOOSEPub.Controls.Add(Me.lblNoteGCB)
+        Me.TableLayoutPanel26.Controls.Add(Me.lblNoteGCB, 0, 7)
+        Me.TableLayoutPanel26.SetColumnSpan(Me.lblNoteGCB, 3)
         Me.cglSNTP.Dock = System.Windows.Forms.DockStyle.Fill
         Me.cglSNTP.Name = "cglSNTP"
         Me.gmpSNTP.Controls.Add(Me.cglSNTP)
@@ -1259,86 +1520,114 @@ Partial Class frmMCLEditor
         Me.cgbSCLDetails.Height = 255
         Me.cgbSCLDetails.Name = "cgbSCLDetails"
         Me.cglIEDDetails.Controls.Add(Me.cgbSCLDetails)
-        Me.cgbSMVPanel.CaptionText = "Cgb SMV panel"
+        Me.cgbSMVPanel.CaptionText = "Channels"
         Me.cgbSMVPanel.Name = "cgbSMVPanel"
         Me.cglSMVChannelInformation.Controls.Add(Me.cgbSMVPanel)
-        Me.cgbSMVMUInformation.CaptionText = "Cgb SMVMU information"
+        Me.cgbSMVMUInformation.CaptionText = "Merging unit"
         Me.cgbSMVMUInformation.Name = "cgbSMVMUInformation"
+        Me.cgbSMVMUInformation.Height = 200
         Me.cglSMVChannelInformation.Controls.Add(Me.cgbSMVMUInformation)
         Me.cgBoxIED_Template_details.CaptionText = "Details"
         Me.cgBoxIED_Template_details.Location = New System.Drawing.Point(20, 275)
         Me.cgBoxIED_Template_details.Height = 130
         Me.cgBoxIED_Template_details.Name = "cgBoxIED_Template_details"
         Me.cglIEDDetails.Controls.Add(Me.cgBoxIED_Template_details)
-        Me.GCollapsableGroupBox3.CaptionText = "G collapsable group box 3"
+        Me.GCollapsableGroupBox3.CaptionText = "Control"
         Me.GCollapsableGroupBox3.Name = "GCollapsableGroupBox3"
+        Me.GCollapsableGroupBox3.Location = New System.Drawing.Point(20, 10)
+        Me.GCollapsableGroupBox3.Height = 100
         Me.cglCtlObj.Controls.Add(Me.GCollapsableGroupBox3)
         Me.TableLayoutPanel28.AutoSize = True
         Me.TableLayoutPanel28.Dock = System.Windows.Forms.DockStyle.Fill
         Me.TableLayoutPanel28.Name = "TableLayoutPanel28"
-        Me.GCollapsableGroupBox3.Controls.Add(Me.TableLayoutPanel28)
+        Me.GCollapsableGroupBox4.Controls.Add(Me.TableLayoutPanel28)
         Me.TableLayoutPanel27.AutoSize = True
         Me.TableLayoutPanel27.Dock = System.Windows.Forms.DockStyle.Fill
         Me.TableLayoutPanel27.Name = "TableLayoutPanel27"
-        Me.GCollapsableGroupBox3.Controls.Add(Me.TableLayoutPanel27)
+        Me.GCollapsableGroupBox22.Controls.Add(Me.TableLayoutPanel27)
         Me.SMVMainControlPanel.AutoSize = True
         Me.SMVMainControlPanel.Dock = System.Windows.Forms.DockStyle.Fill
         Me.SMVMainControlPanel.Name = "SMVMainControlPanel"
         Me.cgbSMVPanel.Controls.Add(Me.SMVMainControlPanel)
-        Me.GCBTableLayoutPanel.CaptionText = "GCB table layout panel"
+        Me.GCBTableLayoutPanel.CaptionText = "GOOSE control block"
         Me.GCBTableLayoutPanel.Name = "GCBTableLayoutPanel"
-        Me.cglCtlObj.Controls.Add(Me.GCBTableLayoutPanel)
+        Me.GCBTableLayoutPanel.Location = New System.Drawing.Point(20, 10)
+        Me.GCBTableLayoutPanel.Height = 260
+        Me.cglGOOSEPub.Controls.Add(Me.GCBTableLayoutPanel)
         Me.CtrlMUConfiguration.Name = "CtrlMUConfiguration"
+        Me.CtrlMUConfiguration.Dock = System.Windows.Forms.DockStyle.Fill
         Me.cgbSMVMUInformation.Controls.Add(Me.CtrlMUConfiguration)
-        Me.GCollapsableGroupBox2.CaptionText = "G collapsable group box 2"
+        Me.GCollapsableGroupBox2.CaptionText = "Source"
         Me.GCollapsableGroupBox2.Name = "GCollapsableGroupBox2"
-        Me.cglCtlObj.Controls.Add(Me.GCollapsableGroupBox2)
+        Me.GCollapsableGroupBox2.Location = New System.Drawing.Point(20, 10)
+        Me.GCollapsableGroupBox2.Height = 220
+        Me.cglCtlUniqueness.Controls.Add(Me.GCollapsableGroupBox2)
         Me.GCollapsableGroupBox6.CaptionText = "G collapsable group box 6"
         Me.GCollapsableGroupBox6.Name = "GCollapsableGroupBox6"
-        Me.cglCtlObj.Controls.Add(Me.GCollapsableGroupBox6)
+        Me.GCollapsableGroupBoxList10.Controls.Add(Me.GCollapsableGroupBox6)
         Me.GCollapsableGroupBox5.CaptionText = "G collapsable group box 5"
         Me.GCollapsableGroupBox5.Name = "GCollapsableGroupBox5"
-        Me.cglCtlObj.Controls.Add(Me.GCollapsableGroupBox5)
-        Me.cgBoxPublish_Net_params.CaptionText = "Params"
+        Me.GCollapsableGroupBoxList10.Controls.Add(Me.GCollapsableGroupBox5)
+        Me.cgBoxPublish_Net_params.CaptionText = "Network parameters"
         Me.cgBoxPublish_Net_params.Name = "cgBoxPublish_Net_params"
+        Me.cgBoxPublish_Net_params.Location = New System.Drawing.Point(20, 280)
+        Me.cgBoxPublish_Net_params.Height = 175
         Me.cglGOOSEPub.Controls.Add(Me.cgBoxPublish_Net_params)
-        Me.cgBoxPublish_Old_Net_params.CaptionText = "Params"
+        Me.cgBoxPublish_Old_Net_params.CaptionText = "Former network parameters"
         Me.cgBoxPublish_Old_Net_params.Name = "cgBoxPublish_Old_Net_params"
+        Me.cgBoxPublish_Old_Net_params.Location = New System.Drawing.Point(20, 465)
+        Me.cgBoxPublish_Old_Net_params.Height = 210
+        ' nothing reads a GCB's former interfaces into these fields, so their box stays hidden
+        Me.cgBoxPublish_Old_Net_params.Visible = False
         Me.cglGOOSEPub.Controls.Add(Me.cgBoxPublish_Old_Net_params)
-        Me.GCollapsableGroupBox4.CaptionText = "G collapsable group box 4"
+        Me.GCollapsableGroupBox4.CaptionText = "Time server"
         Me.GCollapsableGroupBox4.Name = "GCollapsableGroupBox4"
-        Me.cglCtlObj.Controls.Add(Me.GCollapsableGroupBox4)
+        Me.GCollapsableGroupBox4.Location = New System.Drawing.Point(20, 10)
+        Me.GCollapsableGroupBox4.Height = 160
+        Me.cglSNTP.Controls.Add(Me.GCollapsableGroupBox4)
         Me.GCollapsableGroupBox10.CaptionText = "G collapsable group box 10"
         Me.GCollapsableGroupBox10.Name = "GCollapsableGroupBox10"
-        Me.cglCtlObj.Controls.Add(Me.GCollapsableGroupBox10)
+        Me.GCollapsableGroupBoxList10.Controls.Add(Me.GCollapsableGroupBox10)
         Me.GCollapsableGroupBox9.CaptionText = "G collapsable group box 9"
         Me.GCollapsableGroupBox9.Name = "GCollapsableGroupBox9"
-        Me.cglCtlObj.Controls.Add(Me.GCollapsableGroupBox9)
+        Me.GCollapsableGroupBoxList10.Controls.Add(Me.GCollapsableGroupBox9)
         Me.GCollapsableGroupBox8.CaptionText = "G collapsable group box 8"
         Me.GCollapsableGroupBox8.Name = "GCollapsableGroupBox8"
-        Me.cglCtlObj.Controls.Add(Me.GCollapsableGroupBox8)
+        Me.GCollapsableGroupBoxList10.Controls.Add(Me.GCollapsableGroupBox8)
         Me.cglDatasetSummary_Tasks.CaptionText = "Tasks"
         Me.cglDatasetSummary_Tasks.Name = "cglDatasetSummary_Tasks"
-        Me.cglCtlObj.Controls.Add(Me.cglDatasetSummary_Tasks)
-        Me.GCollapsableGroupBox16.CaptionText = "G collapsable group box 16"
+        Me.cglDatasetSummary_Tasks.Location = New System.Drawing.Point(20, 320)
+        Me.cglDatasetSummary_Tasks.Height = 70
+        Me.cglDataset_Summary.Controls.Add(Me.cglDatasetSummary_Tasks)
+        Me.GCollapsableGroupBox16.CaptionText = "Value"
         Me.GCollapsableGroupBox16.Name = "GCollapsableGroupBox16"
-        Me.cglCtlObj.Controls.Add(Me.GCollapsableGroupBox16)
-        Me.cgBoxExtRefSrcParams.CaptionText = "Cg box ext ref src params"
+        Me.GCollapsableGroupBox16.Location = New System.Drawing.Point(20, 290)
+        Me.GCollapsableGroupBox16.Height = 200
+        Me.cglGOOSESub.Controls.Add(Me.GCollapsableGroupBox16)
+        Me.cgBoxExtRefSrcParams.CaptionText = "Source"
         Me.cgBoxExtRefSrcParams.Name = "cgBoxExtRefSrcParams"
+        Me.cgBoxExtRefSrcParams.Location = New System.Drawing.Point(20, 10)
+        Me.cgBoxExtRefSrcParams.Height = 270
         Me.cglGOOSESub.Controls.Add(Me.cgBoxExtRefSrcParams)
-        Me.cgBoxExtRef_Net_params.CaptionText = "Params"
+        Me.cgBoxExtRef_Net_params.CaptionText = "Network parameters"
         Me.cgBoxExtRef_Net_params.Name = "cgBoxExtRef_Net_params"
+        Me.cgBoxExtRef_Net_params.Location = New System.Drawing.Point(20, 500)
+        Me.cgBoxExtRef_Net_params.Height = 100
         Me.cglGOOSESub.Controls.Add(Me.cgBoxExtRef_Net_params)
-        Me.cgBoxControl_Net_params.CaptionText = "Params"
+        Me.cgBoxControl_Net_params.CaptionText = "Network parameters"
         Me.cgBoxControl_Net_params.Name = "cgBoxControl_Net_params"
-        Me.cglCtlObj.Controls.Add(Me.cgBoxControl_Net_params)
-        Me.GCollapsableGroupBox17.CaptionText = "G collapsable group box 17"
+        Me.cgBoxControl_Net_params.Location = New System.Drawing.Point(20, 240)
+        Me.cgBoxControl_Net_params.Height = 100
+        Me.cglCtlUniqueness.Controls.Add(Me.cgBoxControl_Net_params)
+        Me.GCollapsableGroupBox17.CaptionText = "Datasets"
         Me.GCollapsableGroupBox17.Name = "GCollapsableGroupBox17"
-        Me.cglCtlObj.Controls.Add(Me.GCollapsableGroupBox17)
+        Me.GCollapsableGroupBox17.Location = New System.Drawing.Point(20, 10)
+        Me.GCollapsableGroupBox17.Height = 300
+        Me.cglDataset_Summary.Controls.Add(Me.GCollapsableGroupBox17)
         Me.TableLayoutPanel5.AutoSize = True
         Me.TableLayoutPanel5.Dock = System.Windows.Forms.DockStyle.Fill
         Me.TableLayoutPanel5.Name = "TableLayoutPanel5"
-        Me.GCollapsableGroupBox17.Controls.Add(Me.TableLayoutPanel5)
+        Me.cgBoxControl_Net_params.Controls.Add(Me.TableLayoutPanel5)
         Me.gmpIED_Details.Name = "gmpIED_Details"
         Me._PanelManager.ManagedPanels.Add(Me.gmpIED_Details)
         Me.gmpSMV_ChannelInformation.Name = "gmpSMV_ChannelInformation"
@@ -1369,26 +1658,32 @@ Partial Class frmMCLEditor
         Me.cglSummaryVal.Dock = System.Windows.Forms.DockStyle.Fill
         Me.cglSummaryVal.Name = "cglSummaryVal"
         Me.gmpValidation.Controls.Add(Me.cglSummaryVal)
-        Me.GCollapsableGroupBox1.CaptionText = "G collapsable group box 1"
+        Me.GCollapsableGroupBox1.CaptionText = "Summary"
         Me.GCollapsableGroupBox1.Name = "GCollapsableGroupBox1"
+        Me.GCollapsableGroupBox1.Location = New System.Drawing.Point(20, 10)
+        Me.GCollapsableGroupBox1.Height = 250
         Me.cglSummaryVal.Controls.Add(Me.GCollapsableGroupBox1)
-        Me.GCollapsableGroupBox14.CaptionText = "G collapsable group box 14"
+        Me.GCollapsableGroupBox14.CaptionText = "Validation"
         Me.GCollapsableGroupBox14.Name = "GCollapsableGroupBox14"
+        Me.GCollapsableGroupBox14.Location = New System.Drawing.Point(20, 270)
+        Me.GCollapsableGroupBox14.Height = 300
         Me.cglSummaryVal.Controls.Add(Me.GCollapsableGroupBox14)
         Me.ctlValidation.Name = "ctlValidation"
+        Me.ctlValidation.Dock = System.Windows.Forms.DockStyle.Fill
         Me.GCollapsableGroupBox14.Controls.Add(Me.ctlValidation)
         Me.lvSummary.Name = "lvSummary"
-        Me.GCollapsableGroupBox14.Controls.Add(Me.lvSummary)
+        Me.lvSummary.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.GCollapsableGroupBox1.Controls.Add(Me.lvSummary)
         Me.TableLayoutPanel7.AutoSize = True
         Me.TableLayoutPanel7.Dock = System.Windows.Forms.DockStyle.Fill
         Me.TableLayoutPanel7.Name = "TableLayoutPanel7"
-        Me.GCollapsableGroupBox14.Controls.Add(Me.TableLayoutPanel7)
+        Me.gmpBlank.Controls.Add(Me.TableLayoutPanel7)
         Me.cglCtlUniqueness.Dock = System.Windows.Forms.DockStyle.Fill
         Me.cglCtlUniqueness.Name = "cglCtlUniqueness"
-        Me.gmpValidation.Controls.Add(Me.cglCtlUniqueness)
-        Me.SetAnyCastSNTP_Button.Text = ""
+        Me.gmpControlUniqueness.Controls.Add(Me.cglCtlUniqueness)
+        Me.SetAnyCastSNTP_Button.Text = "Anycast"
         Me.SetAnyCastSNTP_Button.Name = "SetAnyCastSNTP_Button"
-        Me.cglCtlUniqueness.Controls.Add(Me.SetAnyCastSNTP_Button)
+        Me.TableLayoutPanel28.Controls.Add(Me.SetAnyCastSNTP_Button, 2, 1)
         Me.gmpSNTP_Summary.Name = "gmpSNTP_Summary"
         Me._PanelManager.ManagedPanels.Add(Me.gmpSNTP_Summary)
         Me.cglSNTP_Summary.Dock = System.Windows.Forms.DockStyle.Fill
@@ -1399,98 +1694,109 @@ Partial Class frmMCLEditor
         Me.txtSupportedModels.Name = "txtSupportedModels"
         Me.txtSupportedModels.Dock = System.Windows.Forms.DockStyle.Fill
         Me.TableLayoutPanel4.Controls.Add(Me.txtSupportedModels, 1, 1)
-        Me.tlpSNTP_Summary.AutoSize = True
+        Me.tlpSNTP_Summary.AutoSize = False
         Me.tlpSNTP_Summary.Dock = System.Windows.Forms.DockStyle.Fill
         Me.tlpSNTP_Summary.Name = "tlpSNTP_Summary"
         Me.cglSNTP_Summary.Controls.Add(Me.tlpSNTP_Summary)
         Me.lvSNTPSummary.Name = "lvSNTPSummary"
-        Me.tlpSNTP_Summary.Controls.Add(Me.lvSNTPSummary)
+        Me.lvSNTPSummary.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.tlpSNTP_Summary.Controls.Add(Me.lvSNTPSummary, 0, 0)
         Me.gmpGOOSEPublish_Summary.Name = "gmpGOOSEPublish_Summary"
         Me._PanelManager.ManagedPanels.Add(Me.gmpGOOSEPublish_Summary)
         Me.TableLayoutPanel11.AutoSize = True
         Me.TableLayoutPanel11.Dock = System.Windows.Forms.DockStyle.Fill
         Me.TableLayoutPanel11.Name = "TableLayoutPanel11"
-        Me.gmpGOOSEPublish_Summary.Controls.Add(Me.TableLayoutPanel11)
+        Me.gmpBlank.Controls.Add(Me.TableLayoutPanel11)
         Me.ListView1.Name = "ListView1"
         Me.TableLayoutPanel11.Controls.Add(Me.ListView1)
         Me.cglGOOSEPub_Summary.Dock = System.Windows.Forms.DockStyle.Fill
         Me.cglGOOSEPub_Summary.Name = "cglGOOSEPub_Summary"
         Me.gmpGOOSEPublish_Summary.Controls.Add(Me.cglGOOSEPub_Summary)
-        Me.TableLayoutPanel13.AutoSize = True
+        Me.TableLayoutPanel13.AutoSize = False
         Me.TableLayoutPanel13.Dock = System.Windows.Forms.DockStyle.Fill
         Me.TableLayoutPanel13.Name = "TableLayoutPanel13"
         Me.cglGOOSEPub_Summary.Controls.Add(Me.TableLayoutPanel13)
         Me.lvGOOSEPubSummary.Name = "lvGOOSEPubSummary"
-        Me.TableLayoutPanel13.Controls.Add(Me.lvGOOSEPubSummary)
+        Me.lvGOOSEPubSummary.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel13.Controls.Add(Me.lvGOOSEPubSummary, 0, 0)
         Me.gmpGOOSESubscribe_Summary.Name = "gmpGOOSESubscribe_Summary"
         Me._PanelManager.ManagedPanels.Add(Me.gmpGOOSESubscribe_Summary)
         Me.cglGOOSESub_Summary.Dock = System.Windows.Forms.DockStyle.Fill
         Me.cglGOOSESub_Summary.Name = "cglGOOSESub_Summary"
         Me.gmpGOOSESubscribe_Summary.Controls.Add(Me.cglGOOSESub_Summary)
-        Me.TableLayoutPanel19.AutoSize = True
+        Me.TableLayoutPanel19.AutoSize = False
         Me.TableLayoutPanel19.Dock = System.Windows.Forms.DockStyle.Fill
         Me.TableLayoutPanel19.Name = "TableLayoutPanel19"
         Me.cglGOOSESub_Summary.Controls.Add(Me.TableLayoutPanel19)
         Me.lvGOOSESubSummary.Name = "lvGOOSESubSummary"
-        Me.TableLayoutPanel19.Controls.Add(Me.lvGOOSESubSummary)
+        Me.lvGOOSESubSummary.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel19.Controls.Add(Me.lvGOOSESubSummary, 0, 0)
         Me.gmpRCB_Summary.Name = "gmpRCB_Summary"
         Me._PanelManager.ManagedPanels.Add(Me.gmpRCB_Summary)
         Me.cglRCB_Summary.Dock = System.Windows.Forms.DockStyle.Fill
         Me.cglRCB_Summary.Name = "cglRCB_Summary"
         Me.gmpRCB_Summary.Controls.Add(Me.cglRCB_Summary)
-        Me.TableLayoutPanel20.AutoSize = True
+        Me.TableLayoutPanel20.AutoSize = False
         Me.TableLayoutPanel20.Dock = System.Windows.Forms.DockStyle.Fill
         Me.TableLayoutPanel20.Name = "TableLayoutPanel20"
         Me.cglRCB_Summary.Controls.Add(Me.TableLayoutPanel20)
         Me.lvRCBSummary.Name = "lvRCBSummary"
-        Me.TableLayoutPanel20.Controls.Add(Me.lvRCBSummary)
+        Me.lvRCBSummary.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel20.Controls.Add(Me.lvRCBSummary, 0, 0)
         Me.gmpControlObj_Summary.Name = "gmpControlObj_Summary"
         Me._PanelManager.ManagedPanels.Add(Me.gmpControlObj_Summary)
         Me.cglCtlObj_Summary.Dock = System.Windows.Forms.DockStyle.Fill
         Me.cglCtlObj_Summary.Name = "cglCtlObj_Summary"
         Me.gmpControlObj_Summary.Controls.Add(Me.cglCtlObj_Summary)
-        Me.TableLayoutPanel21.AutoSize = True
+        Me.TableLayoutPanel21.AutoSize = False
         Me.TableLayoutPanel21.Dock = System.Windows.Forms.DockStyle.Fill
         Me.TableLayoutPanel21.Name = "TableLayoutPanel21"
         Me.cglCtlObj_Summary.Controls.Add(Me.TableLayoutPanel21)
         Me.lvControlObjSummary.Name = "lvControlObjSummary"
-        Me.TableLayoutPanel21.Controls.Add(Me.lvControlObjSummary)
+        Me.lvControlObjSummary.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel21.Controls.Add(Me.lvControlObjSummary, 0, 0)
         Me.gmpCtlOrdRun_Summary.Name = "gmpCtlOrdRun_Summary"
         Me._PanelManager.ManagedPanels.Add(Me.gmpCtlOrdRun_Summary)
         Me.cglCtlOrdRun_Summary.Dock = System.Windows.Forms.DockStyle.Fill
         Me.cglCtlOrdRun_Summary.Name = "cglCtlOrdRun_Summary"
         Me.gmpCtlOrdRun_Summary.Controls.Add(Me.cglCtlOrdRun_Summary)
-        Me.TableLayoutPanel22.AutoSize = True
+        Me.TableLayoutPanel22.AutoSize = False
         Me.TableLayoutPanel22.Dock = System.Windows.Forms.DockStyle.Fill
         Me.TableLayoutPanel22.Name = "TableLayoutPanel22"
         Me.cglCtlOrdRun_Summary.Controls.Add(Me.TableLayoutPanel22)
         Me.lvCtlOrdRunSummary.Name = "lvCtlOrdRunSummary"
-        Me.TableLayoutPanel22.Controls.Add(Me.lvCtlOrdRunSummary)
+        Me.lvCtlOrdRunSummary.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel22.Controls.Add(Me.lvCtlOrdRunSummary, 0, 0)
         Me.GCollapsableGroupBox18.CaptionText = "G collapsable group box 18"
         Me.GCollapsableGroupBox18.Name = "GCollapsableGroupBox18"
-        Me.cglCtlOrdRun_Summary.Controls.Add(Me.GCollapsableGroupBox18)
+        Me.GCollapsableGroupBoxList10.Controls.Add(Me.GCollapsableGroupBox18)
         Me.cmbControlOrdRun_Def_value.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.cmbControlOrdRun_Def_value.Name = "cmbControlOrdRun_Def_value"
-        Me.GCollapsableGroupBox18.Controls.Add(Me.cmbControlOrdRun_Def_value)
+        Me.cmbControlOrdRun_Def_value.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel15.Controls.Add(Me.cmbControlOrdRun_Def_value, 1, 5)
+        Me.TableLayoutPanel15.SetColumnSpan(Me.cmbControlOrdRun_Def_value, 3)
         Me.Label3.AutoSize = True
         Me.Label3.Name = "Label3"
-        Me.GCollapsableGroupBox18.Controls.Add(Me.Label3)
-        Me.AddDataset_Button.Text = ""
+        Me.Label3.Text = "Default value"
+        Me.TableLayoutPanel15.Controls.Add(Me.Label3, 0, 5)
+        Me.AddDataset_Button.Text = "Add"
         Me.AddDataset_Button.Name = "AddDataset_Button"
-        Me.GCollapsableGroupBox18.Controls.Add(Me.AddDataset_Button)
-        Me.DeleteDataset_Button.Text = ""
+        Me.TableLayoutPanel24.Controls.Add(Me.AddDataset_Button, 0, 0)
+        Me.DeleteDataset_Button.Text = "Delete"
         Me.DeleteDataset_Button.Name = "DeleteDataset_Button"
-        Me.GCollapsableGroupBox18.Controls.Add(Me.DeleteDataset_Button)
-        Me.DeleteAllDatasets_Button.Text = ""
+        Me.TableLayoutPanel24.Controls.Add(Me.DeleteDataset_Button, 1, 0)
+        Me.DeleteAllDatasets_Button.Text = "Delete all"
         Me.DeleteAllDatasets_Button.Name = "DeleteAllDatasets_Button"
-        Me.GCollapsableGroupBox18.Controls.Add(Me.DeleteAllDatasets_Button)
+        Me.TableLayoutPanel24.Controls.Add(Me.DeleteAllDatasets_Button, 2, 0)
         Me.cmbSNTP_Name.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.cmbSNTP_Name.Name = "cmbSNTP_Name"
-        Me.GCollapsableGroupBox18.Controls.Add(Me.cmbSNTP_Name)
-        Me.lblSNTPName.Text = "SNTP name"
+        Me.cmbSNTP_Name.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel28.Controls.Add(Me.cmbSNTP_Name, 1, 0)
+        Me.TableLayoutPanel28.SetColumnSpan(Me.cmbSNTP_Name, 2)
+        Me.lblSNTPName.Text = "Time server"
         Me.lblSNTPName.AutoSize = True
         Me.lblSNTPName.Name = "lblSNTPName"
-        Me.GCollapsableGroupBox18.Controls.Add(Me.lblSNTPName)
+        Me.TableLayoutPanel28.Controls.Add(Me.lblSNTPName, 0, 0)
         Me.gmpConfDA.Name = "gmpConfDA"
         Me._PanelManager.ManagedPanels.Add(Me.gmpConfDA)
         Me.cglConfDA.Dock = System.Windows.Forms.DockStyle.Fill
@@ -1516,32 +1822,37 @@ Partial Class frmMCLEditor
         Me.cglConfDA_Summary.Dock = System.Windows.Forms.DockStyle.Fill
         Me.cglConfDA_Summary.Name = "cglConfDA_Summary"
         Me.gmpConfDA_Summary.Controls.Add(Me.cglConfDA_Summary)
-        Me.GTLP1.AutoSize = True
+        Me.GTLP1.AutoSize = False
         Me.GTLP1.Dock = System.Windows.Forms.DockStyle.Fill
         Me.GTLP1.Name = "GTLP1"
         Me.cglConfDA_Summary.Controls.Add(Me.GTLP1)
         Me.lvConfDA_Summary.Name = "lvConfDA_Summary"
-        Me.GTLP1.Controls.Add(Me.lvConfDA_Summary)
+        Me.lvConfDA_Summary.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.GTLP1.Controls.Add(Me.lvConfDA_Summary, 0, 0)
         Me.gmpControl_Summary.Name = "gmpControl_Summary"
         Me._PanelManager.ManagedPanels.Add(Me.gmpControl_Summary)
         Me.cglControlSummary.Dock = System.Windows.Forms.DockStyle.Fill
         Me.cglControlSummary.Name = "cglControlSummary"
         Me.gmpControl_Summary.Controls.Add(Me.cglControlSummary)
-        Me.gtlpCtlSummary.AutoSize = True
+        Me.gtlpCtlSummary.AutoSize = False
         Me.gtlpCtlSummary.Dock = System.Windows.Forms.DockStyle.Fill
         Me.gtlpCtlSummary.Name = "gtlpCtlSummary"
         Me.cglControlSummary.Controls.Add(Me.gtlpCtlSummary)
         Me.lvCtlSummary_Objs.Name = "lvCtlSummary_Objs"
-        Me.gtlpCtlSummary.Controls.Add(Me.lvCtlSummary_Objs)
+        Me.lvCtlSummary_Objs.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.gtlpCtlSummary.Controls.Add(Me.lvCtlSummary_Objs, 0, 0)
         Me.lvCtlSummary_OrdRun.Name = "lvCtlSummary_OrdRun"
-        Me.gtlpCtlSummary.Controls.Add(Me.lvCtlSummary_OrdRun)
+        Me.lvCtlSummary_OrdRun.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.gtlpCtlSummary.Controls.Add(Me.lvCtlSummary_OrdRun, 0, 1)
         Me.gmpSNTP_General.Name = "gmpSNTP_General"
         Me._PanelManager.ManagedPanels.Add(Me.gmpSNTP_General)
         Me.cglSNTP_General.Dock = System.Windows.Forms.DockStyle.Fill
         Me.cglSNTP_General.Name = "cglSNTP_General"
         Me.gmpSNTP_General.Controls.Add(Me.cglSNTP_General)
-        Me.cgBoxSNTP_GenCfg.CaptionText = "Gen cfg"
+        Me.cgBoxSNTP_GenCfg.CaptionText = "General"
         Me.cgBoxSNTP_GenCfg.Name = "cgBoxSNTP_GenCfg"
+        Me.cgBoxSNTP_GenCfg.Location = New System.Drawing.Point(20, 10)
+        Me.cgBoxSNTP_GenCfg.Height = 100
         Me.cglSNTP_General.Controls.Add(Me.cgBoxSNTP_GenCfg)
         Me.TableLayoutPanel17.AutoSize = True
         Me.TableLayoutPanel17.Dock = System.Windows.Forms.DockStyle.Fill
@@ -1549,24 +1860,28 @@ Partial Class frmMCLEditor
         Me.cgBoxSNTP_GenCfg.Controls.Add(Me.TableLayoutPanel17)
         Me.cmbSNTP_Stratum.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.cmbSNTP_Stratum.Name = "cmbSNTP_Stratum"
-        Me.TableLayoutPanel17.Controls.Add(Me.cmbSNTP_Stratum)
-        Me.lblSNTPPollRate.Text = "SNTP poll rate"
+        Me.cmbSNTP_Stratum.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel17.Controls.Add(Me.cmbSNTP_Stratum, 1, 0)
+        Me.lblSNTPPollRate.Text = "Poll rate"
         Me.lblSNTPPollRate.AutoSize = True
         Me.lblSNTPPollRate.Name = "lblSNTPPollRate"
-        Me.TableLayoutPanel17.Controls.Add(Me.lblSNTPPollRate)
+        Me.TableLayoutPanel17.Controls.Add(Me.lblSNTPPollRate, 0, 1)
         Me.Label32.AutoSize = True
         Me.Label32.Name = "Label32"
-        Me.TableLayoutPanel17.Controls.Add(Me.Label32)
-        Me.lblSNTP_IsClkSrc.Text = "Is clk src"
+        Me.Label32.Text = "Accepted stratum"
+        Me.TableLayoutPanel17.Controls.Add(Me.Label32, 0, 0)
+        Me.lblSNTP_IsClkSrc.Text = "Time server for other devices"
         Me.lblSNTP_IsClkSrc.AutoSize = True
         Me.lblSNTP_IsClkSrc.Name = "lblSNTP_IsClkSrc"
-        Me.TableLayoutPanel17.Controls.Add(Me.lblSNTP_IsClkSrc)
-        Me.chkSNTP_IsClockSrc.Text = "Is clock src"
+        Me.GTLP2.Controls.Add(Me.lblSNTP_IsClkSrc, 0, 0)
+        Me.chkSNTP_IsClockSrc.Text = ""
         Me.chkSNTP_IsClockSrc.AutoSize = True
         Me.chkSNTP_IsClockSrc.Name = "chkSNTP_IsClockSrc"
-        Me.TableLayoutPanel17.Controls.Add(Me.chkSNTP_IsClockSrc)
-        Me.cgbSNTPServerOp.CaptionText = "Cgb SNTP server op"
+        Me.GTLP2.Controls.Add(Me.chkSNTP_IsClockSrc, 1, 0)
+        Me.cgbSNTPServerOp.CaptionText = "Time server operation"
         Me.cgbSNTPServerOp.Name = "cgbSNTPServerOp"
+        Me.cgbSNTPServerOp.Location = New System.Drawing.Point(20, 120)
+        Me.cgbSNTPServerOp.Height = 75
         Me.cglSNTP_General.Controls.Add(Me.cgbSNTPServerOp)
         Me.GTLP2.AutoSize = True
         Me.GTLP2.Dock = System.Windows.Forms.DockStyle.Fill
@@ -1574,10 +1889,10 @@ Partial Class frmMCLEditor
         Me.cgbSNTPServerOp.Controls.Add(Me.GTLP2)
         Me.Label21.AutoSize = True
         Me.Label21.Name = "Label21"
-        Me.GTLP2.Controls.Add(Me.Label21)
-        Me.btnClearGOOSEPub.Text = "Clear GOOSE pub"
+        Me.gmpBlank.Controls.Add(Me.Label21)
+        Me.btnClearGOOSEPub.Text = "Clear"
         Me.btnClearGOOSEPub.Name = "btnClearGOOSEPub"
-        Me.GTLP2.Controls.Add(Me.btnClearGOOSEPub)
+        Me.TableLayoutPanel26.Controls.Add(Me.btnClearGOOSEPub, 1, 8)
         Me.TableLayoutPanel6.AutoSize = True
         Me.TableLayoutPanel6.Dock = System.Windows.Forms.DockStyle.Fill
         Me.TableLayoutPanel6.Name = "TableLayoutPanel6"
@@ -1585,7 +1900,7 @@ Partial Class frmMCLEditor
         Me.TableLayoutPanel16.AutoSize = True
         Me.TableLayoutPanel16.Dock = System.Windows.Forms.DockStyle.Fill
         Me.TableLayoutPanel16.Name = "TableLayoutPanel16"
-        Me.cgbSNTPServerOp.Controls.Add(Me.TableLayoutPanel16)
+        Me.gmpBlank.Controls.Add(Me.TableLayoutPanel16)
         Me.Label34.Text = "Access point"
         Me.Label34.AutoSize = True
         Me.Label34.Name = "Label34"
@@ -1641,114 +1956,143 @@ Partial Class frmMCLEditor
         Me.pnlPubInterface.AutoSize = True
         Me.pnlPubInterface.Dock = System.Windows.Forms.DockStyle.Fill
         Me.pnlPubInterface.Name = "pnlPubInterface"
-        Me.cgbSNTPServerOp.Controls.Add(Me.pnlPubInterface)
+        Me.gmpBlank.Controls.Add(Me.pnlPubInterface)
         Me.pnlOldPubInterface1.AutoSize = True
         Me.pnlOldPubInterface1.Dock = System.Windows.Forms.DockStyle.Fill
         Me.pnlOldPubInterface1.Name = "pnlOldPubInterface1"
-        Me.cgbSNTPServerOp.Controls.Add(Me.pnlOldPubInterface1)
+        Me.gmpBlank.Controls.Add(Me.pnlOldPubInterface1)
         Me.pnlOldPubInterface2.AutoSize = True
         Me.pnlOldPubInterface2.Dock = System.Windows.Forms.DockStyle.Fill
         Me.pnlOldPubInterface2.Name = "pnlOldPubInterface2"
-        Me.cgbSNTPServerOp.Controls.Add(Me.pnlOldPubInterface2)
+        Me.gmpBlank.Controls.Add(Me.pnlOldPubInterface2)
         Me.pnlLabelsOldPubInterface.AutoSize = True
         Me.pnlLabelsOldPubInterface.Dock = System.Windows.Forms.DockStyle.Fill
         Me.pnlLabelsOldPubInterface.Name = "pnlLabelsOldPubInterface"
-        Me.cgbSNTPServerOp.Controls.Add(Me.pnlLabelsOldPubInterface)
-        Me.lblPubInterfaceEnb.Text = "Pub interface enb"
+        Me.gmpBlank.Controls.Add(Me.pnlLabelsOldPubInterface)
+        Me.lblPubInterfaceEnb.Text = "Publish on"
         Me.lblPubInterfaceEnb.AutoSize = True
         Me.lblPubInterfaceEnb.Name = "lblPubInterfaceEnb"
-        Me.pnlLabelsOldPubInterface.Controls.Add(Me.lblPubInterfaceEnb)
+        ' the interface choice shows for a rejuvenated IED only (RejuvBasedInitControls)
+        Me.lblPubInterfaceEnb.Visible = False
+        Me.TableLayoutPanel25.Controls.Add(Me.lblPubInterfaceEnb, 0, 0)
         Me.cmbPubInterfaceEnbInterface.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.cmbPubInterfaceEnbInterface.Name = "cmbPubInterfaceEnbInterface"
-        Me.pnlLabelsOldPubInterface.Controls.Add(Me.cmbPubInterfaceEnbInterface)
+        Me.cmbPubInterfaceEnbInterface.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.cmbPubInterfaceEnbInterface.Visible = False
+        Me.TableLayoutPanel25.Controls.Add(Me.cmbPubInterfaceEnbInterface, 1, 0)
         Me.TableLayoutPanel25.AutoSize = True
         Me.TableLayoutPanel25.Dock = System.Windows.Forms.DockStyle.Fill
         Me.TableLayoutPanel25.Name = "TableLayoutPanel25"
-        Me.cgbSNTPServerOp.Controls.Add(Me.TableLayoutPanel25)
+        Me.cgBoxPublish_Net_params.Controls.Add(Me.TableLayoutPanel25)
         Me.tlp_BoxPublish_Old_Net_params.AutoSize = True
         Me.tlp_BoxPublish_Old_Net_params.Dock = System.Windows.Forms.DockStyle.Fill
         Me.tlp_BoxPublish_Old_Net_params.Name = "tlp_BoxPublish_Old_Net_params"
-        Me.cgbSNTPServerOp.Controls.Add(Me.tlp_BoxPublish_Old_Net_params)
+        Me.cgBoxPublish_Old_Net_params.Controls.Add(Me.tlp_BoxPublish_Old_Net_params)
         Me.gmpAnalogGOOSE.Name = "gmpAnalogGOOSE"
         Me._PanelManager.ManagedPanels.Add(Me.gmpAnalogGOOSE)
         Me.cglAnalogGoose.Dock = System.Windows.Forms.DockStyle.Fill
         Me.cglAnalogGoose.Name = "cglAnalogGoose"
         Me.gmpAnalogGOOSE.Controls.Add(Me.cglAnalogGoose)
-        Me.GCollapsableGroupBox22.CaptionText = "G collapsable group box 22"
+        Me.GCollapsableGroupBox22.CaptionText = "Units"
         Me.GCollapsableGroupBox22.Name = "GCollapsableGroupBox22"
+        Me.GCollapsableGroupBox22.Location = New System.Drawing.Point(20, 320)
+        Me.GCollapsableGroupBox22.Height = 100
         Me.cglAnalogGoose.Controls.Add(Me.GCollapsableGroupBox22)
         Me.cmbAnIpMultiplier.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.cmbAnIpMultiplier.Name = "cmbAnIpMultiplier"
-        Me.GCollapsableGroupBox22.Controls.Add(Me.cmbAnIpMultiplier)
+        Me.cmbAnIpMultiplier.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel27.Controls.Add(Me.cmbAnIpMultiplier, 1, 0)
         Me.Label35.AutoSize = True
         Me.Label35.Name = "Label35"
-        Me.GCollapsableGroupBox22.Controls.Add(Me.Label35)
-        Me.GCollapsableGroupBox23.CaptionText = "G collapsable group box 23"
+        Me.Label35.Text = "Multiplier"
+        Me.TableLayoutPanel27.Controls.Add(Me.Label35, 0, 0)
+        Me.GCollapsableGroupBox23.CaptionText = "Source"
         Me.GCollapsableGroupBox23.Name = "GCollapsableGroupBox23"
+        Me.GCollapsableGroupBox23.Location = New System.Drawing.Point(20, 10)
+        Me.GCollapsableGroupBox23.Height = 190
         Me.cglAnalogGoose.Controls.Add(Me.GCollapsableGroupBox23)
         Me.GTLP9.AutoSize = True
         Me.GTLP9.Dock = System.Windows.Forms.DockStyle.Fill
         Me.GTLP9.Name = "GTLP9"
         Me.GCollapsableGroupBox23.Controls.Add(Me.GTLP9)
         Me.txtAnIpSrcPath.Name = "txtAnIpSrcPath"
-        Me.GTLP9.Controls.Add(Me.txtAnIpSrcPath)
+        Me.txtAnIpSrcPath.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.GTLP9.Controls.Add(Me.txtAnIpSrcPath, 1, 0)
+        Me.GTLP9.SetColumnSpan(Me.txtAnIpSrcPath, 3)
         Me.txtAnIpGosID.Name = "txtAnIpGosID"
-        Me.GTLP9.Controls.Add(Me.txtAnIpGosID)
+        Me.txtAnIpGosID.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.GTLP9.Controls.Add(Me.txtAnIpGosID, 1, 1)
+        Me.GTLP9.SetColumnSpan(Me.txtAnIpGosID, 3)
         Me.Label52.AutoSize = True
         Me.Label52.Name = "Label52"
-        Me.GTLP9.Controls.Add(Me.Label52)
+        Me.Label52.Text = "Source"
+        Me.GTLP9.Controls.Add(Me.Label52, 0, 0)
         Me.numAnIpConfRev.Maximum = 4294967295D
         Me.numAnIpConfRev.Name = "numAnIpConfRev"
-        Me.GTLP9.Controls.Add(Me.numAnIpConfRev)
+        Me.GTLP9.Controls.Add(Me.numAnIpConfRev, 1, 3)
         Me.Label53.AutoSize = True
         Me.Label53.Name = "Label53"
-        Me.GTLP9.Controls.Add(Me.Label53)
+        Me.Label53.Text = "GoID"
+        Me.GTLP9.Controls.Add(Me.Label53, 0, 1)
         Me.Label54.AutoSize = True
         Me.Label54.Name = "Label54"
-        Me.GTLP9.Controls.Add(Me.Label54)
+        Me.Label54.Text = "Dataset"
+        Me.GTLP9.Controls.Add(Me.Label54, 0, 2)
         Me.txtAnIpDSRef.Name = "txtAnIpDSRef"
-        Me.GTLP9.Controls.Add(Me.txtAnIpDSRef)
+        Me.txtAnIpDSRef.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.GTLP9.Controls.Add(Me.txtAnIpDSRef, 1, 2)
+        Me.GTLP9.SetColumnSpan(Me.txtAnIpDSRef, 3)
         Me.Label55.AutoSize = True
         Me.Label55.Name = "Label55"
-        Me.GTLP9.Controls.Add(Me.Label55)
-        Me.btnAnIpQuickPick.Text = "An ip quick pick"
+        Me.Label55.Text = "Configuration revision"
+        Me.GTLP9.Controls.Add(Me.Label55, 0, 3)
+        Me.btnAnIpQuickPick.Text = "..."
         Me.btnAnIpQuickPick.Name = "btnAnIpQuickPick"
-        Me.GTLP9.Controls.Add(Me.btnAnIpQuickPick)
-        Me.lblAnIpDataIdx.Text = "An ip data idx"
+        Me.GTLP9.Controls.Add(Me.btnAnIpQuickPick, 4, 0)
+        Me.lblAnIpDataIdx.Text = "Data obj / elm index"
         Me.lblAnIpDataIdx.AutoSize = True
         Me.lblAnIpDataIdx.Name = "lblAnIpDataIdx"
-        Me.GTLP9.Controls.Add(Me.lblAnIpDataIdx)
-        Me.GCollapsableGroupBox24.CaptionText = "G collapsable group box 24"
+        Me.GTLP9.Controls.Add(Me.lblAnIpDataIdx, 0, 4)
+        Me.GCollapsableGroupBox24.CaptionText = "Network parameters"
         Me.GCollapsableGroupBox24.Name = "GCollapsableGroupBox24"
+        Me.GCollapsableGroupBox24.Location = New System.Drawing.Point(20, 210)
+        Me.GCollapsableGroupBox24.Height = 100
         Me.cglAnalogGoose.Controls.Add(Me.GCollapsableGroupBox24)
         Me.GTLP10.AutoSize = True
         Me.GTLP10.Dock = System.Windows.Forms.DockStyle.Fill
         Me.GTLP10.Name = "GTLP10"
         Me.GCollapsableGroupBox24.Controls.Add(Me.GTLP10)
         Me.macAnIpMACAddr.Name = "macAnIpMACAddr"
-        Me.GTLP10.Controls.Add(Me.macAnIpMACAddr)
+        Me.macAnIpMACAddr.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.GTLP10.Controls.Add(Me.macAnIpMACAddr, 1, 0)
         Me.Label57.AutoSize = True
         Me.Label57.Name = "Label57"
-        Me.GTLP10.Controls.Add(Me.Label57)
+        Me.Label57.Text = "MAC address"
+        Me.GTLP10.Controls.Add(Me.Label57, 0, 0)
         Me.Label58.AutoSize = True
         Me.Label58.Name = "Label58"
-        Me.GTLP10.Controls.Add(Me.Label58)
+        Me.Label58.Text = "App ID"
+        Me.GTLP10.Controls.Add(Me.Label58, 0, 1)
         Me.Label59.AutoSize = True
         Me.Label59.Name = "Label59"
-        Me.GTLP10.Controls.Add(Me.Label59)
+        Me.Label59.Text = "SI unit"
+        Me.TableLayoutPanel27.Controls.Add(Me.Label59, 0, 1)
         Me.cmbAnIpSIUnit.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.cmbAnIpSIUnit.Name = "cmbAnIpSIUnit"
-        Me.GTLP10.Controls.Add(Me.cmbAnIpSIUnit)
+        Me.cmbAnIpSIUnit.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel27.Controls.Add(Me.cmbAnIpSIUnit, 1, 1)
         Me.TableLayoutPanel26.AutoSize = True
         Me.TableLayoutPanel26.Dock = System.Windows.Forms.DockStyle.Fill
         Me.TableLayoutPanel26.Name = "TableLayoutPanel26"
-        Me.GCollapsableGroupBox24.Controls.Add(Me.TableLayoutPanel26)
-        Me.lblPublishGName.Text = "Publish G name"
+        Me.GCBTableLayoutPanel.Controls.Add(Me.TableLayoutPanel26)
+        Me.lblPublishGName.Text = "GCB name"
         Me.lblPublishGName.AutoSize = True
         Me.lblPublishGName.Name = "lblPublishGName"
-        Me.TableLayoutPanel26.Controls.Add(Me.lblPublishGName)
+        Me.TableLayoutPanel26.Controls.Add(Me.lblPublishGName, 0, 0)
         Me.txtPublishGName.Name = "txtPublishGName"
-        Me.TableLayoutPanel26.Controls.Add(Me.txtPublishGName)
+        Me.txtPublishGName.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel26.Controls.Add(Me.txtPublishGName, 1, 0)
+        Me.TableLayoutPanel26.SetColumnSpan(Me.txtPublishGName, 2)
         Me.numEthernetDBLockTimeout.Maximum = 4294967295D
         Me.numEthernetDBLockTimeout.Name = "numEthernetDBLockTimeout"
         Me.cTableLayoutPanel.Controls.Add(Me.numEthernetDBLockTimeout, 1, 6)
@@ -1757,103 +2101,106 @@ Partial Class frmMCLEditor
         Me.cTableLayoutPanel.Controls.Add(Me.numEthernetTCPKeepAlive, 1, 7)
         Me.numExtRefTargetValue.Maximum = 4294967295D
         Me.numExtRefTargetValue.Name = "numExtRefTargetValue"
-        Me.TableLayoutPanel26.Controls.Add(Me.numExtRefTargetValue)
+        Me.TableLayoutPanel3.Controls.Add(Me.numExtRefTargetValue, 1, 1)
         Me.numExtRefDataIndex.Maximum = 4294967295D
         Me.numExtRefDataIndex.Name = "numExtRefDataIndex"
-        Me.TableLayoutPanel26.Controls.Add(Me.numExtRefDataIndex)
+        Me.TableLayoutPanel10.Controls.Add(Me.numExtRefDataIndex, 1, 5)
         Me.numExtRefAppID.Maximum = 4294967295D
         Me.numExtRefAppID.Name = "numExtRefAppID"
-        Me.TableLayoutPanel26.Controls.Add(Me.numExtRefAppID)
+        Me.TableLayoutPanel18.Controls.Add(Me.numExtRefAppID, 1, 1)
         Me.numExtRefConfigRev.Maximum = 4294967295D
         Me.numExtRefConfigRev.Name = "numExtRefConfigRev"
-        Me.TableLayoutPanel26.Controls.Add(Me.numExtRefConfigRev)
+        Me.TableLayoutPanel10.Controls.Add(Me.numExtRefConfigRev, 1, 4)
         Me.numPublishConfigRev.Maximum = 4294967295D
         Me.numPublishConfigRev.Name = "numPublishConfigRev"
-        Me.TableLayoutPanel26.Controls.Add(Me.numPublishConfigRev)
+        Me.TableLayoutPanel26.Controls.Add(Me.numPublishConfigRev, 1, 3)
         Me.numPublishIncrement.Maximum = 4294967295D
         Me.numPublishIncrement.Name = "numPublishIncrement"
-        Me.TableLayoutPanel26.Controls.Add(Me.numPublishIncrement)
+        Me.TableLayoutPanel26.Controls.Add(Me.numPublishIncrement, 1, 6)
         Me.numPublishMaxTime.Maximum = 4294967295D
         Me.numPublishMaxTime.Name = "numPublishMaxTime"
-        Me.TableLayoutPanel26.Controls.Add(Me.numPublishMaxTime)
+        Me.TableLayoutPanel26.Controls.Add(Me.numPublishMaxTime, 1, 5)
         Me.numPublishMinTime.Maximum = 4294967295D
         Me.numPublishMinTime.Name = "numPublishMinTime"
-        Me.TableLayoutPanel26.Controls.Add(Me.numPublishMinTime)
+        Me.TableLayoutPanel26.Controls.Add(Me.numPublishMinTime, 1, 4)
         Me.NumericUpDown1.Maximum = 4294967295D
         Me.NumericUpDown1.Name = "NumericUpDown1"
-        Me.TableLayoutPanel26.Controls.Add(Me.NumericUpDown1)
+        Me.gmpBlank.Controls.Add(Me.NumericUpDown1)
         Me.NumericUpDown2.Maximum = 4294967295D
         Me.NumericUpDown2.Name = "NumericUpDown2"
-        Me.TableLayoutPanel26.Controls.Add(Me.NumericUpDown2)
+        Me.gmpBlank.Controls.Add(Me.NumericUpDown2)
         Me.NumericUpDown3.Maximum = 4294967295D
         Me.NumericUpDown3.Name = "NumericUpDown3"
-        Me.TableLayoutPanel26.Controls.Add(Me.NumericUpDown3)
+        Me.gmpBlank.Controls.Add(Me.NumericUpDown3)
         Me.numControl_sboTimeout.Maximum = 4294967295D
         Me.numControl_sboTimeout.Name = "numControl_sboTimeout"
-        Me.TableLayoutPanel26.Controls.Add(Me.numControl_sboTimeout)
+        Me.TableLayoutPanel14.Controls.Add(Me.numControl_sboTimeout, 1, 1)
         Me.numControls_DataIndex.Maximum = 4294967295D
         Me.numControls_DataIndex.Name = "numControls_DataIndex"
-        Me.TableLayoutPanel26.Controls.Add(Me.numControls_DataIndex)
+        Me.TableLayoutPanel15.Controls.Add(Me.numControls_DataIndex, 1, 4)
         Me.numControls_AppID.Maximum = 4294967295D
         Me.numControls_AppID.Name = "numControls_AppID"
-        Me.TableLayoutPanel26.Controls.Add(Me.numControls_AppID)
+        Me.TableLayoutPanel5.Controls.Add(Me.numControls_AppID, 1, 1)
         Me.numExtRefQualObjIdx.Maximum = 4294967295D
         Me.numExtRefQualObjIdx.Name = "numExtRefQualObjIdx"
-        Me.TableLayoutPanel26.Controls.Add(Me.numExtRefQualObjIdx)
+        Me.TableLayoutPanel10.Controls.Add(Me.numExtRefQualObjIdx, 1, 6)
         Me.numSNTPPollRate.Maximum = 4294967295D
         Me.numSNTPPollRate.Name = "numSNTPPollRate"
-        Me.TableLayoutPanel26.Controls.Add(Me.numSNTPPollRate)
+        Me.TableLayoutPanel17.Controls.Add(Me.numSNTPPollRate, 1, 1)
         Me.numMeas_Deadband.Minimum = -1000000000D
         Me.numMeas_Deadband.Maximum = 1000000000D
         Me.numMeas_Deadband.DecimalPlaces = 3
         Me.numMeas_Deadband.Name = "numMeas_Deadband"
-        Me.TableLayoutPanel26.Controls.Add(Me.numMeas_Deadband)
+        Me.GTLP6.Controls.Add(Me.numMeas_Deadband, 1, 0)
         Me.lblMissing_Deadband.Text = "Deadband"
         Me.lblMissing_Deadband.AutoSize = True
         Me.lblMissing_Deadband.Name = "lblMissing_Deadband"
-        Me.TableLayoutPanel26.Controls.Add(Me.lblMissing_Deadband)
+        Me.GTLP6.Controls.Add(Me.lblMissing_Deadband, 0, 0)
         Me.numAnIpDataIdx.Maximum = 4294967295D
         Me.numAnIpDataIdx.Name = "numAnIpDataIdx"
-        Me.TableLayoutPanel26.Controls.Add(Me.numAnIpDataIdx)
+        Me.GTLP9.Controls.Add(Me.numAnIpDataIdx, 1, 4)
         Me.numAnIpAppID.Maximum = 4294967295D
         Me.numAnIpAppID.Name = "numAnIpAppID"
-        Me.TableLayoutPanel26.Controls.Add(Me.numAnIpAppID)
+        Me.GTLP10.Controls.Add(Me.numAnIpAppID, 1, 1)
         Me.numExtRefQualElmIdx.Maximum = 4294967295D
         Me.numExtRefQualElmIdx.Name = "numExtRefQualElmIdx"
-        Me.TableLayoutPanel26.Controls.Add(Me.numExtRefQualElmIdx)
+        Me.TableLayoutPanel10.Controls.Add(Me.numExtRefQualElmIdx, 2, 6)
         Me.numExtRefElmIndex.Maximum = 4294967295D
         Me.numExtRefElmIndex.Name = "numExtRefElmIndex"
-        Me.TableLayoutPanel26.Controls.Add(Me.numExtRefElmIndex)
+        Me.TableLayoutPanel10.Controls.Add(Me.numExtRefElmIndex, 2, 5)
         Me.numAnIpElmIdx.Maximum = 4294967295D
         Me.numAnIpElmIdx.Name = "numAnIpElmIdx"
-        Me.TableLayoutPanel26.Controls.Add(Me.numAnIpElmIdx)
+        Me.GTLP9.Controls.Add(Me.numAnIpElmIdx, 2, 4)
         Me.numCtrlElmIndex.Maximum = 4294967295D
         Me.numCtrlElmIndex.Name = "numCtrlElmIndex"
-        Me.TableLayoutPanel26.Controls.Add(Me.numCtrlElmIndex)
+        Me.TableLayoutPanel15.Controls.Add(Me.numCtrlElmIndex, 2, 4)
         Me.ethInterface1Control.Name = "ethInterface1Control"
         Me.pnlEthernet.Controls.Add(Me.ethInterface1Control)
         Me.TableLayoutPanel10.AutoSize = True
         Me.TableLayoutPanel10.Dock = System.Windows.Forms.DockStyle.Fill
         Me.TableLayoutPanel10.Name = "TableLayoutPanel10"
-        Me.GCollapsableGroupBox24.Controls.Add(Me.TableLayoutPanel10)
+        Me.cgBoxExtRefSrcParams.Controls.Add(Me.TableLayoutPanel10)
         Me.TableLayoutPanel3.AutoSize = True
         Me.TableLayoutPanel3.Dock = System.Windows.Forms.DockStyle.Fill
         Me.TableLayoutPanel3.Name = "TableLayoutPanel3"
-        Me.GCollapsableGroupBox24.Controls.Add(Me.TableLayoutPanel3)
+        Me.GCollapsableGroupBox16.Controls.Add(Me.TableLayoutPanel3)
         Me.TableLayoutPanel23.AutoSize = True
         Me.TableLayoutPanel23.Dock = System.Windows.Forms.DockStyle.Fill
         Me.TableLayoutPanel23.Name = "TableLayoutPanel23"
-        Me.GCollapsableGroupBox24.Controls.Add(Me.TableLayoutPanel23)
+        Me.TableLayoutPanel3.Controls.Add(Me.TableLayoutPanel23, 1, 4)
+        Me.TableLayoutPanel3.SetColumnSpan(Me.TableLayoutPanel23, 2)
         Me.gmpGOOSESubCombined_Summary.Name = "gmpGOOSESubCombined_Summary"
         Me._PanelManager.ManagedPanels.Add(Me.gmpGOOSESubCombined_Summary)
-        Me.gtlpGOOSESubCombinedSummary.AutoSize = True
+        Me.gtlpGOOSESubCombinedSummary.AutoSize = False
         Me.gtlpGOOSESubCombinedSummary.Dock = System.Windows.Forms.DockStyle.Fill
         Me.gtlpGOOSESubCombinedSummary.Name = "gtlpGOOSESubCombinedSummary"
-        Me.gmpGOOSESubCombined_Summary.Controls.Add(Me.gtlpGOOSESubCombinedSummary)
+        Me.cglGOOSESubCombined_Summary.Controls.Add(Me.gtlpGOOSESubCombinedSummary)
         Me.lvGOOSESubCmb_UnMapped.Name = "lvGOOSESubCmb_UnMapped"
-        Me.gtlpGOOSESubCombinedSummary.Controls.Add(Me.lvGOOSESubCmb_UnMapped)
+        Me.lvGOOSESubCmb_UnMapped.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.gtlpGOOSESubCombinedSummary.Controls.Add(Me.lvGOOSESubCmb_UnMapped, 0, 1)
         Me.lvGOOSESubCmb_Mapped.Name = "lvGOOSESubCmb_Mapped"
-        Me.gtlpGOOSESubCombinedSummary.Controls.Add(Me.lvGOOSESubCmb_Mapped)
+        Me.lvGOOSESubCmb_Mapped.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.gtlpGOOSESubCombinedSummary.Controls.Add(Me.lvGOOSESubCmb_Mapped, 0, 0)
         Me.cglGOOSESubCombined_Summary.Dock = System.Windows.Forms.DockStyle.Fill
         Me.cglGOOSESubCombined_Summary.Name = "cglGOOSESubCombined_Summary"
         Me.gmpGOOSESubCombined_Summary.Controls.Add(Me.cglGOOSESubCombined_Summary)
@@ -1862,8 +2209,10 @@ Partial Class frmMCLEditor
         Me.cglGOOSESub_Unmapped.Dock = System.Windows.Forms.DockStyle.Fill
         Me.cglGOOSESub_Unmapped.Name = "cglGOOSESub_Unmapped"
         Me.gmpGOOSESub_Unmapped.Controls.Add(Me.cglGOOSESub_Unmapped)
-        Me.GCollapsableGroupBox11.CaptionText = "G collapsable group box 11"
+        Me.GCollapsableGroupBox11.CaptionText = "Assignment"
         Me.GCollapsableGroupBox11.Name = "GCollapsableGroupBox11"
+        Me.GCollapsableGroupBox11.Location = New System.Drawing.Point(20, 10)
+        Me.GCollapsableGroupBox11.Height = 100
         Me.cglGOOSESub_Unmapped.Controls.Add(Me.GCollapsableGroupBox11)
         Me.GTLP3.AutoSize = True
         Me.GTLP3.Dock = System.Windows.Forms.DockStyle.Fill
@@ -1871,21 +2220,25 @@ Partial Class frmMCLEditor
         Me.GCollapsableGroupBox11.Controls.Add(Me.GTLP3)
         Me.Label38.AutoSize = True
         Me.Label38.Name = "Label38"
-        Me.GTLP3.Controls.Add(Me.Label38)
+        Me.Label38.Text = "Input"
+        Me.GTLP3.Controls.Add(Me.Label38, 0, 1)
         Me.Label36.AutoSize = True
         Me.Label36.Name = "Label36"
-        Me.GTLP3.Controls.Add(Me.Label36)
+        Me.Label36.Text = "Logical device"
+        Me.GTLP3.Controls.Add(Me.Label36, 0, 0)
         Me.txtGSEUnmapped_LD.Name = "txtGSEUnmapped_LD"
-        Me.GTLP3.Controls.Add(Me.txtGSEUnmapped_LD)
+        Me.txtGSEUnmapped_LD.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.GTLP3.Controls.Add(Me.txtGSEUnmapped_LD, 1, 0)
         Me.cmbGSEUnmapped_assignment.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.cmbGSEUnmapped_assignment.Name = "cmbGSEUnmapped_assignment"
-        Me.GTLP3.Controls.Add(Me.cmbGSEUnmapped_assignment)
+        Me.cmbGSEUnmapped_assignment.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.GTLP3.Controls.Add(Me.cmbGSEUnmapped_assignment, 1, 1)
         Me.cmdGSEUnmapped_Assign.Text = "Assign"
         Me.cmdGSEUnmapped_Assign.Name = "cmdGSEUnmapped_Assign"
-        Me.GTLP3.Controls.Add(Me.cmdGSEUnmapped_Assign)
+        Me.GTLP3.Controls.Add(Me.cmdGSEUnmapped_Assign, 2, 1)
         Me.ExtRef_UnmapButton.Text = "Unmap"
         Me.ExtRef_UnmapButton.Name = "ExtRef_UnmapButton"
-        Me.GTLP3.Controls.Add(Me.ExtRef_UnmapButton)
+        Me.TableLayoutPanel10.Controls.Add(Me.ExtRef_UnmapButton, 1, 7)
         Me.gmpMeas.Name = "gmpMeas"
         Me._PanelManager.ManagedPanels.Add(Me.gmpMeas)
         Me.cglMeas.Dock = System.Windows.Forms.DockStyle.Fill
@@ -1933,7 +2286,7 @@ Partial Class frmMCLEditor
         Me.numMeas_min.DecimalPlaces = 3
         Me.numMeas_min.Name = "numMeas_min"
         Me.GTLP4.Controls.Add(Me.numMeas_min)
-        Me.GCollapsableGroupBox20.CaptionText = "G collapsable group box 20"
+        Me.GCollapsableGroupBox20.CaptionText = "Deadband"
         Me.GCollapsableGroupBox20.Name = "GCollapsableGroupBox20"
         Me.cglMeas.Controls.Add(Me.GCollapsableGroupBox20)
         Me.GTLP6.AutoSize = True
@@ -1942,28 +2295,33 @@ Partial Class frmMCLEditor
         Me.GCollapsableGroupBox20.Controls.Add(Me.GTLP6)
         Me.cmdMeas_SetDeadband.Text = "Set deadband"
         Me.cmdMeas_SetDeadband.Name = "cmdMeas_SetDeadband"
-        Me.GTLP6.Controls.Add(Me.cmdMeas_SetDeadband)
+        Me.GTLP6.Controls.Add(Me.cmdMeas_SetDeadband, 2, 0)
         Me.gmpMeas_Summary.Name = "gmpMeas_Summary"
         Me._PanelManager.ManagedPanels.Add(Me.gmpMeas_Summary)
         Me.cglMeas_Summary.Dock = System.Windows.Forms.DockStyle.Fill
         Me.cglMeas_Summary.Name = "cglMeas_Summary"
         Me.gmpMeas_Summary.Controls.Add(Me.cglMeas_Summary)
-        Me.GTLP7.AutoSize = True
+        Me.GTLP7.AutoSize = False
         Me.GTLP7.Dock = System.Windows.Forms.DockStyle.Fill
         Me.GTLP7.Name = "GTLP7"
         Me.cglMeas_Summary.Controls.Add(Me.GTLP7)
         Me.lvMeas_Summary.Name = "lvMeas_Summary"
-        Me.GTLP7.Controls.Add(Me.lvMeas_Summary)
+        Me.lvMeas_Summary.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.GTLP7.Controls.Add(Me.lvMeas_Summary, 0, 0)
         Me.ethInterface2Control.Name = "ethInterface2Control"
         Me.pnlEthernet2.Controls.Add(Me.ethInterface2Control)
         Me.txtExtRefSrcCbName.Name = "txtExtRefSrcCbName"
-        Me.GTLP7.Controls.Add(Me.txtExtRefSrcCbName)
-        Me.lblExtRefSrcCbName.Text = "Ext ref src cb name"
+        Me.txtExtRefSrcCbName.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel10.Controls.Add(Me.txtExtRefSrcCbName, 1, 1)
+        Me.TableLayoutPanel10.SetColumnSpan(Me.txtExtRefSrcCbName, 3)
+        Me.lblExtRefSrcCbName.Text = "Source control block"
         Me.lblExtRefSrcCbName.AutoSize = True
         Me.lblExtRefSrcCbName.Name = "lblExtRefSrcCbName"
-        Me.GTLP7.Controls.Add(Me.lblExtRefSrcCbName)
+        Me.TableLayoutPanel10.Controls.Add(Me.lblExtRefSrcCbName, 0, 1)
         Me.txtControls_SrcPath.Name = "txtControls_SrcPath"
-        Me.GTLP7.Controls.Add(Me.txtControls_SrcPath)
+        Me.txtControls_SrcPath.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel15.Controls.Add(Me.txtControls_SrcPath, 1, 0)
+        Me.TableLayoutPanel15.SetColumnSpan(Me.txtControls_SrcPath, 3)
         Me.txtUniqueID.Name = "txtUniqueID"
         Me.txtUniqueID.Dock = System.Windows.Forms.DockStyle.Fill
         Me.TableLayoutPanel1.Controls.Add(Me.txtUniqueID, 1, 4)
@@ -1971,50 +2329,59 @@ Partial Class frmMCLEditor
         Me.lblUniqueID.AutoSize = True
         Me.lblUniqueID.Name = "lblUniqueID"
         Me.TableLayoutPanel1.Controls.Add(Me.lblUniqueID, 0, 4)
-        Me.chkExtRef_AssignQuality.Text = "Assign quality"
+        Me.chkExtRef_AssignQuality.Text = "Quality obj / elm index"
         Me.chkExtRef_AssignQuality.AutoSize = True
         Me.chkExtRef_AssignQuality.Name = "chkExtRef_AssignQuality"
-        Me.GTLP7.Controls.Add(Me.chkExtRef_AssignQuality)
+        Me.TableLayoutPanel10.Controls.Add(Me.chkExtRef_AssignQuality, 0, 6)
         Me.agpExtRefQual.Name = "agpExtRefQual"
-        Me.GTLP7.Controls.Add(Me.agpExtRefQual)
-        Me.lblErrorText.Text = "Error text"
+        Me.agpExtRefQual.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.agpExtRefQual.Height = 24
+        Me.TableLayoutPanel3.Controls.Add(Me.agpExtRefQual, 1, 5)
+        Me.TableLayoutPanel3.SetColumnSpan(Me.agpExtRefQual, 2)
+        Me.lblErrorText.Text = "The quality is the data object's own (q)."
         Me.lblErrorText.AutoSize = True
         Me.lblErrorText.Name = "lblErrorText"
-        Me.GTLP7.Controls.Add(Me.lblErrorText)
-        Me.VIQual_Goose_QuickPick_button.Text = "Button"
+        Me.lblErrorText.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.agpExtRefQual.Controls.Add(Me.lblErrorText)
+        Me.VIQual_Goose_QuickPick_button.Text = "..."
         Me.VIQual_Goose_QuickPick_button.Name = "VIQual_Goose_QuickPick_button"
-        Me.GTLP7.Controls.Add(Me.VIQual_Goose_QuickPick_button)
-        Me.lblExtRefQualBits.Text = "Ext ref qual bits"
+        Me.TableLayoutPanel10.Controls.Add(Me.VIQual_Goose_QuickPick_button, 3, 6)
+        Me.lblExtRefQualBits.Text = "Quality"
         Me.lblExtRefQualBits.AutoSize = True
         Me.lblExtRefQualBits.Name = "lblExtRefQualBits"
-        Me.GTLP7.Controls.Add(Me.lblExtRefQualBits)
-        Me.chkExtRef_QualOpBlocked.Text = "Qual op blocked"
+        Me.TableLayoutPanel3.Controls.Add(Me.lblExtRefQualBits, 0, 3)
+        Me.chkExtRef_QualOpBlocked.Text = "Operator blocked"
         Me.chkExtRef_QualOpBlocked.AutoSize = True
         Me.chkExtRef_QualOpBlocked.Name = "chkExtRef_QualOpBlocked"
-        Me.GTLP7.Controls.Add(Me.chkExtRef_QualOpBlocked)
-        Me.chkExtRef_QualTest.Text = "Qual test"
+        Me.TableLayoutPanel23.Controls.Add(Me.chkExtRef_QualOpBlocked, 3, 0)
+        Me.chkExtRef_QualTest.Text = "Test"
         Me.chkExtRef_QualTest.AutoSize = True
         Me.chkExtRef_QualTest.Name = "chkExtRef_QualTest"
-        Me.GTLP7.Controls.Add(Me.chkExtRef_QualTest)
-        Me.chkExtRef_QualSource.Text = "Qual source"
+        Me.TableLayoutPanel23.Controls.Add(Me.chkExtRef_QualTest, 1, 0)
+        Me.chkExtRef_QualSource.Text = "Substituted"
         Me.chkExtRef_QualSource.AutoSize = True
         Me.chkExtRef_QualSource.Name = "chkExtRef_QualSource"
-        Me.GTLP7.Controls.Add(Me.chkExtRef_QualSource)
-        Me.chkExtRef_QualInvalid.Text = "Qual invalid"
+        Me.TableLayoutPanel23.Controls.Add(Me.chkExtRef_QualSource, 2, 0)
+        Me.chkExtRef_QualInvalid.Text = "Invalid"
         Me.chkExtRef_QualInvalid.AutoSize = True
         Me.chkExtRef_QualInvalid.Name = "chkExtRef_QualInvalid"
-        Me.GTLP7.Controls.Add(Me.chkExtRef_QualInvalid)
-        Me.ExtRef_QualDetailButton.Text = "Qual detail"
+        Me.TableLayoutPanel23.Controls.Add(Me.chkExtRef_QualInvalid, 0, 0)
+        Me.ExtRef_QualDetailButton.Text = "..."
         Me.ExtRef_QualDetailButton.Name = "ExtRef_QualDetailButton"
-        Me.GTLP7.Controls.Add(Me.ExtRef_QualDetailButton)
+        Me.TableLayoutPanel3.Controls.Add(Me.ExtRef_QualDetailButton, 2, 3)
         Me.agpExtRefQualDetail.Name = "agpExtRefQualDetail"
-        Me.GTLP7.Controls.Add(Me.agpExtRefQualDetail)
-        Me.lblQualDetail.Text = "Qual detail"
+        Me.agpExtRefQualDetail.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.agpExtRefQualDetail.Height = 24
+        Me.TableLayoutPanel3.Controls.Add(Me.agpExtRefQualDetail, 1, 6)
+        Me.TableLayoutPanel3.SetColumnSpan(Me.agpExtRefQualDetail, 2)
+        Me.lblQualDetail.Text = "Detail quality bits are set."
         Me.lblQualDetail.AutoSize = True
         Me.lblQualDetail.Name = "lblQualDetail"
-        Me.GTLP7.Controls.Add(Me.lblQualDetail)
+        Me.lblQualDetail.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.agpExtRefQualDetail.Controls.Add(Me.lblQualDetail)
         Me.txtExtRefQual_BitString.Name = "txtExtRefQual_BitString"
-        Me.GTLP7.Controls.Add(Me.txtExtRefQual_BitString)
+        Me.txtExtRefQual_BitString.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel3.Controls.Add(Me.txtExtRefQual_BitString, 1, 3)
         Me.txtSCLSchemaVersion.Name = "txtSCLSchemaVersion"
         Me.txtSCLSchemaVersion.Dock = System.Windows.Forms.DockStyle.Fill
         Me.TableLayoutPanel1.Controls.Add(Me.txtSCLSchemaVersion, 1, 8)
@@ -2027,48 +2394,67 @@ Partial Class frmMCLEditor
         Me.cglDataset.Dock = System.Windows.Forms.DockStyle.Fill
         Me.cglDataset.Name = "cglDataset"
         Me.gmpDataset.Controls.Add(Me.cglDataset)
-        Me.GCollapsableGroupBox15.CaptionText = "G collapsable group box 15"
+        Me.GCollapsableGroupBox15.CaptionText = "Dataset"
         Me.GCollapsableGroupBox15.Name = "GCollapsableGroupBox15"
+        Me.GCollapsableGroupBox15.Location = New System.Drawing.Point(20, 10)
+        Me.GCollapsableGroupBox15.Height = 420
         Me.cglDataset.Controls.Add(Me.GCollapsableGroupBox15)
         Me.TableLayoutPanel9.AutoSize = True
         Me.TableLayoutPanel9.Dock = System.Windows.Forms.DockStyle.Fill
         Me.TableLayoutPanel9.Name = "TableLayoutPanel9"
         Me.GCollapsableGroupBox15.Controls.Add(Me.TableLayoutPanel9)
         Me.txtDatset_Location.Name = "txtDatset_Location"
-        Me.TableLayoutPanel9.Controls.Add(Me.txtDatset_Location)
+        Me.txtDatset_Location.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel9.Controls.Add(Me.txtDatset_Location, 1, 1)
         Me.Label1.AutoSize = True
         Me.Label1.Name = "Label1"
-        Me.TableLayoutPanel9.Controls.Add(Me.Label1)
-        Me.DatSetLocation_Button.Text = ""
+        Me.Label1.Text = "Location"
+        Me.TableLayoutPanel9.Controls.Add(Me.Label1, 0, 1)
+        Me.DatSetLocation_Button.Text = "..."
         Me.DatSetLocation_Button.Name = "DatSetLocation_Button"
-        Me.TableLayoutPanel9.Controls.Add(Me.DatSetLocation_Button)
+        Me.TableLayoutPanel9.Controls.Add(Me.DatSetLocation_Button, 2, 1)
         Me.txtDatSet_Name.Name = "txtDatSet_Name"
-        Me.TableLayoutPanel9.Controls.Add(Me.txtDatSet_Name)
+        Me.txtDatSet_Name.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel9.Controls.Add(Me.txtDatSet_Name, 1, 0)
+        Me.TableLayoutPanel9.SetColumnSpan(Me.txtDatSet_Name, 2)
         Me.Label2.AutoSize = True
         Me.Label2.Name = "Label2"
-        Me.TableLayoutPanel9.Controls.Add(Me.Label2)
+        Me.Label2.Text = "Name"
+        Me.TableLayoutPanel9.Controls.Add(Me.Label2, 0, 0)
         Me.Label5.AutoSize = True
         Me.Label5.Name = "Label5"
-        Me.TableLayoutPanel9.Controls.Add(Me.Label5)
+        Me.Label5.Text = "Members"
+        Me.TableLayoutPanel9.Controls.Add(Me.Label5, 0, 2)
         Me.lvDatSet_FCDA.Name = "lvDatSet_FCDA"
-        Me.TableLayoutPanel9.Controls.Add(Me.lvDatSet_FCDA)
+        Me.lvDatSet_FCDA.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.lvDatSet_FCDA.Height = 220
+        Me.TableLayoutPanel9.Controls.Add(Me.lvDatSet_FCDA, 0, 3)
+        Me.TableLayoutPanel9.SetColumnSpan(Me.lvDatSet_FCDA, 3)
         Me.TableLayoutPanel24.AutoSize = True
         Me.TableLayoutPanel24.Dock = System.Windows.Forms.DockStyle.Fill
         Me.TableLayoutPanel24.Name = "TableLayoutPanel24"
-        Me.GCollapsableGroupBox15.Controls.Add(Me.TableLayoutPanel24)
+        Me.cglDatasetSummary_Tasks.Controls.Add(Me.TableLayoutPanel24)
         Me.gBarDataSet_GOOSE_Capacity2.Name = "gBarDataSet_GOOSE_Capacity2"
-        Me.TableLayoutPanel24.Controls.Add(Me.gBarDataSet_GOOSE_Capacity2)
+        Me.gBarDataSet_GOOSE_Capacity2.Dock = System.Windows.Forms.DockStyle.Top
+        Me.gBarDataSet_GOOSE_Capacity2.Height = 20
+        Me.TableLayoutPanel9.Controls.Add(Me.gBarDataSet_GOOSE_Capacity2, 1, 4)
+        Me.TableLayoutPanel9.SetColumnSpan(Me.gBarDataSet_GOOSE_Capacity2, 2)
         Me.Label14.AutoSize = True
         Me.Label14.Name = "Label14"
-        Me.TableLayoutPanel24.Controls.Add(Me.Label14)
+        Me.Label14.Text = "GOOSE capacity"
+        Me.TableLayoutPanel9.Controls.Add(Me.Label14, 0, 4)
         Me.TableLayoutPanel2.AutoSize = True
         Me.TableLayoutPanel2.Dock = System.Windows.Forms.DockStyle.Fill
         Me.TableLayoutPanel2.Name = "TableLayoutPanel2"
-        Me.GCollapsableGroupBox15.Controls.Add(Me.TableLayoutPanel2)
+        Me.GCollapsableGroupBox17.Controls.Add(Me.TableLayoutPanel2)
         Me.lvDatasetSummary.Name = "lvDatasetSummary"
-        Me.TableLayoutPanel2.Controls.Add(Me.lvDatasetSummary)
+        Me.lvDatasetSummary.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.lvDatasetSummary.Height = 240
+        Me.TableLayoutPanel2.Controls.Add(Me.lvDatasetSummary, 0, 0)
         Me.DatasetToolStrip.Name = "DatasetToolStrip"
-        Me.TableLayoutPanel2.Controls.Add(Me.DatasetToolStrip)
+        Me.DatasetToolStrip.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel9.Controls.Add(Me.DatasetToolStrip, 1, 2)
+        Me.TableLayoutPanel9.SetColumnSpan(Me.DatasetToolStrip, 2)
         Me.pnlEthernetFieldsLabels.ColumnCount = 2
         Me.pnlEthernetFieldsLabels.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
         Me.pnlEthernetFieldsLabels.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
@@ -2135,33 +2521,6 @@ Partial Class frmMCLEditor
         Me.TableLayoutPanel8.RowCount = 2
         Me.TableLayoutPanel8.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
         Me.TableLayoutPanel8.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel14.ColumnCount = 2
-        Me.TableLayoutPanel14.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel14.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
-        Me.TableLayoutPanel14.RowCount = 3
-        Me.TableLayoutPanel14.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel14.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel14.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel15.ColumnCount = 2
-        Me.TableLayoutPanel15.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel15.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
-        Me.TableLayoutPanel15.RowCount = 8
-        Me.TableLayoutPanel15.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel15.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel15.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel15.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel15.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel15.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel15.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel15.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel18.ColumnCount = 2
-        Me.TableLayoutPanel18.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel18.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
-        Me.TableLayoutPanel18.RowCount = 4
-        Me.TableLayoutPanel18.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel18.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel18.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel18.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
         Me.cTableLayoutPanel.ColumnCount = 3
         Me.cTableLayoutPanel.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
         Me.cTableLayoutPanel.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
@@ -2169,78 +2528,24 @@ Partial Class frmMCLEditor
         Me.cTableLayoutPanel.RowCount = 8
         Me.cTableLayoutPanel.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
         Me.cTableLayoutPanel.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel28.ColumnCount = 2
-        Me.TableLayoutPanel28.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel28.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
-        Me.TableLayoutPanel28.RowCount = 2
-        Me.TableLayoutPanel28.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel28.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel27.ColumnCount = 2
-        Me.TableLayoutPanel27.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel27.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
-        Me.TableLayoutPanel27.RowCount = 2
-        Me.TableLayoutPanel27.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel27.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
         Me.SMVMainControlPanel.ColumnCount = 2
         Me.SMVMainControlPanel.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
         Me.SMVMainControlPanel.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
         Me.SMVMainControlPanel.RowCount = 2
         Me.SMVMainControlPanel.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
         Me.SMVMainControlPanel.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel5.ColumnCount = 2
-        Me.TableLayoutPanel5.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel5.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
-        Me.TableLayoutPanel5.RowCount = 2
-        Me.TableLayoutPanel5.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel5.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
         Me.TableLayoutPanel7.ColumnCount = 2
         Me.TableLayoutPanel7.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
         Me.TableLayoutPanel7.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
         Me.TableLayoutPanel7.RowCount = 2
         Me.TableLayoutPanel7.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
         Me.TableLayoutPanel7.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.tlpSNTP_Summary.ColumnCount = 2
-        Me.tlpSNTP_Summary.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.tlpSNTP_Summary.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
-        Me.tlpSNTP_Summary.RowCount = 2
-        Me.tlpSNTP_Summary.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.tlpSNTP_Summary.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
         Me.TableLayoutPanel11.ColumnCount = 2
         Me.TableLayoutPanel11.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
         Me.TableLayoutPanel11.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
         Me.TableLayoutPanel11.RowCount = 2
         Me.TableLayoutPanel11.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
         Me.TableLayoutPanel11.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel13.ColumnCount = 2
-        Me.TableLayoutPanel13.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel13.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
-        Me.TableLayoutPanel13.RowCount = 2
-        Me.TableLayoutPanel13.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel13.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel19.ColumnCount = 2
-        Me.TableLayoutPanel19.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel19.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
-        Me.TableLayoutPanel19.RowCount = 2
-        Me.TableLayoutPanel19.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel19.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel20.ColumnCount = 2
-        Me.TableLayoutPanel20.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel20.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
-        Me.TableLayoutPanel20.RowCount = 2
-        Me.TableLayoutPanel20.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel20.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel21.ColumnCount = 2
-        Me.TableLayoutPanel21.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel21.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
-        Me.TableLayoutPanel21.RowCount = 2
-        Me.TableLayoutPanel21.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel21.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel22.ColumnCount = 2
-        Me.TableLayoutPanel22.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel22.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
-        Me.TableLayoutPanel22.RowCount = 2
-        Me.TableLayoutPanel22.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel22.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
         Me.gtlpConfDA.ColumnCount = 2
         Me.gtlpConfDA.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
         Me.gtlpConfDA.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
@@ -2248,32 +2553,6 @@ Partial Class frmMCLEditor
         Me.gtlpConfDA.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
         Me.gtlpConfDA.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
         Me.gtlpConfDA.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.GTLP1.ColumnCount = 2
-        Me.GTLP1.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.GTLP1.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
-        Me.GTLP1.RowCount = 2
-        Me.GTLP1.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.GTLP1.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.gtlpCtlSummary.ColumnCount = 2
-        Me.gtlpCtlSummary.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.gtlpCtlSummary.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
-        Me.gtlpCtlSummary.RowCount = 2
-        Me.gtlpCtlSummary.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.gtlpCtlSummary.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel17.ColumnCount = 2
-        Me.TableLayoutPanel17.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel17.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
-        Me.TableLayoutPanel17.RowCount = 4
-        Me.TableLayoutPanel17.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel17.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel17.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel17.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.GTLP2.ColumnCount = 2
-        Me.GTLP2.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.GTLP2.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
-        Me.GTLP2.RowCount = 2
-        Me.GTLP2.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.GTLP2.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
         Me.TableLayoutPanel6.ColumnCount = 5
         Me.TableLayoutPanel6.RowCount = 4
         Me.TableLayoutPanel6.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
@@ -2315,88 +2594,6 @@ Partial Class frmMCLEditor
         Me.pnlLabelsOldPubInterface.RowCount = 2
         Me.pnlLabelsOldPubInterface.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
         Me.pnlLabelsOldPubInterface.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel25.ColumnCount = 2
-        Me.TableLayoutPanel25.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel25.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
-        Me.TableLayoutPanel25.RowCount = 2
-        Me.TableLayoutPanel25.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel25.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.tlp_BoxPublish_Old_Net_params.ColumnCount = 2
-        Me.tlp_BoxPublish_Old_Net_params.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.tlp_BoxPublish_Old_Net_params.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
-        Me.tlp_BoxPublish_Old_Net_params.RowCount = 2
-        Me.tlp_BoxPublish_Old_Net_params.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.tlp_BoxPublish_Old_Net_params.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.GTLP9.ColumnCount = 2
-        Me.GTLP9.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.GTLP9.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
-        Me.GTLP9.RowCount = 6
-        Me.GTLP9.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.GTLP9.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.GTLP9.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.GTLP9.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.GTLP9.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.GTLP9.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.GTLP10.ColumnCount = 2
-        Me.GTLP10.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.GTLP10.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
-        Me.GTLP10.RowCount = 4
-        Me.GTLP10.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.GTLP10.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.GTLP10.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.GTLP10.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel26.ColumnCount = 2
-        Me.TableLayoutPanel26.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel26.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
-        Me.TableLayoutPanel26.RowCount = 16
-        Me.TableLayoutPanel26.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel26.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel26.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel26.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel26.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel26.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel26.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel26.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel26.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel26.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel26.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel26.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel26.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel26.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel26.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel26.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel10.ColumnCount = 2
-        Me.TableLayoutPanel10.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel10.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
-        Me.TableLayoutPanel10.RowCount = 2
-        Me.TableLayoutPanel10.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel10.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel3.ColumnCount = 2
-        Me.TableLayoutPanel3.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel3.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
-        Me.TableLayoutPanel3.RowCount = 2
-        Me.TableLayoutPanel3.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel3.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel23.ColumnCount = 2
-        Me.TableLayoutPanel23.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel23.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
-        Me.TableLayoutPanel23.RowCount = 2
-        Me.TableLayoutPanel23.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel23.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.gtlpGOOSESubCombinedSummary.ColumnCount = 2
-        Me.gtlpGOOSESubCombinedSummary.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.gtlpGOOSESubCombinedSummary.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
-        Me.gtlpGOOSESubCombinedSummary.RowCount = 2
-        Me.gtlpGOOSESubCombinedSummary.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.gtlpGOOSESubCombinedSummary.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.GTLP3.ColumnCount = 2
-        Me.GTLP3.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.GTLP3.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
-        Me.GTLP3.RowCount = 4
-        Me.GTLP3.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.GTLP3.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.GTLP3.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.GTLP3.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
         Me.GTLP5.ColumnCount = 2
         Me.GTLP5.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
         Me.GTLP5.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
@@ -2411,49 +2608,6 @@ Partial Class frmMCLEditor
         Me.GTLP4.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
         Me.GTLP4.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
         Me.GTLP4.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.GTLP6.ColumnCount = 2
-        Me.GTLP6.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.GTLP6.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
-        Me.GTLP6.RowCount = 2
-        Me.GTLP6.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.GTLP6.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.GTLP7.ColumnCount = 2
-        Me.GTLP7.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.GTLP7.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
-        Me.GTLP7.RowCount = 12
-        Me.GTLP7.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.GTLP7.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.GTLP7.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.GTLP7.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.GTLP7.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.GTLP7.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.GTLP7.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.GTLP7.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.GTLP7.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.GTLP7.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.GTLP7.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.GTLP7.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel9.ColumnCount = 2
-        Me.TableLayoutPanel9.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel9.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
-        Me.TableLayoutPanel9.RowCount = 5
-        Me.TableLayoutPanel9.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel9.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel9.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel9.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel9.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel24.ColumnCount = 2
-        Me.TableLayoutPanel24.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel24.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
-        Me.TableLayoutPanel24.RowCount = 2
-        Me.TableLayoutPanel24.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel24.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel2.ColumnCount = 2
-        Me.TableLayoutPanel2.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel2.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
-        Me.TableLayoutPanel2.RowCount = 2
-        Me.TableLayoutPanel2.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
-        Me.TableLayoutPanel2.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
         Me.cmbPubInterfaceEnbInterface.DisplayMember = "Value"
         Me.cmbPubInterfaceEnbInterface.ValueMember = "Key"
         Me.cmbPubInterfaceEnbInterface.DataSource = New List(Of KeyValuePair(Of Integer, String)) From {New KeyValuePair(Of Integer, String)(0, My.Resources.VALUE_NOT_CONFIGURED), New KeyValuePair(Of Integer, String)(1, My.Resources.VALUE_INTERFACE_1), New KeyValuePair(Of Integer, String)(2, My.Resources.VALUE_INTERFACE_2), New KeyValuePair(Of Integer, String)(3, My.Resources.VALUE_INTERFACE_1 & " + " & My.Resources.VALUE_INTERFACE_2)}

@@ -60,6 +60,64 @@ Public Class EditorTests
         End Using
     End Sub
 
+    ''' <summary>Shows the page of the tree's node with the text, its parents opened, as a click on it does.</summary>
+    Private Shared Sub SelectNode(ByVal editor As frmMCLEditor, ByVal text As String)
+        Dim tree As TreeView = DirectCast(Field(editor, "tvPages"), TreeView)
+        Dim node As TreeNode = AllNodes(tree.Nodes).First(Function(n) n.Text = text)
+        node.EnsureVisible()
+        tree.SelectedNode = node
+    End Sub
+
+    Private Shared Iterator Function AllNodes(ByVal nodes As TreeNodeCollection) As IEnumerable(Of TreeNode)
+        For Each node As TreeNode In nodes
+            Yield node
+            For Each child As TreeNode In AllNodes(node.Nodes)
+                Yield child
+            Next
+        Next
+    End Function
+
+    ''' <summary>The field is on the page shown and shows the text.</summary>
+    Private Shared Sub AssertShows(ByVal editor As frmMCLEditor, ByVal name As String, ByVal text As String)
+        Assert.True(Field(editor, name).Visible, name & " is not on the page shown")
+        Assert.Equal(text, Field(editor, name).Text)
+    End Sub
+
+    <Fact>
+    Public Sub ShowsEachPageOfACidWithItsFields()
+        Using closer As New DialogCloser(m_Main)
+            m_Main.Show()
+            m_Main.SetIECEdition(2)
+            Dim editor As frmMCLEditor = OpenEditor(m_Files.Write("ied1.cid", TestFolder.CIDWithInputs))
+
+            SelectNode(editor, "LD0\LLN0\GCB1")
+            AssertShows(editor, "txtPublishGName", "GCB1")
+            AssertShows(editor, "txtPublishGoID", "G1")
+            AssertShows(editor, "numPublishConfigRev", "3")
+            AssertShows(editor, "numPublishMinTime", "10")
+            AssertShows(editor, "macPubInterfaceMACAddress", "01-0C-CD-01-00-01")
+            SelectNode(editor, "LD0\GGIO2\Ind1")
+            AssertShows(editor, "txtExtRefSrcPath", "IED2\LD0\GGIO1\Ind1.stVal")
+            AssertShows(editor, "numExtRefAppID", "34")
+            SelectNode(editor, "LD0\GGIO4\AnIn1")
+            AssertShows(editor, "txtAnIpSrcPath", "IED4\LD0\MMXU1\PhV.mag.f")
+            AssertShows(editor, "numAnIpConfRev", "9")
+            SelectNode(editor, "LD0\GGIO1\SPCSO1")
+            AssertShows(editor, "cmbControl_ctlModel", "direct-with-normal-security")
+            SelectNode(editor, "LD0\GGIO3\Ind1")
+            AssertShows(editor, "txtControls_SrcPath", "IED3\LD0\GGIO1\Ind1.stVal")
+            AssertShows(editor, "numControls_ConfigRev", "7")
+            SelectNode(editor, "LD0\LLN0\RCB1")
+            AssertShows(editor, "ReportIdTextBox", "R1")
+            SelectNode(editor, "MU1")
+            AssertShows(editor, "tbSampleValue", "MU01SV")
+            SelectNode(editor, "External Server 1")
+            AssertShows(editor, "ipcSNTPIPAddress", "127.0.0.1")
+            SelectNode(editor, "LD0\LLN0\DS1")
+            AssertShows(editor, "txtDatSet_Name", "DS1")
+        End Using
+    End Sub
+
     ''' <summary>Picks the first model of the template dialog's list and presses Select.</summary>
     Private Shared Sub PickTheFirstTemplate(ByVal dialog As Form)
         Dim tree As TreeView = dialog.Controls.Find("_tvlTemplates", True).Single().Controls.OfType(Of TreeView)().Single()

@@ -86,6 +86,82 @@ Public Class TestFolder
         End Get
     End Property
 
+    ''' <summary>
+    ''' IED1's file with inputs and outputs on every page: a configurable control object, a GOOSE
+    ''' subscription of each kind (binary, a control's uniqueness, analogue) on its own GGIO, as the
+    ''' IED's private entries list them, a sampled value channel of a merging unit (the process bus
+    ''' supported) and report control blocks that may be configured.
+    ''' </summary>
+    Public Shared ReadOnly Property CIDWithInputs As String
+        Get
+            Return CID.Replace("<GOOSE max=""8"" />", "<GOOSE max=""8"" /><ReportSettings />").
+                Replace("<Private type=""FennoZa-MCLVersion"">1.1</Private>", "<Private type=""FennoZa-MCLVersion"">1.1</Private><Private type=""FennoZa-PBSupported"">true</Private>").
+                Replace("<GSEControl ", SampledValues & "<GSEControl ").
+                Replace("<DO name=""Ind1"" type=""SPS_T"" /></LNodeType>", "<DO name=""Ind1"" type=""SPS_T"" /><DO name=""SPCSO1"" type=""SPC_T"" /></LNodeType>").
+                Replace("<LN lnClass=""GGIO"" inst=""1"" lnType=""GGIO_T"" prefix="""" />", Inputs).
+                Replace("</DataTypeTemplates>", InputTypes)
+        End Get
+    End Property
+
+    Private Const SampledValues As String =
+"<Inputs>
+              <Private type=""MU1"">01-0C-CD-04-00-01:4000:1:MU01SV</Private>
+              <ExtRef iedName=""MU1"" ldInst=""LD0"" lnClass=""TCTR"" lnInst=""1"" doName=""AmpSv"" daName=""instMag.i"" serviceType=""SMV"" intAddr=""IA:1:1:1:1:0:0:0:0:0:0:1"" />
+            </Inputs>
+            "
+
+    Private Const Inputs As String =
+"<LN lnClass=""GGIO"" inst=""1"" lnType=""GGIO_T"" prefix="""">
+            <Private type=""FennoZa-ConfigurableAttributes"">SPCSO1.ctlModel,</Private>
+            <DOI name=""SPCSO1""><DAI name=""ctlModel""><Val>direct-with-normal-security</Val></DAI></DOI>
+          </LN>
+          <LN lnClass=""GGIO"" inst=""2"" lnType=""GGIO_IN"" prefix="""">
+            <Private type=""FennoZa-BindableType"">VI</Private>
+            <Private type=""VIP-Name"">Ind1,</Private>
+            <Private type=""VIP-MAC"">01-0C-CD-01-00-22,</Private>
+            <Private type=""VIP-AppID"">0022,</Private>
+            <Private type=""VIP-ConfRev"">5,</Private>
+            <Private type=""VIP-DataIdx"">1,</Private>
+            <Private type=""VIP-DefVal"">0,</Private>
+            <Private type=""VIP-DataTyp"">1,</Private>
+            <Private type=""VIP-QtyIdxEnabled"">0,</Private>
+            <Private type=""VIP-QtyIdx"">0,</Private>
+            <Private type=""VIP-Exp"">0,</Private>
+            <Private type=""VIP-TargetVal"">0,</Private>
+            <Private type=""VIP-QtyBit"">0,</Private>
+            <Inputs><ExtRef iedName=""IED2"" ldInst=""LD0"" lnClass=""GGIO"" lnInst=""1"" doName=""Ind1"" daName=""stVal"" intAddr=""Ind1"" /></Inputs>
+          </LN>
+          <LN lnClass=""GGIO"" inst=""3"" lnType=""GGIO_IN"" prefix="""">
+            <Private type=""FennoZa-BindableType"">OrdRun</Private>
+            <Private type=""OrdRun-Name"">Ind1,</Private>
+            <Private type=""OrdRun-MAC"">01-0C-CD-01-00-33,</Private>
+            <Private type=""OrdRun-AppID"">0033,</Private>
+            <Private type=""OrdRun-ConfRev"">7,</Private>
+            <Private type=""OrdRun-DataIdx"">2,</Private>
+            <Private type=""OrdRun-ElmntIdx"">1,</Private>
+            <Private type=""OrdRun-DefVal"">0,</Private>
+            <Inputs><ExtRef iedName=""IED3"" ldInst=""LD0"" lnClass=""GGIO"" lnInst=""1"" doName=""Ind1"" daName=""stVal"" intAddr=""Ind1"" /></Inputs>
+          </LN>
+          <LN lnClass=""GGIO"" inst=""4"" lnType=""GGIO_AN"" prefix="""">
+            <Private type=""FennoZa-BindableType"">ANI</Private>
+            <Private type=""AnIP-Name"">AnIn1,</Private>
+            <Private type=""AnIP-MAC"">01-0C-CD-01-00-44,</Private>
+            <Private type=""AnIP-AppID"">0044,</Private>
+            <Private type=""AnIP-ConfRev"">9,</Private>
+            <Private type=""AnIP-DataIdx"">3,</Private>
+            <Private type=""AnIP-ElmntIdx"">1,</Private>
+            <Inputs><ExtRef iedName=""IED4"" ldInst=""LD0"" lnClass=""MMXU"" lnInst=""1"" doName=""PhV"" daName=""mag.f"" intAddr=""AnIn1"" /></Inputs>
+          </LN>"
+
+    Private Const InputTypes As String =
+"<LNodeType id=""GGIO_IN"" lnClass=""GGIO""><DO name=""Ind1"" type=""SPS_T"" /></LNodeType>
+    <LNodeType id=""GGIO_AN"" lnClass=""GGIO""><DO name=""AnIn1"" type=""MV_T"" /></LNodeType>
+    <DOType id=""SPC_T"" cdc=""SPC""><DA name=""stVal"" bType=""BOOLEAN"" fc=""ST"" /><DA name=""ctlVal"" bType=""BOOLEAN"" fc=""CO"" /><DA name=""ctlModel"" bType=""Enum"" type=""ctlModelKind"" fc=""CF"" /></DOType>
+    <DOType id=""MV_T"" cdc=""MV""><DA name=""mag"" bType=""Struct"" type=""AV_T"" fc=""MX"" /></DOType>
+    <DAType id=""AV_T""><BDA name=""f"" bType=""FLOAT32"" /></DAType>
+    <EnumType id=""ctlModelKind""><EnumVal ord=""0"">status-only</EnumVal><EnumVal ord=""1"">direct-with-normal-security</EnumVal></EnumType>
+  </DataTypeTemplates>"
+
     Public Sub New()
         Directory.CreateDirectory(Templates)
         File.WriteAllText(Path.Combine(Templates, "P443.icd"), ICD)
