@@ -2,8 +2,11 @@ using System;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
+using System.Text;
 using System.Xml.Linq;
 using Melrovex.Common;
+using Studio.Data.Model.Configuration;
+using Studio.View.Module.Systems.Managers.Utils;
 using TORVATRA.Driver.Common;
 using TORVATRA.Driver.Interface;
 using TORVATRA.Driver.ServiceSharedClasses;
@@ -110,15 +113,53 @@ namespace Torvatra.Tests
         }
 
         [Fact]
-        public void StudioImportsAnExportedArchiveThroughItsServiceProxy()
+        public void StudioExportsTheDataModelsOfItsDevices()
+        {
+            mService.Install("P747", "en");
+            mService.Install(mService.ListSource(Iec103Tree("P132", "601")), "en");
+            string archive = Path.Combine(mService.Root, Guid.NewGuid().ToString("N") + ".sdma");
+
+            // Studio's systems module (119) hands the service the system's devices through 105's proxy: here an IEC 103
+            // device, its model number made of its type and model.
+            DataDevice device = new DataDevice(null) { ProtocolType = 3, Type = "P132", Model = "601" };
+            Assert.Equal(OperationResult.Success, Run(new DmmsExport(new[] { device }, archive)));
+
+            string operationId = mService.Facade.ImportDataModelsList(Language, archive, Path.Combine(mService.Root, "download"));
+            Succeeds(operationId);
+            IType type = Assert.IsAssignableFrom<IType>(Assert.Single(mService.Facade.GetModelsList(operationId)));
+            Assert.Equal("P132", type.Name);
+        }
+
+        [Fact]
+        public void StudioImportsTheArchiveItExported()
         {
             mService.Install("P746", "en");
             string archive = Path.Combine(mService.Root, Guid.NewGuid().ToString("N") + ".sdma");
-            File.WriteAllText(Path.Combine(mService.DataFolder, "Index", "comment.txt"), string.Empty);
-            Succeeds(mService.Facade.ExportDataModels(Language, Installed("P746").ModelFiles, archive, false));
+            Assert.Equal(OperationResult.Success, Run(new DmmsExport(Devices("P746"), archive)));
+            IType installed = Installed("P746");
+            installed.Selected = true;
+            Succeeds(mService.Facade.RemoveDataModels(Language, installed.ModelFiles.ToList(), new List<IModelFile>()));
 
-            // Studio's systems module (119) reaches the service by its ProgID through 105's proxy.
-            Succeeds(Studio.Data.Library.TORVATRAServiceProxy.Instance.ImportStudioDataModels(Language, archive));
+            Assert.Equal(OperationResult.Success, Run(new DmmsImport(archive)));
+
+            Assert.True(File.Exists(ModelFile("P746", "EN")));
+            Assert.Contains(Installed("P746").ModelFiles, m => m.FileSource.EndsWith("P746EN.LNG"));
+        }
+
+        [Fact]
+        public void StudioUpdatesTheDataModelsOfItsDevicesFromTheDataModelServer()
+        {
+            mService.Install("P749", "en");
+            // The data-model server holds a later menu file of the model.
+            string type = Path.Combine(mService.SourceFolder, "Courier", "P749");
+            Directory.CreateDirectory(type);
+            File.WriteAllText(Path.Combine(type, "P749EN.LNG"), "Model: P749\nLanguage: English\n\nnew menu text");
+            File.SetLastWriteTime(Path.Combine(type, "P749EN.LNG"), DateTime.Now.AddDays(1));
+            Succeeds(mService.Facade.IndexRemoteDataModels(Language, mService.SourceFolder));
+
+            Assert.Equal(OperationResult.Success, Run(new DmmsUpdate(Devices("P749"))));
+
+            Assert.Contains("new menu text", File.ReadAllText(ModelFile("P749", "EN")));
         }
 
         [Fact]
@@ -160,6 +201,45 @@ namespace Torvatra.Tests
                 foreach (string statement in statements)
                     new Jet.OleDb.OleDbCommand(statement, connection).ExecuteNonQuery();
             }
+        }
+
+        /// <summary>
+        /// Courier devices of a system, of the given model numbers.
+        /// </summary>
+        private static DataDevice[] Devices(params string[] models)
+        {
+            return models.Select(m => new DataDevice(null) { ProtocolType = 1, Type = m, Model = m }).ToArray();
+        }
+
+        /// <summary>
+        /// Runs a data-model job of Studio as its worker does once the service answers: the access check (a local
+        /// file, or the data-model server), then the job.
+        /// </summary>
+        private static OperationResult Run(DmmsOperation operation)
+        {
+            operation.Init(null);
+            OperationResult access = operation.CheckAccess();
+            return access == OperationResult.Success ? operation.Run() : access;
+        }
+
+        /// <summary>
+        /// A tree holding an IEC 103 data model of the given device type and data revision (its headers as the driver
+        /// reads them) in the folder Studio's IEC 103 driver reads, indexed by the service.
+        /// </summary>
+        private string Iec103Tree(string type, string revision)
+        {
+            string tree = Path.Combine(mService.Root, Guid.NewGuid().ToString("N"));
+            string folder = Path.Combine(tree, "IEC870-5-103", "S&R-103", "DMOD");
+            Directory.CreateDirectory(folder);
+            // A skipped classification and revision, the device header (data revision at 12, device type at 80), the
+            // file header (language code at 40: English).
+            string device = new string(' ', 12) + revision.PadRight(68) + type.PadRight(20);
+            string file = new string(' ', 40) + "044 ";
+            byte[] content = new byte[] { 4, 0, 0, 0, 0, (byte)device.Length }.Concat(Encoding.ASCII.GetBytes(device))
+                .Concat(new[] { (byte)file.Length }).Concat(Encoding.ASCII.GetBytes(file)).ToArray();
+            File.WriteAllBytes(Path.Combine(folder, "gpx13212." + revision), content);
+            Succeeds(mService.Facade.IndexRemoteDataModels(Language, tree));
+            return tree;
         }
 
         private string ModelFile(string name, string language)
