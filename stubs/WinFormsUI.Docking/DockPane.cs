@@ -94,10 +94,19 @@ namespace WinFormsUI.Docking
 
         internal void HideTab(DockContent content)
         {
-            // Mono's tab control reads its old selection while the last page (holding the focus) leaves.
-            if (mTabs.TabCount == 1 && mTabs.TabPages.Contains(content.TabPage))
+            // Mono's tab control reads its old selection while a page (holding the focus) leaves, before it
+            // moves the selection: a selection on the last tab is lifted first and put back on a page that stays.
+            TabPage page = content.TabPage;
+            int index = mTabs.TabPages.IndexOf(page);
+            TabPage keep = null;
+            if (index >= 0 && mTabs.SelectedIndex == mTabs.TabCount - 1)
+            {
+                keep = index != mTabs.SelectedIndex ? mTabs.SelectedTab : index > 0 ? mTabs.TabPages[index - 1] : null;
                 mTabs.SelectedIndex = -1;
-            mTabs.TabPages.Remove(content.TabPage);
+            }
+            mTabs.TabPages.Remove(page);
+            if (keep != null)
+                mTabs.SelectedTab = keep;
         }
     }
 

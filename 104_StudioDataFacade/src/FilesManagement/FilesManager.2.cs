@@ -343,8 +343,6 @@ namespace Studio.Data.Facade.FilesManagement
             {
                 return;
             }
-            this.mTypes.Clear();
-            this.LoadTypes(document);
             foreach (XElement editor in document.Root.Elements("Editor"))
             {
                 string name = (string)editor.Attribute("Name");
@@ -354,6 +352,8 @@ namespace Studio.Data.Facade.FilesManagement
                         (string)editor.Attribute("Arguments"), (bool?)editor.Attribute("LockStudio") ?? true);
                 }
             }
+            this.mTypes.Clear();
+            this.LoadTypes(document);
         }
 
         public void Save()
@@ -374,7 +374,8 @@ namespace Studio.Data.Facade.FilesManagement
                         new XAttribute("Extension", related.RelatedType.Extension),
                         new XAttribute("Protocol", related.RelatedType.ProtocolType),
                         new XAttribute("IsRequired", related.IsRequired),
-                        new XAttribute("IsDefault", related.IsDefault)))));
+                        new XAttribute("IsDefault", related.IsDefault))),
+                    type.RelatedEditors.Select(editor => new XElement("Editor", new XAttribute("Name", editor.Name)))));
             }
             foreach (FileExternalEditor editor in this.mEditors.OfType<FileExternalEditor>())
             {
@@ -440,6 +441,15 @@ namespace Studio.Data.Facade.FilesManagement
                     if (relatedType != null && !fileType.ContainsRelatedType(relatedType))
                     {
                         fileType.RelatedTypes.Add(new RelatedFileType(relatedType, (bool)related.Attribute("IsRequired"), (bool)related.Attribute("IsDefault")));
+                    }
+                }
+                // The type's editors, by name: the modules' own editors and the external ones loaded.
+                foreach (XElement editor in type.Elements("Editor"))
+                {
+                    string name = (string)editor.Attribute("Name");
+                    if (name != null && this.mEditors.Contains(name) && !fileType.RelatedEditors.Contains(this.mEditors[name]))
+                    {
+                        fileType.RelatedEditors.Add(this.mEditors[name]);
                     }
                 }
             }
