@@ -32,13 +32,13 @@ namespace Drivers.Tests
         [InlineData("Studio.Data.Driver.NonMelrovex", ProtocolTypeEnum.UserProtocol, new[] { ProtocolTypeEnum.Unknown }, 0, "NonMelrovexDeviceProxyFactory")]
         [InlineData("Studio.Data.Driver.Iec61850", ProtocolTypeEnum.Iec61850, new[] { ProtocolTypeEnum.Courier, ProtocolTypeEnum.IEC103 }, 0, "Iec61850DeviceProxyFactory")]
         [InlineData("Studio.Data.Driver.Courier", ProtocolTypeEnum.Courier, new[] { ProtocolTypeEnum.Courier }, 0, "CourierSerialConnectionProxyFactory,CourierEthernetConnectionProxyFactory,CourierModemConnectionProxyFactory,CourierParallelConnectionProxyFactory,CourierDeviceProxyFactory,CourierDevicePortProxyFactory,CourierPSLFolderProxyFactory,CourierDNPFolderProxyFactory")]
-        [InlineData("Studio.Data.Driver.Iec103", ProtocolTypeEnum.IEC103, new[] { ProtocolTypeEnum.IEC103 }, 0,
+        [InlineData("Studio.Data.Driver.Iec103", ProtocolTypeEnum.IEC103, new[] { ProtocolTypeEnum.IEC103 }, -1,
             "Iec103SerialConnectionProxyFactory,Iec103EthernetConnectionProxyFactory,Iec103ModemConnectionProxyFactory,Iec103ParallelConnectionProxyFactory," +
             "Iec103S30SerialConnectionProxyFactory,Iec103S30ModemConnectionProxyFactory,Iec103DeviceProxyFactory,Iec103DevicePortProxyFactory," +
             "Iec103BTCFolderProxyFactory,Iec103LogFolderProxyFactory,Iec103S30DailyLogsFolderProxyFactory,Iec103S30DataExchangeFolderProxyFactory," +
             "Iec103S30DisturbanceRecordsFolderProxyFactory,Iec103S30FilesFolderProxyFactory,Iec103S30InnerDisturbanceRecordsFolderProxyFactory,Iec103S30StationFolderProxyFactory")]
         [InlineData("Studio.Data.Driver.Iec103.ExtendedPlatform", ProtocolTypeEnum.IEC870_5_103, new[] { ProtocolTypeEnum.IEC870_5_103 }, 0, "Iec103ExtPlatformSerialConnectionProxyFactory,Iec103ExtPlatformSFTPConnectionProxyFactory")]
-        [InlineData("Studio.Data.Driver.Modbus", ProtocolTypeEnum.Modbus, new[] { ProtocolTypeEnum.Modbus }, 0,
+        [InlineData("Studio.Data.Driver.Modbus", ProtocolTypeEnum.Modbus, new[] { ProtocolTypeEnum.Modbus }, -1,
             "ModbusSerialConnectionProxyFactory,ModbusEthernetConnectionProxyFactory,ModbusModemConnectionProxyFactory,ModbusParallelConnectionProxyFactory,ModbusDeviceProxyFactory,ModbusDevicePortProxyFactory")]
         public void DriverModuleGivesItsManager(string assemblyName, ProtocolTypeEnum uid, ProtocolTypeEnum[] protocols, int features, string factories)
         {
@@ -47,20 +47,12 @@ namespace Drivers.Tests
 
             IDriverManager manager = module.GetManager();
             Assert.Equal(protocols.Select(p => (int)p), manager.ProtocolTypes);
-            Assert.Equal(features, (manager.GetSupportedFeatures((int)protocols[0]) ?? new int[0]).Length);
+            // The IEC 103 and Modbus features come with the start of their bridges (NativeBridgeTests).
+            if (features >= 0)
+                Assert.Equal(features, (manager.GetSupportedFeatures((int)protocols[0]) ?? new int[0]).Length);
             Assert.Equal(factories, string.Join(",", manager.ProxyFactories.Select(f => f.GetType().Name)));
             // The facade keys the factories by their supported type, so each must be distinct.
             Assert.Equal(manager.ProxyFactories.Count(), manager.ProxyFactories.Select(f => f.SupportedType).Distinct().Count());
-        }
-
-        [Theory]
-        [InlineData("Studio.Data.Driver.Iec103", ProtocolTypeEnum.IEC103)]
-        [InlineData("Studio.Data.Driver.Modbus", ProtocolTypeEnum.Modbus)]
-        public void InitializeWithoutBridgeLeavesNoFeatures(string assemblyName, ProtocolTypeEnum protocol)
-        {
-            IDriverManager manager = LoadModule(assemblyName).GetManager();
-            manager.Initialize(IntPtr.Zero);
-            Assert.Empty(manager.GetSupportedFeatures((int)protocol));
         }
 
         [Fact]

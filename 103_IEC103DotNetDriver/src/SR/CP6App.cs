@@ -218,7 +218,7 @@ namespace IEC103DotNetDriver.SR
 
         internal void SetMainWindow(object hwnd)
         {
-            Marshal.StructureToPtr(hwnd, m_mainWindow, true);
+            m_mainWindow = (IntPtr)hwnd;
         }
 
         /// <summary>
