@@ -77,8 +77,9 @@ namespace Drivers.Tests
             Assembly assembly = Assembly.LoadFrom(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, assemblyName + ".dll"));
             Type moduleType = assembly.GetTypes().First(t => t.Name == "DriverModule");
             IDriverManager manager = ((IDriverModule)Activator.CreateInstance(moduleType)).GetManager();
-            manager.UILanguage = "en-GB";
             manager.Initialize(IntPtr.Zero);
+            // The program sets the drivers' language once they are initialized.
+            manager.UILanguage = "en-GB";
             return manager;
         }
 

@@ -18,6 +18,12 @@ namespace Studio.Data.Driver.Modbus
 		private unsafe bool InitModbusBridge(ValueType windowHandle)
 		{
 			void* pWindow = (windowHandle is IntPtr) ? ((IntPtr)windowHandle).ToPointer() : null;
+			// The program hands the drivers its language only after it has initialized them, so
+			// the bridge starts in the language of the user interface's culture.
+			if (string.IsNullOrEmpty(AModbusDll.Language))
+			{
+				UILanguage = CultureInfo.CurrentUICulture.Name;
+			}
 			int result = AModbusDll.SetDataModelsPath(pWindow);
 			if ((int)AModbusDll.Error.OK != result)
 			{
