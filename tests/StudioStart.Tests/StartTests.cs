@@ -59,7 +59,7 @@ namespace StudioStart.Tests
         [Fact]
         public void TheStartOpensTheMainWindowWithItsPanelsAndModulesAndFileExitClosesIt()
         {
-            Assert.Equal("ended=True ready=True main=True panels=ExplorerModule,PropertiesPanelModule,OptionsPanelModule,SearchPanelModule,StartupPanelModule modules=13 left=0 closed=True\nboxes: \nfailure:",
+            Assert.Equal("ended=True ready=True main=True panels=ExplorerModule,PropertiesPanelModule,OptionsPanelModule,SearchPanelModule,StartupPanelModule modules=14 left=0 closed=True\nboxes: \nfailure:",
                 RunStart("blank"));
         }
 
