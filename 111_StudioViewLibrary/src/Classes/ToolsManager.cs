@@ -19,8 +19,9 @@ namespace Studio.View.Library.Classes
         /// </summary>
         public static bool StartProcess(string pathApp, string pathFile, string options)
         {
-            // Quoting keeps paths with spaces as one token, e.g. "C:\My Tools\a.exe".
-            string app = string.Format(CultureInfo.InvariantCulture, "\"{0}\"", pathApp);
+            // The application is passed unquoted: the process start quotes a path with spaces itself on
+            // Windows, and Mono would take added quotes as part of the name.
+            string app = pathApp;
             string option = string.Format(CultureInfo.InvariantCulture, "{0} \"{1}\"", options, pathFile);
 
             ProcessStartInfo processInfo = new ProcessStartInfo(app);
