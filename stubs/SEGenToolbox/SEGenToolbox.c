@@ -2,33 +2,32 @@
    the device login, which can't be had here. The start of MelbeZo and of the IED Configurator
    (050's InitClass) loads it from the program folder and keeps it loaded. The Courier engine
    wrapper (002) and the IEC 103 telegram layer (081) import by ordinal what the login's hashing
-   calls: #1 the SHA-256 of a text, #2 the SHA-256 of a text followed by a salt, both written as
-   64 lower-case hex digits, and #9 a string of random letters. The hashing and the random bytes
-   come from OpenSSL's libcrypto. Each returns 0 on success. */
+   calls: #2 the SHA-256 of a text followed by a salt, written as 64 lower-case hex digits, and #9
+   a string of random letters. The hashing and the random bytes come from OpenSSL's libcrypto.
+   Each returns 0 on success. */
 #include <stdint.h>
 #include <stdio.h>
 #include <string.h>
 #include <openssl/rand.h>
 #include <openssl/evp.h>
 
-uint32_t cs_crypto_sha256(const char *data, uint32_t dataSize, char *hashedString) __asm__("\"#1\"");
 uint32_t cs_crypto_sha256_with_salt(const char *data, uint32_t dataSize, const char *salt, char *hashedString) __asm__("\"#2\"");
 uint32_t cs_crypto_generateRandomAlphaString(char *buffer, uint32_t size) __asm__("\"#9\"");
 
-/* The SHA-256 of the data's first dataSize bytes followed by the salt (none when NULL), written
-   into out as 64 hex digits and a terminator. */
-static uint32_t sha256_hex(const char *data, uint32_t dataSize, const char *salt, char *out)
+/* The SHA-256 of the data's first dataSize bytes followed by the salt, written into out as 64 hex
+   digits and a terminator. */
+uint32_t cs_crypto_sha256_with_salt(const char *data, uint32_t dataSize, const char *salt, char *out)
 {
     unsigned char digest[EVP_MAX_MD_SIZE];
     unsigned int length = 0, i;
     EVP_MD_CTX *ctx;
     int ok;
 
-    if ((data == NULL && dataSize > 0) || out == NULL || (ctx = EVP_MD_CTX_new()) == NULL)
+    if ((data == NULL && dataSize > 0) || salt == NULL || out == NULL || (ctx = EVP_MD_CTX_new()) == NULL)
         return 1;
     ok = EVP_DigestInit_ex(ctx, EVP_sha256(), NULL)
         && EVP_DigestUpdate(ctx, data, dataSize)
-        && (salt == NULL || EVP_DigestUpdate(ctx, salt, strlen(salt)))
+        && EVP_DigestUpdate(ctx, salt, strlen(salt))
         && EVP_DigestFinal_ex(ctx, digest, &length);
     EVP_MD_CTX_free(ctx);
     if (!ok)
@@ -36,16 +35,6 @@ static uint32_t sha256_hex(const char *data, uint32_t dataSize, const char *salt
     for (i = 0; i < length; i++)
         sprintf(out + 2 * i, "%02x", digest[i]);
     return 0;
-}
-
-uint32_t cs_crypto_sha256(const char *data, uint32_t dataSize, char *hashedString)
-{
-    return sha256_hex(data, dataSize, NULL, hashedString);
-}
-
-uint32_t cs_crypto_sha256_with_salt(const char *data, uint32_t dataSize, const char *salt, char *hashedString)
-{
-    return sha256_hex(data, dataSize, salt, hashedString);
 }
 
 uint32_t cs_crypto_generateRandomAlphaString(char *buffer, uint32_t size)
