@@ -6,8 +6,8 @@
    (an Ethernet link too: the C32CS engine gets no reply there); the settings, event, record, PSL
    and measurement files of the vendor's formats can't be read or written, so no data model, file,
    event or record is listed. The model-number checks the code base describes are worked out
-   (a Px40 model is a letter, a digit and '4'; its issue is the two characters at index 11 of a
-   longer number). */
+   (a Px40 model is "P?4...": 'P' first and '4' third; its issue is the two characters at index 11
+   of a number longer than 14). */
 #define BRIDGE_ERROR_LIST
 #define BRIDGE_DATA_MODEL_LISTS
 #include "courier_bridge.h"
@@ -239,7 +239,7 @@ int CFWReadMeasurementCellsDatabase(void)
 
 static int is_px40(const char16 *m)
 {
-    return m != NULL && m[0] >= 'A' && m[0] <= 'Z' && m[1] >= '0' && m[1] <= '9' && m[2] == '4';
+    return m != NULL && m[0] == 'P' && m[1] != 0 && m[2] == '4';
 }
 
 uint8_t CFWIsPx40Device(char16 *modelNumber)
