@@ -7,7 +7,7 @@ namespace TORVATRA.Driver.Common
     {
         public static bool CheckIndexVersion { get; set; }
 
-        // A client that hands none (Studio's update) has the user's saved options, and downloads into the folder of the
+        // A client that hands none (Studio's update) has the driver's settings, and downloads into the folder of the
         // remote index cache as Studio's import does.
         public static int TryNumber { get; set; } = DriverSettings.TryNumber;
 
