@@ -1,9 +1,6 @@
 using System;
 using System.Collections.Generic;
-using System.IO;
-using System.Linq;
-using System.Reflection;
-using System.Runtime.InteropServices;
+using Jet.OleDb;
 using Melrovex.Common;
 using TORVATRA.Driver.Common;
 using TORVATRA.Driver.Interface;
@@ -28,7 +25,7 @@ namespace TORVATRA
 
         private TORVATRAServiceProxy()
         {
-            mServiceType = FindType(ServiceProgId);
+            mServiceType = ComActivation.GetTypeFromProgID(ServiceProgId);
         }
 
         public static TORVATRAServiceProxy Instance
@@ -47,24 +44,6 @@ namespace TORVATRA
         private dynamic Service
         {
             get { return mService ?? (mService = Activator.CreateInstance(mServiceType)); }
-        }
-
-        /// <summary>
-        /// The class whose ProgId or full name is the given one, among the loaded assemblies and those of the program's folder.
-        /// </summary>
-        private static Type FindType(string progId)
-        {
-            IEnumerable<Assembly> assemblies = AppDomain.CurrentDomain.GetAssemblies().Concat(
-                Directory.GetFiles(AppDomain.CurrentDomain.BaseDirectory, "*.dll").Select(file =>
-                {
-                    try { return Assembly.LoadFrom(file); }
-                    catch (Exception) { return null; }
-                }).Where(a => a != null));
-            return assemblies.SelectMany(a =>
-            {
-                try { return a.GetExportedTypes(); }
-                catch (Exception) { return Type.EmptyTypes; }
-            }).FirstOrDefault(t => t.FullName == progId || (t.GetCustomAttribute<ProgIdAttribute>() != null && t.GetCustomAttribute<ProgIdAttribute>().Value == progId));
         }
 
         /// <summary>
