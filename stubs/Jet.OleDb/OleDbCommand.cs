@@ -1,8 +1,7 @@
 // Stand-in for System.Data.OleDb.OleDbCommand, OleDbParameter, OleDbParameterCollection, OleDbType and
 // OleDbDataAdapter with the Jet OLE DB provider. Parameters are bound by position, as OLE DB does: the
-// n-th parameter added fills the n-th "?" of the SQL text, or the n-th distinct @name of a stored
-// query in the order the names first appear. Jet SQL is handed to SQLite as far as the callers' SQL
-// needs: brackets are SQLite's too; a "double-quoted" string is a Jet text literal.
+// n-th parameter added fills the n-th @name of a stored query. Jet SQL is handed to SQLite as far as
+// the callers' SQL needs: brackets are SQLite's too; a "double-quoted" string is a Jet text literal.
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -160,9 +159,8 @@ namespace Jet.OleDb
         }
 
         /// <summary>
-        /// Jet SQL to SQLite: each "?" becomes a parameter of its own, each @name is one parameter
-        /// wherever it stands; a "double-quoted" Jet literal becomes a 'single-quoted' one. Quoted
-        /// text and [bracketed] names pass unchanged.
+        /// Jet SQL to SQLite: each @name is a parameter; a "double-quoted" Jet literal becomes a
+        /// 'single-quoted' one.
         /// </summary>
         private static string ToSqlite(string sql, List<string> names)
         {
@@ -170,35 +168,12 @@ namespace Jet.OleDb
             for (int i = 0; i < sql.Length; i++)
             {
                 char c = sql[i];
-                if (c == '\'' || c == '[')
+                if (c == '"')
                 {
-                    int end = sql.IndexOf(c == '[' ? ']' : '\'', i + 1);
-                    end = end < 0 ? sql.Length - 1 : end;
-                    result.Append(sql, i, end - i + 1);
+                    int end = sql.IndexOf('"', i + 1);
+                    end = end < 0 ? sql.Length : end;
+                    result.Append('\'').Append(sql.Substring(i + 1, end - i - 1).Replace("'", "''")).Append('\'');
                     i = end;
-                }
-                else if (c == '"')
-                {
-                    StringBuilder text = new StringBuilder();
-                    for (i++; i < sql.Length; i++)
-                    {
-                        if (sql[i] == '"')
-                        {
-                            if (i + 1 >= sql.Length || sql[i + 1] != '"')
-                            {
-                                break;
-                            }
-                            i++;
-                        }
-                        text.Append(sql[i]);
-                    }
-                    result.Append('\'').Append(text.Replace("'", "''")).Append('\'');
-                }
-                else if (c == '?')
-                {
-                    string name = "@p" + names.Count;
-                    names.Add(name);
-                    result.Append(name);
                 }
                 else if (c == '@')
                 {
@@ -208,10 +183,7 @@ namespace Jet.OleDb
                         end++;
                     }
                     string name = sql.Substring(i, end - i);
-                    if (!names.Contains(name))
-                    {
-                        names.Add(name);
-                    }
+                    names.Add(name);
                     result.Append(name);
                     i = end - 1;
                 }

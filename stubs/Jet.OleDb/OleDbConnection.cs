@@ -20,10 +20,6 @@ namespace Jet.OleDb
         private string mDataSource = string.Empty;
         private SqliteConnection mSqlite;
 
-        public OleDbConnection()
-        {
-        }
-
         public OleDbConnection(string connectionString)
         {
             ConnectionString = connectionString;
@@ -341,11 +337,6 @@ namespace Jet.OleDb
         }
 
         internal SqliteTransaction Sqlite { get; private set; }
-
-        public new OleDbConnection Connection
-        {
-            get { return mConnection; }
-        }
 
         protected override DbConnection DbConnection
         {

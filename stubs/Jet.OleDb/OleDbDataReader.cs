@@ -1,7 +1,6 @@
 // Stand-in for System.Data.OleDb.OleDbDataReader with the Jet OLE DB provider. SQLite keeps no column
-// types of its own, so each value is handed out as the Jet type its column was declared with (LONG,
-// COUNTER or INTEGER an Int32, BYTE a Byte, BIT a Boolean, DATETIME a DateTime, TEXT or MEMO a
-// String...); a computed column (MAX(id)) takes the type of its value, an integer being a Long
+// types of its own, so each value is handed out as the Jet type its column was declared with (LONG
+// or INTEGER an Int32, BYTE a Byte, BIT a Boolean, TEXT or MEMO a String); a computed column (MAX(id)) takes the type of its value, an integer being a Long
 // (Int32). The typed getters cast as OLE DB's do: GetInt32 of a Byte column throws.
 using System;
 using System.Collections;
@@ -17,14 +16,8 @@ namespace Jet.OleDb
     {
         private static readonly Dictionary<string, Type> JetTypes = new Dictionary<string, Type>(StringComparer.OrdinalIgnoreCase)
         {
-            { "COUNTER", typeof(int) }, { "AUTOINCREMENT", typeof(int) }, { "INTEGER", typeof(int) }, { "LONG", typeof(int) }, { "INT", typeof(int) },
-            { "SHORT", typeof(short) }, { "SMALLINT", typeof(short) },
-            { "BYTE", typeof(byte) }, { "TINYINT", typeof(byte) },
-            { "BIT", typeof(bool) }, { "YESNO", typeof(bool) }, { "LOGICAL", typeof(bool) },
-            { "DATETIME", typeof(DateTime) }, { "DATE", typeof(DateTime) }, { "TIME", typeof(DateTime) },
-            { "DOUBLE", typeof(double) }, { "FLOAT", typeof(double) }, { "REAL", typeof(double) }, { "SINGLE", typeof(float) },
-            { "CURRENCY", typeof(decimal) }, { "MONEY", typeof(decimal) }, { "DECIMAL", typeof(decimal) },
-            { "TEXT", typeof(string) }, { "VARCHAR", typeof(string) }, { "CHAR", typeof(string) }, { "MEMO", typeof(string) }, { "LONGTEXT", typeof(string) }
+            { "INTEGER", typeof(int) }, { "LONG", typeof(int) }, { "BYTE", typeof(byte) }, { "BIT", typeof(bool) },
+            { "TEXT", typeof(string) }, { "MEMO", typeof(string) }
         };
 
         private readonly DbDataReader mReader;
@@ -147,11 +140,6 @@ namespace Jet.OleDb
             if (type == typeof(bool))
             {
                 return Convert.ToInt64(value, CultureInfo.InvariantCulture) != 0;
-            }
-            if (type == typeof(DateTime))
-            {
-                string text = value as string;
-                return text != null ? DateTime.Parse(text, CultureInfo.InvariantCulture) : DateTime.FromOADate(Convert.ToDouble(value, CultureInfo.InvariantCulture));
             }
             if (type == typeof(byte[]))
             {

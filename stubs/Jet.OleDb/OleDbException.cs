@@ -64,11 +64,6 @@ namespace Jet.OleDb
         public string Source { get; private set; }
 
         public string SQLState { get; private set; }
-
-        public override string ToString()
-        {
-            return Message;
-        }
     }
 
     public sealed class OleDbErrorCollection : ICollection
