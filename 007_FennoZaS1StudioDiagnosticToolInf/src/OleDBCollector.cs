@@ -15,7 +15,7 @@ namespace FennoZa.S1.Studio.DiagnosticTool.Information
         {
             // Each row of the enumerator becomes one item. Its title is the zero-based row number
             // and its message lists every column as "name=value; ".
-            System.Type type = Type.GetTypeFromProgID("MSDAENUM");
+            System.Type type = Jet.OleDb.ComActivation.GetTypeFromProgID("MSDAENUM");
             OleDbDataReader dataReader = OleDbEnumerator.GetEnumerator(type);
             int fieldCount = dataReader.FieldCount;
             int subItemNumber = 0;
