@@ -53,11 +53,6 @@ namespace Jet.OleDb
         /// <summary>Lets go of a created object: nothing else holds it, so its count is 0.</summary>
         public static int ReleaseComObject(object o)
         {
-            IDisposable disposable = o as IDisposable;
-            if (disposable != null)
-            {
-                disposable.Dispose();
-            }
             return 0;
         }
     }

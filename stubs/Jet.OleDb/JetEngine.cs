@@ -9,7 +9,7 @@ namespace JRO
     {
         /// <summary>
         /// Writes the source database, compacted, into the new file the destination connection
-        /// string names (which must not exist yet), with that string's password.
+        /// string names (which must not exist yet).
         /// </summary>
         public void CompactDatabase(string SourceConnection, string Destconnection)
         {

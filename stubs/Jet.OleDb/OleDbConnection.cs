@@ -201,8 +201,8 @@ namespace Jet.OleDb
         }
 
         /// <summary>
-        /// Copies the open database into a new compacted file (JRO's CompactDatabase), which takes
-        /// the password of its own connection string.
+        /// Copies the open database, with its password, into a new compacted file (JRO's
+        /// CompactDatabase; the caller gives the destination the source's password).
         /// </summary>
         internal void CompactInto(string destinationConnectionString)
         {
@@ -213,24 +213,11 @@ namespace Jet.OleDb
                 throw OleDbException.Jet(3204, "Database already exists.");
             }
 
-            string password = GetValue(builder, "Jet OLEDB:Database Password");
             using (SqliteCommand command = Sqlite.CreateCommand())
             {
                 command.CommandText = "VACUUM INTO @path";
                 command.Parameters.AddWithValue("@path", path);
                 Execute(command);
-            }
-            using (SqliteConnection destination = OpenFile(path, false))
-            {
-                if ((ReadPassword(destination) ?? string.Empty) != password)
-                {
-                    using (SqliteCommand command = destination.CreateCommand())
-                    {
-                        command.CommandText = "CREATE TABLE IF NOT EXISTS MSysDatabase (Password TEXT); DELETE FROM MSysDatabase; INSERT INTO MSysDatabase (Password) VALUES (@password)";
-                        command.Parameters.AddWithValue("@password", password);
-                        Execute(command);
-                    }
-                }
             }
         }
 
