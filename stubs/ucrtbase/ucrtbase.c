@@ -2,10 +2,7 @@
    library: it holds the runtime entries this machine's C library lacks or gives another meaning,
    with their Windows widths and behaviour; every other name the callers ask of it (fopen, atoi,
    strncpy...) is found in the C library it links to. */
-#include <stdio.h>
-#include <stdint.h>
 #include <time.h>
-#include <unistd.h>
 
 /* The value as text in the radix (2-36); only base 10 writes a negative value with a sign, other
    bases write its two's complement, as the Windows runtime does. */
@@ -24,33 +21,6 @@ char *_itoa(int value, char *buffer, int radix)
     while (n > 0) buffer[i++] = digits[--n];
     buffer[i] = '\0';
     return buffer;
-}
-
-/* Seconds since 1970 as a 64-bit value, also stored where the pointer points. */
-int64_t _time64(int64_t *timer)
-{
-    int64_t now = (int64_t)time(NULL);
-    if (timer != NULL) *timer = now;
-    return now;
-}
-
-/* The local time of a 64-bit time value; the first nine fields are the Windows struct tm. */
-struct tm *_localtime64(const int64_t *timer)
-{
-    time_t t = (time_t)*timer;
-    return localtime(&t);
-}
-
-/* Whether the file exists (mode 0) or may be written (2), read (4) or both (6): 0, else -1. */
-int _access(const char *path, int mode)
-{
-    return access(path, mode);
-}
-
-/* The runtime's clean-up without ending the process: every open stream is flushed. */
-void _cexit(void)
-{
-    fflush(NULL);
 }
 
 static struct timespec loaded;
