@@ -13,7 +13,6 @@
 #include <stdint.h>
 #include <stdlib.h>
 #include <string.h>
-#include <time.h>
 #include <X11/Xatom.h>
 #include <X11/Xlib.h>
 #include <X11/Xutil.h>
@@ -412,32 +411,6 @@ int SetWindowLong(void *hWnd, int nIndex, int dwNewLong)
    window has it open: the null handle, as Windows answers then. */
 void *GetOpenClipboardWindow(void) { return NULL; }
 
-/* The process of the window's top-level window (_NET_WM_PID, 0 when the window doesn't tell) and,
-   as its thread, the process's main thread (whose id is the process id here). An unknown window
-   gives 0. */
-unsigned int GetWindowThreadProcessId(void *hWnd, unsigned int *lpdwProcessId)
-{
-    Display *d = x_open();
-    XWindowAttributes attributes;
-    long pid = 0;
-    int valid;
-    if (d == NULL)
-        return 0;
-    Window w = top_level(d, (Window)hWnd);
-    valid = !x_failed && XGetWindowAttributes(d, w, &attributes) && !x_failed;
-    if (valid)
-        cardinals(d, w, "_NET_WM_PID", &pid, 1);
-    x_close();
-    if (!valid)
-    {
-        errno = ERROR_INVALID_WINDOW_HANDLE;
-        return 0;
-    }
-    if (lpdwProcessId != NULL)
-        *lpdwProcessId = (unsigned int)pid;
-    return (unsigned int)pid;
-}
-
 /* No shell desktop window: the null handle. */
 void *GetShellWindow(void) { return NULL; }
 
@@ -463,86 +436,17 @@ int PostMessage(void *hWnd, int msg, void *wParam, void *lParam) { return 0; }
 /* Sends a message to the window and gives its window procedure's answer. No window procedure of
    a native control runs here: the program's windows are Mono's, whose procedures are managed
    and take no messages through user32, and X has no controls of its own (a tree view's
-   TVM_SETITEM finds no item to change). A message to an existing window therefore gets the
-   default processing's answer, 0; an unknown window gives 0 with ERROR_INVALID_WINDOW_HANDLE. */
-intptr_t SendMessage(void *hWnd, unsigned int Msg, uintptr_t wParam, intptr_t lParam)
-{
-    Display *d = x_open();
-    XWindowAttributes attributes;
-    int valid;
-    if (d == NULL)
-    {
-        errno = ERROR_INVALID_WINDOW_HANDLE;
-        return 0;
-    }
-    valid = XGetWindowAttributes(d, (Window)hWnd, &attributes) && !x_failed;
-    x_close();
-    errno = valid ? 0 : ERROR_INVALID_WINDOW_HANDLE;
-    return 0;
-}
+   TVM_SETITEM finds no item to change). A message gets the default processing's answer, 0. */
+intptr_t SendMessage(void *hWnd, unsigned int Msg, uintptr_t wParam, intptr_t lParam) { return 0; }
 
 /* The thread's message queue. Windows and their input are Mono's (its own queue, fed by its own X
-   connection), so the only message that reaches this queue is the WM_QUIT that PostQuitMessage
-   posts; it is kept per thread. */
-#define WM_QUIT 0x0012
-#define PM_REMOVE 0x0001
-#define ERROR_CLASS_DOES_NOT_EXIST 1411
-
-typedef struct
-{
-    void *hwnd;
-    unsigned int message;
-    uintptr_t wParam;
-    intptr_t lParam;
-    unsigned int time;
-    struct
-    {
-        int x, y;
-    } pt;
-    unsigned int lPrivate;
-} MSG;
-
-static __thread int quit_posted;
-static __thread int quit_code;
-
-/* Asks the thread's message loop to end: WM_QUIT with the exit code, retrieved by the next
-   PeekMessage. */
-void PostQuitMessage(int nExitCode)
-{
-    quit_posted = 1;
-    quit_code = nExitCode;
-}
-
-/* Takes the next message of the thread's queue into lpMsg (and off the queue with PM_REMOVE):
-   nonzero when there was one. WM_QUIT is retrieved whatever the window and range asked for, as on
-   Windows; a thread that posted none has no message: 0. */
-int PeekMessageA(MSG *lpMsg, void *hWnd, unsigned int wMsgFilterMin, unsigned int wMsgFilterMax, unsigned int wRemoveMsg)
-{
-    struct timespec now;
-    if (!quit_posted)
-        return 0;
-    clock_gettime(CLOCK_MONOTONIC, &now);
-    memset(lpMsg, 0, sizeof *lpMsg);
-    lpMsg->message = WM_QUIT;
-    lpMsg->wParam = (uintptr_t)(intptr_t)quit_code;
-    lpMsg->time = (unsigned int)(now.tv_sec * 1000 + now.tv_nsec / 1000000);
-    if (wRemoveMsg & PM_REMOVE)
-        quit_posted = 0;
-    return 1;
-}
+   connection), so no message reaches this queue: there is none to take (0). */
+int PeekMessageA(void *lpMsg, void *hWnd, unsigned int wMsgFilterMin, unsigned int wMsgFilterMax, unsigned int wRemoveMsg) { return 0; }
 
 /* Key messages become character messages on Windows; no key message reaches this queue, so
    nothing is translated: 0. */
-int TranslateMessage(const MSG *lpMsg) { return 0; }
+int TranslateMessage(const void *lpMsg) { return 0; }
 
-/* Hands the message to its window's procedure and gives its answer; WM_QUIT and the other thread
-   messages have no window, and no window procedure runs here: 0. */
-intptr_t DispatchMessageA(const MSG *lpMsg) { return 0; }
-
-/* No window class is registered through this user32, so none can be unregistered: 0 with
-   ERROR_CLASS_DOES_NOT_EXIST. */
-int UnregisterClassA(const char *lpClassName, void *hInstance)
-{
-    errno = ERROR_CLASS_DOES_NOT_EXIST;
-    return 0;
-}
+/* Hands the message to its window's procedure and gives its answer; no window procedure runs
+   here: 0. */
+intptr_t DispatchMessageA(const void *lpMsg) { return 0; }
