@@ -175,27 +175,12 @@ static void *load_icon(const char *path)
     int (*create_bitmap)(const uint16_t *, void **) = (int (*)(const uint16_t *, void **))dlsym(gdiplus, "GdipCreateBitmapFromFile");
     int (*create_icon)(void *, void **) = (int (*)(void *, void **))dlsym(gdiplus, "GdipCreateHICONFromBitmap");
     int (*dispose)(void *) = (int (*)(void *))dlsym(gdiplus, "GdipDisposeImage");
-    uint16_t wide[4096];
+    uint16_t wide[512];
     size_t n = 0;
     void *bitmap = NULL, *icon = NULL;
-    /* GDI+ takes UTF-16 file names: the path's UTF-8 is decoded (characters of the basic plane) */
-    for (const unsigned char *p = (const unsigned char *)path; *p != '\0' && n < 4095; n++)
-    {
-        if (*p < 0x80)
-            wide[n] = *p++;
-        else if ((*p & 0xE0) == 0xC0 && p[1] != '\0')
-        {
-            wide[n] = (uint16_t)((p[0] & 0x1F) << 6 | (p[1] & 0x3F));
-            p += 2;
-        }
-        else if ((*p & 0xF0) == 0xE0 && p[1] != '\0' && p[2] != '\0')
-        {
-            wide[n] = (uint16_t)((p[0] & 0x0F) << 12 | (p[1] & 0x3F) << 6 | (p[2] & 0x3F));
-            p += 3;
-        }
-        else
-            return NULL;
-    }
+    /* GDI+ takes UTF-16 file names; the paths here (a temporary file, the icon theme's) are ASCII */
+    for (; path[n] != '\0' && n < 511; n++)
+        wide[n] = (unsigned char)path[n];
     wide[n] = 0;
     if (create_bitmap == NULL || create_icon == NULL || dispose == NULL || create_bitmap(wide, &bitmap) != 0)
         return NULL;
