@@ -1,8 +1,8 @@
 /* Stand-in for the Windows kernel32.dll functions the programs call that Mono does not provide:
    WritePrivateProfileString writes a key of an INI file as Windows does; Sleep waits milliseconds;
-   GetUserDefaultLCID/GetUserDefaultLocaleName give the user's locale from LC_ALL or LANG;
-   LoadLibrary(A)/GetProcAddress/FreeLibrary load a native library by its path, find its functions
-   and release it; CloseHandle knows no kernel handle. */
+   GetUserDefaultLCID/GetUserDefaultLocaleName give the user's locale from LC_ALL or LANG, and
+   GetUserGeoID/GetGeoInfo its country; LoadLibrary(A)/GetProcAddress/FreeLibrary load a native
+   library by its path, find its functions and release it; CloseHandle knows no kernel handle. */
 #include <dlfcn.h>
 #include <errno.h>
 #include <stdio.h>
@@ -164,4 +164,43 @@ int GetUserDefaultLCID(void)
     for (i = 0; i < sizeof known / sizeof known[0]; i++)
         if (strcasecmp(name, known[i].name) == 0) return known[i].lcid;
     return 0x1000;
+}
+
+/* The countries of the locales above: their Windows geographical location id and ISO codes. */
+static const struct { const char *iso2, *iso3; int geoId; } countries[] = {
+    { "US", "USA", 244 }, { "GB", "GBR", 242 }, { "AU", "AUS", 12 }, { "CA", "CAN", 39 }, { "IN", "IND", 113 },
+    { "DE", "DEU", 94 }, { "AT", "AUT", 14 }, { "CH", "CHE", 223 }, { "FR", "FRA", 84 }, { "ES", "ESP", 217 },
+    { "MX", "MEX", 166 }, { "IT", "ITA", 118 }, { "BR", "BRA", 32 }, { "PT", "PRT", 193 }, { "RU", "RUS", 203 },
+    { "PL", "POL", 191 }, { "NL", "NLD", 176 }, { "CN", "CHN", 45 }, { "JP", "JPN", 122 },
+};
+
+/* The user's country (GEOCLASS_NATION, 16) from the territory of the user's locale; GEOID_NOT_AVAILABLE
+   (-1) for another class or a country not known here. */
+int GetUserGeoID(int geoClass)
+{
+    char name[86];
+    const char *territory;
+    size_t i;
+    user_locale(name, sizeof name);
+    territory = strchr(name, '-');
+    if (geoClass != 16 || territory == NULL) return -1;
+    for (i = 0; i < sizeof countries / sizeof countries[0]; i++)
+        if (strcasecmp(territory + 1, countries[i].iso2) == 0) return countries[i].geoId;
+    return -1;
+}
+
+/* The two- (GEO_ISO2, 4) or three-letter (GEO_ISO3, 5) code of a location as UTF-16; returns the
+   characters written with the terminator, the size needed when length is 0, or 0 on failure. */
+int GetGeoInfo(int location, int geoType, unsigned short *data, int length, int langId)
+{
+    const char *code = NULL;
+    int i, n;
+    for (i = 0; i < (int)(sizeof countries / sizeof countries[0]); i++)
+        if (countries[i].geoId == location) code = geoType == 4 ? countries[i].iso2 : geoType == 5 ? countries[i].iso3 : NULL;
+    if (code == NULL) return 0;
+    n = (int)strlen(code) + 1;
+    if (length == 0) return n;
+    if (data == NULL || length < n) return 0;
+    for (i = 0; i < n; i++) data[i] = (unsigned char)code[i];
+    return n;
 }
