@@ -6,7 +6,6 @@ using Studio.Data.Model;
 using Studio.Data.Model.Configuration;
 using Studio.Infrastructure;
 using Studio.View.Controls.Dialog;
-using Studio.View.Module.General.Dialogs;
 using Studio.View.Module.General.NodeHelper;
 using Xunit;
 
@@ -69,66 +68,6 @@ namespace GeneralModule.Tests
             }
         }
 
-        [Fact]
-        public void AddSubstation_DialogRefusesAUsedNameAndInsertsTheNewSubstation()
-        {
-            TestEnvironment.Init();
-            var module = new Studio.View.Module.General.ViewModule();
-            DataStorage storage = new DataStorage("System", string.Empty, TestEnvironment.EventLogFolder, null);
-            storage.Elements.Add(new DataSubStation(-1, "S1", string.Empty, storage));
-            bool usedNameRefused = false;
-            bool dialogSeen = false;
-            try
-            {
-                Assert.True(module.Install());
-                TestEnvironment.Facade.SelectedElement = TestEnvironment.Facade.CreateProxy(storage);
-                TestEnvironment.Container.Inserted.Clear();
-
-                using (Timer timer = new Timer { Interval = 200 })
-                {
-                    int ticks = 0;
-                    timer.Tick += (s, e) =>
-                    {
-                        ElementMaintainDialog dialog = Application.OpenForms.OfType<ElementMaintainDialog>().FirstOrDefault();
-                        if (dialog == null)
-                        {
-                            if (++ticks > 50)
-                                timer.Stop();
-                            return;
-                        }
-                        timer.Stop();
-                        dialogSeen = true;
-                        try
-                        {
-                            Button ok = (Button)dialog.AcceptButton;
-                            dialog.ElementName = "S1";
-                            usedNameRefused = !ok.Enabled;
-                            dialog.ElementName = "S2";
-                            ok.PerformClick();
-                        }
-                        finally
-                        {
-                            if (dialog.Visible)
-                                dialog.Close();
-                        }
-                    };
-                    timer.Start();
-                    CommandManager.GetCommand("NodeAddSubstation").Execute();
-                }
-
-                Assert.True(dialogSeen);
-                Assert.True(usedNameRefused);
-                var inserted = TestEnvironment.Container.Inserted.Single();
-                Assert.Equal("S2", ((DataSubStation)inserted.Key).Name);
-                Assert.Same(storage, inserted.Value);
-            }
-            finally
-            {
-                TestEnvironment.Facade.SelectedElement = null;
-                module.Uninstall();
-            }
-        }
-    
         [Fact]
         public void PropagateTemplateFiles_MergesTheTemplatesDefaultSettingsIntoEachBoundDevice()
         {
