@@ -105,14 +105,6 @@ namespace SystemsModule.Tests
                 string messages = TestEnvironment.Run(worker);
                 Assert.True(worker.Succeeded, messages);
             }
-            // The driver's folders for the port, as the system update adds them, when the adding
-            // left the port without any.
-            DataDevicePort port = device.GetAllChildrenByType<DataDevicePort>().Single();
-            if (port.Elements.Count == 0)
-            {
-                foreach (DataFileFolder folder in TestEnvironment.Facade.Drivers.GetManager(device.ProtocolType).PrepareDevicePortFolders(port))
-                    Container.Insert(folder, port);
-            }
             CreateProxies(device);
             return device;
         }
