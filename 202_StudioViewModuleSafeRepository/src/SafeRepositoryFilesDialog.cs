@@ -38,11 +38,6 @@ namespace Studio.View.Module.SafeRepository
 			ClientSize = new Size(620, 300);
 		}
 
-		public ListView FilesList
-		{
-			get { return mFilesList; }
-		}
-
 		public void AddRow(object item, params string[] cells)
 		{
 			mFilesList.Items.Add(new ListViewItem(cells) { Tag = item });

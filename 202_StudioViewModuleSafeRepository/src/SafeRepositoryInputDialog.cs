@@ -7,7 +7,7 @@ namespace Studio.View.Module.SafeRepository
 	/// <summary>
 	/// Asks for the two values a repository call needs: the login and password of the user (the
 	/// password hidden), or the reference and serial number under which the repository keeps a
-	/// device's files. A line of text may stand above them; OK needs both values.
+	/// device's files. OK needs both values.
 	/// </summary>
 	public class SafeRepositoryInputDialog : Form
 	{
@@ -17,20 +17,17 @@ namespace Studio.View.Module.SafeRepository
 
 		private Button mButtonOK;
 
-		public SafeRepositoryInputDialog(string title, string header, string firstLabel, string first, string secondLabel, string second, bool hideSecond)
+		public SafeRepositoryInputDialog(string title, string firstLabel, string first, string secondLabel, string second, bool hideSecond)
 		{
 			TableLayoutPanel layout = new TableLayoutPanel { Dock = DockStyle.Fill, ColumnCount = 2, Padding = new Padding(8) };
 			layout.ColumnStyles.Add(new ColumnStyle(SizeType.AutoSize));
 			layout.ColumnStyles.Add(new ColumnStyle(SizeType.Percent, 100F));
-			Label headerLabel = new Label { Text = header, AutoSize = true, Margin = new Padding(3, 3, 3, 9) };
-			layout.Controls.Add(headerLabel, 0, 0);
-			layout.SetColumnSpan(headerLabel, 2);
 			mFirstBox = new TextBox { Name = "mFirstBox", Dock = DockStyle.Fill, Text = first };
 			mSecondBox = new TextBox { Name = "mSecondBox", Dock = DockStyle.Fill, Text = second, UseSystemPasswordChar = hideSecond };
-			layout.Controls.Add(new Label { Text = firstLabel, AutoSize = true, Anchor = AnchorStyles.Left }, 0, 1);
-			layout.Controls.Add(mFirstBox, 1, 1);
-			layout.Controls.Add(new Label { Text = secondLabel, AutoSize = true, Anchor = AnchorStyles.Left }, 0, 2);
-			layout.Controls.Add(mSecondBox, 1, 2);
+			layout.Controls.Add(new Label { Text = firstLabel, AutoSize = true, Anchor = AnchorStyles.Left }, 0, 0);
+			layout.Controls.Add(mFirstBox, 1, 0);
+			layout.Controls.Add(new Label { Text = secondLabel, AutoSize = true, Anchor = AnchorStyles.Left }, 0, 1);
+			layout.Controls.Add(mSecondBox, 1, 1);
 
 			mButtonOK = new Button { Name = "mButtonOK", Text = LanguageResources.GetString("OK"), DialogResult = DialogResult.OK, Size = new Size(75, 25) };
 			Button cancel = new Button { Text = LanguageResources.GetString("Cancel"), DialogResult = DialogResult.Cancel, Size = new Size(75, 25) };
@@ -57,13 +54,11 @@ namespace Studio.View.Module.SafeRepository
 		public string First
 		{
 			get { return mFirstBox.Text.Trim(); }
-			set { mFirstBox.Text = value; }
 		}
 
 		public string Second
 		{
 			get { return mSecondBox.UseSystemPasswordChar ? mSecondBox.Text : mSecondBox.Text.Trim(); }
-			set { mSecondBox.Text = value; }
 		}
 
 		private void UpdateOK()

@@ -73,8 +73,7 @@ namespace Studio.View.Module.SafeRepository
 					return true;
 				}
 
-				using (SafeRepositoryInputDialog dialog = new SafeRepositoryInputDialog(LanguageResources.GetString("SafeRepositoryLogin"), manager.SafeRepositoryWebApiUrl,
-					LanguageResources.GetString("Login"), string.Empty, LanguageResources.GetString("Password"), string.Empty, true))
+				using (SafeRepositoryInputDialog dialog = new SafeRepositoryInputDialog(LanguageResources.GetString("SafeRepositoryLogin"), LanguageResources.GetString("Login"), string.Empty, LanguageResources.GetString("Password"), string.Empty, true))
 				{
 					while (dialog.ShowDialog(ApplicationController.GetActiveForm()) == DialogResult.OK)
 					{
@@ -333,7 +332,7 @@ namespace Studio.View.Module.SafeRepository
 				return true;
 			}
 
-			using (SafeRepositoryInputDialog dialog = new SafeRepositoryInputDialog(device.Name, string.Empty, LanguageResources.GetString("SRReference"), device.SafeRepositoryReference,
+			using (SafeRepositoryInputDialog dialog = new SafeRepositoryInputDialog(device.Name, LanguageResources.GetString("SRReference"), device.SafeRepositoryReference,
 				LanguageResources.GetString("SRSerial"), device.SafeRepositorySerialNumber, false))
 			{
 				if (dialog.ShowDialog(ApplicationController.GetActiveForm()) != DialogResult.OK)

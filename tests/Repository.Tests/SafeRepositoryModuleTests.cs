@@ -47,8 +47,8 @@ namespace Repository.Tests
                     SafeRepositoryInputDialog login = form as SafeRepositoryInputDialog;
                     if (login != null)
                     {
-                        login.First = "jdoe";
-                        login.Second = wrongGiven ? "secret" : "wrong";
+                        login.Controls.Find("mFirstBox", true)[0].Text = "jdoe";
+                        login.Controls.Find("mSecondBox", true)[0].Text = wrongGiven ? "secret" : "wrong";
                         wrongGiven = true;
                         ((Button)login.AcceptButton).PerformClick();
                     }
@@ -166,13 +166,13 @@ namespace Repository.Tests
                 if (form is SafeRepositoryInputDialog input)
                 {
                     bool login = input.Text == LanguageResources.GetString("SafeRepositoryLogin");
-                    input.First = login ? "jdoe" : "P145";
-                    input.Second = login ? "secret" : "S0001";
+                    input.Controls.Find("mFirstBox", true)[0].Text = login ? "jdoe" : "P145";
+                    input.Controls.Find("mSecondBox", true)[0].Text = login ? "secret" : "S0001";
                     ((Button)input.AcceptButton).PerformClick();
                 }
                 else if (form is SafeRepositoryFilesDialog files)
                 {
-                    List<ListViewItem> rows = files.FilesList.Items.Cast<ListViewItem>().OrderBy(r => r.Text).ToList();
+                    List<ListViewItem> rows = ((ListView)files.Controls.Find("mFilesList", true)[0]).Items.Cast<ListViewItem>().OrderBy(r => r.Text).ToList();
                     Listed = rows.Select(r => r.Text).ToArray();
                     ListedWithTags = rows.Select(r => r.Text + " " + r.SubItems[1].Text).ToArray();
                     rows.ForEach(r => r.Checked = Check == null || r.Text == Check);
