@@ -57,7 +57,7 @@ namespace StudioModules.Tests
             mSystem.Select(mFolder);
             Exception failure = null;
             bool shown = false;
-            TestEnvironment.WithModalAnswer(form =>
+            ModalDialogs.WithModalAnswer(form =>
             {
                 try
                 {
@@ -107,7 +107,7 @@ namespace StudioModules.Tests
             Assert.False(lan.IsDefault);
 
             mSystem.Select(lan);
-            TestEnvironment.WithModalAnswer(form =>
+            ModalDialogs.WithModalAnswer(form =>
             {
                 Button yes = form is ProgressDialog ? TestEnvironment.Find<Button>(form, "mButtonYes") : null;
                 if (yes != null && yes.Visible)
@@ -132,7 +132,7 @@ namespace StudioModules.Tests
             try
             {
                 int listed = -1;
-                TestEnvironment.WithModalAnswer(form =>
+                ModalDialogs.WithModalAnswer(form =>
                 {
                     if (!(form is Studio.View.Module.Security.Dialogs.CloseConnectionDialog))
                         return;

@@ -18,7 +18,7 @@ namespace StudioModules.Tests
             int errors = 0;
             using (DialogNumeric dialog = new DialogNumeric("Threshold", "1.5", "0.5", "10", "0.5", "A"))
             {
-                TestEnvironment.WithModalAnswer(form =>
+                ModalDialogs.WithModalAnswer(form =>
                 {
                     if (form == dialog)
                     {

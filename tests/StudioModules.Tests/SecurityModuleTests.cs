@@ -48,7 +48,7 @@ namespace StudioModules.Tests
             SetStoredPassword(null);
             bool asked = false;
             int closes = 0;
-            TestEnvironment.WithModalAnswer(form => asked = true, () => closes = InstallCountingCloses(new SecurityModule()));
+            ModalDialogs.WithModalAnswer(form => asked = true, () => closes = InstallCountingCloses(new SecurityModule()));
             Assert.False(asked);
             Assert.Equal(0, closes);
         }
@@ -62,7 +62,7 @@ namespace StudioModules.Tests
             // wrong password first (the error box is answered too), then the right one
             int tries = 0;
             int closes = 0;
-            TestEnvironment.WithModalAnswer(form =>
+            ModalDialogs.WithModalAnswer(form =>
             {
                 if (form is PasswordDialog)
                 {
@@ -78,7 +78,7 @@ namespace StudioModules.Tests
             Assert.Equal(0, closes);
 
             // cancelling the password closes the application
-            TestEnvironment.WithModalAnswer(form =>
+            ModalDialogs.WithModalAnswer(form =>
             {
                 if (form is PasswordDialog)
                     TestEnvironment.Find<Button>(form, "mCancelButton").PerformClick();
@@ -92,7 +92,7 @@ namespace StudioModules.Tests
             TestEnvironment.Init();
             File.Delete(Path.Combine(TestEnvironment.PasswordFolder, "Configuration.bin"));
             int closes = 0;
-            TestEnvironment.WithModalAnswer(form => form.Close(), () => closes = InstallCountingCloses(new SecurityModule()));
+            ModalDialogs.WithModalAnswer(form => form.Close(), () => closes = InstallCountingCloses(new SecurityModule()));
             Assert.Equal(1, closes);
         }
 
@@ -108,7 +108,7 @@ namespace StudioModules.Tests
             int closes = 0;
             try
             {
-                TestEnvironment.WithModalAnswer(form =>
+                ModalDialogs.WithModalAnswer(form =>
                 {
                     if (form is DisclaimerDialog)
                     {

@@ -29,7 +29,7 @@ namespace StudioModules.Tests
         private static bool[] Names(string command, params string[] names)
         {
             bool[] accepted = new bool[names.Length];
-            TestEnvironment.WithModalAnswer(form =>
+            ModalDialogs.WithModalAnswer(form =>
             {
                 ElementMaintainDialog dialog = form as ElementMaintainDialog;
                 if (dialog == null)
@@ -76,7 +76,7 @@ namespace StudioModules.Tests
             DataSubStation s1 = mSystem.AddSubstation("S1");
             mSystem.Select(s1);
             Exception failure = null;
-            TestEnvironment.WithModalAnswer(form =>
+            ModalDialogs.WithModalAnswer(form =>
             {
                 if (!(form is Studio.View.Module.Device.DeviceWizard.DeviceWizard))
                     return;
@@ -163,13 +163,13 @@ namespace StudioModules.Tests
             mSystem.Select(s1.Elements.OfType<DataVoltageLevel>().Single());
             CommandManager.GetCommand("CopyElement").Execute();
             mSystem.Select(s2);
-            TestEnvironment.WithModalAnswer(form => { }, () => CommandManager.GetCommand("PasteElement").Execute());
+            ModalDialogs.WithModalAnswer(form => { }, () => CommandManager.GetCommand("PasteElement").Execute());
             Assert.Single(s2.Elements.OfType<DataVoltageLevel>());
 
             mSystem.Select(s1.Elements.OfType<DataVoltageLevel>().Single());
             CommandManager.GetCommand("CutElement").Execute();
             mSystem.Select(s3);
-            TestEnvironment.WithModalAnswer(form => { }, () => CommandManager.GetCommand("PasteElement").Execute());
+            ModalDialogs.WithModalAnswer(form => { }, () => CommandManager.GetCommand("PasteElement").Execute());
             Assert.Empty(s1.Elements.OfType<DataVoltageLevel>());
 
             mSystem.Reopen();
@@ -186,7 +186,7 @@ namespace StudioModules.Tests
             mSystem.Select(s1);
 
             string question = null;
-            TestEnvironment.WithModalAnswer(form =>
+            ModalDialogs.WithModalAnswer(form =>
             {
                 Button yes = form is ProgressDialog ? TestEnvironment.Find<Button>(form, "mButtonYes") : null;
                 if (yes == null || !yes.Visible || question != null)

@@ -61,17 +61,6 @@ namespace StudioModules.Tests
             Facade.Initialize(IntPtr.Zero, NewTempFolder());
         }
 
-        public static void WaitFor(Func<bool> condition)
-        {
-            DateTime end = DateTime.Now.AddSeconds(20);
-            while (!condition() && DateTime.Now < end)
-            {
-                Application.DoEvents();
-                System.Threading.Thread.Sleep(20);
-            }
-            Assert.True(condition());
-        }
-
         public static void Init()
         {
         }
@@ -81,39 +70,6 @@ namespace StudioModules.Tests
             string path = Path.Combine(Path.GetTempPath(), "StudioModulesTests-" + Guid.NewGuid().ToString("N"));
             Directory.CreateDirectory(path);
             return path;
-        }
-
-        /// <summary>
-        /// Runs body while a timer created on this (UI) thread answers the topmost modal dialog:
-        /// answer gets it first (posted, so a dialog it opens does not stop the timer); a dialog
-        /// still open two seconds later is closed.
-        /// </summary>
-        public static void WithModalAnswer(Action<Form> answer, Action body)
-        {
-            int ticks = 0;
-            using (Timer timer = new Timer { Interval = 100 })
-            {
-                timer.Tick += (sender, e) =>
-                {
-                    Form form = Application.OpenForms.Cast<Form>().LastOrDefault(f => f.Modal && f.Visible);
-                    if (form == null)
-                        return;
-                    ticks++;
-                    if (ticks % 20 == 0)
-                        form.Close();
-                    else
-                        form.BeginInvoke((Action)(() => answer(form)));
-                };
-                timer.Start();
-                try
-                {
-                    body();
-                }
-                finally
-                {
-                    timer.Stop();
-                }
-            }
         }
 
         public static T FirstOf<T>(Control parent) where T : Control

@@ -46,7 +46,7 @@ namespace SystemsModule.Tests
                 DataFileFolder folder = SystemFixture.SettingsFolder(device);
                 SystemFixture.Select(folder);
 
-                TestEnvironment.WithModalAnswer(
+                ModalDialogs.WithModalAnswer(
                     form => TestEnvironment.AnswerFileDialog(form, Path.Combine(TestEnvironment.Iec103Folder, "Feeder A.k3v")),
                     () => CommandManager.GetCommand("NodeAddExistingFile").Execute());
 
@@ -64,7 +64,7 @@ namespace SystemsModule.Tests
         /// </summary>
         private static void RunAnswered(string command)
         {
-            TestEnvironment.WithModalAnswer(TestEnvironment.Accept, () => CommandManager.GetCommand(command).Execute());
+            ModalDialogs.WithModalAnswer(TestEnvironment.Accept, () => CommandManager.GetCommand(command).Execute());
         }
 
         /// <summary>The name and value of each setting the editor shows.</summary>
@@ -121,7 +121,7 @@ namespace SystemsModule.Tests
                 SystemFixture.Select(fileB);
                 string shown = string.Empty;
                 Studio.View.Module.Document.DocumentCompare document = null;
-                TestEnvironment.WithModalAnswer(form => { shown += TestEnvironment.Texts(form); TestEnvironment.Accept(form); }, () =>
+                ModalDialogs.WithModalAnswer(form => { shown += TestEnvironment.Texts(form); TestEnvironment.Accept(form); }, () =>
                 {
                     CommandManager.GetCommand("CompareSettingsFiles").Execute();
                     document = (Studio.View.Module.Document.DocumentCompare)sDockPanel.Contents.Single(c => c is Studio.View.Module.Document.DocumentCompare);
@@ -150,7 +150,7 @@ namespace SystemsModule.Tests
         private static string RunWithFile(string command, string choice, string path)
         {
             string shown = string.Empty;
-            TestEnvironment.WithModalAnswer(form =>
+            ModalDialogs.WithModalAnswer(form =>
             {
                 shown += TestEnvironment.Texts(form);
                 RadioButton option = TestEnvironment.AllControls(form).OfType<RadioButton>().FirstOrDefault(r => r.Text == choice);

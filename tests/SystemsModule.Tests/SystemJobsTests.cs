@@ -237,7 +237,7 @@ namespace SystemsModule.Tests
                     system.AddIec103Device(system.AddBay("North", "110kV", "Feeder 1"), "Relay A");
                     Assert.NotNull(system.StorageProxy);
 
-                    TestEnvironment.WithModalAnswer(form =>
+                    ModalDialogs.WithModalAnswer(form =>
                     {
                         shown.Add(string.Join("|", form.Controls.Find("mTextLabel", true).Select(c => c.Text)));
                         form.Close();
