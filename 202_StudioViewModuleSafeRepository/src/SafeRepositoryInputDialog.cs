@@ -19,7 +19,7 @@ namespace Studio.View.Module.SafeRepository
 
 		public SafeRepositoryInputDialog(string title, string firstLabel, string first, string secondLabel, string second, bool hideSecond)
 		{
-			TableLayoutPanel layout = new TableLayoutPanel { Dock = DockStyle.Fill, ColumnCount = 2, Padding = new Padding(8) };
+			TableLayoutPanel layout = new TableLayoutPanel { Dock = DockStyle.Fill, ColumnCount = 2, RowCount = 3, Padding = new Padding(8) };
 			layout.ColumnStyles.Add(new ColumnStyle(SizeType.AutoSize));
 			layout.ColumnStyles.Add(new ColumnStyle(SizeType.Percent, 100F));
 			mFirstBox = new TextBox { Name = "mFirstBox", Dock = DockStyle.Fill, Text = first };
