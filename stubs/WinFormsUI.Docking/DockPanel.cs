@@ -176,10 +176,16 @@ namespace WinFormsUI.Docking
                 active.Activate();
         }
 
-        /// <summary>Resumes the panel's layout and, with allWindows, that of its floating windows.</summary>
+        /// <summary>
+        /// Resumes the panel's layout and, with allWindows, that of its floating windows. A pane docked beside
+        /// another while the layout was suspended got its part of that pane's size before the areas had theirs:
+        /// it takes it again now.
+        /// </summary>
         public void ResumeLayout(bool performLayout, bool allWindows)
         {
             ResumeLayout(performLayout);
+            foreach (DockPane pane in mPanes.Where(p => p.BesidePane != null))
+                pane.Size = new Size((int)((pane.Width + pane.BesidePane.Width) * pane.Proportion), (int)((pane.Height + pane.BesidePane.Height) * pane.Proportion));
             if (allWindows)
                 foreach (DockPane pane in mPanes.Where(p => p.DockState == DockState.Float))
                     pane.Parent.ResumeLayout(performLayout);
