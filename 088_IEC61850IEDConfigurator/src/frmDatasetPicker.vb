@@ -123,6 +123,8 @@ Public Class frmDatasetPicker
     End Sub
 
     Private Sub tvModel_BeforeCheck(sender As Object, e As TreeViewCancelEventArgs) Handles tvModel.BeforeCheck
+        ' IED, LD and LN nodes stay unticked, as their hidden checkboxes keep them on Windows.
+        If e.Node.Level < 3 Then e.Cancel = True : Return
         ' set children
         If Not e.Node.Checked Then
             Dim SelNodeRef As String = Convert_to_ObjRef(e.Node)

@@ -770,6 +770,7 @@ Partial Class frmMCLEditor
         Me.mnuMain.Items.Add(Me.mnuMain_File)
         Me.mnuMain_File.Name = "mnuMain_File"
         Me.mnuMain_File.Text = "File"
+        Me.mnuMain_File.MergeAction = System.Windows.Forms.MergeAction.MatchOnly
         Me.mnuMain_File.DropDownItems.Add(Me.FileMain_Save_Seperator)
         Me.FileMain_Save_Seperator.Name = "FileMain_Save_Seperator"
         Me.mnuMain_File.DropDownItems.Add(Me.mnuMain_File_Save)
@@ -796,6 +797,7 @@ Partial Class frmMCLEditor
         Me.mnuMain.Items.Add(Me.mnuMain_View)
         Me.mnuMain_View.Name = "mnuMain_View"
         Me.mnuMain_View.Text = "View"
+        Me.mnuMain_View.MergeAction = System.Windows.Forms.MergeAction.MatchOnly
         Me.mnuMain_Configuration.DropDownItems.Add(Me.mnuMain_Device_Validate)
         Me.mnuMain_Device_Validate.Name = "mnuMain_Device_Validate"
         Me.mnuMain_Device_Validate.Text = "Validate"
@@ -822,6 +824,7 @@ Partial Class frmMCLEditor
         Me.mnuMain.Items.Add(Me.mnuMain_Tools)
         Me.mnuMain_Tools.Name = "mnuMain_Tools"
         Me.mnuMain_Tools.Text = "Tools"
+        Me.mnuMain_Tools.MergeAction = System.Windows.Forms.MergeAction.MatchOnly
         Me.mnuMain_Tools.DropDownItems.Add(Me.mnuMain_Tools_ExportConfigSummary)
         Me.mnuMain_Tools_ExportConfigSummary.Name = "mnuMain_Tools_ExportConfigSummary"
         Me.mnuMain_Tools_ExportConfigSummary.Text = "Export config summary"
