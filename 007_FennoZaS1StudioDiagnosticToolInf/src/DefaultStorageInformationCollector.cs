@@ -89,7 +89,7 @@ namespace FennoZa.S1.Studio.DiagnosticTool.Information
         string GetTestDatabasePath()
         {
             // Template exists?
-            string path = @"Database\empty.mdb";
+            string path = Path.Combine("Database", "empty.mdb");
             if (Verify(!File.Exists(path), "Test Storage Template cannot be found.", path + " file does not exist."))
             {
                 return String.Empty;
@@ -164,7 +164,7 @@ namespace FennoZa.S1.Studio.DiagnosticTool.Information
 
 			// A null or empty password falls back to the built-in default.
 			if (String.IsNullOrEmpty(password))
-				password = "DATABASE_PASSWORD_PLACEHOLDER";
+				password = "*_*_*";
 
 			StringBuilder builder = new StringBuilder();
 			builder.Append(@"Provider=Microsoft.Jet.OLEDB.4.0;");

@@ -99,9 +99,9 @@ namespace Tools.Tests
             Assert.Equal(Environment.MachineName, Value(report, "System Preferences", "Machine name"));
             Assert.StartsWith("SOURCES_NAME=Microsoft.Jet.OLEDB.4.0;", Value(report, "OLE DB Providers", "0"));
             Assert.Equal(new FileInfo(template).Length.ToString(), Value(report, "Storage Template Information", "Default Storage Template size"));
-            // The collector opens the template with a default password of its own, which is not the
-            // template's (that of every system, *_*_*): Jet refuses it and the report gives its error.
-            Assert.Equal("3031", Value(report, "Storage Template Information", "Default Storage Template OleDbError SQL State"));
+            // Both templates, the installed one and the one beside the tool, open with the empty storage's password.
+            Assert.Equal("Valid", Value(report, "Storage Template Information", "Default Storage Template connection"));
+            Assert.Equal("Valid", Value(report, "Storage Template Information", "Test Storage Template connection"));
         }
 
         /// <summary>
