@@ -206,7 +206,7 @@ namespace CourierModule.Tests
 
                 Assert.Single(port.Elements.OfType<DataConnectionFolder>());
                 Assert.Equal(new[] { FileFolderEnum.Settings, FileFolderEnum.BinaryPsl, FileFolderEnum.MenuTemplates, FileFolderEnum.Events,
-                        FileFolderEnum.CourierCfg, FileFolderEnum.Readout, FileFolderEnum.PSL, FileFolderEnum.Menu }.Select(f => (int)f),
+                        FileFolderEnum.DR, FileFolderEnum.Readout, FileFolderEnum.PSL, FileFolderEnum.Menu }.Select(f => (int)f),
                     port.Elements.OfType<DataFileFolder>().Select(f => f.FolderTypeId));
             }
             finally
@@ -214,6 +214,25 @@ namespace CourierModule.Tests
                 container.UnloadStorage(storage);
                 Directory.Delete(root, true);
             }
+        }
+
+        /// <summary>
+        /// The disturbance-record folder the Courier driver gives a P141 relay's port is shown in the tree
+        /// by the Courier disturbance helper, whose node carries the extract command.
+        /// </summary>
+        [Fact]
+        public void P141DisturbanceFolder_IsShownByTheCourierDisturbanceHelper()
+        {
+            TestEnvironment.Init();
+            TestEnvironment.LoadDrivers();
+            NodeHelperCollection helpers = TestEnvironment.InstallModules().General.NodeHelpers;
+            DataDevice device = new DataDevice(null) { ProtocolType = Courier, Type = "P141" };
+            DataDevicePort port = new DataDevicePort(-1, Courier, true, device);
+
+            DataFileFolder folder = TestEnvironment.Facade.Drivers.GetManager(Courier).PrepareDevicePortFolders(port).Single(f => f.Filter == "*.cfg");
+
+            Assert.IsType<CourierDRFolderNodeHelper>(helpers[folder.TypeId]);
+            Assert.NotNull(helpers[folder.TypeId].CreateTLVElement(folder));
         }
 
         private static DataFileFolder AddFolder(DataDevicePort port, FileFolderEnum type, string filter)

@@ -94,7 +94,7 @@ namespace Drivers.Tests
             var port = new DataDevicePort(4, (int)ProtocolTypeEnum.Modbus, true, device);
             port.Elements.Add(new DataFileFolder(5, (int)FileFolderEnum.EventLogs, "Events", "Events", "", "*.eve", port));
             Assert.Equal(
-                new[] { (int)FileFolderEnum.Settings + ":*.set", (int)FileFolderEnum.DisturbanceRecords + ":*.cfg", (int)FileFolderEnum.Readout + ":*.mea;*.csv" },
+                new[] { (int)FileFolderEnum.Settings + ":*.set", (int)FileFolderEnum.DR + ":*.cfg", (int)FileFolderEnum.Readout + ":*.mea;*.csv" },
                 Folders(manager, port));
         }
 

@@ -199,5 +199,21 @@ namespace Drivers.Tests
             var file = (Studio.Data.Driver.File.AFileIO)manager.GetFileWrapper(settings, (DataDevice)port.Parent, FileFolderEnum.Setting, true);
             Assert.NotEqual(0, file.Read());
         }
+
+        /// <summary>
+        /// A Modbus relay's disturbance-record folder has the type of the disturbance folder the program
+        /// shows (DR); the started driver offers that feature, serves the folder and gives its record file.
+        /// </summary>
+        [Fact]
+        public void ModbusDisturbanceFolderIsTheOneTheDriverServes()
+        {
+            IDriverManager manager = StartDriver("Studio.Data.Driver.Modbus");
+            DataDevicePort port = Port((int)ProtocolTypeEnum.Modbus, "P12x", "P123");
+            DataFileFolder folder = manager.PrepareDevicePortFolders(port).Single(f => f.FolderTypeId == (int)FileFolderEnum.DR);
+
+            Assert.Contains(folder.FolderTypeId, manager.GetSupportedFeatures((int)ProtocolTypeEnum.Modbus));
+            Assert.True(manager.IsFeatureSupported(folder, true, true));
+            Assert.IsType<Studio.Data.Driver.File.Modbus.AModbusDRFile>(manager.GetFileWrapper(Path.Combine(mDir, "record.cfg"), (DataDevice)port.Parent, (FileFolderEnum)folder.FolderTypeId, false));
+        }
     }
 }

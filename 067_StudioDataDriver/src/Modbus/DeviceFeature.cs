@@ -10,7 +10,7 @@ namespace Studio.Data.Driver.Modbus
 	{
 		MeasurementSetting = FileFolderEnum.Settings,
 		EventLogs = FileFolderEnum.EventLogs,
-		DisturbanceRecords = FileFolderEnum.DisturbanceRecords,
+		DisturbanceRecords = FileFolderEnum.DR,
 		Readout = FileFolderEnum.Readout
 	}
 }

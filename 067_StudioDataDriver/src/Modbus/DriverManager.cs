@@ -216,9 +216,9 @@ namespace Studio.Data.Driver.Modbus
 				}
 
 				//create basic FileFolder for "Disturbance Records" - "*.cfg"
-				if (!folderTypeIds.Contains((int)Studio.Data.Model.Configuration.FileFolderEnum.DisturbanceRecords))
+				if (!folderTypeIds.Contains((int)Studio.Data.Model.Configuration.FileFolderEnum.DR))
 				{
-					result.Add(new DataFileFolder(-1, (int)Studio.Data.Model.Configuration.FileFolderEnum.DisturbanceRecords, string.Empty, string.Empty, string.Empty, "*.cfg", port));
+					result.Add(new DataFileFolder(-1, (int)Studio.Data.Model.Configuration.FileFolderEnum.DR, string.Empty, string.Empty, string.Empty, "*.cfg", port));
 				}
 
 				//create basic FileFolder for "Readout" - "*.mea;*.csv"
@@ -302,7 +302,7 @@ namespace Studio.Data.Driver.Modbus
 					result1.FilePath = Path.GetDirectoryName(path);
 					result1.FileName = Path.GetFileName(path);
 					return result1;
-				case FileFolderEnum.DisturbanceRecords:
+				case FileFolderEnum.DR:
 					//DR
 					var result2 = new AModbusDRFile();
 					result2.FileName = Path.GetFileName(path);

@@ -163,7 +163,7 @@ namespace Studio.Data.Driver.Modbus
 					return (isTypeSupported & isModelSupported);
 				case (int)FileFolderEnum.Readout:
 					return (isTypeSupported & isModelSupported);
-				case (int)FileFolderEnum.DisturbanceRecords:
+				case (int)FileFolderEnum.DR:
 					return (isTypeSupported & isModelSupported);
 				case (int)FileFolderEnum.EventLogs:
 					return (isTypeSupported & isModelSupported);
