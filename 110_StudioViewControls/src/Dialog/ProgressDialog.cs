@@ -609,7 +609,10 @@ namespace Studio.View.Controls.Dialog
 				mMessageTLP.Dock = DockStyle.Top;
 				mHistoryDataGridView.Dock = DockStyle.Fill;
 				// The form grows by 150 pixels to make room for the history grid, and that size
-				// becomes the minimum.
+				// becomes the minimum. It also widens to the button row, which now shows Copy, and
+				// keeps that width when the log is hidden again.
+				Width += Math.Max(0, mButtonsTLB.PreferredSize.Width - ClientSize.Width);
+				mProgressDialogSizeBeforeResizing.Width = Width;
 				Height += 150;
 				AutoSize = false;
 				MinimumSize = Size;
