@@ -131,7 +131,7 @@ namespace Studio.View.Module.SafeRepository
 						dialog.AddRow(file, file.Name, SafeRepositoryTools.GetFileTypeTranslation(folder.FolderTypeId));
 					}
 				}
-				if (dialog.ShowDialog(ApplicationController.GetActiveForm()) != DialogResult.OK)
+				if (dialog.ShowDialog(ApplicationController.GetActiveForm()) != DialogResult.OK || dialog.CheckedItems.Count == 0)
 				{
 					return;
 				}
