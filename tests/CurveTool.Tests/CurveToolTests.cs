@@ -1,4 +1,5 @@
 using System;
+using System.Drawing;
 using System.IO;
 using System.Linq;
 using System.Windows.Forms;
@@ -180,6 +181,53 @@ namespace CurveTool.Tests
                 main.Close();
                 main.Dispose();
             });
+        }
+
+        [Fact]
+        public void ATableTypedWithThePointerOnItsRowIsTakenWholeIntoTheNewCurve()
+        {
+            WithBoxCloser(() =>
+            {
+                var main = new MainForm();
+                main.Show();
+                MenuItem(main, "menuItem_File_New_InputTable").PerformClick();
+                MenuItem(main, "menuItem_View_ShowCurveDetails").PerformClick();
+                Application.DoEvents();
+
+                // the pointer rests on the curve's row, as after choosing a menu item above it
+                ListView list = FindAll<ListView>(main).Single();
+                Rectangle row = list.Items[0].GetBounds(ItemBoundsPortion.Entire);
+                Cursor.Position = list.PointToScreen(new Point(row.X + 60, row.Y + row.Height / 2));
+
+                DataGridView table = FindAll<DataGridView>(main).Single();
+                table.Rows.Add("1.5", "30");
+                table.Rows.Add("3", "12");
+                table.Rows.Add("8", "5");
+                table.CurrentCell = table.Rows[2].Cells[1];
+                table.BeginEdit(true);
+                Button save = FindAll<Button>(main).Single(b => b.Text == "Save");
+                save.PerformClick();
+
+                // the Save button holds the focus, so the rows typed next reach the table
+                Assert.True(save.Focused);
+                Curve curve = (Curve)list.Items[0].Tag;
+                Assert.Equal(new[] { 1.5, 3, 8 }, curve.Points.Select(p => p.X));
+                Assert.Equal(new[] { 30.0, 12, 5 }, curve.Points.Select(p => p.Y));
+                Assert.True(list.Items[0].Checked);
+                main.Close();
+                main.Dispose();
+            });
+        }
+
+        private static ToolStripItem MenuItem(Control form, string name)
+        {
+            return FindAll<MenuStrip>(form).SelectMany(m => AllItems(m.Items)).Single(i => i.Name == name);
+        }
+
+        private static System.Collections.Generic.IEnumerable<ToolStripItem> AllItems(ToolStripItemCollection items)
+        {
+            return items.Cast<ToolStripItem>().SelectMany(i => new[] { i }.Concat(
+                i is ToolStripMenuItem m ? AllItems(m.DropDownItems) : Enumerable.Empty<ToolStripItem>()));
         }
 
         private static System.Collections.Generic.IEnumerable<T> FindAll<T>(Control parent) where T : Control

@@ -1440,7 +1440,9 @@ namespace Studio.Tools.CCT.View.GraphView
           {
             e.NewValue = e.CurrentValue;
             CurveInfoForm.updateVisibilityAndStateViewCheckboxes();            
+            Curveslist.ItemCheck -= new ItemCheckEventHandler(this.Curveslist_ItemCheck);
             CurveInfoForm.RaiseDataChanged(Curve, eDataModificationMode.eUpdateHeader);
+            Curveslist.ItemCheck += new ItemCheckEventHandler(this.Curveslist_ItemCheck);
           }  
         }
       }

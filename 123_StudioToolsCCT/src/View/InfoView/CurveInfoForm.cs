@@ -74,7 +74,9 @@ namespace Studio.Tools.CCT.View.InfoView
             mDocument.SelectionChange += (s, e) => ShowCurve(e.SelectedCurve);
             chkInputView.CheckedChanged += (s, e) => { if (mCurve != null && mCurve.ShowView != chkInputView.Checked) mDocument.ShowView(mCurve, chkInputView.Checked); };
             chkProductView.CheckedChanged += (s, e) => { if (mCurve != null && mCurve.ShadowCurve != null && mCurve.ShadowCurve.ShowView != chkProductView.Checked) mDocument.ShowView(mCurve.ShadowCurve, chkProductView.Checked); };
-            btnApply.Click += (s, e) => ApplyChanges();
+            // The button takes the focus as a click gives it on Windows: under Mono a click on it leaves the
+            // table's edit box with a focus nothing holds, and the points typed after it are lost.
+            btnApply.Click += (s, e) => { btnApply.Focus(); ApplyChanges(); };
 
             ChangeLanguage(UserCurveTool.Languages.LanguageResources.Manager);
             ShowCurve(mDocument.CurrentSelection);
