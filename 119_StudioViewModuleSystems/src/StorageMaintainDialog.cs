@@ -559,7 +559,7 @@ namespace Studio.View.Module.Systems
 
         private static readonly int MAX_SYSTEM_PATH_LENGTH = 247;
         private static readonly int MAX_TEXT_BOX_PATH_LENGTH = 65;
-        private static string PATH_DELIMITER = @"\";
+        private static string PATH_DELIMITER = Path.DirectorySeparatorChar.ToString();
         private bool mAttach = false;
         private bool isPathChanged = false;
         private bool isNameChanged = false;

@@ -307,8 +307,6 @@ namespace Studio.View.Module.Systems
 
                     // Arguments that cannot be paths are skipped before File.Exists, so flags or
                     // other text never reach the file system.
-                    if (path.IndexOfAny(Path.GetInvalidFileNameChars()) >= 0) 
-                        continue;
                     if (path.IndexOfAny(Path.GetInvalidPathChars()) >= 0) 
                         continue;
                     if (!File.Exists(path))

@@ -59,6 +59,17 @@ namespace SystemsModule.Tests
             }
         }
 
+        [Fact]
+        public void NewSystemDialog_TheTypedNameGivesTheSystemFilesName()
+        {
+            string folder = TestEnvironment.NewTempFolder();
+            using (StorageMaintainDialog dialog = new StorageMaintainDialog("NewSystem", "NewSystem", "NewSystem", string.Empty, System.IO.Path.Combine(folder, "NewSystem.s1s"), false))
+            {
+                dialog.StorageName = "Plant";
+                Assert.Equal(System.IO.Path.Combine(folder, "Plant.s1s"), dialog.StoragePath);
+            }
+        }
+
         internal static MenuStrip NewMenuWithFileMenu()
         {
             ToolStripMenuItem file = new ToolStripMenuItem { Name = "mFileTSMI" };

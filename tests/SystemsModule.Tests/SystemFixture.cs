@@ -20,10 +20,10 @@ namespace SystemsModule.Tests
     {
         public readonly string Folder = TestEnvironment.NewTempFolder();
 
-        public SystemFixture(string name = "Plant")
+        public SystemFixture(string name = "Plant", string fileName = null)
         {
             TestEnvironment.InitDrivers();
-            Storage = NewSystem(name, Path.Combine(Folder, name + ".s1s"));
+            Storage = NewSystem(name, Path.Combine(Folder, (fileName ?? name) + ".s1s"));
         }
 
         public static IContainerFacade Container

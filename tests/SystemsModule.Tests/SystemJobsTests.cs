@@ -7,6 +7,7 @@ using Studio.Data.Facade.Workers;
 using Studio.Data.Model;
 using Studio.Data.Model.Configuration;
 using Studio.View.Module.General.TLV;
+using Studio.View.Module.Systems.Dialogs;
 using Studio.View.Module.Systems.Managers.Compare;
 using Studio.View.Module.Systems.TLV;
 using Studio.View.Module.Systems.Workers;
@@ -129,6 +130,28 @@ namespace SystemsModule.Tests
         }
 
         [Fact]
+        public void ExportSystem_OfASystemNamedOtherThanItsFile_KeepsItsDeviceAndFile()
+        {
+            string archive;
+            using (SystemFixture system = new SystemFixture("Plant", "NewSystem"))
+            {
+                SystemFixture.AddSettingsFile(system.AddIec103Device(system.AddBay("North", "110kV", "Feeder 1"), "Relay A"), "Feeder A.k3v");
+                archive = ExportSystemElement(system, system.Storage);
+            }
+
+            using (SystemFixture other = new SystemFixture("Other"))
+            {
+                string path = other.Storage.Path;
+                SystemFixture.Container.RemoveStorage(other.Storage);
+                bool succeeded;
+                string messages = ImportSystemElements(archive, path, out succeeded);
+                Assert.True(succeeded, messages);
+                DataFile file = SystemFixture.Reopen(path).GetAllChildrenByType<DataFile>().Single();
+                Assert.Equal("Relay A", file.GetFirstParentByType<DataDevice>().Name);
+            }
+        }
+
+        [Fact]
         public void ImportSystemElements_ANameThatExistsAtTheDestination_IsSkippedWithTheProgramsMessage()
         {
             using (SystemFixture system = new SystemFixture())
@@ -197,6 +220,48 @@ namespace SystemsModule.Tests
                 DataFile file = reopened.GetAllChildrenByType<DataFile>().Single();
                 Assert.Equal("Feeder B.k3v", file.Name);
                 Assert.True(File.Exists(Studio.Data.Library.FileUtilities.GetFullPath(file)));
+            }
+        }
+
+        [Fact]
+        public void SynchronizeSystemDialog_CopyAllDifferences_BringsTheOtherSystemsDeviceIn()
+        {
+            string comparedPath;
+            using (SystemFixture compared = new SystemFixture("Site"))
+            {
+                compared.AddIec103Device(compared.AddBay("North", "110kV", "Feeder 1"), "Relay A");
+                comparedPath = compared.Storage.Path;
+            }
+            using (SystemFixture system = new SystemFixture())
+            {
+                string path = system.Storage.Path;
+                SystemFixture.Container.RemoveStorage(system.Storage);
+                // Under Mono the open system's tree throws as it paints a row for an element it
+                // lacks (that row has no font); the program's handler (Program.Main) reports such
+                // an exception and goes on, Mono's own closes every window.
+                System.Threading.ThreadExceptionEventHandler report = (sender, e) => Studio.Logger.EventLogger.Instance.WriteException(e.Exception);
+                Application.ThreadException += report;
+                // The dialog loads the other system and, once shown, compares them behind progress
+                // dialogs that close by themselves; Copy all differences asks first.
+                try
+                {
+                    using (SystemSynchronizationDialog dialog = new SystemSynchronizationDialog(path, comparedPath, TestEnvironment.Facade.Drivers))
+                    {
+                        dialog.Show();
+                        ModalDialogs.WithModalAnswer(form =>
+                        {
+                            if (!(form is Studio.View.Controls.Dialog.ProgressDialog))
+                                TestEnvironment.Accept(form);
+                        }, () => ((ToolStrip)dialog.Controls.Find("mToolStrip", true)[0]).Items["tsbCopyAllDifferences"].PerformClick());
+                        dialog.Close();
+                    }
+                }
+                finally
+                {
+                    Application.ThreadException -= report;
+                }
+
+                Assert.Equal("Relay A", SystemFixture.Reopen(path).GetAllChildrenByType<DataDevice>().Single().Name);
             }
         }
 

@@ -47,7 +47,7 @@ namespace Studio.View.Module.Systems.Workers
                 AddSubtree(selected, kept);
                 for (IElement parent = selected.Parent; parent != null; parent = parent.Parent)
                 {
-                    kept.Add(parent.FullName);
+                    kept.Add(NameBelowStorage(parent));
                 }
             }
 
@@ -102,18 +102,28 @@ namespace Studio.View.Module.Systems.Workers
 
         private static void AddSubtree(IElement element, HashSet<string> kept)
         {
-            kept.Add(element.FullName);
+            kept.Add(NameBelowStorage(element));
             foreach (IElement child in element.Elements)
             {
                 AddSubtree(child, kept);
             }
         }
 
+        /// <summary>
+        /// The element's full name without the storage's own name, which the copy does not share
+        /// (the copy is named after the system's file).
+        /// </summary>
+        private static string NameBelowStorage(IElement element)
+        {
+            int index = element.FullName.IndexOf('\\');
+            return index < 0 ? string.Empty : element.FullName.Substring(index + 1);
+        }
+
         private void DeleteNotKept(StorageManager storageManager, IElement element, HashSet<string> kept)
         {
             foreach (IElement child in element.Elements.ToList())
             {
-                if (kept.Contains(child.FullName))
+                if (kept.Contains(NameBelowStorage(child)))
                 {
                     DeleteNotKept(storageManager, child, kept);
                 }
