@@ -804,7 +804,7 @@ namespace P30DModEditor
             if (_dgvTable != null)
             {
                 iEntriesPerPage = 0;
-                bool bCheckForCheckBoxCell = _dgvTable[0, 0].GetType() == typeof(DataGridViewImageCell);
+                bool bCheckForCheckBoxCell = _dgvTable.Columns[0].CellType == typeof(DataGridViewImageCell);
                 string strTableBodyContent = "";
                 for (iBodyRow = 0; iBodyRow <= _dgvTable.RowCount - 1; iBodyRow++)
                 {
@@ -939,7 +939,7 @@ namespace P30DModEditor
             if ((iMaxColums >= 1) && _dgvTable != null)
             {
                 string strHeader = "";
-                DataGridViewCell dgvCell = (DataGridViewCell)_dgvTable[0, 0];
+                DataGridViewCell dgvCell = _dgvTable.Columns[0].CellTemplate;
                 bool bCheckForCheckBoxCell = dgvCell.GetType() == typeof(DataGridViewImageCell);
                 MigraDocCore.DocumentObjectModel.Tables.Row tableRow = _table.AddRow();
                 tableRow.Shading.Color = MigraDocCore.DocumentObjectModel.Colors.LightGreen;

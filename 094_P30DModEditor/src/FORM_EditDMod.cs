@@ -58,7 +58,7 @@ namespace P30DModEditor
             m_strFontName = _strFontName;
             m_frmParent = _frmParent;
             Text = "Edit data model";
-            ClientSize = new Size(1000, 640);
+            ClientSize = new Size(780, 500);
 
             colChanged.Width = 24;
             colChanged.HeaderText = "";
@@ -112,7 +112,7 @@ namespace P30DModEditor
             splitMain.Panel1.Controls.Add(tvDModTree);
             splitMain.Panel2.Controls.Add(splitRight);
             Controls.Add(splitMain);
-            Load += (s, e) => { splitMain.SplitterDistance = 280; splitRight.SplitterDistance = Math.Max(100, splitRight.Height / 2); };
+            Load += (s, e) => { splitMain.SplitterDistance = 280; splitRight.SplitterDistance = Math.Max(100, splitRight.Height - 400); };
             FormClosed += (s, e) => { if (m_DModGUI != null) { m_DModGUI.FormInitialized = false; } };
         }
 

@@ -235,8 +235,8 @@ namespace P30DModEditor
 
 
         /// <summary>
-        /// True only for a non-empty path that begins with a drive letter, a colon and a backslash
-        /// and passes the character checks. UNC and relative paths give false.
+        /// True only for a non-empty path that begins with a drive letter, a colon and a backslash,
+        /// or is otherwise rooted, and passes the character checks. Relative paths give false.
         /// </summary>
         public bool isPrintFileDefined()
         {
@@ -250,7 +250,7 @@ namespace P30DModEditor
 
 
         /// <summary>
-        /// Examples: "C:\out\dev.xls" passes. "\\srv\x.xls" and "out.xls" fail the drive check.
+        /// Examples: "C:\out\dev.xls" and "/out/dev.xls" pass. "out.xls" fails the root check.
         /// "C:\a*b.xls" and "C:\a:b.xls" fail on '*' and ':' after the first three characters.
         /// </summary>
         private bool IsValidPath(string path)
@@ -259,12 +259,12 @@ namespace P30DModEditor
 
             // starts with drive letter etc.
             Regex driveCheck = new Regex(@"^[a-zA-Z]:\\$");
-            if (!driveCheck.IsMatch(path.Substring(0, 3))) return false;
+            if (!driveCheck.IsMatch(path.Substring(0, 3)) && !Path.IsPathRooted(path)) return false;
 
             //additional checks for file-/dirname ...
             string strTheRest = path.Substring(3, path.Length - 3);
             string strIllegalChars = new string(Path.GetInvalidPathChars());
-            strIllegalChars += ":/?*" + "\"";
+            strIllegalChars += (":/?*" + "\"").Replace(Path.DirectorySeparatorChar.ToString(), "");
 
             Regex badChar = new Regex("[" +
               Regex.Escape(strIllegalChars) + "]");
