@@ -1,7 +1,7 @@
 // Stand-in for COM activation on Windows (Type.GetTypeFromProgID and Marshal.ReleaseComObject of a
 // created object), which Mono lacks ("Unmanaged activation is not supported"): a ProgID names the
 // class of the program whose ProgId attribute or full name it is, so the stand-ins of COM classes
-// plug in. The callers call it, or alias Type/Marshal to it in their project files (044).
+// plug in. The callers call it, or alias Type/Marshal to it in their project files (044, 094).
 using System;
 using System.Collections.Generic;
 using System.IO;

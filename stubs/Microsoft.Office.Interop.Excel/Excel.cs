@@ -139,7 +139,7 @@ namespace Microsoft.Office.Interop.Excel
         internal void WriteTo(StringBuilder sb)
         {
             int iLastRow = -1;
-            int iLastCol = 0;
+            int iLastCol = 1;
             foreach (KeyValuePair<long, object> cell in Values)
             {
                 int row = (int)(cell.Key >> 32);
@@ -148,9 +148,9 @@ namespace Microsoft.Office.Interop.Excel
                 {
                     if (iLastRow >= 0) sb.AppendLine();
                     iLastRow = row;
-                    iLastCol = 0;
+                    iLastCol = 1;
                 }
-                for (; iLastCol < col - 1; iLastCol++) sb.Append('\t');
+                for (; iLastCol < col; iLastCol++) sb.Append('\t');
                 sb.Append(Convert.ToString(cell.Value));
                 iLastCol = col;
             }
