@@ -173,7 +173,7 @@ namespace SystemsModule.Tests
         }
 
         [Fact]
-        public void SynchronizeSystem_CopyAllDifferences_BringsTheComparedSystemsDeviceAndFileIntoTheMainSystem()
+        public void SynchronizeSystemDialog_CopyAllDifferences_BringsTheOtherSystemsDeviceAndFileIn()
         {
             string comparedPath;
             using (SystemFixture compared = new SystemFixture("Site"))
@@ -187,81 +187,25 @@ namespace SystemsModule.Tests
             {
                 system.AddIec103Device(system.AddBay("North", "110kV", "Feeder 1"), "Relay A");
                 string path = system.Storage.Path;
-                // SynchronizeSystem closes the open system; its dialog opens the system's file and
-                // reads the other system into a temporary folder, compares them and copies all
-                // differences (the root entry) into the system's file.
                 SystemFixture.Container.RemoveStorage(system.Storage);
-                StorageManager main = new StorageManager(path);
-                Assert.True(main.InitializeConnection());
-                IElement other;
-                using (LoadSystemWorker load = new LoadSystemWorker(comparedPath, TestEnvironment.NewTempFolder(), TestEnvironment.Facade.Drivers))
+                // The dialog loads the other system and, once shown, compares them behind progress
+                // dialogs that close by themselves; Copy all differences asks first.
+                using (SystemSynchronizationDialog dialog = new SystemSynchronizationDialog(path, comparedPath, TestEnvironment.Facade.Drivers))
                 {
-                    string messages = TestEnvironment.Run(load);
-                    Assert.True(load.Succeeded, messages);
-                    other = load.StorageElement;
+                    dialog.Show();
+                    ModalDialogs.WithModalAnswer(form =>
+                    {
+                        if (!(form is Studio.View.Controls.Dialog.ProgressDialog))
+                            TestEnvironment.Accept(form);
+                    }, () => ((ToolStrip)dialog.Controls.Find("mToolStrip", true)[0]).Items["tsbCopyAllDifferences"].PerformClick());
+                    dialog.Close();
                 }
-                CompareEntry root;
-                using (CompareSystemsWorker compare = new CompareSystemsWorker(main, other, system.General.NodeHelpers))
-                {
-                    TestEnvironment.Run(compare);
-                    Assert.True(compare.Succeeded);
-                    root = (CompareEntry)compare.MainSystemModel.Root.Tag;
-                }
-                Assert.Equal(CompareStatus.NestedDiff, root.Status);
-                using (SynchronizeSystemsWorker sync = new SynchronizeSystemsWorker(new List<CompareEntry> { root }, main))
-                {
-                    string messages = TestEnvironment.Run(sync);
-                    Assert.True(sync.Succeeded, messages);
-                }
-                main.CloseConnection();
 
                 DataStorage reopened = SystemFixture.Reopen(path);
                 Assert.Equal(new[] { "Relay A", "Relay B" }, reopened.GetAllChildrenByType<DataDevice>().Select(d => d.Name).OrderBy(n => n));
                 DataFile file = reopened.GetAllChildrenByType<DataFile>().Single();
                 Assert.Equal("Feeder B.k3v", file.Name);
                 Assert.True(File.Exists(Studio.Data.Library.FileUtilities.GetFullPath(file)));
-            }
-        }
-
-        [Fact]
-        public void SynchronizeSystemDialog_CopyAllDifferences_BringsTheOtherSystemsDeviceIn()
-        {
-            string comparedPath;
-            using (SystemFixture compared = new SystemFixture("Site"))
-            {
-                compared.AddIec103Device(compared.AddBay("North", "110kV", "Feeder 1"), "Relay A");
-                comparedPath = compared.Storage.Path;
-            }
-            using (SystemFixture system = new SystemFixture())
-            {
-                string path = system.Storage.Path;
-                SystemFixture.Container.RemoveStorage(system.Storage);
-                // Under Mono the open system's tree throws as it paints a row for an element it
-                // lacks (that row has no font); the program's handler (Program.Main) reports such
-                // an exception and goes on, Mono's own closes every window.
-                System.Threading.ThreadExceptionEventHandler report = (sender, e) => Studio.Logger.EventLogger.Instance.WriteException(e.Exception);
-                Application.ThreadException += report;
-                // The dialog loads the other system and, once shown, compares them behind progress
-                // dialogs that close by themselves; Copy all differences asks first.
-                try
-                {
-                    using (SystemSynchronizationDialog dialog = new SystemSynchronizationDialog(path, comparedPath, TestEnvironment.Facade.Drivers))
-                    {
-                        dialog.Show();
-                        ModalDialogs.WithModalAnswer(form =>
-                        {
-                            if (!(form is Studio.View.Controls.Dialog.ProgressDialog))
-                                TestEnvironment.Accept(form);
-                        }, () => ((ToolStrip)dialog.Controls.Find("mToolStrip", true)[0]).Items["tsbCopyAllDifferences"].PerformClick());
-                        dialog.Close();
-                    }
-                }
-                finally
-                {
-                    Application.ThreadException -= report;
-                }
-
-                Assert.Equal("Relay A", SystemFixture.Reopen(path).GetAllChildrenByType<DataDevice>().Single().Name);
             }
         }
 

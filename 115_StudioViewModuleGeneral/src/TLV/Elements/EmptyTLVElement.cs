@@ -1,3 +1,4 @@
+using System.Drawing;
 using System.Collections.Generic;
 
 using Studio.Data.Library;
@@ -18,6 +19,7 @@ namespace Studio.View.Module.General.TLV.Elements
             Children = new List<TLVElement>();
             UnsupportedProxyFactory factory = new UnsupportedProxyFactory();
             Data = factory.Create(element);
+            DefaultViewFont = new Font("Tahoma", 8.25f, FontStyle.Regular, GraphicsUnit.Point, ((byte)(238)));
         }
 
         /// <summary>
