@@ -103,7 +103,8 @@ namespace SystemsModule.Tests
         public void ExportSelectedElements_ThenImportThemIntoAnotherSystem_CopiesTheSubstationWithItsDeviceAndFiles()
         {
             string archive;
-            using (SystemFixture system = new SystemFixture())
+            // a system named other than its file: the archive's copy is named after the file
+            using (SystemFixture system = new SystemFixture("Plant", "NewSystem"))
             {
                 DataBay bay = system.AddBay("North", "110kV", "Feeder 1");
                 SystemFixture.AddSettingsFile(system.AddIec103Device(bay, "Relay A"), "Feeder A.k3v");
@@ -126,28 +127,6 @@ namespace SystemsModule.Tests
                 Assert.Equal("Feeder 1", device.Parent.Name);
                 DataFile file = device.GetAllChildrenByType<DataFile>().Single();
                 Assert.True(File.Exists(Studio.Data.Library.FileUtilities.GetFullPath(file)));
-            }
-        }
-
-        [Fact]
-        public void ExportSystem_OfASystemNamedOtherThanItsFile_KeepsItsDeviceAndFile()
-        {
-            string archive;
-            using (SystemFixture system = new SystemFixture("Plant", "NewSystem"))
-            {
-                SystemFixture.AddSettingsFile(system.AddIec103Device(system.AddBay("North", "110kV", "Feeder 1"), "Relay A"), "Feeder A.k3v");
-                archive = ExportSystemElement(system, system.Storage);
-            }
-
-            using (SystemFixture other = new SystemFixture("Other"))
-            {
-                string path = other.Storage.Path;
-                SystemFixture.Container.RemoveStorage(other.Storage);
-                bool succeeded;
-                string messages = ImportSystemElements(archive, path, out succeeded);
-                Assert.True(succeeded, messages);
-                DataFile file = SystemFixture.Reopen(path).GetAllChildrenByType<DataFile>().Single();
-                Assert.Equal("Relay A", file.GetFirstParentByType<DataDevice>().Name);
             }
         }
 
