@@ -229,7 +229,7 @@ namespace P30DModEditor
                 return;
             }
             m_DModGUI.setMPDefaultValue(_decNewValue);
-            string strValue = m_DModGUI.getMPDefaultRegValue(m_DModGUI.getCurrentMPItem().iRecNr);
+            string strValue = m_DModGUI.getMPDefaultRegValue(m_DModGUI.getCurrentMPItem().iRecNr, false);
             m_DModGUI.storeUsrDefItem(CDModGUI.enChangeItemType.ITP_UsrDefValue, m_DModGUI.getMPDefaultRefValue(), strValue);
             itemWritten();
         }
@@ -252,8 +252,8 @@ namespace P30DModEditor
         }
 
         /// <summary>
-        /// writes description, write protection and invisibility of the selected parameter into
-        /// the data model; a value is written by its own control (OK)
+        /// writes description, write protection and invisibility of the selected parameter and
+        /// the value its value control holds into the data model
         /// </summary>
         private void applyItem()
         {
@@ -277,7 +277,9 @@ namespace P30DModEditor
                 m_DModGUI.storeUsrDefItem(CDModGUI.enChangeItemType.ITP_UsrDefInvFlag, csInvisible);
                 if (csInvisible == CheckState.Checked) { m_DModGUI.setMPInvisibleFlag(); } else { m_DModGUI.resetMPInvisible(); }
             }
-            itemWritten();
+            if (ucAnalogValue != null) { closeAnalogValue(m_DModGUI.getMPValue(ucAnalogValue.getDefaultValue()), true); }
+            else if (ucSelectionTable != null) { closeSelectionTable(0, true); }
+            else { itemWritten(); }
         }
 
         /// <summary>

@@ -121,6 +121,31 @@ namespace MelbeZo.Tests
             allControls(form).OfType<Button>().First(b => b.Text.Replace("&", "") == text).PerformClick();
         }
 
+        [Fact]
+        public void ApplyWritesTheValueSetInTheValueEditor()
+        {
+            CDModGUI gui = new CDModGUI();
+            gui.setDModFile(DModFileBuilder.Write(m_strDir, "gpx63002.660"));
+            gui.AllowFreeDModName();
+            Assert.Equal(0, gui.openDModFile());
+
+            using (FORM_EditDMod form = new FORM_EditDMod("DejaVu Sans", null))
+            {
+                form.createDModTree(gui);
+                form.Show();
+                Assert.True(form.selectParameter(1));
+                Application.DoEvents();
+
+                // Pickup: 25 in the New Value box, New Default, Apply
+                UserControl ucValue = (UserControl)field(form, "ucAnalogValue");
+                allControls(ucValue).OfType<NumericUpDown>().Single().Value = 25m;
+                allControls(ucValue).OfType<Button>().Single().PerformClick();
+                ((Button)field(form, "btnApply")).PerformClick();
+            }
+            // one decimal place: 25.0 is stored as 250
+            Assert.Equal(250, gui.getDModLink().getValue(1));
+        }
+
         [System.Runtime.InteropServices.DllImport("__Internal")]
         private static extern int mono_runtime_set_main_args(int argc, string[] argv);
 
