@@ -240,5 +240,50 @@ namespace SystemsModule.Tests
             }
             Assert.Equal(new[] { Melrovex.Globalization.LanguageResources.GetString("ConvertNoSettingsFiles") + "." }, shown);
         }
+
+        /// <summary>
+        /// The explorer's Rename of a system: the general module's UpdateNode, which unloads the
+        /// system, renames its file through the container and loads it again (the Systems module's
+        /// handlers), then updates the system's record.
+        /// </summary>
+        [Fact]
+        public void RenameSystem_TheFileFolderAndNameFollowWithoutAnErrorBox()
+        {
+            MenuStrip mainMenu = ModuleTests.NewMenuWithFileMenu();
+            TestEnvironment.Sites.RegisterSite(Studio.Infrastructure.KnownExtensionSites.MainMenuStrip, mainMenu);
+            TestEnvironment.Sites.RegisterSite(Studio.Infrastructure.KnownExtensionSites.StartPageMainMenuStrip, ModuleTests.NewMenuWithFileMenu());
+            var module = new Studio.View.Module.Systems.ViewModule();
+            List<string> shown = new List<string>();
+            try
+            {
+                Assert.True(module.Install());
+                using (SystemFixture system = new SystemFixture("Works"))
+                {
+                    system.AddBay("North", "110kV", "Feeder 1");
+
+                    // the progress dialog of the system's loading closes by itself
+                    ModalDialogs.WithModalAnswer(form =>
+                    {
+                        if (form is Studio.View.Controls.Dialog.ProgressDialog)
+                            return;
+                        shown.Add(string.Join("|", form.Controls.Find("mTextLabel", true).Select(c => c.Text)));
+                        form.Close();
+                    }, () => system.General.UpdateNode(system.StorageProxy, "Plant", string.Empty));
+
+                    Assert.Empty(shown);
+                    Assert.Equal("Plant", system.Storage.Name);
+                    Assert.Equal(Path.Combine(system.Folder, "Plant.s1s"), system.Storage.Path);
+                    Assert.False(Directory.Exists(Path.Combine(system.Folder, "Works_s1s")));
+                    Assert.Equal(new[] { "North" }, SystemFixture.Reopen(system.Storage).Elements.Cast<IElement>().Select(e => e.Name));
+                    Assert.True(Directory.Exists(Path.Combine(system.Folder, "Plant_s1s", "North", "110kV", "Feeder 1")));
+                }
+            }
+            finally
+            {
+                module.Uninstall();
+                TestEnvironment.Sites.UnregisterSite(Studio.Infrastructure.KnownExtensionSites.MainMenuStrip);
+                TestEnvironment.Sites.UnregisterSite(Studio.Infrastructure.KnownExtensionSites.StartPageMainMenuStrip);
+            }
+        }
     }
 }

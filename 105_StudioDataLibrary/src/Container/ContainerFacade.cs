@@ -460,9 +460,13 @@ namespace Studio.Data.Library.Container
                     // A change of letter case alone never renames on disk.
                     if (!string.Equals(elementShadow.Name, element.Name, StringComparison.OrdinalIgnoreCase))
                     {
-                        // A storage's folder is named after its database file, not its label.
+                        // A storage's folder is named after its database file, not its label; once
+                        // RenameStorage has moved it with the file, the shadow's folder is gone.
                         DataStorage storage = element as DataStorage;
-                        mFileAdapter.Rename(elementShadow, storage == null ? element.Name : Path.GetFileName(FileSystemAdapter.GetStorageDataFolderPath(storage)));
+                        if (storage == null || mFileAdapter.Exists(elementShadow))
+                        {
+                            mFileAdapter.Rename(elementShadow, storage == null ? element.Name : Path.GetFileName(FileSystemAdapter.GetStorageDataFolderPath(storage)));
+                        }
                     }
 
                     if (adapter != null)
