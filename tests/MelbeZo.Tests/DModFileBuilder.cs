@@ -24,7 +24,8 @@ namespace MelbeZo.Tests
             d.AdrTyp = adrTyp; d.VarTyp = varTyp;
             d.TabStart = tabStart; d.TabEnd = tabEnd;
             d.Min = min; d.Max = max; d.GrundWert = def;
-            d.VobMult = 10000; d.Nachkomma = 1;
+            // VOB value = raw value * VobMult / 10000; analog values have one decimal place, selections none
+            d.VobMult = 1000; d.Nachkomma = tabStart == 0xFFFF ? 1 : 0;
             d.MasterMP = 0xFFFF; d.SWKonfigMP = 0xFFFF; d.SonderMP = 0xFFFF; d.MasterMPinv = 0xFFFF; d.UrsMP = 0xFFFF;
             return d;
         }
@@ -44,8 +45,8 @@ namespace MelbeZo.Tests
             dataModel.CMPDescr[] mps =
             {
                 mp(100, 1, "MAIN", "General enable", "Freigabe", (int)dataModel.TenAddressTypes.AUSWAHLE, (int)dataModel.TenMPAType.UINT16, 0, 1, 0, 1, 0, ""),
-                mp(100, 2, "DTOC", "Pickup", "Ansprechwert", 0, (int)dataModel.TenMPAType.UINT16, 0xFFFF, 0xFFFF, 1, 400, 20, "A"),
-                mp(100, 3, "DTOC", "Delay", "Verzoegerung", 0, (int)dataModel.TenMPAType.UINT16, 0xFFFF, 0xFFFF, 0, 100, 5, "s"),
+                mp(100, 2, "DTOC", "Pickup", "Ansprechwert", 0, (int)dataModel.TenMPAType.UINT16, 0xFFFF, 0xFFFF, 10, 4000, 200, "A"),
+                mp(100, 3, "DTOC", "Delay", "Verzoegerung", 0, (int)dataModel.TenMPAType.UINT16, 0xFFFF, 0xFFFF, 0, 1000, 50, "s"),
             };
             mps[2].AttribReadWrite = 0x0001;
             table(bin, 10, dm.getSizeOfMPDescr(), mps.Length, (i, buf) => dm.writeMPrecord2ByteBuf(mps[i], ref buf));
