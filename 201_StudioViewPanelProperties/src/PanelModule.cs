@@ -21,6 +21,10 @@ namespace Studio.View.Panel.Properties
 
 		private ToolStripMenuItem mShortcutTSMI;
 
+		// the selected element as it was before the grid wrote an edit to it (Mono's
+		// PropertyValueChangedEventArgs.OldValue holds the new value)
+		private IElement mFormerData;
+
 		public PanelModule() : base(new PanelProperties())
 		{
 		}
@@ -45,6 +49,7 @@ namespace Studio.View.Panel.Properties
 			DataFacade.SelectionChanged += OnSelectionChanged;
 			DataFacade.ElementNeedsRefresh += OnElementNeedsRefresh;
 			TypedPanel.PropertyGrid.PropertyValueChanged += OnPropertyValueChanged;
+			TypedPanel.PropertyGrid.Enter += KeepFormerData;
 			TypedPanel.SelectedObject = DataFacade.SelectedElement;
 		}
 
@@ -53,6 +58,7 @@ namespace Studio.View.Panel.Properties
 			DataFacade.SelectionChanged -= OnSelectionChanged;
 			DataFacade.ElementNeedsRefresh -= OnElementNeedsRefresh;
 			TypedPanel.PropertyGrid.PropertyValueChanged -= OnPropertyValueChanged;
+			TypedPanel.PropertyGrid.Enter -= KeepFormerData;
 			ExtenstionSites.UnregisterSite(KnownExtensionSites.PanelProperties);
 			UninstallViewShortcut(mShortcutTSMI);
 			CommandManager.GetCommand(CommandDefinitions.PanelPropertiesShow).InvokerRemove(mShortcutTSMI);
@@ -66,6 +72,13 @@ namespace Studio.View.Panel.Properties
 		private void OnSelectionChanged(object sender, EventArgs<IElementProxy> e)
 		{
 			TypedPanel.SelectedObject = e.Content;
+			KeepFormerData(sender, e);
+		}
+
+		private void KeepFormerData(object sender, EventArgs e)
+		{
+			IElementProxy proxy = TypedPanel.SelectedObject as IElementProxy;
+			mFormerData = proxy == null || proxy.Data == null ? null : (IElement)proxy.Data.Clone();
 		}
 
 		private void OnElementNeedsRefresh(object sender, EventArgs<IElementProxy> e)
@@ -79,30 +92,31 @@ namespace Studio.View.Panel.Properties
 		/// <summary>
 		/// Saves an edited property: a new name or description goes through the general module's
 		/// UpdateNode (its checks, the folder rename), as the explorer's in-place rename does; any
-		/// other property is written to the system with the element's former state.
+		/// other property is written to the system with the element's former state, kept when the
+		/// element is selected, when the grid takes the focus and after each edit.
 		/// </summary>
 		private void OnPropertyValueChanged(object sender, PropertyValueChangedEventArgs e)
 		{
 			IElementProxy proxy = TypedPanel.SelectedObject as IElementProxy;
 			PropertyDescriptor property = e.ChangedItem.PropertyDescriptor;
-			if (proxy == null || proxy.Data == null || property == null)
+			if (proxy == null || proxy.Data == null || property == null || mFormerData == null)
 			{
 				return;
 			}
 			object value = property.GetValue(proxy);
-			property.SetValue(proxy, e.OldValue);
 			ViewModule general = ViewModulesCollection.Instance.Contains(GeneralViewModuleName) ? ViewModulesCollection.Instance[GeneralViewModuleName] as ViewModule : null;
 			if ((property.Name == "Name" || property.Name == "Description") && general != null)
 			{
+				proxy.Data.Name = mFormerData.Name;
+				proxy.Data.Description = mFormerData.Description;
 				general.UpdateNode(proxy, property.Name == "Name" ? (string)value : proxy.Data.Name,
 					property.Name == "Description" ? (string)value : proxy.Data.Description);
 			}
 			else
 			{
-				IElement shadow = (IElement)proxy.Data.Clone();
-				property.SetValue(proxy, value);
-				DataFacade.MainContainer.Update(shadow, proxy.Data);
+				DataFacade.MainContainer.Update(mFormerData, proxy.Data);
 			}
+			KeepFormerData(sender, e);
 			TypedPanel.PropertyGrid.Refresh();
 		}
 
