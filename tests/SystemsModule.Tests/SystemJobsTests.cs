@@ -244,7 +244,7 @@ namespace SystemsModule.Tests
         /// <summary>
         /// The explorer's Rename of a system: the general module's UpdateNode, which unloads the
         /// system, renames its file through the container and loads it again (the Systems module's
-        /// handlers), then updates the system's record.
+        /// handlers), then updates the system's record; then the Properties panel's rename.
         /// </summary>
         [Fact]
         public void RenameSystem_TheFileFolderAndNameFollowWithoutAnErrorBox()
@@ -274,8 +274,19 @@ namespace SystemsModule.Tests
                     Assert.Equal("Plant", system.Storage.Name);
                     Assert.Equal(Path.Combine(system.Folder, "Plant.s1s"), system.Storage.Path);
                     Assert.False(Directory.Exists(Path.Combine(system.Folder, "Works_s1s")));
+
+                    // the Properties panel's Name: the grid has written the new name when it reports the
+                    // change, and Mono's event gives the new name as the old value too
+                    var panel = new Studio.View.Panel.Properties.PanelModule();
+                    var proxy = system.StorageProxy;
+                    Invoke(panel, "OnSelectionChanged", new Melrovex.Common.EventArgs<Studio.Data.Library.IElementProxy>(proxy));
+                    proxy.Name = "Mill";
+                    ModalDialogs.WithModalAnswer(form => { if (!(form is Studio.View.Controls.Dialog.ProgressDialog)) form.Close(); },
+                        () => Invoke(panel, "OnPropertyValueChanged", new PropertyValueChangedEventArgs(new NameItem(proxy), "Mill")));
+                    Assert.Equal(Path.Combine(system.Folder, "Mill.s1s"), system.Storage.Path);
+                    Assert.False(Directory.Exists(Path.Combine(system.Folder, "Plant_s1s")));
                     Assert.Equal(new[] { "North" }, SystemFixture.Reopen(system.Storage).Elements.Cast<IElement>().Select(e => e.Name));
-                    Assert.True(Directory.Exists(Path.Combine(system.Folder, "Plant_s1s", "North", "110kV", "Feeder 1")));
+                    Assert.True(Directory.Exists(Path.Combine(system.Folder, "Mill_s1s", "North", "110kV", "Feeder 1")));
                 }
             }
             finally
@@ -284,6 +295,25 @@ namespace SystemsModule.Tests
                 TestEnvironment.Sites.UnregisterSite(Studio.Infrastructure.KnownExtensionSites.MainMenuStrip);
                 TestEnvironment.Sites.UnregisterSite(Studio.Infrastructure.KnownExtensionSites.StartPageMainMenuStrip);
             }
+        }
+
+        private static void Invoke(object target, string method, params object[] args)
+        {
+            target.GetType().GetMethod(method, System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic).Invoke(target, new object[] { null }.Concat(args).ToArray());
+        }
+
+        /// <summary>The grid's row of an element's Name.</summary>
+        private class NameItem : GridItem
+        {
+            private readonly object mProxy;
+            public NameItem(object proxy) { mProxy = proxy; }
+            public override GridItemCollection GridItems { get { return null; } }
+            public override GridItemType GridItemType { get { return GridItemType.Property; } }
+            public override string Label { get { return "Name"; } }
+            public override GridItem Parent { get { return null; } }
+            public override System.ComponentModel.PropertyDescriptor PropertyDescriptor { get { return System.ComponentModel.TypeDescriptor.GetProperties(mProxy)["Name"]; } }
+            public override object Value { get { return PropertyDescriptor.GetValue(mProxy); } }
+            public override bool Select() { return false; }
         }
     }
 }
