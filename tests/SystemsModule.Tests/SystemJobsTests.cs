@@ -212,14 +212,9 @@ namespace SystemsModule.Tests
         [Fact]
         public void ConvertSettingsFiles_OfASystemWithoutSettingsFiles_IsRefusedWithTheProgramsMessage()
         {
-            MenuStrip mainMenu = ModuleTests.NewMenuWithFileMenu();
-            TestEnvironment.Sites.RegisterSite(Studio.Infrastructure.KnownExtensionSites.MainMenuStrip, mainMenu);
-            TestEnvironment.Sites.RegisterSite(Studio.Infrastructure.KnownExtensionSites.StartPageMainMenuStrip, ModuleTests.NewMenuWithFileMenu());
-            var module = new Studio.View.Module.Systems.ViewModule();
             List<string> shown = new List<string>();
-            try
+            WithSystemsModule(() =>
             {
-                Assert.True(module.Install());
                 using (SystemFixture system = new SystemFixture())
                 {
                     system.AddIec103Device(system.AddBay("North", "110kV", "Feeder 1"), "Relay A");
@@ -231,13 +226,7 @@ namespace SystemsModule.Tests
                         form.Close();
                     }, () => Studio.Infrastructure.CommandManager.GetCommand("ConvertSettingsFiles").Execute());
                 }
-            }
-            finally
-            {
-                module.Uninstall();
-                TestEnvironment.Sites.UnregisterSite(Studio.Infrastructure.KnownExtensionSites.MainMenuStrip);
-                TestEnvironment.Sites.UnregisterSite(Studio.Infrastructure.KnownExtensionSites.StartPageMainMenuStrip);
-            }
+            });
             Assert.Equal(new[] { Melrovex.Globalization.LanguageResources.GetString("ConvertNoSettingsFiles") + "." }, shown);
         }
 
@@ -249,14 +238,9 @@ namespace SystemsModule.Tests
         [Fact]
         public void RenameSystem_TheFileFolderAndNameFollowWithoutAnErrorBox()
         {
-            MenuStrip mainMenu = ModuleTests.NewMenuWithFileMenu();
-            TestEnvironment.Sites.RegisterSite(Studio.Infrastructure.KnownExtensionSites.MainMenuStrip, mainMenu);
-            TestEnvironment.Sites.RegisterSite(Studio.Infrastructure.KnownExtensionSites.StartPageMainMenuStrip, ModuleTests.NewMenuWithFileMenu());
-            var module = new Studio.View.Module.Systems.ViewModule();
             List<string> shown = new List<string>();
-            try
+            WithSystemsModule(() =>
             {
-                Assert.True(module.Install());
                 using (SystemFixture system = new SystemFixture("Works"))
                 {
                     system.AddBay("North", "110kV", "Feeder 1");
@@ -288,6 +272,19 @@ namespace SystemsModule.Tests
                     Assert.Equal(new[] { "North" }, SystemFixture.Reopen(system.Storage).Elements.Cast<IElement>().Select(e => e.Name));
                     Assert.True(Directory.Exists(Path.Combine(system.Folder, "Mill_s1s", "North", "110kV", "Feeder 1")));
                 }
+            });
+        }
+
+        /// <summary>Runs the body with the Systems module installed on the program's main menus.</summary>
+        private static void WithSystemsModule(System.Action body)
+        {
+            TestEnvironment.Sites.RegisterSite(Studio.Infrastructure.KnownExtensionSites.MainMenuStrip, ModuleTests.NewMenuWithFileMenu());
+            TestEnvironment.Sites.RegisterSite(Studio.Infrastructure.KnownExtensionSites.StartPageMainMenuStrip, ModuleTests.NewMenuWithFileMenu());
+            var module = new Studio.View.Module.Systems.ViewModule();
+            try
+            {
+                Assert.True(module.Install());
+                body();
             }
             finally
             {
