@@ -99,7 +99,7 @@ namespace Studio.View.Panel.Properties
 		{
 			IElementProxy proxy = TypedPanel.SelectedObject as IElementProxy;
 			PropertyDescriptor property = e.ChangedItem.PropertyDescriptor;
-			if (proxy == null || proxy.Data == null || property == null || mFormerData == null)
+			if (proxy == null || proxy.Data == null || property == null)
 			{
 				return;
 			}
