@@ -48,7 +48,7 @@ namespace Studio.View.Panel.Properties
 			InstallViewShortcut(mShortcutTSMI);
 			DataFacade.SelectionChanged += OnSelectionChanged;
 			DataFacade.ElementNeedsRefresh += OnElementNeedsRefresh;
-			TypedPanel.PropertyGrid.PropertyValueChanged += OnPropertyValueChanged;
+			TypedPanel.PropertyGrid.PropertyValueChanged += SaveAfterTheGridsEvent;
 			TypedPanel.PropertyGrid.Enter += KeepFormerData;
 			TypedPanel.SelectedObject = DataFacade.SelectedElement;
 		}
@@ -57,7 +57,7 @@ namespace Studio.View.Panel.Properties
 		{
 			DataFacade.SelectionChanged -= OnSelectionChanged;
 			DataFacade.ElementNeedsRefresh -= OnElementNeedsRefresh;
-			TypedPanel.PropertyGrid.PropertyValueChanged -= OnPropertyValueChanged;
+			TypedPanel.PropertyGrid.PropertyValueChanged -= SaveAfterTheGridsEvent;
 			TypedPanel.PropertyGrid.Enter -= KeepFormerData;
 			ExtenstionSites.UnregisterSite(KnownExtensionSites.PanelProperties);
 			UninstallViewShortcut(mShortcutTSMI);
@@ -87,6 +87,16 @@ namespace Studio.View.Panel.Properties
 			{
 				TypedPanel.PropertyGrid.Refresh();
 			}
+		}
+
+		/// <summary>
+		/// Saves the edit once the grid has ended its event: the save reloads the grid (the tree's update
+		/// selects the element anew), and Mono's grid, reloaded inside its own PropertyValueChanged, keeps
+		/// the next edit in a hidden edit box.
+		/// </summary>
+		private void SaveAfterTheGridsEvent(object sender, PropertyValueChangedEventArgs e)
+		{
+			TypedPanel.PropertyGrid.BeginInvoke(new PropertyValueChangedEventHandler(OnPropertyValueChanged), sender, e);
 		}
 
 		/// <summary>

@@ -141,6 +141,8 @@ namespace StudioModules.Tests
                 // as the grid's text box does when the user enters a value
                 object[] args = { "Northern substation", null };
                 Assert.True((bool)description.GetType().GetMethod("SetValue", new[] { typeof(object), typeof(string).MakeByRefType() }).Invoke(description, args));
+                // the panel saves the edit once the grid's event has ended, from the message loop
+                Application.DoEvents();
                 Assert.Equal("Northern substation", s1.Description);
             }
             finally
