@@ -67,9 +67,9 @@ namespace Melrovex.AE2RConfig
                         else if (currentUltraReaderLine.StartsWith("[", StringComparison.Ordinal) &&
                                  currentUltraReaderLine.EndsWith("]", StringComparison.Ordinal))
                         {
-                            // "[AE2R_SERIAL]" gives "AE2R_SERIAL". The name keeps its file case.
+                            // "[AE2R_SERIAL]" gives "AE2R_SERIAL". The name is upper-cased.
                             // Lines before any header fall into the section with an empty name.
-                            sectionName = currentUltraReaderLine.Substring(1, currentUltraReaderLine.Length - 2);
+                            sectionName = currentUltraReaderLine.Substring(1, currentUltraReaderLine.Length - 2).ToUpperInvariant();
                         }
                         // Skip comments
                         else if (currentUltraReaderLine.StartsWith(";", StringComparison.Ordinal))
@@ -235,8 +235,7 @@ namespace Melrovex.AE2RConfig
 
             foreach (KeyValuePair<SectionPair, string> kvp in keyPairs)
             {
-                // Both sides are upper-cased because section names loaded from the file keep their
-                // original case.
+                // Both sides are upper-cased so the comparison ignores case.
                 if (kvp.Key.Section.ToUpperInvariant().Equals(sectionName.ToUpperInvariant()) &&
                     kvp.Key.Key.ToUpperInvariant().Equals(settingName.ToUpperInvariant()))
                 {
