@@ -316,6 +316,12 @@ namespace Melrovex.AE2RConfig.View
       // Cursor is restored before any early return so it never stays on wait.
       this.Cursor = Cursors.Default;
 
+      if (null != e.Error)
+      {
+        MessageBox.Show(e.Error.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error);
+        return;
+      }
+
       // Result is null when the worker returned early or the DLL was missing.
       if (!(e.Result is int))
       {
