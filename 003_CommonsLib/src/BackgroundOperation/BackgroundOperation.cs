@@ -122,6 +122,7 @@ namespace CommonsLib.BackgroundOperation
             }
             catch (Exception exc)
             {
+                Status = BackgroundOperationStatus.Error;
 
             }
         }
@@ -200,6 +201,7 @@ namespace CommonsLib.BackgroundOperation
             }
             catch (Exception ex)
             { 
+                Status = BackgroundOperationStatus.Error;
 
             }
         }
