@@ -21,8 +21,8 @@ namespace CommonsLib.SclMngWrapper.Transformations
 
             if (transList != null)
             {
-                // Two plugins with the same id part make Add throw.
-                transList.ToList().ForEach(x => numberToFriendlyNameDict.Add(x.FormatReference().Split(':')[0], x.FormatFriendlyName().Split(':')[0]));
+                // When two plugins share the same id part, the later one replaces the earlier entry.
+                transList.ToList().ForEach(x => numberToFriendlyNameDict[x.FormatReference().Split(':')[0]] = x.FormatFriendlyName().Split(':')[0]);
 
             }
 
