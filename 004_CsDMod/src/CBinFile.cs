@@ -229,9 +229,10 @@ public class CBinFile
 		if (0 != iRetVal) {
 			return iRetVal;
 		}
-        // Either byte order matches. A checksum written with bHighLow (16-bit halves swapped)
-        // matches neither, unless its value happens to be symmetric.
-        if ((m_uiCSum == m_uiCSumRead_littleEndnian) || (m_uiCSum == m_uiCSumRead_bigEndnian))
+        // Either byte order matches, as does a checksum written with bHighLow (16-bit halves
+        // swapped).
+        if ((m_uiCSum == m_uiCSumRead_littleEndnian) || (m_uiCSum == m_uiCSumRead_bigEndnian)
+            || (m_uiCSum == ((m_uiCSumRead_littleEndnian >> 16) | (m_uiCSumRead_littleEndnian << 16))))
         {
 			iRetVal = 0;
 		} else {
@@ -243,20 +244,23 @@ public class CBinFile
 	}
 
 	/// <summary>
-	/// The closed writer, reader and stream are not set back to null. Later null checks (for
-	/// example m_binFileWrite != null) therefore still see them after this call.
+	/// The closed writer, reader and stream are set back to null. Later null checks (for
+	/// example m_binFileWrite != null) therefore no longer see them after this call.
 	/// </summary>
 	public void closeFile() {
 		if (m_binFileWrite != null) {
 			m_binFileWrite.Close();
+			m_binFileWrite = null;
 		}
         if (m_binFileRead != null)
         {
             m_binFileRead.Close();
+            m_binFileRead = null;
         }
         if (m_binFileStream != null)
         {
             m_binFileStream.Close();
+            m_binFileStream = null;
         }
     }
 
@@ -380,9 +384,9 @@ public class CBinFile
 		if (m_binFileStream == null) {
 			iRetVal = openFileRead();
 		}
-		// If m_binFileStream is still null because openFileRead failed above, this dereference
-		// throws.
-		if (!m_binFileStream.CanRead) {
+		// If m_binFileStream is still null because openFileRead failed above, the open is retried
+		// and its failure returned.
+		if (m_binFileStream == null || !m_binFileStream.CanRead) {
 			iRetVal = openFileRead();
 		}
 		else {
@@ -640,7 +644,7 @@ public class CBinFile
             iRetVal = openFileRead();
         }
 
-        if (!m_binFileStream.CanRead)
+        if (m_binFileStream == null || !m_binFileStream.CanRead)
         {
             iRetVal = openFileRead();
         }
@@ -678,7 +682,7 @@ public class CBinFile
             iRetVal = openFileRead();
         }
 
-        if (!m_binFileStream.CanRead)
+        if (m_binFileStream == null || !m_binFileStream.CanRead)
         {
             iRetVal = openFileRead();
         }
@@ -720,7 +724,7 @@ public class CBinFile
     public static byte[] CopyToByteArray(object Source, int len)
     {
         byte[] bytes = new byte[len];
-        IntPtr ptr = Marshal.AllocHGlobal(len);
+        IntPtr ptr = Marshal.AllocHGlobal(Math.Max(len, Marshal.SizeOf(Source)));
         Marshal.StructureToPtr(Source, ptr, true);
         Marshal.Copy(ptr, bytes, 0, len);
         Marshal.FreeHGlobal(ptr);
@@ -784,7 +788,7 @@ public class CBinFile
         {
             iRetVal = openFileWrite();
         }
-        if (!m_binFileStream.CanWrite)
+        if (m_binFileStream == null || !m_binFileStream.CanWrite)
         {
             iRetVal = openFileWrite();
         }
@@ -827,7 +831,7 @@ public class CBinFile
         {
             iRetVal = openFileWrite();
         }
-        if (!m_binFileStream.CanWrite)
+        if (m_binFileStream == null || !m_binFileStream.CanWrite)
         {
             iRetVal = openFileWrite();
         }
@@ -910,8 +914,8 @@ public class CBinFile
 
     /// <summary>
     /// Reads a one-byte length followed by that many bytes. Returns the decoded length (0 for an
-    /// empty string) or a negative value. At end of file ReadByte returns -1, and the array
-    /// allocation then throws.
+    /// empty string) or a negative value. At end of file ReadByte returns -1, and -1 is
+    /// returned.
     /// </summary>
     public int readPascalString(out string szString)
     {
@@ -921,7 +925,7 @@ public class CBinFile
         {
             iRetVal = openFileRead();
         }
-        if (!m_binFileStream.CanRead)
+        if (m_binFileStream == null || !m_binFileStream.CanRead)
         {
             iRetVal = openFileRead();
         }
@@ -944,6 +948,7 @@ public class CBinFile
         }
 
         int bite = m_binFileStream.ReadByte();
+        if (bite < 0) return -1;
         byte[] bytes = new byte[bite];
 
         m_binFileStream.Read(bytes, 0, bite);
@@ -958,7 +963,7 @@ public class CBinFile
         {
             iRetVal = openFileWrite();
         }
-        if (!m_binFileStream.CanWrite)
+        if (m_binFileStream == null || !m_binFileStream.CanWrite)
         {
             iRetVal = openFileWrite();
         }
@@ -1611,9 +1616,8 @@ public class CBinFile
 
         try
         {
-            // OpenWrite does not truncate, so a longer existing output file keeps its old trailing
-            // bytes.
-            using (Stream output = System.IO.File.OpenWrite(_outFilePath))
+            // Create truncates an existing output file before writing.
+            using (Stream output = System.IO.File.Create(_outFilePath))
             {
                 // The loop stops at end of input (a Read returning 0) as well as when the byte
                 // count is used up.
