@@ -190,6 +190,8 @@ namespace CsDMod
 			}
 			catch (Exception)
 			{
+				cBin.closeFile();
+				return -11;
 			}
 
 			write2Log("");
