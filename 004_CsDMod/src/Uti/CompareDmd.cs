@@ -178,7 +178,7 @@ namespace CsDMod.Uti
                 sArr[0] = MP.VobX.ToString("000") + '.' + MP.VobY.ToString("000");
                 // The reference point sits in the higher columns 8 to 14, with column 1 marking
                 // the missing current side.
-                sArr[1] = "- not found in reference -";
+                sArr[1] = "- not found in current -";
                 //fill higher column idx
                 sArr[8] = MP.GrpTextEN.Substring(0, 5) + ' ' + MP.GrpTextEN.Substring(5);
                 sArr[9] = MP.GrpTextDE.Substring(0, 5) + ' ' + MP.GrpTextDE.Substring(5);
@@ -259,7 +259,7 @@ namespace CsDMod.Uti
             if (sArr != null)
             {
                 sArr[0] = MP.VobX.ToString("000") + '.' + MP.VobY.ToString("000");
-                sArr[1] = "- not found in reference -";
+                sArr[1] = "- not found in current -";
                 //fill higher column idx
                 sArr[7] = MP.GrpTextEN.Substring(0, 5) + ' ' + MP.GrpTextEN.Substring(5) + '\n' +
                           MP.GrpTextDE.Substring(0, 5) + ' ' + MP.GrpTextDE.Substring(5);
