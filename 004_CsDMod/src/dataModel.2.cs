@@ -374,13 +374,12 @@ namespace CsDMod
         }
 
         /// <summary>
-        /// The mask is applied on the uint, and the result is cast to Int32 before the shift. A
-        /// value with bit 31 set becomes negative and sign-extends. Example: 0x80010000 gives
-        /// -32767, not 0x8001.
+        /// The mask and the shift are applied on the uint, and the result is cast to Int32
+        /// afterwards. Example: 0x80010000 gives 0x8001.
         /// </summary>
         public static int HIWORD(UInt32 ui32)
         {
-            return (Int32)(ui32 & 0xFFFF0000) >> 16;
+            return (Int32)((ui32 & 0xFFFF0000) >> 16);
         }
         public static int LOWORD(UInt32 ui32)
         {
