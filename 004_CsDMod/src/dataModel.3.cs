@@ -627,15 +627,12 @@ namespace CsDMod
             // texts are looked at.
             if (getTabEnd(recNr) - getTabStart(recNr) == 1)
                 return false; // Execute Commands haben immmer nur einen Tabelleneintrag (doNotExecute, Execute)
-            string execCmdOff="", execCmdOn="";
-            // Both lookups use recNr as the table index and the same check is applied to
-            // execCmdOff twice, so the result depends only on the text at index recNr.
-            if (getTextMPTab(recNr, ref execCmdOff) < 0)
-                return false;
-            if (getTextMPTab(recNr, ref execCmdOn) < 0)
-                return false;
+            // The 'off' text is the first and the 'on' text the last entry of recNr's selection
+            // table (reference texts, language 0).
+            string execCmdOff = getAuswahlTabText(getTabStart(recNr), 0);
+            string execCmdOn = getAuswahlTabText(getTabEnd(recNr), 0);
             if (execCmdOff.Contains("don't execute       ")
-                && execCmdOff.Contains("execute             "))
+                && execCmdOn.Contains("execute             "))
                 return true;
             return false;
         }
@@ -1622,11 +1619,12 @@ namespace CsDMod
             // ohne MPs ist der letzte Menu
             if (bAdd)
             {
-                // The last group runs to _iLastMP, because index ends one past it. This Add has no
-                // duplicate check and throws if the key already exists.
+                // The last group runs to _iLastMP, because index ends one past it. A key that
+                // already exists is not added again.
                 strKeyTemp = _strKey + "/" + backup;
                 menuTreeItem = new MenuTreeItem(backup, firstIdx, (index - 1));
-                _dctFctGrp.Add(strKeyTemp, menuTreeItem);
+                if (!_dctFctGrp.ContainsKey(strKeyTemp))
+                    _dctFctGrp.Add(strKeyTemp, menuTreeItem);
             }
         }
         #endregion getListOfFctGrp
