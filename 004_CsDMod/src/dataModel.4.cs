@@ -31,10 +31,8 @@ namespace CsDMod
                 return 0;
             }
 
-            // The record number is checked against the menu table count, not the number of
-            // measuring points, so points with a number at or above m_iAnzMenuTab always give 0
-            // here.
-            if ((iMPRecNr >= m_iAnzMenuTab))
+            // The record number is checked against the number of measuring point descriptions.
+            if ((iMPRecNr >= m_iAnzMPDescr))
             {
                 return 0;
             }
@@ -111,7 +109,7 @@ namespace CsDMod
             {
                 return (0);
             }
-            if (iMPRecNr >= m_iAnzMenuTab)
+            if (iMPRecNr >= m_iAnzMPDescr)
             {
                 return 0;
             }
@@ -419,11 +417,14 @@ namespace CsDMod
                 szB += " ";
             }
 
-            // Only the German text is written; any other language index leaves the table unchanged
-            // but still returns 0.
+            // Language 1 writes the German text; any other language index writes the English text.
             if (iSprache == 1)
             {
                 m_MMITextTab[index].textDE = szB;
+            }
+            else
+            {
+                m_MMITextTab[index].textEN = szB;
             }
 
             return 0;
