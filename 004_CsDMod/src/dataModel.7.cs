@@ -525,10 +525,10 @@ namespace CsDMod
             if (this.m_CSOperObjectsTab.Length == 0)
                 return bAccessActionFound;
 
-            // FindIndex returns the first entry whose name starts with the given text, so an entry
-            // such as "ReadAll" listed before "Read" is the one picked when "Read" is asked for.
+            // FindIndex returns the first entry whose name equals the given text, so an entry
+            // such as "ReadAll" listed before "Read" is skipped when "Read" is asked for.
             int iIdx = Array.FindIndex(this.m_CSOperObjectsTab, element =>
-                               element.ApplActnName.StartsWith(_strAccessActionName));
+                               String.Equals(element.ApplActnName, _strAccessActionName));
             if ((iIdx < 0) || (iIdx >= this.m_CSOperObjectsTab.Length))
             {
                 return bAccessActionFound;
