@@ -167,7 +167,7 @@ namespace CsDMod
                         wISize = getSizeOfMPDescr();
                         // Reads the smaller of the on-disk record length and the size the assign
                         // routine expects. For example, a 40-byte record with a 32-byte structure
-                        // reads 32 bytes, and a 24-byte record reads 24.
+                        // reads 32 bytes and skips the other 8, and a 24-byte record reads 24.
                         wRead = (wRecordLen > wISize) ? wISize : wRecordLen;
                         initByteArray(ref Buffer);
                         for (int i1 = 0; i1 < m_iAnzMPDescr; i1++)
@@ -178,6 +178,10 @@ namespace CsDMod
                                 // Only this table turns a failed read into an exception. The other
                                 // tables ignore the result of readBytes.
                                 throw new DModGenerationException(P30DME_Resources.EXC_READDMODFAILED);
+                            }
+                            if (wRecordLen > wRead)
+                            {
+                                BF.setFilePos(wRecordLen - wRead);
                             }
                             m_MPDescrTab[i1] = new CMPDescr();
                             assignMPrecord(Buffer, out m_MPDescrTab[i1]);
@@ -202,6 +206,10 @@ namespace CsDMod
                         for (int i2 = 0; i2 < m_iAnzAuswahlTab; i2++)
                         {
                             iResult = BF.readBytes(Buffer, wRead);
+                            if (wRecordLen > wRead)
+                            {
+                                BF.setFilePos(wRecordLen - wRead);
+                            }
                             m_AuswahlTab[i2] = new CRecOfTextSelTab();
                             assignRecOfTextSelTab(Buffer, out m_AuswahlTab[i2]);
                         }
@@ -225,6 +233,10 @@ namespace CsDMod
                         for (int i3 = 0; i3 < m_iAnzKonfigTab; i3++)
                         {
                             iResult = BF.readBytes(Buffer, wRead);
+                            if (wRecordLen > wRead)
+                            {
+                                BF.setFilePos(wRecordLen - wRead);
+                            }
                             m_KonfigTab[i3] = new CRecConfigMP();
                             assignRecOfConfigMPTab(Buffer, out m_KonfigTab[i3]);
                         }
@@ -250,6 +262,10 @@ namespace CsDMod
                         for (int i4 = 0; i4 < m_iAnzMenuTab; i4++)
                         {
                             iResult = BF.readBytes(Buffer, wRead);
+                            if (wRecordLen > wRead)
+                            {
+                                BF.setFilePos(wRecordLen - wRead);
+                            }
                             m_MenuTab[i4] = new CMenuTab();
                             assignRecOfMenuTab(Buffer, out m_MenuTab[i4]);
                         }
@@ -293,6 +309,10 @@ namespace CsDMod
                         for (int i5 = 0; i5 < m_iAnzQuitTab; i5++)
                         {
                             iResult = BF.readBytes(Buffer, wRead);
+                            if (wRecordLen > wRead)
+                            {
+                                BF.setFilePos(wRecordLen - wRead);
+                            }
                             m_AckTab[i5] = new CRecAckMP();
                             assignRecOfAckMPTab(Buffer, out m_AckTab[i5]);
                         }
@@ -316,6 +336,10 @@ namespace CsDMod
                         for (int i6 = 0; i6 < m_iAnzMMITextTab; i6++)
                         {
                             iResult = BF.readBytes(Buffer, wRead);
+                            if (wRecordLen > wRead)
+                            {
+                                BF.setFilePos(wRecordLen - wRead);
+                            }
                             m_MMITextTab[i6] = new CRecMMIText();
                             assignRecOfMMIText(Buffer, out m_MMITextTab[i6]);
                         }
@@ -340,6 +364,10 @@ namespace CsDMod
                         for (int i7 = 0; i7 < m_iAnzBitListTab; i7++)
                         {
                             iResult = BF.readBytes(Buffer, wRead);
+                            if (wRecordLen > wRead)
+                            {
+                                BF.setFilePos(wRecordLen - wRead);
+                            }
                             m_BitListTab[i7] = new CRecBitList();
                             assignRecOfBitList(Buffer, out m_BitListTab[i7]);
                         }
@@ -363,6 +391,10 @@ namespace CsDMod
                         for (int i8 = 0; i8 < m_iAnzMWListTab; i8++)
                         {
                             iResult = BF.readBytes(Buffer, wRead);
+                            if (wRecordLen > wRead)
+                            {
+                                BF.setFilePos(wRecordLen - wRead);
+                            }
                             m_MWListTab[i8] = new CRecMeasList();
                             assignRecOfMeasList(Buffer, out m_MWListTab[i8]);
                         }
@@ -386,6 +418,10 @@ namespace CsDMod
                         for (int i9 = 0; i9 < m_iAnzMPIdxTab; i9++)
                         {
                             iResult = BF.readBytes(Buffer, wRead);
+                            if (wRecordLen > wRead)
+                            {
+                                BF.setFilePos(wRecordLen - wRead);
+                            }
                             m_MPIndexTab[i9] = new CRecMPIndex();
                             assignRecOfMPIndex(Buffer, out m_MPIndexTab[i9]);
                         }
@@ -409,6 +445,10 @@ namespace CsDMod
                         for (int ia = 0; ia < m_iAnzLANNERELGaTab; ia++)
                         {
                             iResult = BF.readBytes(Buffer, wRead);
+                            if (wRecordLen > wRead)
+                            {
+                                BF.setFilePos(wRecordLen - wRead);
+                            }
                             m_LANNERELGaTab[ia] = new CRecLANNERELGa();
                             assignRecOfLANNERELGa(Buffer, out m_LANNERELGaTab[ia]);
                         }
@@ -432,6 +472,10 @@ namespace CsDMod
                         for (int ib = 0; ib < m_iAnzVDEWGaTab; ib++)
                         {
                             iResult = BF.readBytes(Buffer, wRead);
+                            if (wRecordLen > wRead)
+                            {
+                                BF.setFilePos(wRecordLen - wRead);
+                            }
                             m_VDEWGaTab[ib] = new CRecVDEWGa();
                             assignRecOfVDEWGa(Buffer, out m_VDEWGaTab[ib]);
                         }
@@ -456,6 +500,10 @@ namespace CsDMod
                         for (int ic = 0; ic < m_iAnzWarnTab; ic++)
                         {
                             iResult = BF.readBytes(Buffer, wRead);
+                            if (wRecordLen > wRead)
+                            {
+                                BF.setFilePos(wRecordLen - wRead);
+                            }
                             m_WarnTab[ic] = new CRecWarn();
                             assignRecOfWarn(Buffer, out m_WarnTab[ic]);
                         }
@@ -480,6 +528,10 @@ namespace CsDMod
                         for (int ic = 0; ic < m_iAnzModbusAddrTab; ic++)
                         {
                             iResult = BF.readBytes(Buffer, wRead);
+                            if (wRecordLen > wRead)
+                            {
+                                BF.setFilePos(wRecordLen - wRead);
+                            }
                             m_ModbusAddrTab[ic] = new CRecModbusAddr();
                             assignRecOfModbusAddr(Buffer, out m_ModbusAddrTab[ic]);
                         }
@@ -504,6 +556,10 @@ namespace CsDMod
                         for (int ic = 0; ic < m_iAnzCSObjects; ic++)
                         {
                             iResult = BF.readBytes(Buffer, wRead);
+                            if (wRecordLen > wRead)
+                            {
+                                BF.setFilePos(wRecordLen - wRead);
+                            }
                             m_CSObjectsTab[ic] = new CRecCSObject();
                             assignRecOfCSObject(Buffer, out m_CSObjectsTab[ic]);
                         }
@@ -528,6 +584,10 @@ namespace CsDMod
                         for (int ic = 0; ic < m_iAnzCSMPObjects; ic++)
                         {
                             iResult = BF.readBytes(Buffer, wRead);
+                            if (wRecordLen > wRead)
+                            {
+                                BF.setFilePos(wRecordLen - wRead);
+                            }
                             m_CSMPObjectTab[ic] = new CRecMPAccessObject();
                             assignRecOfCSMPObject(Buffer, out m_CSMPObjectTab[ic]);
                         }
@@ -552,6 +612,10 @@ namespace CsDMod
                         for (int ic = 0; ic < m_iAnzCSOperObjects; ic++)
                         {
                             iResult = BF.readBytes(Buffer, wRead);
+                            if (wRecordLen > wRead)
+                            {
+                                BF.setFilePos(wRecordLen - wRead);
+                            }
                             m_CSOperObjectsTab[ic] = new CRecCSOperObject();
                             assignRecOfCSOperObject(Buffer, out m_CSOperObjectsTab[ic]);
                         }
@@ -576,6 +640,10 @@ namespace CsDMod
                         for (int ic = 0; ic < m_iAnzCSActions; ic++)
                         {
                             iResult = BF.readBytes(Buffer, wRead);
+                            if (wRecordLen > wRead)
+                            {
+                                BF.setFilePos(wRecordLen - wRead);
+                            }
                             m_CSActionsTab[ic] = new CRecCSAction();
                             assignRecOfCSAction(Buffer, out m_CSActionsTab[ic]);
                         }
