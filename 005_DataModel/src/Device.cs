@@ -81,7 +81,8 @@ namespace DataModel
         /// <summary>
         /// Raises events only on a real change of state. Entering Rebooting raises nothing, and
         /// Rebooting to Connected does not raise OnOpened, so a reboot looks like an unbroken
-        /// connection. Connected to Rebooting raises no OnClosed either.
+        /// connection. Connected to Rebooting raises no OnClosed either; leaving Rebooting for any
+        /// other state raises it.
         /// </summary>
         public void UpdateConnectionStatus(ConnectionState state, EventCause cause)
         {
@@ -100,7 +101,7 @@ namespace DataModel
                         if (OnOpened != null)
                             OnOpened(this, cause);
                     }
-                    else if (prev == ConnectionState.Connected)
+                    else if (prev == ConnectionState.Connected || (prev == ConnectionState.Rebooting && m_ConnectionState != ConnectionState.Connected))
                     {
                         if (OnClosed != null)
                             OnClosed(this, cause);
