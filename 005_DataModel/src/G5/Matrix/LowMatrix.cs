@@ -76,8 +76,11 @@ namespace DataModel.G5.Matrix
                 }
             }
 
-            actionQueue?.Clear();
-            resultCollection.Clear();
+            lock (matrixLock)
+            {
+                actionQueue?.Clear();
+                resultCollection.Clear();
+            }
         }
 
         public bool CheckIfMatrixWritable()
@@ -92,11 +95,14 @@ namespace DataModel.G5.Matrix
         /// </summary>
         public void AddActionToQueue(string key, Func<string, int> action)
         {
-            actionQueue ??= new Queue<Tuple<string, Func<string, int>>>();
-
-            if (actionQueue.All(x => x.Item1 != key))
+            lock (matrixLock)
             {
-                actionQueue.Enqueue(new Tuple<string, Func<string, int>>(key, action));
+                actionQueue ??= new Queue<Tuple<string, Func<string, int>>>();
+
+                if (actionQueue.All(x => x.Item1 != key))
+                {
+                    actionQueue.Enqueue(new Tuple<string, Func<string, int>>(key, action));
+                }
             }
         }
 
@@ -106,46 +112,45 @@ namespace DataModel.G5.Matrix
         /// </summary>
         public int? WaitTillResult(string key)
         {
-            if (actionQueue != null && actionQueue.Count > 0) {
-                lock (matrixLock)
-                {
-                    // Wakes on the Pulse sent after the queue has been drained; a Pulse sent
-                    // before this wait starts is not seen.
+            lock (matrixLock)
+            {
+                if (actionQueue != null && actionQueue.Count > 0) {
+                    // Wakes on the Pulse sent after the queue has been drained; the queue is
+                    // checked under the same lock, so that Pulse cannot be missed.
                     Monitor.Wait(matrixLock);
                 }
+                // Results accumulate across runs, so the last entry for the key is the most recent
+                // one.
+                var result = resultCollection.LastOrDefault(x => x.Item1 == key)?.Item2;
+                return result;
             }
-            // Results accumulate across runs, so the last entry for the key is the most recent
-            // one.
-            var result = resultCollection.LastOrDefault(x => x.Item1 == key)?.Item2;
-            return result;
         }
 
         private void RunExecutionQueue(bool actionStatus, string callMethodName)
         {
-            if (!actionStatus && actionQueue != null)
+            lock (matrixLock)
             {
-                while (actionQueue.Count > 0)
+                if (!actionStatus && actionQueue != null)
                 {
-                    try
+                    while (actionQueue.Count > 0)
                     {
-                        var action = actionQueue.Dequeue();
-                        // The action receives the name of the property whose reset triggered the
-                        // run.
-                        var result = action.Item2(callMethodName);
-                        resultCollection.Add(new Tuple<string, int>(action.Item1, result));
-                        EPLogger.Current.Info(LogPrefix.P6, $"LowMatrix.RunExecutionQueue Queue invoked action {action.Item1}");
+                        try
+                        {
+                            var action = actionQueue.Dequeue();
+                            // The action receives the name of the property whose reset triggered the
+                            // run.
+                            var result = action.Item2(callMethodName);
+                            resultCollection.Add(new Tuple<string, int>(action.Item1, result));
+                            EPLogger.Current.Info(LogPrefix.P6, $"LowMatrix.RunExecutionQueue Queue invoked action {action.Item1}");
+                        }
+                        catch (Exception ex)
+                        {
+                            EPLogger.Current.Warn(LogPrefix.G5, "LowMatrix.RunExecutionQueue LowMatrix action queue exited with error", ex);
+                        }
                     }
-                    catch (Exception ex)
-                    {
-                        EPLogger.Current.Warn(LogPrefix.G5, "LowMatrix.RunExecutionQueue LowMatrix action queue exited with error", ex);
-                    }
-                }
 
-                lock (matrixLock)
-                {
-                    // Pulse releases only one waiting thread, so with several waiters the rest
-                    // stay blocked.
-                    Monitor.Pulse(matrixLock);
+                    // PulseAll releases every waiting thread.
+                    Monitor.PulseAll(matrixLock);
                 }
             }
         }
