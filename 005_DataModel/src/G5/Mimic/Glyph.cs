@@ -22,19 +22,46 @@ namespace DataModel.G5.Mimic
         }
 
         /// <summary>
-        /// Width and Height can be changed, but the pixel array stays 6x8, so values larger than
-        /// that make in-range checks pass for indices the array does not have.
+        /// Width and Height can be changed; the pixel array grows when they exceed its size, so
+        /// in-range checks only pass for indices the array has.
         /// </summary>
         public int Width
         {
             get { return m_width; }
-            set { m_width = value; }
+            set
+            {
+                if (value > m_image.GetLength(0))
+                {
+                    GrowImage(value, m_image.GetLength(1));
+                }
+                m_width = value;
+            }
         }
 
         public int Height
         {
             get { return m_height; }
-            set { m_height = value; }
+            set
+            {
+                if (value > m_image.GetLength(1))
+                {
+                    GrowImage(m_image.GetLength(0), value);
+                }
+                m_height = value;
+            }
+        }
+
+        private void GrowImage(int width, int height)
+        {
+            var image = new Color[width, height];
+            for (int x = 0; x < m_image.GetLength(0); x++)
+            {
+                for (int y = 0; y < m_image.GetLength(1); y++)
+                {
+                    image[x, y] = m_image[x, y];
+                }
+            }
+            m_image = image;
         }
 
         public Color GetPixel(int x, int y)
