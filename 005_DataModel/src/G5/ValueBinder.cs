@@ -57,8 +57,8 @@ namespace DataModel.G5
 
         public ValueBinder(Parameter parameter, int valueIndex = 0)
         {
-            this.Parameter = parameter;
             this.m_ValueIndex = valueIndex;
+            this.Parameter = parameter;
             UpdateTooltip();
         }
 
@@ -98,6 +98,7 @@ namespace DataModel.G5
             m_RangeMinimum = 0;
             m_RangeMaximum = 0;
             m_RangeDecimalCount = -1;
+            _rangeStep = 0;
 
             m_Parameter = parameter;
             m_Parameter.OnDeviceValueChanged += OnParameterValueChanged;
@@ -154,6 +155,8 @@ namespace DataModel.G5
             // is ignored.
             if (index >= 0 && index != this.m_ValueIndex)
                 return;
+
+            ClearValueCache();
 
             NotifyPropertyChanged("ValueDiffers");
             NotifyPropertyChanged("StringValue");
@@ -562,6 +565,7 @@ namespace DataModel.G5
                 return;
 
             m_Parameter.ClearValue(this.m_ValueIndex);
+            ClearValueCache();
             NotifyPropertyChanged("ValueDiffers");
             NotifyPropertyChanged("InvalidValue");
             NotifyPropertyChanged("StringValue");
