@@ -7,8 +7,8 @@ using System.Windows.Data;
 namespace DataModel.G5
 {
     /// <summary>
-    /// Maps a two-state text value to a checkbox and back; the inverted flag is stored but neither
-    /// direction reads it.
+    /// Maps a two-state text value to a checkbox and back; the inverted flag swaps the checked
+    /// state in both directions.
     /// </summary>
     public class ValueBoolConverter : IValueConverter
     {
@@ -26,15 +26,15 @@ namespace DataModel.G5
         public object Convert(object value, Type targetType, object parameter, CultureInfo culture)
         {
             // Any value other than the exact true string, including the false string, shows as
-            // unchecked; a null value throws.
-            return value.ToString() == m_TrueStr;
+            // the false state (checked when inverted); a null value throws.
+            return (value.ToString() == m_TrueStr) != m_Inverted;
         }
 
         public object ConvertBack(object value, Type targetType, object parameter, CultureInfo culture)
         {
             if (value is bool)
             {
-                if ((bool)value)            return m_TrueStr;
+                if ((bool)value != m_Inverted) return m_TrueStr;
                 else                        return m_FalseStr;
             }
             // A non-bool from the view is logged and written back as an empty string rather than
