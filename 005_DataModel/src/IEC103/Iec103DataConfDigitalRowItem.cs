@@ -143,7 +143,7 @@ namespace DataModel.IEC103
 
         public override bool IsValid()
         {
-            return base.IsValid() && DigitalUserValues.DataItem != null || DigitalUserValues.DataItem != null;
+            return base.IsValid() && DigitalUserValues.DataItem != null;
         }
     }
 }
