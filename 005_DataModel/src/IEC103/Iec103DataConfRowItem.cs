@@ -32,7 +32,7 @@ namespace DataModel.IEC103
         public virtual bool IsValid()
         {
             return int.TryParse(Index, out int parsedIndex) && parsedIndex >= 0 && UserValues.FunctionNumber >= 0 && UserValues.InformationNumber >= 0
-                                        || DeviceValues.FunctionNumber >= 0 && DeviceValues.InformationNumber >= 0;
+                                        && DeviceValues.FunctionNumber >= 0 && DeviceValues.InformationNumber >= 0;
         }
 
         public void SetValues(Iec103DataConfigValues values, bool userValues)
