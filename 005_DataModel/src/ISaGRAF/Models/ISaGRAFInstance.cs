@@ -439,9 +439,12 @@ namespace DataModel.ISaGRAF.Models
       if (process != null && !process.HasExited)
       {
 
-        // The indexer throws if the entry was already removed by an exit racing the timer. The
-        // exception is raised on the timer thread.
-        processQueue[process].InactiveEvent?.Invoke(process);
+        // The entry may already have been removed by an exit racing the timer, so it is looked up
+        // with TryGetValue on the timer thread.
+        if (processQueue.TryGetValue(process, out var timerObj))
+        {
+          timerObj.InactiveEvent?.Invoke(process);
+        }
       }
       ReleaseTimerProcess(process);
     }
