@@ -218,7 +218,8 @@ namespace DataModel.ISaGRAF.Models
           // First throws if a listed name has no matching unit.
           foreach (var pouName in File.ReadLines(DwlOrder))
           {
-            var sourcePath = PouFiles?.First(x => x.XtcFile.Contains(pouName)).XtcFile;
+            var sourcePath = (PouFiles?.FirstOrDefault(x => string.Equals(x.Name, pouName, StringComparison.OrdinalIgnoreCase))
+                              ?? PouFiles?.First(x => x.XtcFile.Contains(pouName)))?.XtcFile;
             if (File.Exists(sourcePath))
             {
               using (Stream source = FileHelper.SafeOpenRead(sourcePath))
