@@ -61,9 +61,9 @@ namespace DataModel.ISaGRAF.Models
                 if (metLines != null)
                 {
                     // ("Demo.isadevice") = ("Demo", "Demo\Demo.acfproj", "{307ED3E6-E129-41A2-9BBC-33854E83E5F9}")
-                    var left = metLines.IndexOf("\") = ") + 6;
-                    // left is the first character after the 6-character ") = (" marker plus its
-                    // quote; right is the closing quote of the project name.
+                    var left = metLines.IndexOf("\") = ") + 7;
+                    // left is the first character after the 7-character "") = ("" marker, which
+                    // ends with the opening quote; right is the closing quote of the project name.
                     var right = metLines.IndexOf("\"", left + 1);
 
                     // Skips the closing quote, comma, space and opening quote (4 characters) to
@@ -71,8 +71,8 @@ namespace DataModel.ISaGRAF.Models
                     var projFolderEnd = right + 4;
                     var normalProjPath = metLines.IndexOf("\"", projFolderEnd + 1);
 
-                    // left is never -1 here because 6 was already added; a missing marker gives
-                    // left = 5 and the substring is taken from there.
+                    // left is never -1 here because 7 was already added; a missing marker gives
+                    // left = 6 and the substring is taken from there.
                     if (left != -1 && right != -1 && projFolderEnd != -1 && normalProjPath != -1)
                     {
                         var projName = metLines.Substring(left, right - left);                          // DemoMLGE
