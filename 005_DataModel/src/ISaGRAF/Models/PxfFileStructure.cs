@@ -99,12 +99,12 @@ namespace DataModel.ISaGRAF.Models
         }
 
         /// <summary>
-        /// Extracts into "extractionDirectory" beside the archive, so two archives in one folder
-        /// share that location.
+        /// Extracts into a uniquely named "extractionDirectory" folder beside the archive, so each
+        /// archive gets its own location.
         /// </summary>
         public static PxfFileStructure GetPxfFileStructure(string pxfFileName)
         {
-            var extractionDirectory = Path.Combine(Path.GetDirectoryName(pxfFileName), "extractionDirectory");
+            var extractionDirectory = Path.Combine(Path.GetDirectoryName(pxfFileName), "extractionDirectory_" + Guid.NewGuid().ToString("N"));
             IoC.Resolve<IArchiveIsagrafCreator>().Decompress(pxfFileName, extractionDirectory);
 
             return new PxfFileStructure(extractionDirectory);
