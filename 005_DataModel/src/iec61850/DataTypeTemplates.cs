@@ -733,6 +733,10 @@ namespace DataModel.iec61850
         {
             writer.WriteStartElement("DAType");
             writer.WriteAttributeString("id", Id);
+            if (IedType != null)
+            {
+                writer.WriteAttributeString("iedType", IedType);
+            }
             if (Desc != null)
             {
                 writer.WriteAttributeString("desc", Desc);
