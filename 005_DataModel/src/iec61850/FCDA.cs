@@ -113,7 +113,7 @@ namespace DataModel.iec61850
             objref = objref.Substring(sep + 1);
             // The functional constraint must be closed by a trailing ')'; otherwise the method
             // fails with DaName already set.
-            if (objref[objref.Length - 1] != ')')
+            if (objref.Length == 0 || objref[objref.Length - 1] != ')')
             {
                 return false;
             }
