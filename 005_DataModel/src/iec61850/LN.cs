@@ -71,7 +71,7 @@ namespace DataModel.iec61850
             lnClass = null;
             lnInst = null;
             int i = name.Length - 1;
-            while (char.IsNumber(name[i]))
+            while (i >= 0 && char.IsNumber(name[i]))
             {
                 i--;
             }
