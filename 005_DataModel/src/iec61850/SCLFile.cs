@@ -882,7 +882,7 @@ namespace DataModel.iec61850
 
         protected void UpdateDataSet(XmlNode parent)
         {
-            var nodes = parent.SelectNodes(".//*[local-name()='DataSet']");
+            var nodes = parent.SelectNodes(".//*[local-name()='DataSet']").Cast<XmlNode>().ToList();
 
             foreach (var node in nodes)
             {
