@@ -52,6 +52,11 @@ namespace FennoZa.S1.Studio.DiagnosticTool.Information
                 mTabControl.Visible = true;
                 tableLayoutPanel1.Visible = true;
             }
+            catch (Exception ex)
+            {
+                MessageBox.Show(ex.Message, VersionInfo.AssemblyProduct);
+                this.Close();
+            }
             finally
             {
                 this.ResumeLayout();
