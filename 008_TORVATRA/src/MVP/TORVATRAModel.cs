@@ -496,7 +496,7 @@ namespace TORVATRA.MVP
             {
                 mActualOperation = TORVATRAWizardPresenter.TORVATRAOperation.CreateCDM;
                 mNextOperation = TORVATRAWizardPresenter.TORVATRAOperation.None;
-                mTORVATRAOperations.StartCreateCDMUserDriver(elements, CDMFilePath, compatibleWithV32);
+                StartCreateCDMUserDriver(elements, CDMFilePath, compatibleWithV32);
                 mListLocation = DataModelListLocation.None;
             }
         }
