@@ -726,10 +726,11 @@ namespace TORVATRA.MVP
                 else if (storedMethodDelegate != null)
                 {
                     // Runs the Start method that queued this wait. It now finds the service
-                    // running or free, so it starts its own operation. Clearing comes after the
-                    // call, so a delegate stored during that call is dropped too.
-                    storedMethodDelegate.DynamicInvoke();
+                    // running or free, so it starts its own operation. Clearing comes before the
+                    // call, so a delegate stored during that call is kept.
+                    Delegate method = storedMethodDelegate;
                     storedMethodDelegate = null;
+                    method.DynamicInvoke();
                 }
             }
         }
@@ -748,8 +749,12 @@ namespace TORVATRA.MVP
                 ServiceMessage workerResult = e.Result as ServiceMessage;
                 if (workerResult != null && workerResult.MessageType == ServiceMessageImportance.Error)
                 {
-                    // errors is only created by the Start methods. If none ran before this call,
-                    // this line has no list to add to.
+                    // errors is normally created by the Start methods. If none ran before this
+                    // call, the list is created here.
+                    if (errors == null)
+                    {
+                        errors = new List<ServiceMessage>();
+                    }
                     errors.Add(workerResult);
                     if (OperationEnded != null)
                     {
