@@ -663,6 +663,12 @@ namespace TORVATRA.MVP
 			// entry.
 			mModel.OperationEnd -= mCreateDMsTemplateOperationEnd;
 
+			if (!e.Result)
+			{
+				mActualOperation = TORVATRAOperation.None;
+				return;
+			}
+
 			string phisicalName = mModel.GetDMsTemplatePhisicalName();
 			DMsTemplatesFile dmTemplatesFile = new DMsTemplatesFile();
 			dmTemplatesFile.UpdateTemplatesXmlFile(templateName, phisicalName, true);
@@ -1311,6 +1317,7 @@ namespace TORVATRA.MVP
 				{
 					mListCanceling = false;
 					mActualOperation = TORVATRAOperation.None;
+					return;
 				}
 				mInstalationFromTemplate = false;
 				// Start list it for users selection. (Prompt log in form if needed)
@@ -1839,6 +1846,7 @@ namespace TORVATRA.MVP
 				default:
 					break;
 			}
+			mIsCanceling = false;
 			mView.UpdateButtons();
 		}
 
@@ -2007,7 +2015,15 @@ namespace TORVATRA.MVP
 			}
 			else
 			{
-				mView.MovePrevious();
+				if (!ExceptionService(errorData))
+				{
+					TORVATRAWizard.ShowErrorBox(
+						LanguageResources.GetString("Error"),
+						LanguageResources.GetString("ErrorOccuredWhilePerformingOperation"),
+						LanguageResources.GetString("ReadingDMAFile"));
+					mActualOperation = TORVATRAOperation.None;
+					mView.MovePrevious();
+				}
 			}
 		}
 
@@ -2182,6 +2198,7 @@ namespace TORVATRA.MVP
 
 		private void OnEndIndex(bool result, ServiceMessageErrorType? errorData)
 		{
+			mIndexNeeded = false;
 			if (result)
 			{
 				// Clear the operation.
@@ -2219,7 +2236,13 @@ namespace TORVATRA.MVP
 			else
 			{
 				// Present problem.
-				ExceptionService(errorData);
+				if (!ExceptionService(errorData))
+				{
+					ShowError(
+						LanguageResources.GetString("Error"),
+						LanguageResources.GetString("ErrorOccuredWhilePerformingOperation"),
+						LanguageResources.GetString("UninstallDataModels"));
+				}
 			}
 		}
 
