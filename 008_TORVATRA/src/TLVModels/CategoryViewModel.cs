@@ -118,6 +118,14 @@ namespace TORVATRA.TLVModels
 
                         gn = groupNode.GetOrCreateChildNode(nodeName);
                         TreeElement typeNode=CreateTypeNode(distinctVersions, selectedLanguages, v, gn);
+                        if (deletingMode)
+                        {
+                            if (typeNode.IsActive == false)
+                            {
+                                typeNode.IsActive = true;
+                                typeNode.State = DataModelStateEnum.UPDATE_AVAILABLE;
+                            }
+                        }
                     }
                 }
             }
