@@ -93,30 +93,38 @@ namespace TORVATRA.TreeMap
                 {
                     if (removeEnabled && !node.RemoveIsEmpty)
                     {
-                      convertedName = Remove(node, typeName);
+                      var removed = Remove(node, typeName);
 
                       // A non-match yields an empty string. Falling back to typeName keeps the
                       // result non-empty, but it does not use up the remove slot.
-                      if (string.IsNullOrEmpty(convertedName))
+                      if (string.IsNullOrEmpty(removed))
                       {
-                          convertedName = typeName;
+                          if (string.IsNullOrEmpty(convertedName))
+                          {
+                              convertedName = typeName;
+                          }
                       }
                       else
                       {
+                          convertedName = removed;
                           removeEnabled = false;
                       }
                     }
 
                     if (addEnabled && !node.AddIsEmpty)
                     {
-                      convertedName = Add(node, typeName);
+                      var added = Add(node, typeName);
 
-                      if (string.IsNullOrEmpty(convertedName))
+                      if (string.IsNullOrEmpty(added))
                       {
-                          convertedName = typeName;
+                          if (string.IsNullOrEmpty(convertedName))
+                          {
+                              convertedName = typeName;
+                          }
                       }
                       else
                       {
+                          convertedName = added;
                           addEnabled = false;
                       }
                     }
