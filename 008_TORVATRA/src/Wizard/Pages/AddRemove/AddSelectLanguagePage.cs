@@ -37,7 +37,7 @@ namespace TORVATRA.Wizard.Pages.AddRemove
                 Dictionary<string, bool> languages = new Dictionary<string, bool>();
 
                 //if something is in it
-                if(!(mLangageListView.Items.Count == 1 && mLangageListView.Items[0].Text.Equals(LanguageResources.GetString("NoLanguagesAvailable"))))
+                if(!(mLangageListView.Items.Count == 1 && mLangageListView.Items[0].SubItems.Count < 2))
                 {
                     foreach (ListViewItem item in mLangageListView.Items)
                     {
