@@ -368,7 +368,7 @@ namespace TORVATRA.Wizard.Pages.AddRemove
                 mLocalFolderPathTextBox.Text = Settings.Default.LocalSourcePath;
                 // For C:\Models\index.xml this gives C:\Models, the folder searched for
                 // description files and data model folders.
-                string localFolderPath = System.IO.Path.GetDirectoryName(mLocalFolderPathTextBox.Text.Trim());
+                string localFolderPath = string.IsNullOrEmpty(mLocalFolderPathTextBox.Text.Trim()) ? null : System.IO.Path.GetDirectoryName(mLocalFolderPathTextBox.Text.Trim());
                 // The previous message is cleared first, so an old error does not stay after a
                 // successful check.
                 errorProvider.SetError(mLocalFolderPathTextBox, string.Empty);
@@ -398,7 +398,11 @@ namespace TORVATRA.Wizard.Pages.AddRemove
             }
             if (mServerRadioButton.Checked == true)
             {
-                // The server option passes without checking the address or the selected server.
+                // The server option passes only when a configured server is selected.
+                if (mComboBoxServerNames.SelectedIndex < 0 || mComboBoxServerNames.SelectedIndex >= mSourceList.Count)
+                {
+                    return false;
+                }
                 mNextEnabled = true;
                 return true;
             }
@@ -791,8 +795,7 @@ namespace TORVATRA.Wizard.Pages.AddRemove
                     RefreshServerList();
                 }
             }
-            // The placeholder shown when no server is configured also counts as an entry here.
-            NextEnabled = mComboBoxServerNames.Items.Count > 0;
+            NextEnabled = ValidatePage();
             SendPageChangedEvent();
             
         }
@@ -1034,7 +1037,7 @@ namespace TORVATRA.Wizard.Pages.AddRemove
                     mComboBoxServerNames.Enabled = false;
                     mAdvancedButton.Enabled = false;
                     mComboBoxTemplates.Enabled = false;
-                    mNextEnabled = true;
+                    SendPageChangedEvent();
                     if (!string.IsNullOrEmpty(Settings.Default.LocalSourcePath))
                     {
                         mLocalFolderPathTextBox.Text = Settings.Default.LocalSourcePath;
@@ -1065,7 +1068,7 @@ namespace TORVATRA.Wizard.Pages.AddRemove
                     // AddListToComboBox call, so combo indices match this list only while the
                     // sites file is unchanged in between.
                     mSourceList = DMsServersFile.GetCheckedSources();
-                    mNextEnabled = true;
+                    mNextEnabled = ValidatePage();
                     SendPageChangedEvent();
                     mSource = SourceTypeEnum.Server;
                 }
