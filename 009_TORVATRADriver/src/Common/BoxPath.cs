@@ -59,9 +59,8 @@ namespace TORVATRA.Driver.Common
         }
 
         /// <summary>
-        /// Searches by name within one parent folder, up to 30 results. Throws when nothing
-        /// matches, and also when several entries share the parent but the first is not an exact
-        /// name match.
+        /// Searches by name within one parent folder, up to 30 results. Throws when no entry in
+        /// the parent folder has exactly the requested name.
         /// </summary>
         private string GetFileId(string parentDirId, string fileName)
         {
@@ -95,8 +94,8 @@ namespace TORVATRA.Driver.Common
             }
 
             // Search matches names loosely, so only entries whose parent is the requested folder
-            // are kept.
-            var filteredResult = result.Entries.Where(x => x.Parent.Id.Equals(parentDirId));
+            // and whose name matches exactly are kept.
+            var filteredResult = result.Entries.Where(x => x.Parent.Id.Equals(parentDirId) && x.Name.Equals(fileName));
 
             if (filteredResult.Count() > 1)
             {
@@ -151,11 +150,11 @@ namespace TORVATRA.Driver.Common
             IEnumerable<BoxItem> filteredResults;
             if (parentDirId == ROOT_FOLDER_ID)
             {
-                filteredResults = result.Entries.Where(x => x.Parent == null || x.Parent.Id.Equals(ROOT_FOLDER_ID));
+                filteredResults = result.Entries.Where(x => (x.Parent == null || x.Parent.Id.Equals(ROOT_FOLDER_ID)) && x.Name.Equals(folderName));
             }
             else
             {
-                filteredResults = result.Entries.Where(x => x.Parent.Id.Equals(parentDirId));
+                filteredResults = result.Entries.Where(x => x.Parent.Id.Equals(parentDirId) && x.Name.Equals(folderName));
             }
 
             if (filteredResults.Count() > 1)
