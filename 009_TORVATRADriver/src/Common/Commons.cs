@@ -162,15 +162,15 @@ namespace TORVATRA.Driver.Common
             var minArray = minSpecVersion.Split('.');
             var indexVersionArray = indexVersion.Split('.');
 
-            // A version with fewer than four parts throws IndexOutOfRangeException; a part that is
-            // not a number makes it incompatible.
+            // Missing parts of the version count as zero; a part that is not a number makes it
+            // incompatible.
             for (int i = 0; i < 4; i++)
             {
-                int minNum, specNum;
+                int minNum, specNum = 0;
                 if (!int.TryParse(minArray[i], out minNum))
                     return false;
 
-                if (!int.TryParse(indexVersionArray[i], out specNum))
+                if (i < indexVersionArray.Length && !int.TryParse(indexVersionArray[i], out specNum))
                     return false;
 
                 if (minNum > specNum)
@@ -246,6 +246,9 @@ namespace TORVATRA.Driver.Common
             return false;
         }
 
+        [ThreadStatic]
+        private static bool recoveringGroups;
+
         public static GroupContainer LoadGroups(string rootPath)
         {
             GroupContainer groups = null;
@@ -291,11 +294,19 @@ namespace TORVATRA.Driver.Common
                 Logger.TORVATRALog.Debug("Trying to copy default description file");
             }
 
-            // Retries once after each successful copy; if the copied file still fails to load,
-            // this recurses again without limit.
-            if (groups == null && RecoverGroupFile(rootPath))
+            // Retries once after a successful copy; if the copied file still fails to load,
+            // null is returned.
+            if (groups == null && !recoveringGroups && RecoverGroupFile(rootPath))
             {
-                return LoadGroups(rootPath);
+                recoveringGroups = true;
+                try
+                {
+                    return LoadGroups(rootPath);
+                }
+                finally
+                {
+                    recoveringGroups = false;
+                }
             }
 
             return groups;
