@@ -79,8 +79,8 @@ namespace TORVATRA.Driver.Common
     }
 
     /// <summary>
-    /// Any rule that grants both a write-type right and Read returns true, whatever its identity or
-    /// Allow/Deny type. The Users SID is created but not compared.
+    /// Returns true when an Allow rule for the Users group grants both a write-type right and Read,
+    /// unless a Deny rule for the Users group on those rights comes first.
     /// </summary>
     public static bool HasUserGroupModifyPermission(string fileFullPath)
     {
@@ -89,10 +89,22 @@ namespace TORVATRA.Driver.Common
         var sid = new SecurityIdentifier(WellKnownSidType.BuiltinUsersSid, null);
         
         var fileSecurity = File.GetAccessControl(fileFullPath);
-        var accessControlCollection = fileSecurity.GetAccessRules(true, true, typeof (NTAccount));
+        var accessControlCollection = fileSecurity.GetAccessRules(true, true, typeof (SecurityIdentifier));
 
         foreach (FileSystemAccessRule rule in accessControlCollection)
         {
+          if (!sid.Equals(rule.IdentityReference))
+          {
+            continue;
+          }
+          if (rule.AccessControlType == AccessControlType.Deny)
+          {
+            if ((rule.FileSystemRights & FileSystemRights.Modify) != 0)
+            {
+              return false;
+            }
+            continue;
+          }
           if ((rule.FileSystemRights & (FileSystemRights.Write | FileSystemRights.Delete | FileSystemRights.Modify)) > 0 
             && (rule.FileSystemRights & FileSystemRights.Read) > 0)
           {
