@@ -340,7 +340,7 @@ namespace TORVATRA.Driver.Common
             {
                 // Dropping the password means the next request uses the user name with an empty
                 // password.
-                TORVATRAAuth.AuthObject = new StdAuthData(evArgs.Login, string.Empty);
+                TORVATRAAuth.AuthObject = new StdAuthData(authData.Username, string.Empty);
                 return false;
             }
         }
