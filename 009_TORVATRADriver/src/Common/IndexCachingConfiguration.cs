@@ -60,7 +60,7 @@ namespace TORVATRA.Driver.Common
 
 		public void SaveWithEncrypt(string fileName)
 		{
-			// Only RemoteServerData is copied, so RemoteIndexCachePath is not written by this
+			// RemoteServerData and RemoteIndexCachePath are copied, so both are written by this
 			// save.
 			var tempConfig = Clone();
 
@@ -75,6 +75,8 @@ namespace TORVATRA.Driver.Common
 			{
 				clonedConfig.RemoteServerData = RemoteServerData.Clone() as SourceData;
 			}
+
+			clonedConfig.mRemoteIndexCachePath = mRemoteIndexCachePath;
 
 			return clonedConfig;
 		}
