@@ -44,15 +44,15 @@ namespace TORVATRA.Driver.Common.IndexOperation.Updaters
 
                 if (!string.IsNullOrEmpty(_id))
                 {
-                    // An empty id or version leaves that attribute unchanged; a missing node or
-                    // attribute throws, and the exception is swallowed, leaving the file
-                    // untouched.
-                    document.SelectSingleNode(TYPE_NODE).Attributes[ID_ATTRIBUTE].Value = _id;
+                    // An empty id or version leaves that attribute unchanged; a missing attribute is
+                    // added (an index may carry no Id); a missing node throws, and the exception
+                    // reaches the caller, leaving the file untouched.
+                    ((XmlElement)document.SelectSingleNode(TYPE_NODE)).SetAttribute(ID_ATTRIBUTE, _id);
                 }
 
                 if (!string.IsNullOrEmpty(_version))
                 {
-                    document.SelectSingleNode(TYPE_NODE).Attributes[VERSION_ATTRIBUTE].Value = _version;
+                    ((XmlElement)document.SelectSingleNode(TYPE_NODE)).SetAttribute(VERSION_ATTRIBUTE, _version);
                 }
 
                 // Truncating before Save stops a shorter document from leaving stale bytes of the
@@ -62,6 +62,7 @@ namespace TORVATRA.Driver.Common.IndexOperation.Updaters
             }
             catch
             {
+                throw;
             }
         }
     }
