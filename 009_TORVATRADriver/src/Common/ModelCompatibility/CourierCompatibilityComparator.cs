@@ -38,7 +38,7 @@ namespace TORVATRA.Driver.Common.ModelCompatibility
             }
             else if( modelNumber.StartsWith("K") || modelNumber.StartsWith("L"))
             {
-                model = modelNumber.Substring(0, 7);
+                model = modelNumber.Substring(0, Math.Min(7, modelNumber.Length));
             }
             else
             {
