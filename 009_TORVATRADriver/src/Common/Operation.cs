@@ -157,19 +157,19 @@ namespace TORVATRA.Driver.Common
         {
             try
             {
-                listLocker.AcquireReaderLock(TimeToWait);
+                listLocker.AcquireWriterLock(TimeToWait);
                 try
                 {
                     List<ServiceMessage> oToReturn = new List<ServiceMessage>();
                     oToReturn.AddRange(this.messages);
-                    // Clearing the list happens under a reader lock, so two readers at once can
-                    // both copy the same messages or race on Clear.
+                    // Clearing the list happens under the writer lock, so each message is
+                    // copied by only one caller.
                     this.messages.Clear();
                     return oToReturn;
                 }
                 finally
                 {
-                    listLocker.ReleaseReaderLock();
+                    listLocker.ReleaseWriterLock();
                 }
             }
             catch (System.ApplicationException e)
