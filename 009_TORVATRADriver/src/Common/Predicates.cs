@@ -418,12 +418,14 @@ namespace TORVATRA.Driver.Common
             {
                 if (nModel != null)
                 {
-                    // Only the first model number is compared because the loop returns on its
-                    // first pass; an empty list gives false.
+                    // Every model number is compared until one matches; an empty list gives false.
                     foreach (var elementModelNumber in nModel.ModelNumbers)
                     {
                         var elementModelNumberObj = ModbusVersionHelper.GetModelNumberStructure(elementModelNumber);
-                        return elementModelNumberObj.Compare(ModbusVersionHelper.GetModelNumberStructure(modelNumber));
+                        if (elementModelNumberObj.Compare(ModbusVersionHelper.GetModelNumberStructure(modelNumber)))
+                        {
+                            return true;
+                        }
                     }
                 }
 
