@@ -371,7 +371,11 @@ namespace TORVATRA.Driver.Drivers
         {
             // If the worker ended in error, raise the event with the exception
             OperationEventArgs args = null;
-            if (e.Error != null)
+            if (e.Cancelled)
+            {
+                args = new OperationEventArgs(null, false, true);
+            }
+            else if (e.Error != null)
             {
                 args = new OperationEventArgs(e.Error, false);
             }
@@ -458,7 +462,11 @@ namespace TORVATRA.Driver.Drivers
         {
             // If the worker ended in error, raise the event with the exception
             OperationEventArgs args = null;
-            if (e.Error != null)
+            if (e.Cancelled)
+            {
+                args = new OperationEventArgs(null, false, true);
+            }
+            else if (e.Error != null)
             {
                 args = new OperationEventArgs(e.Error, false);
             }
@@ -473,11 +481,6 @@ namespace TORVATRA.Driver.Drivers
                 ServerIndexChecked(this, args);
             }
 
-            if (mIndexWorker != null)
-            {
-                mIndexWorker.Dispose();
-                mIndexWorker = null;
-            }
             if (mCheckServerIndexWorker != null)
             {
                 mCheckServerIndexWorker.Dispose();
