@@ -41,12 +41,14 @@ namespace TORVATRA.Driver.ModelFile.Courier
 
             if (!String.IsNullOrEmpty(rootPath))
             {
-                // The model number is the file name up to "NAV". If the name has no "NAV", IndexOf
-                // returns -1 and Remove throws.
+                // The model number is the file name up to "NAV". If the name has no "NAV", the
+                // whole file name is used.
                 StringBuilder modelNumber = new StringBuilder(Path.GetFileName(FileSource));
-                modelNumber = modelNumber.Remove(
-                    modelNumber.ToString().IndexOf("NAV"),
-                    modelNumber.Length - modelNumber.ToString().IndexOf("NAV"));
+                int navIndex = modelNumber.ToString().IndexOf("NAV");
+                if (navIndex >= 0)
+                    modelNumber = modelNumber.Remove(
+                        navIndex,
+                        modelNumber.Length - navIndex);
                 // Pads to 15 characters with '?', e.g. "P14D" becomes "P14D???????????". Names of
                 // 15 characters or more are left as they are.
                 for (int i = modelNumber.Length; i < 15; i++)
