@@ -67,7 +67,7 @@ namespace TORVATRA.Driver.ModelFile.Courier
                                             StringComparison.InvariantCultureIgnoreCase))
                             )
                         {
-                            string model = privateElement.InnerText;
+                            string model = privateElement.InnerText.Trim();
                             // Keeps only the text before the first whitespace, dropping anything
                             // that follows such as a bracketed suffix. With no whitespace the
                             // match fails and the whole text is kept.
