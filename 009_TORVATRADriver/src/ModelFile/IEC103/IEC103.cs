@@ -109,7 +109,7 @@ namespace TORVATRA.Driver.ModelFile.IEC103
             try
             {
                 stream = new FileStream(fullFileSource, FileMode.Open, FileAccess.Read);
-                var asciiEncoding = System.Text.Encoding.UTF7;
+                var asciiEncoding = System.Text.Encoding.GetEncoding(28591);
                 var buffer = new byte[1];
                 byte[] arrayBytes = null;
                 char[] header = null;
@@ -137,7 +137,7 @@ namespace TORVATRA.Driver.ModelFile.IEC103
                 
                 stream.Read(arrayBytes, 0, buffer[0]);
 
-                deviceHeader = asciiEncoding.GetChars(arrayBytes);
+                asciiEncoding.GetChars(arrayBytes, 0, arrayBytes.Length, deviceHeader, 0);
                 deviceHeader[buffer[0]] = '\0';
                 mDeviceHeader = new IEC103DeviceHeader(deviceHeader);
 
@@ -152,7 +152,7 @@ namespace TORVATRA.Driver.ModelFile.IEC103
                 
                 stream.Read(arrayBytes, 0, buffer[0]);
                 
-                header = asciiEncoding.GetChars(arrayBytes);
+                asciiEncoding.GetChars(arrayBytes, 0, arrayBytes.Length, header, 0);
                 header[buffer[0]] = '\0';
                 mFileHeader = new IEC103FileHeader(header);
             }
