@@ -91,7 +91,7 @@ namespace TORVATRA.Driver.ModelFile.IEC103
             try
             {
                 stream = new FileStream(fullFileSource, FileMode.Open, FileAccess.Read);
-                var asciiEncoding = Encoding.UTF7;
+                var asciiEncoding = Encoding.GetEncoding(28591);
                 var buffer = new byte[1];
                 byte[] arrayBytes = null;
                 char[] header = null;
@@ -122,8 +122,8 @@ namespace TORVATRA.Driver.ModelFile.IEC103
                 // failing.
                 stream.Read(arrayBytes, 0, buffer[0]);
 
-                // Each byte maps to one char only when the bytes are plain ASCII; otherwise the
-                // array may be shorter and the index below can fail.
+                // Latin-1 decoding maps each byte to one char, so the array keeps its length and the
+                // index below stays in range.
                 header = asciiEncoding.GetChars(arrayBytes);
                 header[buffer[0]] = '\0';
                 mDeviceHeader = new BINDeviceHeader(header);
