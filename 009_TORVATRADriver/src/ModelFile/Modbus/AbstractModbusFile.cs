@@ -108,9 +108,9 @@ namespace TORVATRA.Driver.ModelFile.Modbus
             if (reader.IsStartElement("NonReplaceable"))
             {
                 this.IsNonReplaceable = true;
-                // The empty NonReplaceable element is not consumed here; the reader stays
-                // positioned on it.
+                // The message attribute is read before the NonReplaceable element is consumed.
                 this.CannotInstallMessage = reader.GetAttribute("message");
+                reader.Skip();
             }
            
         }
