@@ -91,8 +91,21 @@ namespace TORVATRA.Driver.ServiceClasses
 
         public void ReadXml(System.Xml.XmlReader reader)
         {
+            reader.MoveToContent();
+            int depth = reader.Depth;
+            if (reader.IsEmptyElement)
+            {
+                reader.Read();
+                return;
+            }
             while (reader.Read())
             {
+                reader.MoveToContent();
+                if (reader.NodeType == XmlNodeType.EndElement && reader.Depth == depth)
+                {
+                    reader.Read();
+                    break;
+                }
                 if (reader.IsStartElement())
                 {
                     switch (reader.Name)
