@@ -163,9 +163,9 @@ namespace TORVATRA.Driver.Workers.FileIndexer.Strategy
             }
             catch (Exception e)
             {
-                // Errors are logged at debug level and not rethrown, so the caller returns
-                // normally.
+                // Errors are logged at debug level and rethrown, so the caller sees the failure.
                 TORVATRALog.Debug(e.ToString());
+                throw;
             }
             finally
             {
