@@ -354,19 +354,19 @@ namespace TORVATRA.Driver.Workers.FolderDriver.Strategy
 				string path2 = string.Empty;
 				string path3 = string.Empty;
 				string path4 = string.Empty;
-				string path5 = Path.Combine(this.RootDirectory, Commons.IndexPath);
+				string path5 = Commons.IndexPath;
 				path = Path.Combine(path5, Commons.IndexFileName);
-				if (File.Exists(path))
+				if (ZipHelper.GetEntryInvariantPathSeparator(zipArchive, path) != null)
 				{
 					path2 = path;
 				}
 				path = Path.Combine(path5, Commons.GetDescriptionsFileName());
-				if (File.Exists(path))
+				if (ZipHelper.GetEntryInvariantPathSeparator(zipArchive, path) != null)
 				{
 					path3 = path;
 				}
 				path = Path.Combine(path5, Settings.Default.CommentFileName);
-				if (File.Exists(path))
+				if (ZipHelper.GetEntryInvariantPathSeparator(zipArchive, path) != null)
 				{
 					path4 = path;
 				}
@@ -1010,7 +1010,7 @@ namespace TORVATRA.Driver.Workers.FolderDriver.Strategy
 
 		private void ExceptionHandler(Task task)
 		{
-			Exception exception = task.Exception;
+			Exception exception = (task.Exception != null) ? task.Exception.InnerException : null;
 			if (exception != null)
 			{
 				lock (FolderDriverCommonStrategy.mLockDownloadThreadExceptionStatusObj)
@@ -1118,10 +1118,10 @@ namespace TORVATRA.Driver.Workers.FolderDriver.Strategy
 			string fileName = Path.GetFileName(path);
 			TORVATRA.Driver.Common.TORVATRAWebClient trustClient = TORVATRAAuth.GetTrustClient();
 			long num = -1L;
-			IOServices.CreateDirectory(directoryName);
-			this.Owner.ReportProgress(1, LanguageResources.GetString("DownloadingFile") + fileName);
 			try
 			{
+				IOServices.CreateDirectory(directoryName);
+				this.Owner.ReportProgress(1, LanguageResources.GetString("DownloadingFile") + fileName);
 				if (!File.Exists(path))
 				{
 					UriBuilder uriBuilder = new UriBuilder(Path.Combine(this.RootDirectory, downloadParams.modelFile.FileSource));
@@ -1534,6 +1534,7 @@ namespace TORVATRA.Driver.Workers.FolderDriver.Strategy
 				{
 					throw new CDRomNotFoundException(archiveName, DriveType.Fixed);
 				}
+				throw;
 			}
 			finally
 			{
