@@ -52,8 +52,8 @@ namespace TORVATRA.Driver.Workers.Interface
             set 
             { 
                 mChoiceResult = value;
-                // Setting a choice wakes a worker blocked in WaitForUserChoice; the event is never
-                // reset, so later waits return at once.
+                // Setting a choice wakes a worker blocked in WaitForUserChoice; each wait resets
+                // the event first, so it blocks for the new choice.
                 mChoiceEvent.Set();
             }
         }
@@ -126,6 +126,10 @@ namespace TORVATRA.Driver.Workers.Interface
 
         protected bool WaitForUserChoice(string message)
         {
+            mChoiceEvent.Reset();
+            if (this.CancellationPending)
+                mChoiceEvent.Set();
+
             ChangeMessage(message);
 
             if (WaitingForUserChoice != null)
