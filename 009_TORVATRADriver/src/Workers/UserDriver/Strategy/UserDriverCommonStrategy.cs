@@ -219,7 +219,7 @@ namespace TORVATRA.Driver.Workers.UserDriver.Strategy
                         doc.Load(stream);
                     }
 
-                    xpathForLanguageNode = string.Format("/Types/Type[@Name='{0}' and @Protocol='{1}']/Language[@Name='{2}']", model.Parent.Name, model.Parent.Protocol, model.Language);
+                    xpathForLanguageNode = string.Format("/Types/Type[@Name='{0}' and @Protocol='{1}']/Lang[@Name='{2}']", model.Parent.Name, model.Parent.Protocol, model.Language);
                     nodeItem = doc.SelectSingleNode(xpathForLanguageNode);
                     if (nodeItem != null)
                     {
@@ -470,7 +470,10 @@ namespace TORVATRA.Driver.Workers.UserDriver.Strategy
 
                 // The temporary tree is always removed, whether the export succeeds, fails or is
                 // cancelled.
-                Directory.Delete(tempRoot, true);
+                if (Directory.Exists(tempRoot))
+                {
+                    Directory.Delete(tempRoot, true);
+                }
             }
         }
 
@@ -900,7 +903,7 @@ namespace TORVATRA.Driver.Workers.UserDriver.Strategy
             }
 
             Dictionary<string, long> data = new Dictionary<string, long>(); // key add on name, value size value
-            XmlNodeList iec = doc.SelectNodes(string.Format("/{0}/IEC103", type.Name));
+            XmlNodeList iec = doc.SelectNodes(string.Format("/{0}/IEC103", type.Name.Replace(" ", string.Empty)));
             foreach (XmlNode node in iec)
             {
                 // For each IEC103 node, the sizes of all Size siblings are added under the name in
