@@ -115,7 +115,11 @@ namespace TORVATRA.Driver.Workers.UserDriver.Strategy
 
                             type = elementList.Find(Predicates.ElementHasNameProtocol(typeName, "IEC870-5-103")) as IType;
 
-                            type = new DeviceType(typeName, protocol);
+                            bool isNewType = (null == type);
+                            if (isNewType)
+                            {
+                                type = new DeviceType(typeName, protocol);
+                            }
                             if (string.IsNullOrEmpty(suppliers))
                             {
                                 // A missing or empty Suppliers attribute is recorded as "Legacy".
@@ -126,7 +130,10 @@ namespace TORVATRA.Driver.Workers.UserDriver.Strategy
                             {
                                 type.GetGroup(container);
                             }
-                            elementList.Add(type);
+                            if (isNewType)
+                            {
+                                elementList.Add(type);
+                            }
 
                             // Moves onto the first child. The loop reads it as a Lang without
                             // checking its name, so each Type needs at least one Lang.
