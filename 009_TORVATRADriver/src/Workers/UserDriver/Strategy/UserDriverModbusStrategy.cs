@@ -144,9 +144,11 @@ namespace TORVATRA.Driver.Workers.UserDriver.Strategy
                             Owner.ReportProgress(-1, string.Format("{0} {1}", LanguageResources.GetString("Reading"), elementName)); 
 
                             mtype = elementList.Find(Predicates.ElementHasNameProtocol(elementName, "Modbus")) as IType;
-                            // This always builds a new DeviceType, so the result of the Find above
-                            // is discarded and repeated names add duplicate entries.
-                            mtype = new DeviceType(elementName, protocol);
+                            // A type listed already is reused, so repeated names add no duplicate
+                            // entries.
+                            bool isNewType = (null == mtype);
+                            if (isNewType)
+                                mtype = new DeviceType(elementName, protocol);
 
                             // An empty Suppliers attribute maps to the "Legacy" supplier.
                             if (string.IsNullOrEmpty(supplier))
@@ -157,7 +159,8 @@ namespace TORVATRA.Driver.Workers.UserDriver.Strategy
                             if (container != null)
                                 mtype.GetGroup(container);
                             
-                            elementList.Add(mtype); // protocol type
+                            if (isNewType)
+                                elementList.Add(mtype); // protocol type
 
                             xmlReader.ReadStartElement(); // <Lang Name="English" Size="461567">
                             string langName = string.Empty;
@@ -438,6 +441,7 @@ namespace TORVATRA.Driver.Workers.UserDriver.Strategy
             foreach (IType mtype in modbusElements)
             {
                 Owner.ReportProgress(alreadyProcessed + currentIteration, LanguageResources.GetString("ReadVersionFor") + mtype.Name);
+                currentIteration++;
 
                 List<IModelFile> notVersionFiles = mtype.ModelFiles.FindAll(Predicates.NotVersionFile());
 
