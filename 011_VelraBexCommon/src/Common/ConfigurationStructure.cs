@@ -95,7 +95,7 @@ namespace VelraBex.Common.Common
                     // ConfigurationFiles is only replaced when the folder holds at least one file;
                     // otherwise it keeps its previous value.
                     ConfigurationFiles = Directory.EnumerateFiles(TemporaryPath)
-                        .Except(new[] {IsagrafCompressedFileName, vf2File})
+                        .Except(new[] {Path.Combine(TemporaryPath, IsagrafCompressedFileName), vf2File})
                         .ToList();
 
                     // Assigning through the property deletes the previously recorded file if the
