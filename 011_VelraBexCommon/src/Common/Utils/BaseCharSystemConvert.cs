@@ -29,7 +29,12 @@ namespace VelraBex.Common.Common.Utils
         {
             long targetBase = baseChars.Length;
             // Determine exact number of characters to use.
-            char[] buffer = new char[Math.Max((int)Math.Ceiling(Math.Log(value + 1, targetBase)), 1)];
+            var digits = 1;
+            for (var rest = value / targetBase; rest > 0; rest /= targetBase)
+            {
+                digits++;
+            }
+            char[] buffer = new char[digits];
             var i = buffer.Length;
             do
             {
