@@ -67,6 +67,10 @@ namespace VelraBex.Common.Common.Utils
                 // task has been marked cancelled.
                 eventHandled.TrySetCanceled(_cancellationToken);
             }
+            catch (Exception ex)
+            {
+                eventHandled.TrySetException(ex);
+            }
         }
 
         /// <summary>
