@@ -58,7 +58,7 @@ namespace VelraBex.Common.Common.Utils
                             // For any other device, the protocol version is the last
                             // hyphen-separated part of the first space-separated word. Example:
                             // "A-B-12 x" gives "12".
-                            P5P1Device.ProtocolVersion = name.Split(new[] {" "}, System.StringSplitOptions.RemoveEmptyEntries).FirstOrDefault().Split(new[] {"-"}, System.StringSplitOptions.RemoveEmptyEntries).LastOrDefault();
+                            P5P1Device.ProtocolVersion = name?.Split(new[] {" "}, System.StringSplitOptions.RemoveEmptyEntries).FirstOrDefault()?.Split(new[] {"-"}, System.StringSplitOptions.RemoveEmptyEntries).LastOrDefault();
                         }
 
                         // Results are yielded lazily, so each device is connected only when
