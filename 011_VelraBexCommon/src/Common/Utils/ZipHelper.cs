@@ -47,9 +47,9 @@ namespace VelraBex.Common.Common.Utils
                                 // '?' is removed and the counter is appended after the extension.
                                 // Example: the first "a?b.txt" becomes "ab.txt1" and the next such
                                 // entry gets 2.
-                                var targetFile = Path.Combine(outputFile, $"{entry.Key.Replace(QuestionMark.ToString(), string.Empty)}{prefix++}");
-                                // Checked again because the full key, not only its directory, is
-                                // combined here.
+                                var targetFile = Path.Combine(outputFile, $"{Path.GetFileName(entry.Key.Replace(QuestionMark.ToString(), string.Empty))}{prefix++}");
+                                // Checked again because the file name of the key, not only its
+                                // directory, is combined here.
                                 if (IsWithinDirectory(outputDirectory, targetFile))
                                 {
                                     entry.WriteToFile(targetFile);
