@@ -125,7 +125,7 @@ namespace VelraBex.Common.VF2File
         /// </summary>
         public virtual void Dispose()
         {
-            // Guarded so that a second call, including the one from the finalizer, does nothing.
+            // Guarded so that a second call does nothing.
             if (!_isDisposed)
             {
                 _errorLogger?.Dispose();
@@ -133,12 +133,15 @@ namespace VelraBex.Common.VF2File
 
                 _isDisposed = true;
             }
+
+            GC.SuppressFinalize(this);
         }
 
         /// <summary>
         /// Destruktor pre <see cref="VF2ErrorLogger"/>.
         /// </summary>
-        ~VF2ErrorLogger() => Dispose();
+        // The writer is not touched here, because its stream may already have been finalized.
+        ~VF2ErrorLogger() => _isDisposed = true;
 
         /// <summary>
         /// Writes the file name before the first logged line only.
