@@ -103,6 +103,12 @@ namespace VelraBex.Common.VF2File
                 {
                     TemplateConditionSection conditionSection;
 
+                    // Nested #if inside the skipped branch
+                    if (_skipping && _conditionNestingLevel > _conditionStack.Count)
+                    {
+                        continue;
+                    }
+
                     // Without matching if
                     if ((_conditionStack.Count == 0) || ((conditionSection = _conditionStack.Peek()).Closed))
                     {
