@@ -99,9 +99,9 @@ namespace VelraBex.DomainModel.Logic.ConcreteLogicGates
             var resetConnections =
                 rsLogicGate.Inputs.Where(x => x is ResetConnection)
                     .ToList();
-            // Reset inputs of the source land on D, not on Reset, so the source's Reset slot ends
-            // up at index 1 and index 3 stays empty.
-            TransformInputConnections<DConnection>(rsLogicGate, resetConnections);
+            // Reset inputs of the source land on Reset, so the source's Reset slot ends up at
+            // index 3.
+            TransformInputConnections<ResetConnection>(rsLogicGate, resetConnections);
             ChangeOutputConnection(rsLogicGate);
         }
 
@@ -117,9 +117,9 @@ namespace VelraBex.DomainModel.Logic.ConcreteLogicGates
             var resetConnections =
                 ctLogicGate.Inputs.Where(x => x is ResetConnection)
                     .ToList();
-            // Count inputs went to Set above; Reset inputs land on D here, the same as for an RS
+            // Count inputs went to Set above; Reset inputs land on Reset here, the same as for an RS
             // source.
-            TransformInputConnections<DConnection>(ctLogicGate, resetConnections);
+            TransformInputConnections<ResetConnection>(ctLogicGate, resetConnections);
             ChangeOutputConnection(ctLogicGate);
         }
 
