@@ -195,7 +195,7 @@ namespace VelraBex.DomainModel.Logic
                 Output output = null;
                 if (signal != null)
                 {
-                    output = logicWorkspace.Outputs.FirstOrDefault(x => x.Signal.DbName == signal.DbName && !x.HasLogicOutputConnection);
+                    output = logicWorkspace.Outputs.FirstOrDefault(x => x.Signal != null && x.Signal.DbName == signal.DbName && !x.HasLogicOutputConnection);
                 }
                 if (output == null)
                 {
