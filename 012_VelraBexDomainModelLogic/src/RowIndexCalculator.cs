@@ -314,9 +314,9 @@ namespace VelraBex.DomainModel.Logic
     {
       foreach (var output in outputs.Where(x => x.HasLogicOutputConnection && x.LogicOutput.RowIndex.HasValue))
       {
-        // Each physical output sits in its logic output's row, one in-row slot past the largest
-        // slot already taken there.
-        int inRowIndex = output.LogicOutput.ConnectedOutputs.Any() ? output.LogicOutput.ConnectedOutputs.Max(x => x.InRowIndex) + 1 : 0;
+        // Each physical output sits in its logic output's row, at the in-row slot given by its
+        // position among that logic output's connected outputs.
+        int inRowIndex = output.LogicOutput.ConnectedOutputs.TakeWhile(x => x != output).Count();
         output.SetRowIndex(output.LogicOutput.RowIndex.Value, inRowIndex);
       }
     }
