@@ -125,6 +125,7 @@ namespace VelraBex.Services
                 // The group model is created once, on whichever pass meets the group first; the
                 // second pass reuses it and only adds its own values.
                 GroupModel groupModel = folderModel.Groups.SingleOrDefault(p => p.Name == group.VS_Parameter.ItemName);
+                bool isNewGroupModel = groupModel == null;
                 if (groupModel == null)
                 {
                     Parameter secondParameter = secondParameters.FindParameter(group.VS_Parameter.ItemName);
@@ -158,7 +159,7 @@ namespace VelraBex.Services
                         foreach (Signal inputSignal in firstParameters.Device.MatrixCodec.GetOutputMatrix().InputSignals)
                         {
                             var dBItem = inputSignal.LowerLayerData as DBItem;
-                            if (dBItem != null && (groupModel as LogicGroupModel).IsInputSignalUsedInLogic(true, inputSignal.DbName))
+                            if (dBItem != null && (groupModel as LogicGroupModel).IsInputSignalUsedInLogic(firstSide || isNewGroupModel, inputSignal.DbName))
                             {
                                 parameters.Add(dBItem.Parameter);
                             }
@@ -210,7 +211,7 @@ namespace VelraBex.Services
                             // Visibility rules are skipped together with their operand parameters,
                             // and the index is then moved one step further, past the last slot
                             // AvoidDependencyRule returns.
-                            parametersIdx = DependencyRuleHelper.AvoidDependencyRule(group.VS_Parameter.ChildItems, parametersIdx, parameter.VepsetFlag);
+                            parametersIdx = DependencyRuleHelper.AvoidDependencyRule(parameters, parametersIdx, parameter.VepsetFlag);
                             parametersIdx++;
                             break;
                         case ParameterFlag.READ_ONLY_RULE:
@@ -218,7 +219,7 @@ namespace VelraBex.Services
                         case ParameterFlag.AVAIL_RULE:
                             // Unlike the visibility rules, no extra step follows here, so the
                             // returned index is the next one to process.
-                            parametersIdx = DependencyRuleHelper.AvoidDependencyRule(group.VS_Parameter.ChildItems, parametersIdx, parameter.VepsetFlag);
+                            parametersIdx = DependencyRuleHelper.AvoidDependencyRule(parameters, parametersIdx, parameter.VepsetFlag);
                             break;
                         case ParameterFlag.SETTING_GROUP:
                             {
@@ -467,7 +468,7 @@ namespace VelraBex.Services
                     {
                         Name = paramItemName,
                         DisplayName = tableDecoded.ColumnNames[i],
-                        ToolTip = secondTableDecoded.ColumnNames[i],
+                        ToolTip = i < secondTableDecoded.ColumnNames.Count ? secondTableDecoded.ColumnNames[i] : null,
                         IsReadOnly = tableDecoded.Cells[i].Count > 0 ? tableDecoded.Cells[i][0].IsReadOnly : true
                     };
                     table.Columns.Add(paramModel);
@@ -949,7 +950,7 @@ namespace VelraBex.Services
                         case ParameterFlag.TABLE:
                             idx++;
                             break;
-                        default: return;
+                        default: idx--; return;
                     }
                 }
                 else if (param.GetUserValueLength() > 1)
@@ -1003,9 +1004,10 @@ namespace VelraBex.Services
         /// </summary>
         private void ParseMultiParameterColumn(List<Parameter> parameters, ref int idx, ParameterDB secondParameters, bool firstSide, ComparisonStatus newStatus, TableParameterModel tableParameterModel, string columnDescription, GroupModel groupModel)
         {
-            if (idx + 1 < parameters.Count)
+            int firstIdx = parameters[idx].IsLiteral ? idx + 1 : idx;
+            if (firstIdx < parameters.Count)
             {
-                var columnName = parameters[idx + 1].ItemName;
+                var columnName = parameters[firstIdx].ItemName;
                 var newColumn = tableParameterModel.Columns.OfType<MultiParametersColumnModel>().SingleOrDefault(p => p.Name == columnName);
                 if (newColumn == null)
                 {
@@ -1018,13 +1020,13 @@ namespace VelraBex.Services
                     // parameters is comparable.
                     newColumn.IsReadOnly = true;
                     tableParameterModel.Columns.Add(newColumn);
-                    if (tableParameterModel.Columns.Count == 1 && idx + 1 < parameters.Count)
+                    if (tableParameterModel.Columns.Count == 1 && firstIdx < parameters.Count)
                     {
-                        newColumn.VisibilityColumn = parameters[idx + 1].IsBoolean && parameters[idx + 1].IsReadOnly;
+                        newColumn.VisibilityColumn = parameters[firstIdx].IsBoolean && parameters[firstIdx].IsReadOnly;
                     }
                 }
 
-                ++idx;
+                idx = firstIdx;
 
                 while (idx < parameters.Count)
                 {
@@ -1062,7 +1064,7 @@ namespace VelraBex.Services
         private List<Parameter> GetInternalMimicsParameters(PGroup group, bool firstSide, ParameterDB firstParameters, ParameterDB secondParameters)
         {
             List<Parameter> newParameters = new List<Parameter>();
-            ParameterDB selectedParameters = firstSide ? firstParameters : secondParameters;
+            ParameterDB selectedParameters = firstParameters;
             // A database without a mimic group yields an empty list, so nothing is compared for
             // that side.
             if (!selectedParameters.HasMimicGroup()) return newParameters;
