@@ -69,7 +69,7 @@ namespace VelraBex.Services.DPWS
         }
 
         /// <summary>
-        /// Search by IP ends early once a device whose endpoint URI contains the address has been
+        /// Search by IP ends early once a device whose endpoint host equals the address has been
         /// found.
         /// </summary>
         public DeviceScanner(DiscoveryBoundaries boundaries, string ipAddress) : this(boundaries)
@@ -86,7 +86,7 @@ namespace VelraBex.Services.DPWS
             {
                 lock (locker)
                 {
-                    return foundDevices.FirstOrDefault(x => x.EndPoint.AbsoluteUri.Contains(ipAddress));
+                    return foundDevices.FirstOrDefault(x => string.Equals(x.EndPoint.DnsSafeHost, ipAddress, StringComparison.OrdinalIgnoreCase));
                 }
             }
         }
@@ -134,6 +134,19 @@ namespace VelraBex.Services.DPWS
             }
             catch (ObjectDisposedException)
             {
+            }
+            catch (SocketException)
+            {
+                try
+                {
+                    ((UdpState)ar.AsyncState).UdpClient.BeginReceive(OnEndReceive, (UdpState)ar.AsyncState);
+                }
+                catch (ObjectDisposedException)
+                {
+                }
+                catch (SocketException)
+                {
+                }
             }
         }
 
