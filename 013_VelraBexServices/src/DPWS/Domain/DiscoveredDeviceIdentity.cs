@@ -41,7 +41,8 @@ namespace VelraBex.Services.DPWS.Domain
 			XAttribute[] namespaces = NamespacesHelper.CollectNamespaces(xdoc);
 
 			//extract calculated values from raw elements
-			string sOriginatingXAddr = elementXAddrs.Value.Substring(0, elementXAddrs.Value.LastIndexOf("/", StringComparison.Ordinal));
+			string sFirstXAddr = elementXAddrs.Value.Split((char[])null, StringSplitOptions.RemoveEmptyEntries)[0];
+			string sOriginatingXAddr = sFirstXAddr.Substring(0, sFirstXAddr.LastIndexOf("/", StringComparison.Ordinal));
 			// The GUID is the text after the last colon, so "urn:uuid:1234-…" gives "1234-…".
 			// Guid.Parse throws if that text is not a GUID.
 			string sGUID = elementAddress.Value.Substring(elementAddress.Value.LastIndexOf(":", StringComparison.Ordinal) + 1);
