@@ -53,7 +53,7 @@ namespace VelraBex.Services.DPWS.Utils
                 return networkInterface.OperationalStatus == OperationalStatus.Up || networkInterface.NetworkInterfaceType == NetworkInterfaceType.Loopback;
             }
 
-            return networkInterface.SupportsMulticast && networkInterface.GetIPProperties().MulticastAddresses.Any() && networkInterface.OperationalStatus == OperationalStatus.Up && (networkInterface.GetIPProperties().GetIPv4Properties() != null || networkInterface.GetIPProperties().GetIPv6Properties() != null);
+            return networkInterface.SupportsMulticast && networkInterface.GetIPProperties().MulticastAddresses.Any() && networkInterface.OperationalStatus == OperationalStatus.Up && (networkInterface.Supports(NetworkInterfaceComponent.IPv4) || networkInterface.Supports(NetworkInterfaceComponent.IPv6));
         }
 
         private static bool IsMulticastTarget => (IPAddress.Parse(Properties.Settings.Default.DiscoveryMulticastAddressV4).GetAddressBytes()[0] & 0xF0) == 0xE0;
