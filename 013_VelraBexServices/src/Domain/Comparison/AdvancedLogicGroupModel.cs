@@ -44,8 +44,8 @@ namespace VelraBex.Services.Domain.Comparison
 
         private ComparisonStatus CompareFiles(string path1, string path2)
         {
-            // Only files of the left directory are enumerated, so files present only on the right
-            // do not make the result Different.
+            // Files of the left directory are compared with the right ones, and files present only
+            // on the right make the result Different.
             var directory1Path = Path.Combine(path2, ConfigurationStructure.IsagrafFilesDirectoryName);
             var directory0 = new DirectoryInfo(Path.Combine(path1, ConfigurationStructure.IsagrafFilesDirectoryName));
             // With no left directory, the result depends only on whether the right one exists.
@@ -67,6 +67,18 @@ namespace VelraBex.Services.Domain.Comparison
                 if (!fileInfo1.Exists || CrcHelper.GetCrc32(fileInfo0) != CrcHelper.GetCrc32(fileInfo1))
                 {
                     return ComparisonStatus.Different;
+                }
+            }
+
+            var directory1 = new DirectoryInfo(directory1Path);
+            if (directory1.Exists)
+            {
+                foreach (var fileInfo1 in directory1.EnumerateFiles())
+                {
+                    if (!File.Exists(Path.Combine(directory0.FullName, fileInfo1.Name)))
+                    {
+                        return ComparisonStatus.Different;
+                    }
                 }
             }
 
