@@ -75,9 +75,9 @@ namespace VelraBex.Services.Domain.Comparison.Services
 
                             if (isDefiniteTime.HasValue)
                             {
-                                // The delay type is looked up one position back, even when the
-                                // prefix marks an inverse-time setting.
-                                var delayType = GetDelayTypeParameter(parameters, i, true);
+                                // The delay type is looked up at the position that matches the
+                                // kind of setting the prefix marks.
+                                var delayType = GetDelayTypeParameter(parameters, i, isDefiniteTime.Value);
                                 if(delayType != null)
                                     DetermineOperationDelayVisibility(parameter, delayType, isDefiniteTime.Value);
                             }
