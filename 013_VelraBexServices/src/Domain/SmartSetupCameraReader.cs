@@ -46,6 +46,7 @@ namespace VelraBex.Services.Domain
                         // themselves.
                         OnQrCodeResolved?.Invoke(this, qrCodeReadResult);
                     }
+                    bitmap.Dispose();
                 }
 
 
