@@ -71,11 +71,10 @@ namespace VelraBex.Services.Domain.Synchronization
         /// </summary>
         private bool GetCopyValue(int offset, SynchronizedProfibusEntryParameter entryParameter)
         {
-            // No bounds check: an entry running past the end of the list throws
-            // KeyNotFoundException.
+            // An entry running past the end of the list cannot be copied.
             for (int i = offset + 1; i < offset + entryParameter.Length; i++)
             {
-                if (!profibusReservations[i].CanCopy)
+                if (!profibusReservations.TryGetValue(i, out var reservation) || !reservation.CanCopy)
                 {
                     return false;
                 }
