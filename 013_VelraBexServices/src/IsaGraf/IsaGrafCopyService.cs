@@ -105,12 +105,12 @@ namespace VelraBex.Services.IsaGraf
                     ?.Select(Path.GetFileName)
                     .ToHashSet() ?? Enumerable.Empty<string>().ToHashSet());
                 
-                // The name sets are compared in order with SequenceEqual, so equal names in a
-                // different order count as a mismatch.
+                // The name sets are compared as sets with SetEquals, so equal names in a
+                // different order still match.
                 return isChangedIsagraf &&
                        pathToTargetIsaGrafLogic != null && pathToTargetIsaGrafLogic.Select(Path.GetFileName)
                            .ToHashSet()
-                           .SequenceEqual(sourceFilenames);
+                           .SetEquals(sourceFilenames);
             }
             catch (Exception e)
             {
