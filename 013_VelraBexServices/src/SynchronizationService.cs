@@ -93,8 +93,12 @@ namespace VelraBex.Services
             {
                 CalculatorIncreaseStep(progressCalculator, synchronizationMetadata.TaskHandler);
                 var destinationParameterNode = synchronizationMetadata.DestinationConfigurationDatabase.FindPGroup(item.ItemName);
+                if (destinationParameterNode == null)
+                {
+                    continue;
+                }
                 var iec103Handler = new Iec103Codec();
-                // Nothing here catches exceptions, so a missing group or parameter stops this pass
+                // Nothing here catches exceptions, so a missing parameter stops this pass
                 // and every later pass.
                 var parameterList = destinationParameterNode.VS_Parameter.ChildItems;
                 var destinationIec103OptionList = iec103Handler.ParseSelectableItems(parameterList);
@@ -151,7 +155,7 @@ namespace VelraBex.Services
             {
                 CalculatorIncreaseStep(progressCalculator, synchronizationMetadata.TaskHandler);
                 var destinationParameter = synchronizationMetadata.DestinationConfigurationDatabase.FindParameter(item.ItemName);
-                if (destinationParameter.CommObject is DBItem dbItem)
+                if (destinationParameter?.CommObject is DBItem dbItem)
                 {
                     // The checker is built from the destination's current list, and copy rules are
                     // applied entry by entry. UpdateStatusAfterCopy must follow each copy so that
