@@ -30,9 +30,12 @@ namespace Lorvenia.MVVM.Services
             Task.Run(() => { return _converter.GetConversionTemplateList(); })
                 .ContinueWith(x =>
                 {
+                    var templates = x.Exception == null
+                        ? x.Result
+                        : new List<IConversionTemplateInfo>();
                     Initialized = true;
-                    ConversionTemplatesPaths = x.Result;
-                    TemplatesReady?.Invoke(this, new TemplatesEventArgs(x.Result));
+                    ConversionTemplatesPaths = templates;
+                    TemplatesReady?.Invoke(this, new TemplatesEventArgs(templates));
                 });
         }
 
