@@ -21,7 +21,11 @@ namespace Lorvenia.MVVM.Services
                 string path = updatedModel[i];
                 if (!string.IsNullOrWhiteSpace(path) && Path.IsPathRooted(path))
                 {
-                    updatedModel[i] = Uri.UnescapeDataString(mainPath.MakeRelativeUri(new Uri(path, UriKind.Absolute)).ToString());
+                    Uri relativeUri = mainPath.MakeRelativeUri(new Uri(path, UriKind.Absolute));
+                    if (!relativeUri.IsAbsoluteUri)
+                    {
+                        updatedModel[i] = Uri.UnescapeDataString(relativeUri.ToString());
+                    }
                 }
             }
 
@@ -36,7 +40,10 @@ namespace Lorvenia.MVVM.Services
                 string path = updatedModel[i];
                 if (!string.IsNullOrWhiteSpace(path) && !Path.IsPathRooted(path))
                 {
-                    updatedModel[i] = new Uri(path, UriKind.Relative).ToAbsolute(mainPath).Replace('/', '\\');
+                    // A path on another drive may have been saved as an absolute file URI.
+                    updatedModel[i] = Uri.TryCreate(path, UriKind.Absolute, out Uri fileUri) && fileUri.IsFile
+                        ? fileUri.LocalPath
+                        : new Uri(path, UriKind.Relative).ToAbsolute(mainPath).Replace('/', '\\');
                 }
                 else if (!string.IsNullOrWhiteSpace(path))
                 {
