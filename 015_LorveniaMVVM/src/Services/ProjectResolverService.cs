@@ -103,7 +103,7 @@ namespace Lorvenia.MVVM.Services
         private ISelectableViewModel OpenMappingProject(string pathToOpen)
         {
             string tempDirectory = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), _extractedExtension);
-            tempDirectory = string.Format(tempDirectory, DateTime.Now.ToString("yyyy-MM-dd.ss"));
+            tempDirectory = string.Format(tempDirectory, DateTime.Now.ToString("yyyy-MM-dd.HH-mm-ss") + "." + Guid.NewGuid().ToString("N"));
             _zipService.Extract(pathToOpen, tempDirectory);
             string projectFilePath = Path.Combine(tempDirectory, _projectZipFileName);
             string ctFilePath = Path.Combine(tempDirectory, _ctZipFileName);
