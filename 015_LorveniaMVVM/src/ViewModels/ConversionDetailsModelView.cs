@@ -95,7 +95,7 @@ namespace Lorvenia.MVVM.ViewModels
         /// Turns entries of the form "Name" or "Name (Code)" into devices. For example, " Foo (X1)
         /// " gives name "Foo" and code "X1". An entry that doesn't match the pattern, such as one
         /// with nested or unbalanced parentheses, becomes a device built from the trimmed text
-        /// alone. Empty items are expected to have been removed by the caller.
+        /// alone. Blank items are skipped.
         /// </summary>
         private static IEnumerable<IDevice> ParseDevices(IEnumerable<string> items)
         {
@@ -103,6 +103,11 @@ namespace Lorvenia.MVVM.ViewModels
 
             foreach (var item in items)
             {
+                if (string.IsNullOrWhiteSpace(item))
+                {
+                    continue;
+                }
+
                 IDevice device;
                 // Group 1 is everything before an optional single parenthesised part, and group 2
                 // is the text inside it. Neither group may contain parentheses.
@@ -142,7 +147,7 @@ namespace Lorvenia.MVVM.ViewModels
             if (IsCustomDefaultSelected)
             {
                 // Entries can be separated by newlines or commas, so "A, B\r\nC" gives three
-                // devices. Empty segments are dropped, but whitespace-only segments still reach
+                // devices. Empty segments are dropped here and whitespace-only ones by
                 // ParseDevices.
                 return ParseDevices(
                     CustomP5Devices.Split(new[] { Environment.NewLine, "," },
@@ -589,8 +594,8 @@ namespace Lorvenia.MVVM.ViewModels
                 if (IsSetConversionTemplate)
                 {
                     IsInputFromDefaultSelected = true;
-                    // IsFromDefaultP5Selected stays true here as well. GetP5Devices checks it
-                    // first, so the default P5 list is still what gets returned.
+                    // IsFromDefaultP5Selected is cleared, since GetP5Devices checks it first.
+                    IsFromDefaultP5Selected = false;
                     IsP5FromFileSelected = true;
                 }
             }
