@@ -159,8 +159,8 @@ namespace Lorvenia.MVVM.ViewModels
                 OnPropertyChanged("RequiredNotEmpty");
                 // Refresh is needed because the filter predicate reads FilterTextInput on each
                 // call; changing the text alone does not re-run it. InputsView is null until
-                // Inputs has been set, so this setter must not run before that.
-                InputsView.Refresh();
+                // Inputs has been set, and until then there is nothing to refresh.
+                InputsView?.Refresh();
             }
         }
 
@@ -175,9 +175,9 @@ namespace Lorvenia.MVVM.ViewModels
                 _filterTextOutput = value;
                 OnPropertyChanged("FilterTextOutput");
                 OnPropertyChanged("RequiredNotEmpty");
-                // Same as the input filter: OutputsView must already exist, which only happens
-                // once Outputs has been set.
-                OutputsView.Refresh();
+                // Same as the input filter: OutputsView exists only once Outputs has been set,
+                // and until then there is nothing to refresh.
+                OutputsView?.Refresh();
             }
         }
 
