@@ -121,8 +121,8 @@ namespace Lorvenia.MVVM.ViewModels
         {
             // The copy is made through the mapper, so the new subset is a separate object from the
             // selected one. Inserting it straight after the original fires CollectionChanged,
-            // which writes it to the set. With nothing selected, IndexOf gives -1 and the copy
-            // goes to index 0.
+            // which writes it to the set. With nothing selected, nothing is copied.
+            if (CurrentMatrixRuleSubset == null) return;
             var x = Mapper.Map<MatrixRuleSubset>(CurrentMatrixRuleSubset);
             var idx = MatrixRuleSubsetIteration.IndexOf(CurrentMatrixRuleSubset);
             MatrixRuleSubsetIteration.Insert(idx + 1, x);
@@ -144,7 +144,7 @@ namespace Lorvenia.MVVM.ViewModels
             var idx = _matrixRuleSubsetIteration.IndexOf(CurrentMatrixRuleSubset);
             // The last item is left in place. IndexOf returns -1 when nothing is selected, and
             // Move(-1, 0) would throw, so the selection must be in the list.
-            if (idx < _matrixRuleSubsetIteration.Count - 1)
+            if (idx >= 0 && idx < _matrixRuleSubsetIteration.Count - 1)
             {
                 int next = idx + 1;
                 _matrixRuleSubsetIteration.Move(idx, next);
@@ -291,6 +291,7 @@ namespace Lorvenia.MVVM.ViewModels
                 AskDisableFiltering();
                 return;
             }
+            if (CurrentAvailableMatrix == null) return;
             var ruleSubset = DefaultObject.MatrixRuleSubset;
             var rule = DefaultObject.MatrixRule;
             var inputs = CurrentAvailableMatrix.Matrix.GetInputs().ToList();
@@ -392,7 +393,7 @@ namespace Lorvenia.MVVM.ViewModels
                 return;
             }
             var idx = _matrixRuleSets.IndexOf(CurrentAvailableMatrix);
-            if (idx < _matrixRuleSets.Count - 1)
+            if (idx >= 0 && idx < _matrixRuleSets.Count - 1)
             {
                 int next = idx + 1;
                 _matrixRuleSets.Move(idx, next);
@@ -602,7 +603,7 @@ namespace Lorvenia.MVVM.ViewModels
                 // Otherwise the editor gets null.
                 matrixRuleEditorViewModel.SettingFileManager = conv?.FileManager;
                 matrixRuleEditorViewModel.SetFilter(_filterModel);
-                matrixRuleEditorViewModel.DisableFiltering = () => SetFilter(null);
+                matrixRuleEditorViewModel.DisableFiltering = () => SetFilter(null, true);
                 return matrixRuleEditorViewModel;
             }
             return null;
