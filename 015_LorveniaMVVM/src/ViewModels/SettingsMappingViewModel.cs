@@ -183,10 +183,11 @@ namespace Lorvenia.MVVM.ViewModels
 
         /// <summary>
         /// The copy is a mapped object placed right after the original and then selected. If no
-        /// subset is selected, IndexOf gives -1 and the copy goes to the front.
+        /// subset is selected, nothing is copied.
         /// </summary>
         private void CopyRuleSubsetCommandAction()
         {
+            if (CurrentRuleSubset == null) return;
             var newRoleSubSet = Mapper.Map<SettingRuleSubset>(CurrentRuleSubset);
 
             var index = RuleSubsetIteration.IndexOf(CurrentRuleSubset);
@@ -204,6 +205,7 @@ namespace Lorvenia.MVVM.ViewModels
         /// </summary>
         private void CopyRulesetCommandAction()
         {
+            if (CurrentSettingSelected == null) return;
             var newRuleset = Mapper.Map<SettingRuleSet>(CurrentSettingSelected);
             var index = RuleSets.IndexOf(CurrentSettingSelected) + 1;
             _ruleSets.Insert(index, newRuleset);
@@ -225,7 +227,7 @@ namespace Lorvenia.MVVM.ViewModels
             var indexRuleSubSet = _ruleSubsetIteration.IndexOf(CurrentRuleSubset);
             // The last item cannot move down and the first cannot move up; in those cases nothing
             // changes and the modified flag stays as it was.
-            if (indexRuleSubSet < _ruleSubsetIteration.Count - 1)
+            if (indexRuleSubSet >= 0 && indexRuleSubSet < _ruleSubsetIteration.Count - 1)
             {
                 var newIndex = indexRuleSubSet + 1;
                 _ruleSubsetIteration.Move(indexRuleSubSet, newIndex);
@@ -577,6 +579,7 @@ namespace Lorvenia.MVVM.ViewModels
                 AskDisableFiltering();
                 return;
             }
+            if (CurrentSettingSelected == null) return;
 
             // The new subset gets one default rule so it is never empty when first shown.
             var newSettingRuleSet = DefaultObject.SettingRuleSubset;
@@ -606,9 +609,8 @@ namespace Lorvenia.MVVM.ViewModels
             }
 
             var indexSettingSelected = _ruleSets.IndexOf(CurrentSettingSelected);
-            // A selection missing from the list gives -1, which passes this test and makes Move
-            // throw.
-            if (indexSettingSelected < _ruleSets.Count - 1)
+            // A selection missing from the list gives -1, and nothing is moved.
+            if (indexSettingSelected >= 0 && indexSettingSelected < _ruleSets.Count - 1)
             {
                 var newIndex = indexSettingSelected + 1;
                 _ruleSets.Move(indexSettingSelected, newIndex);
