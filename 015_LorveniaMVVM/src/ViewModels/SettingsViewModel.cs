@@ -455,22 +455,22 @@ namespace Lorvenia.MVVM.ViewModels
                 return;
             }
 
-            foreach (KeyValuePair<string, GenericParameter> x in _flatP5Parameters)
+            foreach (KeyValuePair<string, GenericParameter> x in _flatP5Parameters ?? new Dictionary<string, GenericParameter>())
             {
                 x.Value.Enabled = true;
             }
-            foreach (KeyValuePair<string, GenericParameter> x in _flatSepamParamters)
+            foreach (KeyValuePair<string, GenericParameter> x in _flatSepamParamters ?? new Dictionary<string, GenericParameter>())
             {
                 x.Value.Enabled = true;
             }
 
             foreach (string path in UnavailablePaths)
             {
-                if (_flatP5Parameters.TryGetValue(path, out GenericParameter p5Parameter))
+                if (_flatP5Parameters != null && _flatP5Parameters.TryGetValue(path, out GenericParameter p5Parameter))
                 {
                     p5Parameter.Enabled = false;
                 }
-                else if (_flatSepamParamters.TryGetValue(path, out GenericParameter sepamParameter))
+                else if (_flatSepamParamters != null && _flatSepamParamters.TryGetValue(path, out GenericParameter sepamParameter))
                 {
                     sepamParameter.Enabled = false;
                 }
@@ -802,10 +802,9 @@ namespace Lorvenia.MVVM.ViewModels
 
                 // Preselects an existing setting. The filter text is set to the display name or
                 // the id, and each tree is then searched. An id matches when either string
-                // contains the other, and only the first match in dictionary order is taken. The
-                // P5 and input searches dereference their flat dictionaries, so both trees must
-                // have been supplied. Variables are matched on the exact setting id without the
-                // property part.
+                // contains the other, and only the first match in dictionary order is taken. A
+                // tree that was not supplied is skipped. Variables are matched on the exact
+                // setting id without the property part.
                 if (!string.IsNullOrWhiteSpace(options?.Id))
                 {
                     if (!string.IsNullOrWhiteSpace(options.DisplayFullName))
@@ -817,7 +816,7 @@ namespace Lorvenia.MVVM.ViewModels
                         FilterText = options.Id;
                     }
 
-                    foreach (KeyValuePair<string, GenericParameter> kv in _flatP5Parameters)
+                    foreach (KeyValuePair<string, GenericParameter> kv in _flatP5Parameters ?? new Dictionary<string, GenericParameter>())
                     {
                         if (kv.Key.Contains(options.Id) || options.Id.Contains(kv.Key))
                         {
@@ -841,7 +840,7 @@ namespace Lorvenia.MVVM.ViewModels
                             }
                         }
 
-                    foreach (KeyValuePair<string, GenericParameter> kv in _flatSepamParamters)
+                    foreach (KeyValuePair<string, GenericParameter> kv in _flatSepamParamters ?? new Dictionary<string, GenericParameter>())
                     {
                         if (kv.Key.Contains(options.Id) || options.Id.Contains(kv.Key))
                         {
