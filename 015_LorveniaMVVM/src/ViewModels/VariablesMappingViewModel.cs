@@ -101,7 +101,7 @@ namespace Lorvenia.MVVM.ViewModels
             // _variables and Template.Variables are kept in the same order, so the wrapper's index
             // also serves as the index for the template's bag. Moves must update both lists.
             var index = _variables.IndexOf(CurrentVariable);
-            if (index < _variables.Count - 1)
+            if (index >= 0 && index < _variables.Count - 1)
             {
                 var otherIndex = index + 1;
 
@@ -255,11 +255,16 @@ namespace Lorvenia.MVVM.ViewModels
 
         private void AddVariableAction()
         {
-            // The number comes from the count plus one, so it can match a name already in use
-            // after deletions. No uniqueness check is made here.
+            // The number starts from the count plus one and is raised until the name is not
+            // already in use.
             var id = this.Variables.Count + 1;
             var pattern = this.ResourceService.Get("NewVariablePattern");
             var newName = string.Format(pattern, id);
+            while (this.Variables.Any(x => String.Equals(x.Name, newName, StringComparison.InvariantCultureIgnoreCase)))
+            {
+                id++;
+                newName = string.Format(pattern, id);
+            }
             var newVariable = this.Template.CreateVariable(newName, string.Empty);
             // A new variable is appended at the end of both lists, keeping their order the same.
             this.Template.Variables.Add(newVariable);
