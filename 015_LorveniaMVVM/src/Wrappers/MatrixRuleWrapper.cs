@@ -167,9 +167,14 @@ namespace Lorvenia.MVVM.Wrappers
             }
             // Each new sub-condition starts as the constant script "false".
             splitCondition.Add(ExpressionFactory.CreateUnaryOperation(OperandType.Subcondition, ExpressionFactory.CreateBoolValue("false")));
-            // Unlike RemoveSubcondition, this does not re-wrap in NOT, so adding a sub-condition
-            // to a negated rule drops the negation.
+            // As in RemoveSubcondition, the NOT wrapper is restored so that a negated rule keeps
+            // its negation.
             IBoolScalarOperand s = ExpressionFactory.CreateMultaryOperation(Operand, splitCondition) as IBoolScalarOperand;
+
+            if (Negation)
+            {
+                s = ExpressionFactory.CreateUnaryOperation(OperandType.Not, s) as IBoolScalarOperand;
+            }
             Current.ConditionExpression = ExpressionFactory.CreateUnaryOperation(OperandType.Condition, s) as IBoolScalarOperand;
 
             OnPropertyChanged(nameof(OperationsEnabled));
