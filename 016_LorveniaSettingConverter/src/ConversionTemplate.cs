@@ -1427,14 +1427,36 @@ namespace Lorvenia.SettingConverter
 		}
 
 		/// <summary>
-		/// Only table subsets are written; a single-rule matrix subset returns null and is
-		/// therefore dropped from the saved file.
+		/// Returns null for a single-rule subset without rules; XElement skips null content, so
+		/// such a subset vanishes on save.
 		/// </summary>
 		public static System.Xml.Linq.XElement? ToXml(System.Xml.Linq.XNamespace ns, MatrixRuleSubset ruleSubset)
 		{
 			System.Xml.Linq.XElement? element = null;
 
-			if (ruleSubset.Type == RuleSubsetType.RuleTable)
+			if (ruleSubset.Type == RuleSubsetType.Rule)
+			{
+				var rule = ruleSubset.Rules.FirstOrDefault();
+				if (rule != null)
+				{
+					element = new System.Xml.Linq.XElement(ConversionTemplateNames.Rule,
+						(!string.IsNullOrEmpty(ruleSubset.Description))
+							? new System.Xml.Linq.XElement(
+								  ConversionTemplateNames.RuleSubsetDescription, ruleSubset.Description)
+							: null,
+						new System.Xml.Linq.XElement(ConversionTemplateNames.RuleType, ToCamelCase(rule.Type.ToString())),
+						ExpressionFactory.ToXml(ns, rule.ConditionExpression),
+						new System.Xml.Linq.XElement(ConversionTemplateNames.RuleConnection,
+							new System.Xml.Linq.XElement(ConversionTemplateNames.RuleConnectionInput, ExpressionFactory.ToXml(ns, rule.Connection.InputExpression)),
+							new System.Xml.Linq.XElement(ConversionTemplateNames.RuleConnectionOutput, ExpressionFactory.ToXml(ns, rule.Connection.OutputExpression)),
+							new System.Xml.Linq.XElement(ConversionTemplateNames.RuleConnectionType, ToCamelCase(rule.Connection.Type.ToString()))
+						),
+						(!string.IsNullOrEmpty(rule.Comment)) ? new System.Xml.Linq.XElement(ConversionTemplateNames.RuleComment, rule.Comment) : null,
+						(!string.IsNullOrEmpty(rule.Notes)) ? new System.Xml.Linq.XElement(ConversionTemplateNames.RuleNotes, rule.Notes) : null
+					);
+				}
+			}
+			else if (ruleSubset.Type == RuleSubsetType.RuleTable)
 			{
 				var variableElements = new List<System.Xml.Linq.XElement>();
 				foreach (string varId in ruleSubset.VariableIds)
