@@ -73,30 +73,28 @@ namespace Lorvenia.SettingConverter
         /// <returns>An Lorvenia.SettingConverter.Interface.Errors.IErrorCollection interface.</returns>
         public IErrorCollection Validate()
         {
-            // Messages go through AddError onto this instance's own error list, so the returned
-            // collection stays empty; callers need to read this instance's errors to see them.
             var errors = new ErrorCollection();
             // Both device lists must be non-empty for the template to be usable; CheckDevices
             // applies the same rule at load time.
             if (InputDevices.Devices.Count == 0)
             {
-                AddError(Resources.ConversionTemplateDoesNotContainDevicesForTheInputSettingFile);
+                errors.AddError(Resources.ConversionTemplateDoesNotContainDevicesForTheInputSettingFile);
             }
             if (OutputDevices.Devices.Count == 0)
             {
-                AddError(Resources.ConversionTemplateDoesNotContainDevicesForTheP3P5SettingFile);
+                errors.AddError(Resources.ConversionTemplateDoesNotContainDevicesForTheP3P5SettingFile);
             }
             if (string.IsNullOrEmpty(Version))
             {
-                AddError(Resources.ConversionTemplateInfoErrorVersionIsUndefined);
+                errors.AddError(Resources.ConversionTemplateInfoErrorVersionIsUndefined);
             }
             if (string.IsNullOrEmpty(Date))
             {
-                AddError(Resources.ConversionTemplateInfoErrorDateIsUndefined);
+                errors.AddError(Resources.ConversionTemplateInfoErrorDateIsUndefined);
             }
             if (string.IsNullOrEmpty(Description))
             {
-                AddError(Resources.ConversionTemplateInfoErrorDescriptionIsUndefined);
+                errors.AddError(Resources.ConversionTemplateInfoErrorDescriptionIsUndefined);
             }
             return errors;
         }
