@@ -8,6 +8,7 @@ namespace Lorvenia.SettingConverter.Reports.Excel
         private bool disposedValue;
         private readonly Font font;
         private readonly Graphics graphics;
+        private readonly Bitmap bitmap;
         private readonly double digitWidth;
 
         public double RowHeight { get; set; }
@@ -22,13 +23,11 @@ namespace Lorvenia.SettingConverter.Reports.Excel
         {
             font = new Font(fontName, float.Parse(fontSize), GraphicsUnit.Point);
 
-            using (var bitmap = new Bitmap(16,16))
-            {
-                // A fixed 96 DPI keeps measurements in pixels.
-                bitmap.SetResolution(96, 96);
-                graphics = Graphics.FromImage(bitmap);
-                digitWidth = graphics.MeasureString("0", font, int.MaxValue, StringFormat.GenericTypographic).Width;            
-            }
+            bitmap = new Bitmap(16,16);
+            // A fixed 96 DPI keeps measurements in pixels.
+            bitmap.SetResolution(96, 96);
+            graphics = Graphics.FromImage(bitmap);
+            digitWidth = graphics.MeasureString("0", font, int.MaxValue, StringFormat.GenericTypographic).Width;            
         }
 
         protected virtual void Dispose(bool disposing)
@@ -39,6 +38,7 @@ namespace Lorvenia.SettingConverter.Reports.Excel
                 {
                     font.Dispose();
                     graphics.Dispose();
+                    bitmap.Dispose();
                 }
                 disposedValue = true;
             }
