@@ -133,7 +133,7 @@ namespace Lorvenia.SettingConverter.Reports.ReportContent
 
 				// An Unavailable rule reports its own formatted value in place of the value read
 				// from the Value property.
-				if (rule.Type == RuleType.Unavailable)
+				if (rule.Type == RuleType.Unavailable && ruleSet.Setting != null)
 				{
 					value = rule.GetFormattedValue(ruleSet.Setting.Unit, ruleSet.Setting.NumericFormat);
 				}
@@ -156,7 +156,7 @@ namespace Lorvenia.SettingConverter.Reports.ReportContent
 					valueBefore, value, unit, rule.Comment, row.ToString(), rule.Type.ToString(),
 					rule.Status.ToString(), rule.GetConditionExpressionWithFullNames().Replace(RuleConsts.AndSubconditionFormat, RuleConsts.NewLineAndSubconditionFormat).Replace(RuleConsts.OrSubconditionFormat, RuleConsts.NewLineOrSubconditionFormat),
 					rule.GetConditionExpressionWithIdentifiers().Replace(RuleConsts.AndSubconditionFormat, RuleConsts.NewLineAndSubconditionFormat).Replace(RuleConsts.OrSubconditionFormat, RuleConsts.NewLineOrSubconditionFormat),
-					rule.GetConditionExpressionValue(), rule.GetResultExpressionWithFullNames(), rule.GetResultExpressionWithIdentifiers(), rule.GetResultExpressionValue(ruleSet.Setting.Unit, ruleSet.Setting.NumericFormat), messageBuilder.ToString());
+					rule.GetConditionExpressionValue(), rule.GetResultExpressionWithFullNames(), rule.GetResultExpressionWithIdentifiers(), ruleSet.Setting != null ? rule.GetResultExpressionValue(ruleSet.Setting.Unit, ruleSet.Setting.NumericFormat) : string.Empty, messageBuilder.ToString());
 				entries.Add(entry);
 				row++;
 			}
