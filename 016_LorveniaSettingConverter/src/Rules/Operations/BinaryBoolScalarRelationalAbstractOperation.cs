@@ -32,10 +32,10 @@ namespace Lorvenia.SettingConverter.Rules.Operations
         /// </summary>
         protected bool UseNumericComparison
         {
-            // Numeric comparison is allowed only when neither operand is a string, integer,
-            // unsigned or boolean scalar literal; variables and computed operations are still
+            // Numeric comparison is allowed only when neither operand is a string or
+            // boolean scalar literal; variables and computed operations are still
             // eligible.
-            get { return Operand1.Type != OperandType.StringScalarValue && Operand2.Type != OperandType.StringScalarValue && Operand1.Type != OperandType.IntegerScalarValue && Operand2.Type != OperandType.IntegerScalarValue && Operand1.Type != OperandType.UIntegerScalarValue && Operand2.Type != OperandType.UIntegerScalarValue && Operand1.Type != OperandType.BooleanScalarValue && Operand2.Type != OperandType.BooleanScalarValue; }
+            get { return Operand1.Type != OperandType.StringScalarValue && Operand2.Type != OperandType.StringScalarValue && Operand1.Type != OperandType.BooleanScalarValue && Operand2.Type != OperandType.BooleanScalarValue; }
         }
 
         #endregion Properties

@@ -38,8 +38,8 @@ namespace Lorvenia.SettingConverter.Rules.Operations
 
             // Compare using strings first otherwise "0.23" will be lower than "200.2;"
             bool greaterThan = string.Compare(value1, value2, System.StringComparison.InvariantCulture) > 0;
-            // The numeric path is skipped for string, integer, unsigned and boolean scalar
-            // operands, so those always compare as text under the invariant culture.
+            // The numeric path is skipped for string and boolean scalar operands, so those
+            // always compare as text under the invariant culture.
             if (UseNumericComparison && ExpressionFactory.IsDouble(value1) && ExpressionFactory.IsDouble(value2))
             {
                 // Both values are converted into the shared operands unit, so a value in one unit

@@ -38,9 +38,9 @@ namespace Lorvenia.SettingConverter.Rules.Operations
 
             // Compare using strings first otherwise "0.23" will be lower than "200.2;"
             var greaterOrEqual = string.Compare(value1, value2, System.StringComparison.InvariantCulture) >= 0;
-            // Numeric comparison runs only when neither operand is a string, integer, unsigned or
-            // boolean scalar and both texts parse as doubles, so "0.23" and "200.2" are compared
-            // by size, not by character order.
+            // Numeric comparison runs only when neither operand is a string or boolean scalar and
+            // both texts parse as doubles, so "0.23" and "200.2" are compared by size, not by
+            // character order.
             if (UseNumericComparison && ExpressionFactory.IsDouble(value1) && ExpressionFactory.IsDouble(value2))
             {
                 // Both values are converted into the shared operands unit before comparing, so
