@@ -63,10 +63,10 @@ namespace Lorvenia.SettingConverter.Rules.Parser
         OperationSeparatorPredecessors = BoolValue | NumericValue | StringValue | Unit | Variable | ClosingParenthesis,
         UnaryOperatorPredecessors = None | Operation | OperationSeparator | UnaryOperator | ConditionalOrOperator | ConditionalAndOperator | EqualityOperator | RelationalOperator | AdditiveOperator | MultiplicativeOperator | OpeningParenthesis,
         /// <summary>
-        /// Also allows "||" and "&amp;&amp;" before a comparison operator.
+        /// A comparison operator must follow a value, unit, variable or ")".
         /// </summary>
-        EqualityOperatorPredecessors = BoolValue | NumericValue | StringValue | Unit | Variable | ConditionalOrOperator | ConditionalAndOperator | ClosingParenthesis,
-        RelationalOperatorPredecessors = BoolValue | NumericValue | StringValue | Unit | Variable | ConditionalOrOperator | ConditionalAndOperator | ClosingParenthesis,
+        EqualityOperatorPredecessors = BoolValue | NumericValue | StringValue | Unit | Variable | ClosingParenthesis,
+        RelationalOperatorPredecessors = BoolValue | NumericValue | StringValue | Unit | Variable | ClosingParenthesis,
         ConditionalOrOperatorPredecessors = BoolValue | NumericValue | StringValue | Unit | Variable | ClosingParenthesis,
         ConditionalAndOperatorPredecessors = BoolValue | NumericValue | StringValue | Unit | Variable | ClosingParenthesis,
         AdditiveOperatorPredecessors = BoolValue | NumericValue | StringValue | Unit | Variable | ClosingParenthesis,
