@@ -360,6 +360,15 @@ namespace Lorvenia.SettingConverter.Rules.Units
 				// One incompatible unit makes the whole list fail and return null.
 				if (combinedUnit.IsCompatible(units[i]))
 				{
+					// A dimensionless result takes on the base units of the first unit that has any.
+					if (combinedUnit.IsEmpty() && !units[i].IsEmpty())
+					{
+						IUnit emptyUnit = combinedUnit;
+						combinedUnit = (Unit) units[i].Clone();
+						((Unit) combinedUnit).SetCommonUnit(emptyUnit);
+						continue;
+					}
+
 					((Unit) combinedUnit).SetCommonUnit(units[i]);
 				}
 				else
