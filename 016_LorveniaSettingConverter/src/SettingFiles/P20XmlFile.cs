@@ -332,17 +332,18 @@ namespace Lorvenia.SettingConverter.SettingFiles
                                     SettingVectorProperty propValueItems = new SettingVectorProperty(setting, "ValueItems", true);
 
                                     int valueItemsIndex = 0;
-                                    // Descendants also finds nested Item elements. An item is
-                                    // taken only when its Index equals the next expected position,
-                                    // so indexes must run 0, 1, 2… with no gap; items out of order
-                                    // are dropped, which makes the padding loop below never run.
+                                    // Descendants also finds nested Item elements. Each item is
+                                    // placed at the position given by its Index; gaps are padded
+                                    // with empty entries, and an item listed after a higher index
+                                    // fills its own padded position.
                                     foreach (XElement eValueItem in element.Descendants("Item"))
                                     {
                                         string indexStr = eValueItem?.Attribute("Index")?.Value;
                                         string valueItemName = eValueItem?.Attribute("Name")?.Value;
 
                                         int index;
-                                        if ((int.TryParse(indexStr, out index) == true) && (index == valueItemsIndex))
+                                        bool hasIndex = int.TryParse(indexStr, out index);
+                                        if (hasIndex && (index >= valueItemsIndex))
                                         {
                                             for (; valueItemsIndex < index; valueItemsIndex++)
                                             {
@@ -351,6 +352,11 @@ namespace Lorvenia.SettingConverter.SettingFiles
 
                                             propValueItems.Values.Add(valueItemName);
                                             valueItemsIndex++;
+                                        }
+                                        else if (hasIndex && (index >= 0)
+                                            && string.IsNullOrEmpty(propValueItems.Values[index]))
+                                        {
+                                            propValueItems.Values[index] = valueItemName;
                                         }
                                     }
 
