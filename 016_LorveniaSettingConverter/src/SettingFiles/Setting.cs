@@ -332,7 +332,7 @@ namespace Lorvenia.SettingConverter.SettingFiles
                         case SettingValueType.UInt:
                             if (ExpressionFactory.IsUInt(value))
                             {
-                                var i = ExpressionFactory.ConvertToInt(value);
+                                var i = ExpressionFactory.ConvertToDouble(value);
                                 var minValue = (uint)((minScalarProperty != null) ? minScalarProperty.GetUIntValue() : 0);
                                 var maxValue = (maxScalarProperty != null) ? maxScalarProperty.GetUIntValue() : uint.MaxValue;
                                 if (i < minValue || i > maxValue)
