@@ -447,8 +447,13 @@ namespace Lorvenia.SettingConverter.SettingFiles
 
       var schemaFilePath = Path.Combine(converterSettings.ApplicationDataDir, @"Schemas\SettingNames.xsd");
       // Files are visited in file-system order, and the first one that loads and accepts the
-      // device wins. A missing language folder throws from GetFiles.
-      foreach (var filePath in Directory.GetFiles(Path.Combine(converterSettings.ApplicationDataDir, "SettingNames", converterSettings.Language), "*", SearchOption.TopDirectoryOnly))
+      // device wins. A missing language folder yields no template.
+      var settingNamesDir = Path.Combine(converterSettings.ApplicationDataDir, "SettingNames", converterSettings.Language);
+      if (!Directory.Exists(settingNamesDir))
+      {
+        return null;
+      }
+      foreach (var filePath in Directory.GetFiles(settingNamesDir, "*", SearchOption.TopDirectoryOnly))
       {
         var st = new SettingTemplate(filePath, schemaFilePath);
         if (st.LoadConfiguration() && st.IsDeviceCompatible(device))
