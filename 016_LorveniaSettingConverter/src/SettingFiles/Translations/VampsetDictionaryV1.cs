@@ -24,7 +24,7 @@ namespace Lorvenia.SettingConverter.SettingFiles.Translations
         /// <summary>
         /// Lazy prefix followed by trailing digits, used to strip an index from a name.
         /// </summary>
-        private readonly Regex masterTranslationRegex = new Regex("(.*?)([0-9]*)", RegexOptions.Compiled);
+        private readonly Regex masterTranslationRegex = new Regex("^(.*?)([0-9]*)$", RegexOptions.Compiled);
         private readonly Dictionary<string, VampsetDictionaryV1Item> items = new Dictionary<string, VampsetDictionaryV1Item>();
         /// <summary>
         /// Subset of items whose names start with "Stage_". Channel label lookups fall back to it.
@@ -298,9 +298,9 @@ namespace Lorvenia.SettingConverter.SettingFiles.Translations
         private VampsetDictionaryV1Item GetMasterDictionaryItem(string name)
         {
             Match nameMatch = this.masterTranslationRegex.Match(name);
-            // Whenever the match succeeds there are three groups, so this takes the trailing digit
-            // group and appends "0".
-            string nameWithoutIndex = (nameMatch.Groups.Count == 3) ? nameMatch.Groups[2].Value : nameMatch.Groups[0].Value;
+            // Whenever the match succeeds there are three groups, so this takes the prefix before
+            // the trailing digits and appends "0".
+            string nameWithoutIndex = (nameMatch.Groups.Count == 3) ? nameMatch.Groups[1].Value : nameMatch.Groups[0].Value;
             nameWithoutIndex += "0";
             return this.items.ContainsKey(nameWithoutIndex) ? this.items[nameWithoutIndex] : null;
         }
