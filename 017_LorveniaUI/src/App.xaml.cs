@@ -10,9 +10,9 @@ namespace Lorvenia.UI
     public partial class App : Application
     {
         /// <summary>
-        /// Runs on every activation, not once.
+        /// Runs once at startup, before the main window is created.
         /// </summary>
-        protected override void OnActivated(EventArgs e)
+        protected override void OnStartup(StartupEventArgs e)
         {
             string CultureSelector = string.Empty;
             if (!(string.IsNullOrWhiteSpace(Lorvenia.UI.Properties.Settings.Default.CurrentLanguage)))
@@ -35,11 +35,10 @@ namespace Lorvenia.UI
                     = new System.Globalization.CultureInfo(CultureSelector);
             }
             // WPF formats bindings as en-US unless Language is set, so this makes them follow
-            // CurrentCulture. Overriding metadata twice for one type throws, and activation
-            // repeats.
+            // CurrentCulture. Overriding metadata twice for one type throws.
             try { FrameworkElement.LanguageProperty.OverrideMetadata(typeof(FrameworkElement), new FrameworkPropertyMetadata(System.Windows.Markup.XmlLanguage.GetLanguage(System.Globalization.CultureInfo.CurrentCulture.IetfLanguageTag))); }
             catch { }
-            base.OnActivated(e);
+            base.OnStartup(e);
         }
     }
 }
