@@ -65,6 +65,7 @@ namespace Lorvenia.UI.UserControls
             {
                 Columns.Remove(item);
             }
+            startColumnIndex = Math.Min(startColumnIndex, Columns.Count);
             RuleEditorViewModel rulesViewModel = DataContext as RuleEditorViewModel;
             if (rulesViewModel != null && rulesViewModel.Current != null)
             {
