@@ -23,7 +23,8 @@ namespace Lorvenia.UI.Windows
         public MessageBoxWindow()
         {
             // Parent - equals to current main window - most of main window setting is not initialized yet!
-            Owner = Application.Current.MainWindow;
+            if (Application.Current.MainWindow != this)
+                Owner = Application.Current.MainWindow;
             // Show centered over the parent
             WindowStartupLocation = WindowStartupLocation.CenterOwner;
 
