@@ -110,6 +110,11 @@ namespace Studio.View.Module.Modbus.Documents
 				IList<string> indexStringsList = PrepareIndexStrings( setting.IndexStrings, setting.Value.Length );
 				// get the index where it's to begin
 				int	firstNonEmptyStringIdx = FindFirstNonEmptyString( indexStringsList );
+				if (firstNonEmptyStringIdx < 0)
+				{
+					Value = setting.ValuePresentation;
+					return;
+				}
 				// find the last set bit of the binary value, starting from the most right
 				int lastIdxOfBitfield = setting.Value.LastIndexOf('1', setting.Value.Length-1, setting.Value.Length - firstNonEmptyStringIdx );
 				if (lastIdxOfBitfield < 0)
