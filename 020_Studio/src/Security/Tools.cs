@@ -219,13 +219,13 @@ namespace Studio.Security
                 if (dataStorage != null)
                 {
                     // Si la sécurité est active
-                    if (dataStorage.SecurityEnabled)
+                    if (dataStorage.SecurityEnabled && dataStorage.ACLoggedUser != null)
                     {
                         // On récupère la table des niveaux par défaut
                         ACDefaultLevelsCollection dfltLevels = dataStorage.ACDefaultLevels;
 
-                        // Unlike IsElementAccessible, there is no null check on the logged user
-                        // here; a missing user throws NullReferenceException.
+                        // As in IsElementAccessible, a missing logged user means no restriction
+                        // and is handled by the else branch.
                         int currentUserLevel = dataStorage.ACLoggedUser.ACLevel;
                         // Only the type default for the label is used; the future parent's level
                         // is not taken into account.
@@ -266,12 +266,11 @@ namespace Studio.Security
             {
                 // On test tous les elements de la branche maintenant
                 DataStorage storage = ((IHostStorage)element).Storage as DataStorage;
-                if(storage != null && storage.SecurityEnabled)
+                if(storage != null && storage.SecurityEnabled && storage.ACLoggedUser != null)
                 { 
 					// On récupère le niveau de l'utilisateur en cours
                     ACDefaultLevelsCollection dfltLevels = storage.ACDefaultLevels;
-                    // No null check on the logged user here, so a missing user with security
-                    // enabled throws.
+                    // A missing logged user means no restriction, as in IsElementAccessible.
                     int acUserLevel = storage.ACLoggedUser.ACLevel;
                     bIsRemovable = IsElementRemovable(element, acUserLevel, dfltLevels);
                 }
