@@ -85,7 +85,7 @@ namespace Studio.Data.Driver.File.Iec103
             }
 
 			// Validates.
-            if(*modelFileName == (sbyte) '\0')
+            if(modelFileName == null || *modelFileName == (sbyte) '\0')
             {
 				Debug.WriteLine(nameof(AIec103BTCFile) + "::" + nameof(CreateNewFile) + "(): " +
 					"AIec103FileDll::Iec103GetModelFileName() return invalid model file name.");
