@@ -404,7 +404,8 @@ namespace Studio.Data.Driver.File.Iec103
             IntPtr pcTxtFileName = string.IsNullOrEmpty(strTxtFileName) ? IntPtr.Zero : Marshal.StringToHGlobalAnsi(strTxtFileName);
             IntPtr pcUserNotes = string.IsNullOrEmpty(userNotes) ? IntPtr.Zero : Marshal.StringToHGlobalAnsi(userNotes);
 
-            iResult = 0;
+            // -1 is the starting value, so a dump that throws is reported as failure like a nonzero result.
+            iResult = -1;
             try
             {
                 iResult = AIec103FileDll.Iec103Dump(FileId, (sbyte*)pcTxtFileName, (sbyte*)pcUserNotes);
@@ -908,8 +909,13 @@ namespace Studio.Data.Driver.File.Iec103
                         iIdxType2++;
                     }
 
-                    // Both strings must be used up. Spaces or 'X' left over in one string after
-                    // the other has ended are never skipped, so they make the result false.
+                    // Spaces or 'X' left over in one string after the other has ended are skipped.
+                    while ((iIdxType1 < type1.Length) && ((type1[iIdxType1] == ' ') || (type1[iIdxType1] == 'X')))
+                        iIdxType1++;
+                    while ((iIdxType2 < type2.Length) && ((type2[iIdxType2] == ' ') || (type2[iIdxType2] == 'X')))
+                        iIdxType2++;
+
+                    // Both strings must be used up.
                     if ((iIdxType1 == type1.Length) && (iIdxType2 == type2.Length))
                         return (true);
               }
