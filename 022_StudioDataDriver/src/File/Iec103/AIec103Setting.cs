@@ -261,9 +261,8 @@ namespace Studio.Data.Driver.File.Iec103
                         Debug.WriteLine("Setting value aborted because of writing value is not neccessary");
                         return;
                 }
-                // The SetValue helpers catch conversion errors, so this write runs even when the
-                // text was not parsed. The structure then holds its earlier contents, or for an IP
-                // address, the octets parsed before the failure.
+                // The IP address and analog helpers rethrow conversion errors, so this write does
+                // not run when their text was not parsed.
                 this.WriteValueStructure();
                 sw.Stop();
                 Debug.WriteLine("AIec103Setting::Value::set(..). Execution time : " + sw.Elapsed);
@@ -828,6 +827,11 @@ namespace Studio.Data.Driver.File.Iec103
                 Iec103SettingValueStruct_MPIpAddr* pIpAddr = this.m_ptrValueStruct->pIpAddr;
                 try
                 {
+                    byte[] octets = new byte[4];
+                    for (int i = 0; i < 4; i++)
+                    {
+                        octets[i] = ((byte*)pIpAddr)[i];
+                    }
                     string str = val.Trim();
                     int startIndex = 0;
                     int octetIndex = 0;
@@ -840,15 +844,20 @@ namespace Studio.Data.Driver.File.Iec103
                         {
                             separatorIndex = str.Length;
                         }
-                        ((byte*)pIpAddr)[octetIndex] = Convert.ToByte(str.Substring(startIndex, separatorIndex - startIndex));
+                        octets[octetIndex] = Convert.ToByte(str.Substring(startIndex, separatorIndex - startIndex));
                         startIndex = separatorIndex + 1;
                         octetIndex++;
+                    }
+                    for (int i = 0; i < 4; i++)
+                    {
+                        ((byte*)pIpAddr)[i] = octets[i];
                     }
                 }
                 catch (Exception exception)
                 {
                     Debug.WriteLine("Convertion failed.");
                     Debug.WriteLine(exception.Message);
+                    throw;
                 }
             }
         }
@@ -862,9 +871,9 @@ namespace Studio.Data.Driver.File.Iec103
                 {
                     Iec103SettingValueStruct_DPAnalog* pAnalog = this.m_ptrValueStruct->pAnalog;
                     // Every occurrence of the unit text is removed before parsing. With unit "A",
-                    // "1.5A" parses as 1.5.
+                    // "1.5A" parses as 1.5. An empty unit leaves the text as it is.
                     string str = new string(pAnalog->Unit);
-                    string str2 = val.Replace(str, string.Empty);
+                    string str2 = string.IsNullOrEmpty(str) ? val : val.Replace(str, string.Empty);
                     // Invariant culture means a decimal point is required. "1,5" does not parse as
                     // one and a half.
                     pAnalog->Value = Convert.ToDouble(str2, CultureInfo.InvariantCulture);
@@ -874,6 +883,7 @@ namespace Studio.Data.Driver.File.Iec103
                     innerException = exception;
                     Debug.WriteLine("Convertion failed.");
                     Debug.WriteLine(innerException.Message);
+                    throw;
                 }
             }
         }
