@@ -373,8 +373,8 @@ namespace Studio.Data.Driver.File.Iec103
 			{
 				return num;
 			}
-			// 0 is the starting value; only a nonzero result from the dump is reported as failure.
-			num = 0;
+			// -1 is the starting value, so a dump that throws is reported as failure like a nonzero result.
+			num = -1;
 			try
 			{
 				num = IEC103DotNetDriver.Bridge.AIec103DotNetFileDll.Iec103Dump(base.FileId, strTxtFileName, userNotes);
