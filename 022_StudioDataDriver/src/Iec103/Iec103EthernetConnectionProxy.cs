@@ -226,6 +226,7 @@ namespace Studio.Data.Driver.Iec103
 
             // Only a successful native open marks the link as opened.
             mIsConnectionOpened = true;
+            mIsConnectionEstablished = true;
 
             Debug.WriteLine("Iec103EthernetConnectionProxy::Iec103OpenConnection().");
 
@@ -284,8 +285,8 @@ namespace Studio.Data.Driver.Iec103
             [return: global::System.Runtime.InteropServices.MarshalAsAttribute(global::System.Runtime.InteropServices.UnmanagedType.U1)]
             get
             {
-                // mIsConnectionEstablished is never set true in this class, so once Terminate runs
-                // this always reports closed.
+                // mIsConnectionEstablished is set true only by a successful open, so once Terminate
+                // runs this reports closed until the next open.
                 if (!mIsConnectionEstablished)
                 {
                     mIsConnectionOpened = false;
