@@ -170,6 +170,7 @@ namespace Studio.Data.Driver.Iec103
 			Debug.WriteLine (nameof(Iec103SerialConnectionProxy) + "::"
 				+ nameof(AIec103FileDll.Iec103OpenConnection) + "().");
 			mIsConnectionOpened = true;
+			mIsConnectionEstablished = true;
 			return true;
 		}
 		
