@@ -184,7 +184,7 @@ namespace Studio.Data.Driver.Iec103.S30
 			{
 				return 1;
 			}
-			int result = ParseFilesFromDataStructFile(bOnlyDistRecs: true);
+			int result = ParseFilesFromDataStructFile(bOnlyDistRecs);
 			if (result != 0)
 			{
 				return result;
