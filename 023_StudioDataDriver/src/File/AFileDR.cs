@@ -62,7 +62,7 @@ public abstract class AFileDR : AFileTyped
   {
     // The enum values are the format years, so the int is a year such as 1991 or 1999.
     get => (int) this.m_ComTradeFormat;
-    set => this.m_ComTradeFormat = AFileDR.ComTradeFormat.Format_1991;
+    set => this.m_ComTradeFormat = (AFileDR.ComTradeFormat) value;
   }
 
   [Browsable(false)]
