@@ -143,9 +143,10 @@ namespace Studio.Data.Driver.File
             }
             catch (Exception pException)
             {
-                // An exception from any row ends the export early but is only logged. Unless the
-                // user also cancelled, Export still returns true with a truncated file.
+                // An exception from any row ends the export early, is logged, and makes Export
+                // report failure.
                 Debug.WriteLine(" * CAPE ERROR : Exception : " + pException.Message);
+                return false;
             }
             finally
             {
@@ -809,7 +810,7 @@ namespace Studio.Data.Driver.File
                 {
                     // Removes a trailing " unit" from the value, e.g. value "5 ms" with unit "ms"
                     // becomes "5".
-                    int nUnitIndex = sValue.LastIndexOf(" " + sUnit);
+                    int nUnitIndex = sUnit.Trim().Length == 0 ? -1 : sValue.LastIndexOf(" " + sUnit);
                     if (0 <= nUnitIndex)
                     {
                         sValue = sValue.Substring(0, nUnitIndex);
