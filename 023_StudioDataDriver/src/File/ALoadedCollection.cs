@@ -96,10 +96,17 @@ namespace Studio.Data.Driver.File
 			if (!this.IsLoaded)
 			{
 				Monitor.Enter(this);
-				// Any result from LoadCollection is passed back unchanged. Marking the collection
-				// as loaded is left to the override.
-				bool bRetVal = this.LoadCollection();
-                Monitor.Exit(this);
+				bool bRetVal;
+				try
+				{
+					// Any result from LoadCollection is passed back unchanged. Marking the collection
+					// as loaded is left to the override.
+					bRetVal = this.LoadCollection();
+				}
+				finally
+				{
+					Monitor.Exit(this);
+				}
                 return bRetVal;
 			}
             else
@@ -118,8 +125,15 @@ namespace Studio.Data.Driver.File
 			// write is skipped if another thread holds the lock.
 			this.IsLoaded = false;
             Monitor.Enter(this);
-			bool bOperationResult = this.LoadCollection();
-            Monitor.Exit(this);
+			bool bOperationResult;
+			try
+			{
+				bOperationResult = this.LoadCollection();
+			}
+			finally
+			{
+				Monitor.Exit(this);
+			}
             return bOperationResult;
 		}
 
