@@ -33,7 +33,7 @@ namespace Melrovex.Diagnostics
                     processName = "regsvr32";
                     // Embedded quotes are stripped from the file name so the quoted argument
                     // cannot break apart.
-                    processParameters = String.Format("\"{0}\" \"{1}\"", regSvrSwitches, fileName.Replace("\"", String.Empty));
+                    processParameters = String.Format("{0} \"{1}\"", regSvrSwitches, fileName.Replace("\"", String.Empty));
                 }
 
                 proc = Process.Start(processName, processParameters);
