@@ -415,6 +415,10 @@ namespace Studio.Iec61850Bridge
                             }
                         }
                     }
+                    else
+                    {
+                        mVdewResult = cCS103.eResult.Failure_general;
+                    }
                 }
 
             }
