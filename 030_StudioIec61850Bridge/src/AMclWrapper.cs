@@ -132,6 +132,10 @@ namespace Studio.Iec61850Bridge
                         }
                     }
                 }
+                else
+                {
+                    mVdewResult = cCS103.eResult.Failure_general;
+                }
             }
             finally
             {
