@@ -65,8 +65,8 @@ namespace Studio.Iec61850Bridge
                 HeaderId = sclHeader.HeaderID;
 
                 cIEDIdentification[] ieds = sclData.GenerateIEDSummary();
-                // LoadIeds adds to the list without clearing it, so a second call would duplicate
-                // every IED.
+                // LoadIeds clears the list before adding, so a second call replaces the IEDs.
+                sclIeds.Clear();
                 foreach (cIEDIdentification iedInfo in ieds)
                 {
                     sclIeds.Add(new ASclIed(iedInfo));
