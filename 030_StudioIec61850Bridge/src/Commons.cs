@@ -458,11 +458,25 @@ namespace Studio.Iec61850Bridge
                     return string.Empty;
                 }
                 extractedSoftwareVersion = m.Groups[1].Value;
-                // This is a case-insensitive string comparison, not a numeric one. With digits,
-                // "10" sorts before "9", so a range like "9-10" rejects both ends.
-                if (string.Compare(extractedSoftwareVersion, minivSoftwareVersion, true) < 0 || string.Compare(maxivSoftwareVersion, extractedSoftwareVersion, true) < 0)
+                // Letter issues are compared as case-insensitive text, number issues as integers.
+                if (letterDetected)
                 {
-                    return string.Empty;
+                    if (string.Compare(extractedSoftwareVersion, minivSoftwareVersion, true) < 0 || string.Compare(maxivSoftwareVersion, extractedSoftwareVersion, true) < 0)
+                    {
+                        return string.Empty;
+                    }
+                }
+                else
+                {
+                    int ivModelVersion, ivMinVersion, ivMaxVersion;
+                    if (!(int.TryParse(extractedSoftwareVersion, out ivModelVersion) && int.TryParse(minivSoftwareVersion, out ivMinVersion) && int.TryParse(maxivSoftwareVersion, out ivMaxVersion)))
+                    {
+                        return string.Empty;
+                    }
+                    if (ivModelVersion < ivMinVersion || ivMaxVersion < ivModelVersion)
+                    {
+                        return string.Empty;
+                    }
                 }
                 model = extractedSoftwareVersion;
             }
@@ -569,8 +583,7 @@ namespace Studio.Iec61850Bridge
                 }
                 else
                 {
-                    // Number issues are compared as integers, so "9-10" works here, unlike the
-                    // unbranded path.
+                    // Number issues are compared as integers, so "9-10" works here.
                     int ivModelVersion, ivMinVersion, ivMaxVersion;
                     if (!(int.TryParse(extractedSoftwareVersion, out ivModelVersion) && int.TryParse(minivSoftwareVersion, out ivMinVersion) && int.TryParse(maxivSoftwareVersion, out ivMaxVersion)))
                     {
