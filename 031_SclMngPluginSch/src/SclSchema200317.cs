@@ -43,7 +43,11 @@ namespace SclMng.Plugin.Sch
                     }
 
                     scldoc.Validate(schemaSet, (o, e) => {
-                        return;
+                        if (e.Severity == XmlSeverityType.Error)
+                        {
+                            logger.Error(e.Message);
+                            ret = false;
+                        }
                     });
                     mwriter.Flush();
                     mwriter.Close();
