@@ -215,7 +215,7 @@ namespace SR.ClientAPI.Services
             if (!string.IsNullOrEmpty(comments))
             {
                 // The comments parameter is left off entirely when null or empty.
-                uri = uri + "&comments=" + comments;
+                uri = uri + "&comments=" + System.Net.WebUtility.UrlEncode(comments);
             }
 
             // An empty string is sent as the body even though all data travels in the query.

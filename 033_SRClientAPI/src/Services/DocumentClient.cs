@@ -58,9 +58,8 @@ namespace SR.ClientAPI.Services
 
         public void Description(string id, string description)
         {
-            // The description is added to the query unencoded, so spaces or '&' in it change what
-            // the server receives.
-            var qry = GetServiceUrlWithId(id) + "?description=" + description;
+            // The description is URL-encoded before it is added to the query.
+            var qry = GetServiceUrlWithId(id) + "?description=" + WebUtility.UrlEncode(description);
             Client.ExecuteRequest(qry, null, Method.PUT);
         }
 
@@ -128,7 +127,7 @@ namespace SR.ClientAPI.Services
             // missing description from an empty one.
             if(description != null)
             {
-                qry = qry + "&description=" + description;
+                qry = qry + "&description=" + WebUtility.UrlEncode(description);
             }
 
             // The upload files come from attachment.GetDocumentsToUpload() at the moment of the
@@ -140,7 +139,7 @@ namespace SR.ClientAPI.Services
         public bool Put(string id, DocumentVersionType versionType, string comments = null)
         {
             // A null comments value still sends "comments=" with an empty value.
-            var qry = string.Format("?versionType={0}&comments={1}", versionType, comments);
+            var qry = string.Format("?versionType={0}&comments={1}", versionType, WebUtility.UrlEncode(comments));
             var response = Client.ExecuteRequest(GetServiceUrlWithId(id, qry), null, Method.PUT, null, attachment.GetDocumentsToUpload());
             return Client.GetResult<bool>(response);
         }
@@ -188,7 +187,7 @@ namespace SR.ClientAPI.Services
 
         public bool UpdateLargeFiles(string id, DocumentVersionType versionType, string comments = null)
         {
-            var qry = GetServiceUrlWithId(id, "?versionType=" + versionType.ToString() + "&comments=" + comments);
+            var qry = GetServiceUrlWithId(id, "?versionType=" + versionType.ToString() + "&comments=" + WebUtility.UrlEncode(comments));
             var response = Client.ExecuteRequest(qry, null, Method.PUT, null, attachment.GetDocumentsToUpload());
             return Client.GetResult<bool>(response);
         }
@@ -199,7 +198,7 @@ namespace SR.ClientAPI.Services
 
             if (description != null)
             {
-                qry = qry + "&description=" + description;
+                qry = qry + "&description=" + WebUtility.UrlEncode(description);
             }
 
             var response = Client.ExecuteRequest(qry, null, Method.POST, null, attachment.GetDocumentsToUpload());

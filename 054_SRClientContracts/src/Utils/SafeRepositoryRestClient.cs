@@ -77,9 +77,10 @@ namespace SR.Client.Contracts.Utils
 			foreach (var parameter in parameters)
 			{
 				// Splits on the first '=' only, so values may contain '='; names are left
-				// unencoded, and a name without '=' gets an empty value.
+				// unencoded, and a name without '=' gets an empty value. A value is decoded first,
+				// so one the caller encoded (to keep its '&' or '?') is not encoded twice.
 				var decomposedParameter = parameter.Split(new[] { '=' }, 2);
-				var value = decomposedParameter.Length <= 1 ? string.Empty : HttpUtility.UrlEncode(decomposedParameter[1]);
+				var value = decomposedParameter.Length <= 1 ? string.Empty : HttpUtility.UrlEncode(HttpUtility.UrlDecode(decomposedParameter[1]));
 				result += delimiter + decomposedParameter[0] + "=" + value;
 
 				if (delimiter == "?")
