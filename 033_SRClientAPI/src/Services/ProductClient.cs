@@ -142,7 +142,7 @@ namespace SR.ClientAPI.Services
         public ProductListResult Search(string query, int pageSize, int pageNo, string locale, bool fullProductCatalog)
         {
             // The boolean appears as "True" or "False", the default text form in .NET.
-            var response = this.Client.ExecuteRequest(this.GetServiceUrl($"?query={query}&pageSize={pageSize}&pageNo={pageNo}&locale={locale}&fullProductCatalog={fullProductCatalog}", "Search"));
+            var response = this.Client.ExecuteRequest(this.GetServiceUrl($"?query={System.Uri.EscapeDataString(query ?? string.Empty)}&pageSize={pageSize}&pageNo={pageNo}&locale={locale}&fullProductCatalog={fullProductCatalog}", "Search"));
             return this.Client.GetResult<ProductListResult>(response);
         }
 
