@@ -117,7 +117,7 @@ namespace Studio.Logger
 					Monitor.Enter(mQueue);
 					// The count is checked again under the lock so a pulse sent between the outer
 					// check and Wait is not missed.
-					if (mQueue.Count == 0)
+					if ((mAlive) && (mQueue.Count == 0))
 					{
 						Monitor.Wait(mQueue);
 					}
