@@ -97,7 +97,7 @@ namespace Studio.Logger
         private static void CreateContainingFolderIfNeeded(string filepath)
         {
             string containingFolder = Path.GetDirectoryName(filepath);
-            if (!Directory.Exists(containingFolder))
+            if (!String.IsNullOrEmpty(containingFolder) && !Directory.Exists(containingFolder))
             {
                 // Parent folders are created outermost first before the containing folder.
                 CreateContainingFolderIfNeeded(Path.GetDirectoryName(filepath));
