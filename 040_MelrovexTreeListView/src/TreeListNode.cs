@@ -457,6 +457,7 @@ namespace Melrovex.TreeListView {
 				// The node goes directly under its parent's row. Siblings added later end up above
 				// earlier ones unless the view is sorted.
 				var index = TreeListView.Items.IndexOf(Parent) + 1;
+				if (index == 0) return;
 				if (index >= TreeListView.Items.Count) {
 					TreeListView.Items.Add(this);
 				}
@@ -471,7 +472,7 @@ namespace Melrovex.TreeListView {
             }
         }
 
-        private void Hide() {
+        internal void Hide() {
             if (TreeListView == null) {
                 return;
             }
