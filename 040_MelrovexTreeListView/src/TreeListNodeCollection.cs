@@ -57,10 +57,11 @@ namespace Melrovex.TreeListView {
         }
 
         protected override void ClearItems() {
-            if (TreeListView != null) {
-                // Clearing any collection empties the whole list control, not only this
-                // collection's rows.
-                TreeListView.Items.Clear();
+            // Each cleared node's rows leave the list control before it is detached, so rows of
+            // other collections stay.
+            for (var i = 0; i < Count; i++) {
+                this[i].Hide();
+                ReleaseItem(this[i]);
             }
             base.ClearItems();
         }
