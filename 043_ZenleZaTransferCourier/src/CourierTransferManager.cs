@@ -65,7 +65,7 @@ namespace ZenleZa.TransferCourier
             if (!ReadEventRange(ref eventsCount, ref firstEventDate, ref lastEventDate))
                 return false;
 
-            if (eventNum > eventsCount)
+            if (eventsCount >= 0 && eventNum > eventsCount)
             {
                 Logger.Warning(string.Format("Only {0} events available.", eventsCount), true, false);
                 eventNum = eventsCount;
@@ -121,8 +121,8 @@ namespace ZenleZa.TransferCourier
                 // Border timestamps can arrive in either order, so they are sorted to give
                 // dateFrom <= dateTo.
                 SortDate(ref dateFrom, ref dateTo);
-                // -34 is treated as success, with the count set to -1. ExtractEvents(int) then
-                // never lowers the requested number, because no positive request exceeds -1.
+                // -34 is treated as success, with the count set to -1 (unknown). ExtractEvents(int)
+                // then keeps the requested number.
                 if (ret == -34)
                 {
                     eventNum = -1;
@@ -1184,8 +1184,10 @@ namespace ZenleZa.TransferCourier
                 disturbanceList = drFile.Collection.AsReadOnly().ToList();
 
             }
-            catch (Exception)
+            catch (Exception x)
             {
+                Logger.Error(x.Message, true, false);
+                return false;
             }
             finally
             {
