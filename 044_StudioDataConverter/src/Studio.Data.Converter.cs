@@ -457,6 +457,7 @@ namespace Studio.Data.Converter
             catch (Exception ex)
             {
                 ShowMsg(ex.Message);
+                return false;
             }
             finally
             {
@@ -1099,7 +1100,13 @@ namespace Studio.Data.Converter
             {
                 if (item.Conditions != null)
                 {
-                    countOfConditions += item.Conditions.Length;
+                    foreach (String conditionStr in item.Conditions)
+                        countOfConditions = Math.Max(countOfConditions, int.Parse(conditionStr.Substring(0, conditionStr.IndexOf("_"))) + 1);
+                }
+                if (item.NewValues != null)
+                {
+                    foreach (String newValueStr in item.NewValues)
+                        countOfConditions = Math.Max(countOfConditions, int.Parse(newValueStr.Substring(0, newValueStr.IndexOf("_"))) + 1);
                 }
             }
 
