@@ -352,6 +352,8 @@ namespace Melrovex.Globalization
         {
             // The operators follow Equals and CompareTo, so they compare by Order and display
             // name.
+            if (object.ReferenceEquals(prop1, null))
+                return object.ReferenceEquals(prop2, null);
             return prop1.Equals(prop2);
         }
 
