@@ -160,9 +160,9 @@ namespace Melrovex.Globalization
                     returnValue = GetStringBase(newKey);
 
                     // The ampersand goes back at its original index, e.g. "Fichier" for "&File"
-                    // becomes "&Fichier"; a shorter translation can put it past the end and throw.
+                    // becomes "&Fichier"; a shorter translation gets it at its end instead.
                     if (returnValue != null)
-                        returnValue = returnValue.Insert(ampPos, "&");
+                        returnValue = returnValue.Insert(Math.Min(ampPos, returnValue.Length), "&");
                 }
             }
 
