@@ -23,9 +23,9 @@ namespace IsagrafAutomatedImportExportAddin
         {
             object service = null;
             IntPtr pService;
-            // The same GUID is passed as both the service id and the interface id.
+            // The GUID is passed as the service id and IUnknown is requested as the interface id.
             Guid tempGuid = guid;
-            Guid guidIUnknown = tempGuid;
+            Guid guidIUnknown = new Guid("00000000-0000-0000-C000-000000000046");
             int hr = ((Microsoft.VisualStudio.OLE.Interop.IServiceProvider)serviceProvider).QueryService(ref tempGuid, ref guidIUnknown, out pService);
 
             if (hr != 0)
