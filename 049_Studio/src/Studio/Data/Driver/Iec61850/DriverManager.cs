@@ -182,6 +182,8 @@ namespace Studio.Data.Driver.Iec61850
             // The PATH change is process-wide and appends on every call, so calling Initialize
             // repeatedly adds the same folder again each time.
             var path = new StringBuilder(Environment.GetEnvironmentVariable("path"));
+            if (path.Length > 0 && path[path.Length - 1] != ';')
+                path.Append(';');
             // When the variable is unset, the format yields just "\IED Configurator;".
             path.AppendFormat("{0}\\IED Configurator;", Environment.GetEnvironmentVariable("JaldeMexMiCOMS1StudioPath"));
             Environment.SetEnvironmentVariable("path", path.ToString());
