@@ -27,9 +27,9 @@ namespace SR.Client.Contracts.Utils
 
 		public IEnumerable<DocumentParameter> GetDocumentsToUpload()
 		{
-			// Throws if nothing was queued since the last call, because the list is null until the
+			// Returns an empty set if nothing was queued since the last call, because the list is null until the
 			// first add.
-			var result = documentsToUpload.ToList();
+			var result = documentsToUpload == null ? new List<DocumentParameter>() : documentsToUpload.ToList();
 			documentsToUpload = null;
 			return result;
 		}
