@@ -164,8 +164,8 @@ namespace SclMng.Core
 		public Communication Duplicate( SclElement sclElement = null, Communication reference = null, SclPosition positionReference = SclPosition.After )
 		{
 			Communication communication = null;
-			// The list comes from the given element, but the copy is always created under this
-			// element's own parent.
+			// The list comes from the given element, and the copy is created under that same
+			// element.
 			SclElement declaredsclElement = ( sclElement == null ) ? GetParent() : sclElement;
 
 			if( declaredsclElement != null )
@@ -182,7 +182,7 @@ namespace SclMng.Core
 					{
 						// With no reference, the copy is appended to the list because the default
 						// position is After.
-						communication = CreateAndAddToList( GetParent(),
+						communication = CreateAndAddToList( declaredsclElement,
 							x, list, true, reference, positionReference, null, null );
 					}
 				}
