@@ -118,8 +118,8 @@ namespace SclMng.Core
             // declared.
             ConfDataSet newConfDataSet = null;
 
-            // The list comes from sclElement when it is given, but the copy is attached to
-            // GetParent(), so the list and the XML parent can belong to different elements.
+            // The list comes from sclElement when it is given, and the copy is attached to
+            // the same element, so the list and the XML parent stay in step.
             SclElement sclPointer = sclElement == null ? GetParent() : sclElement;
 
             if (sclPointer != null)
@@ -136,7 +136,7 @@ namespace SclMng.Core
                     {
                         // createXElement true lets the base constructor insert the copied node
                         // next to reference in the XML.
-                        newConfDataSet = CreateAndAddToList(GetParent(), duplicate, confDataSets, true, reference, positionReference, null, null);
+                        newConfDataSet = CreateAndAddToList(sclPointer, duplicate, confDataSets, true, reference, positionReference, null, null);
                     }
                 }
             }
