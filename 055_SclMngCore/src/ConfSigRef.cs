@@ -84,7 +84,7 @@ namespace SclMng.Core
             // Returns null if there is no target parent or it has no ConfSigRef list.
             ConfSigRef newConfSigRef = null;
 
-            // The list comes from sclElement when given, while the copy is still attached to
+            // The list and the parent of the copy come from sclElement when given, else from
             // GetParent().
             SclElement sclPointer = sclElement == null ? GetParent() : sclElement;
 
@@ -101,7 +101,7 @@ namespace SclMng.Core
                     {
                         // createXElement true lets the base constructor place the copy next to
                         // reference in the XML.
-                        newConfSigRef = CreateAndAddToList(GetParent(), duplicate, confSigRefs, true, reference, positionReference, null, null);
+                        newConfSigRef = CreateAndAddToList(sclPointer, duplicate, confSigRefs, true, reference, positionReference, null, null);
                     }
                 }
             }
