@@ -83,7 +83,7 @@ namespace SclMng.Core
 
 		/// <summary>
 		/// Order: the XML node is removed through the change set first, then the object-tree link
-		/// through the parent, then this element's own GSE list entry.
+		/// on this element, then this element's own GSE list entry.
 		/// </summary>
 		public void DeleteGSE(GSE gse)
 		{
@@ -92,7 +92,7 @@ namespace SclMng.Core
 			SclOperation.ERemove(gse.GetXElement(), GetSclChangeSetValue(), GetSclChangeSetNo());
 
 			// Remove child
-			(this.GetParent()).RemoveChild(gse);
+			RemoveChild(gse);
 
 			// Remove from gse list
 			GSEs.Remove(gse);
@@ -381,8 +381,8 @@ namespace SclMng.Core
 		public ConnectedAP Duplicate(SclElement sclElement = null, ConnectedAP reference = null, SclPosition positionReference = SclPosition.After)
 		{ 
 			ConnectedAP result = null;
-			// An explicit sclElement only chooses which registered list the copy joins; the new
-			// element is still created under this element's own parent.
+			// An explicit sclElement chooses which registered list the copy joins; the new
+			// element is created under that same element.
 			SclElement nodeParent = sclElement == null ? GetParent() : sclElement;
 			if (nodeParent != null)
 			{
@@ -394,7 +394,7 @@ namespace SclMng.Core
 					// copy the xml node
 					XElement newXNode = new XElement(this.GetXElement());
 					if (newXNode != null)
-						result = CreateAndAddToList(this.GetParent(), newXNode, list, true, reference, positionReference);
+						result = CreateAndAddToList(nodeParent, newXNode, list, true, reference, positionReference);
 				}
 			}
 			return result;
