@@ -418,8 +418,8 @@ namespace SclMng.Core
 		public DA Duplicate(SclElement sclElement = null, DA reference = null, SclPosition positionReference = SclPosition.After)
 		{ 
 			DA result = null;
-			// An explicit sclElement only chooses which registered list the copy joins; the copy
-			// is still parented to this element's own parent.
+			// An explicit sclElement chooses which registered list the copy joins; the copy is
+			// parented to that same element.
 			SclElement nodeParent = sclElement == null ? GetParent() : sclElement;
 			if (nodeParent != null)
 			{
@@ -430,7 +430,7 @@ namespace SclMng.Core
 					// copy the xml node
 					XElement newXNode = new XElement(this.GetXElement());
 					if (newXNode != null)
-						result = CreateAndAddToList(this.GetParent(), newXNode, list, true, reference, positionReference);
+						result = CreateAndAddToList(nodeParent, newXNode, list, true, reference, positionReference);
 				}
 			}
 			return result;
