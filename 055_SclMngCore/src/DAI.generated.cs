@@ -374,7 +374,7 @@ namespace SclMng.Core
                     if (ce != null)
                     {
                         // Create and add child element
-                        DAIRef = DAI.CreateAndAddToList(GetParent(), ce, lChildElement, true, reference, positionReference);
+                        DAIRef = DAI.CreateAndAddToList(sclElementParent, ce, lChildElement, true, reference, positionReference);
                     }
                 }
             }
