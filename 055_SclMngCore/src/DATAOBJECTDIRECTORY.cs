@@ -37,8 +37,7 @@ namespace SclMng.Core
         public DataObjectDirectory Duplicate(SclElement sclElement = null, DataObjectDirectory reference = null, SclElement.SclPosition positionReference = SclElement.SclPosition.After)
         {
             DataObjectDirectory copy = null;
-            // sclElement only selects the list; the copy is still created under this element's own
-            // parent.
+            // sclElement selects the parent under which the copy is created and listed.
             SclElement parent = sclElement == null ? GetParent() : sclElement;
             if (parent != null)
             {
@@ -50,7 +49,7 @@ namespace SclMng.Core
                     if (xel != null)
                     {
                         // Null when the parent or its DataObjectDirectory list is missing.
-                        copy = DataObjectDirectory.CreateAndAddToList(this.GetParent(), xel, dataObjectDirectorys, true, reference, positionReference);
+                        copy = DataObjectDirectory.CreateAndAddToList(parent, xel, dataObjectDirectorys, true, reference, positionReference);
                     }
                 }
             }
