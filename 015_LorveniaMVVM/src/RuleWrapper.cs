@@ -382,8 +382,9 @@ namespace Lorvenia.MVVM
             // Parse subconditions
             ObservableCollection<IOperand> operads = new ObservableCollection<IOperand>();
             // With no variable columns the existing subconditions are discarded, and the rule
-            // starts again from a single false subcondition. The negation is not reapplied in this
-            // method, and the Operand getter reads the old tree before it is replaced.
+            // starts again from a single false subcondition. As in RemoveSubcondition, the
+            // negation is reapplied, and Operand and Negation read the old tree before it is
+            // replaced.
             if (variablesCount != 0)
             {
                 operads = GetSplitConditionExpression((IOperation)Current.ConditionExpression);
@@ -393,6 +394,12 @@ namespace Lorvenia.MVVM
 
             // Create new operation
             IBoolScalarOperand cond = ExpressionFactory.CreateMultaryOperation(this.Operand, operads) as IBoolScalarOperand;
+
+            // add negation
+            if (Negation && _viewModel.Current.VariableIds.Count != 0)
+            {
+                cond = ExpressionFactory.CreateUnaryOperation(OperandType.Not, cond) as IBoolScalarOperand;
+            }
 
             // Add new expression
             Current.ConditionExpression = ExpressionFactory.CreateUnaryOperation(OperandType.Condition, cond) as IBoolScalarOperand;
