@@ -407,6 +407,7 @@ namespace TORVATRA.Driver.Workers.UserDriver.Strategy
             foreach (IType type in courierDeviceTypeList)
             {
                 Owner.ReportProgress(alreadyProcessed + processed, LanguageResources.GetString("ReadVersionFor") + type.Name);
+                processed++;
 
                 List<IModelFile> modelFiles = type.ModelFiles.FindAll(Predicates.NotVersionFile());
                 // The "*" key holds every file that is not a version file.
