@@ -267,8 +267,12 @@ namespace IEC103DotNetDriver.File.Iec103
                 }
             }
 
-            // Both strings must be fully consumed; a trailing unmatched non-wildcard character
-            // fails the match.
+            // Wildcards left over in one string are skipped; then both strings must be fully
+            // consumed, so a trailing unmatched non-wildcard character fails the match.
+            while (index1 < type1.Length && (type1[index1] == ' ' || type1[index1] == 'X'))
+                index1++;
+            while (index2 < type2.Length && (type2[index2] == ' ' || type2[index2] == 'X'))
+                index2++;
             return (index1 == type1.Length && index2 == type2.Length);
         }
 
