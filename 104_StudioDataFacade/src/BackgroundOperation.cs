@@ -100,9 +100,10 @@ namespace Studio.Data.Facade
             }
             catch (Exception exception)
             {
-                // Exceptions from subscribers or overrides are logged and swallowed, so the worker
-                // still reports completion and e.Error stays null.
+                // Exceptions from subscribers or overrides are logged and swallowed; the operation
+                // ends as failed, and e.Error stays null.
                 EventLogger.Instance.WriteException(exception);
+                Status = BackgroundOperationStatus.Error;
             }
         }
 
