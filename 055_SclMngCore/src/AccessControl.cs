@@ -52,8 +52,8 @@ namespace SclMng.Core
 		public AccessControl Duplicate( SclElement sclElement = null, AccessControl reference = null, SclPosition positionReference = SclPosition.After )
 		{
 			AccessControl accessControl = null;
-			// The list comes from the given element, but the copy is created under this element's
-			// own parent.
+			// The list comes from the given element, and the copy is created under that same
+			// element.
 			SclElement declaredsclElement = ( sclElement == null ) ? GetParent() : sclElement;
 
 			if( declaredsclElement != null )
@@ -67,7 +67,7 @@ namespace SclMng.Core
 					
 					if( x != null )
 					{
-						accessControl = CreateAndAddToList( GetParent(),
+						accessControl = CreateAndAddToList( declaredsclElement,
 							x, list, true, reference, positionReference, null, null );
 					}
 				}

@@ -64,8 +64,8 @@ namespace SclMng.Core
 		public Association Duplicate( SclElement sclElement = null, Association reference = null, SclPosition positionReference = SclPosition.After )
 		{
 			Association association = null;
-			// The list comes from the given element, but the copy is created under this element's
-			// own parent.
+			// The list comes from the given element, and the copy is created under that same
+			// element.
 			SclElement declaredsclElement = ( sclElement == null ) ? GetParent() : sclElement;
 
 			if( declaredsclElement != null )
@@ -80,7 +80,7 @@ namespace SclMng.Core
 					
 					if( x != null )
 					{
-						association = CreateAndAddToList( GetParent(),
+						association = CreateAndAddToList( declaredsclElement,
 							x, list, true, reference, positionReference, null, null );
 					}
 				}

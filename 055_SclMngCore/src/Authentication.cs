@@ -65,9 +65,8 @@ namespace SclMng.Core
                     var node = new XElement(GetXElement());
                     if (node != null)
                     {
-                        // The new object is attached to GetParent() even when another sclElement
-                        // supplied the list. Only the list comes from sclElement.
-                        newElement = CreateAndAddToList(GetParent(), node, list, true, reference, positionReference);
+                        // The new object is attached to the element that supplied the list.
+                        newElement = CreateAndAddToList(parent, node, list, true, reference, positionReference);
                     }
                 }
             }

@@ -62,8 +62,8 @@ namespace SclMng.Core
 		public BitRate Duplicate( SclElement sclElement = null, BitRate reference = null, SclPosition positionReference = SclPosition.After )
 		{
 			BitRate bitRate = null;
-			// The list comes from the given element, but the copy is created under this element's
-			// own parent.
+			// The list comes from the given element, and the copy is created under that same
+			// element.
 			SclElement declaredsclElement = ( sclElement == null ) ? GetParent() : sclElement;
 
 			if( declaredsclElement != null )
@@ -77,7 +77,7 @@ namespace SclMng.Core
 					
 					if( x != null )
 					{
-						bitRate = CreateAndAddToList( GetParent(),
+						bitRate = CreateAndAddToList( declaredsclElement,
 							x, list, true, reference, positionReference, null, null );
 					}
 				}

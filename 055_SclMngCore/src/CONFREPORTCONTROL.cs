@@ -74,8 +74,8 @@ namespace SclMng.Core
         public ConfReportControl Duplicate(SclElement sclElement = null, ConfReportControl reference = null, SclElement.SclPosition positionReference = SclElement.SclPosition.After)
         {
             ConfReportControl copy = null;
-            // An explicit sclElement only chooses which list receives the copy; the copy itself is
-            // still created under this element's own parent.
+            // An explicit sclElement chooses which list receives the copy; the copy is created
+            // under that same element.
             SclElement parent = sclElement == null ? GetParent() : sclElement;
             if (parent != null)
             {
@@ -89,7 +89,7 @@ namespace SclMng.Core
                     {
                         // createXElement is true so the copied node gets inserted into the file,
                         // not just wrapped in memory.
-                        copy = ConfReportControl.CreateAndAddToList(this.GetParent(), xel, confReportControls, true, reference, positionReference);
+                        copy = ConfReportControl.CreateAndAddToList(parent, xel, confReportControls, true, reference, positionReference);
                     }
                 }
             }

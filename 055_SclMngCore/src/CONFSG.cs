@@ -47,8 +47,8 @@ namespace SclMng.Core
         public ConfSG Duplicate(SclElement sclElement = null, ConfSG reference = null, SclElement.SclPosition positionReference = SclElement.SclPosition.After)
         {
             ConfSG copy = null;
-            // sclElement only changes which list is searched; the copy is still created under this
-            // element's own parent.
+            // sclElement chooses which list is searched; the copy is created under that same
+            // element.
             SclElement parent = sclElement == null ? GetParent() : sclElement;
             if (parent != null)
             {
@@ -60,7 +60,7 @@ namespace SclMng.Core
                     if (xel != null)
                     {
                         // Returns null if the parent or its ConfSG list is missing.
-                        copy = ConfSG.CreateAndAddToList(this.GetParent(), xel, confSGs, true, reference, positionReference);
+                        copy = ConfSG.CreateAndAddToList(parent, xel, confSGs, true, reference, positionReference);
                     }
                 }
             }

@@ -52,7 +52,7 @@ namespace SclMng.Core
 		}
 		/// <summary>
 		/// Copies the XML and adds the copy to the ClientLN list of sclElement, or of the current
-		/// parent when sclElement is null. The wrapper is still parented to GetParent(). Returns
+		/// parent when sclElement is null. The wrapper is parented to the list's owner. Returns
 		/// null when no list is declared.
 		/// </summary>
 		public ClientLN Duplicate(SclElement sclElement = null, ClientLN reference = null, SclPosition positionReference = SclPosition.After)
@@ -67,7 +67,7 @@ namespace SclMng.Core
 					var node = new XElement(GetXElement());
 					if (node != null)
 					{
-						newElement = CreateAndAddToList(GetParent(), node, list, true, reference, positionReference);
+						newElement = CreateAndAddToList(parent, node, list, true, reference, positionReference);
 					}
 				}
 			}

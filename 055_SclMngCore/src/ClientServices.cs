@@ -144,7 +144,7 @@ namespace SclMng.Core
 					var node = new XElement(GetXElement());
 					if (node != null)
 					{
-						newElement = CreateAndAddToList(GetParent(), node, list, true, reference, positionReference);
+						newElement = CreateAndAddToList(parent, node, list, true, reference, positionReference);
 					}
 				}
 			}

@@ -84,9 +84,8 @@ namespace SclMng.Core
             // Returns null if there is no target parent or the parent declares no CommProt list.
             CommProt newCommProt = null;
 
-            // The target list comes from sclElement when it is given, but the copy is still
-            // attached to GetParent(), so a duplicate aimed at another parent is added to that
-            // parent's list while its own parent is this element's parent.
+            // The target list comes from sclElement when it is given, and the copy is attached
+            // to that same element.
             SclElement sclPointer = sclElement == null ? GetParent() : sclElement;
 
             if (sclPointer != null)
@@ -104,7 +103,7 @@ namespace SclMng.Core
                         // createXElement is true here, so the base constructor places the copied
                         // node relative to reference and positionReference, not where the source
                         // node sits.
-                        newCommProt = CreateAndAddToList(GetParent(), duplicate, commProts, true, reference, positionReference, null, null);
+                        newCommProt = CreateAndAddToList(sclPointer, duplicate, commProts, true, reference, positionReference, null, null);
                     }
                 }
             }

@@ -32,7 +32,7 @@ namespace SclMng.Core
 		}
 		/// <summary>
 		/// Copies the XML into the ConfLNs list of sclElement, or of the current parent. The
-		/// wrapper is still parented to GetParent(). Returns null when no list is declared.
+		/// wrapper is parented to the list's owner. Returns null when no list is declared.
 		/// </summary>
 		public ConfLNs Duplicate(SclElement sclElement = null, ConfLNs reference = null, SclPosition positionReference = SclPosition.After)
 		{
@@ -46,7 +46,7 @@ namespace SclMng.Core
 					var node = new XElement(GetXElement());
 					if (node != null)
 					{
-						newElement = CreateAndAddToList(GetParent(), node, list, true, reference, positionReference);
+						newElement = CreateAndAddToList(parent, node, list, true, reference, positionReference);
 					}
 				}
 			}

@@ -68,8 +68,8 @@ namespace SclMng.Core
             // Returns null if there is no target parent or it has no ConfLdName list.
             ConfLdName newConfLdName = null;
 
-            // The list is looked up on sclElement when given, but the copy is still attached to
-            // GetParent().
+            // The list is looked up on sclElement when given, and the copy is attached to that
+            // same element.
             SclElement sclPointer = sclElement == null ? GetParent() : sclElement;
 
             if (sclPointer != null)
@@ -85,7 +85,7 @@ namespace SclMng.Core
                     {
                         // createXElement true places the copied node relative to reference in the
                         // XML.
-                        newConfLdName = CreateAndAddToList(GetParent(), duplicate, confLdNames, true, reference, positionReference, null, null);
+                        newConfLdName = CreateAndAddToList(sclPointer, duplicate, confLdNames, true, reference, positionReference, null, null);
                     }
                 }
             }

@@ -27,7 +27,7 @@ namespace SclMng.Core
         }
         /// <summary>
         /// Copies the XML into the ConfLogControl list of sclElement, or of the current parent,
-        /// while parenting the wrapper to GetParent(). Returns null when there is no parent or no
+        /// and parents the wrapper to the list's owner. Returns null when there is no parent or no
         /// declared list.
         /// </summary>
         public ConfLogControl Duplicate(SclElement sclElement = null, ConfLogControl reference = null, SclPosition positionReference = SclPosition.After)
@@ -42,7 +42,7 @@ namespace SclMng.Core
                     var node = new XElement(GetXElement());
                     if (node != null)
                     {
-                        newElement = CreateAndAddToList(GetParent(), node, list, true, reference, positionReference);
+                        newElement = CreateAndAddToList(parent, node, list, true, reference, positionReference);
                     }
                 }
             }

@@ -196,8 +196,7 @@ namespace SclMng.Core
         public DAType Duplicate(SclElement sclElement = null, DAType reference = null, SclPosition positionReference = SclPosition.After)
         {
             DAType copy = null;
-            // sclElement only chooses the target list; the copy is still created under this
-            // element's own parent.
+            // sclElement chooses the target list; the copy is created under that same element.
             SclElement parent = sclElement == null ? GetParent() : sclElement;
             if (parent != null)
             {
@@ -210,7 +209,7 @@ namespace SclMng.Core
                     if (xel != null)
                     {
                         // createXElement is true, so the copy is inserted into the file.
-                        copy = DAType.CreateAndAddToList(this.GetParent(), xel, dATypes, true, reference, positionReference);
+                        copy = DAType.CreateAndAddToList(parent, xel, dATypes, true, reference, positionReference);
                     }
                 }
             }

@@ -324,7 +324,7 @@ namespace SclMng.Core
                     if (ce != null)
                     {
                         // Create and add child element
-                        DORef = DO.CreateAndAddToList(GetParent(), ce, lChildElement, true, reference, positionReference);
+                        DORef = DO.CreateAndAddToList(sclElementParent, ce, lChildElement, true, reference, positionReference);
                     }
                 }
             }

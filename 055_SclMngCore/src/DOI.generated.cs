@@ -421,7 +421,7 @@ namespace SclMng.Core
                     if (ce != null)
                     {
                         // Create and add child element
-                        DOIRef = DOI.CreateAndAddToList(GetParent(), ce, lChildElement, true, reference, positionReference);
+                        DOIRef = DOI.CreateAndAddToList(sclElementParent, ce, lChildElement, true, reference, positionReference);
                     }
                 }
             }

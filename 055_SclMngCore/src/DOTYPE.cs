@@ -204,8 +204,7 @@ namespace SclMng.Core
         public DOType Duplicate(SclElement sclElement = null, DOType reference = null, SclPosition positionReference = SclPosition.After)
         {
             DOType copy = null;
-            // sclElement only selects the target list; the copy still goes under this element's
-            // own parent.
+            // sclElement selects the target list; the copy goes under that same element.
             SclElement parent = sclElement == null ? GetParent() : sclElement;
             if (parent != null)
             {
@@ -218,7 +217,7 @@ namespace SclMng.Core
                     if (xel != null)
                     {
                         // Null if the parent or its DOType list is missing.
-                        copy = DOType.CreateAndAddToList(this.GetParent(), xel, dOTypes, true, reference, positionReference);
+                        copy = DOType.CreateAndAddToList(parent, xel, dOTypes, true, reference, positionReference);
                     }
                 }
             }

@@ -192,7 +192,7 @@ namespace SclMng.Core
             SclPosition positionReference = SclPosition.After)
         {
             DataSet result = null;
-            // sclElement only selects which list receives the copy.
+            // sclElement selects which list receives the copy and its parent.
             SclElement sclParent = (sclElement == null) ? GetParent() : sclElement;
             if (sclParent != null)
             {
@@ -202,10 +202,9 @@ namespace SclMng.Core
                     XElement xElt = new XElement(GetXElement());
                     if (xElt != null)
                     {
-                        // The copy is always attached to this element's parent even when
-                        // sclElement is given. Its list position then follows reference and
-                        // positionReference.
-                        result = CreateAndAddToList(GetParent(), xElt, list, true, reference, positionReference, null, null);
+                        // The copy is attached to the list's owner. Its list position follows
+                        // reference and positionReference.
+                        result = CreateAndAddToList(sclParent, xElt, list, true, reference, positionReference, null, null);
                     }
                 }
             }

@@ -32,7 +32,7 @@ namespace SclMng.Core
                     // untouched.
                     var node = new XElement(GetXElement());
                     if (node != null)
-                        newDataSetDirectory = CreateAndAddToList(GetParent(), node, sclElements
+                        newDataSetDirectory = CreateAndAddToList(sclElementForDuplicate, node, sclElements
                             , true, reference, positionReference);
                 }
             }

@@ -87,7 +87,7 @@ namespace SclMng.Core
                     // as new wrappers in CreateAndAddToList.
                     var node = new XElement(GetXElement());
                     if (node != null)
-                        newDataTypeTemplates = CreateAndAddToList(GetParent(), node, sclElements
+                        newDataTypeTemplates = CreateAndAddToList(sclElementForDuplicate, node, sclElements
                             , true, reference, positionReference);
                 }
             }

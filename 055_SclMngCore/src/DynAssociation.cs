@@ -34,7 +34,7 @@ namespace SclMng.Core
                 {
                     var node = new XElement(GetXElement());
                     if (node != null)
-                        newDynAssociation = CreateAndAddToList(GetParent(), node, sclElements
+                        newDynAssociation = CreateAndAddToList(sclElementForDuplicate, node, sclElements
                             , true, reference, positionReference);
                 }
             }

@@ -39,7 +39,7 @@ namespace SclMng.Core
                 {
                     var node = new XElement(GetXElement());
                     if (node != null)
-                        newDynDataSet = CreateAndAddToList(GetParent(), node, sclElements
+                        newDynDataSet = CreateAndAddToList(sclElementForDuplicate, node, sclElements
                             , true, reference, positionReference);
                 }
             }

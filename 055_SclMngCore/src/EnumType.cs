@@ -89,7 +89,7 @@ namespace SclMng.Core
                     // identifier until SclAid is changed.
                     var node = new XElement(GetXElement());
                     if (node != null)
-                        newEnumType = CreateAndAddToList(GetParent(), node, sclElements
+                        newEnumType = CreateAndAddToList(sclElementForDuplicate, node, sclElements
                             , true, reference, positionReference);
                 }
             }

@@ -45,7 +45,7 @@ namespace SclMng.Core
                 {
                     var node = new XElement(GetXElement());
                     if (node != null)
-                        newEnumVal = CreateAndAddToList(GetParent(), node, sclElements
+                        newEnumVal = CreateAndAddToList(sclElementForDuplicate, node, sclElements
                             , true, reference, positionReference);
                 }
             }

@@ -267,8 +267,8 @@ namespace SclMng.Core
         }
 
         /// <summary>
-        /// Deep-copies the XML subtree and wraps it in a new ExtRef. sclElement only chooses the
-        /// list that receives it.
+        /// Deep-copies the XML subtree and wraps it in a new ExtRef. sclElement chooses the
+        /// list that receives it and its parent.
         /// </summary>
         public ExtRef Duplicate(
             SclElement sclElement = null,
@@ -285,9 +285,8 @@ namespace SclMng.Core
                     XElement xElt = new XElement(GetXElement());
                     if (xElt != null)
                     {
-                        // The new element is attached to this element's own parent, whatever
-                        // sclElement is.
-                        result = CreateAndAddToList(GetParent(), xElt, list, true, reference, positionReference, null, null);
+                        // The new element is attached to the list's owner.
+                        result = CreateAndAddToList(sclParent, xElt, list, true, reference, positionReference, null, null);
                     }
                 }
             }

@@ -142,10 +142,9 @@ namespace SclMng.Core
 
                     if (nodeCopy != null)
                     {
-                        // The copy's XML parent is always this element's own parent, even when the
-                        // list came from sclElement; createXElement is true so the copied node
-                        // gets placed in the XML.
-                        FCDANew = CreateAndAddToList(GetParent(), nodeCopy, FCDAs, true, reference, positionReference);
+                        // The copy's XML parent is the list's owner; createXElement is true so the
+                        // copied node gets placed in the XML.
+                        FCDANew = CreateAndAddToList(sclElementForChilds, nodeCopy, FCDAs, true, reference, positionReference);
                     }
                 }
             }

@@ -117,8 +117,8 @@ namespace SclMng.Core
             // Returns null if there is no target parent or it has no FileHandling list.
             FileHandling newFileHandling = null;
 
-            // The list is looked up on sclElement when given, but the copy is still attached to
-            // GetParent().
+            // The list is looked up on sclElement when given, and the copy is attached to that
+            // same element.
             SclElement sclPointer = sclElement == null ? GetParent() : sclElement;
 
             if (sclPointer != null)
@@ -134,7 +134,7 @@ namespace SclMng.Core
                     {
                         // createXElement true places the copied node relative to reference in the
                         // XML.
-                        newFileHandling = CreateAndAddToList(GetParent(), duplicate, fileHandlings, true, reference, positionReference, null, null);
+                        newFileHandling = CreateAndAddToList(sclPointer, duplicate, fileHandlings, true, reference, positionReference, null, null);
                     }
                 }
             }

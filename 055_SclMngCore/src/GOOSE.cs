@@ -94,9 +94,8 @@ namespace SclMng.Core
 
                     if (nodeCopy != null)
                     {
-                        // The XML parent is always this element's own parent, whichever list gets
-                        // the copy.
-                        GOOSENew = CreateAndAddToList(GetParent(), nodeCopy, GOOSEs, true, reference, positionReference);
+                        // The XML parent is the owner of the list that gets the copy.
+                        GOOSENew = CreateAndAddToList(sclElementForChilds, nodeCopy, GOOSEs, true, reference, positionReference);
                     }
                 }
             }

@@ -329,7 +329,7 @@ namespace SclMng.Core
             // Returns null if there is no target parent or it has no GOOSESecurity list.
             GOOSESecurity newGOOSESecurity = null;
 
-            // The list comes from sclElement when given, but the copy is attached to GetParent().
+            // The list comes from sclElement when given, and the copy is attached to it too.
             SclElement sclPointer = sclElement == null ? GetParent() : sclElement;
 
             if (sclPointer != null)
@@ -345,7 +345,7 @@ namespace SclMng.Core
                     if (duplicate != null)
                     {
                         // createXElement true places the copy next to reference in the XML.
-                        newGOOSESecurity = CreateAndAddToList(GetParent(), duplicate, gOOSESecuritys, true, reference, positionReference, null, null);
+                        newGOOSESecurity = CreateAndAddToList(sclPointer, duplicate, gOOSESecuritys, true, reference, positionReference, null, null);
                     }
                 }
             }

@@ -506,7 +506,7 @@ namespace SclMng.Core
                     XElement xelement = new XElement(GetXElement());
 
                     if (xelement != null)
-                        item = CreateAndAddToList(GetParent(), xelement, list, true, reference, positionReference);
+                        item = CreateAndAddToList(item2, xelement, list, true, reference, positionReference);
                 }
             }
 

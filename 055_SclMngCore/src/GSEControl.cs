@@ -353,8 +353,8 @@ namespace SclMng.Core
 
         /// <summary>
         /// Deep-copies this block's XML and adds the copy to the GSEControl list of sclElement, or
-        /// of this block's parent when sclElement is null. The new element is always created under
-        /// GetParent(), even when the list comes from sclElement.
+        /// of this block's parent when sclElement is null. The new element is created under the
+        /// list's owner.
         /// </summary>
         public GSEControl Duplicate(SclElement sclElement = null, GSEControl reference = null, SclPosition positionReference = SclPosition.After)
         {
@@ -371,7 +371,7 @@ namespace SclMng.Core
                     XElement xelement = new XElement(GetXElement());
 
                     if (xelement != null)
-                        item = CreateAndAddToList(GetParent(), xelement, list, true, reference, positionReference);
+                        item = CreateAndAddToList(item2, xelement, list, true, reference, positionReference);
                 }
             }
 

@@ -26,7 +26,7 @@ namespace SclMng.Core
 
         /// <summary>
         /// Duplicates into the list of sclElement, or of this element's parent when sclElement is
-        /// null. The copy is always attached under this element's parent.
+        /// null. The copy is attached under the list's owner.
         /// </summary>
         public GSEDir Duplicate(SclElement sclElement=null, GSEDir reference = null, SclElement.SclPosition positionReference = SclElement.SclPosition.After)
         {
@@ -45,7 +45,7 @@ namespace SclMng.Core
 
                     if (nodeCopy != null)
                     {
-                        GSEDirNew = CreateAndAddToList(GetParent(), nodeCopy, GSEDirs, true, reference, positionReference);
+                        GSEDirNew = CreateAndAddToList(sclElementForChilds, nodeCopy, GSEDirs, true, reference, positionReference);
                     }
                 }
             }

@@ -74,7 +74,7 @@ namespace SclMng.Core
 
         /// <summary>
         /// Copies this element into the GSESettings list of sclElement or of the parent. The XML
-        /// parent is always this element's parent.
+        /// parent is the list's owner.
         /// </summary>
         public GSESettings Duplicate(SclElement sclElement=null, GSESettings reference = null, SclElement.SclPosition positionReference = SclElement.SclPosition.After)
         {
@@ -93,7 +93,7 @@ namespace SclMng.Core
 
                     if (nodeCopy != null)
                     {
-                        GSESettingsNew = CreateAndAddToList(GetParent(), nodeCopy, GSESettingss, true, reference, positionReference);
+                        GSESettingsNew = CreateAndAddToList(sclElementForChilds, nodeCopy, GSESettingss, true, reference, positionReference);
                     }
                 }
             }

@@ -29,8 +29,7 @@ namespace SclMng.Core
         {
             GSSE newElement = null;
 
-            // An explicit sclElement is only used to find the target list. The copy itself is
-            // still attached to this element's own parent.
+            // An explicit sclElement gives the target list, and the copy is attached to it.
             SclElement parentElement = sclElement ?? GetParent();
             if (parentElement != null)
             {
@@ -44,7 +43,7 @@ namespace SclMng.Core
                     {
                         // Passing createXElement as true makes the base class treat the copied
                         // node as new rather than as one already in the document.
-                        newElement = CreateAndAddToList(GetParent(), xed, gSSEs,
+                        newElement = CreateAndAddToList(parentElement, xed, gSSEs,
                             true, reference, positionReference);
                     }
                 }

@@ -45,7 +45,7 @@ namespace SclMng.Core
 
                     if (nodeCopy != null)
                     {
-                        GetCBValuesNew = CreateAndAddToList(GetParent(), nodeCopy, GetCBValuess, true, reference, positionReference);
+                        GetCBValuesNew = CreateAndAddToList(sclElementForChilds, nodeCopy, GetCBValuess, true, reference, positionReference);
                     }
                 }
             }

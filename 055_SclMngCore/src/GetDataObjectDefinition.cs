@@ -27,7 +27,7 @@ namespace SclMng.Core
 
         /// <summary>
         /// Duplicates into the list of sclElement, or of the parent. The copy's XML parent is
-        /// always this element's parent.
+        /// the list's owner.
         /// </summary>
         public GetDataObjectDefinition Duplicate(SclElement sclElement=null, GetDataObjectDefinition reference = null, SclElement.SclPosition positionReference = SclElement.SclPosition.After)
         {
@@ -46,7 +46,7 @@ namespace SclMng.Core
 
                     if (nodeCopy != null)
                     {
-                        GetDataObjectDefinitionNew = CreateAndAddToList(GetParent(), nodeCopy, GetDataObjectDefinitions, true, reference, positionReference);
+                        GetDataObjectDefinitionNew = CreateAndAddToList(sclElementForChilds, nodeCopy, GetDataObjectDefinitions, true, reference, positionReference);
                     }
                 }
             }

@@ -45,7 +45,7 @@ namespace SclMng.Core
 
                     if (nodeCopy != null)
                     {
-                        GetDataSetValueNew = CreateAndAddToList(GetParent(), nodeCopy, GetDataSetValues, true, reference, positionReference);
+                        GetDataSetValueNew = CreateAndAddToList(sclElementForChilds, nodeCopy, GetDataSetValues, true, reference, positionReference);
                     }
                 }
             }

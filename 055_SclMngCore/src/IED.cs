@@ -412,7 +412,7 @@ namespace SclMng.Core
                     var clone = new XElement(this.GetXElement());
                     if (clone != null)
                     {
-                        ret = CreateAndAddToList(GetParent(), clone, lst, true, reference, positionReference);
+                        ret = CreateAndAddToList(parent, clone, lst, true, reference, positionReference);
                     }
                 }
             }

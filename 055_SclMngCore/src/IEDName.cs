@@ -31,8 +31,7 @@ namespace SclMng.Core
         {
             IEDName newElement = null;
 
-            // sclElement only chooses which list receives the copy. The copy's parent is always
-            // this element's own parent.
+            // sclElement chooses which list receives the copy, and is the copy's parent.
             SclElement parentElement = sclElement ?? GetParent();
             if (parentElement != null)
             {
@@ -44,7 +43,7 @@ namespace SclMng.Core
                     System.Xml.Linq.XElement xed = new System.Xml.Linq.XElement(GetXElement());
                     if (xed != null)
                     {
-                        newElement = CreateAndAddToList(GetParent(), xed, iEDNames,
+                        newElement = CreateAndAddToList(parentElement, xed, iEDNames,
                             true, reference, positionReference);
                     }
                 }

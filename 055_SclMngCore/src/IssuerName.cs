@@ -26,8 +26,7 @@ namespace SclMng.Core
         {
             IssuerName newElement = null;
 
-            // sclElement only selects the target list. The copy is attached under this element's
-            // parent.
+            // sclElement selects the target list, and the copy is attached under it.
             SclElement parentElement = sclElement ?? GetParent();
             if (parentElement != null)
             {
@@ -38,7 +37,7 @@ namespace SclMng.Core
                     System.Xml.Linq.XElement xed = new System.Xml.Linq.XElement(GetXElement());
                     if (xed != null)
                     {
-                        newElement = CreateAndAddToList(GetParent(), xed, issuerNames,
+                        newElement = CreateAndAddToList(parentElement, xed, issuerNames,
                             true, reference, positionReference);
                     }
                 }

@@ -43,7 +43,7 @@ namespace SclMng.Core
                     System.Xml.Linq.XElement xed = new System.Xml.Linq.XElement(GetXElement());
                     if (xed != null)
                     {
-                        newElement = CreateAndAddToList(GetParent(), xed, kDCs,
+                        newElement = CreateAndAddToList(parentElement, xed, kDCs,
                             true, reference, positionReference);
                     }
                 }

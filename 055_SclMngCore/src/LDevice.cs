@@ -199,10 +199,8 @@ namespace SclMng.Core
                     XElement clone = new XElement(GetXElement());
                     if (clone != null)
                     {
-                        // The new instance is attached to this element's own parent even when
-                        // another parent's list was given, so the tree parent and the list owner
-                        // can differ.
-                        instance = CreateAndAddToList(GetParent(), clone, list, true, reference, positionReference, null, null);
+                        // The new instance is attached to the list's owner.
+                        instance = CreateAndAddToList(parent, clone, list, true, reference, positionReference, null, null);
                     }
                 }
             }

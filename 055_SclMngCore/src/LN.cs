@@ -402,9 +402,8 @@ namespace SclMng.Core
                     XElement xElement = new XElement(GetXElement());
                     if (xElement != null)
                     {
-                        // The new LN is created under GetParent() even when another sclElement was
-                        // passed, so only the list it is inserted into changes.
-                        element = CreateAndAddToList(GetParent(), xElement, sclElements, true, reference, positionReference);
+                        // The new LN is created under the owner of the list it is inserted into.
+                        element = CreateAndAddToList(parentElement, xElement, sclElements, true, reference, positionReference);
                     }
                 }
             }

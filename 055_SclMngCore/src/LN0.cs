@@ -568,9 +568,8 @@ namespace SclMng.Core
             // The XElement copy constructor never returns null, so this branch is never taken.
             if (xElement == null)
                 return null;
-            // The copy is parented under this node's parent even when another sclElement was
-            // given; only the list comes from sclElement.
-            lN0 = CreateAndAddToList(GetParent(), xElement, LN0s, createXElement: true, reference: reference, positionReference: positionReference);
+            // The copy is parented under the element the list comes from.
+            lN0 = CreateAndAddToList(iedElement, xElement, LN0s, createXElement: true, reference: reference, positionReference: positionReference);
 
             return lN0;
         }

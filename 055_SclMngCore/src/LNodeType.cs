@@ -287,9 +287,8 @@ namespace SclMng.Core
         public LNodeType Duplicate(SclElement sclElement = null, LNodeType reference = null, SclPosition positionReference = SclPosition.After)
         {
             LNodeType lNodeType = null;
-            // An explicit sclElement only chooses which list receives the copy. The copy is still
-            // created under GetParent(), so passing a different parent lists the copy there while
-            // registering it with this element's parent.
+            // An explicit sclElement chooses which list receives the copy, and the copy is
+            // created under it.
             var parent = sclElement == null ? GetParent() : sclElement;
             if (parent != null)
             {
@@ -304,7 +303,7 @@ namespace SclMng.Core
                     {
                         // Children of the copy are reloaded from the copied XML, so the duplicate
                         // gets its own Text, Private and DO wrappers.
-                        lNodeType = CreateAndAddToList(GetParent(), xElement, lNodeTypes, true, reference, positionReference, null, null);
+                        lNodeType = CreateAndAddToList(parent, xElement, lNodeTypes, true, reference, positionReference, null, null);
                     }
                 }
             }

@@ -182,8 +182,7 @@ namespace SclMng.Core
         public Log Duplicate(SclElement sclElement = null, Log reference = null, SclPosition positionReference = SclPosition.After)
         {
             Log log = null;
-            // sclElement only chooses the target list. The copy is always created under
-            // GetParent().
+            // sclElement chooses the target list, and the copy is created under it.
             var parent = sclElement == null ? GetParent() : sclElement;
             if (parent != null)
             {
@@ -195,7 +194,7 @@ namespace SclMng.Core
                     XElement xElement = new XElement(GetXElement());
                     if (xElement != null)
                     {
-                        log = CreateAndAddToList(GetParent(), xElement, logs, true, reference, positionReference, null, null);
+                        log = CreateAndAddToList(parent, xElement, logs, true, reference, positionReference, null, null);
                     }
                 }
             }

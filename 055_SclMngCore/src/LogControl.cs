@@ -356,8 +356,7 @@ namespace SclMng.Core
         public LogControl Duplicate(SclElement sclElement = null, LogControl reference = null, SclPosition positionReference = SclPosition.After)
         {
             LogControl logControl = null;
-            // sclElement only picks the destination list. The duplicate is still created under
-            // GetParent().
+            // sclElement picks the destination list, and the duplicate is created under it.
             var parent = sclElement == null ? GetParent() : sclElement;
             if (parent != null)
             {
@@ -371,7 +370,7 @@ namespace SclMng.Core
                     {
                         // Passes no reference wrapper for referenceNoTyped, so only the typed
                         // reference positions the copy.
-                        logControl = CreateAndAddToList(GetParent(), xElement, logControls, true, reference, positionReference, null, null);
+                        logControl = CreateAndAddToList(parent, xElement, logControls, true, reference, positionReference, null, null);
                     }
                 }
             }

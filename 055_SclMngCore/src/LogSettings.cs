@@ -116,8 +116,7 @@ namespace SclMng.Core
         public LogSettings Duplicate(SclElement sclElement = null, LogSettings reference = null, SclPosition positionReference = SclPosition.After)
         {
             LogSettings logSettings = null;
-            // sclElement selects only the list the copy joins. The copy is still created under
-            // GetParent().
+            // sclElement selects the list the copy joins, and the copy is created under it.
             var parent = sclElement == null ? GetParent() : sclElement;
             if (parent != null)
             {
@@ -129,7 +128,7 @@ namespace SclMng.Core
                     XElement xElement = new XElement(GetXElement());
                     if (xElement != null)
                     {
-                        logSettings = CreateAndAddToList(GetParent(), xElement, logSettingss, true, reference, positionReference, null, null);
+                        logSettings = CreateAndAddToList(parent, xElement, logSettingss, true, reference, positionReference, null, null);
                     }
                 }
             }

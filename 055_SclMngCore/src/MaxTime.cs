@@ -72,7 +72,7 @@ public class MaxTime : SclElement
                     // duplicate never reach the source XML.
                     XElement node = new XElement(this.GetXElement());
                     if (node != null)
-                        item = CreateAndAddToList(this.GetParent(), node, items, true, reference, positionReference);
+                        item = CreateAndAddToList(parent, node, items, true, reference, positionReference);
                 }
 
             }

@@ -68,7 +68,7 @@ public class MinTime : SclElement
                     // The deep copy keeps the duplicate's XML independent of the source.
                     XElement node = new XElement(this.GetXElement());
                     if (node != null)
-                        item = CreateAndAddToList(this.GetParent(), node, items, true, reference, positionReference);
+                        item = CreateAndAddToList(parent, node, items, true, reference, positionReference);
                 }
 
             }

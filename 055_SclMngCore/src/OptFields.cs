@@ -99,7 +99,7 @@ public class OptFields : SclElement
                     // source.
                     XElement node = new XElement(this.GetXElement());
                     if (node != null)
-                        item = CreateAndAddToList(this.GetParent(), node, items, true, reference, positionReference);
+                        item = CreateAndAddToList(parent, node, items, true, reference, positionReference);
                 }
 
             }

@@ -158,7 +158,7 @@ public class PhysConn : SclElement
                 {
                     XElement node = new XElement(this.GetXElement());
                     if (node != null)
-                        item = CreateAndAddToList(this.GetParent(), node, items, true, reference, positionReference);
+                        item = CreateAndAddToList(parent, node, items, true, reference, positionReference);
                 }
 
             }

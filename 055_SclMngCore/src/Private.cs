@@ -56,7 +56,7 @@ public class Private : SclElement
                     // the source.
                     XElement node = new XElement(this.GetXElement());
                     if (node != null)
-                        item = CreateAndAddToList(this.GetParent(), node, items, true, reference, positionReference);
+                        item = CreateAndAddToList(parent, node, items, true, reference, positionReference);
                 }
 
             }

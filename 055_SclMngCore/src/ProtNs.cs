@@ -54,9 +54,8 @@ namespace SclMng.Core
                     XElement element = new XElement(GetXElement());
                     if (element != null)
                     {
-                        // The new wrapper is parented to this element's own parent even when the
-                        // list was taken from sclElement.
-                        result = CreateAndAddToList(this.GetParent(), element, list, true, reference, positionReference);
+                        // The new wrapper is parented to the owner of the list.
+                        result = CreateAndAddToList(parent, element, list, true, reference, positionReference);
                     }
                 }
             }

@@ -26,8 +26,7 @@ namespace SclMng.Core
         {
             Protocol newElement = null;
 
-            // sclElement only chooses the list. The copy is still parented to this element's
-            // parent.
+            // sclElement chooses the list, and the copy is parented to it.
             SclElement parentElement = sclElement ?? GetParent();
             if (parentElement != null)
             {
@@ -39,7 +38,7 @@ namespace SclMng.Core
                     System.Xml.Linq.XElement xed = new System.Xml.Linq.XElement(GetXElement());
                     if (xed != null)
                     {
-                        newElement = CreateAndAddToList(GetParent(), xed, protocols,
+                        newElement = CreateAndAddToList(parentElement, xed, protocols,
                             true, reference, positionReference);
                     }
                 }

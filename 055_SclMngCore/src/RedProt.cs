@@ -32,8 +32,7 @@ namespace SclMng.Core
         {
             RedProt newElement = null;
 
-            // sclElement only picks the list. The copy is attached under this element's own
-            // parent.
+            // sclElement picks the list, and the copy is attached under it.
             SclElement parentElement = sclElement ?? GetParent();
             if (parentElement != null)
             {
@@ -44,7 +43,7 @@ namespace SclMng.Core
                     System.Xml.Linq.XElement xed = new System.Xml.Linq.XElement(GetXElement());
                     if (xed != null)
                     {
-                        newElement = CreateAndAddToList(GetParent(), xed, redProts,
+                        newElement = CreateAndAddToList(parentElement, xed, redProts,
                             true, reference, positionReference);
                     }
                 }

@@ -206,7 +206,7 @@ namespace SclMng.Core
                     XElement element = new XElement(GetXElement());
                     if (element != null)
                     {
-                        result = CreateAndAddToList(this.GetParent(), element, list, true, reference, positionReference);
+                        result = CreateAndAddToList(parent, element, list, true, reference, positionReference);
                     }
                 }
             }

@@ -72,8 +72,8 @@ namespace SclMng.Core
 
         /// <summary>
         /// Deep-copies this element's XML and adds the copy to sclElement's list when given,
-        /// otherwise to its own parent's list. The new wrapper's parent is always this element's
-        /// parent. Returns null when no parent or no declared list exists.
+        /// otherwise to its own parent's list. The new wrapper's parent is the list's owner.
+        /// Returns null when no parent or no declared list exists.
         /// </summary>
         public ReportSettings Duplicate(SclElement sclElement = null, ReportSettings reference = null, SclElement.SclPosition positionReference = SclPosition.After)
         {
@@ -87,7 +87,7 @@ namespace SclMng.Core
                     XElement element = new XElement(GetXElement());
                     if (element != null)
                     {
-                        result = CreateAndAddToList(this.GetParent(), element, list, true, reference, positionReference);
+                        result = CreateAndAddToList(parent, element, list, true, reference, positionReference);
                     }
                 }
             }

@@ -151,8 +151,7 @@ namespace SclMng.Core
         }
 
         /// <summary>
-        /// The copy is listed under sclElement when given, but it is created under GetParent()
-        /// either way, so the two differ only when sclElement is passed.
+        /// The copy is listed and created under sclElement when given, else under GetParent().
         /// </summary>
         public RptEnabled Duplicate(SclElement sclElement= null, RptEnabled reference= null, SclPosition positionReference= SclPosition.After)
         {
@@ -169,7 +168,7 @@ namespace SclMng.Core
                     XElement node = new XElement(GetXElement());
                     if (node != null)
                     {
-                        rptEnabled = CreateAndAddToList(GetParent(), node, rptEnableds, true, reference, positionReference, null, null);
+                        rptEnabled = CreateAndAddToList(parent, node, rptEnableds, true, reference, positionReference, null, null);
                     }
                 }
             }

@@ -424,10 +424,9 @@ namespace SclMng.Core
                     var node1 = new XElement(GetXElement());
                     if (node1 != null)
                     {
-                        // The copy is always attached under GetParent(), even when sclElement
-                        // names another parent. sclElement only decides which list receives the
-                        // new item.
-                        accessPointCreated = CreateAndAddToList(GetParent(), node1, sclElemList, true, reference, positionReference);
+                        // The copy is attached under the element whose list receives the new
+                        // item.
+                        accessPointCreated = CreateAndAddToList(parent, node1, sclElemList, true, reference, positionReference);
                     }
                 }
             }

@@ -158,9 +158,9 @@ namespace SclMng.Core
                     var node1 = new XElement(GetXElement());
                     if (node1 != null)
                     {
-                        // Like AccessPoint.Duplicate, the copy is parented to GetParent() whatever
-                        // sclElement is, and the P children are copied with it.
-                        addressCreated = CreateAndAddToList(GetParent(), node1, sclElemList, true, reference, positionReference);
+                        // Like AccessPoint.Duplicate, the copy is parented to the list's owner, and
+                        // the P children are copied with it.
+                        addressCreated = CreateAndAddToList(parent, node1, sclElemList, true, reference, positionReference);
                     }
                 }
             }

@@ -287,7 +287,7 @@ namespace SclMng.Core
                         // The copy keeps its name attribute, so the caller has to rename it to
                         // keep BDA names unique within the DAType. Links to templates are made
                         // only when BuildExtension runs.
-                        bDACreated = CreateAndAddToList(GetParent(), node1, sclElemList, true, reference, positionReference);
+                        bDACreated = CreateAndAddToList(parent, node1, sclElemList, true, reference, positionReference);
                     }
                 }
             }

@@ -305,7 +305,7 @@ namespace SclMng.Core
                     XElement xElement = new XElement(GetXElement());
                     if (xElement != null)
                     {
-                        element = CreateAndAddToList(GetParent(), xElement, sclElements, true, reference, positionReference);
+                        element = CreateAndAddToList(parentElement, xElement, sclElements, true, reference, positionReference);
                     }
                 }
             }

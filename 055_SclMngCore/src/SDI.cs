@@ -219,13 +219,13 @@ namespace SclMng.Core
         }
 
         /// <summary>
-        /// The element is deep-copied with all its descendants. The copy is attached to this
-        /// element's own parent even when sclElement supplies the target list.
+        /// The element is deep-copied with all its descendants. The copy is attached to the
+        /// element that supplies the target list.
         /// </summary>
         public SDI Duplicate(SclElement sclElement = null, SDI reference = null, SclPosition positionReference = SclPosition.After)
         {
             SDI o = null;
-            // sclElement only picks which list receives the copy; when it is null, the list comes
+            // sclElement picks which list receives the copy; when it is null, the list comes
             // from this element's parent.
             SclElement p = sclElement == null ? GetParent() : sclElement;
             if (p != null)
@@ -237,7 +237,7 @@ namespace SclMng.Core
                     XElement xelement = new XElement(this.GetXElement());
                     if (xelement != null)
                     {
-                        o = SDI.CreateAndAddToList(GetParent(), xelement, se, true, reference, positionReference, null, null);
+                        o = SDI.CreateAndAddToList(p, xelement, se, true, reference, positionReference, null, null);
                     }
                 }
             }

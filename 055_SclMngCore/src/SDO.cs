@@ -158,8 +158,7 @@ namespace SclMng.Core
         }
 
         /// <summary>
-        /// The copy is always attached to this element's parent, even when sclElement chooses a
-        /// different target list.
+        /// The copy is attached to the owner of the target list, which sclElement may choose.
         /// </summary>
         public SDO Duplicate(SclElement sclElement = null, SDO reference = null, SclPosition positionReference = SclPosition.After)
         {
@@ -173,7 +172,7 @@ namespace SclMng.Core
                     XElement xelement = new XElement(this.GetXElement());
                     if (xelement != null)
                     {
-                        o = SDO.CreateAndAddToList(GetParent(), xelement, se, true, reference, positionReference, null, null);
+                        o = SDO.CreateAndAddToList(p, xelement, se, true, reference, positionReference, null, null);
                     }
                 }
             }

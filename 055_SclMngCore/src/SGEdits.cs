@@ -47,7 +47,7 @@ namespace SclMng.Core
 
 
         /// <summary>
-        /// The copy goes into the list of sclElement when given but is created under GetParent();
+        /// The copy goes into the list of sclElement when given and is created under it;
         /// SGEdit has no child lists to reload.
         /// </summary>
         public SGEdit Duplicate(SclElement sclElement= null, SGEdit reference= null, SclPosition positionReference= SclPosition.After)
@@ -64,7 +64,7 @@ namespace SclMng.Core
                     XElement node = new XElement(GetXElement());
                     if (node != null)
                     {
-                        SGEdit = CreateAndAddToList(GetParent(), node, sGEdits, true, reference, positionReference, null, null);
+                        SGEdit = CreateAndAddToList(parent, node, sGEdits, true, reference, positionReference, null, null);
                     }
                 }
             }

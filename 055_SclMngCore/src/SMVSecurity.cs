@@ -186,7 +186,7 @@ namespace SclMng.Core
                     // wraps again from the copied node.
                     var node = new XElement(this.GetXElement());
                     if (node != null)
-                        item = CreateAndAddToList(GetParent(), node, sMVSecuritys, true, reference, positionReference);
+                        item = CreateAndAddToList(host, node, sMVSecuritys, true, reference, positionReference);
                 }
             }
             return item;

@@ -204,7 +204,7 @@ namespace SclMng.Core
                 {
                     var node = new XElement(this.GetXElement());
                     if (node != null)
-                        item = CreateAndAddToList(GetParent(), node, sMVSettingss, true, reference, positionReference);
+                        item = CreateAndAddToList(host, node, sMVSettingss, true, reference, positionReference);
                 }
             }
             return item;

@@ -167,8 +167,8 @@ namespace SclMng.Core
         }
 
         /// <summary>
-        /// The clone is listed in sclElement's SMV list when given but is created under
-        /// GetParent().
+        /// The clone is listed in sclElement's SMV list when given and is created under
+        /// it.
         /// </summary>
         public SMV Duplicate(SclElement sclElement= null, SMV reference= null, SclPosition positionReference= SclPosition.After)
         {
@@ -185,7 +185,7 @@ namespace SclMng.Core
                     XElement node = new XElement(GetXElement());
                     if (node != null)
                     {
-                        SMV = CreateAndAddToList(GetParent(), node, sMVs, true, reference, positionReference, null, null);
+                        SMV = CreateAndAddToList(parent, node, sMVs, true, reference, positionReference, null, null);
                     }
                 }
             }

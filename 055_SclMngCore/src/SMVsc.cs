@@ -77,7 +77,7 @@ namespace SclMng.Core
                     // to the duplicate leave the source node untouched.
                     var node = new XElement(this.GetXElement());
                     if (node != null)
-                        item = CreateAndAddToList(GetParent(), node, sMVscs, true, reference, positionReference);
+                        item = CreateAndAddToList(host, node, sMVscs, true, reference, positionReference);
                 }
             }
             return item;

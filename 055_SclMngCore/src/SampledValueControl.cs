@@ -280,8 +280,8 @@ namespace SclMng.Core
         public SampledValueControl Duplicate(SclElement sclElement = null, SampledValueControl reference = null, SclPosition positionReference = SclPosition.After)
         {
             SampledValueControl retValue = null;
-            // A caller-supplied element only chooses which list receives the copy. The copy is
-            // still created under this element's own parent.
+            // A caller-supplied element chooses which list receives the copy, and the copy is
+            // created under it.
             SclElement parent = sclElement==null?GetParent():sclElement;
             if (parent == null)
                 return retValue;
@@ -295,7 +295,7 @@ namespace SclMng.Core
             XElement node = new XElement(GetXElement());
             if (node != null)
             {
-                retValue = CreateAndAddToList(GetParent(), node, sclElements, true, reference, positionReference);
+                retValue = CreateAndAddToList(parent, node, sclElements, true, reference, positionReference);
             }
             return retValue;
         }

@@ -29,8 +29,7 @@ namespace SclMng.Core
         public SamplesPerSec Duplicate(SclElement sclElement = null, SamplesPerSec reference = null, SclPosition positionReference = SclPosition.After)
         {
             SamplesPerSec retValue = null;
-            // The given element chooses the target list, but the copy is always created under this
-            // element's own parent.
+            // The given element chooses the target list, and the copy is created under it.
             SclElement parent = sclElement==null?GetParent():sclElement;
             if (parent == null)
                 return retValue;
@@ -41,7 +40,7 @@ namespace SclMng.Core
             XElement node = new XElement(GetXElement());
             if (node != null)
             {
-                retValue = CreateAndAddToList(GetParent(), node, sclElements, true, reference, positionReference);
+                retValue = CreateAndAddToList(parent, node, sclElements, true, reference, positionReference);
             }
             return retValue;
         }

@@ -80,11 +80,10 @@ namespace SclMng.Core
                     XElement node = new XElement(GetXElement()); 
                     if (node != null) 
                     { 
-                        // The copy is attached under this element's own parent, even when another
-                        // parent element was given. The list searched is the target's list. With
+                        // The copy is attached under the target, whose list is searched. With
                         // createXElement true, the base constructor is passed the copied node to
                         // create.
-                        element = CreateAndAddToList(GetParent(), node, list, true, reference, positionReference); 
+                        element = CreateAndAddToList(parent, node, list, true, reference, positionReference); 
                     } 
                 } 
             } 
@@ -291,9 +290,8 @@ namespace SclMng.Core
                     XElement node = new XElement(GetXElement()); 
                     if (node != null) 
                     { 
-                        // The copy is attached under this element's own parent, even when another
-                        // parent element was given. The list is the target's.
-                        element = CreateAndAddToList(GetParent(), node, list, true, reference, positionReference); 
+                        // The copy is attached under the target, whose list it joins.
+                        element = CreateAndAddToList(parent, node, list, true, reference, positionReference); 
                     } 
                 } 
             } 
@@ -469,9 +467,8 @@ namespace SclMng.Core
                     XElement node = new XElement(GetXElement()); 
                     if (node != null) 
                     { 
-                        // The copy is attached under this element's own parent, even when another
-                        // parent element was given.
-                        element = CreateAndAddToList(GetParent(), node, list, true, reference, positionReference); 
+                        // The copy is attached under the target.
+                        element = CreateAndAddToList(parent, node, list, true, reference, positionReference); 
                     } 
                 } 
             } 

@@ -29,8 +29,7 @@ namespace SclMng.Core
         public SecPerSamples Duplicate(SclElement sclElement = null, SecPerSamples reference = null, SclPosition positionReference = SclPosition.After)
         {
             SecPerSamples retValue = null;
-            // The copy is always attached to this element's own parent, whichever list is
-            // supplied.
+            // The copy is attached to the owner of the supplied list.
             SclElement parent = sclElement==null?GetParent():sclElement;
             if (parent == null)
                 return retValue;
@@ -41,7 +40,7 @@ namespace SclMng.Core
             XElement node = new XElement(GetXElement());
             if (node != null)
             {
-                retValue = CreateAndAddToList(GetParent(), node, sclElements, true, reference, positionReference);
+                retValue = CreateAndAddToList(parent, node, sclElements, true, reference, positionReference);
             }
             return retValue;
         }

@@ -241,8 +241,8 @@ namespace SclMng.Core
 		public Server Duplicate( SclElement sclElement = null, Server reference = null, SclPosition positionReference = SclPosition.After )
 		{
 			Server server = null;
-			// The list comes from the given element, but the copy is always created under this
-			// server's own parent.
+			// The list comes from the given element, and the copy is created under that same
+			// element.
 			SclElement declaredsclElement = ( sclElement == null ) ? GetParent() : sclElement;
 
 			if( declaredsclElement != null )
@@ -257,7 +257,7 @@ namespace SclMng.Core
 					
 					if( x != null )
 					{
-						server = CreateAndAddToList( GetParent(),
+						server = CreateAndAddToList( declaredsclElement,
 							x, list, true, reference, positionReference, null, null );
 					}
 				}

@@ -120,7 +120,7 @@ namespace SclMng.Core
         }
 
         /// <summary>
-        /// Listed in sclElement's ServerAt list when given, but created under GetParent().
+        /// Listed in and created under sclElement when given, else GetParent().
         /// </summary>
         public ServerAt Duplicate(SclElement sclElement= null, ServerAt reference= null, SclPosition positionReference= SclPosition.After)
         {
@@ -136,7 +136,7 @@ namespace SclMng.Core
                     XElement node = new XElement(GetXElement());
                     if (node != null)
                     {
-                        ServerAt = CreateAndAddToList(GetParent(), node, serverAts, true, reference, positionReference, null, null);
+                        ServerAt = CreateAndAddToList(parent, node, serverAts, true, reference, positionReference, null, null);
                     }
                 }
             }

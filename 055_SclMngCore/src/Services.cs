@@ -787,8 +787,8 @@ namespace SclMng.Core
             Services reference = null, SclElement.SclPosition positionReference = SclElement.SclPosition.After)
         {
             Services duplicatedElement = null;
-            // An explicit sclElement only picks which parent's list is looked up. The copy itself
-            // is always attached under this element's own parent, at line 785.
+            // An explicit sclElement picks which parent's list is looked up, and the copy is
+            // attached under that parent.
             var parent = sclElement == null ? GetParent() : sclElement;
             if (parent != null)
             {
@@ -805,7 +805,7 @@ namespace SclMng.Core
                     {
                         // createXElement is true, so the copied node is inserted into the document
                         // next to the reference as well as into the list.
-                        duplicatedElement = CreateAndAddToList(GetParent(), duplNode, list, true, reference, positionReference);
+                        duplicatedElement = CreateAndAddToList(parent, duplNode, list, true, reference, positionReference);
                     }
                 }
             }

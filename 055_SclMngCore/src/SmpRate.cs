@@ -29,8 +29,7 @@ namespace SclMng.Core
         public SmpRate Duplicate(SclElement sclElement = null, SmpRate reference = null, SclPosition positionReference = SclPosition.After)
         {
             SmpRate retValue = null;
-            // The copy is attached to this element's own parent even when another element is
-            // supplied.
+            // The copy is attached to the supplied element, else to this element's own parent.
             SclElement parent = sclElement==null?GetParent():sclElement;
             if (parent == null)
                 return retValue;
@@ -41,7 +40,7 @@ namespace SclMng.Core
             XElement node = new XElement(GetXElement());
             if (node != null)
             {
-                retValue = CreateAndAddToList(GetParent(), node, sclElements, true, reference, positionReference);
+                retValue = CreateAndAddToList(parent, node, sclElements, true, reference, positionReference);
             }
             return retValue;
         }

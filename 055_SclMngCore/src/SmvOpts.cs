@@ -113,8 +113,7 @@ namespace SclMng.Core
         public SmvOpts Duplicate(SclElement sclElement = null, SmvOpts reference = null, SclPosition positionReference = SclPosition.After)
         {
             SmvOpts retValue = null;
-            // The copy always goes under this element's own parent. A supplied element only picks
-            // the list.
+            // The copy goes under the supplied element, which also gives the list.
             SclElement parent = sclElement==null?GetParent():sclElement;
             if (parent == null)
                 return retValue;
@@ -127,7 +126,7 @@ namespace SclMng.Core
             XElement node = new XElement(GetXElement());
             if (node != null)
             {
-                retValue = CreateAndAddToList(GetParent(), node, sclElements, true, reference, positionReference);
+                retValue = CreateAndAddToList(parent, node, sclElements, true, reference, positionReference);
             }
             return retValue;
         }

@@ -187,8 +187,8 @@ namespace SclMng.Core
         }
 
         /// <summary>
-        /// The copy includes every ConnectedAP and is attached to this element's parent whatever
-        /// sclElement is.
+        /// The copy includes every ConnectedAP and is attached to sclElement, else to this
+        /// element's parent.
         /// </summary>
         public SubNetwork Duplicate(SclElement sclElement = null, SubNetwork reference = null, SclPosition positionReference = SclPosition.After)
         {
@@ -202,7 +202,7 @@ namespace SclMng.Core
                     XElement xelement = new XElement(this.GetXElement());
                     if (xelement != null)
                     {
-                        o = SubNetwork.CreateAndAddToList(GetParent(), xelement, se, true, reference, positionReference, null, null);
+                        o = SubNetwork.CreateAndAddToList(p, xelement, se, true, reference, positionReference, null, null);
                     }
                 }
             }

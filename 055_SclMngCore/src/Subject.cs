@@ -35,8 +35,7 @@ namespace SclMng.Core
         }
 
         /// <summary>
-        /// Deep-copies this Subject into the host's Subject list. It attaches to the current parent
-        /// even when another host is given.
+        /// Deep-copies this Subject into the host's Subject list and attaches it to the host.
         /// </summary>
         public Subject Duplicate(SclElement sclElement = null, Subject reference = null, SclPosition positionReference = SclPosition.After)
         {
@@ -49,7 +48,7 @@ namespace SclMng.Core
                 {
                     var node = new XElement(this.GetXElement());
                     if (node != null)
-                        item = CreateAndAddToList(GetParent(), node, subjects, true, reference, positionReference);
+                        item = CreateAndAddToList(host, node, subjects, true, reference, positionReference);
                 }
             }
             return item;

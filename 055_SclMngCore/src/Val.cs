@@ -68,8 +68,7 @@ namespace SclMng.Core
         }
 
         /// <summary>
-        /// The copy is always attached to this element's parent, even when sclElement chooses the
-        /// list.
+        /// The copy is attached to the owner of the list, which sclElement may choose.
         /// </summary>
         public Val Duplicate(SclElement sclElement = null, Val reference = null, SclPosition positionReference = SclPosition.After)
         {
@@ -83,7 +82,7 @@ namespace SclMng.Core
                     XElement xelement = new XElement(this.GetXElement());
                     if (xelement != null)
                     {
-                        o = Val.CreateAndAddToList(GetParent(), xelement, se, true, reference, positionReference, null, null);
+                        o = Val.CreateAndAddToList(p, xelement, se, true, reference, positionReference, null, null);
                     }
                 }
             }
