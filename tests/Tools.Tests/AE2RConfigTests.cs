@@ -63,6 +63,23 @@ namespace Tools.Tests
             }
         }
 
+        [Fact]
+        public void SectionNamesInAnyCaseGiveTheirConnectionsAndASavedSettingReplacesTheOldOne()
+        {
+            string ini = Path.Combine(Tool.NewFolder(), "site.ini");
+            File.WriteAllText(ini,
+                "[ae2r_general]\r\nUseModem=1\r\n" +
+                "[Ae2r_Modem]\r\nAE001=3,0\r\nAE002=4,0\r\n" +
+                "[ae2r_passwords]\r\nAE001=ABCD\r\n");
+
+            IniFileManager manager = new IniFileManager(ini);
+            Assert.Equal(2, manager.ConnectionsCount);
+            manager.AddSetting("AE2R_PASSWORDS", "AE001", "EFGH");
+            manager.SaveSettings();
+
+            Assert.Equal("EFGH", new IniFileManager(ini).GetSetting("AE2R_PASSWORDS", "AE001"));
+        }
+
         private static ToolStripMenuItem Menu(Form form, string text)
         {
             return form.MainMenuStrip.Items.OfType<ToolStripMenuItem>()
