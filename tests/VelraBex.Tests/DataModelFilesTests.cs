@@ -1,8 +1,10 @@
 using System.IO;
+using System.IO.Compression;
 using System.Linq;
 using System.Xml;
 using DataModel;
 using DataModel.iec61850;
+using VelraBex.Common.Common.Utils;
 using Xunit;
 
 namespace VelraBex.Tests
@@ -66,6 +68,23 @@ namespace VelraBex.Tests
             Assert.Equal(new[] { "p3u_10_5.vfm", "p3u_9_1.vfm" }, files.Select(f => f.Name));
             Assert.Equal(new[] { "10.5", "9.1" }, files.Select(f => f.PrgVersion));
             Assert.All(files, f => Assert.Equal("P3U30", f.DeviceType));
+        }
+
+        [Fact]
+        public void ArchiveEntryWithAQuestionMarkInAFolderIsExtracted()
+        {
+            var folder = TestSetup.TempFolder();
+            var archive = Path.Combine(folder, "config.zip");
+            using (var zip = ZipFile.Open(archive, ZipArchiveMode.Create))
+            using (var writer = new StreamWriter(zip.CreateEntry("AdvancedLogic/Main?.st").Open()))
+            {
+                writer.Write("PROGRAM Main");
+            }
+
+            var output = Path.Combine(folder, "out");
+            ZipHelper.DecompressFile(archive, output);
+
+            Assert.Equal("PROGRAM Main", File.ReadAllText(Path.Combine(output, "AdvancedLogic", "Main.st1")));
         }
     }
 }

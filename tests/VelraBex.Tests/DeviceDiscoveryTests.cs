@@ -24,7 +24,7 @@ namespace VelraBex.Tests
         /// A device on this machine that answers WS-Discovery probes on 127.0.0.1:3702, where the
         /// discovery setting points.
         /// </summary>
-        private static async Task AnswerProbes(UdpClient device, int count)
+        private static async Task AnswerProbes(UdpClient device, int count, string xAddrs = "http://127.0.0.1:8080/device")
         {
             for (int i = 0; i < count; i++)
             {
@@ -38,7 +38,7 @@ namespace VelraBex.Tests
     <wsa:EndpointReference><wsa:Address>urn:uuid:{DeviceId}</wsa:Address></wsa:EndpointReference>
     <wsd:Types>dpws:Device</wsd:Types>
     <wsd:Scopes>http://www.vendor.example/CyberSecurity/Scope</wsd:Scopes>
-    <wsd:XAddrs>http://127.0.0.1:8080/device</wsd:XAddrs>
+    <wsd:XAddrs>{xAddrs}</wsd:XAddrs>
     <wsd:MetadataVersion>3</wsd:MetadataVersion>
   </wsd:ProbeMatch></wsd:ProbeMatches></soap:Body>
 </soap:Envelope>";
@@ -63,6 +63,21 @@ namespace VelraBex.Tests
                 Assert.Equal(DeviceId, identity.DeviceId);
                 Assert.Equal(new Uri("http://127.0.0.1:8080"), identity.EndPoint);
                 Assert.Equal(3, identity.MetadataVersion);
+            }
+        }
+
+        [Fact]
+        public void DeviceAnsweringWithTwoAddressesIsFound()
+        {
+            using (var device = new UdpClient(new IPEndPoint(IPAddress.Loopback, 3702)))
+            {
+                var answering = AnswerProbes(device, 1, "http://127.0.0.1:8080/device http://[::1]:8080/device");
+                var service = IoC.Resolve<IDpwsService>();
+
+                var found = service.FindDevices(new Services.DPWS.Domain.DiscoveryBoundaries { Timeout = 1500 });
+
+                Assert.True(answering.Wait(1000), "no probe reached 127.0.0.1:3702");
+                Assert.Equal(new Uri("http://127.0.0.1:8080"), Assert.Single(found).EndPoint);
             }
         }
     }

@@ -3,6 +3,7 @@ using DataModel.Logic;
 using DataModel.Matrix;
 using VelraBex.DomainModel.Logic;
 using VelraBex.DomainModel.Logic.Abstract.LogicGates;
+using VelraBex.DomainModel.Logic.ConcreteLogicGates;
 using VelraBex.DomainModel.Logic.Enums;
 using VelraBex.Infrastructure.Enums.Logic;
 using Xunit;
@@ -66,6 +67,44 @@ namespace VelraBex.Tests
             Assert.False(rebuilt.BuildWorkspaceFailed);
             Assert.Single(rebuilt.LogicGates);
             Assert.Equal("DI1", rebuilt.Inputs.Single().Signal.DbName);
+        }
+
+        [Fact]
+        public void ResetInputsStayResetWhenAnRsGateBecomesRsdl()
+        {
+            var workspace = new LogicWorkspace(new LogicScript(8, 4, 8));
+            var set = DeviceSignal("DI1", 0);
+            // Not yet mapped to a device signal, as a newly placed input is.
+            var reset = new Input();
+            workspace.Add(set);
+            workspace.Add(reset);
+            workspace.AddLogicGate(set);
+            var rs = (RsLogicGate)workspace.TransformTo<RsLogicGate>(workspace.LogicGates.Single());
+            rs.ConnectResetInput(reset);
+
+            var rsdl = (RsdlLogicGate)workspace.TransformTo<RsdlLogicGate>(rs);
+
+            Assert.Equal(rsdl.InputTypes["Set"], rsdl.GetConnectionIndex(set));
+            Assert.Equal(rsdl.InputTypes["Reset"], rsdl.GetConnectionIndex(reset));
+            Assert.Empty(rsdl.DInputs);
+        }
+
+        [Fact]
+        public void OutputIsAddedBesideAnUnmappedOutput()
+        {
+            var script = new LogicScript(8, 4, 8);
+            var workspace = new LogicWorkspace(script);
+            var input = DeviceSignal("DI1", 0);
+            workspace.Add(input);
+            workspace.AddLogicGate(input);
+            workspace.AddLogicOutput(workspace.LogicGates.Single());
+            var logicOutput = workspace.LogicOutputs.Single();
+            Assert.True(workspace.AddOutput(logicOutput));
+
+            Assert.True(workspace.AddOutput(logicOutput, new Signal(Signal.SignalType.Output) { DbName = "DO1", SignalNro = 0 }));
+
+            Assert.Equal(2, logicOutput.ConnectedOutputs.Count);
+            Assert.Contains(logicOutput.ConnectedOutputs, o => o.Signal?.DbName == "DO1");
         }
     }
 }

@@ -1,7 +1,11 @@
+using System;
 using System.Collections.Generic;
+using System.IO;
 using System.Linq;
+using DataModel.G5;
 using RelayCom.VepsetStack;
 using VelraBex.Common;
+using VelraBex.Common.Common;
 using VelraBex.Infrastructure.Enums;
 using VelraBex.Infrastructure.Enums.Comparison;
 using VelraBex.Services.Domain.Comparison;
@@ -127,6 +131,67 @@ namespace VelraBex.Tests
             Assert.Equal("1.50", destination.FindDBItem("IPickUp").GetUserValue(0));
             Assert.Equal(TaskTreeItemType.Warning, result);
             Assert.Contains(logger.Messages, m => m.Type == TaskTreeItemType.Warning);
+        }
+
+        private static ParameterDB AdvancedLogic(string name, params string[] programFiles)
+        {
+            var db = new ParameterDB(new Device(name));
+            db.AddMenu("VS_AdvancedLogic", "Advanced logic", ParameterFlag.ADVANCED_LOGIC_UI);
+            db.ConfigurationStructure = new ConfigurationStructure(Guid.NewGuid(), (string)null);
+            foreach (var file in programFiles)
+            {
+                File.WriteAllText(Path.Combine(db.ConfigurationStructure.P5AdvancedTempPath, file), "PROGRAM " + name);
+            }
+
+            db.ConfigurationStructure.ReadFiles();
+            return db;
+        }
+
+        [Fact]
+        public void AdvancedLogicWithAProgramFileOnlyOnTheRightIsDifferent()
+        {
+            var left = AdvancedLogic("A", "Main.st");
+            var right = AdvancedLogic("B", "Main.st", "Timer.st");
+            File.Copy(Path.Combine(left.ConfigurationStructure.P5AdvancedTempPath, "Main.st"), Path.Combine(right.ConfigurationStructure.P5AdvancedTempPath, "Main.st"), true);
+
+            var model = IoC.Resolve<IComparisonService>().GetComparisonModel(left, "A", right, "B",
+                new List<DescriptedFolder>(), new string[0], new string[0], false);
+
+            var group = model.Folders.SelectMany(f => f.Groups).Single(g => g.Name == "VS_AdvancedLogic");
+            Assert.Equal(ComparisonStatus.Different, group.GetGroupComparisonStatus());
+        }
+
+        [Fact]
+        public void SynchronizationGoesOnWhenTheDestinationLacksAListOrDataConfiguration()
+        {
+            var source = Relay("A", "1.20", "Off");
+            var destination = Relay("B", "1.50", "On");
+            var metadata = new SynchronizationMetadata
+            {
+                Parameters = new List<SynchronizedParameter>
+                {
+                    new SynchronizedProfibusParameter("ProfibusDataMap"),
+                    new SynchronizedIec103DataConfigParameter("VS_Iec103DataConfig") { Values = new[] { "0" } }
+                },
+                SourceConfigurationDatabase = source,
+                DestinationConfigurationDatabase = destination,
+                SynchronizationOperationType = CopyOperationType.Analysis,
+                TaskHandler = new SingleTaskHandler(destination.Device, false),
+                MessageLogger = new MessageLogger(),
+                IsFile2FileSync = true
+            };
+
+            Assert.Null(Record.Exception(() => IoC.Resolve<ISynchronizationService>().SynchronizeParameters(metadata)));
+        }
+
+        [Fact]
+        public void ProfibusEntryRunningPastTheListIsNotCopied()
+        {
+            ProfibusListEntry Free() => new ProfibusListEntry { Values = new[] { "-", "-", "-", "0" } };
+            var entry = new SynchronizedProfibusEntryParameter { Offset = "2", Length = 2, Value = "1" };
+            var checker = new ProfibusCopyRuleChecker(new ProfibusList { Entries = new[] { Free(), Free(), Free() } }, new[] { entry });
+
+            Assert.False(checker.CanCopy(entry));
         }
     }
 }
