@@ -7,6 +7,7 @@ using DocumentFormat.OpenXml.Packaging;
 using DocumentFormat.OpenXml.Spreadsheet;
 using Lorvenia.SettingConverter;
 using Lorvenia.SettingConverter.Interface.Errors;
+using Lorvenia.SettingConverter.SettingFiles;
 using Xunit;
 
 namespace Lorvenia.Tests
@@ -154,6 +155,54 @@ $@"<?xml version=""1.0"" encoding=""utf-8""?>
                 Assert.Contains("I>/@Value=1.25", reader.ReadToEnd());
             }
             Assert.True(File.Exists(Path.Combine(dir, "out.xlsx")));
+        }
+
+        private static string TemplateWithMatrices(string matrices) =>
+$@"<?xml version=""1.0"" encoding=""utf-8""?>
+<template xmlns=""http://www.zallanex-electric.com/LORVENIA/SettingConverter/ConversionTemplate"" schemaVersion=""1.5"">
+  <configuration>
+    <version>1.0</version><date>2021-11-01</date><description>test</description>
+    <input><devices><device><model>S20</model></device></devices></input>
+    <output><devices><device><model>P3U30*</model></device></devices></output>
+  </configuration>
+  <matrices>{matrices}</matrices>
+</template>";
+
+        [Fact]
+        public void SingleRuleMatrixSubsetIsKeptOnSave()
+        {
+            string matrix =
+                "<matrix><id>output/Matrix/Outputs</id><fullName>Outputs</fullName><rules><ruleHitPolicy>multi</ruleHitPolicy>" +
+                "<rule><description>first</description><type>strict</type><condition><exists><var>input/PROTECTION/I_SET/@Value</var></exists></condition>" +
+                "<connection><input>I&gt;</input><output>T1</output><type>connected</type></connection></rule>" +
+                "</rules></matrix>";
+            string path = Write("template.xml", TemplateWithMatrices(matrix));
+            var manager = new SettingFileManager();
+            Assert.True(manager.LoadConversionTemplate(path), string.Join("\n", manager.Errors.Select(x => x.Message)));
+            Assert.Single(manager.ConversionTemplate.MatrixRuleSets.Single().RuleSubsets);
+
+            string saved = Path.Combine(dir, "saved.xml");
+            Assert.True(manager.ConversionTemplate.Save(saved));
+            var reloaded = new SettingFileManager();
+            Assert.True(reloaded.LoadConversionTemplate(saved), string.Join("\n", reloaded.Errors.Select(x => x.Message)));
+
+            var subset = reloaded.ConversionTemplate.MatrixRuleSets.Single().RuleSubsets.Single();
+            Assert.Equal("first", subset.Description);
+            Assert.Equal("T1", subset.Rules.Single().Connection.Output);
+        }
+
+        [Fact]
+        public void P20SelectionTableKeepsTheItemsAfterAGap()
+        {
+            string input = Write("in.xml", "<Root><Device><Protocol>MODBUS</Protocol><ModelNumber>P127</ModelNumber></Device><Settings>" +
+                "<Group Name=\"Protection\"><Parameter Name=\"Mode\" Type=\"selectionTable\"><Column>0300</Column><Value>2</Value>" +
+                "<Item Index=\"0\" Name=\"Off\"/><Item Index=\"2\" Name=\"On\"/><Item Index=\"3\" Name=\"Test\"/></Parameter></Group>" +
+                "</Settings></Root>");
+            var manager = new SettingFileManager();
+            Assert.True(manager.LoadInputFile(input), string.Join("\n", manager.Errors.Select(x => x.Message)));
+
+            var items = (SettingVectorProperty)manager.GetSetting(ItemId.ParseSettingIdentifier("input/0300/@Value")).GetProperty("ValueItems");
+            Assert.Equal(new[] { "Off", "", "On", "Test" }, items.Values);
         }
     }
 }
