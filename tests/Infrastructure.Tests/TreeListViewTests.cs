@@ -84,5 +84,35 @@ namespace Infrastructure.Tests
                 Assert.True(pasted);
             }
         }
+
+        [Fact]
+        public void TreeListView_ClearingChildrenKeepsOtherRowsAndAHiddenParentKeepsItsNewChild()
+        {
+            using (Form form = new Form())
+            {
+                TreeListView view = new TreeListView { Dock = DockStyle.Fill, View = View.Details };
+                view.Columns.Add("Name", 150);
+                form.Controls.Add(view);
+                form.Show();
+                TreeListNode group0 = new TreeListNode("Group 0");
+                TreeListNode group1 = new TreeListNode("Group 1");
+                view.Nodes.Add(group0);
+                view.Nodes.Add(group1);
+                group0.Nodes.Add(new TreeListNode("Setting 0.1"));
+                group1.Nodes.Add(new TreeListNode("Setting 1.1"));
+                view.ExpandAll();
+
+                // only the cleared group's rows leave the list
+                group0.Nodes.Clear();
+                Assert.Equal(new[] { "Group 0", "Group 1", "Setting 1.1" }, view.Items.Cast<ListViewItem>().Select(i => i.Text));
+
+                // a child added to an expanded group while it is hidden is shown under it when it comes back
+                group1.Hidden = true;
+                group1.Nodes.Add(new TreeListNode("Setting 1.2"));
+                Assert.Equal(new[] { "Group 0" }, view.Items.Cast<ListViewItem>().Select(i => i.Text));
+                group1.Hidden = false;
+                Assert.Equal(new[] { "Group 0", "Group 1", "Setting 1.1", "Setting 1.2" }, view.Items.Cast<ListViewItem>().Select(i => i.Text));
+            }
+        }
     }
 }

@@ -79,6 +79,7 @@ namespace StudioData.Tests
                 { Column = 10, Row = 2, MinValue = "1", MaxValue = "10", StepSize = "0,5" });
             group.AddChild(delay = new Setting(4, "Trip delay", ISetting.tagDataType.eTextualStringValue, "0.2 s", "s") { Column = 10, Row = 3 });
             group.AddChild(new Setting(5, "Service", ISetting.tagDataType.eTextualStringValue, "1") { Shown = false });
+            group.AddChild(new Setting(6, "Plant reference", ISetting.tagDataType.eTextualStringValue, "Line 1 north") { Column = 0, Row = 4 });
             return new SettingsFile(root);
         }
 
@@ -137,6 +138,8 @@ namespace StudioData.Tests
             Assert.Contains("\"010.002\", \"Rated current\", \"Setting\", \"5\", \"A\", \"1\", \"10\", \"0.5\"", lines);
             Assert.Contains("\"010.003\", \"Trip delay\", \"Setting\", \"0.2\", \"s\", \"\", \"\", \"\"", lines);
             Assert.DoesNotContain(lines, l => l.Contains("Service"));
+            // A text value without a unit keeps its spaces.
+            Assert.Contains(lines, l => l.StartsWith("\"000.004\", \"Plant reference\", \"Setting\", \"Line 1 north\", \"\""));
         }
     }
 }
