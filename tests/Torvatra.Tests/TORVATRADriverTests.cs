@@ -1,0 +1,80 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using System.Xml.Linq;
+using TORVATRA.Driver.Common;
+using TORVATRA.Driver.Interface;
+using TORVATRA.Driver.ServiceClasses;
+using TORVATRA.Driver.ServiceSharedClasses;
+using Xunit;
+
+namespace Torvatra.Tests
+{
+    /// <summary>
+    /// The driver's own files (009): the caching configuration the service keeps, and the driver's jobs run through the
+    /// service.
+    /// </summary>
+    [Collection("service")]
+    public class TORVATRADriverTests
+    {
+        private const string Language = "en-GB";
+
+        private readonly ServiceFixture mService;
+
+        public TORVATRADriverTests(ServiceFixture service)
+        {
+            mService = service;
+        }
+
+        [Fact]
+        public void TheCachingConfigurationKeepsItsServerAndCachePathOnceSavedAndLoaded()
+        {
+            string file = Path.Combine(mService.Root, Guid.NewGuid().ToString("N"), "caching.config");
+            string cachePath = Path.Combine(mService.Root, "cache");
+            new IndexCachingConfiguration
+            {
+                RemoteServerData = new SourceData("local", "127.0.0.1:8080/Index/index.xml", new StdAuthData("engineer", "secret"), SourceTypeEnum.Http),
+                RemoteIndexCachePath = cachePath
+            }.SaveWithEncrypt(file);
+
+            IndexCachingConfiguration loaded = IndexCachingConfiguration.LoadWithDecrypt(file);
+
+            Assert.Equal("127.0.0.1:8080/Index/index.xml", loaded.RemoteServerData.Address);
+            Assert.Equal("engineer", ((StdAuthData)loaded.RemoteServerData.AuthObject).Username);
+            Assert.Equal(cachePath, loaded.RemoteIndexCachePath);
+        }
+
+        [Fact]
+        public void IndexesACourierDatabaseWhoseNameHoldsNoNav()
+        {
+            string tree = Path.Combine(mService.Root, Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(Path.Combine(tree, "Courier", "P14D"));
+            File.WriteAllText(Path.Combine(tree, "Courier", "P14D", "P14D.DBF"), string.Empty);
+
+            mService.Succeeds(mService.Facade.IndexRemoteDataModels(Language, tree));
+
+            XDocument details = XDocument.Load(Path.Combine(tree, "Index", "Courier", "P14D.xml"));
+            Assert.Contains(details.Root.Elements("DBF"), f => ((string)f.Element("Path")).EndsWith("P14D.DBF"));
+        }
+
+        [Fact]
+        public void UninstallingOneLanguageOfAModelLeavesItsOtherLanguageListed()
+        {
+            mService.Install("P148", "en");
+            mService.Install("P148", "fr");
+            IModelFile english = Installed("P148").ModelFiles.Single(m => m.FileSource.EndsWith("P148EN.LNG"));
+            english.Selected = true;
+
+            mService.Succeeds(mService.Facade.RemoveDataModels(Language, new List<IModelFile> { english }, new List<IModelFile>()));
+
+            Assert.Equal(new[] { "fr" }, Installed("P148").AvalibleLanguagesAsReadOnlyStrings);
+        }
+
+        private IType Installed(string name)
+        {
+            mService.Succeeds(mService.Facade.GetLocalIndex(Language));
+            return mService.Facade.GetLocalModelsList().OfType<IType>().Single(t => t.Name == name);
+        }
+    }
+}
