@@ -32,10 +32,10 @@ namespace TORVATRA.Wizard.Pages.AddRemove
       get
       {
         Dictionary<string, bool> languages = new Dictionary<string, bool>();
-        // A single row equal to the "NoLanguagesAvailable" text is the placeholder added when the
-        // setter got null; it is skipped so the result is then an empty dictionary.
+        // A single row without a code column is the placeholder added when the setter got null;
+        // it is skipped so the result is then an empty dictionary.
         if ((mLangageListView.Items.Count != 1) ||
-            (!mLangageListView.Items[0].Text.Equals(LanguageResources.GetString("NoLanguagesAvailable"))))
+            (mLangageListView.Items[0].SubItems.Count >= 2))
         {
           foreach (ListViewItem item in mLangageListView.Items)
           {
