@@ -183,6 +183,32 @@ namespace Torvatra.Tests
             });
         }
 
+        [Fact]
+        public void ReportsAnUnreadableArchiveThroughTheWizard()
+        {
+            // A file named as an archive that is none: the wizard reports it, goes back to the file page and is free
+            // again.
+            string archive = Path.Combine(mService.Root, Guid.NewGuid().ToString("N") + ".sdma");
+            File.WriteAllText(archive, "no archive");
+            List<string> dialogs = new List<string>();
+            RunWizard(wizard =>
+            {
+                WaitForPage(wizard, "Welcome");
+                Click(wizard, "mImportModelsRadioButton");
+                On(wizard, wizard.MoveNext);
+                WaitForPage(wizard, "ImportSelectFile");
+                On(wizard, () => ((ImportSelectFilePage)wizard.ActualPage).DMAFilePath = archive);
+                On(wizard, wizard.MoveNext);
+                WaitFor(() => On(wizard, () => dialogs.Any(d => d.Contains("ReadingDMAFile"))));
+                WaitForPage(wizard, "ImportSelectFile");
+                // The service reports the archive once or twice, the second time after the wizard's own box: the run ends
+                // once the service is idle, its reports have come in and no box is open.
+                mService.WaitUntilIdle();
+                Thread.Sleep(2000);
+                WaitFor(() => On(wizard, () => !Application.OpenForms.Cast<Form>().Any(f => f.Modal)));
+            }, dialogs);
+        }
+
         /// <summary>
         /// Ticks the tree node of the model, as the user does in a page's model tree.
         /// </summary>
@@ -222,12 +248,16 @@ namespace Torvatra.Tests
             return jobs;
         }
 
-        private void RunWizard(Action<TORVATRAWizard> steps)
+        /// <summary>
+        /// Runs the wizard through the steps; given a list, the message boxes shown are gathered there instead of
+        /// failing the run.
+        /// </summary>
+        private void RunWizard(Action<TORVATRAWizard> steps, List<string> dialogsShown = null)
         {
             TORVATRAWizard wizard = null;
             TORVATRAWizardPresenter presenter = null;
             Exception failure = null;
-            List<string> dialogs = new List<string>();
+            List<string> dialogs = dialogsShown ?? new List<string>();
             ManualResetEvent shown = new ManualResetEvent(false);
             ManualResetEvent ended = new ManualResetEvent(false);
             UiJobs.Add(() =>
@@ -296,7 +326,10 @@ namespace Torvatra.Tests
                 throw new Exception("dialogs shown: " + string.Join(" | ", dialogs), failure);
             }
             // The jobs run without a message box (the wizard shows one for each error).
-            Assert.Empty(dialogs);
+            if (dialogsShown == null)
+            {
+                Assert.Empty(dialogs);
+            }
         }
 
         /// <summary>
