@@ -34,14 +34,15 @@ namespace SclMng.Core
         }
 
         /// <summary>
-        /// Enum.TryParse overwrites ret even on failure, so an unknown or null string yields MX
-        /// (value 0), not NONE; numeric strings such as "5" also parse.
+        /// Enum.TryParse overwrites ret even on failure, so an unknown or null string is set
+        /// back to NONE; numeric strings such as "5" also parse.
         /// </summary>
         public static FunctionalConstraint createFromString(String value)
         {
             FunctionalConstraint ret = FunctionalConstraint.NONE;
 
-            Enum.TryParse(value, out ret);
+            if (!Enum.TryParse(value, out ret))
+                ret = FunctionalConstraint.NONE;
             return ret;
         }
 
