@@ -16,6 +16,11 @@ namespace SclMng.Core
         XElement Xelement;
         string Message2;
 
+        public override string Message
+        {
+            get { return Message2 ?? base.Message; }
+        }
+
         private static Logger logger = LogManager.GetCurrentClassLogger();
 
         public SclParserException()
