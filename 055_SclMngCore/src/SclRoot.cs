@@ -166,13 +166,13 @@ namespace SclMng.Core
             bool ret = false;
             while (true)
             {
-                if ((from el in doc.Root.Elements(SclDef.ns_scl + SclDef.SCL_E_Private)
+                if ((from el in doc.Root.Elements(SclDef.ns_scl + SclDef.SCL_E_Communication)
                      where el.Name.LocalName == SclDef.SCL_E_Communication
                      select el).Count() != 1)
                 {
                     break;
                 }
-                if ((from el in doc.Root.Elements(SclDef.ns_scl + SclDef.SCL_E_Private)
+                if ((from el in doc.Root.Elements(SclDef.ns_scl + SclDef.SCL_E_DataTypeTemplates)
                      where el.Name.LocalName == SclDef.SCL_E_DataTypeTemplates
                      select el).Count() != 1)
                 {
@@ -216,7 +216,7 @@ namespace SclMng.Core
                     if (cl.Count() ==1)
                     {
                         XElement xel = cl.First();
-                        if (iedname == null || (xel.Value== iedname))
+                        if (iedname == null || ((string)xel.Attribute(SclDef.SCL_A_name) == iedname))
                         { ret = xel; }
                     }
                 }
