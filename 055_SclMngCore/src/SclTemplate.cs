@@ -72,7 +72,7 @@ namespace SclMng.Core
         }
         /// <summary>
         /// Stored values start with a three-letter format tag; Load reads the first three
-        /// characters and only understands this one.
+        /// characters and understands both of these.
         /// </summary>
         private static readonly String XmlValuePrefix = "xml";
         private static readonly String XmlCompressedValuePrefix = "xmz";
@@ -98,12 +98,12 @@ namespace SclMng.Core
             // Get Private value and load dictionary
             String db = PrivRoot.GetValue();
             // A value of three characters or fewer carries no payload, and a tag other than "xml"
-            // is ignored, so the db then starts empty.
+            // or "xmz" is ignored, so the db then starts empty.
             if ( !String.IsNullOrEmpty(db) &&  (db.Length > 3))
             {
                 String typeVal = db.Substring(0, 3);
                 String strVal = PrivRoot.GetValue().Substring(3);
-                if (typeVal == XmlValuePrefix)
+                if (typeVal == XmlValuePrefix || typeVal == XmlCompressedValuePrefix)
                 {
                     // XElement.Parse throws on malformed text, so a corrupted private value makes
                     // Open fail instead of returning an empty db.
@@ -221,8 +221,8 @@ namespace SclMng.Core
          public void Close()
         {
                     // The whole dictionary is serialized as item elements under an item root; the
-                    // XmlZ choice only changes the tag to "xmz", and Load will not read that tag
-                    // back.
+                    // XmlZ choice only changes the tag to "xmz", which Load reads back the same
+                    // way.
                     XElement privVal = new XElement("item",
                         from x in Db
                         select new XElement("item",
