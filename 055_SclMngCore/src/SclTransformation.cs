@@ -248,10 +248,9 @@ namespace SclMng.Core
 
         public override int GetHashCode()
         {
-             // The hash uses both Major and Minor, so versions that Equals treats as equal, such
-             // as 3.0 and 3.5, can hash differently; hashed collections may therefore miss
-             // matches.
-             return Version_.GetHashCode() + Version_.GetHashCode();
+             // The hash uses only Major, so versions that Equals treats as equal, such
+             // as 3.0 and 3.5, always hash alike.
+             return Version_.Major.GetHashCode();
         }
         
         //----------------------------------------------------------------------
