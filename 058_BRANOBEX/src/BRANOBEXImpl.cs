@@ -15,7 +15,7 @@ namespace BRANOBEX
 
         public BRANOBEXImpl()
         {
-            ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls;
+            ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls | SecurityProtocolType.Tls11 | SecurityProtocolType.Tls12;
             AdvDiag.Init();
         }
 
