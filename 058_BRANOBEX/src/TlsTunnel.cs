@@ -417,10 +417,11 @@ namespace BRANOBEX
                         return false;
                     }
 
-                    Array.Copy(receiveBuffer, dataTransfered, msg, 0, dwToRead);
-                    AdvDiag.Log($"TlsTunnel Read() transfered {dwToRead} bytes of data");
-                    dwRead = (uint) dwToRead;
-                    dataTransfered += dwToRead;
+                    int toCopy = Math.Min(dwToRead, dataCollected - dataTransfered);
+                    Array.Copy(receiveBuffer, dataTransfered, msg, 0, toCopy);
+                    AdvDiag.Log($"TlsTunnel Read() transfered {toCopy} bytes of data");
+                    dwRead = (uint) toCopy;
+                    dataTransfered += toCopy;
                     AdvDiag.Log($"TlsTunnel Read() user recieved {dataTransfered}/{dataCollected} bytes of data up to now");
                     if (dataTransfered >= dataCollected)
                     {
