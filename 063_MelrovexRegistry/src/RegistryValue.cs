@@ -155,14 +155,17 @@ namespace Melrovex.Registry
             catch (System.Security.SecurityException ex)
             {
                 ReportException(keyName, valueName, value, ex);
+                throw;
             }
             catch (UnauthorizedAccessException ex)
             {
                 ReportException(keyName, valueName, value, ex);
+                throw;
             }
             catch (System.ArgumentException ex)
             {
                 ReportException(keyName, valueName, value, ex);
+                throw;
             }
             finally
             {
@@ -183,8 +186,8 @@ namespace Melrovex.Registry
         /// <param name="e"></param>
         private static void ReportException(string keyName, string valueName, object defaultValue, Exception e)
         {
-            // The message is built and then discarded, so these exceptions are effectively
-            // swallowed; any other exception type still reaches the caller.
+            // The message is built and then discarded; GetValue swallows these exceptions while
+            // SetValue rethrows them, and any other exception type still reaches the caller.
             string.Format(CultureInfo.InvariantCulture, "RegistryValue.GetValue({0}, {1}, {2}) - {3}: {4}", keyName, valueName, defaultValue, e.GetType().Name, e.Message);
         }
 
