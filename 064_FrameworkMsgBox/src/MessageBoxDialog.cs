@@ -37,8 +37,8 @@ namespace Framework.MsgBox
             Form ownerForm = owner as Form;
             if (ownerForm == null)
             {
-                // Without a usable Form owner, the first open form is borrowed only for thread
-                // marshalling. When no form is open, the dialog is built on the calling thread.
+                // Without a usable Form owner, the first open form is borrowed as owner and for
+                // thread marshalling. When no form is open, the dialog is built on the calling thread.
                 ownerForm = (Application.OpenForms.Count > 0 ? Application.OpenForms[0] : null);
             }
             if (ownerForm != null && ownerForm.InvokeRequired)
@@ -83,11 +83,12 @@ namespace Framework.MsgBox
                        };
         }
         /// <summary>
-        /// ownerForm is not stored and Owner is never assigned here, so the setters' Owner checks
-        /// stay inactive unless a caller sets Owner.
+        /// ownerForm is assigned to Owner here, so the setters' Owner checks marshal calls made
+        /// from other threads onto the owner's thread.
         /// </summary>
         private MessageBoxDialog(Form ownerForm)
         {
+            Owner = ownerForm;
             // CacheText makes Form.Text return a cached copy rather than querying the window each
             // time, which MBCaption reads.
             SetStyle(ControlStyles.CacheText, true);
@@ -419,10 +420,10 @@ namespace Framework.MsgBox
         }
         private void UpdateDefaultButtons()
         {
-            // Button1 to Button3 index the visible buttons in the order of the table's Controls
-            // collection, which is the order they were added in the designer, not their column
-            // order. If that index does not exist, focus is left as it is.
+            // Button1 to Button3 index the visible buttons in their column order in the table.
+            // If that index does not exist, focus is left as it is.
             Button[] buttons = GetVisibleButtons();
+            Array.Sort(buttons, (a, b) => mButtonsTableLayoutPanel.GetColumn(a).CompareTo(mButtonsTableLayoutPanel.GetColumn(b)));
             switch (MBDefaultButton)
             {
                 case MessageBoxDefaultButton.Button1:
@@ -593,7 +594,7 @@ namespace Framework.MsgBox
         {
             // The owner overload is used only when the owner is a Control on this thread. In every
             // other case, including owners that are not controls, the dialog is shown without an
-            // owner.
+            // explicit owner.
             if (owner != null)
             {
                 Control ctrl = owner as Control;
