@@ -71,8 +71,8 @@ namespace Studio.Data.Driver.Command.Modbus
             Debug.WriteLine(" Studio::Data::Driver::Command::Modbus::AModbusDeviceCommand::Execute()...");
             Debug.Indent();
 
-            // When the bridge library is not initialized the method returns true, so callers see
-            // success even though nothing ran.
+            // When the bridge library is not initialized the method returns false, since
+            // nothing ran.
             if (!DriverManager.GetInstance().ModbusBridgeInitialized)
             {
                 Debug.WriteLine("Studio::Data::Driver::Command::Modbus::AModbusDeviceCommand::Execute(): ModbusBridge library is not initialized.");
@@ -81,7 +81,7 @@ namespace Studio.Data.Driver.Command.Modbus
                 Debug.WriteLine(" Studio::Data::Driver::Command::Modbus::AModbusDeviceCommand::Execute() end.");
                 Debug.Flush();
 
-                return (true);
+                return (false);
             }
 
             #region Checking the method parameters and state:
