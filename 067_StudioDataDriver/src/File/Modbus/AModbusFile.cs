@@ -158,9 +158,8 @@ namespace Studio.Data.Driver.File.Modbus
         }
 
         /// <summary>
-        /// Returns Error.Ok only when the file was already open. If the file was closed,
-        /// ReadSettings is returned whether Open succeeds or fails, and only the failure is written
-        /// to the Modbus log.
+        /// Returns Error.Ok when the file was already open or Open succeeds. If Open fails,
+        /// ReadSettings is returned and the failure is written to the Modbus log.
         /// </summary>
         protected int RequiredOpenedFile()
         {
@@ -180,7 +179,7 @@ namespace Studio.Data.Driver.File.Modbus
                 }
                 else
                 {
-                    returnCode = (int)Error.ReadSettings;
+                    returnCode = (int)Error.Ok;
                 }
             }
             return returnCode;
