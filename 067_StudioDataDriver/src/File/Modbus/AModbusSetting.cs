@@ -452,9 +452,9 @@ namespace Studio.Data.Driver.File.Modbus
 	        case Model.Settings.SettingType.eIPAddressType:
 	        
 	            // Exchange here to remove Value and Indexed differentiation
-	            ReadOnlyCollection<String> indexedList = new ReadOnlyCollection<String>( this.IndexStrings );
+	            ReadOnlyCollection<String> indexedList = ( null != this.IndexStrings ) ? new ReadOnlyCollection<String>( this.IndexStrings ) : null;
 	            int i ;
-	            for( i = 0 ; i < indexedList.Count ; i++ )
+	            for( i = 0 ; null != indexedList && i < indexedList.Count ; i++ )
 	            {
 		            if( indexedList[ i ].Trim().Equals( importableParameters.Value.Trim() ) )
 		            {
@@ -502,6 +502,11 @@ namespace Studio.Data.Driver.File.Modbus
 				get 
 				{
 					DateTime time ;
+					if( null == m_pCellValue )
+					{
+						Debug.WriteLine( "Studio::Data::Driver::File::Modbus::" + "AModbusSetting::" + "Unit" + "::get(): " + "m_pCellValue member is NULL. Returning empty string..." );
+						return( String.Empty );
+					}
 					try
 					{ // Start - try
 						EnterMonitorSection();
