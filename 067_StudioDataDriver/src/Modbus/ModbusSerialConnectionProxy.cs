@@ -39,6 +39,11 @@ namespace Studio.Data.Driver.Modbus
         {
             int ConnDescr;
 
+            if ((ModbusConnParameters*)0 == m_pConnectionParameters)
+            {
+                return;
+            }
+
             ConnDescr = m_pConnectionParameters->mConnDescr;
 
             // A descriptor of zero means no native connection was created, so there is nothing to
