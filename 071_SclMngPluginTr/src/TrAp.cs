@@ -565,8 +565,8 @@ namespace SclMng.Plugin.Tr
             // implicit test
             GSEControl gcb = ln0.GetGSEControl(gcbName);
 
-            // GetGSEControl is not checked for null, so every gcb number in the range must exist
-            // in LN0.
+            // GetGSEControl is not checked for null here: the caller passes only gcb numbers that
+            // exist in LN0.
             GSE gse = gcb.GetGSE();
             if (gse != null)
             {
@@ -595,7 +595,7 @@ namespace SclMng.Plugin.Tr
                 int j = max - i;
                 // Numbers below 1 are skipped. Example: max=1 and nb=2 removes only gcb01, so
                 // counter is 1.
-                if (j >= 1)
+                if (j >= 1 && ln0.GetGSEControl(BuildGseControlName(j)) != null)
                 {
                     RemoveGSEControl(ln0, ln0Db, cAp, cApDb, j);
                     counter++;
@@ -1487,9 +1487,8 @@ namespace SclMng.Plugin.Tr
                 {
                     Private pr = null;
                     string version2Parse = ied.GetPrivate(SCL_V_IED_type_FennoZa_MCLVersion, out pr);
-                    // A missing private gives null here. Iterating a null string in
-                    // CleanVersionStr would throw.
-                    Version privateVersionData = CleanVersionStr(version2Parse);
+                    // A missing private gives null here and is treated as unsupported.
+                    Version privateVersionData = version2Parse == null ? null : CleanVersionStr(version2Parse);
                     if (privateVersionData != null)
                     {
                         // support only PXD::2.0 and above
