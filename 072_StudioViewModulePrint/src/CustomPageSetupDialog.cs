@@ -151,7 +151,7 @@ namespace Studio.View.Module.Print
             RegionInfo region = null;
 
             // Marshal the interop string to the pointer
-            ptr = Marshal.AllocHGlobal(LOCALE_NAME_MAX_LENGTH);
+            ptr = Marshal.AllocHGlobal(LOCALE_NAME_MAX_LENGTH * sizeof(char));
 
             // Interop function call, returns the locale name
             if (GetUserDefaultLocaleName(ptr, LOCALE_NAME_MAX_LENGTH) > 0)
