@@ -114,11 +114,14 @@ namespace SclMng.Apps.Cmd
                                 }
                             }
                         }
+                        else
+                        {
+                            ret = false;
+                        }
                     }
                     // A single error line names the input for every failure path: an unknown
-                    // transformation, a rejected add, or a failed execute. When the engine cannot
-                    // be created, ret stays true, so nothing is logged here and the method returns
-                    // true.
+                    // transformation, a rejected add, a failed execute, or an engine that cannot
+                    // be created.
                     if (!ret) logger.Error("Fail to apply Transformation on " + cmdOptions.InputFileInfo.FullName);
                 }
             }
@@ -138,14 +141,13 @@ namespace SclMng.Apps.Cmd
         /// <returns>generated status</returns>
         public static int Go(string[] args)
         {
-            // A parse error or a help request maps to SUCCESS, so a bad command line still exits
-            // with code 0 and logs "OK".
+            // A help or version request maps to SUCCESS; any other parse error maps to FAILURE.
             return CommandLine.Parser.Default.ParseArguments<TrOptions, ListPluginOptions, ListSclOptions>(args)
               .MapResult(
                 (TrOptions opts) => RunTrCommand(opts),
                 (ListPluginOptions opts) => RunListPluginCommand(opts),
                 (ListSclOptions opts) => RunListSclCommand(opts),
-                (errs) => SUCCESS);
+                (errs) => errs.All(e => e.Tag == ErrorType.HelpRequestedError || e.Tag == ErrorType.HelpVerbRequestedError || e.Tag == ErrorType.VersionRequestedError) ? SUCCESS : FAILURE);
         }
 
         private static int RunListPluginCommand(ListPluginOptions opt)
