@@ -65,17 +65,17 @@ namespace SclMng.Helpers
                     {
                         if (regSubKey != null)
                         {
-                            // Unlike the other lookups, a missing value here is not null-checked
-                            // before ToString, and only SecurityException is caught.
-                            String ed1Path = regSubKey.GetValue("Data Path").ToString();
-                            String ed2Path = regSubKey.GetValue("Data Path Ed-2").ToString();
-                            DirectoryInfo localEd1DirectoryInfo = new DirectoryInfo(ed1Path);
-                            if (localEd1DirectoryInfo.Exists)
+                            // As in the other lookups, a missing value here leaves its output null,
+                            // and only SecurityException is caught.
+                            String ed1Path = Convert.ToString(regSubKey.GetValue("Data Path"));
+                            String ed2Path = Convert.ToString(regSubKey.GetValue("Data Path Ed-2"));
+                            DirectoryInfo localEd1DirectoryInfo = String.IsNullOrEmpty(ed1Path) ? null : new DirectoryInfo(ed1Path);
+                            if (localEd1DirectoryInfo != null && localEd1DirectoryInfo.Exists)
                             {
                                 ed1DirectoryInfo = localEd1DirectoryInfo;
                             }
-                            DirectoryInfo localEd2DirectoryInfo = new DirectoryInfo(ed2Path);
-                            if (localEd2DirectoryInfo.Exists)
+                            DirectoryInfo localEd2DirectoryInfo = String.IsNullOrEmpty(ed2Path) ? null : new DirectoryInfo(ed2Path);
+                            if (localEd2DirectoryInfo != null && localEd2DirectoryInfo.Exists)
                             {
                                 ed2DirectoryInfo = localEd2DirectoryInfo;
                             }
