@@ -30,7 +30,8 @@ namespace Melrovex.Print.Components
             if(size.Height == 0 || size.Width == 0)
             {
                 // With no room, the part stays pending for the next page.
-                State = ComponentPrintState.NotPrinted;
+                if(State != ComponentPrintState.PrintingInProgress)
+                    State = ComponentPrintState.NotPrinted;
                 return Size.Empty;
             }
 
