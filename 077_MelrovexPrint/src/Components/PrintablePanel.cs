@@ -84,6 +84,7 @@ namespace Melrovex.Print.Components
                 if(comp.State == ComponentPrintState.NotPrinted)
                 {
                     proxy.AddTransformation(new Point(comp.Location.X, comp.Location.Y));
+                    comp.Render(size);
                     if(comp.State == ComponentPrintState.NotPrinted
                        || comp.State == ComponentPrintState.PrintingInProgress)
                     {
