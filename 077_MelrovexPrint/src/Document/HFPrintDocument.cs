@@ -85,8 +85,8 @@ namespace Melrovex.Print.Document
         
         private void PrintPageInternal(PrintPageEventArgs e)
         {
-            // The proxy disposes e.Graphics at the end of this block.
-            using (GraphicsProxy proxy = new GraphicsProxy(e.Graphics))
+            // e.Graphics belongs to the print controller and stays valid for PrintPage handlers.
+            GraphicsProxy proxy = new GraphicsProxy(e.Graphics);
             {
                 PrintContext.GraphicsProxy = proxy;
                 // Needs PageSettings from OnQueryPageSettings; if it is missing nothing is drawn
@@ -111,7 +111,7 @@ namespace Melrovex.Print.Document
 					mPageNumber++;
                 }
             }
-            // Cleared after the proxy is disposed so no component keeps the stale graphics.
+            // Cleared after the page is drawn so no component keeps the stale graphics.
             PrintContext.Clear();
         }
         #endregion Methods
