@@ -573,6 +573,10 @@ namespace Studio.Data.Driver.Command.Courier
                         return result;
                     }
                 }
+                if (!this.mPortsSupported)
+                {
+                    return true;
+                }
                 int num2 = -1;
                 try
                 {
