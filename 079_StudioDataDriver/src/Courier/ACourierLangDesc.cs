@@ -67,12 +67,18 @@ namespace Studio.Data.Driver.Courier
             // four are refreshed inside the lock.
             this.IsLoaded = false;
             Monitor.Enter(this);
-            this.m_sHeaderDescription = this.GetHeaderDescription();
-            this.m_sIssue = this.GetIssue();
-            this.m_sDataModel = this.GetDataModel();
-            this.m_sDataModelSupplier = this.GetDataModelSupplier();
-            this.IsLoaded = true;
-            Monitor.Exit(this);
+            try
+            {
+                this.m_sHeaderDescription = this.GetHeaderDescription();
+                this.m_sIssue = this.GetIssue();
+                this.m_sDataModel = this.GetDataModel();
+                this.m_sDataModelSupplier = this.GetDataModelSupplier();
+                this.IsLoaded = true;
+            }
+            finally
+            {
+                Monitor.Exit(this);
+            }
         }
         
 		protected unsafe string GetHeaderDescription()
@@ -137,8 +143,14 @@ namespace Studio.Data.Driver.Courier
             if (flag)
             {
                 Monitor.Enter(this);
-                this.LoadProperties();
-                Monitor.Exit(this);
+                try
+                {
+                    this.LoadProperties();
+                }
+                finally
+                {
+                    Monitor.Exit(this);
+                }
             }
         }
 
