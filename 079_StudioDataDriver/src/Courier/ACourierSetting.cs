@@ -568,7 +568,8 @@ namespace Studio.Data.Driver.Courier
                 case SettingType.BinEnum:
                     // An unknown enum name leaves the value unchanged, so the comparison that
                     // follows reports false.
-                    if (IndexStringsAsDictionary.TryGetValue(importableParameters.Value.Trim(), out index))
+                    Dictionary<string, int> indexDictionary = IndexStringsAsDictionary;
+                    if (indexDictionary != null && indexDictionary.TryGetValue(importableParameters.Value.Trim(), out index))
                     {
                         // The value is written as the position of the name in the index string
                         // list. On duplicates, the first position wins, and blank names never
