@@ -179,10 +179,12 @@ internal partial class BlockTransferDlg : IDisposable
 							}
 							while (TelegrammPruefType.Daten[index] != 0);
 						}
+						KommProcPtr.CloseCom();
 						return -99999;
 					}
-					// The port is left open on this path and on the numeric return path below,
-					// unlike the error paths.
+					// The port is closed on this path and on the numeric return path below,
+					// like the error paths.
+					KommProcPtr.CloseCom();
 					throw new AccessViolationException(string.Concat(new object[]
 					{
 						"MP: ",
@@ -199,6 +201,7 @@ internal partial class BlockTransferDlg : IDisposable
 						strData = "";
 					}
 					int wert = EmpfTeleAuswertung.Wert;
+					KommProcPtr.CloseCom();
 					return wert;
 				}
 			}
