@@ -605,7 +605,7 @@ public partial class KommProzedurType : TelegrammType
             lastSuccessfulLoginDate = GetEmpfTeleAuswertung().strText.Trim();
         }
 
-        int lastLoginDetailsGotten = (isLastSuccessfulLoginTimeGotten != 0 && isLastSuccessfulLoginDateGotten != 0) ? TRUE : FALSE;
+        int lastLoginDetailsGotten = (isLastSuccessfulLoginTimeGotten == 0 && isLastSuccessfulLoginDateGotten == 0) ? TRUE : FALSE;
         return lastLoginDetailsGotten;
     }
 
@@ -627,7 +627,7 @@ public partial class KommProzedurType : TelegrammType
             lastFailedLoginDate = GetEmpfTeleAuswertung().strText.Trim();
         }
 
-        int lastFailedLoginDetailsGotten = (isFailedLoginCntGotten != 0 && isLastFailedLoginTimeGotten != 0 && isLastFailedLoginDateGotten != 0) ? TRUE : FALSE;
+        int lastFailedLoginDetailsGotten = (isFailedLoginCntGotten >= 0 && isFailedLoginCntGotten != 800 && isFailedLoginCntGotten != 801 && isLastFailedLoginTimeGotten == 0 && isLastFailedLoginDateGotten == 0) ? TRUE : FALSE;
         return lastFailedLoginDetailsGotten;
     }
 
@@ -1114,7 +1114,7 @@ public partial class KommProzedurType : TelegrammType
                                     // EP out from Device ref 069
                                     if (EmpfangsTelegramm[DISPLAYROLE_ADDR_LOW] == 128)
                                     {
-                                        help3.Wert = OkResponse;
+                                        EmpfTeleAuswertung.Wert = OkResponse;
                                         return EmpfTeleAuswertung.AbbruchCode;
                                     }
                                 }
@@ -2099,7 +2099,7 @@ public partial class KommProzedurType : TelegrammType
                                     {
                                         if (EmpfangsTelegramm[DISPLAYROLE_ADDR_LOW] == 128)
                                         {
-                                            help3.Wert = OK_RESPONSE;
+                                            EmpfTeleAuswertung.Wert = OK_RESPONSE;
                                             return EmpfTeleAuswertung.AbbruchCode;
                                         }
                                     }
@@ -2419,6 +2419,7 @@ public partial class KommProzedurType : TelegrammType
         bool gefunden = false;
         // Stays 0, so every pass sends a class 1 or class 2 poll.
         resultloop = 0;
+        AnfTime = Module1.clock();
         do
         {
             // Either a matching type at byte 6 or a matching information number at byte 11 counts
@@ -2434,6 +2435,11 @@ public partial class KommProzedurType : TelegrammType
             {
                 gefunden = true;
                 break;
+            }
+            if (Math.Abs(Module1.clock() - AnfTime) > ResponseDelay)
+            {
+                EmpfTeleAuswertung.AbbruchCode = -300;
+                throw new TimeoutException();
             }
             if (resultloop == 0)
             {
@@ -2566,7 +2572,7 @@ public partial class KommProzedurType : TelegrammType
     /// </summary>
     public int WarnDiagnoseSpeicherLesen(byte[] EmpfTeleListePtr, int EmpfTeleMaxAnzahl, int AdrHi, int AdrLo)
     {
-        byte[] EmpfTeleSpeicher = new byte[256];
+        byte[] EmpfTeleSpeicher = EmpfTeleListePtr;
         byte[] EmpfTeleSpeichernHelp;
         int ZeitHelp;
         int CounterBetriebs;
@@ -3025,7 +3031,7 @@ public partial class KommProzedurType : TelegrammType
     }
 
     /// <summary>
-    /// Reads group data telegrams into a 256-byte list until the end message arrives, counting them
+    /// Reads group data telegrams into the caller's list until the end message arrives, counting them
     /// in EmpfTeleListeIndex, which is reset to 0 at the start.
     /// </summary>
     public unsafe int VdewGaLesen(byte[] EmpfTlgListePtr, int EmpfTlgAnzahl, int* EmpfTeleListeIndex)
@@ -3039,7 +3045,7 @@ public partial class KommProzedurType : TelegrammType
         AuthenticationResult result;
 
         int saveEmpfTeleListeIndex = *EmpfTeleListeIndex;
-        EmpfTeleListe = new byte[256];
+        EmpfTeleListe = EmpfTlgListePtr;
 
         if (IKommPtr == null)
         {
@@ -3247,7 +3253,7 @@ public partial class KommProzedurType : TelegrammType
         sbyte OpState = 1;
         AuthenticationResult result;
         int saveEmpfTeleListeIndex = *EmpfTeleListeIndex;
-        EmpfTeleListe = new byte[256];
+        EmpfTeleListe = EmpfTlgListePtr;
         if (IKommPtr == null)
         {
             return -121;
