@@ -240,8 +240,8 @@ public partial class SchutzgeraetType : IDisposable
 	}
 
 	/// <summary>
-	/// Returns 0 on success, -1 if the name is not in the list, -2 if the file name is empty or
-	/// longer than 12 characters.
+	/// Returns 0 on success, -1 if the name is not in the list, -2 if the file name is not exactly
+	/// 12 characters long.
 	/// </summary>
 	unsafe public int SucheMitDateiname(string DateinamePfad)
 	{
@@ -252,8 +252,8 @@ public partial class SchutzgeraetType : IDisposable
 		Schutzgeraet.Dateiname = dateiname.ToUpper();
 		length = Schutzgeraet.Dateiname.Length;
 		// Substring(1, 5) needs at least 6 characters and Substring(9, 3) needs exactly 12, so
-		// shorter names within this range throw ArgumentOutOfRangeException.
-		if (length >= 1 && length <= 12)
+		// only 12-character names are accepted.
+		if (length == 12)
 		{
 			// For example "P12345XX.123" gives the device name "12345" from characters 1 to 5.
 			Schutzgeraet.Name = Schutzgeraet.Dateiname.Substring(1, 5);
