@@ -357,8 +357,12 @@ namespace TeldiagKlassen
 
             try
             {
-                // The result of opening the interface is not checked here, unlike in LogOff.
-                KommProcPtr.SchnittstelleOefnen();
+                // A nonzero result from opening the interface is treated as a failed connection.
+                if (KommProcPtr.SchnittstelleOefnen() != 0)
+                {
+                    KommProcPtr.CloseCom();
+                    throw (new Exception("Cannot connect to the device!"));
+                }
 
                 string prefix = "P";
 
