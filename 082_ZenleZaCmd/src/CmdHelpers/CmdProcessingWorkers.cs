@@ -164,12 +164,11 @@ namespace ZenleZa.Cmd.CmdHelpers
             }
 
             Regex cellRegex = new Regex(@"\s*\[\s*([0-9a-fA-F]+)\s*\]\s*");
-            var groups = cellRegex.Match(cell).Groups;
+            var match = cellRegex.Match(cell);
+            var groups = match.Groups;
 
-            // A pattern with one capture group always gives two groups even when it does not
-            // match, so this check never rejects input; text without a bracket adds a cell with an
-            // empty value.
-            if (groups.Count != 2)
+            // Text that does not match the pattern is not a cell and is rejected here.
+            if (!match.Success)
             {
                 return false;
             }
