@@ -27,6 +27,7 @@ namespace ZenleZa.Cmd
         static CmdPslTransferWorker pslTransferWorker;
         static CmdDisturbanceReaderWorker disturbanceReaderWorker;
         static CmdEventsReaderWorker eventsReaderWorker;
+        static volatile bool stopRequested;
 
         static Exception schemaException;
 
@@ -171,7 +172,7 @@ namespace ZenleZa.Cmd
                 // Commands run one after another in command-line order. Some cases also consume
                 // the following entries by advancing cmdIdx, so an option such as "--outcell" is
                 // read as part of the command before it and is not run as a command.
-                for (int cmdIdx = 0; cmdIdx < CmdParser.GetCommandNum(); cmdIdx++)
+                for (int cmdIdx = 0; cmdIdx < CmdParser.GetCommandNum() && !stopRequested; cmdIdx++)
                 {
                     (string cmdName, List<string> cmdParamList) = CmdParser.GetCommand(cmdIdx);
                     if (cmdName == null)
@@ -189,11 +190,15 @@ namespace ZenleZa.Cmd
                                     throw new Exception($"'--outcell' parameter is missing.");
                                 }
 
-                                (string continueOnMissingCell, List<string> dummy) = CmdParser.GetCommand(++cmdIdx);
-                                // The next entry is consumed whether or not it is
-                                // "--continueOnMissingCell", so any other command placed there is
-                                // skipped.
+                                (string continueOnMissingCell, List<string> dummy) = CmdParser.GetCommand(cmdIdx + 1);
+                                // The next entry is consumed only when it is
+                                // "--continueOnMissingCell", so any other command placed there
+                                // still runs.
                                 bool bContinueOnMissingCell = (continueOnMissingCell == "--continueOnMissingCell");
+                                if (bContinueOnMissingCell)
+                                {
+                                    cmdIdx++;
+                                }
 
                                 var cellReaderConfig = new CellReaderConfig(config, cmdParamList, paramList[0], bContinueOnMissingCell);
                                 if (cellReaderConfig.cells.Count < 1)
@@ -212,8 +217,12 @@ namespace ZenleZa.Cmd
                             }
                         case "--sendcell_expert":
                             {
-                                (string continueOnMissingCell, List<string> dummy) = CmdParser.GetCommand(++cmdIdx);
+                                (string continueOnMissingCell, List<string> dummy) = CmdParser.GetCommand(cmdIdx + 1);
                                 bool bContinueOnMissingCell = (continueOnMissingCell == "--continueOnMissingCell");
+                                if (bContinueOnMissingCell)
+                                {
+                                    cmdIdx++;
+                                }
 
                                 var cellWriterConfig = new CellWriterConfig(config, cmdParamList, bContinueOnMissingCell);
                                 if (cellWriterConfig.cells.Count < 1)
@@ -517,11 +526,12 @@ namespace ZenleZa.Cmd
         }
 
         /// <summary>
-        /// The disturbance and event readers are not stopped here, so Ctrl+C does not interrupt
-        /// them.
+        /// Each worker stops before its next device, and no further command starts.
         /// </summary>
         private static void CancelProcess(object sender, ConsoleCancelEventArgs e)
         {
+            e.Cancel = true;
+            stopRequested = true;
             Logger.Info("Stopping the operation...");
             if (settingsTransferWorker != null)
             {
@@ -546,6 +556,14 @@ namespace ZenleZa.Cmd
             if (pslTransferWorker != null)
             {
                 pslTransferWorker.Stop();
+            }
+            if (disturbanceReaderWorker != null)
+            {
+                disturbanceReaderWorker.Stop();
+            }
+            if (eventsReaderWorker != null)
+            {
+                eventsReaderWorker.Stop();
             }
         }
 
