@@ -107,11 +107,13 @@ namespace Studio.Infrastructure
         }
 
         /// <summary>
-        /// Only Click is unhooked, so a ToolStripSplitButton keeps its ButtonClick handler after
-        /// removal.
+        /// Unhooks Click, and ButtonClick for a ToolStripSplitButton.
         /// </summary>
         public void InvokerRemove(ToolStripItem control)
         {
+            ToolStripSplitButton splitButton = control as ToolStripSplitButton;
+            if (splitButton != null)
+                splitButton.ButtonClick -= this.OnInvokerClick;
             control.Click -= this.OnInvokerClick;
             this.mInvokers.Remove(control);
         }
@@ -235,12 +237,26 @@ namespace Studio.Infrastructure
         }
 
         /// <summary>
-        /// Only clears the set; invoker click handlers stay attached.
+        /// Unhooks invoker click handlers and clears the set.
         /// </summary>
         private void Dispose(bool disposing)
         {
             if (disposing)
             {
+                foreach (Component invoker in new ReadOnlyCollection<Component>(this.mInvokers))
+                {
+                    Control control = invoker as Control;
+                    if (control != null)
+                        control.Click -= this.OnInvokerClick;
+                    ToolStripItem item = invoker as ToolStripItem;
+                    if (item != null)
+                    {
+                        ToolStripSplitButton splitButton = item as ToolStripSplitButton;
+                        if (splitButton != null)
+                            splitButton.ButtonClick -= this.OnInvokerClick;
+                        item.Click -= this.OnInvokerClick;
+                    }
+                }
                 this.mInvokers.Clear();
             }
         }
