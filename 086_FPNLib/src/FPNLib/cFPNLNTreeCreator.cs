@@ -7,6 +7,8 @@ using FPNLib.Extensions;
 
 namespace FPNLib {
     internal class cFPNLNTreeCreator : cFPNTreeCreator {
+        private readonly List<string> bdaDATypeCache = new List<string>();
+
         /// <summary>
         /// Create a LN's child using LNType identifier
         /// </summary>
@@ -199,9 +201,8 @@ namespace FPNLib {
         }
 
         protected void GetBDA(List<string> daTypeNameList, cFPNMapNode daiNode) {
-            // The cache is created fresh on every call and never filled, so it does not stop
+            // The cache holds the DATypes on the current recursion path, so it stops
             // recursion between DATypes.
-            List<string> bdaDATypeCache = new List<string>();
             foreach (string daTypeName in daTypeNameList) {
                 XElement tempDAType = (from x in IEDXml.Descendants(IEDXml.Root.Name.Namespace + "DAType") where x.Attribute("id").Value == daTypeName select x).FirstOrDefault();
 
@@ -214,17 +215,22 @@ namespace FPNLib {
                 }
                 // Set only when the DAType has BDAs, so leaf DAs keep ChildNodes as null.
                 daiNode.ChildNodes = new List<cFPNMapNode>();
-                foreach (XElement bda in bdaList) {
-                    string id = bda.Attribute("type") == null ? null : bda.Attribute("type").Value;
+                bdaDATypeCache.Add(daTypeName);
+                try {
+                    foreach (XElement bda in bdaList) {
+                        string id = bda.Attribute("type") == null ? null : bda.Attribute("type").Value;
 
-                    cFPNMapNode bdaNode = CreateDANode(bda, daiNode.ElementPath, daiNode.IsMapped);
-                    daiNode.ChildNodes.Add(bdaNode);
+                        cFPNMapNode bdaNode = CreateDANode(bda, daiNode.ElementPath, daiNode.IsMapped);
+                        daiNode.ChildNodes.Add(bdaNode);
 
-                    // Example: a BDA of type "T1" inside DAType "T1" would recurse with no limit.
-                    if (!string.IsNullOrEmpty(id) && id != null && !bdaDATypeCache.Contains(bda.Attribute("type").Value)) {
-                        bdaNode.ChildNodes = new List<cFPNMapNode>();
-                        GetBDA(new List<string> { id }, bdaNode);
+                        // Example: a BDA of type "T1" inside DAType "T1" is not expanded again.
+                        if (!string.IsNullOrEmpty(id) && id != null && !bdaDATypeCache.Contains(bda.Attribute("type").Value)) {
+                            bdaNode.ChildNodes = new List<cFPNMapNode>();
+                            GetBDA(new List<string> { id }, bdaNode);
+                        }
                     }
+                } finally {
+                    bdaDATypeCache.Remove(daTypeName);
                 }
             }
         }
