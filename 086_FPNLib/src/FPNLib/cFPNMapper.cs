@@ -252,7 +252,10 @@ namespace FPNLib
 					}
 					else
 					{
-						AddNewElemInstance(new XElement(isrElem), outLNElem);
+						if (isrElem.Parent == null)
+						{
+							AddNewElemInstance(new XElement(isrElem), outLNElem);
+						}
 						targerLN = outLNElem.Descendants(outLNElem.Name.Namespace + isrElem.Name.LocalName).FirstOrDefault(x => x.Attribute("name").Value.Equals(isrElem.Attribute("name").Value));
 					}
 
@@ -480,7 +483,7 @@ namespace FPNLib
 													if (!flagChildren)
 													{
 														OutputDataTypeTag.Add(PhysicalChild);
-														AddAllType(PhysicalDataTypeNodes, Physical_DataTypeTemplates, Output_DataTypeTemplates_Nodes, Output_DataTypeTemplates);
+														AddAllType(PhysicalChild, Physical_DataTypeTemplates, Output_DataTypeTemplates_Nodes, Output_DataTypeTemplates);
 													}
 													else
 													{
@@ -1193,8 +1196,7 @@ namespace FPNLib
 
 		/// <summary>
 		/// Checks the first entry's name under its expected parent type, then queues its children
-		/// with the matched child type. A failure deep in the recursion is not returned to the
-		/// caller; only the first level's mismatch yields false.
+		/// with the matched child type. A mismatch at any level of the recursion yields false.
 		/// </summary>
 		private bool ValidateDAIInOutput(Dictionary<XElement, string> daiElemList, List<cDATreeNode> outDADataTypeList)
 		{
@@ -1219,7 +1221,7 @@ namespace FPNLib
 						}
 					}
 
-					ValidateDAIInOutput(daiElemList, outDADataTypeList);
+					return ValidateDAIInOutput(daiElemList, outDADataTypeList);
 				}
 				else
 				{
