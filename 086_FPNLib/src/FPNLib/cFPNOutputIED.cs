@@ -231,8 +231,11 @@ namespace FPNLib
                         XElement physicalIEDServices = fpnData.PhysXMLObj.Descendants( this.fpnData.PhysIEDNameSpace + "Services" ).SingleOrDefault( );
                         XElement virtualIEDServices = fpnData.OutXMLObj.Descendants( this.fpnData.OutIEDNameSpace + "Services" ).SingleOrDefault( );
                         // Replaces the whole Services element with a copy of the physical one; if
-                        // either Services element is missing this call throws.
-                        virtualIEDServices.ReplaceWith( new XElement( physicalIEDServices ) );
+                        // either Services element is missing nothing is replaced.
+                        if ( physicalIEDServices != null && virtualIEDServices != null )
+                        {
+                            virtualIEDServices.ReplaceWith( new XElement( physicalIEDServices ) );
+                        }
                     }
                     // Project data is added only when both IED elements are found.
                     this.AddFpnProjectData( );
