@@ -36,6 +36,8 @@ namespace FPNLib {
                   // The empty parent path is overwritten by the child's own path on the next line.
                   cFPNMapNode childEdNode = GenerateLNChildNode(doTypeElement, "",""); 
                   childEdNode.ElementPath = childNode.ElementPath;
+                  childEdNode.MappedNodePath = childNode.MappedNodePath;
+                  childEdNode.IsMapped = childNode.IsMapped;
 
                   string id = doTypeElement.Attribute("type") != null ? doTypeElement.Attribute("type").Value : string.Empty;
                   AddAttribute(FPNNodeType.DOType, "id", id, "cdc", childEdNode);
@@ -56,6 +58,8 @@ namespace FPNLib {
                 cFPNMapNode doNode = (outputNode.NodeType == FPNNodeType.DO) ? GenerateLNChildNode(nodeElement, "","") : CreateDANode(nodeElement, "", false);
 
                 doNode.ElementPath = outputNode.ElementPath;
+                doNode.MappedNodePath = outputNode.MappedNodePath;
+                doNode.IsMapped = outputNode.IsMapped;
                 string id = nodeElement.Attribute("type") != null ? nodeElement.Attribute("type").Value : string.Empty;
                 AddAttribute(FPNNodeType.DOType, "id", id, "cdc", doNode);
                 AddAttribute(FPNNodeType.DOType, "id", id, "desc", doNode);
