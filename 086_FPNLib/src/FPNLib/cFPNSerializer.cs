@@ -181,6 +181,10 @@ namespace FPNLib
                     throw new UnauthorizedAccessException("Not enough access to the directory.", ex);
                 }
             }
+            else
+            {
+                throw new DirectoryNotFoundException("Project folder not found.");
+            }
         }
 
         /// <summary>
@@ -626,6 +630,8 @@ namespace FPNLib
         /// <param name="virtualElemLN">The virt LN element</param>
         private void CopyDOI(IEnumerable<XElement> doiList, XElement virtualElemLN)
         {
+            if (virtualElemLN == null)
+                return;
             foreach (var doi in doiList)
             {
                 var doiElemVir = virtualElemLN.Descendants(fpnData.PhysIEDNameSpace + "DOI").Where(x => x.Attribute("name").Value == doi.Attribute("name").Value).FirstOrDefault();
@@ -820,7 +826,7 @@ namespace FPNLib
             XNamespace nameSpace = sclDoc.Root.Name.Namespace;
 
             //  remove all the DOI that are not mapped           
-            sclDoc.Descendants(nameSpace + "DOI").Where(x => x.Name.LocalName != "Mod" && !x.IsMapped()).Remove();
+            sclDoc.Descendants(nameSpace + "DOI").Where(x => (string)x.Attribute("name") != "Mod" && !x.IsMapped()).Remove();
         }
 
         /// <summary>
@@ -1181,7 +1187,7 @@ namespace FPNLib
         private void AutoMapRCBs(XDocument sclDoc)
         {
             var srcHelper = new cIedHelper(fpnData.PhysXMLObj);
-            var vrHelper = new cIedHelper(fpnData.VirtXMLObj);
+            var vrHelper = new cIedHelper(new XDocument(fpnData.VirtXMLObj));
             var ouHelper = new cIedHelper(sclDoc);
 
             // Removing all RCB which are not present in bay ied here
