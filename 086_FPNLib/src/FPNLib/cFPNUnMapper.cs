@@ -308,7 +308,7 @@ namespace FPNLib
         /// <param name="lnElem">Xelement on the LN level</param>
         private static void UnMapLNIsChildrenMappingStatus(XElement lnElem)
         {
-            bool lnHasMappedStatus = lnElem.Descendants(lnElem.Name.Namespace + "DOI").Any(x => x.Attribute("isMapped") != null && x.Attribute("isMapped").Value.Equals("true"));
+            bool lnHasMappedStatus = lnElem.Descendants().Any(x => x.Attribute("isMapped") != null && x.Attribute("isMapped").Value.Equals("true"));
             if (!lnHasMappedStatus)
             {
                 if (lnElem.Attribute("isChildrenMapped") != null)
@@ -322,10 +322,10 @@ namespace FPNLib
         /// <param name="ldElem">Xelement on the LD level</param>
         private static void UnmapLDChildrenMappingStatus(XElement ldElem)
         {
-            // Both LN and LN0 count; DOIs are looked up under those LNs and not directly under the
-            // LD.
+            // Both LN and LN0 count; DOIs and SDIs are looked up under those LNs and not directly
+            // under the LD.
             var childLN = ldElem.Descendants(ldElem.Name.Namespace + "LN").Concat(ldElem.Descendants(ldElem.Name.Namespace + "LN0"));
-            var childDOI = childLN.Descendants(ldElem.Name.Namespace + "DOI");
+            var childDOI = childLN.Descendants();
 
             bool lnHasMappedStatus = childLN.Any(x => x.Attribute("isMapped") != null && x.Attribute("isMapped").Value.Equals("true"));
             bool doiHasMappedStatus = childDOI.Any(x => x.Attribute("isMapped") != null && x.Attribute("isMapped").Value.Equals("true"));
