@@ -34,7 +34,7 @@ namespace FPNLib
                 ele_version.SetAttributeValue("type", "fPN-Template-VersionNumber");
 
                 // The new version Private is placed before the IED's first existing Private.
-                var ele_ptype = ele_ied.Elements(ns + "Private").First();
+                var ele_ptype = ele_ied.Elements(ns + "Private").FirstOrDefault();
                 if (ele_ptype != null)
                 {
                     ele_ptype.AddBeforeSelf(ele_version);
@@ -241,7 +241,11 @@ namespace FPNLib
                                 AddMappingInformation(newMod, doi_pMod, ele_pLn0);
 
                                 // A new Mod is placed in front of the LN0's first DOI.
-                                ele_ln0.Elements(ns + "DOI").FirstOrDefault().AddBeforeSelf(newMod);
+                                var firstDOI = ele_ln0.Elements(ns + "DOI").FirstOrDefault();
+                                if (firstDOI != null)
+                                {
+                                    firstDOI.AddBeforeSelf(newMod);
+                                }
                             }
                             else if (!doi_tMod.IsMapped())
                             {
@@ -369,7 +373,8 @@ namespace FPNLib
             if (deviceType == DeviceType.DeviceCLT103)
             {
                 ele_physLN = physicalIED.Root.Descendants(physNamespace + "LN")
-                                        .Where(x => string.Format("{0}{1}{2}",
+                                        .Where(x => x.Attribute("prefix") != null && x.Attribute("lnClass") != null && x.Attribute("inst") != null &&
+                                               string.Format("{0}{1}{2}",
                                                x.Attribute("prefix").Value,
                                                x.Attribute("lnClass").Value,
                                                x.Attribute("inst").Value) == "P5NISTGGIO1")
@@ -503,7 +508,7 @@ namespace FPNLib
             // The format will be LDinst/PrefixLNClassLNinst
             string physOriPath = string.Format("{0}/{1}{2}{3}", 
                                                physViLN.Parent.Attribute("inst").Value,
-                                               physViLN.Attribute("prefix").Value,
+                                               physViLN.Attribute("prefix") == null ? string.Empty : physViLN.Attribute("prefix").Value,
                                                physViLN.Attribute("lnClass").Value,
                                                physViLN.Attribute("inst").Value);
 
