@@ -133,7 +133,7 @@ namespace FPNLib
                     if (!isRollBackChange)
                     {
                         isRollBackChange = true;
-                        ChangeIED(iedName, ref error);
+                        return ChangeIED(iedName, ref error);
                     }
                     else
                     {
@@ -208,7 +208,8 @@ namespace FPNLib
                                         .Select(x => x.Attribute("name").Value).FirstOrDefault()?.ToString() ?? string.Empty,
                         };
                     }).ToList();
-            // Appends without clearing, so each Initialize adds the file's IEDs to the list again.
+            // Clears before adding, so each Initialize leaves only the file's IEDs in the list.
+            fpnData.virtualIEDList.Clear();
             fpnData.virtualIEDList.AddRange(lstIeds);
         }
 
