@@ -4,6 +4,7 @@ using System.Collections.Generic;
 using System.Linq;
 using System.Xml.Linq;
 using System.Xml;
+using System.Text.RegularExpressions;
 
 namespace FPNLib
 {
@@ -248,9 +249,9 @@ namespace FPNLib
                         inst = test[2].ToString();
                         if (prefix == "" && lnClass != "" && inst != "")
                         {
-                            // Here an empty prefix does not require the LN prefix to be empty, so
-                            // a prefixed LN with the same class and inst can match.
-                            return found.Elements().Where(x => (string)x.Attribute("lnClass") == lnClass && (string)x.Attribute("inst") == inst).Descendants(XMLObj.Root.Name.Namespace + "DOI").Where(x => (string)x.Attribute("name") == DOI).FirstOrDefault();
+                            // An empty prefix matches only LNs whose prefix attribute is missing
+                            // or empty, as in the LN lookup.
+                            return found.Elements().Where(x => string.IsNullOrEmpty((string)x.Attribute("prefix")) && (string)x.Attribute("lnClass") == lnClass && (string)x.Attribute("inst") == inst).Descendants(XMLObj.Root.Name.Namespace + "DOI").Where(x => (string)x.Attribute("name") == DOI).FirstOrDefault();
                         }
                         else
                         {
@@ -640,9 +641,11 @@ namespace FPNLib
                     }
 
                     IEnumerable<XElement> portAssignVirt = portPresentVirt.Elements(xmlns + "Port");
-                    // Both Port lists are taken from the virtual presentation, so this count check
-                    // and the Contains check below always pass.
-                    IEnumerable<XElement> portAssignPhys = portPresentVirt.Elements(xmlns + "Port");
+                    // The Port list of the matching physical presentation is compared with the
+                    // virtual one.
+                    IEnumerable<XElement> portAssignPhys = portPresentPhysList.First(x => x.Attribute("commDetail").Value.Equals(portPresentVirt.Attribute("commDetail").Value) &&
+                                                        x.Attribute("maxOccurs").Value.Equals(portPresentVirt.Attribute("maxOccurs").Value) &&
+                                                        x.Attribute("minOccurs").Value.Equals(portPresentVirt.Attribute("minOccurs").Value)).Elements(xmlns + "Port");
 
                     if (portAssignVirt.Count() != portAssignPhys.Count())
                     {
@@ -651,7 +654,7 @@ namespace FPNLib
 
                     foreach (XElement portAssing in portAssignVirt)
                     {
-                        if (!portAssignPhys.Contains(portAssing))
+                        if (!portAssignPhys.Any(x => x.Value.Equals(portAssing.Value)))
                         {
                             return false;
                         }
@@ -1008,10 +1011,9 @@ namespace FPNLib
                                             if (attr2.EndsWith("db") && attr1 != attr2)
                                             {
                                                 int iIndex = attr2.IndexOf(".db");
-                                                // The index comes from attr2 but is applied to
-                                                // attr1, so it throws when attr1 is shorter than
-                                                // that index.
-                                                if (attr2.StartsWith(attr1.Substring(0, iIndex + 1)))
+                                                // The index comes from attr2 and is applied to
+                                                // attr2, whose prefix attr1 must start with.
+                                                if (attr1.StartsWith(attr2.Substring(0, iIndex + 1)))
                                                 {
                                                     list.Add(attr1 + "," + attr2 + ",");
                                                 }
@@ -1084,9 +1086,9 @@ namespace FPNLib
                 privateElemClone.Value = string.Empty;
                 foreach (XElement elem in privateList)
                 {
-                    // Removes every output Private whose text contains the last path segment, as a
-                    // substring match, so "A1" also matches "A10".
-                    if (elem.Value.Contains(arrPhysElem[arrPhysElem.Length - 1]))
+                    // Removes every output Private whose text contains the last path segment as a
+                    // whole name, so "A1" does not match "A10".
+                    if (Regex.IsMatch(elem.Value, @"(?<!\w)" + Regex.Escape(arrPhysElem[arrPhysElem.Length - 1]) + @"(?!\w)"))
                     {
                         elem.Remove();
                     }
