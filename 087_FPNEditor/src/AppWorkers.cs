@@ -144,10 +144,9 @@ namespace FPN_Editor
 
 								// One counter is shared by the project and the CID file, so both
 								// get the same suffix and stay paired: if "A_x.fpn" or "A_x.cid"
-								// exists, both become "A_x_1.*". The names here use the template
-								// project's file name, while the paths built below use the
-								// physical device file's name.
-								fileNameCounter = GetFullFileNameCounter(  outputFilesDirectoryPath, iedName, Path.GetFileNameWithoutExtension(outputFPNDirectoryPath));
+								// exists, both become "A_x_1.*". The names here and the paths
+								// built below both use the physical device file's name.
+								fileNameCounter = GetFullFileNameCounter(  outputFilesDirectoryPath, iedName, Path.GetFileNameWithoutExtension(ICDPath));
 								if( fileNameCounter == 0)
 								{
 									savingFileFullPath = Path.Combine(outputFilesDirectoryPath, iedName + "_" + Path.GetFileNameWithoutExtension(ICDPath) + "." + "fpn");
@@ -554,6 +553,9 @@ namespace FPN_Editor
 							if( !fileTransformResult)
 							{
 								File.Delete(tmpOut);
+								ChangeMessage( string.Format("{0}.", My.Resources.SclFileTransformationFailed));
+								ReportProgress( processCounter * 100 / filesToProcess);
+								continue;
 							}
 							else
 							{
