@@ -108,7 +108,7 @@ namespace FPN_Editor
 						details.Company = string.Empty;
 						details.Copyright = assemb.LegalCopyright;
 						details.Description = assemb.FileDescription;
-						details.Version = assemb.ProductVersion;
+						details.Version = assemb.ProductVersion ?? string.Empty;
 					}
 					else
 					{
