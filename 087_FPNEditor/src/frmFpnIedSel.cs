@@ -1002,6 +1002,7 @@ namespace FPN_Editor
 					if (File.Exists(tempFilePath))
 					{
 						mSCDFilename = tempFilePath;
+						SCDFilename = mSCDFilename;
 					}
 
 					AddMissingLLN0LPHD(mSCDFilename, mBrowseICDPath);
@@ -1024,7 +1025,10 @@ namespace FPN_Editor
 			bool bSchemaStatus = FPNSettingsProperty.Settings.ValidateSCDAgainstSchema ? ValidateSCLFileAgainstSchema(mSCDFilename, ref schemaVersion, ref schemaError) : true;
 
 			if (!bDataTypeTemplateStatus || !bSchemaStatus)
+			{
+				DialogResult = DialogResult.Retry;
 				return;
+			}
 
 			// The template and schema checks above return early. When they do, IEDName and the
 			// view stay unchanged.
@@ -1040,6 +1044,8 @@ namespace FPN_Editor
 			// InitializeFPNView returns early without creating a view when no device or physical
 			// path is set. mFPNView may then still be null or a view from an earlier report.
 			InitializeFPNView();
+			if (mFPNView == null)
+				return;
 
 			if (!string.IsNullOrEmpty(mFPNView.ErrorMessage))
 			{
