@@ -83,7 +83,7 @@ namespace IEC61850_IED_Configurator
 		{
 			get
 			{
-				if (m_Bits[0] == '1')
+				if (m_Bits[0] == '1' || m_Bits[1] == '1')
 				{
 					return true;
 				}
