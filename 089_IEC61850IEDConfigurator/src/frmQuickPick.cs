@@ -968,8 +968,8 @@ namespace IEC61850_IED_Configurator
                         AddPubSubnetNodes(ref snName, ref quickPick_snNode);
 
                         // Add the IED names
-                        uint lastSnIdx = (uint)(iedSubnetNames.Length - 1);
-                        for (uint snIdx = 0U, loopTo = lastSnIdx; snIdx <= loopTo; snIdx++)
+                        int lastSnIdx = iedSubnetNames.Length - 1;
+                        for (int snIdx = 0, loopTo = lastSnIdx; snIdx <= loopTo; snIdx++)
                         {
                             quickPick_iedNode[(int)snIdx] = quickPick_snNode[(int)snIdx].Nodes.Add(ied.IEDName, ied.IEDName, IMAGE_KEY_IED, IMAGE_KEY_IED);
                         }
@@ -1212,8 +1212,8 @@ namespace IEC61850_IED_Configurator
                     AddPubSubnetNodes(ref iedSubnetNames, ref subnetNodes);
 
                     // Add the IED names
-                    uint lastSnIdx = (uint)(iedSubnetNames.Length - 1);
-                    for (uint snIdx = 0U, loopTo = lastSnIdx; snIdx <= loopTo; snIdx++)
+                    int lastSnIdx = iedSubnetNames.Length - 1;
+                    for (int snIdx = 0, loopTo = lastSnIdx; snIdx <= loopTo; snIdx++)
                     {
                         iedSubnetNode[(int)snIdx] = subnetNodes[(int)snIdx].Nodes.Add(iedName, iedName, IMAGE_KEY_IED, IMAGE_KEY_IED);
                     }
