@@ -171,7 +171,7 @@ namespace IEC61850_IED_Configurator
 				if (lstExplorer != null && lstExplorer.Items != null && lstExplorer.Items.Count > 0)
 				{
 					List<string> returnVal = new List<string>();
-					foreach (ListViewItem item in lstExplorer.SelectedItems)
+					foreach (ListViewItem item in lstExplorer.Items)
 					{
 						returnVal.Add(item.Text);
 					}
