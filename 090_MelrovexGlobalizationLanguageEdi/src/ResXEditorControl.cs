@@ -435,16 +435,18 @@ namespace Melrovex.Globalization.LanguageEditor
 
             // valueInd is the slot each file's values take in the value lists of
             // allLanguagesDictionary. It starts after the files already loaded and moves up by one
-            // per name in allFileNames.
+            // per file that is not skipped.
             int valueInd = this.fileNamesDictionary.Count;
             for (int i = 0; i < allFileNames.Length; i++)
             {
                 // Only the file name is compared, so a second file with the same name from another
                 // folder is skipped.
                 if (!this.fileNamesDictionary.ContainsKey(Path.GetFileName(allFileNames[i])))
+                {
                     valueInd = this.AddFile(allFileNames[i], valueInd);
 
-                valueInd++;
+                    valueInd++;
+                }
             }
 
             this.CreateDataTable();
@@ -760,6 +762,8 @@ namespace Melrovex.Globalization.LanguageEditor
             this.currSortDirection = ResXEditorControl.ascending;
             this.dataTable.DefaultView.Sort = this.currSortColumnName + " " + this.currSortDirection;
             this.dataTable = this.dataTable.DefaultView.ToTable();
+            this.dataGridView.SelectionChanged -= new EventHandler(this.DataGridView_SelectionChanged);
+            this.dataGridView.ColumnHeaderMouseClick -= new DataGridViewCellMouseEventHandler(DataGridView_ColumnHeaderMouseClick);
             this.dataGridView.SelectionChanged += new EventHandler(this.DataGridView_SelectionChanged);
             this.dataGridView.ColumnHeaderMouseClick += new DataGridViewCellMouseEventHandler(DataGridView_ColumnHeaderMouseClick);
 
@@ -893,8 +897,11 @@ namespace Melrovex.Globalization.LanguageEditor
 
             foreach (string curColumnName in columnNamesToRemove)
             {
+                int curColumnIndex = this.dataTable.Columns.IndexOf(curColumnName);
                 this.dataTable.Columns.Remove(curColumnName);
-                this.fileNamesDictionary.Remove(curColumnName);
+                this.deletedRowsbySearch.Columns.RemoveAt(curColumnIndex);
+                this.deletedRowsBySelectionOrComplete.Columns.RemoveAt(curColumnIndex);
+                this.RemoveFileSlot(curColumnName);
             }
 
             // The sort string must name an existing column, so sorting falls back to ID ascending
@@ -910,6 +917,33 @@ namespace Melrovex.Globalization.LanguageEditor
             this.dataGridView.DataSource = this.dataTable.DefaultView;
 
             this.dataTable.EndLoadData();
+        }
+
+        private void RemoveFileSlot(string columnName)
+        {
+            List<KeyValuePair<string, string>> remainingFiles = new List<KeyValuePair<string, string>>();
+            int slot = -1;
+            foreach (KeyValuePair<string, string> tmpPair in this.fileNamesDictionary)
+            {
+                if (tmpPair.Key.Equals(columnName))
+                    slot = remainingFiles.Count;
+                else
+                    remainingFiles.Add(tmpPair);
+            }
+
+            if (slot < 0)
+                return;
+
+            foreach (List<string> tmpValues in this.allLanguagesDictionary.Values)
+            {
+                if (slot < tmpValues.Count)
+                    tmpValues.RemoveAt(slot);
+            }
+
+            // Re-adding in the same order keeps each file's position equal to its value slot.
+            this.fileNamesDictionary.Clear();
+            foreach (KeyValuePair<string, string> tmpPair in remainingFiles)
+                this.fileNamesDictionary.Add(tmpPair.Key, tmpPair.Value);
         }
 
         /// <summary>
