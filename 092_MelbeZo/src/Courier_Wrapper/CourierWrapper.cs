@@ -1402,7 +1402,7 @@ namespace Courier_Wrapper
                         uint? dAccessBlockTimeLeft = GetCourierUInt32(bDevAddr, wCellID45);
                                                 
                         string tmpStr1 = MelbeZo.Main.Program.m_ResourceManager.GetString("DAD_lblTheNumberOfAllowablePasswordAttemptsHasBeenReached");
-                        string tmpStr2 = string.Format(MelbeZo.Main.Program.m_ResourceManager.GetString("DAD_lblEntryOfPasswordsIsBlockedForXMinutes"), dAccessBlockTimeLeft.Value);
+                        string tmpStr2 = string.Format(MelbeZo.Main.Program.m_ResourceManager.GetString("DAD_lblEntryOfPasswordsIsBlockedForXMinutes"), dAccessBlockTimeLeft);
                         authMsg = string.Format("{0}\n{1}", tmpStr1, tmpStr2);
                         break;
                     case Cyber_Security.CSDefines.AuthenticationMode.UnknownError:
