@@ -128,7 +128,7 @@ namespace Diagram_Wrapper
         {
             rnOutCbNode = null;
 
-            if ((gnFdrGrp == null) || (gnFdrGrp.ChildCount < i32CbIndex))
+            if ((gnFdrGrp == null) || (gnFdrGrp.ChildCount <= i32CbIndex))
             {
                 return false;
             }
@@ -155,7 +155,7 @@ namespace Diagram_Wrapper
         {
             tnOutCbNameNode = null;
 
-            if ((gnFdrGrp == null) || (gnFdrGrp.ChildCount < i32CbNameIndex))
+            if ((gnFdrGrp == null) || (gnFdrGrp.ChildCount <= i32CbNameIndex))
             {
                 return false;
             }
@@ -178,7 +178,7 @@ namespace Diagram_Wrapper
         {
             lnOutCbLineNode = null;
 
-            if ((gnFdrGrp == null) || (gnFdrGrp.ChildCount < i32CbLineIndex))
+            if ((gnFdrGrp == null) || (gnFdrGrp.ChildCount <= i32CbLineIndex))
             {
                 return false;
             }
@@ -201,7 +201,7 @@ namespace Diagram_Wrapper
         {
             enOutCtNode = null;
 
-            if ((gnFdrGrp == null) || (gnFdrGrp.ChildCount < i32CtIndex))
+            if ((gnFdrGrp == null) || (gnFdrGrp.ChildCount <= i32CtIndex))
             {
                 return false;
             }
@@ -226,7 +226,7 @@ namespace Diagram_Wrapper
         {
             tnOutCtNameNode = null;
 
-            if ((gnFdrGrp == null) || (gnFdrGrp.ChildCount < i32CtNameIndex))
+            if ((gnFdrGrp == null) || (gnFdrGrp.ChildCount <= i32CtNameIndex))
             {
                 return false;
             }
@@ -249,7 +249,7 @@ namespace Diagram_Wrapper
         {
             lnOutCtLineNode = null;
 
-            if ((gnFdrGrp == null) || (gnFdrGrp.ChildCount < i32CtLineIndex))
+            if ((gnFdrGrp == null) || (gnFdrGrp.ChildCount <= i32CtLineIndex))
             {
                 return false;
             }
@@ -272,7 +272,7 @@ namespace Diagram_Wrapper
         {
             lnOutFdrNode = null;
 
-            if ((gnFdrGrp == null) || (gnFdrGrp.ChildCount < i32FdrIndex))
+            if ((gnFdrGrp == null) || (gnFdrGrp.ChildCount <= i32FdrIndex))
             {
                 return false;
             }
@@ -297,7 +297,7 @@ namespace Diagram_Wrapper
         {
             tnOutFdrNameNode = null;
 
-            if ((gnFdrGrp == null) || (gnFdrGrp.ChildCount < i32FdrNameIndex))
+            if ((gnFdrGrp == null) || (gnFdrGrp.ChildCount <= i32FdrNameIndex))
             {
                 return false;
             }
@@ -323,7 +323,7 @@ namespace Diagram_Wrapper
         {
             tnOutTieGrpNameNode = null;
 
-            if ((gnTieGrp == null) || (gnTieGrp.ChildCount < i32TieGrpNameIndex))
+            if ((gnTieGrp == null) || (gnTieGrp.ChildCount <= i32TieGrpNameIndex))
             {
                 return false;
             }
@@ -350,7 +350,7 @@ namespace Diagram_Wrapper
         {
             rnOutIsoNode = null;
 
-            if ((gnFdrGrp == null) || (gnFdrGrp.ChildCount < i32IsoIndex))
+            if ((gnFdrGrp == null) || (gnFdrGrp.ChildCount <= i32IsoIndex))
             {
                 return false;
             }
@@ -394,7 +394,7 @@ namespace Diagram_Wrapper
         {
             tnOutIsoNameNode = null;
 
-            if ((gnFdrGrp == null) || (gnFdrGrp.ChildCount < i32IsoNameIndex))
+            if ((gnFdrGrp == null) || (gnFdrGrp.ChildCount <= i32IsoNameIndex))
             {
                 return false;
             }
@@ -454,7 +454,7 @@ namespace Diagram_Wrapper
         {
             rnOutCbNode = null;
 
-            if ((gnBBGrp == null) || (gnBBGrp.ChildCount < i32CbIndex))
+            if ((gnBBGrp == null) || (gnBBGrp.ChildCount <= i32CbIndex))
             {
                 return false;
             }
@@ -477,7 +477,7 @@ namespace Diagram_Wrapper
         {
             lnOutCbLineNode = null;
 
-            if ((gnBbGrp == null) || (gnBbGrp.ChildCount < i32CbLineIndex))
+            if ((gnBbGrp == null) || (gnBbGrp.ChildCount <= i32CbLineIndex))
             {
                 return false;
             }
@@ -504,7 +504,7 @@ namespace Diagram_Wrapper
         {
             enOutBbCtNode = null;
 
-            if ((gnBbGrpNode == null) || (gnBbGrpNode.ChildCount < i32BbCtIndex))
+            if ((gnBbGrpNode == null) || (gnBbGrpNode.ChildCount <= i32BbCtIndex))
             {
                 return false;
             }
@@ -548,7 +548,7 @@ namespace Diagram_Wrapper
         {
             lnOutCtLineNode = null;
 
-            if ((gnBbGrp == null) || (gnBbGrp.ChildCount < i32CtLineIndex))
+            if ((gnBbGrp == null) || (gnBbGrp.ChildCount <= i32CtLineIndex))
             {
                 return false;
             }
@@ -587,7 +587,7 @@ namespace Diagram_Wrapper
         {
             tnOutCtNameNode = null;
 
-            if ((gnBbGrp == null) || (gnBbGrp.ChildCount < i32CtNameIndex))
+            if ((gnBbGrp == null) || (gnBbGrp.ChildCount <= i32CtNameIndex))
             {
                 return false;
             }
@@ -626,7 +626,7 @@ namespace Diagram_Wrapper
         {
             tnOutCbNameNode = null;
 
-            if ((gnBBGrp == null) || (gnBBGrp.ChildCount < i32CbNameIndex))
+            if ((gnBBGrp == null) || (gnBBGrp.ChildCount <= i32CbNameIndex))
             {
                 return false;
             }
@@ -652,7 +652,7 @@ namespace Diagram_Wrapper
         {
             rnOutBbIsoNode = null;
 
-            if ((gnBbGrpNode == null) || (gnBbGrpNode.ChildCount < i32BbIsoIndex))
+            if ((gnBbGrpNode == null) || (gnBbGrpNode.ChildCount <= i32BbIsoIndex))
             {
                 return false;
             }
@@ -694,7 +694,7 @@ namespace Diagram_Wrapper
         {
             tnOutBbIsoNameNode = null;
 
-            if ((gnBbGrpNode == null) || (gnBbGrpNode.ChildCount < i32BbIsoIndex))
+            if ((gnBbGrpNode == null) || (gnBbGrpNode.ChildCount <= i32BbIsoIndex))
             {
                 return false;
             }
