@@ -196,7 +196,7 @@ namespace MelbeZo.Communication_Settings
                 // Compared as text, so item 19200 matches a stored u16BaudRate of 19200. With no
                 // match the previous selection stays.
                 String strBaudRate = cboSelBaudRate.Items[i].ToString();
-                if (strBaudRate == ActiveCommunicationSettings.gRS232Settings.u16BaudRate.ToString())
+                if (strBaudRate == stSerialSettings.u16BaudRate.ToString())
                 {
                     cboSelBaudRate.SelectedIndex = i;
                     break;
@@ -215,7 +215,7 @@ namespace MelbeZo.Communication_Settings
             {
                 // Port number 3 matches the item "COM3". With no match the earlier selection
                 // stays.
-                if ("COM" + ActiveCommunicationSettings.gRS232Settings.bComPortNo.ToString() == cboSelComPort.Items[i].ToString())
+                if ("COM" + stSerialSettings.bComPortNo.ToString() == cboSelComPort.Items[i].ToString())
                 {
                     cboSelComPort.SelectedIndex = i;
                     return;
