@@ -512,8 +512,8 @@ namespace MelbeZo.Globals
             DDB_ORDER.Q19_BB4_ALARM = (ushort)(DDB_ORDER.Q19_BB3_CLOSED + 1);
             DDB_ORDER.Q19_BB4_CLOSED = (ushort)(DDB_ORDER.Q19_BB4_ALARM + 1);
 
-            DDB_ORDER.Q20_BB1_ALARM = (ushort)(DDB_ORDER.Q19_BB1_ALARM + 8);
-            DDB_ORDER.Q20_BB1_CLOSED = (ushort)(DDB_ORDER.Q19_BB1_CLOSED + 8);
+            DDB_ORDER.Q20_BB1_ALARM = (ushort)(DDB_ORDER.Q19_BB1_ALARM + 24);
+            DDB_ORDER.Q20_BB1_CLOSED = (ushort)(DDB_ORDER.Q19_BB1_CLOSED + 24);
             DDB_ORDER.Q20_BB2_ALARM = (ushort)(DDB_ORDER.Q19_BB2_ALARM + 24);
             DDB_ORDER.Q20_BB2_CLOSED = (ushort)(DDB_ORDER.Q19_BB2_CLOSED + 24);
             DDB_ORDER.Q20_BB3_ALARM = (ushort)(DDB_ORDER.Q19_BB3_ALARM + 24);
