@@ -731,6 +731,7 @@ namespace MelbeZo.Scheme_Editor
 			this.tableLayoutPanelBusbar.RowStyles.Add(new System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 30F));
 			this.tableLayoutPanelBusbar.Size = new System.Drawing.Size(300, 60);
 			this.tableLayoutPanelBusbar.TabIndex = 3;
+			this.tableLayoutPanelBusbar.Visible = false;
 			// 
 			// txtBusbar_Label
 			// 
