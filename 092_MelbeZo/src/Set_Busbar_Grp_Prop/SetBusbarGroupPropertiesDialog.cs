@@ -48,7 +48,7 @@ namespace Set_Busbar_Grp_Prop
                     // Types 1 to 3 take no CT, so the result is preset to OK without offering a
                     // choice.
                     DialogResult = DialogResult.OK;
-                    this.Close();
+                    this.Load += (sender, e) => { DialogResult = DialogResult.OK; };
                     break;
                 case BB_GRP_TYPE_4_INDEX:
                 case BB_GRP_TYPE_5_INDEX:
