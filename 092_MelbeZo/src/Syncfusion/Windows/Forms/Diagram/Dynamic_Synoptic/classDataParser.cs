@@ -574,10 +574,13 @@ namespace Syncfusion.Windows.Forms.Diagram.Dynamic_Synoptic
                     boSendIso2StateChange = true;
                 }
 
-                // The send flags are set before the swap and stay with their logical positions.
+                // The send flags are set before the swap and are swapped along with the states.
                 // After the swap, Iso_Type_1 and Iso_Type_2 describe the physical isolators.
                 if (gDpBbGrpNodesInfo[i32TieGrpIndex].boIsoSwapped == true)
                 {
+                    bool boTempSend = boSendIso1StateChange;
+                    boSendIso1StateChange = boSendIso2StateChange;
+                    boSendIso2StateChange = boTempSend;
                     teIsoState eTempIso;
                     eTempIso = eIso1State;
                     eIso1State = eIso2State;
