@@ -1212,9 +1212,14 @@ namespace Syncfusion.Windows.Forms.Diagram.Dynamic_Synoptic
             // The time of day in ms wraps at midnight, so tripLatchTime must come from the same
             // clock.
             double i64CurrentTime = DateTime.Now.TimeOfDay.TotalMilliseconds;
+            double dElapsedTime = i64CurrentTime - tripLatchTime;
+            if (dElapsedTime < 0)
+            {
+                dElapsedTime += TimeSpan.FromDays(1).TotalMilliseconds;
+            }
 			// For example, with a 2000 ms period and a change recorded at 10,000 ms, trip bits are
 			// frozen until after 12,000 ms.
-			if ((i64CurrentTime - tripLatchTime) > Communication.gTripLatchPeriod)
+			if (dElapsedTime > Communication.gTripLatchPeriod)
 			{
 				// Save current status
 				bool boPrev87BBTripStatus = zoneStatus.bo87BBTripStatus;
