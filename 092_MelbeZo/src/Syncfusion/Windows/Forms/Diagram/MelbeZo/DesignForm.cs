@@ -289,8 +289,14 @@ namespace Syncfusion.Windows.Forms.Diagram.MelbeZo
                 UnRegisterEventHandlers();
 
                 this.Scheme.Model.HistoryManager.Pause();
-                gSE.SnapBbLinkToGrid(Scheme);
-                this.Scheme.Model.HistoryManager.Resume();
+                try
+                {
+                    gSE.SnapBbLinkToGrid(Scheme);
+                }
+                finally
+                {
+                    this.Scheme.Model.HistoryManager.Resume();
+                }
                       
                 RegisterEventHandlers();
                 gSE.HandleDragAndDropEvent(Scheme);
@@ -298,6 +304,7 @@ namespace Syncfusion.Windows.Forms.Diagram.MelbeZo
             }
             catch (Exception)
             {
+                UnRegisterEventHandlers();
                 RegisterEventHandlers();
             }
         }
@@ -496,7 +503,7 @@ namespace Syncfusion.Windows.Forms.Diagram.MelbeZo
             Point ptScreen = this.cxtEditScheme.PointToScreen(new Point());
             // Translate point from screen co-ordinates to client co-ordinates
             Point ptClient = this.PointToClient(ptScreen);
-            PointF ptMouse = new PointF(ptClient.X, ptClient.Y);
+            PointF ptMouse = Scheme.Controller.MouseLocation;
             PasteSelectionAt(ptMouse);
         }
 
