@@ -424,12 +424,13 @@ namespace Syncfusion.Windows.Forms.Diagram.MelbeZo
                 UpdateP746ModeAndVtZone();
 
                 // When the synoptic update reports failure, the zone-status and alarm stages are
-                // skipped for this tick, but gGuiUpdateStatus is still reset because control
-                // returns to the caller through its catch path only on an exception; on this early
-                // return the flag stays false until the caller's catch runs, which it does not, so
-                // later ticks skip the update.
+                // skipped for this tick, and gGuiUpdateStatus is reset before this early return
+                // so later ticks still run the update.
                 if (!gDS.UpdateScheme(ActiveScheme))
+                {
+                    gGuiUpdateStatus = true;
                     return;
+                }
             }
             catch
             {
