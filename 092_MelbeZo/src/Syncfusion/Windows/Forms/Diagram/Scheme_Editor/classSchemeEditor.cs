@@ -255,7 +255,9 @@ namespace Syncfusion.Windows.Forms.Diagram.Scheme_Editor
                 // Unlike the margin and overlap rejections, no beep is produced here. The
                 // validation step has already shown its own message, or the user cancelled the
                 // dialog.
+                scheme.Model.HistoryManager.Pause();
                 scheme.Controller.Delete();
+                scheme.Model.HistoryManager.Resume();
                 return false;
             }
 
@@ -1733,9 +1735,9 @@ namespace Syncfusion.Windows.Forms.Diagram.Scheme_Editor
 
                 // prepare rectangle of current node size
                 SizeF szTestNewSize = new SizeF(nTestNode.Size.Width + evtArgs.Offset.Width, nTestNode.Size.Height + evtArgs.Offset.Height);
-                // The new rectangle is placed one full size up and to the left of the pin, not
-                // half a size. The test area therefore depends on where the pin lies.
-                PointF vNewTestNodePinPoint = new PointF(nTestNode.PinPoint.X - nTestNode.Size.Width, nTestNode.PinPoint.Y - nTestNode.Size.Height);
+                // The new rectangle starts at the node's current top-left corner, half a size up
+                // and to the left of the pin.
+                PointF vNewTestNodePinPoint = new PointF(nTestNode.PinPoint.X - nTestNode.Size.Width / 2, nTestNode.PinPoint.Y - nTestNode.Size.Height / 2);
 
                 RectangleF rTestNode = new RectangleF(vNewTestNodePinPoint,szTestNewSize);
 
