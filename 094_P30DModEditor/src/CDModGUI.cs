@@ -1508,7 +1508,10 @@ namespace P30DModEditor
                 // run for the current parameter before undo of a selection type.
                 for (int i = 0; i < m_lstTabItems.Count; i++)
                 {
-                    m_lstTabItems[i].setRegText(m_lstTabItems[i].strRegTextOrg); // reset value as it was during open time
+                    if (m_lstTabItems[i].strRegText != m_lstTabItems[i].strRegTextOrg)
+                    {
+                        m_lstTabItems[i].setRegText(m_lstTabItems[i].strRegTextOrg); // reset value as it was during open time
+                    }
                     int iTabIndex = m_lstTabItems[i].iTabIndex;
 
                     STabItemsOnChange TabItem = listTabItemsOnChange[iTabIndex];
