@@ -160,12 +160,11 @@ namespace P30DModEditor
 			Cursor.Current = Cursors.WaitCursor;
 
 			string strUsage;
-			int iNrOfWorksheets = 1;
+			int iNrOfWorksheets = _getInfo( "NrOfWorkSheets", 0 ).Number;
 
 			if( showProgressbarForPrint )
 			{
-				// Only asked for when the progress bar is on; otherwise one worksheet is built
-				// regardless of what the callback would report for NrOfWorkSheets.
+				// The progress bar title is only asked for when the progress bar is on.
 				strUsage			= _getInfo( "ProgressbarTitleWorkSheet", 0 ).Text;
 				iNrOfWorksheets	= _getInfo( "NrOfWorkSheets", 0 ).Number;
 				startProgressBar( iNrOfWorksheets, m_frmParent, strUsage );
