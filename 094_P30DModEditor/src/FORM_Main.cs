@@ -383,7 +383,7 @@ namespace P30DModEditor
             "\n" + saveFileDialog1.FileName, LocRM.GetString("MSGInfo"));
       }
 
-      string strOutFile = "";
+      string strOutFile = saveFileDialog1.FileName;
       if (Result != DialogResult.OK)
       {
         // A plain Save asks only for a folder and always uses the name from strOutName plus
