@@ -85,8 +85,9 @@ namespace LANRATEC.Tools.PreferencesUpdater.Actions
             }
             catch(Exception ex)
             {
-                // After an exception the remaining directories are skipped, yet all is not
-                // cleared, so the method can still return true.
+                // After an exception the remaining directories are skipped and all is
+                // cleared, so the method returns false.
+                all = false;
                 ProgramLog.Error(string.Format("A problem occured during preferences delete process. Exception message: {0}, exception type: {1}.",
                     ex.Message, ex.GetType().ToString()));
             }
