@@ -38,8 +38,9 @@ namespace LANRATEC.Tools.PreferencesUpdater.Actions
             }
             catch(Exception ex)
             {
-                // Unlike the backup action, an exception here does not clear all, so the method
-                // can still return true.
+                // As in the backup action, an exception here clears all, so the method
+                // returns false.
+                all = false;
                 ProgramLog.Error(string.Format("A problem occured during restore. Exception message: {0}, exception type: {1}.",
                     ex.Message, ex.GetType().ToString()));
             }
