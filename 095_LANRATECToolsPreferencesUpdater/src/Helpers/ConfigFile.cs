@@ -188,8 +188,8 @@ namespace LANRATEC.Tools.PreferencesUpdater.Helpers
 									return true;
 								break;
 							
-							// The directory object is added to the list only when its end tag is
-							// seen; a self-closing directory element is never added.
+							// The directory object is added to the list when its end tag is
+							// seen, or at once for a self-closing directory element.
 							case ConfigTags.TagNodeDir:
 								string dirAppPath = GetStringAttr(reader, ConfigTags.TagAttrAppPath);
 								string dirPreRebrAppPath = GetStringAttr(reader, ConfigTags.TagAttrPreRebrAppPath);
@@ -200,6 +200,8 @@ namespace LANRATEC.Tools.PreferencesUpdater.Helpers
 									dirAppPath, dirPreRebrAppPath, dirBackupPath, dirDebrandedAppPath);
 								
 								reader.MoveToElement();
+								if (reader.IsEmptyElement)
+									directoriesList.Add(configItem);
 								break;
 							
 							case ConfigTags.TagNodeIgnoredFile:
