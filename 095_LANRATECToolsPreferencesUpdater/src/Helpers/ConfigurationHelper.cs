@@ -90,20 +90,24 @@ namespace LANRATEC.Tools.PreferencesUpdater.Helpers
 			
 			// Finds "\<current user>\"; for example "C:\Users\me\AppData\Roaming" with username
 			// "bob" becomes "C:\Users\bob\AppData\Roaming".
+			string userFolder = Path.GetFileName(Environment.GetEnvironmentVariable("USERPROFILE") ?? string.Empty);
+			if (string.IsNullOrEmpty(userFolder))
+				userFolder = Environment.UserName;
 			int iPos = path.IndexOf(
-				string.Format("{0}{1}{0}", Path.DirectorySeparatorChar, Environment.UserName));
+				string.Format("{0}{1}{0}", Path.DirectorySeparatorChar, userFolder),
+				StringComparison.OrdinalIgnoreCase);
 			
 			if (iPos < 0)
 			{
 				ProgramLog.Warn(string.Format(
-					"Unable to find index of '{0}' in '{1}'.", Environment.UserName, path));
+					"Unable to find index of '{0}' in '{1}'.", userFolder, path));
 				// Empty rather than the original path, so a later placeholder expansion yields a
 				// relative path.
 				return string.Empty;
 			}
 			string rootFolder = path.Substring(0, iPos);
 			// The +2 skips both separators around the name.
-			string subFolder = path.Substring(iPos + Environment.UserName.Length + 2);
+			string subFolder = path.Substring(iPos + userFolder.Length + 2);
 			return Path.Combine(Path.Combine(rootFolder, username), subFolder);
 		}
 		
