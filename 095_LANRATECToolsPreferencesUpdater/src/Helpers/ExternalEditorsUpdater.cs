@@ -252,9 +252,14 @@ namespace LANRATEC.Tools.PreferencesUpdater.Helpers
         private void AddEditor(XmlNodeList editorNodes, ConfigurationEditor edConf, XmlDocument xmlDoc)
         {
             XmlNode newEditorNode = xmlDoc.CreateElement(TagNodeEditor);
-            // New editors are appended under the parent of the first existing editor, so at least
-            // one editor node has to exist.
-            editorNodes[0].ParentNode.AppendChild(newEditorNode);
+            // New editors are appended under the editors node, which has to exist.
+            XmlNode editorsParentNode = xmlDoc.DocumentElement.SelectSingleNode(string.Format("/{0}/{1}", TagNodeFilesManager, TagNodeEditors));
+            if (editorsParentNode == null)
+            {
+                ProgramLog.Error(string.Format("Node '/{0}/{1}' has not been found. Editor '{2}' not added.", TagNodeFilesManager, TagNodeEditors, edConf.EditorId));
+                return;
+            }
+            editorsParentNode.AppendChild(newEditorNode);
 
             XmlNode newNameNode = xmlDoc.CreateElement(AttrName);
             newNameNode.InnerText = edConf.Name;
@@ -288,7 +293,7 @@ namespace LANRATEC.Tools.PreferencesUpdater.Helpers
             // The order is the parent's child count taken after the append. For example, with 5
             // editors already present the new node becomes the sixth child and gets order "6".
             // Non-element children such as comments also count toward this number.
-            attributeOrder.InnerText = string.Format("{0}", editorNodes[0].ParentNode.ChildNodes.Count);
+            attributeOrder.InnerText = string.Format("{0}", editorsParentNode.ChildNodes.Count);
             newEditorNode.Attributes.Append(attributeOrder);
 
             XmlAttribute attributeId = xmlDoc.CreateAttribute(AttrID);
