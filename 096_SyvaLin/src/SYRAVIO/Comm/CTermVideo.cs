@@ -269,8 +269,8 @@ namespace SYRAVIO.Comm
                         c = m_ScreenLeft;
                         if ( bScroll == false )
                             break;
-                        // DoScroll shifts rows up but leaves the bottom row unchanged, so the
-                        // following characters overwrite it from column left.
+                        // DoScroll shifts rows up and blanks the bottom row, so the
+                        // following characters fill it from column left.
                         DoScroll();
                     }
                 }
@@ -463,14 +463,17 @@ namespace SYRAVIO.Comm
             int r, c;
             lock ( m_Lock )
             {
-                // Unlike ScrollUp, this leaves the bottom row holding its old content for the
-                // caller to overwrite.
+                // Like ScrollUp, this blanks the bottom row for the caller to write into.
                 for ( r = m_ScreenTop; r < m_ScreenBottom; r ++ )
                 {
                     for ( c = m_ScreenLeft; c <= m_ScreenRight; c ++ )
                     {
                         m_scr[ r, c ] = m_scr[ r + 1, c ];
                     }
+                }
+                for ( c = m_ScreenLeft; c <= m_ScreenRight; c ++ )
+                {
+                    m_scr[ m_ScreenBottom, c ] = m_VideoFillChar;
                 }
                 RefresScreen();
             }
@@ -484,11 +487,16 @@ namespace SYRAVIO.Comm
             if ( bClearAll == true )
             {
                 int xx, yy;
-                // The cursor position is saved because ClrScr does not keep it. ClrScr ignores the
-                // cursor and clears the whole screen.
+                // The cursor position is saved because clearing the rows below moves it. Only the
+                // cursor line from the cursor onward and the rows below it are cleared.
                 yy = this.WhereY;
                 xx = this.WhereX;
-                this.ClrScr();
+                this.ClrEol();
+                for ( int r = yy + 1; r <= m_ScreenBottom; r ++ )
+                {
+                    this.GotoXY( m_ScreenLeft, r );
+                    this.ClrEol();
+                }
                 this.GotoXY( xx, yy );
             }
             else
@@ -669,7 +677,10 @@ namespace SYRAVIO.Comm
         private void ANSI_DeleteChar( ref SuperCom.TSCRPOS ScrPos, short nCount )
         {
             GotoXY( ScrPos.X + 1, ScrPos.Y + 1 );
-            WriteChar( 'S' );
+            for ( int x = 0;  x < nCount; x ++ )
+            {
+                CharDelete();
+            }
         }
 
         private void ANSI_DeleteLine( ref SuperCom.TSCRPOS ScrPos, short nCount )
