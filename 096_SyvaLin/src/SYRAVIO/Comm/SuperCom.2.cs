@@ -431,8 +431,8 @@ namespace SYRAVIO.Comm
             // leaves the buffer all zero, the same as an empty name.
             byte[] Buffer = new byte[512];
 
-            // Uses ASCII despite the name, so non-ASCII characters in the path become '?'.
-            System.Text.Encoding WinAnsi = System.Text.Encoding.ASCII;
+            // Uses FileNameEncoding, falling back to ASCII when it is null.
+            System.Text.Encoding WinAnsi = SuperCom.FileNameEncoding ?? System.Text.Encoding.ASCII;
 
             if (strFilePathName.Length > 0)
             {
