@@ -1041,8 +1041,9 @@ namespace SYRAVIO.Comm {
 			// if so, attempt resubscription
 			if (m_eventHandler!=null)
 			{
-				// Calling ReConnectEvent again adds the same handler a second time, so it then
-				// runs twice for each packet.
+				// Any earlier copy is removed first, so calling ReConnectEvent again leaves the
+				// handler subscribed once.
+				m_OnEvent -= m_eventHandler;
 				m_OnEvent += m_eventHandler;
 			}
 		}
