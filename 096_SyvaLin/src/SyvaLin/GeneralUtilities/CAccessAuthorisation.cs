@@ -62,6 +62,7 @@ namespace SyvaLin.GeneralUtilities
             if (String.IsNullOrEmpty(strFolder)) { return bResult; } // empty path - report, do nothing
             Char[] delimiter = "/".ToCharArray();
             if (strFolder.Substring(0, 1) == "/") { strFolder = strFolder.Remove(0, 1); }
+            strFolder = strFolder.TrimEnd('/');
             string[] folderList = strFolder.Split(delimiter);
             //
             if (folderList.Count() > 1)                     // check access rights, done inside AccessToPathAllowed
