@@ -84,7 +84,7 @@ namespace SyvaLin.GeneralUtilities
             if ((strDevType.Length == 5) && Char.IsLetter(strDevType[0]) && Char.IsLetter(strDevType[1]))
             {
                 // invalid format without ' ' leading digits (if present)
-                strDevType = strDevType.Insert(3, " ");
+                strDevType = strDevType.Insert(2, " ");
                 strDevTypeHdrFormat = strDevType;
             }
 
