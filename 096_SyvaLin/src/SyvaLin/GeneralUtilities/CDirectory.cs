@@ -43,7 +43,7 @@ namespace SyvaLin.GeneralUtilities
             int stringLength = _strPath.Length;
             int dirLength = splittedDirectory[newIndex].Length;
             // With one segment, e.g. "/a", this gives "", not "/".
-            string tempWD = _strPath.Substring(0, stringLength - dirLength - 1);
+            string tempWD = _strPath.Substring(0, Math.Max(0, stringLength - dirLength - 1));
 
             _strPath = tempWD;
         }
