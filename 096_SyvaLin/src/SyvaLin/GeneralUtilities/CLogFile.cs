@@ -388,6 +388,10 @@ namespace SyvaLin.GeneralUtilities
             m_LocResultMsg.iValue = (int)CRJVResources.SUCCESS;
             try
             {
+                if (string.Equals(Path.GetFullPath(strNewLogFileSpec), Path.GetFullPath(m_LogFileSpec), StringComparison.Ordinal))
+                {
+                    return;
+                }
                 if (File.Exists(strNewLogFileSpec))
                 {
                     File.Delete(strNewLogFileSpec);
