@@ -123,7 +123,7 @@ namespace SyvaLin.GeneralUtilities
                         && (((int)CountryCodesArray.GetValue(ix2)) != 0))
             {
             }
-            if (ix2 >= iMaxNr)
+            if (ix2 >= iMaxNr - 1)
             {
                 return strModName;          // identification of counter code failed
             }
