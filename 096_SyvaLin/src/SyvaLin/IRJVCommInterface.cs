@@ -355,10 +355,10 @@ namespace SyvaLin
         int SFTPDisconnect();
         int SFTPgetConnectionState();
         /// <summary>
-        /// Unlike setCallbackProgressFunc, this marks the pointer as a FunctionPtr, so the interop
-        /// layer treats it as an unmanaged function pointer for SFTP progress.
+        /// Like setCallbackProgressFunc, this passes the unmanaged function pointer for SFTP
+        /// progress as a pointer-sized integer.
         /// </summary>
-        int setSFTPCallbackProgressFunc([MarshalAs(UnmanagedType.FunctionPtr)] IntPtr FuncPtrProgress);
+        int setSFTPCallbackProgressFunc([MarshalAs(UnmanagedType.SysInt)] IntPtr FuncPtrProgress);
 
         /// <summary>
         /// deleteDeviceIDFile and extractDeviceIDFile manage the local device ID file whose path
