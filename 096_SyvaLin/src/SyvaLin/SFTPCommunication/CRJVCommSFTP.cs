@@ -352,15 +352,18 @@ namespace SyvaLin.SFTPCommunication
             catch (EElSFTPError ex)
             {
                 Log(ex.ErrorCode, ex.Message);
+                throw;
             }
             catch (EElSocketError ex)
             {
                 Log(ex.ErrorCode, "SocketError: " + ex.Message);
+                throw;
             }
             catch (Exception ex)
             {
                 Log(1016, "Download: Sending file failed: " + ex.Message);
                 Log(-1016, ex.Message);
+                throw;
             }
         }
 
@@ -376,18 +379,18 @@ namespace SyvaLin.SFTPCommunication
             catch (EElSFTPError ex)
             {
                 Log(ex.ErrorCode, ex.Message);
-                return;
+                throw;
             }
             catch (EElSocketError ex)
             {
                 Log(ex.ErrorCode, "SocketError: " + ex.Message);
-                return;
+                throw;
             }
             catch (Exception ex)
             {
                 Log(1016, "Upload: UploadFile file failed: " + ex.Message);
                 Log(-1016, ex.Message);
-                return;
+                throw;
             }
 
             ElSftpFileAttributes = new TElSftpFileAttributes();
@@ -481,6 +484,13 @@ namespace SyvaLin.SFTPCommunication
             {
                 int iResult = -1026;
                 strMsg = Resource1.IDM_E_PARAMOUTOFRANGE;
+                Log(iResult, strMsg);
+                return iResult;
+            }
+            catch (System.FormatException)
+            {
+                int iResult = -1002;
+                strMsg = Resource1.IDM_E_IPADDRFORMATERROR;
                 Log(iResult, strMsg);
                 return iResult;
             }
@@ -1002,7 +1012,7 @@ namespace SyvaLin.SFTPCommunication
             }
             if (!strCurrentDir.EndsWith(@"/"))
             {
-                strCurrentDir = strCurrentDir.Remove(strCurrentDir.Length-1);
+                strCurrentDir += @"/";
             }
             m_CurrentDir.Path = strCurrentDir;
         }
@@ -1248,7 +1258,9 @@ namespace SyvaLin.SFTPCommunication
                     strTerminationFileSpec = m_CommandFile.getTerminationFileSpec();
                     if (!String.IsNullOrEmpty(strTerminationFileSpec))
                     {
-                        iResult = DownloadFileSftp(strTerminationFileSpec, "comm_terminated");
+                        int iTermResult = DownloadFileSftp(strTerminationFileSpec, "comm_terminated");
+                        if (iResult == 0)
+                            iResult = iTermResult;
                     }
                     else
                         return (iResult = -1028);
