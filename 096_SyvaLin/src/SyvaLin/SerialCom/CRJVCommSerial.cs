@@ -2094,6 +2094,7 @@ namespace SyvaLin.SerialCom
 
         if (m_iItem >= m_ActiveFolderList.Count())
         {
+          strItem = "";
           break;
         }
 
@@ -2489,9 +2490,9 @@ namespace SyvaLin.SerialCom
       //- type
       //-------
       FileData.strAttributes = StrSpl[0];
-      // The size is counted from the end, so extra fields at the start do not shift it. In a line
-      // with 8 fields, index 3 is the size.
-      FileData.strFileSize = StrSpl[iCount - 5];
+      // The size is taken from a fixed position, so extra fields from a name with spaces do not
+      // shift it. Index 3 is the size.
+      FileData.strFileSize = StrSpl[3];
       FileData.strFileType = "ftUndefined";
       switch (FileData.strAttributes.Substring(0, 1))
       {
@@ -2520,8 +2521,8 @@ namespace SyvaLin.SerialCom
 
     /// <summary>
     /// Listings show the time for recent files and the year for older ones. When a time is shown,
-    /// the year is guessed as the current year from July on, or the year six months back in January
-    /// to June. Unparseable dates give "00.00.0000" and "00:00".
+    /// the year is guessed as the current year, or the previous year if that date would lie in the
+    /// future. Unparseable dates give "00.00.0000" and "00:00".
     /// </summary>
     private TDateTime buildFileTime(string strDay, string strMonth, string strYearTime)
     {
@@ -2533,14 +2534,11 @@ namespace SyvaLin.SerialCom
       if (strYearTime.IndexOf(":") > 0)
       {
         DateTime d = DateTime.Now.AddMonths(-6);
-        if( DateTime.Now.Month > 6 )
+        strYear = DateTime.Now.Year.ToString();
+        DateTime dCheck;
+        if (DateTime.TryParse(strDay + strMonth + strYear, out dCheck) && (dCheck > DateTime.Now))
         {
-          strYear = DateTime.Now.Year.ToString();
-        }
-        else
-        {
-          d = DateTime.Now.AddMonths(-6);
-          strYear = d.Year.ToString();
+          strYear = DateTime.Now.AddYears(-1).Year.ToString();
         }
 
         strTime = strYearTime;
