@@ -66,10 +66,9 @@ namespace SyvaLin.Utils
                     var fileToSave = new FileInfo(oriFileOrPath);
                     var newPath = Path.Combine(defaultPath, fileToSave.Name);
                     File.Copy(oriFileOrPath, newPath);
-                    // defaultPath is repointed at the copied file, so a later
-                    // DeleteDefaultDirectory would target that file's path rather than the folder
-                    // it created.
-                    defaultPath = newPath;
+                    // defaultPath keeps pointing at the folder, so a later
+                    // DeleteDefaultDirectory targets the folder it created.
+                    return newPath;
                 }
             }
             catch (Exception)
@@ -111,7 +110,7 @@ namespace SyvaLin.Utils
                 }
                 if (createdCalvitec)
                 {
-                    if (defaultPath.Trim() != "")
+                    if (defaultPath.Trim() != "" && Directory.Exists(defaultPath))
                     {
                         Directory.Delete(defaultPath);
                     }                           
