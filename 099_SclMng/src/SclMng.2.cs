@@ -322,7 +322,7 @@ namespace SclMng
             //2) Use the local variables (version, reference, friendlyName) to extract the first plugin matching the input parameters
             if (canProceed || version != null)
             {
-                if (success)
+                if (success && TrUpPlugins != null)
                 {
                     if (!SclTransformationPluginReference.IsReference(trStrDomainOrName, out reference))
                     {
