@@ -25,9 +25,17 @@ namespace SclMng
 
                 foreach (string dll in dlls)
                 {
-                    // GetAssemblyName throws for a matching file that isn't a managed assembly,
-                    // and this call is outside the try below.
-                    AssemblyName an = AssemblyName.GetAssemblyName(dll);
+                    // GetAssemblyName throws for a matching file that isn't a managed assembly;
+                    // such files are skipped.
+                    AssemblyName an;
+                    try
+                    {
+                        an = AssemblyName.GetAssemblyName(dll);
+                    }
+                    catch (BadImageFormatException)
+                    {
+                        continue;
+                    }
                     Assembly assembly = Assembly.Load(an);
                     assemblies.Add(assembly);
                 }
@@ -403,21 +411,23 @@ namespace SclMng
                     // In the API pass, a transformation already listed in this IED's tool entries
                     // stops the IED with false. That false also ends the whole run in Execute2, so
                     // no document is returned.
-                    if (updateOnceOnly && (updateToolsStrList != null) && updateToolsStrList.Contains(sclTransformation.GetPluginFormatReference()))
+                    if (updateOnceOnly && (updateToolsStrList != null) && updateToolsStrList.Contains(sclTransformation.FormatReference()))
                     {
                         ret = false;
                         break;
                     }
 
-                    ret = SclMng.LaunchTransformationUpdatePlugin(ied, isFirst, isLast, sclTransformation, origin, out changeDetected);
+                    bool trChangeDetected;
+                    ret = SclMng.LaunchTransformationUpdatePlugin(ied, isFirst, isLast, sclTransformation, origin, out trChangeDetected);
 
                     if (!ret)
                     {
                         break;
                     }
 
-                    if (changeDetected)
+                    if (trChangeDetected)
                     {
+                        changeDetected = true;
                         // The last argument is true only for the API origin, so API-added entries
                         // are recorded differently from re-run internal ones.
                         isclRoot.UpdateToolsInfo(ied, sclTransformation.FormatReference(), updateOnceOnly);
