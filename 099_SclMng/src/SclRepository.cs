@@ -243,15 +243,14 @@ namespace SclMng
             // An unknown type string maps to INVALID and yields an empty list.
             SclDef.SCL_ENTITY scl_type = SclRoot.GeSclType(type);
             
-            List<string> names = this.GetSclNameList(scl_type);
+            List<string> names = SclFileInfoD.Where(e => e.Value.fileType == scl_type).Select(e => e.Key).ToList();
 
             if (scl_type != SclDef.SCL_ENTITY.INVALID)
             {
                 foreach (string name in names)
                 {
                     SclFileInfo sclFileInfo = this.GetSclFileInfo(name);
-                    // Looking up by Name returns the unsuffixed entry, which may hold another file
-                    // type, so the type is checked again.
+                    // Looking up by key returns the catalogued entry; the type is checked again.
                     if (sclFileInfo.fileType == scl_type)
                     {
                         l.Add(sclFileInfo);
