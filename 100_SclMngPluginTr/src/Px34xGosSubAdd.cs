@@ -180,6 +180,11 @@ namespace SclMng.Plugin.Tr
             // POSITION_AFTER insertion.
             foreach (SclElement sclElement in sclElements)
             {
+                string newId = (string)sclElement.GetXElement().Attribute("id");
+                if (dtt.GetLNodeTypes().Any(t => (string)t.GetXElement().Attribute("id") == newId))
+                {
+                    continue;
+                }
                 // Last() throws if the templates hold no LNodeType, so the file needs at least one
                 // before this runs.
                 dtt.AddLNodeType(sclElement.GetXElement(), lNodeTypeParent, SclElement.SclPosition.SELEM_POSITION_AFTER, null);
