@@ -257,8 +257,12 @@ namespace JaldeMex.SoftwareUpdate.ViewModels.TabUpdates
 
         private void Install()
         {
-            // RunWorkerAsync throws if the worker is still busy; the Idle check in CanStartInstall
-            // is what normally prevents a second start.
+            // RunWorkerAsync throws if the worker is still busy, and CanStartInstall stays true
+            // until the download has started, so a second start in that time is ignored.
+            if (worker.IsBusy)
+            {
+                return;
+            }
             worker.RunWorkerAsync();
         }
 
@@ -285,7 +289,7 @@ namespace JaldeMex.SoftwareUpdate.ViewModels.TabUpdates
                 if (startResult == StartDownloadResult.Success)
                 {
                     // The progress handler is attached only after a successful start, and is
-                    // detached only on FinishedInstalling or DownloadFinished.
+                    // detached on FinishedInstalling, FinishedInstallingWithError or DownloadFinished.
                     CurrentState = ForcedUpdateState.WorkerStarted;
                     ForcedUpdate.DownloadProgress += ForcedOnDownloadProgress;
                 }
@@ -386,8 +390,10 @@ namespace JaldeMex.SoftwareUpdate.ViewModels.TabUpdates
                     }
                 case DownloadStage.FinishedInstallingWithError:
                     {
+                        ForcedUpdate.DownloadProgress -= ForcedOnDownloadProgress;
                         UpdateManagerPersistent.SetLastSuccessfulDownloadPath(this.ForcedUpdate, String.Empty);
                         UpdateManagerPersistent.Save();
+                        CurrentState = ForcedUpdateState.Idle;
                         if (eventArgs.Exc != null)
                         {
                             if (!hasStoppedOnError)
