@@ -404,7 +404,8 @@ namespace Studio.Forms.Main
             int i = dp.ActiveContent == null ? 0 : dp.Contents.IndexOf(dp.ActiveContent);
 
             bool hidden = true;
-            while (hidden)
+            int remaining = dp.Contents.Count;
+            while (hidden && remaining-- > 0)
             {
                 if (backward)
                     i = (i + dp.Contents.Count - 1) % dp.Contents.Count;
