@@ -1065,6 +1065,8 @@ namespace IEC103DotNetDriver.Bridge
                 {
                     item.on = Iec103Bool_t.Iec103BOOL_FALSE;
                 }
+
+                valueSink.dpBitStream.bits[i] = item;
             }
 
             return (int) 0;
@@ -2761,9 +2763,8 @@ namespace IEC103DotNetDriver.Bridge
                 return (int) -2;
             }
 
-            // getGroup is dereferenced directly here, and an id it maps to a different group
-            // returns -4.
-            if (f.getGroup(lGroupId).id != lGroupId)
+            // An unknown group id, or an id that getGroup maps to a different group, returns -4.
+            if (null == f.getGroup(lGroupId) || f.getGroup(lGroupId).id != lGroupId)
             {
                 return (int) -4;
             }
