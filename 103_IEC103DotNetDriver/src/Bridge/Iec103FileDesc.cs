@@ -157,6 +157,7 @@ namespace IEC103DotNetDriver.Bridge
         internal void fillGroupList()
         {
             deleteGroupListContents();
+            mSettings.Clear();
 
             P6DMOD model = doc.GetDataModel();
             uint ix = 0;
