@@ -148,10 +148,9 @@ namespace IEC103DotNetDriver
 		string[] MCL_Data5List29 = { "255.255", "108.120", "108.121", "108.122", "255.255", "255.255", "255.255", "108.123",
 										"255.255", "255.255", "108.125", "255.255", string.Empty };
 		/// <summary>
-		/// Its second entry repeats "108.001" where the pattern of the other lists would give
-		/// "108.131".
+		/// Its entries follow the same pattern as the other lists.
 		/// </summary>
-		string[] MCL_Data5List30 = { "255.255", "108.130", "108.001", "108.132", "255.255", "255.255", "255.255", "108.133",
+		string[] MCL_Data5List30 = { "255.255", "108.130", "108.131", "108.132", "255.255", "255.255", "255.255", "108.133",
 										"255.255", "255.255", "108.135", "255.255", string.Empty };
 		string[] MCL_Data5List31 = { "255.255", "108.140", "108.141", "108.142", "255.255", "255.255", "255.255", "108.143",
 										"255.255", "255.255", "108.145", "255.255", string.Empty };
@@ -391,10 +390,11 @@ namespace IEC103DotNetDriver
 
 								bAnzInputs = (byte)atoi(szData);
 
-								// w is reset but the file position is not, so the group records
-								// that follow are read from where the scan stopped, while w counts
-								// again from the block start.
+								// w and the file position are both reset to the block start, so
+								// the group records are read again from there.
 								w = z;    // Blockanfang wieder herstellen
+								binFile.rewind();
+								binFile.setFilePos(w);
 								break;
 							default:
 								break;
@@ -410,13 +410,16 @@ namespace IEC103DotNetDriver
 						// below has run once more for the current group.
 						w = p;
 						break;
-					// Any byte that is not a marker is treated as the start of a data record: the
-					// read is undone by seeking back one byte so the record header is read whole
-					// by the group switch below.
+					// Inside a known group, any byte that is not a marker is treated as the start
+					// of a data record: the read is undone by seeking back one byte so the record
+					// header is read whole by the group switch below. Otherwise the byte is skipped.
 					default:
-						binFile.rewind();
-						w--;
-						binFile.setFilePos(w);
+						if (bGruppenId >= DATAGROUP01 && bGruppenId <= DATAGROUP06)
+						{
+							binFile.rewind();
+							w--;
+							binFile.setFilePos(w);
+						}
 						break;
 				}
 
