@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
+using System.Globalization;
 using System.Linq;
 using System.Text;
 using System.Xml.Linq;
@@ -125,10 +126,10 @@ namespace SclMng.Core
 
             GSE gse = GetGSE();
 
-            // int.Parse throws on a missing or non-decimal confRev or APPID. Those cases reach the
-            // caller as an exception, not as false.
+            // int.Parse throws on a missing or non-decimal confRev, or a missing or non-hexadecimal
+            // APPID. Those cases reach the caller as an exception, not as false.
             if (gse != null && GetXElement().Attribute(SclDef.SCL_A_datSet) != null && SclAdatSet != "" &&
-                int.Parse(SclAconfRev) > 0 && int.Parse(gse.GetAddress().GetP(SclDef.SCL_V_ConnectedAP_GSE_AddressP_type_APPID, out p)) > 0)
+                int.Parse(SclAconfRev) > 0 && int.Parse(gse.GetAddress().GetP(SclDef.SCL_V_ConnectedAP_GSE_AddressP_type_APPID, out p), NumberStyles.HexNumber) > 0)
                 configured = true;
 
             return configured;
