@@ -66,7 +66,7 @@ namespace SclMng.Core
                         new XAttribute(SclDef.SCL_A_type, type));
                 // The new P is created with only its type attribute. Its value is set below
                 // through the change-tracked SetValue.
-                foundP = P.CreateAndAddToList(this, node, Ps);
+                foundP = P.CreateAndAddToList(this, node, Ps, true);
             }
 
             if(foundP != null)
