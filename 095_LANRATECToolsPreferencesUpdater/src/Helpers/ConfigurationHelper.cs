@@ -125,13 +125,17 @@ namespace LANRATEC.Tools.PreferencesUpdater.Helpers
 			if (string.IsNullOrEmpty(path))
 				return new string[0];
 			
+			string userFolder = Path.GetFileName(Environment.GetEnvironmentVariable("USERPROFILE") ?? string.Empty);
+			if (string.IsNullOrEmpty(userFolder))
+				userFolder = Environment.UserName;
 			int iPos = path.IndexOf(
-				string.Format("{0}{1}{0}", Path.DirectorySeparatorChar, Environment.UserName));
+				string.Format("{0}{1}{0}", Path.DirectorySeparatorChar, userFolder),
+				StringComparison.OrdinalIgnoreCase);
 			
 			if (iPos < 0)
 			{
 				ProgramLog.Warn(string.Format(
-					"Unable to find index of '{0}' in '{1}'.", Environment.UserName, path));
+					"Unable to find index of '{0}' in '{1}'.", userFolder, path));
 				return new string[0];
 			}
 			string rootFolder = path.Substring(0, iPos);
