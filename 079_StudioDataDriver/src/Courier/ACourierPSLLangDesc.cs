@@ -39,8 +39,14 @@ namespace Studio.Data.Driver.Courier
             if (!this.IsLoaded)
             {
                 Monitor.Enter(this);
-                this.LoadProperties();
-                Monitor.Exit(this);
+                try
+                {
+                    this.LoadProperties();
+                }
+                finally
+                {
+                    Monitor.Exit(this);
+                }
             }
         }
 
@@ -49,9 +55,15 @@ namespace Studio.Data.Driver.Courier
             // The flag is cleared before the fetch, so a failed fetch leaves the entry unloaded.
             this.IsLoaded = false;
             Monitor.Enter(this);
-            this.m_sHeaderDescription = this.GetHeaderDescription();
-            this.IsLoaded = true;
-            Monitor.Exit(this);
+            try
+            {
+                this.m_sHeaderDescription = this.GetHeaderDescription();
+                this.IsLoaded = true;
+            }
+            finally
+            {
+                Monitor.Exit(this);
+            }
         }
 
         protected unsafe string GetHeaderDescription()
