@@ -50,7 +50,7 @@ namespace TORVATRA.WindowsService
         {
             Trace.WriteLine("OnStart method executed", "SEDMMWinService");
 
-            ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls;
+            ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls | SecurityProtocolType.Tls11 | SecurityProtocolType.Tls12;
 
             this.InitializeChannel();
             this.InitializeDirectory();
