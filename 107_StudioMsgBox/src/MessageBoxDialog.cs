@@ -121,6 +121,7 @@ namespace Studio.MsgBox
 
         private MessageBoxDialog(Form ownerForm)
         {
+            this.Owner = ownerForm;
             this.SetStyle(ControlStyles.CacheText, true);
             // InitializeComponent must run first, because the defaults go through setters that
             // touch the controls.
@@ -686,11 +687,10 @@ namespace Studio.MsgBox
 
         private void UpdateDefaultButtons()
         {
-            // The index follows the order buttons were added to the table's Controls collection
-            // (Cancel, Retry, OK, Yes, No, Ignore, Abort), not their column order. So for
-            // YesNoCancel the visible list is [Cancel, Yes, No] and Button1 focuses Cancel. A
-            // default button beyond the visible count leaves focus where it is.
+            // The index follows the buttons' column order in the table. A default button beyond
+            // the visible count leaves focus where it is.
             Button[] buttons = GetVisibleButtons();
+            Array.Sort(buttons, (a, b) => mButtonsTableLayoutPanel.GetColumn(a).CompareTo(mButtonsTableLayoutPanel.GetColumn(b)));
 
             switch (MBDefaultButton)
             {
