@@ -57,6 +57,57 @@ namespace SclMng.Tests
         }
 
         [Fact]
+        public void TrWritesTheFileWhenOnlyAnEarlierTransformationOfTheChainChangesIt()
+        {
+            // No LNodeType carries iedType, so Attr_iedTypeDel, the last of the chain, changes nothing.
+            string input = SclFiles.Write(folder, "ied1.cid", SclFiles.Ied.Replace(@" iedType=""P443""", ""));
+            string outputFolder = Path.Combine(folder, "out");
+            Directory.CreateDirectory(outputFolder);
+
+            Assert.Equal(0, Run(out _, "tr", input, "-T", "ConfigVersionUpdt:1.0:Value=B,Attr_iedTypeDel", "-o", outputFolder, "-r", folder, "-p", PluginsFolder));
+
+            Assert.Equal("1.0B", (string)XDocument.Load(Path.Combine(outputFolder, "ied1.cid")).Root.Element(Scl + "IED").Attribute("configVersion"));
+        }
+
+        [Fact]
+        public void TrTemplateAddWritesTheAddressParametersTheFileLacks()
+        {
+            const string communication = @"  <Communication>
+    <SubNetwork name=""NET1"" type=""8-MMS"">
+      <ConnectedAP iedName=""IED1"" apName=""AP1""><Address><P type=""IP"">10.0.0.5</P></Address></ConnectedAP>
+    </SubNetwork>
+  </Communication>
+";
+            string input = SclFiles.Write(folder, "ied1.cid", SclFiles.Ied.Replace("  <IED ", communication + "  <IED "));
+            string outputFolder = Path.Combine(folder, "out");
+            Directory.CreateDirectory(outputFolder);
+
+            Assert.Equal(0, Run(out _, "tr", input, "-T", "Px34xCBTemplateAdd", "-o", outputFolder, "-r", folder, "-p", PluginsFolder));
+
+            XElement address = XDocument.Load(Path.Combine(outputFolder, "ied1.cid")).Descendants(Scl + "ConnectedAP").Single().Element(Scl + "Address");
+            Assert.Equal("0.0.0.0", (string)address.Elements(Scl + "P").Single(p => (string)p.Attribute("type") == "IP"));
+            Assert.Equal("0.0.0.0", (string)address.Elements(Scl + "P").Single(p => (string)p.Attribute("type") == "IP-GATEWAY"));
+        }
+
+        [Fact]
+        public void TrLeavesAnEdition1IedWithoutMclVersionAlone()
+        {
+            // An edition 1 file (no SCL version) whose IED carries no FennoZa-MCLVersion private.
+            string input = SclFiles.Write(folder, "ied1.cid", SclFiles.Ied.Replace(@" version=""2007"" revision=""B""", ""));
+            string outputFolder = Path.Combine(folder, "out");
+            Directory.CreateDirectory(outputFolder);
+
+            Assert.Equal(0, Run(out _, "tr", input, "-T", "Px34xAp:1.1:SbusAp=NoRed", "-o", outputFolder, "-r", folder, "-p", PluginsFolder));
+        }
+
+        [Fact]
+        public void ABadCommandLineEndsWithFailure()
+        {
+            // "tr" without its input file
+            Assert.Equal(1, Run(out _, "tr", "-p", PluginsFolder));
+        }
+
+        [Fact]
         public void TrRefusesAnUnknownTransformation()
         {
             string input = SclFiles.Write(folder, "ied1.cid", SclFiles.Ied);
