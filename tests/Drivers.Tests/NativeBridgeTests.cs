@@ -143,6 +143,26 @@ namespace Drivers.Tests
         }
 
         /// <summary>
+        /// An MCL file holding a data group the import has no case for (group 7) is read to its
+        /// file footer: the import ends.
+        /// </summary>
+        [Fact]
+        public void Iec103MclImportEndsOverAGroupItDoesNotKnow()
+        {
+            IDriverManager manager = StartDriver("Studio.Data.Driver.Iec103");
+            DataDevice device = (DataDevice)Port((int)ProtocolTypeEnum.IEC103, "P139", "656").Parent;
+            var file = (AIec103FileByDotNet)manager.GetFileWrapper(Path.Combine(mDir, "relay.x3v"), device, FileFolderEnum.Setting, true);
+            Assert.Equal(0, file.Read());
+            string mcl = Path.Combine(mDir, "relay.mcl");
+            // header "MCL" and voltage, group 7 with one record (type 1, length 2), group footer, file footer
+            File.WriteAllBytes(mcl, new byte[] { 0x4D, 0x43, 0x4C, 0, 0, 0xFE, 7, 1, 2, 0, 0x61, 0x62, 0xFD, 0xFF });
+
+            var import = System.Threading.Tasks.Task.Run(() => file.ImportFromMCLFile(mcl));
+            Assert.True(import.Wait(30000));
+            Assert.Equal(AIec103File.Error.OK, import.Result);
+        }
+
+        /// <summary>
         /// The extended platform starts its serial link (the SuperCom licence is refused, the COM
         /// port is not there); BTC and HEX files the preparation libraries can't read are not
         /// converted and their messages say so.

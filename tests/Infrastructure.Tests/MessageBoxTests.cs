@@ -96,5 +96,29 @@ namespace Infrastructure.Tests
             Answer("mOkButton");
             Assert.Equal(DialogResult.OK, Framework.MessageBox.Show("Done", "Information", MessageBoxButtons.OK, MessageBoxIcon.Information));
         }
+
+        /// <summary>
+        /// Enter clicks the button that has the focus: the first one, OK, of an OK/Cancel question.
+        /// </summary>
+        [Fact]
+        public void FrameworkMessageBox_EnterConfirmsAnOkCancelQuestion()
+        {
+            using (Form owner = new Form())
+            {
+                owner.Show();
+                Timer timer = new Timer { Interval = 50 };
+                timer.Tick += (s, e) =>
+                {
+                    Form box = Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.GetType().Name == "MessageBoxDialog" && f.Visible);
+                    if (box != null && box.ActiveControl is Button)
+                    {
+                        timer.Stop();
+                        ((Button)box.ActiveControl).PerformClick();
+                    }
+                };
+                timer.Start();
+                Assert.Equal(DialogResult.OK, Framework.MessageBox.Show(owner, "Overwrite the file?", "Question", MessageBoxButtons.OKCancel, MessageBoxIcon.Question));
+            }
+        }
     }
 }

@@ -24,7 +24,7 @@ namespace StudioStart.Tests
         /// Studio.exe as the entry assembly of an application domain, below), with its per-user
         /// folders and event log in a temp folder, and returns what it reports.
         /// </summary>
-        private static string RunStart(string passwordFile)
+        private static string RunStart(string passwordFile, string step = "")
         {
             string folder = AppDomain.CurrentDomain.BaseDirectory;
             string temp = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "StudioStartTests-" + Guid.NewGuid().ToString("N"))).FullName;
@@ -39,6 +39,7 @@ namespace StudioStart.Tests
             info.EnvironmentVariables["MONO_EVENTLOG_TYPE"] = "local:" + Path.Combine(temp, "eventlog");
             info.EnvironmentVariables["MONO_IOMAP"] = "all";
             info.EnvironmentVariables["STUDIO_START_PASSWORD_FILE"] = passwordFile;
+            info.EnvironmentVariables["STUDIO_START_STEP"] = step;
             try
             {
                 using (Process process = Process.Start(info))
@@ -61,6 +62,16 @@ namespace StudioStart.Tests
         {
             Assert.Equal("ended=True ready=True main=True panels=ExplorerModule,PropertiesPanelModule,OptionsPanelModule,SearchPanelModule,StartupPanelModule modules=14 left=0 closed=True\nboxes: \nfailure:",
                 RunStart("blank"));
+        }
+
+        /// <summary>
+        /// Ctrl+Tab in the main window while every panel is closed leaves the window working.
+        /// </summary>
+        [Fact]
+        public void CtrlTabWithEveryPanelClosedLeavesTheMainWindowWorking()
+        {
+            Assert.Equal("ended=True ready=True main=True panels=ExplorerModule,PropertiesPanelModule,OptionsPanelModule,SearchPanelModule,StartupPanelModule modules=14 left=0 closed=True\nboxes: \nfailure:",
+                RunStart("blank", "ctrl+tab"));
         }
 
         [Fact]
@@ -178,6 +189,13 @@ namespace StudioStart.Tests
                 mMainShown = main.Visible && !controller.IsStartPageActive;
                 mPanels = string.Join(",", PanelsManager.Instance.Panels.Cast<IPanelViewModule>().Select(p => p.Name));
                 mModules = ViewModulesCollection.Instance.Count;
+                if (Environment.GetEnvironmentVariable("STUDIO_START_STEP") == "ctrl+tab")
+                {
+                    foreach (WinFormsUI.Docking.DockContent content in main.DockingPanel.Contents.OfType<WinFormsUI.Docking.DockContent>().ToList())
+                        content.Hide();
+                    // the key as the window gets it (KeyPreview)
+                    typeof(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(main, new object[] { new KeyEventArgs(Keys.Control | Keys.Tab) });
+                }
                 var file = (ToolStripMenuItem)main.MenuStrip.Items["mFileTSMI"];
                 file.DropDownItems["mExitTSMI"].PerformClick();
             }
