@@ -79,6 +79,27 @@ namespace Infrastructure.Tests
             Assert.Equal(ComponentPrintState.NotPrinted, tree.State);
         }
 
+        [Fact]
+        public void APanelBodyPrintsItsChildrenOnOnePageAndPrintPageHandlersDrawOnThePage()
+        {
+            PrintablePanel body = new PrintablePanel(new Size(300, 100));
+            body.Components.Add(new PrintableLabel { Text = "Relay P433" });
+            PreviewedDocument document = new PreviewedDocument { BodyComponent = body };
+            int handled = 0;
+            document.PrintPage += (s, e) =>
+            {
+                e.Graphics.DrawString("Page", SystemFonts.DefaultFont, Brushes.Black, 0, 0);
+                handled++;
+            };
+
+            document.Preview();
+
+            Assert.Single(document.Pages);
+            Assert.Equal(1, handled);
+            // the label is drawn at the body's top left, below the 110 high header
+            Assert.NotEqual(Color.White.ToArgb(), FirstInkInColumns(document.Pages[0], 100, 160, 210, 230).ToArgb());
+        }
+
         private static Color FirstInkInColumns(Bitmap bitmap, int x0, int x1, int y0, int y1)
         {
             for (int y = y0; y < y1; y++)

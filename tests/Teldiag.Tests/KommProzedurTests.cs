@@ -87,11 +87,14 @@ namespace Teldiag.Tests
             device.Answer = cmd => SimulatedDevice.Reply(1, 9, 160, 16, 2, 0, 0, 0, 0, 0);
             device.Following.Enqueue(SimulatedDevice.Reply(8, 10, 255, 0, 0));
             int received = 0;
+            byte[] list = new byte[256];
 
-            int result = komm.VdewGaLesen(new byte[256], 10, &received);
+            int result = komm.VdewGaLesen(list, 10, &received);
 
             Assert.Equal(TelegrammType.CodeGaEnde, result);
             Assert.Equal(2, received);
+            // the telegrams are in the caller's list
+            Assert.Equal(0x68, list[0]);
             Assert.Equal(new byte[] { 7, 0x81, 9, SimulatedDevice.Address, 255, 0 }, device.Commands.Single().Skip(6).Take(6).ToArray());
         }
 

@@ -93,6 +93,27 @@ namespace ZenleZa.Tests
                     ? Path.Combine(folder, command[i]) : command[i];
 
             string output;
+            Assert.Equal(Cmd.Code(-4), RunWithConfigurator(folder, out output, args));
+            string log = Cmd.Log(folder);
+            Assert.Contains("Opening connection to 'Relay1'...", log);
+            Assert.Contains("End of processing 'Relay2'.", log);
+            Assert.Equal(2, log.Split(new[] { "[Error] CannotOpenPort" }, StringSplitOptions.None).Length - 1);
+            Assert.DoesNotContain("Exception", output);
+        }
+
+        [Fact]
+        public void TheCommandAfterSendingCellsRunsToo()
+        {
+            string folder = Cmd.NewFolder();
+            string output;
+            Assert.Equal(Cmd.Code(-4), RunWithConfigurator(folder, out output, Cmd.Config(folder), "--sendcell_expert", "[0001]=5", "--switchbanks"));
+            Assert.Equal(2, Cmd.Log(folder).Split(new[] { "Start of processing 'Relay1'" }, StringSplitOptions.None).Length - 1);
+        }
+
+        private const string ConfiguratorKey = @"SOFTWARE\Zallanex Electric\IED Configurator";
+
+        private static int RunWithConfigurator(string folder, out string output, params string[] args)
+        {
             using (RegistryKey key = Registry.LocalMachine.CreateSubKey(ConfiguratorKey))
             {
                 // The IED Configurator's folders, which the installer sets and the Courier manager reads.
@@ -103,20 +124,13 @@ namespace ZenleZa.Tests
             }
             try
             {
-                Assert.Equal(Cmd.Code(-4), Cmd.Run(out output, args));
+                return Cmd.Run(out output, args);
             }
             finally
             {
                 Registry.LocalMachine.DeleteSubKey(ConfiguratorKey, false);
             }
-            string log = Cmd.Log(folder);
-            Assert.Contains("Opening connection to 'Relay1'...", log);
-            Assert.Contains("End of processing 'Relay2'.", log);
-            Assert.Equal(2, log.Split(new[] { "[Error] CannotOpenPort" }, StringSplitOptions.None).Length - 1);
-            Assert.DoesNotContain("Exception", output);
         }
-
-        private const string ConfiguratorKey = @"SOFTWARE\Zallanex Electric\IED Configurator";
 
         [Fact]
         public void RelayOfAnotherFamilyHasNoTransferManager()
