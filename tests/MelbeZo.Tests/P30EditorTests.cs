@@ -116,6 +116,19 @@ namespace MelbeZo.Tests
             }
         }
 
+        /// <summary>Shows the editor and lets its message loop run until the model is loaded.</summary>
+        private static CDModGUI showLoaded(FORM_Main main)
+        {
+            main.Show();
+            CDModGUI gui = (CDModGUI)field(main, "m_DModGUI");
+            for (int i = 0; i < 100 && !gui.IsDModLoaded; i++)
+            {
+                Application.DoEvents();
+                System.Threading.Thread.Sleep(50);
+            }
+            return gui;
+        }
+
         private static void click(Form form, string text)
         {
             allControls(form).OfType<Button>().First(b => b.Text.Replace("&", "") == text).PerformClick();
@@ -194,13 +207,7 @@ namespace MelbeZo.Tests
                 timer.Start();
                 try
                 {
-                    main.Show();
-                    CDModGUI gui = (CDModGUI)field(main, "m_DModGUI");
-                    for (int i = 0; i < 100 && !gui.IsDModLoaded; i++)
-                    {
-                        Application.DoEvents();
-                        System.Threading.Thread.Sleep(50);
-                    }
+                    CDModGUI gui = showLoaded(main);
                     Assert.True(gui.IsDModLoaded);
                     // a pending item edit (and no other dialogue open): the save asks first, in a
                     // message box moved over the main window
@@ -219,6 +226,38 @@ namespace MelbeZo.Tests
             dataModel saved = new dataModel();
             Assert.Equal(0, saved.readDMod(strSaved, 1));
             Assert.Equal(3, saved.getAnzMP());
+        }
+
+        [Fact]
+        public void SaveOnAnExternalRequestWritesIntoTheRequestedFolder()
+        {
+            string strFile = DModFileBuilder.Write(m_strDir, "gpx63002.660");
+            string strOut = Directory.CreateDirectory(Path.Combine(m_strDir, "out")).FullName;
+            string[] hostArgs = Environment.GetCommandLineArgs();
+            // "P30DModEditor.exe /DMod:<file> /outPath:<folder>": a caller asks for the model in its folder
+            mono_runtime_set_main_args(3, new[] { typeof(FORM_Main).Assembly.Location, "/DMod:" + strFile, "/outPath:" + strOut });
+            using (FORM_Main main = new FORM_Main())
+            using (Timer timer = new Timer { Interval = 300 })
+            {
+                // the user accepts the guidelines, confirms the request (OK) and the disclaimer
+                timer.Tick += (s, e) =>
+                {
+                    foreach (Form f in Application.OpenForms.Cast<Form>().Where(f => f.Modal && f.Visible).ToList())
+                        click(f, f is FormGuidelines ? "Accept" : f is FORM_SavingDisclaimer ? "Save" : "OK");
+                };
+                timer.Start();
+                try
+                {
+                    showLoaded(main);
+                    FORM_Main.bDialogueToClose = false;
+                    call(main, "SaveGfile", false);
+                }
+                finally
+                {
+                    mono_runtime_set_main_args(hostArgs.Length, hostArgs);
+                }
+            }
+            Assert.Equal(0, new dataModel().readDMod(Directory.GetFiles(strOut).Single(), 1));
         }
 
         [Fact]

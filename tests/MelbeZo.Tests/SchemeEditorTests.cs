@@ -309,6 +309,18 @@ namespace MelbeZo.Tests
         }
 
         [Fact]
+        public void RefusedFeederGroupDoesNotComeBackOnUndo()
+        {
+            // a feeder group needs a busbar: the drop is refused and the symbol removed
+            DesignForm form = NewScheme();
+            Drop(form, Palette(2), 0, new Point(120, 300));
+            Assert.Equal(new[] { MSG.FDR_GRP_WITHOUT_BB_NOT_ALLOWED }, messages);
+
+            form.Scheme.Model.HistoryManager.Undo();
+            Assert.Equal(0, Count(form.Scheme, Diagram_Wrapper.teNodeType.FdrGrpNodeType));
+        }
+
+        [Fact]
         public void PrintPageDrawsTheScheme()
         {
             // no printer here: the page the preview would show is drawn on a bitmap
