@@ -741,11 +741,13 @@ namespace FPNLib
         }
         /// <summary>
         /// Expands a DAType into BDA child nodes, recursing into structured BDA types.
-        /// complexTypeNames is never filled, so that check never stops the recursion.
+        /// complexTypeNames holds the DATypes on the current recursion path, so a type that
+        /// refers back to one of them is not expanded again.
         /// </summary>
-        void GetBDA(List<string> daTypeNameList, cFPNCompareNode daiNodeNode, XDocument deviceXml)
+        void GetBDA(List<string> daTypeNameList, cFPNCompareNode daiNodeNode, XDocument deviceXml, List<string> parentTypeNames = null)
         {
-            List<string> complexTypeNames = new List<string>();
+            List<string> complexTypeNames = new List<string>(parentTypeNames ?? new List<string>());
+            complexTypeNames.AddRange(daTypeNameList);
 
             foreach (string daTypeName in daTypeNameList)
             {
@@ -771,7 +773,7 @@ namespace FPNLib
                                 if (!complexTypeNames.Contains(bdaNode.Attribute("type").Value))
                                 {
                                     daCompareNode.ChildNodes = new List<cFPNCompareNode>();
-                                    this.GetBDA(new List<string>() { bdaTypeName }, daCompareNode, deviceXml);
+                                    this.GetBDA(new List<string>() { bdaTypeName }, daCompareNode, deviceXml, complexTypeNames);
                                 }
                             }
                         }

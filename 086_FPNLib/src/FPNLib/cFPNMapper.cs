@@ -1156,9 +1156,11 @@ namespace FPNLib
 		}
 
 		// BDA
-		private void GetOutputBDAByDAType(List<string> daTypeNameList, List<cDATreeNode> daList)
+		private void GetOutputBDAByDAType(List<string> daTypeNameList, List<cDATreeNode> daList, List<string> doneTypeList = null)
 		{
 			List<string> bdaTypeList = new List<string>();
+			doneTypeList = doneTypeList ?? new List<string>();
+			doneTypeList.AddRange(daTypeNameList);
 
 			foreach (string daTypeName in daTypeNameList)
 			{
@@ -1178,7 +1180,7 @@ namespace FPNLib
 
 							if (!string.IsNullOrEmpty(typeAttValue))
 							{
-								if (typeAttValue != null && !bdaTypeList.Contains(elem.Attribute("type").Value))
+								if (typeAttValue != null && !bdaTypeList.Contains(elem.Attribute("type").Value) && !doneTypeList.Contains(typeAttValue))
 								{
 									bdaTypeList.Add(typeAttValue);
 								}
@@ -1190,7 +1192,7 @@ namespace FPNLib
 
 			if (bdaTypeList.Count() > 0)
 			{
-				GetOutputBDAByDAType(bdaTypeList, daList);
+				GetOutputBDAByDAType(bdaTypeList, daList, doneTypeList);
 			}
 		}
 

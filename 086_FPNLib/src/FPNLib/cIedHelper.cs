@@ -1622,15 +1622,17 @@ namespace FPNLib
                     if (daType != null)
                     {
                         string daTypeID = daType.Attribute("id").Value;
+                        // A DAType already in the list has its BDAs queued already, so a type
+                        // that refers back to itself is not walked again.
                         if (!daTypeNameList.Contains(daTypeID))
                         {
                             daTypeNameList.Add(daTypeID);
-                        }
 
-                        List<XElement> bdaNode = daType.Descendants(xmlns + "BDA").ToList();
-                        if (bdaNode != null && bdaNode.Count() > 0)
-                        {
-                            bdaList.AddRange(bdaNode);
+                            List<XElement> bdaNode = daType.Descendants(xmlns + "BDA").ToList();
+                            if (bdaNode != null && bdaNode.Count() > 0)
+                            {
+                                bdaList.AddRange(bdaNode);
+                            }
                         }
                     }
                 }
