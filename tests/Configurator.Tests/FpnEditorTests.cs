@@ -2,8 +2,10 @@ using System;
 using System.IO;
 using System.Linq;
 using System.Windows.Forms;
+using System.Xml.Linq;
 using FPN_Editor;
 using FPNDataTypes;
+using FPNLib;
 using Xunit;
 
 namespace Configurator.Tests
@@ -103,6 +105,60 @@ namespace Configurator.Tests
                 TreeNode again = Find(reopened.VirtualTree.Nodes, IsPtocOp);
                 Assert.True(((cFPNMapNode)again.Tag).IsMapped);
             }
+        }
+
+        [Fact]
+        public void OpensAProjectWhoseVirtualIedHasNoServices()
+        {
+            string scd = Path.Combine(mFolder, "station.scd");
+            string icd = Path.Combine(mFolder, "relay.icd");
+            File.WriteAllText(scd, Scl(Ied("VIRT1", "VirtualRelay", "PROT", 1).Replace(@"<Services><DynAssociation /><GetDirectory /><ConfDataSet max=""10"" maxAttributes=""50"" /></Services>", "")));
+            File.WriteAllText(icd, Scl(Ied("TEMPLATE", "P14D", "System", 2)));
+
+            using (frmFpnView view = new frmFpnView(icd, scd, "VIRT1", "P14D"))
+            {
+                Assert.True(string.IsNullOrEmpty(view.ErrorMessage), view.ErrorMessage);
+            }
+        }
+
+        [Fact]
+        public void ExportKeepsTheModAndTheProjectKeepsItsReportControls()
+        {
+            // The virtual LN0 holds a Mod value that is not mapped, the virtual PTOC1 a report control block.
+            string scd = Path.Combine(mFolder, "station.scd");
+            string icd = Path.Combine(mFolder, "relay.icd");
+            File.WriteAllText(scd, Scl(Ied("VIRT1", "VirtualRelay", "PROT", 1)
+                .Replace(@"lnType=""LLN0_T"" />", @"lnType=""LLN0_T""><DOI name=""Mod""><DAI name=""stVal""><Val>1</Val></DAI></DOI></LN0>")
+                .Replace(@"lnType=""PTOC_T"" prefix="""" />", @"lnType=""PTOC_T"" prefix=""""><ReportControl name=""rcb1"" rptID=""r1"" confRev=""1"" buffered=""false"" /></LN>")));
+            File.WriteAllText(icd, Scl(Ied("TEMPLATE", "P14D", "System", 2).Replace(@"maxAttributes=""50"" />", @"maxAttributes=""50"" /><ConfReportControl max=""4"" />")));
+
+            // Exports are checked against the schema beside the program, here the test's copy.
+            string schema = Path.Combine(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Schemas"), "scl.xsd");
+            cFPNEngine engine = new cFPNEngine(icd, scd, schema);
+            string error = string.Empty;
+            Assert.True(engine.SetVirtIED("VIRT1", ref error), error);
+            cFPNMapNode physical = null, virtualIed = null, output = null;
+            engine.GetMapperData(ref physical, ref virtualIed, ref output, engine.GetPhysicalDeviceType());
+            engine.MapNode(FindNode(virtualIed, ":PTOC:1/Op"), FindNode(physical, ":PTOC:1/Op"));
+
+            string cid = Path.Combine(mFolder, "bay1.cid");
+            engine.ExportToCID(cid, "1.0", new GooseConfig(), engine.GetPhysicalDeviceType());
+            XNamespace ns = "http://www.iec.ch/61850/2003/SCL";
+            Assert.Contains(XDocument.Load(cid).Descendants(ns + "LN0").Elements(ns + "DOI"), x => (string)x.Attribute("name") == "Mod");
+
+            string project = Path.Combine(mFolder, "bay1.fpn");
+            engine.SaveProject(project);
+            cFPNEngine reopened = new cFPNEngine(project, schema);
+            Assert.Equal(0u, reopened.CompatibilitySummary.NumberOfUnsupportedLnClasses);
+            reopened.FillComareViewDetails();
+            Assert.Contains(reopened.VirtualIedUnbufferedRcbs, x => x.Name == "rcb1");
+        }
+
+        private static cFPNMapNode FindNode(cFPNMapNode node, string pathEnd)
+        {
+            if (node.ElementPath != null && node.ElementPath.EndsWith(pathEnd))
+                return node;
+            return node.ChildNodes == null ? null : node.ChildNodes.Select(x => FindNode(x, pathEnd)).FirstOrDefault(x => x != null);
         }
 
         private static bool IsPtocOp(TreeNode node)
