@@ -462,6 +462,8 @@ namespace Syncfusion.Windows.Forms.Diagram.Controls
                 int index = pressed;
                 pressed = -1;
                 DoDragDrop(new DataObject(typeof(PaletteDragData).FullName, GetDragData(index)), DragDropEffects.Copy);
+                // the drag's own moves have set HighlightedItem since: this move is not raised
+                return;
             }
             base.OnMouseMove(e);
         }
