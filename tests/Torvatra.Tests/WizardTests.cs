@@ -168,12 +168,7 @@ namespace Torvatra.Tests
 
             RunWizard(wizard =>
             {
-                WaitForPage(wizard, "Welcome");
-                Click(wizard, "mImportModelsRadioButton");
-                On(wizard, wizard.MoveNext);
-                WaitForPage(wizard, "ImportSelectFile");
-                On(wizard, () => ((ImportSelectFilePage)wizard.ActualPage).DMAFilePath = archive);
-                On(wizard, wizard.MoveNext);
+                ChooseArchiveToImport(wizard, archive);
                 // The wizard reads the archive, then offers to install all its models.
                 WaitForPage(wizard, "ImportSelectMode");
                 On(wizard, wizard.MoveNext);
@@ -193,12 +188,7 @@ namespace Torvatra.Tests
             List<string> dialogs = new List<string>();
             RunWizard(wizard =>
             {
-                WaitForPage(wizard, "Welcome");
-                Click(wizard, "mImportModelsRadioButton");
-                On(wizard, wizard.MoveNext);
-                WaitForPage(wizard, "ImportSelectFile");
-                On(wizard, () => ((ImportSelectFilePage)wizard.ActualPage).DMAFilePath = archive);
-                On(wizard, wizard.MoveNext);
+                ChooseArchiveToImport(wizard, archive);
                 WaitFor(() => On(wizard, () => dialogs.Any(d => d.Contains("ReadingDMAFile"))));
                 WaitForPage(wizard, "ImportSelectFile");
                 // The service reports the archive once or twice, the second time after the wizard's own box: the run ends
@@ -335,6 +325,17 @@ namespace Torvatra.Tests
         /// <summary>
         /// Runs the step on the wizard's thread, waiting for it a bounded time.
         /// </summary>
+        /// <summary>From the welcome page, Import with the archive given, up to the page after the file page.</summary>
+        private static void ChooseArchiveToImport(TORVATRAWizard wizard, string archive)
+        {
+            WaitForPage(wizard, "Welcome");
+            Click(wizard, "mImportModelsRadioButton");
+            On(wizard, wizard.MoveNext);
+            WaitForPage(wizard, "ImportSelectFile");
+            On(wizard, () => ((ImportSelectFilePage)wizard.ActualPage).DMAFilePath = archive);
+            On(wizard, wizard.MoveNext);
+        }
+
         private static void On(TORVATRAWizard wizard, Action step)
         {
             On(wizard, () =>
