@@ -451,10 +451,10 @@ namespace IEC103DotNetDriver
             theApp.initLanguageSettings();
 
             int ret = theApp.ReadDataModel(ref m_DMod, m_strDModName, theApp.Config.wDMLanguage);
-            // A nonzero read result is turned into true here, so only a zero result reaches the
+            // A nonzero read result returns false here, so only a zero result reaches the
             // state list.
             if (ret != 0)
-                return Convert.ToBoolean(ret);
+                return false;
 
             // States are appended and not cleared first, so a second call on the same document
             // doubles the list.
@@ -724,9 +724,9 @@ namespace IEC103DotNetDriver
                 return false;
             }
 
-            // The instruction file is always set back to the document path, so with a given file
-            // spec only the parameter file goes to the new name.
-            m_ParamFile.setFileName(GetPathName());
+            // The instruction file is set to the same name as the parameter file, so with a given
+            // file spec both go to the new name.
+            m_ParamFile.setFileName(cFileName);
 
             // Herstellung neuen Gerätekommentar
             char[] dummy = null;
