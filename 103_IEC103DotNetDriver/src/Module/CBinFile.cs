@@ -336,6 +336,7 @@ namespace IEC103DotNetDriver.Module
                 {
                     Array.Copy(zeile, 21, szErstDatum, 0, 10);
                     szErstDatum[10] = '\0';
+                    trimRight(ref szErstDatum);
                 }
             }
             if (szExtRev != null)
