@@ -179,11 +179,13 @@ namespace IEC103DotNetDriver.SR
                         wBufferSize = TDatenart1000.SizeOf;
                         CNewFile.writeBytes(wBufferSize, sizeof(UInt16));
                         CNewFile.writeBytes(m_DA1000, wBufferSize);
+                        setFilePos(wLaenge * wAnzRec);
                         bDA1000SchonDa = true;
                         break;
                     case (UInt16)TRecordTypeIDs.RT_PROGRAMMSPEICHERBLOCK:
                         if (m_pDA2000 != null && m_dwSizeDA2000 > 0)
                         {
+                            setFilePos(wLaenge * wAnzRec);
                             divideDataBlock(m_dwSizeDA2000, out wLaenge, out wAnzRec, out wDummyBytes);
 
                             CNewFile.writeBytes(wIDNummer, sizeof(UInt16));
