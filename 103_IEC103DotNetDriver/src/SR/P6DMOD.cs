@@ -2059,8 +2059,8 @@ namespace IEC103DotNetDriver.SR
             int length = valuesToInsert.Length;
             try
             {
-                // One byte per char with code page 0; the offset advances by the encoded length.
-                byte[] bytesToInsert = Encoding.GetEncoding(0).GetBytes(valuesToInsert);
+                // One byte per char with code page 1252; the offset advances by the encoded length.
+                byte[] bytesToInsert = GetReferenceEncoding().GetBytes(valuesToInsert);
                 length = bytesToInsert.Length;
                 Array.Copy(bytesToInsert, 0, destTable, idx, bytesToInsert.Length);
             }
@@ -4869,7 +4869,7 @@ namespace IEC103DotNetDriver.SR
             {
                 NativeMethods.memset(szValueText, 0, NativeMethods.SizeOf(szValueText));
                 wIndex = NativeMethods.LOWORD(wert);
-                szValueText = (wIndex / 10).ToString().ToCharArray();
+                NativeMethods.strcpy(szValueText, (wIndex / 10).ToString());
                 szValueText[1] = '.';
                 szValueText[2] = Convert.ToChar(wIndex % 10 + Convert.ToByte('A'));
                 return szValueText;
@@ -5455,7 +5455,7 @@ namespace IEC103DotNetDriver.SR
             {
                 NativeMethods.memset(szValueText, 0, NativeMethods.SizeOf(szValueText));
                 wIndex = NativeMethods.LOWORD(wert);
-                szValueText = (wIndex / 10).ToString().ToCharArray();
+                NativeMethods.strcpy(szValueText, (wIndex / 10).ToString());
                 szValueText[1] = '.';
                 szValueText[2] = Convert.ToChar(wIndex % 10 + Convert.ToByte('A'));
                 return szValueText;
