@@ -40,8 +40,8 @@ namespace IEC103DotNetDriver.Utils
 
         /// <summary>
         /// Rules: an explicit deny wins at once, an explicit allow beats any inherited deny, and an
-        /// inherited allow counts only with no inherited deny. A rule counts only if it covers
-        /// every bit of right.
+        /// inherited allow counts only with no inherited deny. An allow rule counts only if it covers
+        /// every bit of right; a deny rule counts if it covers any bit of right.
         /// </summary>
         private bool HasFileOrDirectoryAccess(FileSystemRights right, AuthorizationRuleCollection acl)
         {
@@ -59,7 +59,7 @@ namespace IEC103DotNetDriver.Utils
 
                 if (currentRule.AccessControlType.Equals(AccessControlType.Deny))
                 {
-                    if ((currentRule.FileSystemRights & right) == right)
+                    if ((currentRule.FileSystemRights & right) != 0)
                     {
                         if (currentRule.IsInherited)
                             inheritedDeny = true;
