@@ -447,7 +447,8 @@ namespace Studio.Data.Facade
 
             // Blocks the calling worker thread with no timeout until ChoiceResult is set or Cancel
             // is called; calling this on the UI thread would hang it.
-            mChoiceEvent.WaitOne();
+            if (!CancellationPending)
+                mChoiceEvent.WaitOne();
 
             // A cancellation overrides whatever button was chosen.
             if (CancellationPending)
