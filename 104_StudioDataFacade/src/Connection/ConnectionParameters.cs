@@ -1283,6 +1283,7 @@ namespace Studio.Data.Facade.Connection
 				PortType = this.PortType,
 				BuildIn = this.BuildIn,
 				Password = this.Password,
+				Username = this.Username,
 				Name = this.Name,
 				DeviceAddress = this.DeviceAddress,
 				DeviceAddressFrom = this.DeviceAddressFrom,
@@ -1321,6 +1322,7 @@ namespace Studio.Data.Facade.Connection
 				PhoneNumber = this.PhoneNumber,
 				UseCountryAndAreaCode = this.UseCountryAndAreaCode,
 				LineAddress = this.LineAddress,
+				Location = this.Location,
 				TypeProtocolType = this.TypeProtocolType,
 				TypeDeviceType = this.TypeDeviceType,
 				TypePortType = this.TypePortType,
@@ -1358,6 +1360,8 @@ namespace Studio.Data.Facade.Connection
 				TypePhoneNumber = this.TypePhoneNumber,
 				TypeUseCountryAndAreaCode = this.TypeUseCountryAndAreaCode,
 				TypeLineAddress = this.TypeLineAddress,
+				TypeLocation = this.TypeLocation,
+				TypeUsername = this.TypeUsername,
 			};
 
 			return cloneParams;
