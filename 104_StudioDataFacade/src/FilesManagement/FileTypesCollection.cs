@@ -146,7 +146,7 @@ namespace Studio.Data.Facade.FilesManagement
                         // The query also loses its first character. The match is unanchored and
                         // case-sensitive, so a pattern can match part of the extension. The first
                         // pattern in collection order wins.
-                        if(Regex.IsMatch(extension.Remove(0,1),ft))
+                        if(extension.Length > 0 && Regex.IsMatch(extension.Remove(0,1),ft))
                         {
                             return fileType;
                         }
@@ -184,7 +184,7 @@ namespace Studio.Data.Facade.FilesManagement
                             t = t.Remove(t.IndexOf("<", StringComparison.Ordinal), 1);
                             t = t.Remove(t.IndexOf(">", StringComparison.Ordinal), 1);
 
-                            if (Regex.IsMatch(extension.Remove(0, 1), t))
+                            if (extension.Length > 0 && Regex.IsMatch(extension.Remove(0, 1), t))
                             {
                                 ft.Add(fileType);
                             }
@@ -226,7 +226,7 @@ namespace Studio.Data.Facade.FilesManagement
                         ft = ft.Remove(ft.IndexOf("<", StringComparison.Ordinal), 1);
                         ft = ft.Remove(ft.IndexOf(">", StringComparison.Ordinal), 1);
 
-                        if(Regex.IsMatch(extension.Remove(0,1),ft))
+                        if(extension.Length > 0 && Regex.IsMatch(extension.Remove(0,1),ft))
                         {
                             return true;
                         }
