@@ -237,7 +237,7 @@ namespace Studio.Data.Facade.Settings.Export
         protected void ExportSettingElement(ASettingsGroup parent, ISettingElement settingElement)
         {
             // skips further export if export is canceled
-            if (this.OperationCancelled)
+            if (this.OperationCancelled || settingElement == null)
             {
                 return;
             }
