@@ -274,7 +274,7 @@ namespace Studio.Data.Facade.Settings.Export.XmlBased.Xml
         }
 
         /// <summary>
-        /// With withVisible set, the Visible attribute carries item.IsHidden as "true" or "false".
+        /// With withVisible set, the Visible attribute carries the inverse of item.IsHidden as "true" or "false".
         /// </summary>
         private XmlElement CreateItemsElement(List<Item> itemsList, bool withName, bool withCellAddress, bool withGroupName, bool withVisible, String itemsTableId = null)
         {
@@ -311,7 +311,7 @@ namespace Studio.Data.Facade.Settings.Export.XmlBased.Xml
                     }
                     if (withVisible)
                     {
-                        itemElement.SetAttribute(XmlIdentifiers.GetMarkupIdentifier(XmlMarkupType.Visible), item.IsHidden.ToString().ToLower());
+                        itemElement.SetAttribute(XmlIdentifiers.GetMarkupIdentifier(XmlMarkupType.Visible), (!item.IsHidden).ToString().ToLower());
                     }
 
                     itemsElement.AppendChild(itemElement);
@@ -359,7 +359,7 @@ namespace Studio.Data.Facade.Settings.Export.XmlBased.Xml
                 }
                 if (withVisible)
                 {
-                    itemElement.SetAttribute(XmlIdentifiers.GetMarkupIdentifier(XmlMarkupType.Visible), item.IsHidden.ToString().ToLower());
+                    itemElement.SetAttribute(XmlIdentifiers.GetMarkupIdentifier(XmlMarkupType.Visible), (!item.IsHidden).ToString().ToLower());
                 }
 
                 itemsTableElement.AppendChild(itemElement);
