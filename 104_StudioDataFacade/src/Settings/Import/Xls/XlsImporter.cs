@@ -157,6 +157,13 @@ namespace Studio.Data.Facade.Settings.Import.Xls
                 /* Notify the wrong structure of the document. */
                 OnImportWarning(LanguageResources.GetString("InvalidDocumentStructure"));
             }
+
+            /* Release the document when the import cannot continue. */
+            if (workbook != null)
+            {
+                workbook.Close();
+                ExcelUtils.Close();
+            }
             return false;
         }
 
@@ -266,6 +273,8 @@ namespace Studio.Data.Facade.Settings.Import.Xls
                     /* Check cancelation of the operation. */
                     if (OperationCancelled)
                     {
+                        workbook.Close();
+                        ExcelUtils.Close();
                         return false;
                     }
 
