@@ -473,12 +473,13 @@ namespace Studio.Data.Facade.Settings.Import.Xml
                     // These reads do not depend on the setting, so they give the same result on
                     // every pass of the inner loop.
                     ReadElement(settings, XmlMarkupType.Value, out string SettingValue);
-                    ReadValueItems(settings, out string SettingValueItems);
                     ReadElement(settings, XmlMarkupType.ValuePresentation, out string SettingValuePresentation);
                     ReadAttribute(settings, XmlMarkupType.State, out string SettingState);
 
                     try
                     {
+                        ReadValueItems(settings, out string SettingValueItems);
+
                         /* Retrieve setting type */
                         ReadAttribute(settings, XmlMarkupType.Type, out string SettingType);
 
@@ -595,10 +596,12 @@ namespace Studio.Data.Facade.Settings.Import.Xml
 
                             case Model.Settings.SettingType.IPAddress:
                                 /* No need to parse. Value is in presentation. */
+                                val = SettingValuePresentation;
                                 break;
 
                             case Model.Settings.SettingType.MACAddress:
                                 /* No need to parse. Value is in presentation. */
+                                val = SettingValuePresentation;
                                 break;
                         }
 
