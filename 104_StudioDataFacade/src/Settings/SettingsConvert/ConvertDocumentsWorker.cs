@@ -39,7 +39,7 @@ namespace Studio.Data.Facade.Settings.SettingsConvert
             // bar.
             var totalFileCount = mConverters.Count();
             mCurrentProgress = 0;
-            mStep = 100/totalFileCount;
+            mStep = 100f/totalFileCount;
             foreach (var converter in mConverters)
             {
                 if (Canceled) return;
