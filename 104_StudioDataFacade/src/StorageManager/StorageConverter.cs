@@ -76,8 +76,13 @@ namespace Studio.Data.Facade.StorageManager
                     // Only initialized converters whose source is oldVersion and whose destination
                     // is lastLegacyVersion are taken. Since each legacy source has one such entry,
                     // this normally yields a single converter.
-                    result = converters.Where(c => c.IsInitialized && c.SrcDBVersion.Equals(oldVersion, StringComparison.OrdinalIgnoreCase) &&
+                    result = converters.Where(c => c.IsInitialized && c.SrcDBVersion.Equals(oldVersion.Trim(), StringComparison.OrdinalIgnoreCase) &&
                                                                       c.DestDBVersion.Equals(lastLegacyVersion, StringComparison.OrdinalIgnoreCase)).ToList();
+                    if (result.Count == 0)
+                    {
+                        EventLogger.Instance.WriteError(string.Format("Could not find converter matching srcVersion: {0}", oldVersion));
+                        return null;
+                    }
                     srcVersion = lastLegacyVersion;
                 }
 
@@ -374,18 +379,22 @@ namespace Studio.Data.Facade.StorageManager
                     storage = targetStorage;
                 }
 
-                // Delete original storage file to ensure fresh start
-                if (File.Exists(path))
-                {
-                    // The converted file may get the same name as the original when the extension
-                    // matches. Deleting first makes room for it in any case.
-                    File.Delete(path);
-                }
-
                 string newPath = Path.Combine(directory, string.Format("{0}.{1}", originalFileName, Settings.Default.FileExtenstionSystem)); // Use original name with new extension
                 // The copy must come before the finally block deletes tmpDir, because that
                 // deletion takes the converted file with it.
-                CopyFile(targetStorage.Path, newPath, true); // Copy temp (converted) file to it's final destination
+                if (!CopyFile(targetStorage.Path, newPath, true)) // Copy temp (converted) file to it's final destination
+                {
+                    EventLogger.Instance.WriteError("Copying converted database failed");
+                    return false;
+                }
+
+                // Delete original storage file to ensure fresh start
+                if (File.Exists(path) && !string.Equals(path, newPath, StringComparison.OrdinalIgnoreCase))
+                {
+                    // The converted file may get the same name as the original when the extension
+                    // matches. The overwriting copy has then already replaced it.
+                    File.Delete(path);
+                }
                 // Change path to show at converted path
                 targetStorage.Path = newPath;
 
