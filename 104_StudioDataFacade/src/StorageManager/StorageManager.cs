@@ -138,6 +138,7 @@ namespace Studio.Data.Facade.StorageManager
             // The clone is what gets inserted, so the caller's element is never added under the
             // new parent. Its children are cloned one by one later in the recursion.
             IDatabaseElement newElement = element.Clone() as IDatabaseElement;
+            bool committed = false;
 
             Utilities.CheckInput(newElement);
             Utilities.CheckInput(parent);
@@ -165,6 +166,7 @@ namespace Studio.Data.Facade.StorageManager
                 // transactions after this commit, so a failure in a child leaves the already
                 // committed ancestors in place.
                 dbAdapter.EndTransaction();
+                committed = true;
                 var elementsToCopy = new List<IElement>();
                 // For folders of type 2, .sfd files are moved to the front of the list so they are
                 // copied before the other files. If such a folder has no children, the fallback
@@ -195,19 +197,25 @@ namespace Studio.Data.Facade.StorageManager
             }
             catch (DatabaseAdapterException ex)
             {
-                HandleDbException(ex.ToString(), "DatabaseAdapterException");
+                if (!committed)
+                {
+                    HandleDbException(ex.ToString(), "DatabaseAdapterException");
 
-                // Only the files of this element are removed. Files of children that were
-                // committed earlier stay on disk.
-                CleanupFiles(newElement);
+                    // Only the files of this element are removed. Files of children that were
+                    // committed earlier stay on disk.
+                    CleanupFiles(newElement);
+                }
 
                 throw ex;
             }
             catch (FileVisitorException ex)
             {
-                HandleDbException(ex.ToString(), "FileVisitorException");
+                if (!committed)
+                {
+                    HandleDbException(ex.ToString(), "FileVisitorException");
 
-                CleanupFiles(newElement);
+                    CleanupFiles(newElement);
+                }
                 
                 throw ex;
             }
@@ -390,12 +398,20 @@ namespace Studio.Data.Facade.StorageManager
 
                     // Names are compared case-insensitively, so a change in letter case alone
                     // never renames the folder on disk.
-                    if (!string.Equals(shadowElement.Name, element.Name, StringComparison.OrdinalIgnoreCase))
+                    if (!(element is DataStorage) && !string.Equals(shadowElement.Name, element.Name, StringComparison.OrdinalIgnoreCase))
                         fileAdapter.Rename(shadowElement, element.Name);
 
                     // The on-disk rename happens before the database update. If the update fails,
                     // the transaction rolls back but the rename on disk is not undone.
-                    dbAdapter.Update(element);
+                    try
+                    {
+                        dbAdapter.Update(element);
+                    }
+                    catch (Exception ex)
+                    {
+                        HandleDbException(ex.ToString(), "UpdateElementException");
+                        throw;
+                    }
 
                     dbAdapter.EndTransaction();
 
@@ -514,7 +530,7 @@ namespace Studio.Data.Facade.StorageManager
                 // its parent's collection. DataFile children are never visited.
                 List<IElement> children = new List<IElement>(element.Elements);
                 foreach (IElement child in children)
-                    DeleteRecurent(child, true);
+                    DeleteRecurent(child, removeFromDisk);
 
                 children.Clear();
             }
