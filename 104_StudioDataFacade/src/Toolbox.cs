@@ -141,10 +141,10 @@ namespace Studio.Data.Facade
                 {
                     szError = string.Format("{0}: {1}", LanguageResources.GetString("Error"), LanguageResources.GetString("ModemIsNotDefined"));
                 }
-                else if (!bPortIsBusy)
+                else if (bPortIsBusy)
                 {
-                    // This branch fires when the busy flag is not set, so the flag has to be
-                    // raised for the checks below to be reached.
+                    // This branch fires when the busy flag is set, so the flag has to be
+                    // clear for the checks below to be reached.
                     szError = string.Format("{0}: {1}", LanguageResources.GetString("Error"), LanguageResources.GetString("PortIsBusy"));
                 }
                 else if (!bCanReadDataFromDevice)
