@@ -692,7 +692,7 @@ namespace Studio.Data.Facade.Workers
                 }
                 // The message list is cleared first so that a failed test prints only this test's
                 // platform messages. The callback is unregistered in finally.
-                if (dataDevice.AllowFileTransferModeOperations)
+                if (dataDevice != null && dataDevice.AllowFileTransferModeOperations)
                 {
                     // Ensure that messages log is empty
                     IEC103_EP.Iec103ExtPlatform.ClearMsgList();
@@ -712,7 +712,7 @@ namespace Studio.Data.Facade.Workers
 
                         Cancel();
                     }
-                    if (dataDevice.AllowFileTransferModeOperations)
+                    if (dataDevice != null && dataDevice.AllowFileTransferModeOperations)
                     { 
                         PrintExtPlatformMsgQueue();
                     }
