@@ -104,9 +104,9 @@ namespace Studio.Data.Facade.Workers
             if (file == null) return toReturn;
             try
             {
-                // With VerifyFile false this returns false before anything is sent, so turning
-                // verification off also blocks the upload through this path.
-                if (!VerifyFile || !VerifyFileType(file)) { return false; }
+                // With VerifyFile false the file is not read, and only the model check runs when
+                // VerifyModelNumber is set.
+                if (VerifyFile ? !VerifyFileType(file) : (VerifyModelNumber && !VerifyFileModelNumber(file))) { return false; }
                 if (Canceled) { return toReturn; }
                 if (!ConnectionTesting()) { return toReturn; }
                 if (Canceled) { return toReturn; }
