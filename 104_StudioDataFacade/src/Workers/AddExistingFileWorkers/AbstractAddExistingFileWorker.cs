@@ -525,10 +525,15 @@ namespace Studio.Data.Facade.Workers.AddExistingFileWorkers
             var extensions = this.GetFileAlternativeExtensions();
             var extension = Path.GetExtension(srcFullPath);
 
+            if (extensions == null)
+            {
+                return true;
+            }
+
             foreach (var alternativeExtension in extensions)
             {
-                // GetFileAlternativeExtensions returns null when the folder has no filter, and the
-                // foreach would then throw.
+                // GetFileAlternativeExtensions returns null when the folder has no filter, and any
+                // extension is then accepted above.
                 if (alternativeExtension.Equals("*.*"))
                 {
                     return true;
