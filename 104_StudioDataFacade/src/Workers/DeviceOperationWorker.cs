@@ -119,6 +119,7 @@ namespace Studio.Data.Facade.Workers
                     break;
                 case DeviceOperation.ValidateSupport:
                     ValidateDeviceSupport();
+                    Succeeded = true;
                     break;
             }
         }
