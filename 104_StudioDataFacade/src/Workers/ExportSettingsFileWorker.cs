@@ -135,10 +135,12 @@ namespace Studio.Data.Facade.Workers {
                 if(this.Succeeded == true && true == this.mOutputFileNoAttributeErrors) {
                     this.ExportSettingsFile2OutputFile();
                 }
-            } catch(Exception) {
+            } catch(Exception ex) {
                 //ExportSettingsFileWorker is quite universal backgroundworker used by verious different forms, thus, events onstatuschanged are used for output
                 //not conventional try/trow/catch
-
+                EventLogger.Instance.WriteException(ex);
+                this.Succeeded = false;
+                this.StatusErrorId = "ExportFailed";
             } finally {
                 base.OnDoWork(e);
             }
