@@ -84,7 +84,8 @@ namespace Studio.Data.Facade.Workers {
                 this.mInitialized = false;
                 // Zero events with equal start and end times means no count limit and no time
                 // window, so the default download asks for every event.
-                this.SetExtractParameters(0, true, DateTime.Now, DateTime.Now);
+                DateTime now = DateTime.Now;
+                this.SetExtractParameters(0, true, now, now);
                 this.InitErrorListWrapper(this.mFolderProxy, AErrorListWrapper.ErrorListSource.ErrorListServices);
         }
 
@@ -121,8 +122,8 @@ namespace Studio.Data.Facade.Workers {
         protected bool Initialize() {
             // After the first successful run the device, proxy and file are reused, and only the
             // link is tested again. ExtractEventFile disposes and clears mFile, so a later run
-            // that gets here works on a null file.
-            if(this.mInitialized) {
+            // then initializes again.
+            if(this.mInitialized && this.mFile != null) {
                 return this.TestConnection();
             }
 
@@ -179,13 +180,14 @@ namespace Studio.Data.Facade.Workers {
 
                 this.mLatestEventDate = this.ParseDateEventDate(LatestEventDate);
                 this.mOldestEventDate = this.ParseDateEventDate(OldestEventDate);
+                this.Succeeded = true;
             }
             catch(Exception exception)
             {
 
                 EventLogger.Instance.WriteException(exception);
-                // Succeeded is never set true on this path. A metadata read leaves whatever
-                // CheckEventsFileSupport set during the first initialization.
+                // Succeeded is never set true on this path. A failed metadata read is reported
+                // as a failure.
                 this.Succeeded = false;
             }
 
