@@ -379,23 +379,26 @@ namespace Studio.Data.Facade.Workers
             if (Succeeded == true)
             {
                 // The recent-systems entry is refreshed or added using the proxy's current
-                // metadata. This reads ElementProxy, so that path expects a proxy to be present.
-                MRUData item = MRUSystems.Instance.Search(storage.Path);
-                if (item != null)
+                // metadata. This reads ElementProxy, so it is skipped when there is no proxy.
+                if (ElementProxy != null)
                 {
-                    item.Date = DateTime.Now;
-                    item.Comment = ElementProxy.Description;
-                    item.FilePresentOnDisk = ElementProxy.FileExistOnDisk;
-                    item.AccessControlEnabled = ElementProxy.AccessControlEnabled;
-                    item.SystemName = ElementProxy.Name;
-                    item.Version = ElementProxy.MinimumVersion;
-                    item.CreationDate = ElementProxy.CreationDateTime;
+                    MRUData item = MRUSystems.Instance.Search(storage.Path);
+                    if (item != null)
+                    {
+                        item.Date = DateTime.Now;
+                        item.Comment = ElementProxy.Description;
+                        item.FilePresentOnDisk = ElementProxy.FileExistOnDisk;
+                        item.AccessControlEnabled = ElementProxy.AccessControlEnabled;
+                        item.SystemName = ElementProxy.Name;
+                        item.Version = ElementProxy.MinimumVersion;
+                        item.CreationDate = ElementProxy.CreationDateTime;
 
-                    MRUSystems.Instance.Update(item);
-                }
-                else
-                {
-                    MRUSystems.Instance.Add(storage.Path, ElementProxy.Description, ElementProxy.FileExistOnDisk, ElementProxy.AccessControlEnabled, ElementProxy.Name, ElementProxy.MinimumVersion, ElementProxy.CreationDateTime);
+                        MRUSystems.Instance.Update(item);
+                    }
+                    else
+                    {
+                        MRUSystems.Instance.Add(storage.Path, ElementProxy.Description, ElementProxy.FileExistOnDisk, ElementProxy.AccessControlEnabled, ElementProxy.Name, ElementProxy.MinimumVersion, ElementProxy.CreationDateTime);
+                    }
                 }
 
                 // Device validation runs only after a successful load. It can still turn Succeeded
