@@ -59,9 +59,9 @@ namespace Studio.Data.Library
 			else
 			{
 				DataFileFolder dataFileFolder = base.TypedData.GetFirstParentByType<DataFileFolder>();
-				// This assumes there is always a DataFileFolder ancestor; if there is none, the
-				// folder is null and this line throws NullReferenceException.
-				if (dataFileFolder.FolderTypeId == 1)
+				// When there is no DataFileFolder ancestor, the folder is null and the result
+				// stays empty.
+				if (dataFileFolder != null && dataFileFolder.FolderTypeId == 1)
 				{
 					// The loop does not stop early, so when several source data model files exist
 					// the last one wins. The foreach also assumes every element is a DataFile.
