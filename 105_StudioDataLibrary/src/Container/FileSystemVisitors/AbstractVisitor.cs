@@ -32,6 +32,12 @@ namespace Studio.Data.Library.Container.FileSystemVisitors
             // changes.
             string oldPath = FileSystemAdapter.GetPath(element);
             string newPath = Path.Combine(Path.GetDirectoryName(oldPath), newName);
+            // When the two paths are equal apart from case, the method returns early, as in
+            // RenameFile. Otherwise Directory.Exists would find the folder itself.
+            if (oldPath.Equals(newPath, StringComparison.InvariantCultureIgnoreCase))
+            {
+                return;
+            }
 
             // Renaming onto a folder that already exists is refused here, before Directory.Move is
             // called.
