@@ -34,9 +34,8 @@ namespace Studio.Data.Library.Device.Command
 
                 string text = value.Trim().ToUpperInvariant();
                 
-                // The search runs on the upper-cased copy, but the cut is made in the original
-                // value. Trim can shift indexes when the value has leading spaces, so the cut may
-                // land off by that many characters.
+                // The search runs on the upper-cased copy, and the cut is made in the trimmed
+                // value, so the indexes line up even when the value has leading spaces.
                 int startOfOpen = text.IndexOf("OPEN");
 
                 int startOfClosed = text.IndexOf("CLOSED");
@@ -50,12 +49,12 @@ namespace Studio.Data.Library.Device.Command
                 }
                 else if (startOfOpen != -1)
                 {
-                    this.mText = value.Substring(0, startOfOpen).Trim();
+                    this.mText = value.Trim().Substring(0, startOfOpen).Trim();
                     this.State = BreakerState.Opened;
                 }
                 else
                 {
-                    this.mText = value.Substring(0, startOfClosed).Trim();
+                    this.mText = value.Trim().Substring(0, startOfClosed).Trim();
                     this.State = BreakerState.Closed;
                 }
                 // Only the exact-case word "Breaker" is replaced with its localized form.
