@@ -122,9 +122,10 @@ namespace Studio.Data.Library
         /// </summary>
         internal static OpenConnectionResultEnum Test(DataSerialConnection TypedData)
         {
-            SerialPort serialPort = new SerialPort(TypedData.Port, TypedData.BaudRate, IntToParity(TypedData.Parity), TypedData.DataLen);
+            SerialPort serialPort = null;
             try
             {
+                serialPort = new SerialPort(TypedData.Port, TypedData.BaudRate, IntToParity(TypedData.Parity), TypedData.DataLen);
                 serialPort.Open();
 
             }
@@ -161,8 +162,11 @@ namespace Studio.Data.Library
             {
                 // This runs on both success and failure, so the port is always released before the
                 // result is returned.
-                serialPort.Close();
-                serialPort.Dispose();
+                if (serialPort != null)
+                {
+                    serialPort.Close();
+                    serialPort.Dispose();
+                }
             }
             return OpenConnectionResultEnum.Success;
         }
