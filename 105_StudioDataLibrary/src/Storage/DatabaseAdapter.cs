@@ -179,13 +179,23 @@ namespace Studio.Data.Library.Storage
                 mInsertVisitor = null;
             }
 
-            // A transaction still open at close is committed, not rolled back. Work begun with
-            // BeginTransaction and never ended is therefore kept.
+            // A transaction still open at close is rolled back, not committed. Work begun with
+            // BeginTransaction and never ended is therefore discarded.
             if (mTransaction != null)
             {
-                mTransaction.Commit();
-                mTransaction.Dispose();
-                mTransaction = null;
+                try
+                {
+                    mTransaction.Rollback();
+                    mTransaction.Dispose();
+                }
+                catch (Exception ex)
+                {
+                    EventLogger.Instance.WriteException(ex);
+                }
+                finally
+                {
+                    mTransaction = null;
+                }
             }
 
             if (mConnection != null)
@@ -424,6 +434,7 @@ namespace Studio.Data.Library.Storage
                 throw new ArgumentNullException("element");
             }
 
+            IElement oldParent = element.Parent;
             try
             {
                 mInsertVisitor.Transaction = CurrentTransaction;
@@ -434,7 +445,7 @@ namespace Studio.Data.Library.Storage
                     // there even when IsCompatible refuses it.
                     if (this.Storage.Elements.IsCompatible(element) || element is ACUser)
                     {
-                        // The parent is assigned before the insert runs and stays assigned if the
+                        // The parent is assigned before the insert runs and is restored if the
                         // insert fails.
                         element.Parent = this.Storage;
                         element.Accept(mInsertVisitor);
@@ -459,9 +470,11 @@ namespace Studio.Data.Library.Storage
             }
             catch (Exception ex)
             {
-                // Every failure, including IncompatibleElementException, is logged and not
-                // rethrown, so callers see no exception from Insert.
+                // Every failure, including IncompatibleElementException, is logged and
+                // rethrown, so callers see the exception from Insert.
+                element.Parent = oldParent;
                 EventLogger.Instance.WriteException("Exception occurred while inserting element to database.", ex);
+                throw;
             }
             finally
             {
