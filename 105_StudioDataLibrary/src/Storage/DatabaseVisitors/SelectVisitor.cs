@@ -246,10 +246,13 @@ namespace Studio.Data.Library.Storage.DatabaseVisitors
 							}
 							catch {}
 
-							// Description is applied only when a name was read, so files without a
-							// name keep the description the element already had.
+							// Name and description are applied only when a name was read, so files
+							// without a name keep the name and description the element already had.
 							if(!string.IsNullOrEmpty(name))
+							{
+								element.Name = name;
 								element.Description = description;
+							}
 						}
 					}
 				}
