@@ -19,7 +19,7 @@ namespace Studio.Data.Model.Configuration.Connection
 		}
 
 		/// <summary>
-		/// Unlike the base clone, this one does not copy ActivateRTSOnSend, so a clone gets false.
+		/// Like the base clone, this one copies ActivateRTSOnSend.
 		/// </summary>
 		public override object Clone()
 		{
@@ -47,6 +47,7 @@ namespace Studio.Data.Model.Configuration.Connection
         TransmitDelay = TransmitDelay, 
         TryCount = TryCount,
 				ActivateRTS = ActivateRTS,
+				ActivateRTSOnSend = ActivateRTSOnSend,
 				ActivateDTR = ActivateDTR,
 				PortType = PortType
 			};
