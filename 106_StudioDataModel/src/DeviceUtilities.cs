@@ -128,9 +128,9 @@ namespace Studio.Data.Model
 
 					case '4': // PX4
 						deviceType = DeviceTypeEnum.PX40;
-						// Reads a fourth character, so a four-character name is needed here;
-						// "p741" gives P740.
-						if ((testStringLower[1] == '7') && ((testStringLower[3] == '1') || (testStringLower[3] == '2') || (testStringLower[3] == '3')))
+						// A fourth character 1 to 3 makes it P740: "p741" gives P740, "p74"
+						// stays PX40.
+						if ((testStringLower[1] == '7') && (testStringLoweLength >= 4) && ((testStringLower[3] == '1') || (testStringLower[3] == '2') || (testStringLower[3] == '3')))
 						{
 							// P740
 							deviceType = DeviceTypeEnum.P740;
