@@ -35,7 +35,12 @@ namespace Studio.Data.Model
 
                 if (port != null)
                 {
-                    return CheckIfFileFolderTypeExistInCollection(port.Elements, fileFolderEnum);
+                    if (CheckIfFileFolderTypeExistInCollection(port.Elements, fileFolderEnum))
+                    {
+                        return true;
+                    }
+
+                    continue;
                 }
 
                 DataFileFolder fileFolder = element as DataFileFolder;
