@@ -37,14 +37,11 @@ namespace Studio.Data.Model.ElementCollectionVisitors
                                     return folder.ProtocolType == connection.ProtocolType;
                                 }
 
-                                // The model mask is the model id from its first digit onward. A
-                                // model id with no digit makes IndexOfAny return -1, so Substring
-                                // throws.
-                                string connectionDeviceIdMask = connectionDevice.ModelId.Trim().Substring(
-                                    connectionDevice.ModelId.IndexOfAny("1234567890".ToCharArray()));
+                                // The model mask is the trimmed model id from its first digit onward. A
+                                // model id with no digit uses the whole trimmed id as its mask.
+                                string connectionDeviceIdMask = GetModelIdMask(connectionDevice.ModelId);
 
-                                string folderDeviceIdMask = folderDevice.ModelId.Trim().Substring(
-                                    folderDevice.ModelId.IndexOfAny("1234567890".ToCharArray()));
+                                string folderDeviceIdMask = GetModelIdMask(folderDevice.ModelId);
 
                                 if (!connectionDeviceIdMask.Equals(folderDeviceIdMask))
                                 {
@@ -64,5 +61,12 @@ namespace Studio.Data.Model.ElementCollectionVisitors
         }
 
         #endregion
+
+        private static string GetModelIdMask(string modelId)
+        {
+            string trimmed = modelId.Trim();
+            int index = trimmed.IndexOfAny("1234567890".ToCharArray());
+            return index >= 0 ? trimmed.Substring(index) : trimmed;
+        }
     }
 }
