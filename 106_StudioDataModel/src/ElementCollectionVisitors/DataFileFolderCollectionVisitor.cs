@@ -29,7 +29,7 @@ namespace Studio.Data.Model.ElementCollectionVisitors
                 }
 
                 // When both files sit under devices, non-EPro devices must share the model id from
-                // its first digit on. The same -1 rule applies when there is no digit.
+                // its first digit on. When there is no digit, the whole trimmed model id is compared.
                 if (element is DataFile file)
                 {
                     if (file.Parent != null)
@@ -43,10 +43,8 @@ namespace Studio.Data.Model.ElementCollectionVisitors
                             if (deviceParrent != null)
                             {
                                 if ((!deviceChild.IsEProDevice && !deviceParrent.IsEProDevice) &&
-                                    (deviceChild.ModelId.Trim().Substring(
-                                         deviceChild.ModelId.IndexOfAny("1234567890".ToCharArray())) !=
-                                     deviceParrent.ModelId.Trim().Substring(
-                                         deviceParrent.ModelId.IndexOfAny("1234567890".ToCharArray()))))
+                                    (ModelIdFromFirstDigit(deviceChild.ModelId) !=
+                                     ModelIdFromFirstDigit(deviceParrent.ModelId)))
                                 {
                                     return false;
                                 }
@@ -105,6 +103,13 @@ namespace Studio.Data.Model.ElementCollectionVisitors
             }
 
             return false;
+        }
+
+        private static string ModelIdFromFirstDigit(string modelId)
+        {
+            var trimmed = modelId.Trim();
+            int index = trimmed.IndexOfAny("1234567890".ToCharArray());
+            return index < 0 ? trimmed : trimmed.Substring(index);
         }
     }
 }
