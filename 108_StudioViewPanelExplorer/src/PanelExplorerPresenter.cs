@@ -131,18 +131,9 @@ namespace Studio.View.Panel.Explorer
 			if (!deviceTarget.IsTemplate)
 				return;
 
+			var original = ((ICloneable)deviceTemplate).Clone() as IElement;
 			deviceTemplate.IdTemplate = deviceTarget.IdTemplate;
-			UpdateIElement(deviceTemplate);
-		}
-
-		/// <summary>
-		/// The clone is taken after the element was already modified, so "original" already holds
-		/// the new values when Update receives it.
-		/// </summary>
-		private void UpdateIElement(IElement element)
-		{
-			var original = ((ICloneable)element).Clone() as IElement;
-			DataFacade.MainContainer.Update(original, element);
+			DataFacade.MainContainer.Update(original, deviceTemplate);
 		}
 
 		[CommandHandler("CopyElement")]
