@@ -121,6 +121,9 @@ namespace Studio.View.Panel.Explorer
             }
             catch
             {
+            }
+            finally
+            {
                 if (img != null && img != Properties.Resources.fennoza)
                 {
                     img.Dispose();
