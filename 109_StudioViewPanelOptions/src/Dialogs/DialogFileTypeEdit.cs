@@ -132,7 +132,12 @@ namespace Studio.View.Panel.Options.Dialogs
                 // The dialog works on its own lists, and RelatedTypes and RelatedEditors return
                 // these lists, not the file type's own collections.
                 foreach (RelatedFileType item in fileType.RelatedTypes)
-                    mRelatedTypes.Add(item);
+                {
+                    RelatedFileType copy = new RelatedFileType(item.RelatedType);
+                    copy.IsRequired = item.IsRequired;
+                    copy.IsDefault = item.IsDefault;
+                    mRelatedTypes.Add(copy);
+                }
                 foreach (IFileEditor item in fileType.RelatedEditors)
                 {
                     // An editor that is not a RelatedFileExternalEditor is left out of
@@ -140,7 +145,11 @@ namespace Studio.View.Panel.Options.Dialogs
                     // and protocol inputs.
                     RelatedFileExternalEditor editor = item as RelatedFileExternalEditor;
                     if (editor != null)
-                        mRelatedEditors.Add(editor);
+                    {
+                        RelatedFileExternalEditor copy = new RelatedFileExternalEditor(editor.RelatedEditor);
+                        copy.Arguments = editor.Arguments;
+                        mRelatedEditors.Add(copy);
+                    }
                     else
                         mIsReadOnly = true;
                 }
