@@ -214,11 +214,17 @@ namespace Studio.View.Panel.Options.Pages
             mLblDateFormatInEventLogs.Text = LanguageResources.GetString("DateFormatInEventLogs");
 
             mTelegramRecordingActive.Text = LanguageResources.GetString("TelegramRecording");
+            mStopPerform = true;
             mTelegramRecordingComboBox.Items.Clear();
             mTelegramRecordingComboBox.Items.AddRange(new object[] {
                 LanguageResources.GetString("SingleLocation"),
                 LanguageResources.GetString("SeparateFileForEachIED")
             });
+            if (Studio.Settings.Properties.Settings.Default.IEC103RecordTelegramToSingleLocation)
+                mTelegramRecordingComboBox.SelectedIndex = 0;
+            else
+                mTelegramRecordingComboBox.SelectedIndex = 1;
+            mStopPerform = false;
             mFileNameLabel.Text = LanguageResources.GetString("FileName");
             mAddPrefixCheckBox.Text = LanguageResources.GetString("AddConnectionPrefix");
             mAddSuffixCheckBox.Text = LanguageResources.GetString("AddTimestampSuffix");
