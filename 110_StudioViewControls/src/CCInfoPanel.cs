@@ -74,6 +74,7 @@ namespace Studio.View.Controls
 
 			// A negative interval leaves the timer stopped, so the panel stays until clicked or
 			// hidden by code.
+			timer.Stop();
 			if (interval >= 0)
 				timer.Start();
 		}
