@@ -397,7 +397,7 @@ namespace Studio.View.Controls
 			}
 			else
 			{
-				mToolTip.Hide(this);
+				mToolTip.Hide(Parent);
 				mIsPasswordLinkControlToolTipDisplayed = false;
 			}
 		}
