@@ -53,7 +53,12 @@ namespace Studio.View.Controls
         public override String Text
         {
             get { return this.textBox.Text; }
-            set { this.textBox.Text = value; }
+            set
+            {
+                this.textBox.Text = value;
+                this.EditMode = this.EditMode;
+                this.Invalidate();
+            }
         }
 
 
