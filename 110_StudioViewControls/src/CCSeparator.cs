@@ -17,12 +17,12 @@ namespace Studio.View.Controls
     {
       get { return mLineThinness; }
       // Update only paints areas already marked invalid and does not invalidate by itself.
-      set { mLineThinness = value; Update(); }
+      set { mLineThinness = value; Invalidate(); Update(); }
     }
     public Color LineColor
     {
       get { return mLineColor; }
-      set { mLineColor = value; Update(); }
+      set { mLineColor = value; Invalidate(); Update(); }
     }
     public TextFormatFlags TextFlags
     {
@@ -32,7 +32,7 @@ namespace Studio.View.Controls
     public override string Text
     {
       get { return base.Text; }
-      set { base.Text = value; Update(); }
+      set { base.Text = value; Invalidate(); Update(); }
     }
 
     public CCSeparator()
