@@ -293,7 +293,7 @@ namespace Studio.View.Controls
       //если стоит свойство показывать множители, то корректируем их согласно доп условиям, иначе, выводим значение, как есть, мнодители не показываем
       if (!mShowExp) return;
 
-      if (mMultipliersAllowed)
+      if (mMultipliersAllowed && (string.IsNullOrEmpty(Unit) || MultiplerParser.IsMultiplierName(Unit)))
       {
         double checkValue = Math.Abs(mBaseValue);
         if (checkValue > 0 && checkValue < 1)
