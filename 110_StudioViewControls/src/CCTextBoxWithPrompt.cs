@@ -47,8 +47,17 @@ namespace Studio.View.Controls
 			{
 				// The previous font is disposed before being replaced, so a Font passed in here is
 				// owned by this control from then on.
+				if (mPromptTextFont == value)
+				{
+					return;
+				}
+
 				if (mPromptTextFont != null)
 				{
+					if (value == null)
+					{
+						mPromptLabel.ResetFont();
+					}
 					mPromptTextFont.Dispose();
 				}
 
