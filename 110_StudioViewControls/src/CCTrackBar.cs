@@ -117,10 +117,10 @@ namespace Studio.View.Controls
       }
 
       SetTickFrequency(steps);
-      // Integer division happens before +0.5, so these are steps/4 and steps/20 rounded down; with
-      // fewer than 20 steps SmallChange is 0.
-      LargeChange = (int)(steps / 4 + 0.5);
-      SmallChange = (int)(steps / 20 + 0.5);
+      // Integer division happens before +0.5, so these are steps/4 and steps/20 rounded down; both
+      // are kept at 1 or more so the keys always move the thumb.
+      LargeChange = Math.Max(1, (int)(steps / 4 + 0.5));
+      SmallChange = Math.Max(1, (int)(steps / 20 + 0.5));
 
       return retsult;
     }
