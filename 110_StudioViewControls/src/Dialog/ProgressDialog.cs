@@ -722,14 +722,13 @@ namespace Studio.View.Controls.Dialog
 
 		private void AllowChoiceLT(BackgroundChoiceButtons buttons)
 		{
-			// CancelYesNo sets yesNo, yesIgnore and cancel together, so Yes, No, Ignore and Cancel
-			// are all shown.
+			// CancelYesNo sets yesNo and cancel together, so Yes, No and Cancel are all shown.
 			bool yesNo = (buttons == BackgroundChoiceButtons.CancelYesNo ||
 				buttons == BackgroundChoiceButtons.CancelOk ||
 				buttons == BackgroundChoiceButtons.YesContinue ||
 				buttons == BackgroundChoiceButtons.YesContinueAll);
 
-			bool yesIgnore = (buttons == BackgroundChoiceButtons.CancelYesNo
+			bool yesIgnore = (buttons == BackgroundChoiceButtons.YesIgnore
 				|| buttons == BackgroundChoiceButtons.YesContinueIgnoreAll);
 
 			bool cancel = (buttons == BackgroundChoiceButtons.Cancel || buttons == BackgroundChoiceButtons.CancelOk || buttons == BackgroundChoiceButtons.CancelYesNo || buttons == BackgroundChoiceButtons.RenameSkip);
