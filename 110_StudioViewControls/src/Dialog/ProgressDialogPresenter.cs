@@ -116,6 +116,7 @@ namespace Studio.View.Controls.Dialog
 			// again.
 			if (mWorker != null && !mWorker.IsBusy)
 			{
+				isPresenterCanceled = false;
 				ViewInstance.Works = true;
 				mWorker.RunWorkerAsync();
 			}
