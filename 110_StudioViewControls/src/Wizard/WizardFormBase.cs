@@ -235,6 +235,10 @@ namespace Studio.View.Controls.Wizard
 					{
 						// mPosition mirrors the 1-based Index of the shown page.
 						this.mPosition = this.mPageCurrent.Value.Index;
+						// Back and Next are shown again before the page shows, so a page can still
+						// hide them; the first page then loses Back and the last one Next below.
+						mBackButton.Visible = true;
+						mNextButton.Visible = true;
 						this.mPageCurrent.Value.ShowPage();
 					}
 
@@ -245,7 +249,6 @@ namespace Studio.View.Controls.Wizard
 						mBackButton.Visible = false;
 					}
 
-					// This setter only hides Back and Next; it never makes either visible.
 					if (this.PageCurrent != null && this.PageCurrent.Equals(this.Pages.Last))
 					{
 						mNextButton.Visible = false;
