@@ -236,6 +236,7 @@ namespace Studio.View.Library.Print
                 base.Document = value;
                 // A new document starts counting from zero.
                 ResetCount();
+                mStopCountingPage = false;
 
                 // Шинээр 'тоолуур' эвэнт холбох
 
@@ -312,11 +313,10 @@ namespace Studio.View.Library.Print
         /// <returns>Болох хэмжээ</returns>
         private int GetScrollAmount(int delta)
         {
-            // Integer division: with the usual delta of 120 per notch, a delta of 60 gives 0 and a
+            // With the usual delta of 120 per notch, a delta of 60 gives half a notch and a
             // delta of 240 gives 2 notches.
-            float fRet = Math.Abs(delta) / SystemInformation.MouseWheelScrollDelta;
+            float fRet = (float) Math.Abs(delta) / SystemInformation.MouseWheelScrollDelta;
 
-            // ReSharper disable once PossibleLossOfFraction
             fRet *= SystemInformation.MouseWheelScrollLines;
 
             // Example: 2 notches, 3 lines per notch and a 20 pixel line height give 120 pixels
@@ -358,7 +358,7 @@ namespace Studio.View.Library.Print
                         }
                     }
                 }
-                else
+                else if (amount < 0)
                 {
                     // No lower bound is checked here; StartPage itself keeps the value within
                     // range.
