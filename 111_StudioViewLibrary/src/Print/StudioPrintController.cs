@@ -78,7 +78,14 @@ namespace Studio.View.Library.Print
 
         public override void OnEndPrint(PrintDocument document, PrintEventArgs e)
         {
-            printController.OnEndPrint(document, e);
+            try
+            {
+                printController.OnEndPrint(document, e);
+            }
+            finally
+            {
+                base.OnEndPrint(document, e);
+            }
         }
 
         public override Graphics OnStartPage(PrintDocument document, PrintPageEventArgs e)
