@@ -522,7 +522,7 @@ namespace Studio.View.Module.Connection
                     if (ethCnn != null)
                     {
                         // As above, the default flag is set only when the folder is still empty
-                        // before Insert. The modem branches never set IsDefault.
+                        // before Insert.
                         ethCnn.IsDefault = connectionFolder.Elements.Count == 0;
                         ethCnn.Name = dialog.ConnectionName;
                         ethCnn.Password = dialog.ConnectionPassword;
@@ -583,6 +583,7 @@ namespace Studio.View.Module.Connection
                         modCnn.BusyHoldoff = dialog.ConnectionBussHoldOff;
                         modCnn.GlobalTransmit = dialog.ConnectionGlobalTransmitTime;
                         modCnn.AvailableModem = dialog.ConnectionModem;
+                        modCnn.IsDefault = connectionFolder.Elements.Count == 0;
                         modCnn.Name = dialog.ConnectionName;
                         modCnn.Password = dialog.ConnectionPassword;
                         modCnn.PhoneNumber = dialog.ConnectionPhoneNumber;
@@ -673,6 +674,7 @@ namespace Studio.View.Module.Connection
                         modCnn.BusyHoldoff = dialog.ConnectionBussHoldOff;
                         modCnn.GlobalTransmit = dialog.ConnectionGlobalTransmitTime;
                         modCnn.AvailableModem = dialog.ConnectionModem;
+                        modCnn.IsDefault = connectionFolder.Elements.Count == 0;
                         modCnn.Name = dialog.ConnectionName;
                         modCnn.PhoneNumber = dialog.ConnectionPhoneNumber;
                         modCnn.AreaCode = dialog.ConnectionAreaCode;
