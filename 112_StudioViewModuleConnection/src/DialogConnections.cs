@@ -2254,7 +2254,8 @@ namespace Studio.View.Module.Connection
             // disabled.
             if (checkRTSOnSend.Checked)
             {
-                mOldActivateRTSState = checkRTS.Checked;
+                if (checkRTS.Enabled)
+                    mOldActivateRTSState = checkRTS.Checked;
                 checkRTS.Enabled = false;
                 checkRTS.Checked = false;
             }
