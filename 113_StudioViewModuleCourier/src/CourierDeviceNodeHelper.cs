@@ -82,13 +82,17 @@ namespace Studio.View.Module.Courier
                 // changes.
                 bool accessibility = true;
 
-                // For templates, both the item and its separator are hidden. Nothing in this
-                // method sets them visible again, so they stay hidden after a template has been
-                // selected.
+                // For templates, both the item and its separator are hidden. For any other
+                // selection they are shown again.
                 if (proxy is Data.Library.Device.IDeviceProxy deviceProxy && deviceProxy.IsTemplate)
                 {
                     mLogOffDeviceTSMI.Visible = false;
                     mLogOffDeviceSeparatorTSMI.Visible = false;
+                }
+                else
+                {
+                    mLogOffDeviceTSMI.Visible = true;
+                    mLogOffDeviceSeparatorTSMI.Visible = true;
                 }
 
                 mLogOffDeviceTSMI.Enabled = accessibility;
