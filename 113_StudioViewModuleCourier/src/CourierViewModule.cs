@@ -192,6 +192,7 @@ namespace Studio.View.Module.Courier
             ChangePSLEditorLanguage("PSL Editor", language);
             ChangePSLEditorLanguage("PSL Editor (Px30)", language);
             ChangeMonitorLanguage(language);
+            ChangeSRCourierLanguage(language);
         }
 
         private static void ChangePSLEditorLanguage(string whichPslEditor, string language)
@@ -700,7 +701,14 @@ namespace Studio.View.Module.Courier
 
                         pDialog.Start(ServicesManager.Get<IApplicationController>().GetActiveForm());
                         pDialog.Dispose();
+                        bool created = createOper.Succeeded && !createOper.Canceled;
                         createOper.Dispose();
+
+                        if (!created)
+                        {
+                            wizard.Dispose();
+                            return;
+                        }
 
                         // Converts from the data model of the source device to that of the target
                         // device.
