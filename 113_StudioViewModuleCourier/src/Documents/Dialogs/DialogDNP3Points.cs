@@ -487,6 +487,11 @@ namespace Studio.View.Module.Courier.Documents.Dialogs
 				if (IsMasterPointNotAdded(pointMaster))
 				{
 					Dnp3PointConfigured	pointNew		= mSetting.CreatePoint(pointMaster, nCPI);
+					// CreatePoint may refuse the point. In that case it is skipped.
+					if (pointNew == null)
+					{
+						continue;
+					}
 					ListViewItem		itemConfigured	= AddConfiguredItem(pointNew.Cpi, pointNew);
 					// 2.12 keeps Mpi order. Other versions append in master list order.
 					if (mSetting.Version == Dnp3Version.Studio2_12)
