@@ -632,6 +632,11 @@ namespace Studio.View.Module.Courier.Documents.Dialogs
             // mModified unset.
             int newClassSelIndex = mListBoxClass.SelectedIndex;
 
+            if (newClassSelIndex == -1)
+            {
+                return;
+            }
+
             if (mListViewConfiguredPoints.SelectedItems.Count > 0)
             {
                 ListViewItem item = mListViewConfiguredPoints.SelectedItems[0];
