@@ -341,7 +341,7 @@ namespace Studio.View.Module.Courier.Documents.Dialogs
                 Dnp3PointCounter p = item.Tag as Dnp3PointCounter;
                 // The modified flag is set only on a real change, so refreshing the controls from
                 // a row does not mark the document as changed.
-                if (p.Class != nSel)
+                if (!p.IsSeparator && p.Class != nSel)
                 {
                     p.Class = nSel;
                     mModified = true;
