@@ -350,10 +350,10 @@ namespace Studio.View.Module.Courier.Documents.Settings.View
                     break;
                 case ISetting.tagDataType.CourierDoubleValueMagnitude:
                 case ISetting.tagDataType.CourierDoubleValueAngle:
-                    // Only text before the first "(" is compared; a value without "(" makes
-                    // IndexOf return -1 and Remove throw.
-                    string oldValueTmp = oldValue.Remove(oldValue.IndexOf('('));
-                    string valueTmp = setting.Value.Remove(setting.Value.IndexOf('('));
+                    // Only text before the first "(" is compared; a value without "(" is
+                    // compared whole.
+                    string oldValueTmp = oldValue.IndexOf('(') < 0 ? oldValue : oldValue.Remove(oldValue.IndexOf('('));
+                    string valueTmp = setting.Value.IndexOf('(') < 0 ? setting.Value : setting.Value.Remove(setting.Value.IndexOf('('));
                     notValueChange = oldValueTmp.Equals(valueTmp);
                     break;
                 // Values of this type are never reported as changed.
