@@ -74,6 +74,8 @@ namespace Studio.View.Module.Courier.Documents.Settings.View
             {
                 return;
             }
+            bool keyDownPressed = mKeyboardKeyDownPressed;
+            mKeyboardKeyDownPressed = false;
             var documentTopElement = node.Tag as SettingsDocumentItem;
             if (documentTopElement == null)
             {
@@ -99,7 +101,7 @@ namespace Studio.View.Module.Courier.Documents.Settings.View
             Melrovex.TLV.Tree.TreeNodeAdv nodeRelated = node.Parent.Children[relatedIndex];
             if (secondPart)
             {
-                if (mKeyboardKeyDownPressed)
+                if (keyDownPressed)
                 {
                     // Moves to the row after the pair only when one exists; otherwise the
                     // selection stays on the second part.
