@@ -112,7 +112,7 @@ namespace Studio.View.Module.Courier.Workers
             
             base.ChangeMessage(LanguageResources.GetString("WritingTargetFile") + ": " + this.mOutputFileWrapper.FileName + "...");
             // Hidden-value checks are skipped by the forced write. A failed save still leaves the
-            // counters set, and completion reports status from them.
+            // counters set, but completion reports the run as failed.
             if (!this.SaveDNPFile(this.mOutputFileWrapper))
             {
                 return;
@@ -521,8 +521,8 @@ namespace Studio.View.Module.Courier.Workers
         }
 
         /// <summary>
-        /// The wrappers are released before the status is set. The status depends only on the
-        /// counters, so a run with no converted cells fails even if it was saved.
+        /// The wrappers are released before the status is set. The status depends on Succeeded and
+        /// the counters, so a run with no converted cells fails even if it was saved.
         /// </summary>
         protected override void OnRunWorkerCompleted(RunWorkerCompletedEventArgs e)
         {
@@ -531,7 +531,7 @@ namespace Studio.View.Module.Courier.Workers
             this.DisposeWrapper(this.mInputFileWrapper);
             this.DisposeWrapper(this.mOutputFileWrapper);
 
-            if (this.mConvertedCount == 0)
+            if (!base.Succeeded || this.mConvertedCount == 0)
             {
                 base.Status = BackgroundOperationStatus.Error;
                 return;
