@@ -57,8 +57,10 @@ namespace Studio.View.Module.Document
 			{
 				base.WndProc (ref m);
 			}
-			catch (Exception)	// Exceptions already logged in Application.ThreadException
-			{}
+			catch (Exception)	// Passed on so that Application.ThreadException logs it
+			{
+				throw;
+			}
 			finally
 			{
                 try
