@@ -125,7 +125,7 @@ namespace Studio.View.Module.Document
                     if ( (this.IsMultivaluedA == false) && (this.IsMultivaluedB == false) )
                     {
                         //normal settings - compare value
-                        isConflict = ( mValueA.Equals( mValueB, System.StringComparison.InvariantCulture ) == false );
+                        isConflict = ( string.Equals( mValueA, mValueB, System.StringComparison.InvariantCulture ) == false );
                     }
                     else
                     {
