@@ -358,8 +358,9 @@ namespace Studio.View.Module.Document
                     }
                 }
 
-                // Set as soon as one row passes. If no row passes at all, the information label
-                // reports the files as identical instead of asking to reset filters.
+                // Set as soon as one row passes. If no row passes, the information label reports
+                // the files as identical only when no difference was found; else it asks to reset
+                // filters.
                 if (isFilterApplicable)
                     anyRowApplicable = true;
 
@@ -391,7 +392,7 @@ namespace Studio.View.Module.Document
                 }
             }
 
-            if (!anyRowApplicable)
+            if (!anyRowApplicable && !CheckIfAnyDifferencesFound())
             {
                 mInformationLabel.InfoText = LanguageResources.GetString("TheSettingsAreIdentical");
             }
@@ -415,9 +416,11 @@ namespace Studio.View.Module.Document
             bool isFilterApplicable;
             bool anyDiffFound = false;
             ICollection<IFilter> filters = new FiltersCollection();
-            filters.Add(new ConflictCompareFilter(FilterTypes.Conflict.ToString(), true));
-            filters.Add(new LeftOnlyCompareFilter(FilterTypes.LeftOnly.ToString(), true));
-            filters.Add(new RightOnlyCompareFilter(FilterTypes.RightOnly.ToString(), true));
+            // The filters take their state from the saved view settings, so they are switched on
+            // here whatever the user shows.
+            filters.Add(new ConflictCompareFilter(FilterTypes.Conflict.ToString(), true) { Enabled = true });
+            filters.Add(new LeftOnlyCompareFilter(FilterTypes.LeftOnly.ToString(), true) { Enabled = true });
+            filters.Add(new RightOnlyCompareFilter(FilterTypes.RightOnly.ToString(), true) { Enabled = true });
             foreach (DataGridViewRow lvi in mListViewItemsCollection)
             {
                 CompareInfo info = lvi.Tag as CompareInfo;
@@ -1061,7 +1064,15 @@ namespace Studio.View.Module.Document
                     // The file is written as Windows-1252. Characters outside that code page are
                     // replaced by the encoder and do not keep their original form.
                     Encoding defaultEncoding = Encoding.GetEncoding(1252);
-                    System.IO.StreamWriter sw = new System.IO.StreamWriter(fd.FileName, false, defaultEncoding);
+                    System.IO.StreamWriter sw;
+                    try
+                    {
+                        sw = new System.IO.StreamWriter(fd.FileName, false, defaultEncoding);
+                    }
+                    catch (Exception)
+                    {
+                        sw = null;
+                    }
                     if (sw == null)
                     {
                         StudioMessageBox.Show(LanguageResources.GetString("CannotCreateAFile"));
