@@ -76,7 +76,7 @@ namespace Studio.View.Module.Document
 
         public void CancelWork()
         {
-            if (mWorker != null)
+            if (mWorker != null && mWorker.WorkerSupportsCancellation)
             {
                 mWorker.CancelAsync();
             }
@@ -364,7 +364,10 @@ namespace Studio.View.Module.Document
                 {
                     // CancelAsync only requests cancellation; a running DoWork keeps going after
                     // the worker is disposed.
-                    mWorker.CancelAsync();
+                    if (mWorker.WorkerSupportsCancellation)
+                    {
+                        mWorker.CancelAsync();
+                    }
                     mWorker.Dispose();
                     if (ProxyB != null && ProxyB.FileIsTemporary)
                     {
