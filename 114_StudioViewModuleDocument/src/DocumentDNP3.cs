@@ -227,7 +227,6 @@ namespace Studio.View.Module.Document
                     mListView.SelectedIndices.Clear();
                     mPresenter.OnClose();
                 }
-                mPresenter.OnClose();
             }
             finally
             {
@@ -461,7 +460,7 @@ namespace Studio.View.Module.Document
                 DialogResult result = StudioMessageBox.Show(string.Format("{0} {1}. {2}", FileProxy.Name,
                     LanguageResources.GetString("WasModified"), LanguageResources.GetString("DoYouRealyWantCloseIt")),
                 LanguageResources.GetString("Warning"), MessageBoxButtons.OKCancel,
-                MessageBoxIcon.Warning, MessageBoxDefaultButton.Button3);
+                MessageBoxIcon.Warning, MessageBoxDefaultButton.Button2);
                 if (result != DialogResult.OK)
                 {
                     return false;
@@ -481,7 +480,7 @@ namespace Studio.View.Module.Document
                     LanguageResources.GetString("TheFollowingFileIsReadOnly"), this.FileProxy.Path,
                     LanguageResources.GetString("ChangesWillBeLostWouldYouLikeToContinue")),
                     LanguageResources.GetString("Warning"), MessageBoxButtons.OKCancel,
-                    MessageBoxIcon.Warning, MessageBoxDefaultButton.Button3);
+                    MessageBoxIcon.Warning, MessageBoxDefaultButton.Button2);
                     answer = (result == DialogResult.OK);
 
                     return answer;
@@ -1069,7 +1068,7 @@ namespace Studio.View.Module.Document
         private void mListView_MouseDoubleClick(object sender, MouseEventArgs e)
         {
             TreeListNode itm = this.mListView.GetItemAt(e.X, e.Y);
-            if (e.Button == MouseButtons.Left)
+            if (e.Button == MouseButtons.Left && itm != null)
             {
                 TreeListNode tlvi = itm;
                 EditSelectedItem(tlvi, this.GetIpAddressListForValidation(tlvi.Text));
