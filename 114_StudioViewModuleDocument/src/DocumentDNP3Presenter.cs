@@ -48,6 +48,7 @@ namespace Studio.View.Module.Document
         private bool mIsExternalFileSaved;
         private WorkMode mCurrentMode;
         private ASettingElement mOperatingElement;
+        private bool mLastWriteSucceeded;
 
         internal bool IsExternalFile
         {
@@ -316,6 +317,7 @@ namespace Studio.View.Module.Document
                     }
                     break;
                 case WorkMode.Write:
+                    mLastWriteSucceeded = errorCode == 0;
                     if (errorCode != 0)
                     {
                         errorMessage = LanguageResources.GetString("CannotWriteFile");
@@ -396,6 +398,7 @@ namespace Studio.View.Module.Document
             FileWrapper.FilePath = path;
 
             // Save.
+            mLastWriteSucceeded = false;
             SaveData();
             // Blocks until the write ends, keeping the UI responsive, so the steps below run after
             // the file is on disk.
@@ -426,7 +429,7 @@ namespace Studio.View.Module.Document
 
             // After a save under a new name, the old temporary external file and its ".dscp" file
             // are deleted; failures are ignored because the data already lives at the new path.
-            if (!mIsExternalFileSaved && mIsExternalFile)
+            if (mLastWriteSucceeded && !mIsExternalFileSaved && mIsExternalFile)
             {
                 mIsExternalFileSaved = true;
                 try
