@@ -50,6 +50,7 @@ namespace Studio.View.Module.Document
 
 		private void OnWrapperProgressChanged(Object sender, AProgressMonitorEventArgs e)
 		{
+			OnFileProgressChanged(sender, e);
 		}
 
 		/// <summary>
@@ -114,7 +115,7 @@ namespace Studio.View.Module.Document
 			{
 				if (dispose)
 				{
-					if (!mWorker.IsBusy)
+					if (!mWorker.IsBusy && mFileWrapper != null)
 						mFileWrapper.Dispose();
 					mWorker.Dispose();
 				}
@@ -139,8 +140,9 @@ namespace Studio.View.Module.Document
 			ViewInstance.SetViewState(false, LanguageResources.GetString("Loading") + "...", false);
 			try
 			{
-				// With no wrapper, e.Result stays null and the cast to bool in WorkerRunCompleted
-				// throws.
+				// With no wrapper, e.Result stays false and WorkerRunCompleted reports that the
+				// file cannot be read.
+				e.Result = false;
 				if (mFileWrapper != null)
 				{
 					// Read returns an error code; only 0 counts as success.
