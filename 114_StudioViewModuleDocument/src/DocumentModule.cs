@@ -887,8 +887,9 @@ namespace Studio.View.Module.Document
                     DataFacade.MainContainer.Insert(file, proxy.Data.Parent);
                 }
             }
-            catch (Exception)
+            catch (Exception ex)
             {
+                StudioMessageBox.Show(ex.Message, LanguageResources.GetString("Error"), MessageBoxButtons.OK, MessageBoxIcon.Error);
             }
         }
 
@@ -978,9 +979,8 @@ namespace Studio.View.Module.Document
                 {
                     CultureInfo cultureInfo = new CultureInfo(Studio.Registry.Settings.Instance.Language);
                     // Uses the first word of the English culture name in upper case, for example
-                    // "French (France)" gives "FRENCH". IndexOf returns -1 for a name with no
-                    // space, and then Substring throws.
-                    string language = cultureInfo.EnglishName.Substring(0, cultureInfo.EnglishName.IndexOf(" ")).ToUpper();
+                    // "French (France)" gives "FRENCH". A name with no space is used whole.
+                    string language = cultureInfo.EnglishName.Split(' ')[0].ToUpper();
                     // GetLanguages returns null when there is no device; Contains would then
                     // throw.
                     if (!GetLanguages(dataDevice).Contains(language))
