@@ -561,10 +561,10 @@ namespace Studio.View.Module.Document
                     }
 
                     IConnectionProxy connection = Toolbox.GetDefaultConnectionProxy(TemplateFileProxy.Data.GetFirstParentByType<DataDevicePort>(), DataFacade);
-                    // Returning here leaves the readout started: CyclicReadoutStop is not called
-                    // and the result is -1.
+                    // Returning here stops the readout first, and the result is -1.
                     if (!connection.Open())
                     {
+                        ReadoutFileWrapper.CyclicReadoutStop();
                         return -1;
                     }
 
