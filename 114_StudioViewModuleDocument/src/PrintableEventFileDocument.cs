@@ -35,6 +35,7 @@ namespace Studio.View.Module.Document
 
         PrintableTreeView mTreeView;
         protected IFileProxy mFileProxy;
+        private int mHeaderExtraHeight = 0;
 
         #region Constructor
 
@@ -95,12 +96,14 @@ namespace Studio.View.Module.Document
             }
 
             this.BodyComponent = mTreeView;
+            this.HeaderHeight -= mHeaderExtraHeight;
+            mHeaderExtraHeight = 0;
             Size headerSize = new Size(100, this.HeaderHeight);
             if (Studio.Settings.Properties.Settings.Default.SettingsPrintIsSubstationEnable)
             {
-                // One extra line gives room for the substation row in OnHeaderPrint. Because
-                // HeaderHeight is written back below, printing the same document twice grows the
-                // header again.
+                // One extra line gives room for the substation row in OnHeaderPrint. The extra
+                // line is removed again at the start of the next print.
+                mHeaderExtraHeight = this.mFontHeader.Height;
                 headerSize = new Size(100, this.HeaderHeight + this.mFontHeader.Height);
             }
             this.HeaderHeight = headerSize.Height;
@@ -260,12 +263,11 @@ namespace Studio.View.Module.Document
                 }
 
                 drawRect = new RectangleF(0, height, e.Bound.Width, this.mFontHeader.Height);
-                // With an empty model, the model line prints an empty value, and no date is
-                // printed at all.
+                // With an empty model, only the print date is printed, right-aligned.
                 if (String.IsNullOrEmpty(mDeviceModel))
                 {
-                    if (user.SettingsPrintIsModelNumberEnable)
-                        e.GraphicsProxy.Graphics.DrawString(LanguageResources.GetString("DeviceModel") + ": " + this.mDeviceModel, this.mFontHeader, Brushes.Black, drawRect, sf);
+                    if (user.SettingsPrintIsPrintDateEnable)
+                        e.GraphicsProxy.Graphics.DrawString(LanguageResources.GetString("PrintedOn") + ": " + DateTime.Now.ToString(), this.mFontHeader, Brushes.Black, drawRect, sf);
                 }
                 else
                 {
