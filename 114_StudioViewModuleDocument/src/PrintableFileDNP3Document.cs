@@ -34,6 +34,7 @@ namespace Studio.View.Module.Document
         protected string mDeviceModel;
         protected string mFileName;
         protected IFileProxy mFileProxy;
+        private int mBaseHeaderHeight;
 
         // Constructor
         // -----------
@@ -54,10 +55,11 @@ namespace Studio.View.Module.Document
             if (susbtation != null)
                 mSusbtation = susbtation.Name;
 
-            // These are the default heights. OnBeginPrint enlarges HeaderHeight on each print, and
-            // the value grows again if the same document is printed a second time.
+            // These are the default heights. OnBeginPrint sets HeaderHeight from the default on
+            // each print, so printing the same document again does not grow it.
             FooterHeight = 30;
             HeaderHeight = 110;
+            mBaseHeaderHeight = HeaderHeight;
         }
 
 
@@ -81,12 +83,12 @@ namespace Studio.View.Module.Document
             BodyComponent = tree;
 
             // create header
-            Size size = new Size(100, HeaderHeight);
+            Size size = new Size(100, mBaseHeaderHeight);
             // The substation line takes one extra header line, so the header grows by one font
             // height. The height is set here, before printing begins, because the panel size is
             // fixed once it is created.
             if (Studio.Settings.Properties.Settings.Default.SettingsPrintIsSubstationEnable)
-                size = new Size(100, HeaderHeight + mFontHeader.Height);
+                size = new Size(100, mBaseHeaderHeight + mFontHeader.Height);
 
             HeaderHeight = size.Height;
             CreateHeader(size);
@@ -274,13 +276,13 @@ namespace Studio.View.Module.Document
 
                 layout = new RectangleF(0, top, e.Bound.Width, mFontHeader.Height);
                 // When there is a device model, the print date goes right-aligned on this row and
-                // the model goes at the left text column. When there is no model, the print date
-                // is not drawn and only the model label is drawn, right-aligned.
+                // the model goes at the left text column. When there is no model, only the print
+                // date is drawn, right-aligned.
                 if (String.IsNullOrEmpty(mDeviceModel))
                 {
-                    if (settings.SettingsPrintIsModelNumberEnable)
+                    if (settings.SettingsPrintIsPrintDateEnable)
                     {
-                        e.GraphicsProxy.Graphics.DrawString(LanguageResources.GetString("DeviceModel") + ": " + mDeviceModel, mFontHeader, Brushes.Black, layout, format);
+                        e.GraphicsProxy.Graphics.DrawString(LanguageResources.GetString("PrintedOn") + ": " + DateTime.Now.ToString(), mFontHeader, Brushes.Black, layout, format);
                     }
                 }
                 else
