@@ -626,7 +626,10 @@ namespace Studio.View.Module.Document.ReadoutDocument
             {
                 case Keys.Delete:
                 case Keys.Decimal:
-                    this.RemoveSelected();
+                    if (this.mTSBRemove.Enabled)
+                    {
+                        this.RemoveSelected();
+                    }
                     break;
             }
         }
@@ -781,7 +784,7 @@ namespace Studio.View.Module.Document.ReadoutDocument
             // choosing to discard also stops further prompts.
             if (this.Presenter.TemplateFileProxy.FileIsReadOnly)
             {
-                DialogResult dr = StudioMessageBox.Show(String.Format("{0}\n{1}\n{2}", LanguageResources.GetString("TheFollowingFileIsReadOnly"), this.Presenter.TemplateFileProxy.Path, LanguageResources.GetString("ChangesWillBeLostWouldYouLikeToContinue")), LanguageResources.GetString("Warning"), MessageBoxButtons.OKCancel, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button3);
+                DialogResult dr = StudioMessageBox.Show(String.Format("{0}\n{1}\n{2}", LanguageResources.GetString("TheFollowingFileIsReadOnly"), this.Presenter.TemplateFileProxy.Path, LanguageResources.GetString("ChangesWillBeLostWouldYouLikeToContinue")), LanguageResources.GetString("Warning"), MessageBoxButtons.OKCancel, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button2);
                 switch (dr)
                 {
                     case DialogResult.OK:
