@@ -394,6 +394,7 @@ namespace Studio.View.Module.Document
             mTreeListView.BeginUpdate();
 
             mPresenter.SettingsDocumentModel.ForceUpdate();
+            mIsDataLoaded = true;
 
             mTreeListView.EndUpdate();
 
