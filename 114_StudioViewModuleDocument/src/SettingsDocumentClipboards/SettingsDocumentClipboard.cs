@@ -150,6 +150,10 @@ namespace Studio.View.Module.Document.SettingsDocumentClipboards
                         {
                             target.Add(targetSettingGroup);
                         }
+                        else
+                        {
+                            target.Add(null);
+                        }
                     }
                 }
             }
@@ -879,7 +883,7 @@ namespace Studio.View.Module.Document.SettingsDocumentClipboards
             else
             {
                 // A setting row formats itself from the indent.
-                nodeTextRepresentation.AppendFormat(setting.GetClipboardValue(indent));
+                nodeTextRepresentation.Append(setting.GetClipboardValue(indent));
             }
 
             // Children are appended after their parent, so the output follows the tree order.
