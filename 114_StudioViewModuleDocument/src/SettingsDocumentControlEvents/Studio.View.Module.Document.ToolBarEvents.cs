@@ -214,7 +214,10 @@ namespace Studio.View.Module.Document.SettingsDocumentControlEvents
 
                         settingView.mPSLSplitContainer.Panel2Collapsed = false;
                         settingView.mPSLSplitContainer.Panel2.Show();
-                        pslDoc.Show();
+                        if (pslDoc != null)
+                        {
+                            pslDoc.Show();
+                        }
                     }
 
                 }
