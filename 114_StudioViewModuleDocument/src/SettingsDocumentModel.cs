@@ -167,6 +167,8 @@ namespace Studio.View.Module.Document
             foreach (SettingsDocumentBaseItem item in mItemList)
                 ClearModel(item);
             mItemList.Clear();
+            mFlatItemList.Clear();
+            InvisibleItemList.Clear();
         }
 
         /// <summary>
