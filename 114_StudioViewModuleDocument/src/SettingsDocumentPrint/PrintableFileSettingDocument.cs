@@ -45,6 +45,7 @@ namespace Studio.View.Module.Document.SettingsDocumentPrint
         private string mDeviceModel = null;
         private string mFileName = null;
         private ProtocolTypeEnum mProtocolType;
+        private int mBaseHeaderHeight;
 
         public PrintableFileSettingDocument(IFileProxy fileProxy, ImageList dataImageList, TreeNodeAdv rootItem)
         {
@@ -79,6 +80,7 @@ namespace Studio.View.Module.Document.SettingsDocumentPrint
 
             // Default print header height of 110, so that it can accommodate Page Numbers, Date, Model Number and Image
             this.HeaderHeight = 110;
+            mBaseHeaderHeight = this.HeaderHeight;
         }
 
         /// <summary>
@@ -106,13 +108,13 @@ namespace Studio.View.Module.Document.SettingsDocumentPrint
             base.BodyComponent = tree;
 
             // create header component
-            Size size = new Size(100, this.HeaderHeight);
+            Size size = new Size(100, mBaseHeaderHeight);
             // With the substation line enabled, the header is grown by one header-font line so the
             // extra text row still fits above the divider.
             if (Settings.Default.SettingsPrintIsSubstationEnable)
             {
                 //Updating Header Height dynamically if substation included for printing.
-                size = new Size(100, this.HeaderHeight + mFontHeader.Height);
+                size = new Size(100, mBaseHeaderHeight + mFontHeader.Height);
             }
 
             // HeaderHeight is updated before the header panel is built so that the body layout
@@ -408,11 +410,12 @@ namespace Studio.View.Module.Document.SettingsDocumentPrint
                 // text in this row uses lRect, while left text starts at x = 85.
                 lRect = new RectangleF(0, textHeight, e.Bound.Width, mFontHeader.Height);
 
+                // With an empty model, only the print date is printed, right-aligned.
                 if (string.IsNullOrEmpty(mDeviceModel) == true)
                 {
-                    if (lSettings.SettingsPrintIsModelNumberEnable)
+                    if (lSettings.SettingsPrintIsPrintDateEnable)
                     {
-                        e.GraphicsProxy.Graphics.DrawString(LanguageResources.GetString("DeviceModel") + ": " + mDeviceModel,
+                        e.GraphicsProxy.Graphics.DrawString(LanguageResources.GetString("PrintedOn") + ": " + DateTime.Now.ToString(),
                             mFontHeader, Brushes.Black, lRect, lStringFormat);
                     }
                 }
