@@ -43,7 +43,7 @@ namespace Studio.View.Module.Document.SettingsDocumentTasks
                 LanguageResources.GetString( "Warning" ),
                 MessageBoxButtons.OKCancel,
                 MessageBoxIcon.Warning,
-                MessageBoxDefaultButton.Button3 ) != DialogResult.OK )
+                MessageBoxDefaultButton.Button2 ) != DialogResult.OK )
             {
                 return false;
             }
