@@ -61,7 +61,7 @@ namespace Studio.View.Module.Document.SettingsDocumentTasks
                     LanguageResources.GetString("Warning"),
                     MessageBoxButtons.OKCancel,
                     MessageBoxIcon.Warning,
-                    MessageBoxDefaultButton.Button3 );
+                    MessageBoxDefaultButton.Button2 );
                 shippingResult = (msgBoxResult == DialogResult.OK) ? true : false ;
                 return shippingResult;
             }
