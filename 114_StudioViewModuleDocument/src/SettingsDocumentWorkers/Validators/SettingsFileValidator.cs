@@ -69,7 +69,7 @@ namespace Studio.View.Module.Document.SettingsDocumentWorkers.Validators
 
             // The return is computed only from the flags in workerReadError, so flags the caller
             // set before the call also decide the result.
-            return (workerReadError & WorkerReadError.None) == 0;
+            return workerReadError == WorkerReadError.None;
         }
         #endregion
         #region Protected methods
