@@ -284,10 +284,9 @@ namespace Studio.View.Module.General.TLV
                 predecessor = displayName;
             }
 
-            if (Settings.Default.ExplorerItemShowACLevel)
+            if (Settings.Default.ExplorerItemShowACLevel && this.Data != null && this.Data.Data != null)
             {
-                // Data.Data is read even when Data is null, so this setting needs a proxy on the
-                // node.
+                // The level is shown only for nodes whose proxy carries data.
                 var effectiveAcl = Tools.GetElementEffectiveACLevel(this.Data.Data);
                 // Values of -10 or lower hide the level; negative values above that show as "D",
                 // e.g. "Feeder [AL:D/2]".
