@@ -427,7 +427,8 @@ namespace Studio.View.Module.General.TLV
 
 		/// <summary>
 		/// Helper lookup order: exact TypeId, runtime type name, TypeId up to its last comma, then
-		/// the IElement helper as fallback.
+		/// the IElement helper as fallback. A TypeId with a comma whose prefix has no helper gets
+		/// no node, e.g. a Courier port's binary PSL and menu template folders.
 		/// </summary>
 		protected virtual TLVElement CreateNode(IElement element)
 		{
@@ -501,7 +502,7 @@ namespace Studio.View.Module.General.TLV
         void RemoveNode(TLVElement etr)
         {
             if( mFlatList.Contains(etr) )
-                mFlatList.Remove( FindNodeInFlatList(etr.Data.Data) );
+                mFlatList.Remove( etr );
 
             if (mElements != null && mElements.Count > 0)
                 RemoveNode(mElements[0], etr);
