@@ -641,9 +641,10 @@ namespace Studio.View.Module.General
                     {
                         using (DeleteLoggedOnDeviceDialog dialog = new DeleteLoggedOnDeviceDialog(DeviceConnectionManager, DataFacade, device))
                         {
-                            // successfullyDeleted is set no matter which result the log-off dialog
-                            // returns.
-                            dialog.ShowDialog();
+                            // When the user cancels the log-off dialog, the whole delete is
+                            // abandoned and the progress dialog is never shown.
+                            if (dialog.ShowDialog() == DialogResult.Cancel)
+                                return;
                             successfullyDeleted = true;
                         }
                     }
