@@ -18,7 +18,7 @@ namespace PSLLib.Symbols
 
         /// <summary>
         /// Walks links recursively and collects every connected component. A node that is already
-        /// collected is walked again, so a cycle in the links never ends. Every linked node must be
+        /// collected is not walked again. Every linked node must be
         /// a CODComponent, or the cast throws.
         /// </summary>
         internal  void GetAllDependents(CODComponentSet pDependentSet)
@@ -27,8 +27,10 @@ namespace PSLLib.Symbols
             {
                 CODComponent dependentComponent = (CODComponent)((link.Origin != this) ? link.Origin : link.Destination);
 
+                int countBefore = pDependentSet.Count;
                 pDependentSet.Add(dependentComponent);
-                dependentComponent.GetAllDependents(pDependentSet);
+                if (pDependentSet.Count > countBefore)
+                    dependentComponent.GetAllDependents(pDependentSet);
             }
         }
     }
