@@ -728,6 +728,7 @@ namespace PSLLib.Symbols
                 {
                     mDiag.SuspendLinkRouter();
                     LinkComplexLogicComponents(foundSymbol, input, true, false);
+                    mDiag.ResumeLinkRouter(false);
                     RefreshLinks();
                 }
             }
