@@ -494,9 +494,10 @@ namespace PSLLib.Symbols
                                 mLogicOutput = sym;
                         }
                     }
-                    // This assumes the plain output already exists or can be found at the logic
-                    // output address. Otherwise mLogicOutput is null here.
-                    mLogicOutput.Move(gatterX, GetBounds().Top + (GetBounds().Height) / 2 - mLogicOutput.GetBounds().Height / 2);
+                    // The plain output is moved only when it already exists or can be found at the
+                    // logic output address.
+                    if (mLogicOutput != null)
+                        mLogicOutput.Move(gatterX, GetBounds().Top + (GetBounds().Height) / 2 - mLogicOutput.GetBounds().Height / 2);
                     mLogicOutputWithTimer.Move(mTimer.GetBounds().Right + Common.GATTER_GAP_X, mTimer.GetBounds().Top + mTimer.GetBounds().Height / 2 - mLogicOutputWithTimer.GetBounds().Height / 2);
 
                     var links = new List<CLinkDef>();
@@ -633,6 +634,8 @@ namespace PSLLib.Symbols
             {
                 int index = setting.ValueByIndex[i];
                 var logicItem = logicItemList[index];
+                if (logicItem == null)
+                    continue;
                 for (int j = 0; j < Common.mFlipFlopLogicMap.Count; j += 4)
                 {
                     if (logicItem.CellAddress == Common.mFlipFlopLogicMap[j] || logicItem.CellAddress == Common.mFlipFlopLogicMap[j + 1]
@@ -683,6 +686,8 @@ namespace PSLLib.Symbols
             {
                 int index = setting.ValueByIndex[i];
                 var logicItem = logicItemList[index];
+                if (logicItem == null)
+                    continue;
                 addrCollection.Add(logicItem.CellAddress);
             }
             // Each input address is handled once. Only addresses listed in the flip-flop map are
