@@ -76,11 +76,12 @@ namespace PSLLib.Symbols
             // The old input is therefore looked up by address to get its position, and that
             // position is then looked up inside the value list.
             int indexOld = setting.IndexStrings_AsPossibleLogicItems().FindIndex(x => x.CellAddress == input.GetAddress());
-            // If the old input is one of the possible logic items, its entry is replaced in place
-            // so the input order is kept. Otherwise the new item is appended as an additional
-            // input.
-            if (indexOld >= 0)
-                v[v.FindIndex(x => x == indexOld)] = newValue.Idx;
+            // If the old input is one of the possible logic items and its position is in the value
+            // list, its entry is replaced in place so the input order is kept. Otherwise the new
+            // item is appended as an additional input.
+            int posOld = indexOld >= 0 ? v.FindIndex(x => x == indexOld) : -1;
+            if (posOld >= 0)
+                v[posOld] = newValue.Idx;
             else
                 v.Add(newValue.Idx);
             doc.SetSettingValueByIndex(setting, v);
