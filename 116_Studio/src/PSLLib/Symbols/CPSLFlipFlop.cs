@@ -135,11 +135,11 @@ namespace PSLLib.Symbols
             {
                 CPSLSymbolComponent[] pConnectedSymbols = new CPSLSymbolComponent[4];
                 CPSLLinkComponent pLink;
-                // Anchors map to group offsets as port 2 to +0, port 3 to +1, port 0 to +2 and
-                // port 1 to +3. This matches the links built in CreateRelatedComponents, so
+                // Anchors map to group offsets as port 2 to +0, port 3 to +1, port 0 to +3 and
+                // port 1 to +2. This matches the links built in CreateRelatedComponents, so
                 // pConnectedSymbols[i] pairs with mFlipFlopLogicMap[val + i].
-                GetConnectedSymbolComponent(0, out pLink, out pConnectedSymbols[2]);
-                GetConnectedSymbolComponent(1, out pLink, out pConnectedSymbols[3]);
+                GetConnectedSymbolComponent(0, out pLink, out pConnectedSymbols[3]);
+                GetConnectedSymbolComponent(1, out pLink, out pConnectedSymbols[2]);
                 GetConnectedSymbolComponent(2, out pLink, out pConnectedSymbols[0]);
                 GetConnectedSymbolComponent(3, out pLink, out pConnectedSymbols[1]);
                 for (int i = 0; i < 4; i++)
