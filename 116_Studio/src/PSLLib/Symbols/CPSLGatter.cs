@@ -208,7 +208,7 @@ namespace PSLLib.Symbols
             CODComponentSet bSet = new CODComponentSet();
             // This flag is computed but not read in the lines that follow.
             bool canDelete = pSet == null;
-            if (pSet != null)
+            if (pSet == null)
                 pSet = bSet;
 
             // int.MaxValue is passed as the cluster depth limit.
