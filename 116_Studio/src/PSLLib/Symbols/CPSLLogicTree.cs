@@ -239,7 +239,7 @@ namespace PSLLib.Symbols
                     {
                         v1.Add(product[i2]);
                     }
-                    BuildRecurse(prodPostfix, nodeGatter);
+                    BuildRecurse(v1, nodeGatter);
 
                 }
                 // Factors in front of the brackets get the same rewrite as bracket contents: OR
@@ -587,9 +587,8 @@ namespace PSLLib.Symbols
                 if (bracketOpenIdx == -1)
                     break;
                 // Moves orIdx forward over neighbouring flag1 operands, so the block starts right
-                // before its first flag2 operand. This reads list[orIdx + 1], so it relies on a
-                // further operand being there.
-                while (CheckOpFlag(list[orIdx + 1], flag1))
+                // before its first flag2 operand. It never moves onto that flag2 operand.
+                while (orIdx + 1 < bracketOpenIdx && CheckOpFlag(list[orIdx + 1], flag1))
                 {
                     ++orIdx;
                 }
@@ -671,17 +670,19 @@ namespace PSLLib.Symbols
                 if (factVec.Count() < 1)
                 {
                     // assign initial value
-                    buf = copyOfBuff;
+                    buf.Clear();
+                    buf.AddRange(copyOfBuff);
                     return false;
                 }
-                AdjustBlock(factVec.ToList(), 0, factVec.Count(), false);
+                vecResult = factVec.ToList();
+                AdjustBlock(vecResult, 0, vecResult.Count(), false);
                 for (int j = 0; j < vecResult.Count(); ++j)
                 {
                     restVec.Insert(initSize + j, vecResult[j]);
                 }
                 // Removal goes from the last block to the first, so the indices of earlier blocks
                 // are still valid.
-                buf.RemoveRange((int)(opIntVec[i].GetFirstIdx()), (int)(opIntVec[i].GetLastIdx()));
+                buf.RemoveRange((int)(opIntVec[i].GetFirstIdx()), (int)(opIntVec[i].GetLastIdx() - opIntVec[i].GetFirstIdx()));
             }
             if (restVec.Count() > initSize)
             {
@@ -738,7 +739,7 @@ namespace PSLLib.Symbols
                     for (int j = 0; j < temp.Count(); ++j)
                     {
                         var rv = temp[j];
-                        if (includes(res, (int)(lv.GetFirstIdx()), (int)(lv.GetLastIdx()), res, (int)(rv.GetFirstIdx()), (int)(rv.GetLastIdx())))
+                        if (!rv.GetBuffer().Except(lv.GetBuffer()).Any())
                         {
                             // lhs and rhs refer to the same lists as res and temp, so the removals
                             // below change res itself.
@@ -855,7 +856,7 @@ namespace PSLLib.Symbols
             if (pCurrOR != pParent)
             {
                 // wrap GATTER_OR
-                if (pCurrOR.child != null)
+                if (pCurrOR.child == null)
                 {
                     pCurrOR.child = null;
                 }
@@ -888,21 +889,26 @@ namespace PSLLib.Symbols
 
             notFoundIdx = -1;
             int orIdx2 = notFoundIdx, bracketOpenIdx2 = notFoundIdx, bracketCloseIdx2 = notFoundIdx;
+            int searchIdx = bracketCloseIdx + 1;
 
             while (true)
             {
-                bool found = FindBracketTerm(buf, bracketCloseIdx + 1, buf.Count(), ref orIdx2, ref bracketOpenIdx2, ref bracketCloseIdx2);
+                bool found = FindBracketTerm(buf, searchIdx, buf.Count(), ref orIdx2, ref bracketOpenIdx2, ref bracketCloseIdx2);
                 if (found == false) break;
                 if (CompareRange(new OpInterval(buf, bracketOpenIdx, bracketCloseIdx), new OpInterval(buf, bracketOpenIdx2, bracketCloseIdx2)))
                 {
                     for (int i = orIdx2; i < bracketOpenIdx2; ++i)
                         restTerm.Add(buf[i]);
                     for (int i = orIdx2; i < bracketOpenIdx2 + 1; ++i)
-                        buf.RemoveAt(i);
+                        buf.RemoveAt(orIdx2);
+                }
+                else
+                {
+                    searchIdx = bracketCloseIdx2 + 1;
                 }
             }
             for (int i = orIdx; i < bracketOpenIdx + 1; ++i)
-                buf.RemoveAt(i);
+                buf.RemoveAt(orIdx);
 
             return true;
         }
@@ -996,6 +1002,7 @@ namespace PSLLib.Symbols
                     frontIdx = (uint)i;
                 }
             }
+            result.Add(new OpInterval(src, (int)frontIdx, src.Count()));
             return result;
         }
 
@@ -1046,6 +1053,7 @@ namespace PSLLib.Symbols
             result = new List<OpInterval>();
             restterm.SetFirstIdx(endIdx);
             restterm.SetLastIdx(endIdx);
+            int startIdx = beginIdx;
             while (true)
             {
                 int idx = beginIdx;
@@ -1108,7 +1116,7 @@ namespace PSLLib.Symbols
                 int factorIdx = result[0].GetFirstIdx();
                 // Walks back from the first opener while operands are AND-joined, to take in
                 // leading factors, e.g. x*(a+b)*(c+d).
-                for (; factorIdx > beginIdx && (list[factorIdx].operation & AND) > 0; factorIdx--) ;
+                for (; factorIdx > startIdx && (list[factorIdx].operation & AND) > 0; factorIdx--) ;
 
                 // no single implicator e.g (a*b+c)
                 if (factorIdx < (int)(result[0].GetFirstIdx()))
@@ -1128,7 +1136,7 @@ namespace PSLLib.Symbols
         {
             buf.AddRange(newVec);
             buf[0].operation |= BRACKET_OPEN;
-            for (int i = 0; i < buf.Count(); ++i)
+            for (int i = 1; i < buf.Count(); ++i)
             {
                 if (CheckOpFlag(buf[i], BRACKET_OPEN))
                 {
