@@ -736,7 +736,7 @@ namespace PSLLib.Symbols
 			pPort.Y = 50;
 
 			//No duplicate output ports
-			if (!AnchorPattern.Points.Contains(pPort))
+			if (!AnchorPattern.Points.Any(x => x as CPSLPort != null && (x as CPSLPort).IsOutputPort))
 			{
 				InsertPort(-1, pPort);
 				return true;
@@ -936,7 +936,7 @@ namespace PSLLib.Symbols
                     // get fresh item from disk to avoid case
                     // when item is deleted and there is a memory error
                     if (!doc.GetItem(compositeSymbol.Column, compositeSymbol.Row, out item3))
-                        return;
+                        continue;
 
                     AIec103Setting aIecSetting2 = item3.Tag as AIec103Setting;
 
