@@ -370,10 +370,10 @@ namespace PSLLib.Symbols
                 // Returns the index at this symbol's end of the first link whose other end is an
                 // input symbol with the given address; -1 if there is none.
                 if (dest != null && dest.GetAddress() == address && dest.IsInputSymbol())
-                    return link.OriginIndex;
+                    return link.OriginAnchor;
                 var origin = link.Origin as CPSLSymbol;
                 if (origin != null && origin.GetAddress() == address && origin.IsInputSymbol())
-                    return link.DestinationIndex;
+                    return link.DestinationAnchor;
             }
             return -1;
         }
