@@ -113,9 +113,8 @@ namespace PSLLib.Symbols
   }
 
   /// <summary>
-  /// Walks the child list by reference to the empty next slot at its end and stores a new node
-  /// built from pChild there. The parent's child list never holds pChild itself, only that new
-  /// node.
+  /// Walks the child list by reference to the empty next slot at its end and stores pChild there,
+  /// so the parent's child list holds pChild itself.
   /// </summary>
   public static void AppendChild(ref CPSLLogicTree.PSLNODE pParent, CPSLLogicTree.PSLNODE pChild)
   {
@@ -124,7 +123,7 @@ namespace PSLLib.Symbols
     if( ch!=null)
      for(;ch!=null;ch = ref ch.next);
 
-    ch = new CPSLLogicTree.PSLNODE(pChild);
+    ch = pChild;
    }
   }
 
@@ -158,7 +157,7 @@ namespace PSLLib.Symbols
     for (; p != null; p = p.next) {
      if (p.value == CPSLLogicTree.GATTER_AND || p.value == CPSLLogicTree.GATTER_OR) {
       removenode.Add(p);
-      // Only the first child is stored, because AppendChild copies a whole sibling chain.
+      // Only the first child is stored, because AppendChild links a whole sibling chain.
       childnode.Add(p.child);
       p.child = null;
      }
