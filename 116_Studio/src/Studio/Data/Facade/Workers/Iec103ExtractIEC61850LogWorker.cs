@@ -254,7 +254,7 @@ namespace Studio.Data.Facade.Workers
                 }
             } while (exist);
 
-            return newPath;
+            return Path.GetFileName(newPath);
         }
         private string GetLogFileName(Studio.Data.Library.Device.Connection.IConnectionProxy connProxy)
         {
