@@ -162,7 +162,7 @@ namespace Studio.Data.Facade.Workers
             }
             // This is reached on the save failure and cancel paths too. Only the read failure
             // returns before it.
-            Succeeded=true;
+            Succeeded=success && !Canceled;
         }
         #endregion
 
