@@ -27,8 +27,8 @@ namespace Studio.View.Module.Documents.SettingsDocumentFormatters
                 strName = "~" + strName;
             }
 
-            // With a blank unit there is nothing to remove. Note that Trim throws if Unit is null.
-            if (string.IsNullOrEmpty(strUnit.Trim()))
+            // With a blank unit there is nothing to remove. A null unit counts as blank.
+            if (strUnit == null || string.IsNullOrEmpty(strUnit.Trim()))
             {
                 return strName.Trim();
             }
