@@ -402,20 +402,23 @@ namespace Studio.View.Module.IEC103.Dialogs.CyclicSubstationScan
 
         private void contentGridView_RowsAdded(object sender, DataGridViewRowsAddedEventArgs e)
         {
-            DataGridViewRow dataGridViewRow = this.contentGridView.Rows[e.RowIndex];
-            // A row without stations is greyed out, its stations text turns red and its checkbox
-            // is locked. Run is enabled only while at least one row is ticked.
-            if (!(bool)dataGridViewRow.Cells[3].Value)
+            for (int i = e.RowIndex; i < e.RowIndex + e.RowCount; i++)
             {
-                dataGridViewRow.DefaultCellStyle.BackColor = Color.LightGray;
-                dataGridViewRow.Cells[2].Style.ForeColor = Color.Red;
-                dataGridViewRow.Cells[3].ReadOnly = true;
-            }
-            else
-            {
-                dataGridViewRow.DefaultCellStyle.BackColor = Color.White;
-                dataGridViewRow.Cells[2].Style.ForeColor = Color.Black;
-                dataGridViewRow.Cells[3].ReadOnly = false;
+                DataGridViewRow dataGridViewRow = this.contentGridView.Rows[i];
+                // A row without stations is greyed out, its stations text turns red and its checkbox
+                // is locked. Run is enabled only while at least one row is ticked.
+                if (!(bool)dataGridViewRow.Cells[3].Value)
+                {
+                    dataGridViewRow.DefaultCellStyle.BackColor = Color.LightGray;
+                    dataGridViewRow.Cells[2].Style.ForeColor = Color.Red;
+                    dataGridViewRow.Cells[3].ReadOnly = true;
+                }
+                else
+                {
+                    dataGridViewRow.DefaultCellStyle.BackColor = Color.White;
+                    dataGridViewRow.Cells[2].Style.ForeColor = Color.Black;
+                    dataGridViewRow.Cells[3].ReadOnly = false;
+                }
             }
             this._runBtn.Enabled = (this.GetIncludedDevices().Count > 0);
         }
@@ -452,7 +455,7 @@ namespace Studio.View.Module.IEC103.Dialogs.CyclicSubstationScan
 
         private void contentGridView_CellValueChanged(object sender, DataGridViewCellEventArgs e)
         {
-            this._runBtn.Enabled = (this.GetIncludedDevices().Count > 0);
+            this._runBtn.Enabled = (!this._stopBtn.Enabled && this.GetIncludedDevices().Count > 0);
         }
 
         private void OnBetweenTextBoxLeave(object sender, EventArgs e)
