@@ -56,7 +56,7 @@ namespace Studio.View.Module.IEC103.Dialogs.ExtPlatformDownload
             this.mMainTableLayoutPanel.ColumnCount = 1;
             this.mMainTableLayoutPanel.ColumnStyles.Add(new System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100F));
             this.mMainTableLayoutPanel.Controls.Add(this.panel1, 0, 1);
-            this.mMainTableLayoutPanel.Controls.Add(this.ExplorerListView, 3, 0);
+            this.mMainTableLayoutPanel.Controls.Add(this.ExplorerListView, 0, 0);
             this.mMainTableLayoutPanel.Dock = System.Windows.Forms.DockStyle.Fill;
             this.mMainTableLayoutPanel.Location = new System.Drawing.Point(9, 9);
             this.mMainTableLayoutPanel.Name = "mMainTableLayoutPanel";
