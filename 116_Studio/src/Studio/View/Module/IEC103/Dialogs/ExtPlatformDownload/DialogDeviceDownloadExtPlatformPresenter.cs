@@ -90,7 +90,7 @@ namespace Studio.View.Module.IEC103.Dialogs.ExtPlatformDownload
             // Only a direct child of the folder being shown can be entered. An element whose
             // parent differs from currentPath is ignored, which keeps level in step with the real
             // depth.
-            if (!Equals(GetParentPath(element.RemotePath), currentPath))
+            if (!Equals(GetParentPath(element.RemotePath).TrimEnd('/', '\\'), currentPath.TrimEnd('/', '\\')))
             {
                 return;
             }
