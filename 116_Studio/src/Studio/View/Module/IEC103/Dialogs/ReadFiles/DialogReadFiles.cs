@@ -163,9 +163,9 @@ namespace Studio.View.Module.IEC103.Dialogs.ReadFiles
         {
             mFilesDG.DataSource = null;
             // Clearing DataSource first raises DataSourceChanged, which disables Delete and
-            // Readout. The grid stays empty for the root node and whenever the file-list worker
-            // fails. This requires a selected node.
-            if (SelectedNodeName.Equals("MiCOMS30"))
+            // Readout. The grid stays empty when no node or the root node is selected, and
+            // whenever the file-list worker fails.
+            if (mDirectoriesTV.SelectedNode == null || SelectedNodeName.Equals("MiCOMS30"))
             {
                 return;
             }
