@@ -1290,7 +1290,7 @@ namespace Studio.View.Module.IEC103.Documents
         #region Component Designer generated code
 
         /// <summary>
-        /// Only mComponents is disposed here; the base class Dispose is not called.
+        /// Disposes mComponents and then calls the base class Dispose.
         /// </summary>
         protected override void Dispose(bool disposing)
         {
@@ -1298,6 +1298,8 @@ namespace Studio.View.Module.IEC103.Documents
             {
                 mComponents.Dispose();
             }
+
+            base.Dispose(disposing);
         }
         #endregion
     }
