@@ -126,9 +126,9 @@ namespace Studio.View.Module.IEC103.Documents.Settings.View
                             IndicateValueChanges(setting, previousValue);
                             refreshViewType = RefreshViewType.All;
                         }
-                        // Returns Not even after the value is cleared, and this return skips the
-                        // final return, so the All assigned above is never passed back.
-                        return RefreshViewType.Not;
+                        // Returns the refresh type set above, which stays Not when the setting was
+                        // not edited.
+                        return refreshViewType;
                 }
             }
             finally
@@ -300,7 +300,7 @@ namespace Studio.View.Module.IEC103.Documents.Settings.View
                     if (iecSetting != null)
                     {
                         // Records whether the blocked state changed; an unblocked result below
-                        // overwrites this with the value comparison.
+                        // adds the value comparison to this.
                         result = (!(iecSetting.ValueBlocked == dlg.ValueBlocked));
                         iecSetting.ValueBlocked = dlg.ValueBlocked;
                     }
@@ -309,7 +309,7 @@ namespace Studio.View.Module.IEC103.Documents.Settings.View
                     // restore it through PreviousValue.
                     if (!dlg.ValueBlocked)
                     {
-                        result = (!setting.Value.Trim().Equals(dlg.NewValue.Trim()));
+                        result = result || (!setting.Value.Trim().Equals(dlg.NewValue.Trim()));
                         setting.Value = dlg.NewValue;
                         if (dpAnalogSetting != null)
                         {
