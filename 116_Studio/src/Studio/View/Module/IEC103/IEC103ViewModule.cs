@@ -648,8 +648,8 @@ namespace Studio.View.Module.IEC103
 				return;
 			}
 			_ = base.DataFacade.Proxies[device];
-			DataDevicePort dataDevicePort = base.DataFacade.SelectedElement.Data as DataDevicePort;
-			if (dataDevicePort == null)
+			DataDevicePort dataDevicePort = base.DataFacade.SelectedElement?.Data as DataDevicePort;
+			if (dataDevicePort == null || dataDevicePort.GetFirstParentByType<DataDevice>() != device)
 			{
 				dataDevicePort = device.DefaultPort;
 			}
@@ -1442,8 +1442,9 @@ namespace Studio.View.Module.IEC103
 			else
 			{
 				// When a device itself is selected, it is added without checking that it is an S30
-				// device. This line also assumes DefaultPort is non-null.
-				if (dataDevice.DefaultPort.DefaultConnection == null)
+				// device. A device without a default port gets the same message as one without a
+				// connection.
+				if (dataDevice.DefaultPort == null || dataDevice.DefaultPort.DefaultConnection == null)
 				{
 					IApplicationController applicationController3 = ServicesManager.Get<IApplicationController>();
 					StudioMessageBox.Show(applicationController3.GetActiveForm(), LanguageResources.GetString("PleaseDefineConnection"), LanguageResources.GetString("Error"), MessageBoxButtons.OK, MessageBoxIcon.Hand);
