@@ -501,6 +501,8 @@ namespace Studio.View.Module.IEC103.Workers.ExtendedPlatform
             {
                 //Log
                 EventLogger.Instance.WriteException(ex);
+                this.Succeeded = false;
+                this.ChangeMessage(string.Format("{0}.", LanguageResources.GetString("OperationFail")));
             }
             finally
             {
