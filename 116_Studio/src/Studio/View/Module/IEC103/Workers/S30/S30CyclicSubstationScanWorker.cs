@@ -75,13 +75,13 @@ namespace Studio.View.Module.IEC103.Workers.S30
         private BackgroundOperationStatus PerformCyclicSubsScan()
         {
             mDialog.SetStatusText(string.Format("{0}...", LanguageResources.GetString("CyclicSubstationScan")));
-            // The wait before each round uses the between-stations interval, not mMinsToStart, so
-            // the first scan starts only after that interval.
+            // The wait before each round uses the configured minutes-to-start value, so the first
+            // scan starts only after that interval.
             do
             {
                 mDialog.SetStatusText(string.Format("{0}: {1}.", LanguageResources.GetString("TimeToNewRunInMinutes"),
-                    mMinsBetweenTwoStations));  
-                if (!WaitMinsWithCancelCheck(mMinsBetweenTwoStations))
+                    mMinsToStart));  
+                if (!WaitMinsWithCancelCheck(mMinsToStart))
                     break;            
           
                 // Only -1 (canceled) stops the device loop; connection or exception failures (-2,
@@ -231,7 +231,10 @@ namespace Studio.View.Module.IEC103.Workers.S30
                 string tempFile = Path.GetTempFileName();
 
                 if (Canceled == true)
+                {
+                    DeleteTempFiles(tempFile);
                     return -1;
+                }
 
                 string errMsg;
                 // Conversion is always requested here, so the driver may leave .cfg, .dat and .hdr
@@ -241,11 +244,15 @@ namespace Studio.View.Module.IEC103.Workers.S30
                     mDialog.SetStatusText(errMsg);
                     mDialog.SetStatusText(String.Format(
                         LanguageResources.GetString("UnableToReadFile"), serverSfdFile));
+                    DeleteTempFiles(tempFile);
                     continue;
                 }
 
                 if (Canceled == true)
+                {
+                    DeleteTempFiles(tempFile);
                     return -1;
+                }
 
                 string source = tempFile;
                 string comtradeNameSfd = Path.ChangeExtension(currentFile, ".sfd");
@@ -289,6 +296,7 @@ namespace Studio.View.Module.IEC103.Workers.S30
                 if (File.Exists(tempHdrFile))
                     if (!FileUtilities.FileCopyEx(tempHdrFile, comtradeNameHdr, out errMsg))
                         mDialog.SetStatusText(errMsg);
+                DeleteTempFiles(tempFile);
             }
             mDialog.SetStatusText(String.Format(
                 LanguageResources.GetString("StationReadOutSuccessful"), station.Name));
@@ -342,6 +350,17 @@ namespace Studio.View.Module.IEC103.Workers.S30
                 }
             } while (exists == true);
             return filepath;
+        }
+
+        private static void DeleteTempFiles(string tempFile)
+        {
+            foreach (string f in new string[] { tempFile, Path.ChangeExtension(tempFile, ".cfg"),
+                Path.ChangeExtension(tempFile, ".dat"), Path.ChangeExtension(tempFile, ".hdr") })
+            {
+                try { File.Delete(f); }
+                catch (IOException) { }
+                catch (UnauthorizedAccessException) { }
+            }
         }
 
         /// <summary>
