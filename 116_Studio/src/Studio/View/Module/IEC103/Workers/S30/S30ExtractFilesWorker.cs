@@ -119,6 +119,8 @@ namespace Studio.View.Module.IEC103.Workers.S30
                     }
                     string serverFilePath = currentPath + fileName;
                     string tempFilePath = Path.GetTempFileName();
+                    try
+                    {
 
                     // When the user declines overwriting, the file is skipped without any message
                     // and without downloading.
@@ -208,6 +210,11 @@ namespace Studio.View.Module.IEC103.Workers.S30
                             }
                         }
                     }
+                    }
+                    finally
+                    {
+                        DeleteTempFiles(tempFilePath);
+                    }
                 }
             }
             catch (Exception ex)
@@ -235,6 +242,23 @@ namespace Studio.View.Module.IEC103.Workers.S30
 
             return BackgroundOperationStatus.Error;
         }
+        /// <summary>
+        /// Removes the temp file and any COMTRADE parts written beside it.
+        /// </summary>
+        private static void DeleteTempFiles(string tempFilePath)
+        {
+            foreach (string path in new[] { tempFilePath, Path.ChangeExtension(tempFilePath, ".cfg"),
+                Path.ChangeExtension(tempFilePath, ".dat"), Path.ChangeExtension(tempFilePath, ".hdr") })
+            {
+                try
+                {
+                    File.Delete(path);
+                }
+                catch (IOException) { }
+                catch (UnauthorizedAccessException) { }
+            }
+        }
+
         //overwrite?
         private bool IsContinueRegardlessFileExist(string destinationFilePath)
         {
