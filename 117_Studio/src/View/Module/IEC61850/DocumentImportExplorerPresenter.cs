@@ -233,6 +233,7 @@ namespace Studio.View.Module.IEC61850
                 case Operation.CheckSelected:
                 case Operation.CheckAll:
                 case Operation.Import:
+                    ViewInstance.DisplayData();
                     ViewInstance.RefreshData();
                     break;
             }

@@ -772,12 +772,11 @@ namespace Studio.View.Module.IEC61850
         private void mToolStripButtonRefresh_Click(object sender, EventArgs e)
         {
             this.progressPanel.Label = LanguageResources.GetString("Refreshing") + "...";
+            ShowProgress();
             this.progressPanel.Value = 0;
             // The bar takes one step per row: with 12 rows, 12 PerformStep calls fill it.
             this.progressPanel.Maximum = mDataGridView.Rows.Count;
-            DisableToolbar();
             mPresenter.Start(Operation.CheckAll);
-            EnableToolbar();
         }
 
         /// <summary>
