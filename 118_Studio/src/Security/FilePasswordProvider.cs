@@ -116,7 +116,7 @@ namespace Studio.Security
                         var everyone = new SecurityIdentifier(WellKnownSidType.BuiltinUsersSid, null).Translate(typeof(NTAccount)).ToString();
                         var fileSecurity = File.GetAccessControl(mPasswordFilePath);
 
-                        fileSecurity.AddAccessRule(new FileSystemAccessRule(everyone, FileSystemRights.Modify, AccessControlType.Allow));
+                        fileSecurity.AddAccessRule(new FileSystemAccessRule(everyone, FileSystemRights.Read, AccessControlType.Allow));
 
                         File.SetAccessControl(mPasswordFilePath, fileSecurity);
                     }
