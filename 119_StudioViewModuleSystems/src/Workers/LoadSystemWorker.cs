@@ -230,7 +230,10 @@ namespace Studio.View.Module.Systems.Workers
 
 				if (Canceled) return false;
 
-				StorageUtils.UpdateConvertedDatabase(storageManager, StorageUtils.GetConvertableSrcDBVersions(currentVersion, expectedVersion), drivers);
+				if (convertSucced)
+				{
+					StorageUtils.UpdateConvertedDatabase(storageManager, StorageUtils.GetConvertableSrcDBVersions(currentVersion, expectedVersion), drivers);
+				}
 			}
 			catch (Exception)
 			{
