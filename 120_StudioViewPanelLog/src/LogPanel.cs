@@ -489,11 +489,11 @@ namespace Studio.View.Panel.Log
 
         /// <summary>
         /// Marshals to the UI thread when needed. A null row, which comes from a filtered entry,
-        /// reaches Rows.Add. Sorting is reapplied so a new row follows the active sort.
+        /// is skipped. Sorting is reapplied so a new row follows the active sort.
         /// </summary>
         private void ShowRow(DataGridViewRow row)
         {
-            if ((Disposing) || (mDataGridView == null))
+            if ((Disposing) || (mDataGridView == null) || (row == null))
                 return;
 
             if (mDataGridView.InvokeRequired)
