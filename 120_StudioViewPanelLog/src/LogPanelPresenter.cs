@@ -97,10 +97,7 @@ namespace Studio.View.Panel.Log
             }
             catch
             {
-                StudioMessageBox.Show(ServicesManager.Get<IApplicationController>().GetActiveForm(),
-                                      LanguageResources.GetString("CannotLoadEventsFormStudioEventLogs"),
-                                      LanguageResources.GetString("Error"),
-                                      MessageBoxButtons.OK, MessageBoxIcon.Error);
+                e.Result = true;
             }
         }
 
@@ -110,6 +107,14 @@ namespace Studio.View.Panel.Log
         /// </summary>
         private void LoadEventsComplete(object sender, RunWorkerCompletedEventArgs e)
         {
+            if (e.Error == null && e.Result is bool && (bool)e.Result)
+            {
+                StudioMessageBox.Show(ServicesManager.Get<IApplicationController>().GetActiveForm(),
+                                      LanguageResources.GetString("CannotLoadEventsFormStudioEventLogs"),
+                                      LanguageResources.GetString("Error"),
+                                      MessageBoxButtons.OK, MessageBoxIcon.Error);
+            }
+
             ViewInstance.ApplyCollectedInformation();
 
             try
