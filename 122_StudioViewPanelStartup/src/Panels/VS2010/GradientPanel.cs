@@ -171,9 +171,14 @@ namespace Studio.View.Panel.Startup.Panels.VS2010
 			// The band is right-aligned. At 800 px wide with a 200 px band, it starts at x = 600.
 			mPosition = this.ClientSize.Width - mGradCurWidth;
 
-			// The buffer is disposed and reallocated on every call, sized to the current client
-			// area.
+			// The buffer is disposed on every call and reallocated, sized to the current client
+			// area, whenever that area has a height.
 			DestroyBuffer();
+
+			if ( this.ClientSize.Height == 0 )
+			{
+				return;
+			}
 
 			// new buffer Graphics
 			using ( Graphics graphics = this.CreateGraphics() )
