@@ -191,7 +191,7 @@ namespace Studio.View.Panel.Startup.Panels.VS2010
                     {
                         // Detach the tooltip and the click handler so that neither keeps a
                         // reference to the labels about to be cleared.
-                        mToolTip.Container.Remove(linkLabel);
+                        mToolTip.SetToolTip(linkLabel, null);
                         linkLabel.LinkClicked -= OnRecentSystemClick;
                     }
                 }
@@ -242,7 +242,7 @@ namespace Studio.View.Panel.Startup.Panels.VS2010
                         linkLabel.BackColor = Color.FromKnownColor(KnownColor.Transparent);
                         if (mToolTip.Container != null)
                         {
-                            mToolTip.Container.Add(linkLabel, string.Format("Path: {0}{1}Date: {2}", mruData.Path, Environment.NewLine, mruData.Date));
+                            mToolTip.SetToolTip(linkLabel, string.Format("Path: {0}{1}Date: {2}", mruData.Path, Environment.NewLine, mruData.Date));
                         }
 
                         mRecentSystemsFlowLayoutPanel.Controls.Add(linkLabel);
