@@ -364,6 +364,8 @@ namespace Studio.Tools.CCT.Communication
             }
             catch( Exception )
             {
+                this.TransferResult = OperationResultTag.InitializationFailed;
+                this.CloseConnection();
                     
             }
             // The link counts as open only after Initialise succeeded.
