@@ -14,10 +14,9 @@ namespace Studio.Tools.CCT.Communication
         private cCourierInstance mCourierInstance;
         private int mRelayAddress;
         /// <summary>
-        /// The static auto-reset event is shared by all instances, so checks running at the same
-        /// time can wake each other.
+        /// Each instance has its own auto-reset event, so only its own reply ends its check.
         /// </summary>
-        private static EventWaitHandle mWait = new EventWaitHandle(false, EventResetMode.AutoReset);
+        private EventWaitHandle mWait = new EventWaitHandle(false, EventResetMode.AutoReset);
         #endregion
 
 
@@ -38,7 +37,7 @@ namespace Studio.Tools.CCT.Communication
             protected set { mIsCompatiable = value; }
         }
         
-        protected static EventWaitHandle Wait
+        protected EventWaitHandle Wait
         {
             get { return mWait; }
         }
