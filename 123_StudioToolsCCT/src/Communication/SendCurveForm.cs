@@ -391,11 +391,12 @@ namespace Studio.Tools.CCT.Communication
             // other value is reported as a failure.
             if (0 != saved)
             {
-                // The early returns in this block skip RestoreCurrentCurveParams, so the shadow
-                // curve keeps its temporary file name, directory and BySend creation method.
+                // The early returns in this block first call RestoreCurrentCurveParams, so the
+                // shadow curve gets back its original file name, directory and creation method.
                 if (1 == saved)
                 {
                     // The user doesn't save the curve ...
+                    RestoreCurrentCurveParams();
                     return;
                 }
 
@@ -404,6 +405,7 @@ namespace Studio.Tools.CCT.Communication
                                 LanguageResources.GetString("Error"),
                                 MessageBoxButtons.OK,
                                 MessageBoxIcon.Error);
+                RestoreCurrentCurveParams();
                 return;
             }
 
