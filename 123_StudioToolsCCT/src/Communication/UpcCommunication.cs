@@ -87,13 +87,13 @@ namespace Studio.Tools.CCT.Communication
 
         private void ReadBF06Cell()
         {
-            ReadCellValue(BF06_CELL_ADDRESS);
+            bool readOk = ReadCellValue(BF06_CELL_ADDRESS);
 
             try
             {
                 // A read that failed, or a value that does not parse as a ushort, leaves a zero
                 // base, so relative addresses are then used unchanged.
-                mBF06CellValue = Convert.ToUInt16(ReadValue);
+                mBF06CellValue = readOk ? Convert.ToUInt16(ReadValue) : (ushort)0;
 
             }
             catch (Exception e)
@@ -220,8 +220,8 @@ namespace Studio.Tools.CCT.Communication
                             }
                             break;
                         case "Read Users Count":
-                            // With a count of zero or less, no name read is queued and this branch
-                            // never sets WaitOnTransferResults.
+                            // With a count of zero or less, no name read is queued and the chain
+                            // ends here.
                             m_NumOfUsers = DecodeRecivedIntegerValue(objResponse);
                             if(m_NumOfUsers > 0)
                             {
@@ -230,6 +230,10 @@ namespace Studio.Tools.CCT.Communication
                                 Object CyberCellRequest = new c32cs_std_read_cell("Read Users Name", IEDAddressAsByte, 0x2521);
                                 ((c32cs.Ic32cs_Request)CyberCellRequest).Response += device_Response;
                                 C32CsInstance.Add_request(ref CyberCellRequest);
+                            }
+                            else
+                            {
+                                WaitOnTransferResults.Set();
                             }
                             break;
                         case "Read Users Name":
