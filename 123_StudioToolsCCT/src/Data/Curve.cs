@@ -351,6 +351,9 @@ namespace Studio.Tools.CCT.Data
             mVersion = cv.Version;
             mDomain = cv.Domain;
             this.mSubdomain = cv.SubDomain;
+            mBinaryType = cv.TypeForSend;
+            mCreationMethod = cv.CreationMethod;
+            mDocument = cv.Document;
         }
 
 		private void Init(Template templ)
@@ -1269,7 +1272,7 @@ namespace Studio.Tools.CCT.Data
 		{
 			// file lock and stream open ...
 			StreamReader SR = LockAndCreate_StreamReader();
-			// There is no file path, so reading cannot start.
+			// There is no file path or the file cannot be opened, so reading cannot start.
 			if (SR == null)
                 return -1;   
 						
@@ -1333,7 +1336,16 @@ namespace Studio.Tools.CCT.Data
             if (this.LockAsFile != null)
                 SR = new StreamReader(LockAsFile);
             else
-                SR = new System.IO.StreamReader(filePath);
+            {
+                try
+                {
+                    SR = new System.IO.StreamReader(filePath);
+                }
+                catch (Exception)
+                {
+                    return null;
+                }
+            }
             
             return SR;
         }
