@@ -333,12 +333,20 @@ namespace Studio.Tools.CCT.Data.FileOperations.Abstracts
             //
             // We open the stream to the destination file
             //
-            int result = OpenStream();
-            // Any open failure maps to -2; the curve was already unlocked above and stays unlocked
-            // on this path.
+            int result;
+            try
+            {
+                result = OpenStream();
+            }
+            catch (Exception)
+            {
+                result = -2;
+            }
+            // Any open failure maps to -2; the curve is locked again before returning.
             if (result != 0)
             {
                 // Operation error
+                Cv.LockCreate();
                 return -2;
             }
 
@@ -386,15 +394,13 @@ namespace Studio.Tools.CCT.Data.FileOperations.Abstracts
                 // cancel.
                 mOperationCancelled = false;
 
+                //
+                // Lock the curve again
+                //
+                Cv.LockCreate();
             }
 
-            //
-            // Lock the curve again and exit
-            //
-            Cv.LockCreate();
-
-            // The curve is locked again only on success; every error return after LockRelease
-            // leaves it unlocked.
+            // The curve is locked again on every return after LockRelease.
             return 0;
 
 
