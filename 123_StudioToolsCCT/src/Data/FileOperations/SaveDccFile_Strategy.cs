@@ -147,9 +147,16 @@ namespace Studio.Tools.CCT.Data.FileOperations
             if (String.IsNullOrEmpty(this.StrFullPath))
                 return -1;
 
-            // Opened before the try, so if the constructor throws, the exception reaches the
-            // caller instead of returning -2.
-            this.SW = new StreamWriter(this.StrFullPath);
+            // Opened before the main try, so if the constructor throws, -2 is returned
+            // without closing a writer that was never opened.
+            try
+            {
+                this.SW = new StreamWriter(this.StrFullPath);
+            }
+            catch (Exception)
+            {
+                return -2;
+            }
             List<CurvePoint> cvPoints = null;
             this.CvName = cv.NameLowHighFormated;
             try
