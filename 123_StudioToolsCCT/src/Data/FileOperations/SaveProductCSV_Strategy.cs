@@ -35,8 +35,9 @@ namespace Studio.Tools.CCT.Data.FileOperations
                 {
                     // Convert.ToUInt32 rounds to nearest; e.g. Y = 2 gives 2000 and 2147483647 /
                     // 2000 = 1073741. Negative values overflow; Y below 0.0005 rounds to 0 and
-                    // throws DivideByZeroException, which this catch does not handle.
-                    valueUnsigned = ONE_SECOND / Convert.ToUInt32(value);
+                    // is encoded like zero.
+                    UInt32 divisor = Convert.ToUInt32(value);
+                    valueUnsigned = (divisor == 0) ? UInt32.MaxValue : ONE_SECOND / divisor;
                 }
                 catch (OverflowException)
                 {
