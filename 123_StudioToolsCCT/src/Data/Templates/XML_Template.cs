@@ -420,8 +420,8 @@ namespace Studio.Tools.CCT.Data.Templates
         }
 
         /// <summary>
-        /// Joins Texts with the delimiter, e.g. ["A","B"] with " " gives "A B". An empty Texts list
-        /// throws, because index -1 is read.
+        /// Joins Texts with the delimiter, e.g. ["A","B"] with " " gives "A B". A null or empty Texts
+        /// list gives an empty string.
         /// </summary>
         public string TextsAsString(string delimiter)
         {
@@ -429,6 +429,8 @@ namespace Studio.Tools.CCT.Data.Templates
                 delimiter = string.Empty;
 
             string result = string.Empty;
+            if (Texts == null || Texts.Count == 0)
+                return result;
             for (int i = 0; i < Texts.Count - 1; i++)
             {
                 result += String.Format("{0}{1}", Texts[i], delimiter);
