@@ -417,8 +417,8 @@ namespace Studio.Tools.CCT.View.GraphView
 		/// <summary>
 		/// Runs while the dialog is still open, after SaveAsCurve has stored mSavedCurve and
 		/// mSaveMode and before it clears them, so the file is written here and not after
-		/// ShowDialog returns. e.Cancel is left untouched on every path, so the dialog closes with
-		/// OK once a name is accepted, whatever the write returned.
+		/// ShowDialog returns. e.Cancel is set only when the write fails, which keeps the dialog
+		/// open; otherwise the dialog closes with OK once a name is accepted.
 		/// </summary>
 		private void saveFileDialog1_FileOk(object sender, CancelEventArgs e)
 		{
@@ -461,6 +461,7 @@ namespace Studio.Tools.CCT.View.GraphView
 			{
         MessageBox.Show(LanguageResources.GetString("SavingFailed"), 
           LanguageResources.GetString ("Error"), MessageBoxButtons.OK, MessageBoxIcon.Error);
+        e.Cancel = true;
 				return;
 			}
 		}
