@@ -33,6 +33,7 @@ namespace JaldeMex.SoftwareUpdate
 
             try
             {
+                if (Directory.Exists(SesuConfigDirectoryPath))
                 foreach (string file in Directory.GetFiles(SesuConfigDirectoryPath, StringTable.Product_ConfigFile_wildCard))
                 {
                     ProductDescription pd = ReadXmlConfigProduct(file);
