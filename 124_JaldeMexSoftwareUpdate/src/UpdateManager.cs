@@ -201,6 +201,8 @@ namespace JaldeMex.SoftwareUpdate
 
                     UseConfiguredProducts(); // Update checked products based on configuration file changed by Admin and protection step
                     checkForUpdateStartingTime = DateTime.Now;
+                    lock (locker)
+                    {
                     if (!StartNewCheckForUpdates())
                     {
                         Global.Log.Error("Start Check for updates failed");
@@ -213,6 +215,7 @@ namespace JaldeMex.SoftwareUpdate
                         // FinishCheckForUpdatesBackground, so it is skipped here to avoid
                         // uploading twice in the same cycle.
                         informConnectionInfo = false;
+                    }
                     }
                 }
                 else
@@ -1243,8 +1246,12 @@ namespace JaldeMex.SoftwareUpdate
             {
                 lock (locker1)
                 {
-                    // Throws when no list was set yet by CleanProductsToBeChecked or
+                    // A new list is created when none was set yet by CleanProductsToBeChecked or
                     // UseConfiguredProducts.
+                    if (checkedProducts == null)
+                    {
+                        checkedProducts = new List<ProductDescription>();
+                    }
                     checkedProducts.Add(description);
                 }
             }
