@@ -814,12 +814,18 @@ namespace JaldeMex.SoftwareUpdate
                 if (File.Exists(decompressedFilePath))
                 {
                     FileStream readStream = new FileStream(decompressedFilePath, FileMode.Open);
-                    XmlSerializer xmlSerializer = new XmlSerializer(typeof(UpdateManagerPersistent));
-                    // Every reference to the previous Instance, including histories held by
-                    // callers, stops being saved from here on.
-                    Instance = (UpdateManagerPersistent)xmlSerializer.Deserialize(readStream);
-                    readStream.Close();
-                    File.Delete(decompressedFilePath);
+                    try
+                    {
+                        XmlSerializer xmlSerializer = new XmlSerializer(typeof(UpdateManagerPersistent));
+                        // Every reference to the previous Instance, including histories held by
+                        // callers, stops being saved from here on.
+                        Instance = (UpdateManagerPersistent)xmlSerializer.Deserialize(readStream);
+                    }
+                    finally
+                    {
+                        readStream.Close();
+                        File.Delete(decompressedFilePath);
+                    }
                 }
                 else
                 {
