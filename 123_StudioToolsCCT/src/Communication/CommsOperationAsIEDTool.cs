@@ -460,10 +460,10 @@ namespace Studio.Tools.CCT.Communication
 
     #region Private Members
     /// <summary>
-    /// Static, so every instance shares this handle. AutoReset means each Set releases exactly one
-    /// WaitOne and then resets.
+    /// Each instance has its own handle, so only its own replies end its waits. AutoReset means
+    /// each Set releases exactly one WaitOne and then resets.
     /// </summary>
-    private static System.Threading.EventWaitHandle mWaitOfIedTransfer = new System.Threading.EventWaitHandle
+    private System.Threading.EventWaitHandle mWaitOfIedTransfer = new System.Threading.EventWaitHandle
         (false, System.Threading.EventResetMode.AutoReset);
 
     #endregion // Private Members
