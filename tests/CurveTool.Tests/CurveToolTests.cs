@@ -170,6 +170,35 @@ namespace CurveTool.Tests
         }
 
         [Fact]
+        public void ASaveIntoAMissingFolderReturnsAnError()
+        {
+            Curve curve = NewDocument().NewCurve();
+            curve.Points.Add(new CurvePoint(2.0, 10.0, 0));
+            curve.FileDir = Path.Combine(mFolder, "missing");
+
+            curve.FileName = "curve.dcc";
+            curve.SaveStrategy = new SaveDccFile_Strategy();
+            Assert.Equal(-2, curve.Save());
+
+            curve.FileName = "curve.csv";
+            curve.SaveStrategy = new SaveUserCSV_Strategy();
+            Assert.Equal(-2, curve.Save());
+        }
+
+        [Fact]
+        public void AProductCsvTakesATimeBelowHalfAMillisecondAndKeepsTheFileLocked()
+        {
+            Curve curve = NewDocument().NewCurve();
+            curve.Points.Add(new CurvePoint(2.0, 0.0002, 0));
+            curve.FileDir = mFolder;
+            curve.FileName = "fast.csv";
+            curve.SaveStrategy = new SaveProductCSV_Strategy();
+            Assert.Equal(0, curve.Save());
+            Assert.True(curve.LockRelease());
+            Assert.Equal(uint.MaxValue.ToString(), File.ReadAllLines(Path.Combine(mFolder, "fast.csv")).Last());
+        }
+
+        [Fact]
         public void TheStartMakesTheMainWindowWithTheGraphAndItCloses()
         {
             WithBoxCloser(() =>
