@@ -50,5 +50,28 @@ namespace JaldeMex.Tests
                 }
             }
         }
+
+        [Fact]
+        public void LegacyFolderIsReadWhenTheMainFolderIsMissing()
+        {
+            using (Sandbox sandbox = new Sandbox())
+            {
+                string legacy = Path.Combine(sandbox.Root, "legacy");
+                Sandbox.WriteProduct(legacy, "b.xml", Guid.NewGuid(), "4.2", "Legacy only");
+                Directory.Delete(sandbox.ConfigDirectory);
+                string oldLegacy = ConfigFilesReader.GetLegacyXmlConfigDirectory();
+                ConfigFilesReader.SetLegacyXmlConfigDirectory(legacy);
+                try
+                {
+                    UpdateManager.UseConfiguredProducts();
+                    Assert.Equal(new[] { "Legacy only" }, UpdateManager.CheckedProducts.Select(p => p.DisplayName));
+                }
+                finally
+                {
+                    ConfigDirWatcher.StopWatchingForUnitTestsOnly();
+                    ConfigFilesReader.SetLegacyXmlConfigDirectory(oldLegacy);
+                }
+            }
+        }
     }
 }
