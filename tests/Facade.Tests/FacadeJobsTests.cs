@@ -148,6 +148,7 @@ namespace Facade.Tests
         [Theory]
         [InlineData(ImportFormat.Xls, "xls", "9|4|Rated current|5|A|1|10|0.5|Analogue", "|5|A|", "|7|A|")]
         [InlineData(ImportFormat.Xml, "xml", "9|4|Protection|Enabled|||||SelectionTable", "|Enabled|", "|Disabled|")]
+        [InlineData(ImportFormat.Xml, "xml", "9|4|IP address|192.168.0.7|||||IpAddress", "|192.168.0.7|", "|10.0.0.1|")]
         public void ExportedSettingsAreImportedBack(ImportFormat format, string extension, string setting, string exported, string changed)
         {
             System.IO.File.WriteAllText(settingsProxy.Path, setting);
@@ -162,6 +163,31 @@ namespace Facade.Tests
             Assert.True(worker.Succeeded, worker.Message);
             // The value the settings file had when it was exported is back.
             Assert.Equal(setting.Split('|')[3], System.IO.File.ReadAllText(settingsProxy.Path).Split('|')[3]);
+        }
+
+        [Fact]
+        public void AnImportCancelledBeforeTheOldFormatQuestionEnds()
+        {
+            // An Excel template of the old format 1.0, which the importer asks about.
+            string path = Path.Combine(folder, "template.xls");
+            Assert.True(new XlsExporter(ExportProperties(path)).Export());
+            HSSFWorkbook book;
+            using (var stream = System.IO.File.OpenRead(path))
+                book = new HSSFWorkbook(stream);
+            book.GetSheet("Relay").GetRow(1).GetCell(1).SetCellValue("1.0");
+            using (var stream = System.IO.File.Create(path))
+                book.Write(stream);
+            var worker = new ImportSettingsFileWorker(LoadDrivers(), settingsProxy, path, ImportFormat.Xls);
+            // The user cancels as the template import starts.
+            string importing = Melrovex.Globalization.LanguageResources.GetString("ExcelTemplateImportInProgress") + "...";
+            worker.MessageChanged += (s, e) => { if (e.Content == importing) worker.Cancel(); };
+
+            worker.RunWorkerAsync();
+            for (int i = 0; i < 1000 && worker.IsBusy; i++)
+                Thread.Sleep(10);
+
+            Assert.False(worker.IsBusy);
+            Assert.True(worker.Canceled);
         }
 
         [Fact]
