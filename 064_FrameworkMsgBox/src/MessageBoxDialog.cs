@@ -321,7 +321,7 @@ namespace Framework.MsgBox
             // through a mnemonic.
             bool okVisible = (MBButtons == MessageBoxButtons.OK || MBButtons == MessageBoxButtons.OKCancel);
             bool abortVisible = (MBButtons == MessageBoxButtons.AbortRetryIgnore);
-            bool retryVisible = (MBButtons == MessageBoxButtons.AbortRetryIgnore);
+            bool retryVisible = (MBButtons == MessageBoxButtons.AbortRetryIgnore || MBButtons == MessageBoxButtons.RetryCancel);
             bool ignoreVisible = (MBButtons == MessageBoxButtons.AbortRetryIgnore);
             bool yesVisible = (MBButtons == MessageBoxButtons.YesNo || MBButtons == MessageBoxButtons.YesNoCancel);
             bool noVisible = (MBButtons == MessageBoxButtons.YesNo || MBButtons == MessageBoxButtons.YesNoCancel);

@@ -528,7 +528,7 @@ namespace Studio.MsgBox
         {
             bool okEnabled = MBButtons == MessageBoxButtons.OK || MBButtons == MessageBoxButtons.OKCancel;
             bool abortEnabled = MBButtons == MessageBoxButtons.AbortRetryIgnore;
-            bool retryEnabled = MBButtons == MessageBoxButtons.AbortRetryIgnore;
+            bool retryEnabled = MBButtons == MessageBoxButtons.AbortRetryIgnore || MBButtons == MessageBoxButtons.RetryCancel;
             bool ignoreEnabled = MBButtons == MessageBoxButtons.AbortRetryIgnore;
             bool yesEnabled = MBButtons == MessageBoxButtons.YesNo || MBButtons == MessageBoxButtons.YesNoCancel;
             bool noEnabled = MBButtons == MessageBoxButtons.YesNo || MBButtons == MessageBoxButtons.YesNoCancel;
