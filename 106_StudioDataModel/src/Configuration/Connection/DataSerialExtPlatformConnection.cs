@@ -17,8 +17,7 @@ namespace Studio.Data.Model.Configuration.Connection
 		{}
 
 		/// <summary>
-		/// Does not copy the address and baud rate From/To bounds or ActivateRTSOnSend, so a clone
-		/// gets 0 or false for them.
+		/// Does not copy the address and baud rate From/To bounds, so a clone gets 0 for them.
 		/// </summary>
 		public override object Clone()
 		{
@@ -42,6 +41,7 @@ namespace Studio.Data.Model.Configuration.Connection
         TransmitDelay = TransmitDelay, 
         TryCount = TryCount,
 				ActivateRTS = ActivateRTS,
+				ActivateRTSOnSend = ActivateRTSOnSend,
 				ActivateDTR = ActivateDTR,
 				PortType = PortType
 			};
