@@ -1,4 +1,5 @@
 using System.Collections.Generic;
+using System.Linq;
 using Studio.Data.Model;
 using Studio.Data.Model.Configuration;
 using Studio.Data.Model.Configuration.Connection;
@@ -84,6 +85,31 @@ namespace StudioData.Tests
             Assert.Throws<IncompatibleElementException>(() => storage.Elements.Add(new DataBay(9, "Loose", storage)));
             Assert.Throws<IncompatibleElementException>(() => storage.Elements.Add(
                 new DataFileFolder(10, (int)FileFolderEnum.UserDataFolder, "More", "More", "", "", storage)));
+        }
+
+        [Fact]
+        public void FilesAndLinksOfDevicesWhoseModelIdHasNoDigitGoToDevicesOfTheSameModelId()
+        {
+            DataDevicePort Port(string modelId)
+            {
+                var device = new DataDevice(-1, (int)ProtocolTypeEnum.Modbus, "Relay", "", "", "", modelId, "", "", "", "", "", "", "", null);
+                var port = new DataDevicePort(-1, (int)ProtocolTypeEnum.Modbus, true, device);
+                device.Elements.Add(port);
+                port.Elements.Add(new DataConnectionFolder(port));
+                port.Elements.Add(new DataFileFolder(-1, (int)FileFolderEnum.Settings, "Settings", "Settings", "", "*.*", port));
+                return port;
+            }
+            DataFileFolder Files(DataDevicePort port) => port.Elements.OfType<DataFileFolder>().Single();
+            DataConnectionFolder Links(DataDevicePort port) => port.Elements.OfType<DataConnectionFolder>().Single();
+
+            DataDevicePort from = Port("Sepam"), same = Port("Sepam"), other = Port("Easergy");
+            var file = new DataFile(-1, "relay.set", "", Files(from));
+            var link = new DataSerialConnection(-1, "COM", "", Links(from));
+
+            Assert.True(Files(same).Elements.IsCompatible(file));
+            Assert.True(Links(same).Elements.IsCompatible(link));
+            Assert.False(Files(other).Elements.IsCompatible(file));
+            Assert.False(Links(other).Elements.IsCompatible(link));
         }
 
         [Theory]

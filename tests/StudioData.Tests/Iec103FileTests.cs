@@ -134,5 +134,59 @@ namespace StudioData.Tests
             System.IO.File.WriteAllBytes(path, bytes);
             Assert.Equal(-2, new CBinFile(path).checksum());
         }
+
+        [Fact]
+        public void FileCommentDateKeepsItsYearWhenTheHeaderIsRebuilt()
+        {
+            // Saving a parameter file splits its header line and builds it again from the parts.
+            var file = new CBinFile();
+            char[] line = new char[256], rebuilt = new char[256];
+            file.makeFileComment(C("B"), C("08:30:00"), C("24.12.20"), C("0002"), C("44"), ref line);
+            char[] time = new char[16], date = new char[16], none = null;
+            file.splitFileComment(line, ref none, ref time, ref date, ref none, ref none);
+            file.makeFileComment(C("B"), time, date, C("0002"), C("44"), ref rebuilt);
+
+            Assert.Equal(new string(line), new string(rebuilt));
+        }
+
+        [Fact]
+        public void ValueTextOfAPointWithSpecialNumber806IsItsVersionAndLetter()
+        {
+            string path = Path.Combine(NewFolder(), "g13901a1.001");
+            var cb = new CBinFile(path);
+            Assert.Equal(0, cb.openFileWrite());
+            char[] deviceLine = new char[256], fileLine = new char[256];
+            cb.makeDeviceComment(C("001"), C(""), C(""), C(""), "12:00:00", "01.02.20",
+                C("PX 139"), C(""), C("Melrovex"), C("A"), ref deviceLine);
+            cb.makeFileComment(C("A"), C("12:00:00"), C("01.02.20"), C(""), C("49"), ref fileLine);
+            cb.writePascalString(C("Variante"));
+            cb.writePascalString(deviceLine);
+            cb.writePascalString(fileLine);
+            // One point record, its special number the word at byte 64; the main menu and empty tables.
+            var point = new byte[TMPDescrTab.SizeOf];
+            System.BitConverter.GetBytes((ushort)806).CopyTo(point, 64);
+            cb.writeBytes((byte)10, 1);
+            cb.writeBytes((ushort)1, 2);
+            cb.writeBytes((ushort)point.Length, 2);
+            cb.writeBytes(point, point.Length);
+            foreach (byte table in new byte[] { 20, 30, 80, 120 })
+            {
+                cb.writeBytes(table, 1);
+                cb.writeBytes((ushort)0, 2);
+                cb.writeBytes((ushort)0, 2);
+            }
+            cb.writeBytes((byte)40, 1);
+            cb.writeBytes((ushort)1, 2);
+            cb.writeBytes((ushort)97, 2);
+            cb.writeBytes(new byte[97], 97);
+            cb.closeFile();
+            Assert.Equal(0, cb.addChecksum());
+
+            var model = new P6DMOD();
+            Assert.Equal(0, model.readDMod(path, 0, false));
+            var wert = new TParamWert { wert = 12 };
+            TLogikTab logik = null;
+            Assert.Equal("1.C", NativeMethods.TrimEndNullChar(model.getMPWertTextUndef(0, ref wert, ref logik, 0)));
+        }
     }
 }
