@@ -83,6 +83,19 @@ namespace Iec103Module.Tests
             }
         }
 
+        [Fact]
+        public void PslOutputSymbol_LinkedAgain_KeepsOneOutputPort()
+        {
+            var diagram = new Diagram();
+            var output = new CPSLSymbol(diagram, false);
+            output.Create();
+
+            Assert.True(output.AddOutputPort(true));
+            Assert.False(output.AddOutputPort(true));
+
+            Assert.Equal(1, output.AnchorPattern.Points.OfType<CPSLPort>().Count(p => p.IsOutputPort));
+        }
+
         private static bool HasDarkPixel(Bitmap bitmap, Rectangle area)
         {
             area.Intersect(new Rectangle(0, 0, bitmap.Width, bitmap.Height));
