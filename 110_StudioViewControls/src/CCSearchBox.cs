@@ -89,6 +89,11 @@ namespace Studio.View.Controls
             {
                 // The previous font is disposed when replaced, so this control owns any font
                 // assigned here and callers must not share one font across controls.
+                if (this.mPromptTextFont == value)
+                {
+                    return;
+                }
+
                 if (this.mPromptTextFont != null)
                 {
                     this.mPromptTextFont.Dispose();
