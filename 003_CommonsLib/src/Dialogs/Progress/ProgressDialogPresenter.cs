@@ -182,6 +182,7 @@ namespace CommonsLib.Dialogs.Progress
       // RunWorkerAsync so the waiting indicator shows before any worker event arrives.
       if ( ( mWorker != null ) && ( !mWorker.IsBusy ) )
       {
+        isPresenterCanceled = false;
         ViewInstance.Works = true; //show Initial waiting circle
         mWorker.RunWorkerAsync();
       }
@@ -195,8 +196,8 @@ namespace CommonsLib.Dialogs.Progress
     {
       if ( ( mWorker != null ) && ( mWorker.IsBusy ) )
       {
-        // The flag is set only if the worker was running, and nothing resets it. IsSucceeded stays
-        // false for this presenter even if the worker later reports Succeeded.
+        // The flag is set only if the worker was running; the next Start resets it. IsSucceeded
+        // stays false for this run even if the worker later reports Succeeded.
         mWorker.Cancel();
         isPresenterCanceled = true;
       }
