@@ -48,6 +48,34 @@ namespace ConnectionModule.Tests
         }
 
         [Fact]
+        public void DialogConnections_SerialConnectionWithRTSAndRTSOnSend_KeepsBothWhenSavedBack()
+        {
+            TestEnvironment.Init();
+            var folder = new DataConnectionFolder(null);
+            var connection = new DataSerialConnection(-1, "Link", string.Empty, folder);
+            connection.PortType = PortTypeEnum.Serial;
+            connection.BaudRate = 9600;
+            connection.ActivateRTS = true;
+            connection.ActivateRTSOnSend = true;
+            folder.Elements.Add(connection);
+            var parameters = new ConnectionParameters { PortType = (int)PortTypeEnum.Serial };
+
+            using (var dialog = new DialogConnections(parameters, 0, 0, false, connection))
+            {
+                DialogResult result = DialogResult.None;
+                bool shown = TestEnvironment.WithModal<DialogConnections>(form =>
+                    TestEnvironment.Find<Button>(form, "buttonOK").PerformClick(), () => result = dialog.ShowDialog());
+
+                Assert.True(shown);
+                Assert.Equal(DialogResult.OK, result);
+                dialog.GetConnection(connection);
+            }
+
+            Assert.True(connection.ActivateRTS);
+            Assert.True(connection.ActivateRTSOnSend);
+        }
+
+        [Fact]
         public void ConnectionWizard_ChosenPortTypeAndNameMakeTheNewConnection()
         {
             TestEnvironment.Init();

@@ -139,5 +139,32 @@ namespace ConnectionModule.Tests
                 Assert.Contains("Relay settings", File.ReadAllText(Directory.GetFiles(folder).Single()));
             }
         }
+
+        [Fact]
+        public void FileTypeEditDialog_CancelKeepsTheRelatedTypeFlags()
+        {
+            TestEnvironment.Init();
+            var types = new FileTypesCollection();
+            FileType settings = types.Add(1, "Settings", ".set");
+            FileType logic = types.Add(1, "Logic", ".psl");
+            settings.RelatedTypes.Add(new RelatedFileType(logic));
+
+            using (var dialog = new Studio.View.Panel.Options.Dialogs.DialogFileTypeEdit(
+                new Dictionary<string, int> { { "Courier", 1 } }, new FileEditorsCollection(), types, settings))
+            {
+                bool answered = TestEnvironment.WithModal<Studio.View.Panel.Options.Dialogs.DialogFileTypeEdit>(form =>
+                {
+                    TestEnvironment.Find<CheckedListBox>(form, "mRelTypesCheckedListBox").SelectedIndex = 0;
+                    TestEnvironment.Find<CheckBox>(form, "mCBRequire").Checked = true;
+                    TestEnvironment.Find<CheckBox>(form, "mCBDefault").Checked = true;
+                    TestEnvironment.Find<Button>(form, "mButtonCancel").PerformClick();
+                }, () => dialog.ShowDialog());
+
+                Assert.True(answered);
+            }
+
+            Assert.False(settings.RelatedTypes.Single().IsRequired);
+            Assert.False(settings.RelatedTypes.Single().IsDefault);
+        }
     }
 }

@@ -116,10 +116,11 @@ namespace ConnectionModule.Tests
         }
     }
 
-    /// <summary>Container double: records default changes (no storage database here).</summary>
+    /// <summary>Container double: records default changes and inserts (no storage database here).</summary>
     internal class RecordingContainer : IContainerFacade
     {
         public readonly List<KeyValuePair<IElement, IElement>> DefaultChanges = new List<KeyValuePair<IElement, IElement>>();
+        public readonly List<IDatabaseElement> Inserted = new List<IDatabaseElement>();
 
         public string AppVersion { get; set; }
         public DataContainer Container { get; } = new DataContainer();
@@ -154,7 +155,7 @@ namespace ConnectionModule.Tests
         public void DeleteStorage(DataStorage storage) { }
         public IElement FindByPath(string path) { return null; }
         public string GetFullPath(IElement element) { return null; }
-        public void Insert(IDatabaseElement element, IElement parent) { }
+        public void Insert(IDatabaseElement element, IElement parent) { Inserted.Add(element); }
         public void LoadStorage(DataStorage storage) { }
         public void LoginStorage(DataStorage storage, ACUser acuser) { }
         public IElement Move(IDatabaseElement element, IElement newParent) { throw new NotSupportedException(); }
