@@ -221,7 +221,7 @@ namespace Studio.View.Module.Document.SettingsDocumentControlEvents
                 return;
             }
 
-            SettingsCopyCollection copyCollection = treeListView.DataSelector.GetSelectedData(this.mPresenter.FileProxy, false) as SettingsCopyCollection;
+            SettingsCopyCollection copyCollection = treeListView.DataSelector.GetSelectedData(this.mPresenter.FileProxy, true) as SettingsCopyCollection;
             SettingsDocumentClipboard.ClipboardSelectionMatchStatus singleItemMatch = this.mPresenter.Clipboard.CanPasteSingle(copyCollection);
             SettingsDocumentClipboard.ClipboardSelectionMatchStatus blockItemMatch = this.mPresenter.Clipboard.CanPasteBlock(copyCollection);
             SettingsDocumentClipboard.ClipboardSelectionMatchStatus multipleMatch = this.mPresenter.Clipboard.CanPasteMultiple(copyCollection);

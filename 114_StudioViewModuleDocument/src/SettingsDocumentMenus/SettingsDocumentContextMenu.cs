@@ -334,7 +334,7 @@ namespace Studio.View.Module.Document.SettingsDocumentMenus
             this.mElementTSICopy.Available = elementSelected;
 
             // Paste Options
-            SettingsCopyCollection copyCollection = treeListView.DataSelector.GetSelectedData(presenter.FileProxy, false) as SettingsCopyCollection;
+            SettingsCopyCollection copyCollection = treeListView.DataSelector.GetSelectedData(presenter.FileProxy, true) as SettingsCopyCollection;
             SettingsDocumentClipboard.ClipboardSelectionMatchStatus singleItemMatch = presenter.Clipboard.CanPasteSingle(copyCollection);
             SettingsDocumentClipboard.ClipboardSelectionMatchStatus blockItemMatch = presenter.Clipboard.CanPasteBlock(copyCollection);
             // The tooltip explains the block match when the target holds more than one item, and
