@@ -144,6 +144,52 @@ namespace SystemsModule.Tests
         }
 
         /// <summary>
+        /// Files that differ only in values, compared with the view set to show only the settings
+        /// of the first file alone: no row is shown, and the files are not called identical.
+        /// </summary>
+        [Fact]
+        public void CompareSettingsFiles_NoRowShown_DifferingFilesAreNotCalledIdentical()
+        {
+            Studio.Settings.Properties.Settings settings = Studio.Settings.Properties.Settings.Default;
+            bool[] saved = { settings.SettingsCompareRaportFilterEqual, settings.SettingsCompareRaportFilterNotEqual, settings.SettingsCompareRaportFilterLeftOnly, settings.SettingsCompareRaportFilterRightOnly };
+            settings.SettingsCompareRaportFilterEqual = settings.SettingsCompareRaportFilterNotEqual = settings.SettingsCompareRaportFilterRightOnly = false;
+            settings.SettingsCompareRaportFilterLeftOnly = true;
+            Studio.View.Module.Document.DocumentCompare document = null;
+            using (SystemFixture system = new SystemFixture())
+            {
+                try
+                {
+                    DataDevice device = system.AddIec103Device(system.AddBay("North", "110kV", "Feeder 1"), "Relay A");
+                    DataFile fileB = SystemFixture.AddSettingsFile(device, "Feeder B.k3v");
+                    SystemFixture.Select(SystemFixture.AddSettingsFile(device, "Feeder A.k3v"));
+                    RunAnswered("CompareSettingsFileTo");
+                    SystemFixture.Select(fileB);
+                    ModalDialogs.WithModalAnswer(TestEnvironment.Accept, () =>
+                    {
+                        CommandManager.GetCommand("CompareSettingsFiles").Execute();
+                        document = (Studio.View.Module.Document.DocumentCompare)sDockPanel.Contents.Single(c => c is Studio.View.Module.Document.DocumentCompare);
+                        // The commands' tool strip is locked while the files are read.
+                        ToolStrip commands = TestEnvironment.AllControls(document).OfType<ToolStrip>().Single(t => t.Items.Cast<ToolStripItem>().Any(i => i.Text.StartsWith(Melrovex.Globalization.LanguageResources.GetString("ViewFilters"))));
+                        TestEnvironment.WaitFor(() => commands.Enabled, "the comparison ends");
+                    });
+
+                    string shown = TestEnvironment.Texts(document);
+                    Assert.DoesNotContain(Melrovex.Globalization.LanguageResources.GetString("TheSettingsAreIdentical"), shown);
+                    Assert.Contains(Melrovex.Globalization.LanguageResources.GetString("PleaseResetAllFilters"), shown);
+                }
+                finally
+                {
+                    if (document != null)
+                        document.Close();
+                    settings.SettingsCompareRaportFilterEqual = saved[0];
+                    settings.SettingsCompareRaportFilterNotEqual = saved[1];
+                    settings.SettingsCompareRaportFilterLeftOnly = saved[2];
+                    settings.SettingsCompareRaportFilterRightOnly = saved[3];
+                }
+            }
+        }
+
+        /// <summary>
         /// Runs a command whose dialogs are answered: the option named choice is chosen, a file
         /// dialog gets path, any other question Yes or OK; returns what the dialogs said.
         /// </summary>
