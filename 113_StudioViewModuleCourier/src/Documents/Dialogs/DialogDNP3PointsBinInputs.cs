@@ -338,7 +338,7 @@ namespace Studio.View.Module.Courier.Documents.Dialogs
 
                 // Reselecting the same class still refreshes the row text but does not set
                 // mModified.
-                if (p.Class != cls)
+                if (!p.IsSeparator && p.Class != cls)
                 {
                     p.Class = cls;
                     mModified = true;
