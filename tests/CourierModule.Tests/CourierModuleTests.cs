@@ -235,6 +235,27 @@ namespace CourierModule.Tests
             Assert.NotNull(helpers[folder.TypeId].CreateTLVElement(folder));
         }
 
+        /// <summary>
+        /// A Courier device's menu hides Log off for a template only: selecting an ordinary device
+        /// after a template shows it again.
+        /// </summary>
+        [Fact]
+        public void DeviceMenu_HidesLogOffForATemplateOnly()
+        {
+            TestEnvironment.Init();
+            TestEnvironment.LoadDrivers();
+            DataDevice template = new DataDevice(null) { ProtocolType = Courier, IsTemplate = true };
+            DataDevice device = new DataDevice(null) { ProtocolType = Courier };
+            var helper = (AbstractNodeHelper)TestEnvironment.InstallModules().General.NodeHelpers[device.TypeId];
+            ToolStripItem logOff = helper.NodeContextMenu.Items["mLogOffDeviceTSMI"];
+
+            helper.Select(TestEnvironment.Facade.CreateProxy(template));
+            Assert.False(logOff.Available);
+
+            helper.Select(TestEnvironment.Facade.CreateProxy(device));
+            Assert.True(logOff.Available);
+        }
+
         private static DataFileFolder AddFolder(DataDevicePort port, FileFolderEnum type, string filter)
         {
             DataFileFolder folder = new DataFileFolder(-1, (int)type, type.ToString(), type.ToString(), string.Empty, filter, port);

@@ -66,5 +66,34 @@ namespace View.Tests
                 Assert.DoesNotContain(EventLogger.Instance.Entries.Cast<System.Diagnostics.EventLogEntry>(), entry => entry.Message.Contains(marker));
             }
         }
+
+        /// <summary>
+        /// With warnings hidden, a warning written while the panel is open stays out of the list and
+        /// the entries written after it are still listed as they come.
+        /// </summary>
+        [Fact]
+        public void LogPanel_AnEntryOfAHiddenLevel_LeavesTheFollowingEntriesListed()
+        {
+            TestEnvironment.Init();
+            string marker = Guid.NewGuid().ToString("N");
+            EventLogger.Instance.Open();
+            EventLogger.Instance.WriteWarning("first warning " + marker);
+
+            using (LogPanel panel = new LogPanel())
+            {
+                panel.Show();
+                DataGridView grid = (DataGridView)panel.Controls.Find("mDataGridView", true)[0];
+                ToolStrip strip = (ToolStrip)panel.Controls.Find("mToolStrip", true)[0];
+                WaitFor(() => Messages(grid).Contains("first warning " + marker));
+                strip.Items["mTSBWarning"].PerformClick();
+                WaitFor(() => !Messages(grid).Contains("first warning " + marker));
+
+                EventLogger.Instance.WriteWarning("second warning " + marker);
+                EventLogger.Instance.WriteInformation("info " + marker);
+
+                WaitFor(() => Messages(grid).Contains("info " + marker));
+                Assert.DoesNotContain("second warning " + marker, Messages(grid));
+            }
+        }
     }
 }
