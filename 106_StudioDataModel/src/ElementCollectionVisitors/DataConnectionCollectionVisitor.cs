@@ -39,9 +39,9 @@ namespace Studio.Data.Model.ElementCollectionVisitors
 
                                 // The model mask is the trimmed model id from its first digit onward. A
                                 // model id with no digit uses the whole trimmed id as its mask.
-                                string connectionDeviceIdMask = GetModelIdMask(connectionDevice.ModelId);
+                                string connectionDeviceIdMask = DataFileFolderCollectionVisitor.ModelIdFromFirstDigit(connectionDevice.ModelId);
 
-                                string folderDeviceIdMask = GetModelIdMask(folderDevice.ModelId);
+                                string folderDeviceIdMask = DataFileFolderCollectionVisitor.ModelIdFromFirstDigit(folderDevice.ModelId);
 
                                 if (!connectionDeviceIdMask.Equals(folderDeviceIdMask))
                                 {
@@ -61,12 +61,5 @@ namespace Studio.Data.Model.ElementCollectionVisitors
         }
 
         #endregion
-
-        private static string GetModelIdMask(string modelId)
-        {
-            string trimmed = modelId.Trim();
-            int index = trimmed.IndexOfAny("1234567890".ToCharArray());
-            return index >= 0 ? trimmed.Substring(index) : trimmed;
-        }
     }
 }

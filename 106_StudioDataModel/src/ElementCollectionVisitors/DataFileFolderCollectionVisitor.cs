@@ -105,7 +105,7 @@ namespace Studio.Data.Model.ElementCollectionVisitors
             return false;
         }
 
-        private static string ModelIdFromFirstDigit(string modelId)
+        internal static string ModelIdFromFirstDigit(string modelId)
         {
             var trimmed = modelId.Trim();
             int index = trimmed.IndexOfAny("1234567890".ToCharArray());

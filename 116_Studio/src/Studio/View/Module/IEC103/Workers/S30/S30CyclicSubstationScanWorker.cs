@@ -352,7 +352,7 @@ namespace Studio.View.Module.IEC103.Workers.S30
             return filepath;
         }
 
-        private static void DeleteTempFiles(string tempFile)
+        internal static void DeleteTempFiles(string tempFile)
         {
             foreach (string f in new string[] { tempFile, Path.ChangeExtension(tempFile, ".cfg"),
                 Path.ChangeExtension(tempFile, ".dat"), Path.ChangeExtension(tempFile, ".hdr") })

@@ -213,7 +213,7 @@ namespace Studio.View.Module.IEC103.Workers.S30
                     }
                     finally
                     {
-                        DeleteTempFiles(tempFilePath);
+                        S30CyclicSubstationScanWorker.DeleteTempFiles(tempFilePath);
                     }
                 }
             }
@@ -242,23 +242,6 @@ namespace Studio.View.Module.IEC103.Workers.S30
 
             return BackgroundOperationStatus.Error;
         }
-        /// <summary>
-        /// Removes the temp file and any COMTRADE parts written beside it.
-        /// </summary>
-        private static void DeleteTempFiles(string tempFilePath)
-        {
-            foreach (string path in new[] { tempFilePath, Path.ChangeExtension(tempFilePath, ".cfg"),
-                Path.ChangeExtension(tempFilePath, ".dat"), Path.ChangeExtension(tempFilePath, ".hdr") })
-            {
-                try
-                {
-                    File.Delete(path);
-                }
-                catch (IOException) { }
-                catch (UnauthorizedAccessException) { }
-            }
-        }
-
         //overwrite?
         private bool IsContinueRegardlessFileExist(string destinationFilePath)
         {
