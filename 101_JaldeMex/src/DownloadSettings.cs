@@ -11,15 +11,15 @@ public sealed class DownloadSettings : RegistrySetting
 	/// <summary>
 	/// Default download folder: the agent's data folder.
 	/// </summary>
-	public static readonly string hd = JaldeMex.SesuBrick.Constants.SesuLocalAppDataDirectory;
+	public static readonly string DefaultDownloadFolder = JaldeMex.SesuBrick.Constants.SesuLocalAppDataDirectory;
 
-	public DownloadSettings() : base(SettingNames.DownloadLocationSetting, hd)
+	public DownloadSettings() : base(SettingNames.DownloadLocationSetting, DefaultDownloadFolder)
 	{
 	}
 
 	public DirectoryInfo DownloadLocation
 	{
-		get { return new DirectoryInfo(string.IsNullOrEmpty(SettingsValue) ? hd : SettingsValue); }
+		get { return new DirectoryInfo(string.IsNullOrEmpty(SettingsValue) ? DefaultDownloadFolder : SettingsValue); }
 		set { SettingsValue = value.FullName; }
 	}
 }

@@ -3,7 +3,7 @@ using System.Collections.ObjectModel;
 using System.Windows;
 using System.Windows.Input;
 
-using a;
+using JaldeMex.SoftwareUpdate.ViewModels.Settings;
 using App.Resources;
 using JaldeMex.SoftwareUpdate;
 using JaldeMex.SoftwareUpdate.ViewModels.TabSettings;

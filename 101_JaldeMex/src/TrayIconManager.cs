@@ -5,7 +5,7 @@ using System.Windows.Controls;
 using System.Windows.Input;
 using System.Windows.Media.Imaging;
 
-using a;
+using JaldeMex.SoftwareUpdate.ViewModels.Settings;
 using App.Resources;
 using JaldeMex.SoftwareUpdate;
 using JaldeMex.SoftwareUpdate.SystrayManagement;

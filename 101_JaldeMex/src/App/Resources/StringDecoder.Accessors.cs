@@ -201,7 +201,7 @@ namespace App.Resources
             return Entries[411];
         }
 
-        public static string aab()
+        public static string ErrorValuePrefix()
         {
             return Entries[412];
         }
@@ -391,7 +391,7 @@ namespace App.Resources
             return Entries[449];
         }
 
-        public static string abn()
+        public static string ValueSeparator()
         {
             return Entries[450];
         }
@@ -486,7 +486,7 @@ namespace App.Resources
             return Entries[468];
         }
 
-        public static string acg()
+        public static string ListProfileSection()
         {
             return Entries[469];
         }
@@ -531,7 +531,7 @@ namespace App.Resources
             return Entries[477];
         }
 
-        public static string acr()
+        public static string SettingsProfileSection()
         {
             return Entries[478];
         }
@@ -806,7 +806,7 @@ namespace App.Resources
             return Entries[532];
         }
 
-        public static string lannerel()
+        public static string NoMainWindowMessage()
         {
             return Entries[533];
         }
@@ -871,7 +871,7 @@ namespace App.Resources
             return Entries[545];
         }
 
-        public static string yn()
+        public static string ManagementQueryErrorMessage()
         {
             return Entries[546];
         }
@@ -951,7 +951,7 @@ namespace App.Resources
             return Entries[561];
         }
 
-        public static string zd()
+        public static string HardwareProfileSection()
         {
             return Entries[562];
         }
@@ -1021,12 +1021,12 @@ namespace App.Resources
             return Entries[575];
         }
 
-        public static string zr()
+        public static string GeneralProfileSection()
         {
             return Entries[576];
         }
 
-        public static string zs()
+        public static string HostnameValueName()
         {
             return Entries[577];
         }

@@ -26,7 +26,7 @@ namespace JaldeMex.SesuUtilities
         /// <summary>
         /// Adds an update unless it is queued already.
         /// </summary>
-        public void ha(UpdateViewModel update)
+        public void Enqueue(UpdateViewModel update)
         {
             lock (items)
             {
@@ -37,18 +37,18 @@ namespace JaldeMex.SesuUtilities
             }
         }
 
-        public void ha(IEnumerable<UpdateViewModel> updates)
+        public void Enqueue(IEnumerable<UpdateViewModel> updates)
         {
             foreach (UpdateViewModel update in updates)
             {
-                ha(update);
+                Enqueue(update);
             }
         }
 
         /// <summary>
         /// True while updates are waiting.
         /// </summary>
-        public bool ha()
+        public bool HasWaitingUpdates()
         {
             return Count > 0;
         }
@@ -56,7 +56,7 @@ namespace JaldeMex.SesuUtilities
         /// <summary>
         /// Takes the first waiting update; null when none is waiting.
         /// </summary>
-        public UpdateViewModel brk()
+        public UpdateViewModel Dequeue()
         {
             lock (items)
             {

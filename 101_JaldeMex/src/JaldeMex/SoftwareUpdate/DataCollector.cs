@@ -143,7 +143,7 @@ namespace JaldeMex.SoftwareUpdate
          }
          catch( Exception ex)
          {
-            Global.Log.Error(StringDecoder.yn(), ex);
+            Global.Log.Error(StringDecoder.ManagementQueryErrorMessage(), ex);
          }
       }
 
@@ -195,13 +195,13 @@ namespace JaldeMex.SoftwareUpdate
          }
          catch( Exception ex)
          {
-            Global.Log.Error(StringDecoder.yn(), ex);
+            Global.Log.Error(StringDecoder.ManagementQueryErrorMessage(), ex);
          }
       }
 
       private void AddCreateValue(string name, string value)
       {
-         sesuDataCollector.Profile.CreateProfileData(StringDecoder.zd(), name, value);
+         sesuDataCollector.Profile.CreateProfileData(StringDecoder.HardwareProfileSection(), name, value);
       }
 
       public void CollectAndUploadGeneralData()
@@ -225,8 +225,8 @@ namespace JaldeMex.SoftwareUpdate
          AddOrUpdateProfileValue(StringDecoder.zq(), sesuDataCollector.IsVirtualMachine.ToString(CultureInfo.InvariantCulture));
          // The stored hostname is read back from the profile and extended with DNS suffixes, so
          // the value builds on what earlier runs saved rather than the live machine name.
-         string prevHostname = sesuDataCollector.Profile.GetProfileDataValue(StringDecoder.zr(), StringDecoder.zs());
-         AddOrUpdateProfileValue(StringDecoder.zs(), AddDNSSuffix(prevHostname));
+         string prevHostname = sesuDataCollector.Profile.GetProfileDataValue(StringDecoder.GeneralProfileSection(), StringDecoder.HostnameValueName());
+         AddOrUpdateProfileValue(StringDecoder.HostnameValueName(), AddDNSSuffix(prevHostname));
          CollectAcrobatInfo();
          AddOrUpdateProfileValue(StringDecoder.zt(), CheckIfUserIsInAdminGroup());
          AddOrUpdateProfileValue(StringDecoder.zu(), CheckIfSesuIsInstalledInSpecialFolder());
@@ -268,7 +268,7 @@ namespace JaldeMex.SoftwareUpdate
          catch (Exception ex)
          {
             Global.Log.Error(StringDecoder.aaa(), ex);
-            timeZoneOffsetString = StringDecoder.aab() + ex.Message;
+            timeZoneOffsetString = StringDecoder.ErrorValuePrefix() + ex.Message;
          }
          return timeZoneOffsetString;
       }
@@ -338,7 +338,7 @@ namespace JaldeMex.SoftwareUpdate
          catch (Exception ex)
          {
             Global.Log.Error(StringDecoder.aae(),  ex);
-            geoName = StringDecoder.aab() + ex.Message;
+            geoName = StringDecoder.ErrorValuePrefix() + ex.Message;
          }
          return geoName;
       }
@@ -364,7 +364,7 @@ namespace JaldeMex.SoftwareUpdate
          catch (Exception ex)
          {
             Global.Log.Error(StringDecoder.aag(), ex);
-            keyboardLanguageString = StringDecoder.aab() + ex.Message;
+            keyboardLanguageString = StringDecoder.ErrorValuePrefix() + ex.Message;
          }
          return keyboardLanguageString;
       }
@@ -423,7 +423,7 @@ namespace JaldeMex.SoftwareUpdate
 
       private void AddOrUpdateProfileValue(string name, string value)
       {
-         sesuDataCollector.Profile.CreateProfileData(StringDecoder.zr(), name, value);
+         sesuDataCollector.Profile.CreateProfileData(StringDecoder.GeneralProfileSection(), name, value);
       }
 
       private static string AddDNSSuffix(string hostname)
@@ -615,7 +615,7 @@ namespace JaldeMex.SoftwareUpdate
             Global.Log.Info(StringDecoder.abm(), ex);
             // A failure while listing folders keeps the ids and errors gathered so far and adds a
             // general error entry.
-            if (fncClientIdErrors.Length > 0) fncClientIdErrors += StringDecoder.abn();
+            if (fncClientIdErrors.Length > 0) fncClientIdErrors += StringDecoder.ValueSeparator();
             fncClientIdErrors += StringDecoder.abo();
          }
          ret = fncClientIds;
@@ -666,7 +666,7 @@ namespace JaldeMex.SoftwareUpdate
                      // id contained in one already listed is also skipped.
                      if (fncClientIds.Contains(reverseDomainId) == false)
                      {
-                        if (fncClientIds.Length > 0) fncClientIds += StringDecoder.abn();
+                        if (fncClientIds.Length > 0) fncClientIds += StringDecoder.ValueSeparator();
                         fncClientIds += reverseDomainId;
                      }
                   }
@@ -694,7 +694,7 @@ namespace JaldeMex.SoftwareUpdate
          // the other folders.
          if (error.Length > 0)
          {
-            if (fncClientIdErrors.Length > 0) fncClientIdErrors += StringDecoder.abn();
+            if (fncClientIdErrors.Length > 0) fncClientIdErrors += StringDecoder.ValueSeparator();
             fncClientIdErrors += error;
          }
       }
@@ -715,9 +715,9 @@ namespace JaldeMex.SoftwareUpdate
          // An empty list removes the entry, so a profile never holds an empty list value.
          if (list.Count == 0)
          {
-            if (sesuDataCollector.Profile.GetProfileDataValue(StringDecoder.acg(), name) != null)
+            if (sesuDataCollector.Profile.GetProfileDataValue(StringDecoder.ListProfileSection(), name) != null)
             {
-               sesuDataCollector.Profile.RemoveProfileDataValue(StringDecoder.acg(), name);
+               sesuDataCollector.Profile.RemoveProfileDataValue(StringDecoder.ListProfileSection(), name);
             }
          }
          else
@@ -738,7 +738,7 @@ namespace JaldeMex.SoftwareUpdate
                csv = StringDecoder.aaq();
             }
 
-            sesuDataCollector.Profile.CreateProfileData(StringDecoder.acg(), name, csv);
+            sesuDataCollector.Profile.CreateProfileData(StringDecoder.ListProfileSection(), name, csv);
          }
       }
       #endregion Methods
@@ -763,9 +763,9 @@ namespace JaldeMex.SoftwareUpdate
          }
 
          {
-            global::ProxyEnabledSetting downloadFolder = a.ProxySettingsView.ki;
-            SetKeyValueFromSettings(downloadFolder.SettingsName, downloadFolder.SettingsValue); 
-            Global.Log.InfoFormat(StringDecoder.ack(), downloadFolder.SettingsName, downloadFolder.SettingsValue);
+            global::ProxyEnabledSetting proxyEnabled = ViewModels.Settings.ProxySettingsView.ProxyEnabled;
+            SetKeyValueFromSettings(proxyEnabled.SettingsName, proxyEnabled.SettingsValue); 
+            Global.Log.InfoFormat(StringDecoder.ack(), proxyEnabled.SettingsName, proxyEnabled.SettingsValue);
 
             CollectDownloadSettings();
             if( IsUploadActivated())
@@ -775,7 +775,7 @@ namespace JaldeMex.SoftwareUpdate
 
       private static Boolean IsSettingsGroupToProcess(ViewModels.Abstracts.IViewModelBase group)
       {
-         return group is LanguageSettingsViewModel || group is a.DefaultNotificationSettings || group is a.DiskCacheSettings || group is a.DownloadSettingsView;
+         return group is LanguageSettingsViewModel || group is ViewModels.Settings.DefaultNotificationSettings || group is ViewModels.Settings.DiskCacheSettings || group is ViewModels.Settings.DownloadSettingsView;
       }
 
       private static Boolean IsSettingToProcess(global::ISettingValue settings)
@@ -794,7 +794,7 @@ namespace JaldeMex.SoftwareUpdate
          DriveInfo driveInfo = new DriveInfo(downloadFolder.FullName);
          string driveType = driveInfo.DriveType.ToString();
          SetKeyValueFromSettings(StringDecoder.acl(), driveType);
-         string defaultDownloadFolder = global::DownloadSettings.hd;
+         string defaultDownloadFolder = global::DownloadSettings.DefaultDownloadFolder;
          // The folder is compared with the default path by full name, ignoring case.
          bool isCustomDownload = downloadFolder.FullName.Equals(defaultDownloadFolder, StringComparison.OrdinalIgnoreCase);
          SetKeyValueFromSettings(StringDecoder.acm(), isCustomDownload);
@@ -808,7 +808,7 @@ namespace JaldeMex.SoftwareUpdate
          SetKeyValueFromSettings(StringDecoder.aco(), sizeInGB);
          long freeSpaceInGB = driveInfo.TotalFreeSpace / 1073741824;
          SetKeyValueFromSettings(StringDecoder.acp(), freeSpaceInGB);
-         long defaultMaxBackUpSizeInMb = a.DiskCacheSettings.brv();
+         long defaultMaxBackUpSizeInMb = ViewModels.Settings.DiskCacheSettings.DefaultCacheSizeLimit();
          // long.MaxValue is reported as 0 rather than divided. Other values are converted from
          // bytes to MB by dividing by 2^20, so 2147483648 bytes becomes 2048.
          if (defaultMaxBackUpSizeInMb == long.MaxValue)
@@ -827,7 +827,7 @@ namespace JaldeMex.SoftwareUpdate
          // Convert.ToString turns null into an empty string, so every key is stored with a string
          // value.
          string valueObject = Convert.ToString(value);
-         sesuDataCollector.Profile.CreateProfileData(StringDecoder.acr(), key, valueObject);
+         sesuDataCollector.Profile.CreateProfileData(StringDecoder.SettingsProfileSection(), key, valueObject);
       }
       #endregion Collecting Settings
       

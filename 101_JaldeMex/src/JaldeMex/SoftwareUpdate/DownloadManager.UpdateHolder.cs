@@ -8,7 +8,7 @@ namespace JaldeMex.SoftwareUpdate
             /// Tells the user that the update is no longer downloaded automatically after too many
             /// failed downloads (run on the UI thread).
             /// </summary>
-            public void bek()
+            public void ShowImplicitDownloadStopped()
             {
                 ErrorDialogs.ShowError(LocalizedText.ImplicitDownloadStopped + UpdateItem.Title, UpdateItem.ErrorsDuringLastDownload);
             }

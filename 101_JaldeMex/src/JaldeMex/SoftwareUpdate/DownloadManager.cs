@@ -188,7 +188,7 @@ namespace JaldeMex.SoftwareUpdate
 
         public static void EnqueueUpdates(IEnumerable<UpdateViewModel> updates)
         {
-            updateQueue.ha(updates);
+            updateQueue.Enqueue(updates);
             // Marks every item currently in the queue, not only the ones just added, so earlier
             // entries are flagged as well.
             foreach (UpdateViewModel queuedUpdate in updateQueue)
@@ -200,7 +200,7 @@ namespace JaldeMex.SoftwareUpdate
         public static void EnqueueUpdate(UpdateViewModel update)
         {
             // Unlike EnqueueUpdates, this does not set InQueue on the added item.
-            updateQueue.ha(update);
+            updateQueue.Enqueue(update);
         }
 
         /// <summary>
@@ -231,11 +231,11 @@ namespace JaldeMex.SoftwareUpdate
 
             UpdateViewModel retryUpdateViewModel = null;
 
-            if (updateQueue.ha() == true)
+            if (updateQueue.HasWaitingUpdates() == true)
             {
                 // The loop also continues while a retry is pending, so a failed last item is
                 // retried even when the queue is empty.
-                while (updateQueue.ha() == true || retryUpdateViewModel != null)
+                while (updateQueue.HasWaitingUpdates() == true || retryUpdateViewModel != null)
                 {
                     // Pause is checked once per item, never mid-download; PauseDownloads cancels
                     // the running item itself and this drains the rest.
@@ -248,10 +248,10 @@ namespace JaldeMex.SoftwareUpdate
                         // queued for a later pass.
                         for (int j = 0; j < queuedCount; j++)
                         {
-                            UpdateViewModel queuedUpdate = updateQueue.brk();
+                            UpdateViewModel queuedUpdate = updateQueue.Dequeue();
                             if (queuedUpdate != null)
                             {
-                                queuedUpdate.bnl();
+                                queuedUpdate.RemoveFromQueue();
                             }
                         }
                         break;
@@ -268,7 +268,7 @@ namespace JaldeMex.SoftwareUpdate
                     }
                     else
                     {
-                        currentUpdate = updateQueue.brk();
+                        currentUpdate = updateQueue.Dequeue();
                     }
 
                     if (currentUpdate != null)
@@ -335,7 +335,7 @@ namespace JaldeMex.SoftwareUpdate
                 #region Reset Everything
                 // The "download anyway" override and the pause flag hold for only one pass and are
                 // cleared when it ends, including after a pause break.
-                TabUpdatesViewModel.bky().StartDownloadAnyway = false;
+                TabUpdatesViewModel.GetInstance().StartDownloadAnyway = false;
                 isPaused = false;
                 #endregion
             }
@@ -352,8 +352,8 @@ namespace JaldeMex.SoftwareUpdate
             // Only the bytes still missing are checked, e.g. size 500 MB with 200 MB received
             // checks for 300 MB free.
             long retryDownloadSize = currentUpdate.UpdateInfo[0].DownloadSize - currentUpdate.BytesReceived;
-            bool enoughFreeSpaceInCache = TabUpdatesViewModel.bky().bky(retryDownloadSize);
-            bool freeSpaceInCacheIsUnplausible = TabUpdatesViewModel.bky().bkz(retryDownloadSize);
+            bool enoughFreeSpaceInCache = TabUpdatesViewModel.GetInstance().HasEnoughFreeSpace(retryDownloadSize);
+            bool freeSpaceInCacheIsUnplausible = TabUpdatesViewModel.GetInstance().IsFreeSpaceImplausible(retryDownloadSize);
             #endregion
 
 
@@ -362,13 +362,13 @@ namespace JaldeMex.SoftwareUpdate
             DateTime dt2 = DateTime.MinValue; // denotes when download is really tried
             // Download if space is enough and the free-space figure is plausible, or enough with
             // the user's "start anyway" override; enough space is required in both cases.
-            if ((enoughFreeSpaceInCache == true && freeSpaceInCacheIsUnplausible == false) || (enoughFreeSpaceInCache == true && TabUpdatesViewModel.bky().StartDownloadAnyway == true))
+            if ((enoughFreeSpaceInCache == true && freeSpaceInCacheIsUnplausible == false) || (enoughFreeSpaceInCache == true && TabUpdatesViewModel.GetInstance().StartDownloadAnyway == true))
             {
                 // dt2 is set only when the download is really started; otherwise it stays MinValue
                 // and the error block below is skipped because the elapsed time is huge.
                 dt2 = DateTime.Now;
-                currentUpdate.bnt();
-                TabUpdatesViewModel.bky().DialogTypeForUnitTest = DialogType.Undefined;
+                currentUpdate.DownloadUpdate();
+                TabUpdatesViewModel.GetInstance().DialogTypeForUnitTest = DialogType.Undefined;
             }
             else
             {
@@ -376,16 +376,16 @@ namespace JaldeMex.SoftwareUpdate
                 {
                     #region Drive not available, disk format error
                     Global.Log.Error(StringDecoder.afb());
-                    currentUpdate.btz(TabUpdatesViewModel.bkf);
-                    TabUpdatesViewModel.bky().DialogTypeForUnitTest = DialogType.DiskUnavailable;
+                    currentUpdate.EndWithError(TabUpdatesViewModel.DiskUnavailableText);
+                    TabUpdatesViewModel.GetInstance().DialogTypeForUnitTest = DialogType.DiskUnavailable;
                     #endregion
                 }
                 else
                 {
                     #region Insufficient free space on HD
                     Global.Log.Error(StringDecoder.afc());
-                    currentUpdate.btz(TabUpdatesViewModel.bkg);
-                    TabUpdatesViewModel.bky().DialogTypeForUnitTest = DialogType.NotPlausibleFreeSpaceHD;
+                    currentUpdate.EndWithError(TabUpdatesViewModel.NotPlausibleFreeSpaceText);
+                    TabUpdatesViewModel.GetInstance().DialogTypeForUnitTest = DialogType.NotPlausibleFreeSpaceHD;
                     #endregion
                 }
                 NotifyDownloadProblem();
@@ -395,10 +395,10 @@ namespace JaldeMex.SoftwareUpdate
             // completed list.
             completedUpdates.Add(updateHolder.UpdateItem);
 
-            bool populateToServer = MainWindow.bsx();
+            bool populateToServer = MainWindow.IsWorkingInBackground();
 
             #region Download error during download/status generation/verification, e.g. disk full (logging)
-            // A non-short-circuit & is used, so MainWindow.bsx() has already been evaluated above
+            // A non-short-circuit & is used, so MainWindow.IsWorkingInBackground() has already been evaluated above
             // either way.
             if ((!string.IsNullOrEmpty(updateHolder.UpdateItem.ErrorsDuringLastDownload)) & populateToServer)
             {
@@ -407,7 +407,7 @@ namespace JaldeMex.SoftwareUpdate
                 {
                     // Errors within 120 s of a power event are not counted, matching the idea that
                     // sleep caused them.
-                    if ((DateTime.Now - GetLastPowerEventTime()).TotalSeconds > 120 && TabUpdatesViewModel.bky().btq())
+                    if ((DateTime.Now - GetLastPowerEventTime()).TotalSeconds > 120 && TabUpdatesViewModel.GetInstance().AreDownloadsImplicit())
                     {
                         bool udErrorslogToServerMarkerFile;
                         bool udimplicitDownloadErrorsMarkerFile;
@@ -421,7 +421,7 @@ namespace JaldeMex.SoftwareUpdate
 
                         if (udimplicitDownloadErrorsMarkerFile && Application.Current != null)
                         {
-                            Application.Current.Dispatcher.Invoke(updateHolder.bek);
+                            Application.Current.Dispatcher.Invoke(updateHolder.ShowImplicitDownloadStopped);
                         }
                     }
                 }
@@ -439,7 +439,7 @@ namespace JaldeMex.SoftwareUpdate
         {
             // Fields are joined with the same separator; a separator inside a title or error text
             // makes the value ambiguous to split.
-            string propertyValue = tlsSesu.ProductName + StringDecoder.abn() + tlsSesu.ProductVersion + StringDecoder.abn() + tlsSesu.Id + StringDecoder.abn() + tlsSesu.Title + StringDecoder.abn() + tlsSesu.ErrorsDuringLastDownload;
+            string propertyValue = tlsSesu.ProductName + StringDecoder.ValueSeparator() + tlsSesu.ProductVersion + StringDecoder.ValueSeparator() + tlsSesu.Id + StringDecoder.ValueSeparator() + tlsSesu.Title + StringDecoder.ValueSeparator() + tlsSesu.ErrorsDuringLastDownload;
             DataCollector.LastInstanciated.EnqueueRuntimeProfileValue(propertyName, propertyValue);
         }
 
@@ -448,7 +448,7 @@ namespace JaldeMex.SoftwareUpdate
         /// </summary>
         private static void NotifyDownloadProblem()
         {
-            if (MainWindow.bsx())
+            if (MainWindow.IsWorkingInBackground())
             {
                 if (Application.Current != null)
                 {
@@ -465,7 +465,7 @@ namespace JaldeMex.SoftwareUpdate
                             (
                             (Action)delegate ()
                                 {
-                                    UpdateHost.gu().gv();
+                                    UpdateHost.GetInstance().RefreshUpdates();
                                 }
                             );
 
@@ -482,7 +482,7 @@ namespace JaldeMex.SoftwareUpdate
                         (
                             (Action)delegate ()
                                 {
-                                    if (MainWindow.쿉().bfr.IsSelected)
+                                    if (MainWindow.GetInstance().UpdatesTab.IsSelected)
                                     {
                                         // currentUpdate is read inside the UI callback; Invoke is
                                         // synchronous, so the download thread has not moved it to
@@ -535,7 +535,7 @@ namespace JaldeMex.SoftwareUpdate
                 // does not by itself guarantee it is set.
                 if (currentUpdate.UpdateInfo[0].IsDownloadBusy == true)
                 {
-                    currentUpdate.bnl();
+                    currentUpdate.RemoveFromQueue();
                 }
             }
             Global.Log.Info(StringDecoder.afe() + IsDownloading().ToString());

@@ -9,7 +9,7 @@ namespace JaldeMex.SoftwareUpdate
             /// <summary>
             /// Shows the main window, or leaves it hidden (run on the UI thread).
             /// </summary>
-            public void bez()
+            public void ApplyMainWindowVisibility()
             {
                 GetMainWindow().ShowWindow(ShowMainWindow);
             }

@@ -266,7 +266,7 @@ namespace JaldeMex.SoftwareUpdate
                 }
                 else
                 {
-                    Global.Log.Error(StringDecoder.lannerel());
+                    Global.Log.Error(StringDecoder.NoMainWindowMessage());
                 }
             }
 
@@ -280,18 +280,18 @@ namespace JaldeMex.SoftwareUpdate
                         // The window is shown unless the hide argument is given; the whole block
                         // is skipped when the other argument is present.
                         windowFlags.ShowMainWindow = !ContainsArgument(StringDecoder.aei(), args);
-                        Application.Current.Dispatcher.Invoke(windowFlags.bez);
+                        Application.Current.Dispatcher.Invoke(windowFlags.ApplyMainWindowVisibility);
                     }
                     else
                     {
-                        Global.Log.Error(StringDecoder.lannerel());
+                        Global.Log.Error(StringDecoder.NoMainWindowMessage());
                     }
                 }
             }
 
             if (ContainsArgument(StringDecoder.aej(), args) == true)
             {
-                Application.Current.Dispatcher.Invoke(() => UpdateManager.FireCyclicCheckTimerElapsed(new a.DefaultNotificationSettings(), null));
+                Application.Current.Dispatcher.Invoke(() => UpdateManager.FireCyclicCheckTimerElapsed(new ViewModels.Settings.DefaultNotificationSettings(), null));
             }
 
             if (ContainsArgument(StringDecoder.aek(), args) == true)

@@ -20,7 +20,7 @@ namespace JaldeMex.SoftwareUpdate
         /// <summary>
         /// The updates tab.
         /// </summary>
-        public readonly TabItem bfr;
+        public readonly TabItem UpdatesTab;
 
         private readonly TabItem testTab;
 
@@ -29,11 +29,11 @@ namespace JaldeMex.SoftwareUpdate
             Title = global::Constants.kSesuProductName;
             Width = 800;
             Height = 600;
-            bfr = new TabItem { Header = LocalizedText.General_Updates(), DataContext = TabUpdatesViewModel.bky() };
+            UpdatesTab = new TabItem { Header = LocalizedText.General_Updates(), DataContext = TabUpdatesViewModel.GetInstance() };
             TabItem settingsTab = new TabItem { Header = LocalizedText.NotifySystrayShowNotificationsSettings, DataContext = global::SettingsViewModel.GetInstance() };
             testTab = new TabItem { Header = "Test", Visibility = Visibility.Collapsed };
             TabControl tabs = new TabControl();
-            tabs.Items.Add(bfr);
+            tabs.Items.Add(UpdatesTab);
             tabs.Items.Add(settingsTab);
             tabs.Items.Add(testTab);
             Content = tabs;
@@ -43,11 +43,6 @@ namespace JaldeMex.SoftwareUpdate
         public static MainWindow GetInstance()
         {
             return instance ?? (instance = new MainWindow());
-        }
-
-        public static MainWindow 쿉()
-        {
-            return GetInstance();
         }
 
         public static ISesuMainWindow GetSesuMainWindow()
@@ -63,7 +58,7 @@ namespace JaldeMex.SoftwareUpdate
         /// <summary>
         /// True while the agent works in the background, with its window not shown.
         /// </summary>
-        public static bool bsx()
+        public static bool IsWorkingInBackground()
         {
             return instance == null || !instance.IsVisible;
         }
@@ -88,7 +83,7 @@ namespace JaldeMex.SoftwareUpdate
 
         public bool StartAllImplicitAllowedDownloads()
         {
-            UpdatesAvailableViewModel available = TabUpdatesViewModel.bky().UpdatesAvailable;
+            UpdatesAvailableViewModel available = TabUpdatesViewModel.GetInstance().UpdatesAvailable;
             available.Refresh();
             UpdateViewModel[] allowed = available.AvailableUpdates
                 .Where(vm => UpdateManagerPersistent.IsAllowedForImplicitDownload(vm.UpdateInfo[0]) && !UpdateManagerPersistent.IsFullyDownloaded(vm.UpdateInfo[0]))
@@ -97,7 +92,7 @@ namespace JaldeMex.SoftwareUpdate
             {
                 return false;
             }
-            TabUpdatesViewModel.bky().StartDownloads(allowed, true);
+            TabUpdatesViewModel.GetInstance().StartDownloads(allowed, true);
             return true;
         }
 

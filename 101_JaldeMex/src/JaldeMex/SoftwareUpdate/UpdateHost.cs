@@ -20,11 +20,6 @@ namespace JaldeMex.SoftwareUpdate
             return instance;
         }
 
-        public static UpdateHost gu()
-        {
-            return instance;
-        }
-
         /// <summary>
         /// The forced update shown to the user, when the last check found one.
         /// </summary>
@@ -38,9 +33,9 @@ namespace JaldeMex.SoftwareUpdate
         /// <summary>
         /// Shows the available updates again (run on the UI thread).
         /// </summary>
-        public void gv()
+        public void RefreshUpdates()
         {
-            TabUpdatesViewModel.bky().UpdatesAvailable.Refresh();
+            TabUpdatesViewModel.GetInstance().UpdatesAvailable.Refresh();
             TrayIconManager.UpdateTrayIconState();
         }
 
@@ -51,7 +46,7 @@ namespace JaldeMex.SoftwareUpdate
         public void Inform(InformOnUpdateKind kind, bool showWindow)
         {
             Global.Log.Info("Inform: " + kind);
-            gv();
+            RefreshUpdates();
             ISesuUpdate forced = UpdateManager.GetForcedUpdateFromCollection(UpdateManager.AvailableUpdates);
             if (forced != null)
             {

@@ -16,18 +16,18 @@ namespace JaldeMex.SoftwareUpdate.ViewModels.MainBody
         /// <summary>
         /// Problem text: the download folder's drive is not there.
         /// </summary>
-        public static string bkf => LocalizedText.DiskUnavailable;
+        public static string DiskUnavailableText => LocalizedText.DiskUnavailable;
 
         /// <summary>
         /// Problem text: the drive reports a free space that cannot be right.
         /// </summary>
-        public static string bkg => LocalizedText.NotPlausibleFreeSpace;
+        public static string NotPlausibleFreeSpaceText => LocalizedText.NotPlausibleFreeSpace;
 
         private TabUpdatesViewModel()
         {
         }
 
-        public static TabUpdatesViewModel bky()
+        public static TabUpdatesViewModel GetInstance()
         {
             return instance ?? (instance = new TabUpdatesViewModel());
         }
@@ -44,7 +44,7 @@ namespace JaldeMex.SoftwareUpdate.ViewModels.MainBody
         /// <summary>
         /// True when the download folder's drive is there and has at least bytesNeeded free.
         /// </summary>
-        public bool bky(long bytesNeeded)
+        public bool HasEnoughFreeSpace(long bytesNeeded)
         {
             DriveInfo drive = DownloadDrive();
             return drive != null && drive.IsReady && drive.AvailableFreeSpace >= bytesNeeded;
@@ -53,7 +53,7 @@ namespace JaldeMex.SoftwareUpdate.ViewModels.MainBody
         /// <summary>
         /// True when the drive's free space cannot be right: more free than its size, or no size.
         /// </summary>
-        public bool bkz(long bytesNeeded)
+        public bool IsFreeSpaceImplausible(long bytesNeeded)
         {
             DriveInfo drive = DownloadDrive();
             return drive == null || !drive.IsReady || drive.TotalSize <= 0 || drive.AvailableFreeSpace > drive.TotalSize;
@@ -62,7 +62,7 @@ namespace JaldeMex.SoftwareUpdate.ViewModels.MainBody
         /// <summary>
         /// True while the running downloads were started without the user (automatic downloads).
         /// </summary>
-        public bool btq()
+        public bool AreDownloadsImplicit()
         {
             return implicitDownloads;
         }

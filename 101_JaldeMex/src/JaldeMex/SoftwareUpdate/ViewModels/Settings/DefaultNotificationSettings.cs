@@ -3,7 +3,7 @@ using System.ComponentModel;
 using JaldeMex.SoftwareUpdate;
 using JaldeMex.SoftwareUpdate.ViewModels.Abstracts;
 
-namespace a
+namespace JaldeMex.SoftwareUpdate.ViewModels.Settings
 {
     /// <summary>
     /// Settings panel: how often to check for updates and to tell about them.

@@ -2,7 +2,7 @@ using JaldeMex.SoftwareUpdate;
 using JaldeMex.SoftwareUpdate.ViewModels.Abstracts;
 using JaldeMex.SoftwareUpdate.ViewModels.TabSettings;
 
-namespace a
+namespace JaldeMex.SoftwareUpdate.ViewModels.Settings
 {
     /// <summary>
     /// Settings panel: whether updates are downloaded as soon as they are found.
@@ -18,7 +18,7 @@ namespace a
         /// <summary>
         /// Default size limit of the kept downloads, in bytes (2 GB).
         /// </summary>
-        public static long brv()
+        public static long DefaultCacheSizeLimit()
         {
             return 2147483648L;
         }

@@ -3,7 +3,7 @@ using JaldeMex.SoftwareUpdate;
 using JaldeMex.SoftwareUpdate.ViewModels.Abstracts;
 using JaldeMex.SoftwareUpdate.ViewModels.TabSettings;
 
-namespace a
+namespace JaldeMex.SoftwareUpdate.ViewModels.Settings
 {
     /// <summary>
     /// Settings panel: download folder and speed.

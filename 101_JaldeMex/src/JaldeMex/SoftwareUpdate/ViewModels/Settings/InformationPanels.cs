@@ -1,7 +1,7 @@
 using JaldeMex.SoftwareUpdate;
 using JaldeMex.SoftwareUpdate.ViewModels.Abstracts;
 
-namespace a
+namespace JaldeMex.SoftwareUpdate.ViewModels.Settings
 {
     /// <summary>
     /// Settings panel without settings: the update history.

@@ -1,7 +1,7 @@
 using JaldeMex.SoftwareUpdate;
 using JaldeMex.SoftwareUpdate.ViewModels.Abstracts;
 
-namespace a
+namespace JaldeMex.SoftwareUpdate.ViewModels.Settings
 {
     /// <summary>
     /// Settings panel: proxy use and its credentials.
@@ -11,11 +11,11 @@ namespace a
         /// <summary>
         /// Whether the proxy is used.
         /// </summary>
-        public static readonly ProxyEnabledSetting ki = new ProxyEnabledSetting();
+        public static readonly ProxyEnabledSetting ProxyEnabled = new ProxyEnabledSetting();
 
         private static readonly ProxyCredentialsSetting credentials = new ProxyCredentialsSetting();
 
-        public ProxySettingsView() : base(LocalizedText.General_Proxy(), new ISettingValue[] { ki, credentials })
+        public ProxySettingsView() : base(LocalizedText.General_Proxy(), new ISettingValue[] { ProxyEnabled, credentials })
         {
         }
     }

@@ -65,7 +65,7 @@ namespace JaldeMex.SoftwareUpdate.ViewModels.TabUpdates
         /// <summary>
         /// Takes the update out of the queue; a running download is marked as stopped by the user.
         /// </summary>
-        public void bnl()
+        public void RemoveFromQueue()
         {
             InQueue = false;
             if (UpdateInfo[0].IsDownloadBusy)
@@ -79,7 +79,7 @@ namespace JaldeMex.SoftwareUpdate.ViewModels.TabUpdates
         /// Downloads the update into the download folder and returns when the download has ended;
         /// a complete download is recorded in the update's history.
         /// </summary>
-        public void bnt()
+        public void DownloadUpdate()
         {
             ISesuUpdate update = UpdateInfo[0];
             ErrorDescription = null;
@@ -125,7 +125,7 @@ namespace JaldeMex.SoftwareUpdate.ViewModels.TabUpdates
         /// <summary>
         /// Ends the update's turn in the queue with the given problem.
         /// </summary>
-        public void btz(string error)
+        public void EndWithError(string error)
         {
             ErrorDescription = error;
             InQueue = false;
