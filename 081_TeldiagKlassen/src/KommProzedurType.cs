@@ -723,7 +723,7 @@ public partial class KommProzedurType : TelegrammType
     /// <summary>
     /// Frees the 1144-byte block and clears the pointer so a second call does nothing.
     /// </summary>
-    unsafe private void bwg()
+    unsafe private void FreeEEPromInhalt()
     {
         EEPromInhaltStruct* help = EEPromInhaltPtr;
         if ((EEPromInhaltStruct*)0L != help)
@@ -761,7 +761,7 @@ public partial class KommProzedurType : TelegrammType
         {
             try
             {
-                bwg();
+                FreeEEPromInhalt();
             }
             finally
             {

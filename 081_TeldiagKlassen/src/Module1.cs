@@ -591,52 +591,52 @@ internal partial class Module1
 		return self;
 	}
 
-	internal unsafe static void ReleaseEdBase(std.ed* self)
+	internal unsafe static void ReleasePairBase(std._Compressed_pair* self)
 	{
 	}
 
-	internal unsafe static void ReleaseEeBase(std.ee* self)
+	internal unsafe static void ReleasePair2Base(std._Compressed_pair2* self)
 	{
 	}
 
-	internal unsafe static void ReleaseEfBase(std.ef* self)
+	internal unsafe static void ReleaseStringValBase(std._String_val* self)
 	{
 	}
 
-	internal unsafe static void ReleaseEfBufferType(std.ef._Bxty* self)
+	internal unsafe static void ReleaseStringValBufferType(std._String_val._Bxty* self)
 	{
 	}
 
-	internal unsafe static std.ei* AssignEiAllocator(std.ei* self, std.ei* _Al)
+	internal unsafe static std.allocator* AssignAllocator(std.allocator* self, std.allocator* _Al)
 	{
 		return self;
 	}
 
-	internal unsafe static std.ef* CastEdToEf(std.ed* self)
+	internal unsafe static std._String_val* CastPairToStringVal(std._Compressed_pair* self)
 	{
-		return (std.ef*)self;
+		return (std._String_val*)self;
 	}
 
-	internal unsafe static std.ef* CastEdToEfAlt(std.ed* self)
+	internal unsafe static std._String_val* CastPairToStringValAlt(std._Compressed_pair* self)
 	{
-		return (std.ef*)self;
+		return (std._String_val*)self;
 	}
 
-	internal unsafe static std.ei* CastEdToEi(std.ed* self)
+	internal unsafe static std.allocator* CastPairToAllocator(std._Compressed_pair* self)
 	{
-		return (std.ei*)self;
+		return (std.allocator*)self;
 	}
 
-	internal unsafe static std.ei* CastEdToEiAlt(std.ed* self)
+	internal unsafe static std.allocator* CastPairToAllocatorAlt(std._Compressed_pair* self)
 	{
-		return (std.ei*)self;
+		return (std.allocator*)self;
 	}
 
-	internal unsafe static void ReleaseEdInstance(std.ed* self)
+	internal unsafe static void ReleasePairInstance(std._Compressed_pair* self)
 	{
 	}
 
-	internal unsafe static ulong GetMaxSizeCy(std.cy* self)
+	internal unsafe static ulong GetMaxSizeString(std.basic_string* self)
 	{
 		return long.MaxValue;
 	}
@@ -655,7 +655,7 @@ internal partial class Module1
 		return result;
 	}
 
-	internal unsafe static sbyte* AllocateCountBuffer(std.ei* self, ulong _Count)
+	internal unsafe static sbyte* AllocateCountBuffer(std.allocator* self, ulong _Count)
 	{
 		void* result;
 		if (_Count >= 4096)
@@ -673,27 +673,27 @@ internal partial class Module1
 		return (sbyte*)result;
 	}
 
-	internal unsafe static std.ef* CastEeToEf(std.ee* self)
+	internal unsafe static std._String_val* CastPair2ToStringVal(std._Compressed_pair2* self)
 	{
-		return (std.ef*)self;
+		return (std._String_val*)self;
 	}
 
-	internal unsafe static std.ef* CastEeToEfAlt(std.ee* self)
+	internal unsafe static std._String_val* CastPair2ToStringValAlt(std._Compressed_pair2* self)
 	{
-		return (std.ef*)self;
+		return (std._String_val*)self;
 	}
 
-	internal unsafe static std.ei* CastEeToEi(std.ee* self)
+	internal unsafe static std.allocator* CastPair2ToAllocator(std._Compressed_pair2* self)
 	{
-		return (std.ei*)self;
+		return (std.allocator*)self;
 	}
 
-	internal unsafe static std.ei* CastEeToEiAlt(std.ee* self)
+	internal unsafe static std.allocator* CastPair2ToAllocatorAlt(std._Compressed_pair2* self)
 	{
-		return (std.ei*)self;
+		return (std.allocator*)self;
 	}
 
-	internal unsafe static ulong GetMaxSizeEi(std.ei* allocator)
+	internal unsafe static ulong GetMaxSizeAllocator(std.allocator* allocator)
 	{
 		return ulong.MaxValue;
 	}
@@ -722,11 +722,11 @@ internal partial class Module1
 		return _Val;
 	}
 
-	internal unsafe static void ReleaseEiPtr(std.ei* allocator, sbyte** _Ptr)
+	internal unsafe static void ReleaseAllocatorPtr(std.allocator* allocator, sbyte** _Ptr)
 	{
 	}
 
-	internal unsafe static void AssignCharPtrPtr(std.ei* allocator, sbyte** _Ptr, sbyte** source)
+	internal unsafe static void AssignCharPtrPtr(std.allocator* allocator, sbyte** _Ptr, sbyte** source)
 	{
 		*(long*)_Ptr = *(long*)source;
 	}
@@ -744,12 +744,12 @@ internal partial class Module1
 		return null;
 	}
 
-	internal unsafe static std.ef._Bxty* IdentityBxty(std.ef._Bxty* self)
+	internal unsafe static std._String_val._Bxty* IdentityBxty(std._String_val._Bxty* self)
 	{
 		return self;
 	}
 
-	internal unsafe static std.ei* IdentityEi(std.ei* _Arg)
+	internal unsafe static std.allocator* IdentityAllocator(std.allocator* _Arg)
 	{
 		return _Arg;
 	}
@@ -1466,17 +1466,17 @@ internal partial class Module1
 		return _Len;
 	}
 
-	internal unsafe static std.ei* AssignEiFromCy(std.cy* self, std.ei* allocator)
+	internal unsafe static std.allocator* AssignAllocatorFromString(std.basic_string* self, std.allocator* allocator)
 	{
 		return allocator;
 	}
 
-	internal unsafe static std.ei* IdentityEiPtr(std.ei* self)
+	internal unsafe static std.allocator* IdentityAllocatorPtr(std.allocator* self)
 	{
 		return self;
 	}
 
-	internal unsafe static std.ei* IdentityEiArg(std.ei* _Arg)
+	internal unsafe static std.allocator* IdentityAllocatorArg(std.allocator* _Arg)
 	{
 		return _Arg;
 	}
@@ -1655,13 +1655,13 @@ internal partial class Module1
 		return self;
 	}
 
-	internal unsafe static std.cy* AppendChar(std.cy* self, sbyte _Ch)
+	internal unsafe static std.basic_string* AppendChar(std.basic_string* self, sbyte _Ch)
 	{
 		PushBackChar(self, _Ch);
 		return self;
 	}
 
-	internal unsafe static ATL.CStringData* GetStringDataFromBuffer(ATL.nu* self)
+	internal unsafe static ATL.CStringData* GetStringDataFromBuffer(ATL.CSimpleStringT* self)
 	{
 		// The result is only valid while the string buffer is allocated.
 		return (ATL.CStringData*)((ulong)(*(long*)self) - 24uL);
@@ -1688,122 +1688,122 @@ internal partial class Module1
 		return 0;
 	}
 
-	internal unsafe static ATL.pc* CategoryHandle01(ATL.pc* self, sbyte* pszCategoryName)
+	internal unsafe static ATL.TraceCategory01* CategoryHandle01(ATL.TraceCategory01* self, sbyte* pszCategoryName)
 	{
 		return self;
 	}
 
-	internal unsafe static ATL.pe* CategoryHandle02(ATL.pe* self, sbyte* pszCategoryName)
+	internal unsafe static ATL.TraceCategory02* CategoryHandle02(ATL.TraceCategory02* self, sbyte* pszCategoryName)
 	{
 		return self;
 	}
 
-	internal unsafe static ATL.pg* CategoryHandle03(ATL.pg* self, sbyte* pszCategoryName)
+	internal unsafe static ATL.TraceCategory03* CategoryHandle03(ATL.TraceCategory03* self, sbyte* pszCategoryName)
 	{
 		return self;
 	}
 
-	internal unsafe static ATL.pi* CategoryHandle04(ATL.pi* self, sbyte* pszCategoryName)
+	internal unsafe static ATL.TraceCategory04* CategoryHandle04(ATL.TraceCategory04* self, sbyte* pszCategoryName)
 	{
 		return self;
 	}
 
-	internal unsafe static ATL.pk* CategoryHandle05(ATL.pk* self, sbyte* pszCategoryName)
+	internal unsafe static ATL.TraceCategory05* CategoryHandle05(ATL.TraceCategory05* self, sbyte* pszCategoryName)
 	{
 		return self;
 	}
 
-	internal unsafe static ATL.pm* CategoryHandle06(ATL.pm* self, sbyte* pszCategoryName)
+	internal unsafe static ATL.TraceCategory06* CategoryHandle06(ATL.TraceCategory06* self, sbyte* pszCategoryName)
 	{
 		return self;
 	}
 
-	internal unsafe static ATL.po* CategoryHandle07(ATL.po* self, sbyte* pszCategoryName)
+	internal unsafe static ATL.TraceCategory07* CategoryHandle07(ATL.TraceCategory07* self, sbyte* pszCategoryName)
 	{
 		return self;
 	}
 
-	internal unsafe static ATL.pq* CategoryHandle08(ATL.pq* self, sbyte* pszCategoryName)
+	internal unsafe static ATL.TraceCategory08* CategoryHandle08(ATL.TraceCategory08* self, sbyte* pszCategoryName)
 	{
 		return self;
 	}
 
-	internal unsafe static ATL.ps* CategoryHandle09(ATL.ps* self, sbyte* pszCategoryName)
+	internal unsafe static ATL.TraceCategory09* CategoryHandle09(ATL.TraceCategory09* self, sbyte* pszCategoryName)
 	{
 		return self;
 	}
 
-	internal unsafe static ATL.pu* CategoryHandle10(ATL.pu* self, sbyte* pszCategoryName)
+	internal unsafe static ATL.TraceCategory10* CategoryHandle10(ATL.TraceCategory10* self, sbyte* pszCategoryName)
 	{
 		return self;
 	}
 
-	internal unsafe static ATL.pw* CategoryHandle11(ATL.pw* self, sbyte* pszCategoryName)
+	internal unsafe static ATL.TraceCategory11* CategoryHandle11(ATL.TraceCategory11* self, sbyte* pszCategoryName)
 	{
 		return self;
 	}
 
-	internal unsafe static ATL.py* CategoryHandle12(ATL.py* self, sbyte* pszCategoryName)
+	internal unsafe static ATL.TraceCategory12* CategoryHandle12(ATL.TraceCategory12* self, sbyte* pszCategoryName)
 	{
 		return self;
 	}
 
-	internal unsafe static ATL.qa* CategoryHandle13(ATL.qa* self, sbyte* pszCategoryName)
+	internal unsafe static ATL.TraceCategory13* CategoryHandle13(ATL.TraceCategory13* self, sbyte* pszCategoryName)
 	{
 		return self;
 	}
 
-	internal unsafe static ATL.qc* CategoryHandle14(ATL.qc* self, sbyte* pszCategoryName)
+	internal unsafe static ATL.TraceCategory14* CategoryHandle14(ATL.TraceCategory14* self, sbyte* pszCategoryName)
 	{
 		return self;
 	}
 
-	internal unsafe static ATL.qe* CategoryHandle15(ATL.qe* self, sbyte* pszCategoryName)
+	internal unsafe static ATL.TraceCategory15* CategoryHandle15(ATL.TraceCategory15* self, sbyte* pszCategoryName)
 	{
 		return self;
 	}
 
-	internal unsafe static ATL.qg* CategoryHandle16(ATL.qg* self, sbyte* pszCategoryName)
+	internal unsafe static ATL.TraceCategory16* CategoryHandle16(ATL.TraceCategory16* self, sbyte* pszCategoryName)
 	{
 		return self;
 	}
 
-	internal unsafe static ATL.qi* CategoryHandle17(ATL.qi* self, sbyte* pszCategoryName)
+	internal unsafe static ATL.TraceCategory17* CategoryHandle17(ATL.TraceCategory17* self, sbyte* pszCategoryName)
 	{
 		return self;
 	}
 
-	internal unsafe static ATL.qk* CategoryHandle18(ATL.qk* self, sbyte* pszCategoryName)
+	internal unsafe static ATL.TraceCategory18* CategoryHandle18(ATL.TraceCategory18* self, sbyte* pszCategoryName)
 	{
 		return self;
 	}
 
-	internal unsafe static ATL.qm* CategoryHandle19(ATL.qm* self, sbyte* pszCategoryName)
+	internal unsafe static ATL.TraceCategory19* CategoryHandle19(ATL.TraceCategory19* self, sbyte* pszCategoryName)
 	{
 		return self;
 	}
 
-	internal unsafe static ATL.qo* CategoryHandle20(ATL.qo* self, sbyte* pszCategoryName)
+	internal unsafe static ATL.TraceCategory20* CategoryHandle20(ATL.TraceCategory20* self, sbyte* pszCategoryName)
 	{
 		return self;
 	}
 
-	internal unsafe static ATL.qq* CategoryHandle21(ATL.qq* self, sbyte* pszCategoryName)
+	internal unsafe static ATL.TraceCategory21* CategoryHandle21(ATL.TraceCategory21* self, sbyte* pszCategoryName)
 	{
 		return self;
 	}
 
-	internal unsafe static ATL.qs* CategoryHandle22(ATL.qs* self, sbyte* pszCategoryName)
+	internal unsafe static ATL.TraceCategory22* CategoryHandle22(ATL.TraceCategory22* self, sbyte* pszCategoryName)
 	{
 		return self;
 	}
 
-	internal unsafe static ATL.qu* CategoryHandle23(ATL.qu* self, sbyte* pszCategoryName)
+	internal unsafe static ATL.TraceCategory23* CategoryHandle23(ATL.TraceCategory23* self, sbyte* pszCategoryName)
 	{
 		return self;
 	}
 
-	internal unsafe static void ReleaseOpBuffer(ATL.op* self)
+	internal unsafe static void ReleaseHeapBufferPtr(ATL.HeapBufferPtr* self)
 	{
 		ReleaseBuffer(self);
 	}
@@ -1954,7 +1954,7 @@ internal partial class Module1
 	internal unsafe static void FailAppDomainInit(UninitializerSupport.LanguageSupport* self)
 	{
 		// The message is set before the step, so a failure inside it reports the app domain stage.
-		SetModuleErrorMessage((uu*)self, "The C++ module failed to load while attempting to initialize the default appdomain.\n");
+		SetModuleErrorMessage((StringGcRoot*)self, "The C++ module failed to load while attempting to initialize the default appdomain.\n");
 		InitializeDefaultDomain();
 	}
 
@@ -1964,7 +1964,7 @@ internal partial class Module1
 	{
 		// Same pattern: the message names the registration stage before OnModuleUnload is hooked
 		// up.
-		SetModuleErrorMessage((uu*)self, "The C++ module failed to load during registration for the unload events.\n");
+		SetModuleErrorMessage((StringGcRoot*)self, "The C++ module failed to load during registration for the unload events.\n");
 		RegisterUninitializer(OnModuleUnload);
 	}
 
@@ -2032,14 +2032,14 @@ internal partial class Module1
 	[SecurityCritical]
 	internal unsafe static UninitializerSupport.LanguageSupport* InitLanguageSupport(UninitializerSupport.LanguageSupport* self)
 	{
-		AllocGcHandle((uu*)self);
+		AllocGcHandle((StringGcRoot*)self);
 		return self;
 	}
 
 	[SecurityCritical]
 	internal unsafe static void DisposeLanguageSupport(UninitializerSupport.LanguageSupport* self)
 	{
-		FreeGcHandle((uu*)self);
+		FreeGcHandle((StringGcRoot*)self);
 	}
 
 	[DebuggerStepThrough]
@@ -2053,7 +2053,7 @@ internal partial class Module1
 		RuntimeHelpers.PrepareConstrainedRegions();
 		try
 		{
-			SetModuleErrorMessage((uu*)self, "The C++ module failed to load.\n");
+			SetModuleErrorMessage((StringGcRoot*)self, "The C++ module failed to load.\n");
 			RuntimeHelpers.PrepareConstrainedRegions();
 			try
 			{
@@ -2073,12 +2073,12 @@ internal partial class Module1
 			{
 				HandleLoadFailure(self, innerException);
 			}
-			ThrowModuleLoadFailure(GetModuleErrorMessage((uu*)self), innerException);
+			ThrowModuleLoadFailure(GetModuleErrorMessage((StringGcRoot*)self), innerException);
 		}
 	}
 
 	[SecuritySafeCritical]
-	internal unsafe static string GetModuleErrorMessage(uu* self)
+	internal unsafe static string GetModuleErrorMessage(StringGcRoot* self)
 	{
 		// The first field of self holds a GCHandle. Its target is the current error message,
 		// replaced at each load stage, so a failure reports the stage it happened in.
@@ -2089,7 +2089,7 @@ internal partial class Module1
 
 	[DebuggerStepThrough]
 	[SecurityCritical]
-	internal unsafe static uu* SetModuleErrorMessage(uu* self, string t)
+	internal unsafe static StringGcRoot* SetModuleErrorMessage(StringGcRoot* self, string t)
 	{
 		IntPtr value = new IntPtr(*(void**)self);
 		GCHandle handle = (GCHandle)value;
@@ -2099,7 +2099,7 @@ internal partial class Module1
 
 	[DebuggerStepThrough]
 	[SecurityCritical]
-	internal unsafe static void FreeGcHandle(uu* self)
+	internal unsafe static void FreeGcHandle(StringGcRoot* self)
 	{
 		IntPtr value = new IntPtr(*(void**)self);
 		// Frees the handle and clears the field, so a second call sees zero.
@@ -2110,7 +2110,7 @@ internal partial class Module1
 
 	[SecuritySafeCritical]
 	[DebuggerStepThrough]
-	internal unsafe static uu* AllocGcHandle(uu* self)
+	internal unsafe static StringGcRoot* AllocGcHandle(StringGcRoot* self)
 	{
 		// The handle starts with a null target. SetModuleErrorMessage fills it in later.
 		IntPtr intPtr = (IntPtr)GCHandle.Alloc(null);

@@ -88,7 +88,7 @@ internal struct _EXCEPTION_POINTERS
 /// </summary>
 [NativeCppClass]
 [StructLayout(LayoutKind.Sequential, Size = 8)]
-internal struct uu
+internal struct StringGcRoot
 {
 	private long handle;
 }

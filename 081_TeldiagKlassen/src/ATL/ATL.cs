@@ -18,33 +18,33 @@ namespace ATL
 	[NativeCppClass] [StructLayout(LayoutKind.Sequential, Size = 24)] internal struct CStringData { private long pStringMgr; }
 	[NativeCppClass] [StructLayout(LayoutKind.Sequential, Size = 8)] internal struct CTime { private long m_time; }
 	[NativeCppClass] [StructLayout(LayoutKind.Sequential, Size = 8)] internal struct CFileTimeSpan { private long m_nSpan; }
-	[NativeCppClass] [StructLayout(LayoutKind.Sequential, Size = 8)] internal struct nu { private long m_pszData; }
-	[NativeCppClass] [StructLayout(LayoutKind.Sequential, Size = 8)] internal struct op { private long m_p; }
+	[NativeCppClass] [StructLayout(LayoutKind.Sequential, Size = 8)] internal struct CSimpleStringT { private long m_pszData; }
+	[NativeCppClass] [StructLayout(LayoutKind.Sequential, Size = 8)] internal struct HeapBufferPtr { private long m_p; }
 
 	// The trace categories (one type each), created from their category name.
-	[NativeCppClass] [StructLayout(LayoutKind.Sequential, Size = 8)] internal struct pc { private long m_nCategory; }
-	[NativeCppClass] [StructLayout(LayoutKind.Sequential, Size = 8)] internal struct pe { private long m_nCategory; }
-	[NativeCppClass] [StructLayout(LayoutKind.Sequential, Size = 8)] internal struct pg { private long m_nCategory; }
-	[NativeCppClass] [StructLayout(LayoutKind.Sequential, Size = 8)] internal struct pi { private long m_nCategory; }
-	[NativeCppClass] [StructLayout(LayoutKind.Sequential, Size = 8)] internal struct pk { private long m_nCategory; }
-	[NativeCppClass] [StructLayout(LayoutKind.Sequential, Size = 8)] internal struct pm { private long m_nCategory; }
-	[NativeCppClass] [StructLayout(LayoutKind.Sequential, Size = 8)] internal struct po { private long m_nCategory; }
-	[NativeCppClass] [StructLayout(LayoutKind.Sequential, Size = 8)] internal struct pq { private long m_nCategory; }
-	[NativeCppClass] [StructLayout(LayoutKind.Sequential, Size = 8)] internal struct ps { private long m_nCategory; }
-	[NativeCppClass] [StructLayout(LayoutKind.Sequential, Size = 8)] internal struct pu { private long m_nCategory; }
-	[NativeCppClass] [StructLayout(LayoutKind.Sequential, Size = 8)] internal struct pw { private long m_nCategory; }
-	[NativeCppClass] [StructLayout(LayoutKind.Sequential, Size = 8)] internal struct py { private long m_nCategory; }
-	[NativeCppClass] [StructLayout(LayoutKind.Sequential, Size = 8)] internal struct qa { private long m_nCategory; }
-	[NativeCppClass] [StructLayout(LayoutKind.Sequential, Size = 8)] internal struct qc { private long m_nCategory; }
-	[NativeCppClass] [StructLayout(LayoutKind.Sequential, Size = 8)] internal struct qe { private long m_nCategory; }
-	[NativeCppClass] [StructLayout(LayoutKind.Sequential, Size = 8)] internal struct qg { private long m_nCategory; }
-	[NativeCppClass] [StructLayout(LayoutKind.Sequential, Size = 8)] internal struct qi { private long m_nCategory; }
-	[NativeCppClass] [StructLayout(LayoutKind.Sequential, Size = 8)] internal struct qk { private long m_nCategory; }
-	[NativeCppClass] [StructLayout(LayoutKind.Sequential, Size = 8)] internal struct qm { private long m_nCategory; }
-	[NativeCppClass] [StructLayout(LayoutKind.Sequential, Size = 8)] internal struct qo { private long m_nCategory; }
-	[NativeCppClass] [StructLayout(LayoutKind.Sequential, Size = 8)] internal struct qq { private long m_nCategory; }
-	[NativeCppClass] [StructLayout(LayoutKind.Sequential, Size = 8)] internal struct qs { private long m_nCategory; }
-	[NativeCppClass] [StructLayout(LayoutKind.Sequential, Size = 8)] internal struct qu { private long m_nCategory; }
+	[NativeCppClass] [StructLayout(LayoutKind.Sequential, Size = 8)] internal struct TraceCategory01 { private long m_nCategory; }
+	[NativeCppClass] [StructLayout(LayoutKind.Sequential, Size = 8)] internal struct TraceCategory02 { private long m_nCategory; }
+	[NativeCppClass] [StructLayout(LayoutKind.Sequential, Size = 8)] internal struct TraceCategory03 { private long m_nCategory; }
+	[NativeCppClass] [StructLayout(LayoutKind.Sequential, Size = 8)] internal struct TraceCategory04 { private long m_nCategory; }
+	[NativeCppClass] [StructLayout(LayoutKind.Sequential, Size = 8)] internal struct TraceCategory05 { private long m_nCategory; }
+	[NativeCppClass] [StructLayout(LayoutKind.Sequential, Size = 8)] internal struct TraceCategory06 { private long m_nCategory; }
+	[NativeCppClass] [StructLayout(LayoutKind.Sequential, Size = 8)] internal struct TraceCategory07 { private long m_nCategory; }
+	[NativeCppClass] [StructLayout(LayoutKind.Sequential, Size = 8)] internal struct TraceCategory08 { private long m_nCategory; }
+	[NativeCppClass] [StructLayout(LayoutKind.Sequential, Size = 8)] internal struct TraceCategory09 { private long m_nCategory; }
+	[NativeCppClass] [StructLayout(LayoutKind.Sequential, Size = 8)] internal struct TraceCategory10 { private long m_nCategory; }
+	[NativeCppClass] [StructLayout(LayoutKind.Sequential, Size = 8)] internal struct TraceCategory11 { private long m_nCategory; }
+	[NativeCppClass] [StructLayout(LayoutKind.Sequential, Size = 8)] internal struct TraceCategory12 { private long m_nCategory; }
+	[NativeCppClass] [StructLayout(LayoutKind.Sequential, Size = 8)] internal struct TraceCategory13 { private long m_nCategory; }
+	[NativeCppClass] [StructLayout(LayoutKind.Sequential, Size = 8)] internal struct TraceCategory14 { private long m_nCategory; }
+	[NativeCppClass] [StructLayout(LayoutKind.Sequential, Size = 8)] internal struct TraceCategory15 { private long m_nCategory; }
+	[NativeCppClass] [StructLayout(LayoutKind.Sequential, Size = 8)] internal struct TraceCategory16 { private long m_nCategory; }
+	[NativeCppClass] [StructLayout(LayoutKind.Sequential, Size = 8)] internal struct TraceCategory17 { private long m_nCategory; }
+	[NativeCppClass] [StructLayout(LayoutKind.Sequential, Size = 8)] internal struct TraceCategory18 { private long m_nCategory; }
+	[NativeCppClass] [StructLayout(LayoutKind.Sequential, Size = 8)] internal struct TraceCategory19 { private long m_nCategory; }
+	[NativeCppClass] [StructLayout(LayoutKind.Sequential, Size = 8)] internal struct TraceCategory20 { private long m_nCategory; }
+	[NativeCppClass] [StructLayout(LayoutKind.Sequential, Size = 8)] internal struct TraceCategory21 { private long m_nCategory; }
+	[NativeCppClass] [StructLayout(LayoutKind.Sequential, Size = 8)] internal struct TraceCategory22 { private long m_nCategory; }
+	[NativeCppClass] [StructLayout(LayoutKind.Sequential, Size = 8)] internal struct TraceCategory23 { private long m_nCategory; }
 
 	namespace ATLImplementationDetails
 	{

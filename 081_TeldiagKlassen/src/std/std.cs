@@ -5,14 +5,14 @@ using System.Runtime.InteropServices;
 // the mixed-mode half keeps in native memory; Module1 reaches them through their first field only.
 namespace std
 {
-	[NativeCppClass] [StructLayout(LayoutKind.Sequential, Size = 1)] internal struct ei { private byte unused; }
-	[NativeCppClass] [StructLayout(LayoutKind.Sequential, Size = 32)] internal struct ed { private long _Bx; }
-	[NativeCppClass] [StructLayout(LayoutKind.Sequential, Size = 32)] internal struct ee { private long _Bx; }
-	[NativeCppClass] [StructLayout(LayoutKind.Sequential, Size = 32)] internal struct cy { private long _Bx; }
+	[NativeCppClass] [StructLayout(LayoutKind.Sequential, Size = 1)] internal struct allocator { private byte unused; }
+	[NativeCppClass] [StructLayout(LayoutKind.Sequential, Size = 32)] internal struct _Compressed_pair { private long _Bx; }
+	[NativeCppClass] [StructLayout(LayoutKind.Sequential, Size = 32)] internal struct _Compressed_pair2 { private long _Bx; }
+	[NativeCppClass] [StructLayout(LayoutKind.Sequential, Size = 32)] internal struct basic_string { private long _Bx; }
 
 	[NativeCppClass]
 	[StructLayout(LayoutKind.Sequential, Size = 32)]
-	internal struct ef
+	internal struct _String_val
 	{
 		[NativeCppClass] [StructLayout(LayoutKind.Sequential, Size = 16)] internal struct _Bxty { private long _Ptr; }
 

@@ -89,15 +89,15 @@ public partial class SpeicherDumpDlg : IDisposable
 	{
 		KommProcPtr = null;
 		ErgebnisDateiType* datei = ErgebnisDateiPtr;
-		if (Module1.bmg(datei) == 1L)
+		if (Module1.IsResultFileOpen(datei) == 1L)
 		{
 			datei = ErgebnisDateiPtr;
-			Module1.bmi(datei);
+			Module1.CloseResultFile(datei);
 		}
 		ErgebnisDateiType* current = ErgebnisDateiPtr;
 		if (current != null)
 		{
-			Module1.bma(current);
+			Module1.DestructResultFile(current);
 			Module1.delete(current);
 			ErgebnisDateiPtr = null;
 		}
@@ -167,7 +167,7 @@ public partial class SpeicherDumpDlg : IDisposable
 	public unsafe void doProzedurEndeLabel(DumpElementType[] EmpfSpeicherBereichPtr)
 	{
 		KommProcPtr.CloseCom();
-		Module1.bmc(ErgebnisDateiPtr);
+		Module1.CloseResultFileIfOpen(ErgebnisDateiPtr);
 	}
 
 	public unsafe sbyte* GetErgebnisDateiname()

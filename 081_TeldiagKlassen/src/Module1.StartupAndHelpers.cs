@@ -59,7 +59,7 @@ internal partial class Module1
 	/// <summary>
 	/// 1 while the result file is open.
 	/// </summary>
-	internal unsafe static long bmg(ErgebnisDateiType* self)
+	internal unsafe static long IsResultFileOpen(ErgebnisDateiType* self)
 	{
 		return (self != null && self->Datei != null) ? 1L : 0L;
 	}
@@ -67,7 +67,7 @@ internal partial class Module1
 	/// <summary>
 	/// Closes the result file.
 	/// </summary>
-	internal unsafe static void bmi(ErgebnisDateiType* self)
+	internal unsafe static void CloseResultFile(ErgebnisDateiType* self)
 	{
 		fclose(self->Datei);
 		self->Datei = null;
@@ -76,7 +76,7 @@ internal partial class Module1
 	/// <summary>
 	/// Destructor of the result file: closes it when it is still open.
 	/// </summary>
-	internal unsafe static void bma(ErgebnisDateiType* self)
+	internal unsafe static void DestructResultFile(ErgebnisDateiType* self)
 	{
 		ReleaseResultFile(self);
 	}
@@ -84,11 +84,11 @@ internal partial class Module1
 	/// <summary>
 	/// End of a procedure: the result file is closed if one was opened.
 	/// </summary>
-	internal unsafe static void bmc(ErgebnisDateiType* self)
+	internal unsafe static void CloseResultFileIfOpen(ErgebnisDateiType* self)
 	{
-		if (bmg(self) == 1L)
+		if (IsResultFileOpen(self) == 1L)
 		{
-			bmi(self);
+			CloseResultFile(self);
 		}
 	}
 
@@ -96,7 +96,7 @@ internal partial class Module1
 	{
 		if (self->Datei != null)
 		{
-			bmi(self);
+			CloseResultFile(self);
 		}
 	}
 
@@ -180,7 +180,7 @@ internal partial class Module1
 	/// Appends one character to a native string (pointer or 16-byte inline buffer, then size and
 	/// capacity), growing its buffer when it is full.
 	/// </summary>
-	internal unsafe static void PushBackChar(std.cy* self, sbyte _Ch)
+	internal unsafe static void PushBackChar(std.basic_string* self, sbyte _Ch)
 	{
 		ulong* size = (ulong*)((byte*)self + 16);
 		ulong* capacity = (ulong*)((byte*)self + 24);
@@ -217,7 +217,7 @@ internal partial class Module1
 		Marshal.ThrowExceptionForHR(hr);
 	}
 
-	internal unsafe static void ReleaseBuffer(ATL.op* self)
+	internal unsafe static void ReleaseBuffer(ATL.HeapBufferPtr* self)
 	{
 		void* buffer = *(void**)self;
 		if (buffer != null)

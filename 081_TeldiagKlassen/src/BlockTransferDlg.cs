@@ -94,16 +94,16 @@ internal partial class BlockTransferDlg : IDisposable
 	{
 		KommProcPtr = null;
 		ErgebnisDateiType* datei = ErgebnisDateiPtr;
-		// bmg returning 1 gates the bmi call; bma and delete run whenever the pointer is non-null.
-		if (Module1.bmg(datei) == 1L)
+		// IsResultFileOpen returning 1 gates the CloseResultFile call; DestructResultFile and delete run whenever the pointer is non-null.
+		if (Module1.IsResultFileOpen(datei) == 1L)
 		{
 			datei = ErgebnisDateiPtr;
-			Module1.bmi(datei);
+			Module1.CloseResultFile(datei);
 		}
 		ErgebnisDateiType* current = ErgebnisDateiPtr;
 		if (current != null)
 		{
-			Module1.bma(current);
+			Module1.DestructResultFile(current);
 			// The size passed to delete matches the native result-file block; changing one without
 			// the other breaks the free.
 			Module1.delete(current, 1296ul);
