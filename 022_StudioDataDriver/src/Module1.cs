@@ -6,17 +6,17 @@ using System.Runtime.InteropServices;
 internal static class Module1
 {
     /// <summary>
-    /// A single-byte (ANSI) copy of the string in unmanaged memory; freed by vz or delete.
+    /// A single-byte (ANSI) copy of the string in unmanaged memory; freed by FreeAnsiString or delete.
     /// </summary>
-    internal static unsafe sbyte* pw(string text)
+    internal static unsafe sbyte* ToAnsiString(string text)
     {
         return (sbyte*)Marshal.StringToHGlobalAnsi(text);
     }
 
     /// <summary>
-    /// Frees a buffer of pw; null is allowed.
+    /// Frees a buffer of ToAnsiString; null is allowed.
     /// </summary>
-    internal static unsafe void vz(sbyte* buffer)
+    internal static unsafe void FreeAnsiString(sbyte* buffer)
     {
         if (buffer != null)
         {
@@ -25,7 +25,7 @@ internal static class Module1
     }
 
     /// <summary>
-    /// Frees a buffer of pw (the C++ delete of one object); null is allowed.
+    /// Frees a buffer of ToAnsiString (the C++ delete of one object); null is allowed.
     /// </summary>
     internal static unsafe void delete(void* buffer, uint size)
     {

@@ -8,31 +8,31 @@ internal static class Module1
     /// <summary>
     /// An ANSI copy of the path; freed by delete(p, 1).
     /// </summary>
-    internal static unsafe sbyte* ml(string text)
+    internal static unsafe sbyte* ToAnsiPath(string text)
     {
         return (sbyte*)Marshal.StringToHGlobalAnsi(text);
     }
 
     /// <summary>
-    /// An ANSI copy of a type or model name; freed by ri.
+    /// An ANSI copy of a type or model name; freed by FreeAnsiString.
     /// </summary>
-    internal static unsafe sbyte* mj(string text)
+    internal static unsafe sbyte* ToAnsiString(string text)
     {
         return (sbyte*)Marshal.StringToHGlobalAnsi(text);
     }
 
     /// <summary>
-    /// An ANSI copy of a comment; freed by ri.
+    /// An ANSI copy of a comment; freed by FreeAnsiString.
     /// </summary>
-    internal static unsafe sbyte* mk(string text)
+    internal static unsafe sbyte* ToAnsiComment(string text)
     {
         return (sbyte*)Marshal.StringToHGlobalAnsi(text);
     }
 
     /// <summary>
-    /// Frees a buffer of mj or mk; null is allowed.
+    /// Frees a buffer of ToAnsiString or ToAnsiComment; null is allowed.
     /// </summary>
-    internal static unsafe void ri(void* buffer)
+    internal static unsafe void FreeAnsiString(void* buffer)
     {
         if (buffer != null)
         {
@@ -73,16 +73,16 @@ internal static class Module1
 internal static class CPP
 {
     /// <summary>
-    /// An ANSI copy of the string; freed by ri.
+    /// An ANSI copy of the string; freed by FreeAnsiString.
     /// </summary>
     internal static unsafe sbyte* pchar(string text)
     {
         return (sbyte*)Marshal.StringToHGlobalAnsi(text);
     }
 
-    internal static unsafe void ri(sbyte* buffer)
+    internal static unsafe void FreeAnsiString(sbyte* buffer)
     {
-        Module1.ri(buffer);
+        Module1.FreeAnsiString(buffer);
     }
 
     internal static unsafe void delete(void* buffer)
@@ -106,6 +106,6 @@ internal static class CSharpUtils
 
     internal static unsafe void ReleaseUnmanagedUInt8Array(sbyte* buffer)
     {
-        Module1.ri(buffer);
+        Module1.FreeAnsiString(buffer);
     }
 }

@@ -37,25 +37,25 @@ internal static class Module1
     }
 
     /// <summary>
-    /// A single-byte (ANSI) copy of the string; freed by lj.
+    /// A single-byte (ANSI) copy of the string; freed by FreeString.
     /// </summary>
-    internal static unsafe sbyte* ht(string text)
+    internal static unsafe sbyte* ToAnsiString(string text)
     {
         return (sbyte*)Marshal.StringToHGlobalAnsi(text);
     }
 
     /// <summary>
-    /// A wide copy of the string; freed by lj.
+    /// A wide copy of the string; freed by FreeString.
     /// </summary>
-    internal static unsafe char* hr(string text)
+    internal static unsafe char* ToWideString(string text)
     {
         return (char*)Marshal.StringToHGlobalUni(text);
     }
 
     /// <summary>
-    /// Frees a buffer of ht or hr; null is allowed.
+    /// Frees a buffer of ToAnsiString or ToWideString; null is allowed.
     /// </summary>
-    internal static unsafe void lj(void* buffer)
+    internal static unsafe void FreeString(void* buffer)
     {
         if (buffer != null)
         {

@@ -52,12 +52,12 @@ namespace Studio.Data.Driver.Iec103
             string strProgDir = AppDomain.CurrentDomain.BaseDirectory;
             string strWorkDir = Path.GetTempPath();
 
-            sbyte* pcDMDir = Module1.pw(strDMDir);
-            sbyte* pcProgDir = Module1.pw(strProgDir);
-            sbyte* pcLogDir = Module1.pw(strLogDir);
-            sbyte* pcDataDir = Module1.pw(Path.GetDirectoryName(strDMDir.TrimEnd('\\', '/')));
-            sbyte* pcWorkDir = Module1.pw(strWorkDir);
-            sbyte* pcLanguage = Module1.pw("English");
+            sbyte* pcDMDir = Module1.ToAnsiString(strDMDir);
+            sbyte* pcProgDir = Module1.ToAnsiString(strProgDir);
+            sbyte* pcLogDir = Module1.ToAnsiString(strLogDir);
+            sbyte* pcDataDir = Module1.ToAnsiString(Path.GetDirectoryName(strDMDir.TrimEnd('\\', '/')));
+            sbyte* pcWorkDir = Module1.ToAnsiString(strWorkDir);
+            sbyte* pcLanguage = Module1.ToAnsiString("English");
             void* pWindow = (windowHandle is IntPtr) ? ((IntPtr)windowHandle).ToPointer() : null;
             try
             {
@@ -74,12 +74,12 @@ namespace Studio.Data.Driver.Iec103
             }
             finally
             {
-                Module1.vz(pcDMDir);
-                Module1.vz(pcProgDir);
-                Module1.vz(pcLogDir);
-                Module1.vz(pcDataDir);
-                Module1.vz(pcWorkDir);
-                Module1.vz(pcLanguage);
+                Module1.FreeAnsiString(pcDMDir);
+                Module1.FreeAnsiString(pcProgDir);
+                Module1.FreeAnsiString(pcLogDir);
+                Module1.FreeAnsiString(pcDataDir);
+                Module1.FreeAnsiString(pcWorkDir);
+                Module1.FreeAnsiString(pcLanguage);
             }
             if (result != 0)
             {

@@ -97,13 +97,13 @@ namespace Studio.Data.Driver.Iec103
                 {
                     // Converts to a native string for the driver; it is freed right after the
                     // call.
-                    pStrIPAddress = Module1.pw(strValue);
+                    pStrIPAddress = Module1.ToAnsiString(strValue);
                 }
 
                 error = AIec103FileDll.Iec103SetGlobalIPAddress(pStrIPAddress);
 
                 // Runs even when the pointer is null, for a null address.
-                Module1.vz(pStrIPAddress);
+                Module1.FreeAnsiString(pStrIPAddress);
             }
             else if (0 == strName.CompareTo("KeepConnection"))
             {

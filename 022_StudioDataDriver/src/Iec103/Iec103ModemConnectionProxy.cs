@@ -81,12 +81,12 @@ namespace Studio.Data.Driver.Iec103
 				if (null == strValue)  {
 					sPhone = null;
 				}else{
-					sPhone = Module1.pw(strValue);
+					sPhone = Module1.ToAnsiString(strValue);
 				}
 				iReturnValue = AIec103FileDll.Iec103SetGlobalPhoneNumber(sPhone);
 
 				// Frees the native string, also when it is null.
-				Module1.vz(sPhone);
+				Module1.FreeAnsiString(sPhone);
             }
             else if (0 == strName.CompareTo("UseCountryAndAreaCode"))
             {

@@ -38,9 +38,9 @@ namespace Studio.Data.Driver.Iec103
 				// When an empty string is passed, an error is generated.
 				unsafe
 				{
-					sbyte* suserNameBuffer = (strValue != null) ? Module1.pw(strValue) : null;
+					sbyte* suserNameBuffer = (strValue != null) ? Module1.ToAnsiString(strValue) : null;
 					returnValue = AIec103FileDll.Iec103SetS30Username(suserNameBuffer);
-					Module1.vz(suserNameBuffer);
+					Module1.FreeAnsiString(suserNameBuffer);
 				}
 			}
 			else if (0 == strName.CompareTo("Password"))
@@ -48,9 +48,9 @@ namespace Studio.Data.Driver.Iec103
 				// When an empty string is passed, an error is generated.
 				unsafe
 				{
-					sbyte* spasswordBuffer = (strValue != null) ? Module1.pw(strValue) : null;
+					sbyte* spasswordBuffer = (strValue != null) ? Module1.ToAnsiString(strValue) : null;
 					returnValue = AIec103FileDll.Iec103SetS30Password(spasswordBuffer);
-					Module1.vz(spasswordBuffer);
+					Module1.FreeAnsiString(spasswordBuffer);
 				}
 			}
 			else

@@ -23,9 +23,9 @@ namespace Studio.Data.Driver.Iec103
 			}
 			else if (0 == strName.CompareTo("COMPort"))
 			{
-				sbyte* sPort = (null == strValue) ? null : Module1.pw(strValue);
+				sbyte* sPort = (null == strValue) ? null : Module1.ToAnsiString(strValue);
 				iReturnValue = AIec103FileDll.Iec103SetGlobalSerialPortPc(sPort);
-				Module1.vz(sPort);
+				Module1.FreeAnsiString(sPort);
 			}
 			else if (0 == strName.CompareTo("DataLength"))
 			{
@@ -33,9 +33,9 @@ namespace Studio.Data.Driver.Iec103
 			}
 			else if (0 == strName.CompareTo("Parity"))
 			{
-				sbyte* sParity = (null == strValue) ? null : Module1.pw(strValue);
+				sbyte* sParity = (null == strValue) ? null : Module1.ToAnsiString(strValue);
 				iReturnValue = AIec103FileDll.Iec103SetGlobalParity(sParity);
-				Module1.vz(sParity);
+				Module1.FreeAnsiString(sParity);
 			}
 			else if (0 == strName.CompareTo("RelayAddress"))
 			{

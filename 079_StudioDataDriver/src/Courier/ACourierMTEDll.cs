@@ -134,7 +134,7 @@ namespace Studio.Data.Driver.Courier
 			}
 			else
 			{
-				szLngDataModelsPath = Module1.ht(strLngDataModelsPath);
+				szLngDataModelsPath = Module1.ToAnsiString(strLngDataModelsPath);
 			}
 			// The text-loader folder comes from a separate registry key and has no null guard. A
 			// null registry result would make Path.Combine throw here, outside the try.
@@ -146,7 +146,7 @@ namespace Studio.Data.Driver.Courier
 			}
 			else
 			{
-				szTextLoadersPath = Module1.ht(strTextLoadersPath);
+				szTextLoadersPath = Module1.ToAnsiString(strTextLoadersPath);
 			}
 			// The outer try/finally frees both native buffers on every exit path, including the -2
 			// returns from the catch blocks.
@@ -182,14 +182,14 @@ namespace Studio.Data.Driver.Courier
 			finally
 			{
 				// Each buffer is freed only if it was allocated, so a null pointer never reaches
-				// Module1.lj from this method.
+				// Module1.FreeString from this method.
 				if (szLngDataModelsPath != null)
 				{
-					Module1.lj(szLngDataModelsPath);
+					Module1.FreeString(szLngDataModelsPath);
 				}
 				if (szTextLoadersPath != null)
 				{
-					Module1.lj(szTextLoadersPath);
+					Module1.FreeString(szTextLoadersPath);
 				}
 			}
 		}
@@ -200,10 +200,10 @@ namespace Studio.Data.Driver.Courier
 		/// </summary>
 		public static unsafe Int32 GetDefaultFilePath(String type, String model, String issue, String language, ref String defaultFilePath)
 		{
-			sbyte* szType = Module1.ht(type ?? string.Empty);
-			sbyte* szModel = Module1.ht(model ?? string.Empty);
-			sbyte* szIssue = Module1.ht(issue ?? string.Empty);
-			sbyte* szLanguage = Module1.ht(language ?? string.Empty);
+			sbyte* szType = Module1.ToAnsiString(type ?? string.Empty);
+			sbyte* szModel = Module1.ToAnsiString(model ?? string.Empty);
+			sbyte* szIssue = Module1.ToAnsiString(issue ?? string.Empty);
+			sbyte* szLanguage = Module1.ToAnsiString(language ?? string.Empty);
 			sbyte* szDefFileName = null;
 			try
 			{
@@ -216,10 +216,10 @@ namespace Studio.Data.Driver.Courier
 			}
 			finally
 			{
-				Module1.lj(szType);
-				Module1.lj(szModel);
-				Module1.lj(szIssue);
-				Module1.lj(szLanguage);
+				Module1.FreeString(szType);
+				Module1.FreeString(szModel);
+				Module1.FreeString(szIssue);
+				Module1.FreeString(szLanguage);
 			}
 		}
 
@@ -236,13 +236,13 @@ namespace Studio.Data.Driver.Courier
 			}
 			else
 			{
-				szCultureName = Module1.ht(sCultureName);
+				szCultureName = Module1.ToAnsiString(sCultureName);
 			}
 			
 			Int32 num = CourierMTESetUILanguage(szCultureName);
-			// Here lj can receive null when no culture name was given, unlike SetDataModelsPath,
+			// Here FreeString can receive null when no culture name was given, unlike SetDataModelsPath,
 			// which guards the free.
-			Module1.lj(szCultureName);
+			Module1.FreeString(szCultureName);
 			return num;
 		}
 

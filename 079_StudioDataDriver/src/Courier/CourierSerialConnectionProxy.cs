@@ -47,11 +47,11 @@ namespace Studio.Data.Driver.Courier
 		protected unsafe Int32 SetGlobalParamCourier(String strName, String strValue)
 		{
 			Int32 num;
-			char* sName = Module1.hr(strName);
-			char* sValue = Module1.hr(strValue);
+			char* sName = Module1.ToWideString(strName);
+			char* sValue = Module1.ToWideString(strValue);
 			num = ACourierFileDll.CFWSetGlobalOnline(sName, sValue);
-			Module1.lj((void*)sName);
-			Module1.lj((void*)sValue);
+			Module1.FreeString(sName);
+			Module1.FreeString(sValue);
 			// The password value is masked in the debug output, while every other value is logged
 			// as given.
 			String strLoggedValue = (strName == "Password") ? "****" : strValue;
@@ -80,7 +80,7 @@ namespace Studio.Data.Driver.Courier
 			}
 			else
 			{
-				szAttr = Module1.ht(attr);
+				szAttr = Module1.ToAnsiString(attr);
 			}
 			sbyte* szValue;
 			if (value == null)
@@ -89,7 +89,7 @@ namespace Studio.Data.Driver.Courier
 			}
 			else
 			{
-				szValue = Module1.ht(value);
+				szValue = Module1.ToAnsiString(value);
 			}
 			try
 			{
@@ -101,8 +101,8 @@ namespace Studio.Data.Driver.Courier
 			}
 			finally
 			{
-				Module1.lj(szAttr);
-				Module1.lj(szValue);
+				Module1.FreeString(szAttr);
+				Module1.FreeString(szValue);
 			}
 			return result;
 		}

@@ -13,7 +13,7 @@ namespace Studio.Data.Driver.File.Iec103
 		/// </summary>
 		public override unsafe int Upload()
 		{
-			sbyte* pcFileName = Module1.pw(Path.Combine(FilePath, FileName));
+			sbyte* pcFileName = Module1.ToAnsiString(Path.Combine(FilePath, FileName));
 			try
 			{
 				fixed (int* pProgress = &m_iProgress)
@@ -28,7 +28,7 @@ namespace Studio.Data.Driver.File.Iec103
 			}
 			finally
 			{
-				Module1.vz(pcFileName);
+				Module1.FreeAnsiString(pcFileName);
 			}
 		}
 	}

@@ -54,9 +54,9 @@ namespace Studio.Data.Driver.File.Iec103
 			Debug.Assert (Language != null);
 
             /// Creates content buffer.
-            sbyte* typeBuffer = (Type != null) ? Module1.pw(Type) : null;
-            sbyte* modelBuffer = (Model != null) ? Module1.pw(Model) : null;
-            sbyte* langBuffer = (Language != null) ? Module1.pw(Language) : null;
+            sbyte* typeBuffer = (Type != null) ? Module1.ToAnsiString(Type) : null;
+            sbyte* modelBuffer = (Model != null) ? Module1.ToAnsiString(Model) : null;
+            sbyte* langBuffer = (Language != null) ? Module1.ToAnsiString(Language) : null;
             Debug.Assert(typeBuffer != null);
             Debug.Assert(modelBuffer != null);
             Debug.Assert(langBuffer != null);
@@ -79,9 +79,9 @@ namespace Studio.Data.Driver.File.Iec103
             }
             finally
             {
-                Module1.vz(typeBuffer);
-                Module1.vz(modelBuffer);
-                Module1.vz(langBuffer);
+                Module1.FreeAnsiString(typeBuffer);
+                Module1.FreeAnsiString(modelBuffer);
+                Module1.FreeAnsiString(langBuffer);
             }
 
 			// Validates.
@@ -111,7 +111,7 @@ namespace Studio.Data.Driver.File.Iec103
             }
             else
             {
-                contentBuffer = Module1.pw(filePath);
+                contentBuffer = Module1.ToAnsiString(filePath);
             }
             Debug.Assert (contentBuffer != null);
 
@@ -128,7 +128,7 @@ namespace Studio.Data.Driver.File.Iec103
             }
             finally
             {
-                Module1.vz(contentBuffer);
+                Module1.FreeAnsiString(contentBuffer);
             }
 
             // Validate.

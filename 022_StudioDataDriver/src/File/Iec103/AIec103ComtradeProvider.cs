@@ -21,20 +21,20 @@ namespace Studio.Data.Driver.File.Iec103
       if (inputSfdFilename == null)
         szSFDfilename = null;
       else
-        szSFDfilename = Module1.pw(inputSfdFilename);
+        szSFDfilename = Module1.ToAnsiString(inputSfdFilename);
       if (outputComtradeFilename == null)
         szCTMFGfilename = null;
       else
-        szCTMFGfilename = Module1.pw(outputComtradeFilename);
+        szCTMFGfilename = Module1.ToAnsiString(outputComtradeFilename);
       if (dmodDirectoryPath == null)
         szDMODpath = null;
       else
-        szDMODpath = Module1.pw(dmodDirectoryPath);
+        szDMODpath = Module1.ToAnsiString(dmodDirectoryPath);
       // The native return code is passed back to the caller unchanged, with no translation into
       // exceptions.
       int iRetVal = AIec103FileDll.Iec103Convert2Comtrade(szSFDfilename, szCTMFGfilename, szDMODpath, iDATfileType, iCOMTRADEtype, iLanguage);
-      Module1.vz(szSFDfilename);
-      Module1.vz(szCTMFGfilename);
+      Module1.FreeAnsiString(szSFDfilename);
+      Module1.FreeAnsiString(szCTMFGfilename);
       return iRetVal;
     }
     

@@ -35,10 +35,10 @@ namespace Studio.Data.Driver.File.Iec103
 		/// </summary>
 		public unsafe int InitEventSurvey()
 		{
-			sbyte* pcType = Module1.pw(Type);
-			sbyte* pcModel = Module1.pw(Model);
-			sbyte* pcLanguage = Module1.pw(Language);
-			sbyte* pcDataModel = string.IsNullOrEmpty(m_strExternalDatamodelPath) ? null : Module1.pw(m_strExternalDatamodelPath);
+			sbyte* pcType = Module1.ToAnsiString(Type);
+			sbyte* pcModel = Module1.ToAnsiString(Model);
+			sbyte* pcLanguage = Module1.ToAnsiString(Language);
+			sbyte* pcDataModel = string.IsNullOrEmpty(m_strExternalDatamodelPath) ? null : Module1.ToAnsiString(m_strExternalDatamodelPath);
 			int iResult;
 			try
 			{
@@ -67,10 +67,10 @@ namespace Studio.Data.Driver.File.Iec103
 			}
 			finally
 			{
-				Module1.vz(pcType);
-				Module1.vz(pcModel);
-				Module1.vz(pcLanguage);
-				Module1.vz(pcDataModel);
+				Module1.FreeAnsiString(pcType);
+				Module1.FreeAnsiString(pcModel);
+				Module1.FreeAnsiString(pcLanguage);
+				Module1.FreeAnsiString(pcDataModel);
 			}
 
 			return 0;
@@ -126,8 +126,8 @@ namespace Studio.Data.Driver.File.Iec103
 				return -1;
 			}
 
-			sbyte* pcFileName = Module1.pw(Path.Combine(FilePath, FileName));
-			sbyte* pcUserComment = Module1.pw(m_strUserComment ?? string.Empty);
+			sbyte* pcFileName = Module1.ToAnsiString(Path.Combine(FilePath, FileName));
+			sbyte* pcUserComment = Module1.ToAnsiString(m_strUserComment ?? string.Empty);
 			try
 			{
 				fixed (int* pProgress = &m_iProgress, pCancel = &m_iCancel)
@@ -137,8 +137,8 @@ namespace Studio.Data.Driver.File.Iec103
 			}
 			finally
 			{
-				Module1.vz(pcFileName);
-				Module1.vz(pcUserComment);
+				Module1.FreeAnsiString(pcFileName);
+				Module1.FreeAnsiString(pcUserComment);
 			}
 			return m_ErrorCode;
 		}

@@ -96,7 +96,7 @@ namespace Studio.Data.Driver.File.Iec103
         {
             sbyte* buffer = stackalloc sbyte[MaxPathLength + 1];
             buffer[0] = 0;
-            sbyte* pcFilePath = Module1.pw(filePath);
+            sbyte* pcFilePath = Module1.ToAnsiString(filePath);
             try
             {
                 AIec103FileDll.Iec103GetModelIdFromFileHeader(pcFilePath, buffer);
@@ -107,7 +107,7 @@ namespace Studio.Data.Driver.File.Iec103
             }
             finally
             {
-                Module1.vz(pcFilePath);
+                Module1.FreeAnsiString(pcFilePath);
             }
             return new string(buffer);
         }
@@ -120,10 +120,10 @@ namespace Studio.Data.Driver.File.Iec103
         {
             ReleaseDescriptor();
 
-            sbyte* pcType = Module1.pw(Type);
-            sbyte* pcModel = Module1.pw(Model);
-            sbyte* pcLanguage = Module1.pw(Language);
-            sbyte* pcDataModel = string.IsNullOrEmpty(externalDatamodelPath) ? null : Module1.pw(externalDatamodelPath);
+            sbyte* pcType = Module1.ToAnsiString(Type);
+            sbyte* pcModel = Module1.ToAnsiString(Model);
+            sbyte* pcLanguage = Module1.ToAnsiString(Language);
+            sbyte* pcDataModel = string.IsNullOrEmpty(externalDatamodelPath) ? null : Module1.ToAnsiString(externalDatamodelPath);
             int iFileId = -1;
             try
             {
@@ -140,10 +140,10 @@ namespace Studio.Data.Driver.File.Iec103
             }
             finally
             {
-                Module1.vz(pcType);
-                Module1.vz(pcModel);
-                Module1.vz(pcLanguage);
-                Module1.vz(pcDataModel);
+                Module1.FreeAnsiString(pcType);
+                Module1.FreeAnsiString(pcModel);
+                Module1.FreeAnsiString(pcLanguage);
+                Module1.FreeAnsiString(pcDataModel);
             }
 
             if (iFileId <= 0)
@@ -167,8 +167,8 @@ namespace Studio.Data.Driver.File.Iec103
             string strFile = Path.Combine(FilePath, FileName);
             IEC103DotNetDriver.Bridge.ProgressPtr progress = new IEC103DotNetDriver.Bridge.ProgressPtr();
             IEC103DotNetDriver.Bridge.CancelPtr cancel = new IEC103DotNetDriver.Bridge.CancelPtr();
-            sbyte* pcFileName = Module1.pw(strFile);
-            sbyte* pcDataModel = string.IsNullOrEmpty(externalDatamodelPath) ? null : Module1.pw(externalDatamodelPath);
+            sbyte* pcFileName = Module1.ToAnsiString(strFile);
+            sbyte* pcDataModel = string.IsNullOrEmpty(externalDatamodelPath) ? null : Module1.ToAnsiString(externalDatamodelPath);
             int iFileId = -1;
             try
             {
@@ -192,8 +192,8 @@ namespace Studio.Data.Driver.File.Iec103
             }
             finally
             {
-                Module1.vz(pcFileName);
-                Module1.vz(pcDataModel);
+                Module1.FreeAnsiString(pcFileName);
+                Module1.FreeAnsiString(pcDataModel);
             }
 
             if (iFileId <= 0)
@@ -228,7 +228,7 @@ namespace Studio.Data.Driver.File.Iec103
                 return iResult;
             }
 
-            sbyte* pcFileName = Module1.pw(Path.Combine(FilePath, FileName));
+            sbyte* pcFileName = Module1.ToAnsiString(Path.Combine(FilePath, FileName));
             try
             {
                 iResult = SaveFileByBridge(FileId, pcFileName, new IEC103DotNetDriver.Bridge.ProgressPtr(), new IEC103DotNetDriver.Bridge.CancelPtr());
@@ -240,7 +240,7 @@ namespace Studio.Data.Driver.File.Iec103
             }
             finally
             {
-                Module1.vz(pcFileName);
+                Module1.FreeAnsiString(pcFileName);
             }
 
             if (0 != iResult)
@@ -363,8 +363,8 @@ namespace Studio.Data.Driver.File.Iec103
         /// </summary>
         public virtual unsafe int LogOnlineDVInformation(string strOutputPath, string strStudioVersion)
         {
-            sbyte* pcOutputPath = Module1.pw(strOutputPath);
-            sbyte* pcStudioVersion = Module1.pw(strStudioVersion);
+            sbyte* pcOutputPath = Module1.ToAnsiString(strOutputPath);
+            sbyte* pcStudioVersion = Module1.ToAnsiString(strStudioVersion);
             try
             {
                 fixed (int* pProgress = &m_iProgress, pCancel = &m_iCancel)
@@ -374,8 +374,8 @@ namespace Studio.Data.Driver.File.Iec103
             }
             finally
             {
-                Module1.vz(pcOutputPath);
-                Module1.vz(pcStudioVersion);
+                Module1.FreeAnsiString(pcOutputPath);
+                Module1.FreeAnsiString(pcStudioVersion);
             }
         }
 
@@ -484,14 +484,14 @@ namespace Studio.Data.Driver.File.Iec103
             {
                 return;
             }
-            sbyte* pcDirectory = Module1.pw(m_telegramDirectory);
+            sbyte* pcDirectory = Module1.ToAnsiString(m_telegramDirectory);
             try
             {
                 AIec103FileDll.Iec103SetTelegramDirectory(pcDirectory);
             }
             finally
             {
-                Module1.vz(pcDirectory);
+                Module1.FreeAnsiString(pcDirectory);
             }
         }
 
@@ -506,8 +506,8 @@ namespace Studio.Data.Driver.File.Iec103
             pcDeviceDate[0] = 0;
             pcFileDate[0] = 0;
             string strDataModel = GetDataModelFullName(Type, Model, Language);
-            sbyte* pcDataModel = Module1.pw(Path.GetFileName(strDataModel));
-            sbyte* pcExternalPath = string.IsNullOrEmpty(externalDatamodelPath) ? null : Module1.pw(externalDatamodelPath);
+            sbyte* pcDataModel = Module1.ToAnsiString(Path.GetFileName(strDataModel));
+            sbyte* pcExternalPath = string.IsNullOrEmpty(externalDatamodelPath) ? null : Module1.ToAnsiString(externalDatamodelPath);
             try
             {
                 if (0 != AIec103FileDll.Iec103GetDeviceDModDate(pcDeviceDate)
@@ -518,8 +518,8 @@ namespace Studio.Data.Driver.File.Iec103
             }
             finally
             {
-                Module1.vz(pcDataModel);
-                Module1.vz(pcExternalPath);
+                Module1.FreeAnsiString(pcDataModel);
+                Module1.FreeAnsiString(pcExternalPath);
             }
 
             string strDeviceDate = new string(pcDeviceDate);

@@ -70,8 +70,8 @@ namespace Studio.Data.Driver.File.Iec103
             {
                 return Error.InvalidParameters;
             }
-            sbyte* pcModel = Module1.pw(modelFile);
-            sbyte* pcIcdFile = Module1.pw(Path.ChangeExtension(Path.Combine(FilePath, FileName), ".icd"));
+            sbyte* pcModel = Module1.ToAnsiString(modelFile);
+            sbyte* pcIcdFile = Module1.ToAnsiString(Path.ChangeExtension(Path.Combine(FilePath, FileName), ".icd"));
             int iResult = -1;
             try
             {
@@ -86,8 +86,8 @@ namespace Studio.Data.Driver.File.Iec103
             }
             finally
             {
-                Module1.vz(pcModel);
-                Module1.vz(pcIcdFile);
+                Module1.FreeAnsiString(pcModel);
+                Module1.FreeAnsiString(pcIcdFile);
             }
             return iResult == 0 ? Error.OK : Error.OperationFailed;
         }
@@ -105,7 +105,7 @@ namespace Studio.Data.Driver.File.Iec103
             {
                 return Error.InvalidParameters;
             }
-            sbyte* pcFile = Module1.pw(mclFile);
+            sbyte* pcFile = Module1.ToAnsiString(mclFile);
             int iResult = -1;
             try
             {
@@ -120,7 +120,7 @@ namespace Studio.Data.Driver.File.Iec103
             }
             finally
             {
-                Module1.vz(pcFile);
+                Module1.FreeAnsiString(pcFile);
             }
             return iResult == 0 ? Error.OK : Error.OperationFailed;
         }

@@ -16,9 +16,9 @@ namespace Studio.Data.Driver.File.Iec103
         /// </summary>
         public override unsafe int Download()
         {
-            sbyte* pFullPath = Module1.pw(Path.Combine(FilePath, FileName));
-            sbyte* pUserComment = Module1.pw(m_strUserComment ?? string.Empty);
-            sbyte* pSerialNumber = Module1.pw(m_strDeviceSerialNumber ?? string.Empty);
+            sbyte* pFullPath = Module1.ToAnsiString(Path.Combine(FilePath, FileName));
+            sbyte* pUserComment = Module1.ToAnsiString(m_strUserComment ?? string.Empty);
+            sbyte* pSerialNumber = Module1.ToAnsiString(m_strDeviceSerialNumber ?? string.Empty);
             try
             {
                 fixed (int* pProgress = &m_iProgress, pCancel = &m_iCancel)
@@ -28,9 +28,9 @@ namespace Studio.Data.Driver.File.Iec103
             }
             finally
             {
-                Module1.vz(pFullPath);
-                Module1.vz(pUserComment);
-                Module1.vz(pSerialNumber);
+                Module1.FreeAnsiString(pFullPath);
+                Module1.FreeAnsiString(pUserComment);
+                Module1.FreeAnsiString(pSerialNumber);
             }
         }
 

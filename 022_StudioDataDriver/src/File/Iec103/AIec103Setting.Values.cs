@@ -314,14 +314,14 @@ namespace Studio.Data.Driver.File.Iec103
         {
             if (this.IsValidParamAndType(val, Iec103Value_t.Iec103Value_DPText))
             {
-                sbyte* pcText = Module1.pw(val);
+                sbyte* pcText = Module1.ToAnsiString(val);
                 try
                 {
                     Module1.strcpy_s(this.m_ptrValueStruct->pText->Text, (uint)Iec103SettingValueStruct_DPText.Length, pcText);
                 }
                 finally
                 {
-                    Module1.vz(pcText);
+                    Module1.FreeAnsiString(pcText);
                 }
             }
         }

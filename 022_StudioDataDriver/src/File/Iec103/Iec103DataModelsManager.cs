@@ -102,7 +102,7 @@ namespace Studio.Data.Driver.File.Iec103
 			{
 				return Error.LibraryNotInitialized;
 			}
-			sbyte* pcFolder = Module1.pw(FilePath);
+			sbyte* pcFolder = Module1.ToAnsiString(FilePath);
 			int result = -1;
 			try
 			{
@@ -117,7 +117,7 @@ namespace Studio.Data.Driver.File.Iec103
 			}
 			finally
 			{
-				Module1.vz(pcFolder);
+				Module1.FreeAnsiString(pcFolder);
 			}
 			return ToError(result);
 		}
@@ -159,7 +159,7 @@ namespace Studio.Data.Driver.File.Iec103
 			{
 				return Error.InvalidParameters;
 			}
-			sbyte* pcFile = Module1.pw(System.IO.Path.Combine(FilePath ?? string.Empty, FileName));
+			sbyte* pcFile = Module1.ToAnsiString(System.IO.Path.Combine(FilePath ?? string.Empty, FileName));
 			int result = -1;
 			try
 			{
@@ -174,7 +174,7 @@ namespace Studio.Data.Driver.File.Iec103
 			}
 			finally
 			{
-				Module1.vz(pcFile);
+				Module1.FreeAnsiString(pcFile);
 			}
 			return ToError(result);
 		}

@@ -686,7 +686,7 @@ namespace Studio.Data.Driver.File.Iec103
 			}
 			else
 			{
-				ptr = (sbyte*)global::Module1.pw(text);
+				ptr = (sbyte*)global::Module1.ToAnsiString(text);
 			}
 			// The caller gets a pointer owned by this object. It stays valid until the next call
 			// or Dispose.

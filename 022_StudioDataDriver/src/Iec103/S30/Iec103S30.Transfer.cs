@@ -22,9 +22,9 @@ namespace Studio.Data.Driver.Iec103.S30
 		public static unsafe int RetrieveFilesStructFile(string remoteDir, string filterName, string filterDate, bool bOnlyDistRecs)
 		{
 			Thread thread = SetupProgressAndCancel();
-			sbyte* pcRemoteDir = Module1.pw(remoteDir);
-			sbyte* pcFilterName = Module1.pw(filterName);
-			sbyte* pcFilterDate = Module1.pw(filterDate);
+			sbyte* pcRemoteDir = Module1.ToAnsiString(remoteDir);
+			sbyte* pcFilterName = Module1.ToAnsiString(filterName);
+			sbyte* pcFilterDate = Module1.ToAnsiString(filterDate);
 			int result;
 			try
 			{
@@ -32,9 +32,9 @@ namespace Studio.Data.Driver.Iec103.S30
 			}
 			finally
 			{
-				Module1.vz(pcRemoteDir);
-				Module1.vz(pcFilterName);
-				Module1.vz(pcFilterDate);
+				Module1.FreeAnsiString(pcRemoteDir);
+				Module1.FreeAnsiString(pcFilterName);
+				Module1.FreeAnsiString(pcFilterDate);
 			}
 			s_iProgress = 100;
 			if (!thread.Join(2000))
@@ -53,10 +53,10 @@ namespace Studio.Data.Driver.Iec103.S30
 		public static unsafe int ExtractFile(string szRemoteFilePath, string szTargetFilePath, bool bConvertSFDtoComtrade, string szStfDate, string szStfTime)
 		{
 			Thread thread = SetupProgressAndCancel();
-			sbyte* pcRemoteFilePath = Module1.pw(szRemoteFilePath);
-			sbyte* pcTargetFilePath = Module1.pw(szTargetFilePath);
-			sbyte* pcStfDate = Module1.pw(szStfDate);
-			sbyte* pcStfTime = Module1.pw(szStfTime);
+			sbyte* pcRemoteFilePath = Module1.ToAnsiString(szRemoteFilePath);
+			sbyte* pcTargetFilePath = Module1.ToAnsiString(szTargetFilePath);
+			sbyte* pcStfDate = Module1.ToAnsiString(szStfDate);
+			sbyte* pcStfTime = Module1.ToAnsiString(szStfTime);
 			int result;
 			try
 			{
@@ -64,10 +64,10 @@ namespace Studio.Data.Driver.Iec103.S30
 			}
 			finally
 			{
-				Module1.vz(pcRemoteFilePath);
-				Module1.vz(pcTargetFilePath);
-				Module1.vz(pcStfDate);
-				Module1.vz(pcStfTime);
+				Module1.FreeAnsiString(pcRemoteFilePath);
+				Module1.FreeAnsiString(pcTargetFilePath);
+				Module1.FreeAnsiString(pcStfDate);
+				Module1.FreeAnsiString(pcStfTime);
 			}
 			s_iProgress = 100;
 			if (!thread.Join(2000))
@@ -81,27 +81,27 @@ namespace Studio.Data.Driver.Iec103.S30
 
 		public static unsafe int ChangeDir(string strPath)
 		{
-			sbyte* pcPath = Module1.pw(strPath);
+			sbyte* pcPath = Module1.ToAnsiString(strPath);
 			try
 			{
 				return AIec103FileDll.Iec103S30ChangeDir(pcPath);
 			}
 			finally
 			{
-				Module1.vz(pcPath);
+				Module1.FreeAnsiString(pcPath);
 			}
 		}
 
 		public static unsafe int DeleteFile(string remoteFileName)
 		{
-			sbyte* pcRemoteFileName = Module1.pw(remoteFileName);
+			sbyte* pcRemoteFileName = Module1.ToAnsiString(remoteFileName);
 			try
 			{
 				return AIec103FileDll.Iec103S30DeleteFile(pcRemoteFileName);
 			}
 			finally
 			{
-				Module1.vz(pcRemoteFileName);
+				Module1.FreeAnsiString(pcRemoteFileName);
 			}
 		}
 

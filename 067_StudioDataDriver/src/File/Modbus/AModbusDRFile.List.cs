@@ -63,7 +63,7 @@ namespace Studio.Data.Driver.File.Modbus
             }
             finally
             {
-                CPP.ri(pFullFilePath);
+                CPP.FreeAnsiString(pFullFilePath);
             }
 
             if (this.IsProccessCanceled())

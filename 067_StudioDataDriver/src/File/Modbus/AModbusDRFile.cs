@@ -131,7 +131,7 @@ namespace Studio.Data.Driver.File.Modbus
 
                 // The native path buffer is released before the cancel and error checks, so no
                 // return path leaks it.
-                CPP.ri(pFullFilePath);
+                CPP.FreeAnsiString(pFullFilePath);
 
                 // Cancellation returns NONE even if the extraction failed, so the caller does not
                 // treat a cancelled write as an error.

@@ -47,7 +47,7 @@ namespace Studio.Data.Driver.File.Modbus
             ReleaseDescriptor();
             int dataId = -1;
             int iRet = -1;
-            sbyte* pFilePath = Module1.ml(Path.Combine(FilePath, FileName));
+            sbyte* pFilePath = Module1.ToAnsiPath(Path.Combine(FilePath, FileName));
             try
             {
                 EnterMonitorSection();
@@ -86,8 +86,8 @@ namespace Studio.Data.Driver.File.Modbus
             ReleaseDescriptor();
             int dataId = -1;
             int iRet = -1;
-            sbyte* pType = Module1.mj(Type);
-            sbyte* pModel = Module1.mj(Model);
+            sbyte* pType = Module1.ToAnsiString(Type);
+            sbyte* pModel = Module1.ToAnsiString(Model);
             try
             {
                 EnterMonitorSection();
@@ -99,8 +99,8 @@ namespace Studio.Data.Driver.File.Modbus
             }
             finally
             {
-                Module1.ri((void*)pType);
-                Module1.ri((void*)pModel);
+                Module1.FreeAnsiString(pType);
+                Module1.FreeAnsiString(pModel);
                 ExitMonitorSection();
             }
             if (iRet != 0)

@@ -292,7 +292,7 @@ namespace Studio.Data.Driver.File.Modbus
 
                 // The native path buffer is freed in the finally block even if ModbusSettingsSave
                 // throws.
-                sbyte* pFilePath = Module1.ml(Path.Combine(FilePath, FileName));
+                sbyte* pFilePath = Module1.ToAnsiPath(Path.Combine(FilePath, FileName));
                 try
                 {
                     iRet = AModbusDll.ModbusSettingsSave(FileId, pFilePath);
@@ -390,7 +390,7 @@ namespace Studio.Data.Driver.File.Modbus
             }
             else
             {
-                pTemp1 = Module1.mj(type);
+                pTemp1 = Module1.ToAnsiString(type);
             }
 
             sbyte* pTemp2;
@@ -400,7 +400,7 @@ namespace Studio.Data.Driver.File.Modbus
             }
             else
             {
-                pTemp2 = Module1.mj(model);
+                pTemp2 = Module1.ToAnsiString(model);
             }
 
             try
@@ -419,8 +419,8 @@ namespace Studio.Data.Driver.File.Modbus
             }
             finally
             {
-                Module1.ri((void*)pTemp1);
-                Module1.ri((void*)pTemp2);
+                Module1.FreeAnsiString(pTemp1);
+                Module1.FreeAnsiString(pTemp2);
             }
             return name;
         }
@@ -619,7 +619,7 @@ namespace Studio.Data.Driver.File.Modbus
                     sbyte* pDstConvertedFilePath = null;
                     try
                     {
-                        pDstConvertedFilePath = Module1.ml(strDstConvertedFilePath);
+                        pDstConvertedFilePath = Module1.ToAnsiPath(strDstConvertedFilePath);
                     }
                     catch (Exception exc)
                     {
@@ -658,7 +658,7 @@ namespace Studio.Data.Driver.File.Modbus
 
                     // The destination buffer is freed after the descriptor release, on both the
                     // success and the failure path.
-                    Module1.ri((void*)pDstConvertedFilePath);
+                    Module1.FreeAnsiString(pDstConvertedFilePath);
                     pDstConvertedFilePath = null;
 
                     if (iRet == 0)//MODBUS_OK
@@ -752,7 +752,7 @@ namespace Studio.Data.Driver.File.Modbus
             {
                 // The conversion runs outside the monitor, so a failure here returns before any
                 // monitor enter and exit.
-                pComment = Module1.mk(userHeaderDescription);
+                pComment = Module1.ToAnsiComment(userHeaderDescription);
             }
             catch (Exception exc)
             {
@@ -790,7 +790,7 @@ namespace Studio.Data.Driver.File.Modbus
             {
                 // The comment buffer is freed before the monitor is left, and on every path once
                 // it has been allocated.
-                Module1.ri((void*)pComment);
+                Module1.FreeAnsiString(pComment);
 
                 ExitMonitorSection();
             }

@@ -32,11 +32,11 @@ namespace Studio.Data.Driver.File.Modbus
                 return false;
             Clear();
             AModbusDll.ModbusLoadLibraries(null);
-            sbyte* pDevName = Module1.mj(Parent.Parent.Name);
-            sbyte* pModName = Module1.mj(Parent.Name);
+            sbyte* pDevName = Module1.ToAnsiString(Parent.Parent.Name);
+            sbyte* pModName = Module1.ToAnsiString(Parent.Name);
             int iRet = AModbusDll.ModbusEquipmentLanguagesLoad(pDevName, pModName);
-            Module1.ri(pDevName);
-            Module1.ri(pModName);
+            Module1.FreeAnsiString(pDevName);
+            Module1.FreeAnsiString(pModName);
             if (0 != iRet)
                 return false;
             for (int i = 0; ; i++)

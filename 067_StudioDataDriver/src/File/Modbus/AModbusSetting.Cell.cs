@@ -68,7 +68,7 @@ namespace Studio.Data.Driver.File.Modbus
         {
             ModbusMenuCellIterator* pCellIter = null;
             int ret = -1;
-            sbyte* pValue = Module1.mj(m_strValue ?? string.Empty);
+            sbyte* pValue = Module1.ToAnsiString(m_strValue ?? string.Empty);
             try
             {
                 EnterMonitorSection();
@@ -88,7 +88,7 @@ namespace Studio.Data.Driver.File.Modbus
             }
             finally
             {
-                Module1.ri(pValue);
+                Module1.FreeAnsiString(pValue);
                 ExitMonitorSection();
             }
             return ret;
