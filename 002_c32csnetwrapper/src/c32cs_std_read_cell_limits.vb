@@ -142,11 +142,9 @@ Public Class c32cs_std_read_cell_limits
             If mSuccess = True Then
                 response.Error_number = c32cs_data.c32cs_data_ERROR.ERR_OK
                 response.Error_description = My.Resources.C32CS_DATA_ERR_ENG_NO_ERROR
-                '2017-07-02 Ticket 8096
             ElseIf (mLast_Status = 1553) Then
                 response.Error_number = c32cs_data.c32cs_data_ERROR.ERR_PASSWORD_REQUIRED
                 response.Error_description = My.Resources.C32CS_DATA_ERR_ENG_NEED_PW
-                '2017-11-02 Ticket 8295
             ElseIf (mLast_Status = 1809) Then
                 ' No error fields are set on this path. The loop runs both the limits read and the
                 ' strings read again.

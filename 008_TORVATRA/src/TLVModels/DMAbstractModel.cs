@@ -667,7 +667,7 @@ namespace TORVATRA.TLVModels
                                             selected = true;
                                     }
                                 }
-                                //ticket: 12-02-065482, TTP11590 SCN : For IEC870-5-103 if file does not exist en->de
+                                //For IEC870-5-103 if file does not exist en->de
                             }
                         }
                     }

@@ -777,7 +777,7 @@ namespace Studio.Data.Driver.Courier
         [return: MarshalAs(UnmanagedType.I1)]
         protected virtual bool IsIntInit()
         {
-            //PR5135 use DriverManager IsCourierInitialized methode for Courier's dll status (initialized status).
+            //use DriverManager IsCourierInitialized methode for Courier's dll status (initialized status).
             bool bRet = DriverManager.GetInstance().CourierBridgeInitialized;
 
             if(false == bRet) {
