@@ -1164,7 +1164,7 @@ namespace Syncfusion.Windows.Forms.Diagram.Scheme_Validation
                             lnQZ1Name.Text = Globals.PREFIX.ISOLATOR_NODE_TEXT;
                             lnQZ2Name.Text = Globals.PREFIX.ISOLATOR_NODE_TEXT;
                             lnCBName.Text = Globals.PREFIX.CB_NODE_TEXT;
-                            lnQZ1Name.Tag = lnQZ2Name.Tag = (int)0;
+                            lnQZ1Name.Tag = lnQZ2Name.Tag = 0;
                         }
 
                     }
@@ -1594,7 +1594,7 @@ namespace Syncfusion.Windows.Forms.Diagram.Scheme_Validation
                         {
                             lnQZ1Name.Text = Globals.PREFIX.ISOLATOR_NODE_TEXT + Fdrcount.ToString();
                             lnQZ2Name.Text = Globals.PREFIX.ISOLATOR_NODE_TEXT + Fdrcount.ToString();
-                            lnQZ1Name.Tag = lnQZ2Name.Tag = (int)0;
+                            lnQZ1Name.Tag = lnQZ2Name.Tag = 0;
                         }
                     }
                     else

@@ -192,7 +192,7 @@ namespace Syncfusion.Windows.Forms.Diagram.MelbeZo
       
 		#endregion
 
-		#region Enhancement 31 -  Correct ACSI classes supports - for displaying distance fault location
+		#region Correct ACSI classes supports - for displaying distance fault location
 
         /// <summary>
         /// Refreshes one phase's zone labels. zoneStatus and tripLatchTime are passed by ref so gDS
