@@ -384,8 +384,7 @@ namespace SyvaLin.GeneralUtilities
     /// <returns></returns>
     public TResultMessage isCommandExecuted()
     {
-      TResultMessage enResult = new TResultMessage(true);
-      return enResult;
+      return new TResultMessage(true);
     }
     /// <returns>iResult</returns>
     public int CleanUp()

@@ -151,16 +151,14 @@ namespace SyvaLin.GeneralUtilities
         public string getDeviceFeature(int ix, int iy)
         {
             // Passing null for the description makes the lookup use the coordinates.
-            string strValue = getDeviceFeature(ix, iy, null);
-            return strValue;
+            return getDeviceFeature(ix, iy, null);
         }
 
         // get device features towards specified description
         public string getDeviceFeature(string strSearchDescription)
         {
             // Negative coordinates never match, so only the description decides.
-            string strValue = getDeviceFeature(-1, -1, strSearchDescription);
-            return strValue;
+            return getDeviceFeature(-1, -1, strSearchDescription);
         }
 
         /// <summary>

@@ -599,7 +599,7 @@ namespace SyvaLin.SerialCom
       //----------------
       AppSCom.Protocol = SYRAVIO.Comm.Protocol.PROTOCOL_ZMODEM;
 
-      //mantis#132894 - Do not  use ZModem Protocol UTF8 filename
+      // Do not  use ZModem Protocol UTF8 filename
       AppSCom.SetFileNameEncoding( System.Text.Encoding.GetEncoding(m_iCodePageForZModemFileName) ) ;
 
 
