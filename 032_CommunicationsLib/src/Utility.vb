@@ -59,7 +59,7 @@ Public Class cReadBankDetails
     Private Sub Read_bank_details_Courier()
         Dim readCell As New c32cs_std_read_cell("ActiveSCLFileID", CByte(m_IEDAddress), &H1910)
         AddHandler readCell.Response, AddressOf C32CSResultHandler
-        m_CourierInstance.d.Add_request(readCell)
+        m_CourierInstance.Courier.Add_request(readCell)
     End Sub
     Private Sub C32CSResultHandler(ByVal pOwner As Object, ByVal pData As c32cs_data, ByVal pResult As Boolean)
         Dim Value As New cdStdValue
@@ -88,7 +88,7 @@ Public Class cReadBankDetails
                     m_BankDetails.Add(CType(0, cCommsCommand.DATA_TYPE), CStr(Value.Decode_value(pData.Data)))
                     Dim readCellSCLFileVersion As New c32cs_std_read_cell("ActiveSCLFileVersion", CByte(m_IEDAddress), &H1911)
                     AddHandler readCellSCLFileVersion.Response, AddressOf C32CSResultHandler
-                    m_CourierInstance.d.Add_request(readCellSCLFileVersion)
+                    m_CourierInstance.Courier.Add_request(readCellSCLFileVersion)
                 End If
 
             Case "ActiveSCLFileVersion"
@@ -100,7 +100,7 @@ Public Class cReadBankDetails
                     m_BankDetails.Add(CType(1, cCommsCommand.DATA_TYPE), CStr(Value.Decode_value(pData.Data)))
                     Dim readCellSCLFileID As New c32cs_std_read_cell("InActiveSCLFileID", CByte(m_IEDAddress), &H1920)
                     AddHandler readCellSCLFileID.Response, AddressOf C32CSResultHandler
-                    m_CourierInstance.d.Add_request(readCellSCLFileID)
+                    m_CourierInstance.Courier.Add_request(readCellSCLFileID)
                 End If
 
             Case "InActiveSCLFileID"
@@ -112,7 +112,7 @@ Public Class cReadBankDetails
 
                     Dim readCellSCLFileVersion As New c32cs_std_read_cell("InActiveSCLFileVersion", CByte(m_IEDAddress), &H1921)
                     AddHandler readCellSCLFileVersion.Response, AddressOf C32CSResultHandler
-                    m_CourierInstance.d.Add_request(readCellSCLFileVersion)
+                    m_CourierInstance.Courier.Add_request(readCellSCLFileVersion)
                 End If
 
             Case "InActiveSCLFileVersion"
@@ -441,7 +441,7 @@ Public Class cSwitchBank
     Private Sub Switch_Banks_Courier()
         Dim SwitchLimitsCell As New c32cs_std_read_cell_limits("SwitchBankLimits", CByte(m_IEDAddress), &H1905)
         AddHandler SwitchLimitsCell.Response, AddressOf C32CSResultHandler
-        m_CourierInstance.d.Add_request(SwitchLimitsCell)
+        m_CourierInstance.Courier.Add_request(SwitchLimitsCell)
 
     End Sub
     Private Sub C32CSResultHandler(ByVal pOwner As Object, ByVal pData As c32cs_data, ByVal pResult As Boolean)
@@ -456,7 +456,7 @@ Public Class cSwitchBank
                     Dim inputValue As New ceStdValue
                     Dim writeCell As New c32cs_std_write_cell("SwitchBank", CByte(m_IEDAddress), &H1905, inputValue.Encode_value(CType(CType(pData.Data, ArrayList)(0), Byte()), 1))
                     AddHandler writeCell.Response, AddressOf C32CSResultHandler
-                    m_CourierInstance.d.Add_request(writeCell)
+                    m_CourierInstance.Courier.Add_request(writeCell)
                 Case "SwitchBank"
                     CommandFinished(pResult)
             End Select

@@ -86,7 +86,7 @@ Public Class cCheckDeviceCompatibility
     Private Sub Check_compatibility_Courier()
         Dim msg As New c32cs_Block_transfer_get_supported_domains("CompatiableDomainTest", Me.m_IEDAddress)
         AddHandler msg.Response, New c32cs.Ic32cs_Request.ResponseEventHandler(AddressOf Courier_OperationCallBack)
-        m_CourierInstance.d.Add_request(msg)
+        m_CourierInstance.Courier.Add_request(msg)
     End Sub
 
     Private Sub Courier_OperationCallBack(ByVal Owner As Object, ByVal pData As c32cs_data, ByVal Result As Boolean)
@@ -126,7 +126,7 @@ Public Class cCheckDeviceCompatibility
                 ' found IEC61850 Edition
                 Dim cmd As New c32cs_std_read_cell("CompatiableDomainTest2", m_IEDAddress, 21)
                 AddHandler cmd.Response, New c32cs.Ic32cs_Request.ResponseEventHandler(AddressOf IEC61850EditionObtained)
-                m_CourierInstance.d.Add_request(cmd)
+                m_CourierInstance.Courier.Add_request(cmd)
             Else
                 If (Me.m_FileType = FILE_TYPE.Ed1MCL) Then
                     m_DeviceMode = cCS103.DeviceModeEnum.IEC61850Ed1

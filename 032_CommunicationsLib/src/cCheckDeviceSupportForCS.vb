@@ -60,7 +60,7 @@ Public Class cCheckDeviceSupportForCS
 
         AddHandler CSSupportCourier.Response, AddressOf Courier_OperationCallBack
 
-        m_CourierInstance.d.Add_request(CSSupportCourier)
+        m_CourierInstance.Courier.Add_request(CSSupportCourier)
 
     End Sub
 

@@ -492,7 +492,7 @@ Public Class cCommsCommand
                 ' CByte requires the address string to convert to 0-255. Anything else throws and
                 ' is reported as False.
                 Dim ps As New c32cs_Poll_status("Poll", CByte(m_IEDAddress))
-                m_SharedCourierInstance.d.Add_request(ps)
+                m_SharedCourierInstance.Courier.Add_request(ps)
             ElseIf m_ProductType = PRODUCT_TYPE.Mx70 Then
                 ' Pwd is used as a cheap round trip on the control connection, so a dropped socket
                 ' surfaces as an exception.
@@ -601,7 +601,7 @@ Public Class cCommsCommand
         Dim Identify_Device_Operation As cIdentifyDevice = Nothing
 
         If m_ProductType = PRODUCT_TYPE.Px40 Then
-            Identify_Device_Operation = New cIdentifyDevice(m_SharedCourierInstance.d, m_IEDAddress)
+            Identify_Device_Operation = New cIdentifyDevice(m_SharedCourierInstance.Courier, m_IEDAddress)
         ElseIf m_ProductType = PRODUCT_TYPE.Mx70 Then
             Identify_Device_Operation = New cIdentifyDevice(m_FTP_Client, m_IEDAddress)
         ElseIf m_ProductType = PRODUCT_TYPE.Px30 Then
@@ -657,10 +657,10 @@ Public Class cCommsCommand
             ' From here on the shared count has been incremented, even if later steps fail.
             Me.CreateC32CSInstance()
 
-            If Not m_SharedCourierInstance.d Is Nothing Then
+            If Not m_SharedCourierInstance.Courier Is Nothing Then
                 Try
                     Dim antiHacker As cIdentifyDevice
-                    antiHacker = New cIdentifyDevice(m_SharedCourierInstance.d, m_IEDAddress)
+                    antiHacker = New cIdentifyDevice(m_SharedCourierInstance.Courier, m_IEDAddress)
                     Dim apw As ProgressStatusDialog
                     apw = ProgressStatusDialog.Create(My.Resources.IdentyfingIED, antiHacker)
                     apw.Start()

@@ -16,7 +16,7 @@ Public Class cCourierInstance
     Private m_IsCSDevice As Boolean
     Public Property IsDefaultPasswordSent As Boolean
 
-    Public ReadOnly Property d As c32cs
+    Public ReadOnly Property Courier As c32cs
         Get
             Return m_CourierInstance
         End Get
@@ -33,7 +33,7 @@ Public Class cCourierInstance
             m_CourierInstance.Set_transaction_values(CourierCfg.BusyHoldOffTime, CourierCfg.BusyCount, CourierCfg.ResetResponseTime, CourierCfg.ResponseTime, CourierCfg.TryCount, CourierCfg.TransmitDelayTime, CourierCfg.GlobalTransmitTime)
         Catch ex As Exception
             gMsgBox.MessageBox.Show(ex.Message, My.Resources.ERROR_CANNOT_CREATE_COURIER_INSTANCE, gMsgBox.Buttons.OK, gMsgBox.InfoIcon.Error, gMsgBox.ButtonsLayout.Horizontal)
-            ' On any failure the error is shown and d returns Nothing, so callers must check d
+            ' On any failure the error is shown and Courier returns Nothing, so callers must check Courier
             ' before sending requests.
             m_CourierInstance = Nothing
         End Try

@@ -90,7 +90,7 @@ Public Class cDownloadFile
         BlockDownload.Force_domain_selection = False
         AddHandler BlockDownload.Response, AddressOf Courier_BlockDownloadResultHandler
         AddHandler BlockDownload.Progress, AddressOf Courier_ProgressHandler
-        mCourierInstance.d.Add_request(BlockDownload)
+        mCourierInstance.Courier.Add_request(BlockDownload)
 
 
     End Function

@@ -96,7 +96,7 @@ Public Class cLogOff
         Dim getCSVersionCourier As New c32cs_std_read_cell("CSVersion",
                                                            CByte(mIEDAddress), 223)
         AddHandler getCSVersionCourier.Response, AddressOf courierGetCSVersionObtained
-        mCourierInstance.d.Add_request(getCSVersionCourier)
+        mCourierInstance.Courier.Add_request(getCSVersionCourier)
 
     End Sub
 
@@ -159,7 +159,7 @@ Public Class cLogOff
         Dim LogOffCourier As New c32cs_std_reset_cell("LogOff", CByte(mIEDAddress), LogOffCell)
 
         AddHandler LogOffCourier.Response, AddressOf CourierLogOffMessageSent
-        mCourierInstance.d.Add_request(LogOffCourier)
+        mCourierInstance.Courier.Add_request(LogOffCourier)
 
     End Sub
 

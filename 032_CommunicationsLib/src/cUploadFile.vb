@@ -73,7 +73,7 @@ Public Class cUploadFile
 
         AddHandler msg.Response, AddressOf Courier_BlockUploadResultHandler
         AddHandler msg.Progress, AddressOf Courier_ProgressHandler
-        mCourierInstance.d.Add_request(msg)
+        mCourierInstance.Courier.Add_request(msg)
     End Function
     Private Sub Courier_BlockUploadResultHandler(ByVal Owner As Object, ByVal Data As c32cs_net_wrapper.c32cs_data, ByVal Result As Boolean)
         If Result = False Then

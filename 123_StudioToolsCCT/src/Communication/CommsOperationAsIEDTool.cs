@@ -409,7 +409,7 @@ namespace Studio.Tools.CCT.Communication
       {
         if (CourierInstance != null)
         {
-          return CourierInstance.d;
+          return CourierInstance.Courier;
         }
 
         return null;

@@ -88,7 +88,7 @@ namespace Studio.Tools.CCT.Communication
             var readCell = new c32cs_Block_transfer_domain_supported("CompatiableDomainTest", Convert.ToByte(RelayAddress), UpcCommunication.DOMAIN_CCT_VALUE);
             ((c32cs_net_wrapper.c32cs.Ic32cs_Request)readCell).Response += Courier_OperationCallBack; 
             object request = readCell;
-            CourierInstance.d.Add_request(ref request);
+            CourierInstance.Courier.Add_request(ref request);
         }
 
         private void Courier_OperationCallBack(object owner, c32cs_data data, bool result)

@@ -54,7 +54,7 @@ namespace CommunicationsLib
           PasswordEntryResult = eResponseCode.CANCEL;
           return;
         }
-        if (mCourierInstance == null || mCourierInstance.d == null)
+        if (mCourierInstance == null || mCourierInstance.Courier == null)
         {
           PasswordEntryResult = eResponseCode.NO_DEVICE_CONNECTION;
           return;
@@ -62,7 +62,7 @@ namespace CommunicationsLib
         object request = new c32cs_std_change_cell("Password", (byte)mIEDAddress, PASSWORD_CELL,
             new cePassword().Encode_password(dialog.Password ?? string.Empty));
         ((c32cs.Ic32cs_Request)request).Response += (owner, data, result) => { mAccepted = result; mWait.Set(); };
-        mCourierInstance.d.Add_request(ref request);
+        mCourierInstance.Courier.Add_request(ref request);
         mWait.WaitOne();
         PasswordEntryResult = mAccepted ? eResponseCode.RESPONSE_OK : eResponseCode.RESPONSE_BAD;
       }

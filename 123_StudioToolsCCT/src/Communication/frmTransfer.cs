@@ -52,7 +52,7 @@ namespace CommunicationsLib
     /// </summary>
     public bool PerformPreProcessing()
     {
-      if (mCourierInstance == null || mCourierInstance.d == null)
+      if (mCourierInstance == null || mCourierInstance.Courier == null)
       {
         TransferResult = eResponseCode.NO_DEVICE_CONNECTION;
         return false;
@@ -85,7 +85,7 @@ namespace CommunicationsLib
         request = upload;
       }
       ((c32cs.Ic32cs_Request)request).Response += OnResponse;
-      mCourierInstance.d.Add_request(ref request);
+      mCourierInstance.Courier.Add_request(ref request);
     }
 
     private void OnProgress(object sender, c32cs_progress_data progress)
