@@ -930,7 +930,7 @@ namespace CsDMod
         /// </summary>
         public double getInkrement(int recNr)
         {
-            return (Math.Pow((double)10.0, -(double)m_MPDescrTab[recNr].Nachkomma) / getMasterVob(recNr));
+            return (Math.Pow(10.0, -(double)m_MPDescrTab[recNr].Nachkomma) / getMasterVob(recNr));
 
         }
 
