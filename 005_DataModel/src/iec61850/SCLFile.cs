@@ -780,7 +780,7 @@ namespace DataModel.iec61850
                     authenticationElement.WriteTo(writer);
                     var lDeviceElement = serverElement.SelectSingleNode(".//*[local-name()='LDevice']");
 
-                    // Fires Jira#194: Edition 1 writes Inputs element with empty attributes if IED has one ExtRef
+                    // Edition 1 writes Inputs element with empty attributes if IED has one ExtRef
                     var ln0Element = iedElement.SelectSingleNode(".//*[local-name()='LN0']");
                     var inputElements = ln0Element.SelectSingleNode(".//*[local-name()='Inputs']");
                     if (Edition == SCLSettings.Edition1)
@@ -985,7 +985,7 @@ namespace DataModel.iec61850
                 dynAssociation?.RemoveAttribute("max");
             }
 
-            if (Edition == SCLSettings.Edition1)  // Fires Jira#192
+            if (Edition == SCLSettings.Edition1)
             {
                 // A.33.5.2 Service with goose publisher services
                 var gooseSettings = services?.OwnerDocument?.CreateElement(services.Prefix, "GSESettings", services.NamespaceURI);
@@ -1119,7 +1119,6 @@ namespace DataModel.iec61850
 
                     writer.WriteEndElement();
                 }
-                // Fires Jira#194
                 else if (ied.ExtRefs.Any(e => e.InUse && e.IsStatusOk))
                 {
                     writer.WriteStartElement("Inputs");
