@@ -89,8 +89,7 @@ public class VirtualInjectionP5Service(ILogger logger) : BaseService(logger), IV
 
         if (SvSenderApi.Init(npInterface))
         {
-            IInjectionMessage message = new InjectionMessage(true, InjectionMessageType.VirtualInjectionInitialized);
-            return message;
+            return new InjectionMessage(true, InjectionMessageType.VirtualInjectionInitialized);
         }
 
         return GetLibraryMessage();
@@ -367,8 +366,7 @@ public class VirtualInjectionP5Service(ILogger logger) : BaseService(logger), IV
         {
             return GetLibraryMessage();
         }
-        IInjectionMessage message = new InjectionMessage(true, InjectionMessageType.VirtualInjectionStopped);
-        return message;
+        return new InjectionMessage(true, InjectionMessageType.VirtualInjectionStopped);
     }
 
     public void SwitchVirtualInjection(IDevice device, bool isEnabled)
@@ -387,8 +385,7 @@ public class VirtualInjectionP5Service(ILogger logger) : BaseService(logger), IV
     {
         if (UpdateChannel((MeasurementChannel)channel))
         {
-            IInjectionMessage message = new InjectionMessage(true, InjectionMessageType.VirtualInjectionChannelUpdated);
-            return message;
+            return new InjectionMessage(true, InjectionMessageType.VirtualInjectionChannelUpdated);
         }
         return GetLibraryMessage();
     }
@@ -397,8 +394,7 @@ public class VirtualInjectionP5Service(ILogger logger) : BaseService(logger), IV
     {
         if (SvSenderApi.SetFrequency(frequency))
         {
-            IInjectionMessage message = new InjectionMessage(true, InjectionMessageType.SendingFrequencyUpdated);
-            return message;
+            return new InjectionMessage(true, InjectionMessageType.SendingFrequencyUpdated);
         }
         return GetLibraryMessage();
     }
