@@ -1,362 +1,488 @@
 using System;
 using System.Collections.Generic;
+using System.Diagnostics;
+using System.IO;
+using System.Linq;
+using System.Xml.Linq;
 
-using Studio.Data.Driver.File;
-using Studio.Data.Model.Configuration;
-using WinFormsUI.Docking;
+using Melrovex.Common;
+
+using Studio.Data.Facade.FilesManagement.FileEditorsGroups;
 using Studio.Data.Library;
+using Studio.Data.Model.Configuration;
+using Studio.Logger;
+using WinFormsUI.Docking;
 
 namespace Studio.Data.Facade.FilesManagement
 {
-    #region Interfaces
-
     /// <summary>
-    /// Interface for managing the opened files of the studio.
+    /// The file types (with their related files), the editors and the open files of the program.
+    /// Types and external editors are kept in an XML file in the folder given to Initialize (the
+    /// user's application data folder when none is given); the editor groups registered here
+    /// repair their own editors.
     /// </summary>
-    public interface IFilesManager
+    public class FilesManager : IFilesManager, IEditorsGroupsManager
     {
+        #region Fields
+
+        private const string SettingsFileName = "studio_files.xml";
+        private const string TextEditor = "notepad.exe";
+
+        private readonly FileTypesCollection mTypes = new FileTypesCollection();
+        private readonly FileEditorsCollection mEditors = new FileEditorsCollection();
+        private readonly FilesDictionary mOpenFiles = new FilesDictionary();
+        private readonly FileComparatorsCollection mComparators = new FileComparatorsCollection();
+        private readonly Dictionary<string, IFileEditorsGroup> mGroups = new Dictionary<string, IFileEditorsGroup>();
+        private string mPath;
+
+        #endregion
+
+        #region Events
+
+        public event EventHandler Initialized;
+        public event EventHandler Saved;
+
+        #endregion
+
+        #region Properties
+
+        public FileTypesCollection Types { get { return this.mTypes; } }
+        public FileEditorsCollection Editors { get { return this.mEditors; } }
+        public FilesDictionary OpenFiles { get { return this.mOpenFiles; } }
+        public FileComparatorsCollection Comparators { get { return this.mComparators; } }
+        public bool IsInitialized { get; private set; }
+
+        public string ModbusInstallationPath { get { return AppDomain.CurrentDomain.BaseDirectory; } }
+        public string CourierInstallationPath { get { return AppDomain.CurrentDomain.BaseDirectory; } }
+        public string IEC103InstallationPath { get { return AppDomain.CurrentDomain.BaseDirectory; } }
+
+        private string SettingsFilePath
+        {
+            get
+            {
+                string folder = this.mPath ?? AppData.UserAppDataPath(System.Windows.Forms.Application.CompanyName,
+                    System.Windows.Forms.Application.ProductName, System.Windows.Forms.Application.ProductVersion);
+                return Path.Combine(folder, SettingsFileName);
+            }
+        }
+
+        #endregion
+
+        #region Related files
+
         /// <summary>
-        /// Saved is raised after the manager file has been written. Save(false) can skip raising
-        /// it.
+        /// The paths of the files related to a base file: its name with each related type's
+        /// extension. Pattern extensions (&lt;regex&gt;) match the files of the folder with the
+        /// same name.
         /// </summary>
-        event EventHandler Initialized;
-        event EventHandler Saved;
+        private List<string> GetRelatedPaths(string baseFileFullPath, int protocolType)
+        {
+            List<string> paths = new List<string>();
+            FileType type = this.mTypes.GetFileType(Path.GetExtension(baseFileFullPath), protocolType);
+            if (type == null)
+            {
+                return paths;
+            }
+            foreach (RelatedFileType related in type.RelatedTypes)
+            {
+                if (related.RelatedType.IsRegexExtension)
+                {
+                    string folder = Path.GetDirectoryName(baseFileFullPath);
+                    if (!Directory.Exists(folder))
+                    {
+                        continue;
+                    }
+                    string name = Path.GetFileNameWithoutExtension(baseFileFullPath);
+                    foreach (string file in Directory.GetFiles(folder, name + ".*"))
+                    {
+                        if (file != baseFileFullPath && this.mTypes.GetFileType(Path.GetExtension(file), protocolType) == related.RelatedType)
+                        {
+                            paths.Add(file);
+                        }
+                    }
+                }
+                else
+                {
+                    paths.Add(Path.ChangeExtension(baseFileFullPath, related.RelatedType.NoDotExtension));
+                }
+            }
+            return paths;
+        }
+
+        public void RenameRelatedFiles(string baseFileOldFullPath, string baseFileNewFullPath, int protocolType)
+        {
+            foreach (string oldPath in this.GetRelatedPaths(baseFileOldFullPath, protocolType).Where(System.IO.File.Exists))
+            {
+                string newPath = Path.Combine(Path.GetDirectoryName(baseFileNewFullPath),
+                    Path.GetFileNameWithoutExtension(baseFileNewFullPath) + Path.GetExtension(oldPath));
+                System.IO.File.Move(oldPath, newPath);
+            }
+        }
+
+        public void CopyRelatedFiles(string srcFullPath, string destFullPath, int protocolType)
+        {
+            this.CopyRelatedFiles(srcFullPath, destFullPath, protocolType, false, false);
+        }
+
+        public void CopyRelatedFiles(string srcFullPath, string destFullPath, int protocolType, bool overwrite, bool showMsg)
+        {
+            foreach (string srcPath in this.GetRelatedPaths(srcFullPath, protocolType).Where(System.IO.File.Exists))
+            {
+                string destPath = Path.Combine(Path.GetDirectoryName(destFullPath),
+                    Path.GetFileNameWithoutExtension(destFullPath) + Path.GetExtension(srcPath));
+                if (System.IO.File.Exists(destPath) && !overwrite)
+                {
+                    continue;
+                }
+                try
+                {
+                    System.IO.File.Copy(srcPath, destPath, overwrite);
+                }
+                catch (Exception exception)
+                {
+                    EventLogger.Instance.WriteException(exception);
+                    if (showMsg)
+                    {
+                        System.Windows.Forms.MessageBox.Show(exception.Message);
+                    }
+                }
+            }
+        }
 
         /// <summary>
-        /// Retrieves the object containing the file types.
+        /// Copies the log files (*.log) of one folder to another.
         /// </summary>
-        FileTypesCollection     Types { get; }
+        public void CopyRelatedLogFiles(DataFileFolder srcFolder, DataFileFolder dstFolder)
+        {
+            string srcPath = FileUtilities.GetFullPath(srcFolder);
+            string dstPath = FileUtilities.GetFullPath(dstFolder);
+            if (!Directory.Exists(srcPath))
+            {
+                return;
+            }
+            Directory.CreateDirectory(dstPath);
+            foreach (string file in Directory.GetFiles(srcPath, "*.log"))
+            {
+                System.IO.File.Copy(file, Path.Combine(dstPath, Path.GetFileName(file)), true);
+            }
+        }
+
+        public void DeleteRelatedFiles(string baseFileFullPath, int protocolType)
+        {
+            foreach (string path in this.GetRelatedPaths(baseFileFullPath, protocolType).Where(System.IO.File.Exists))
+            {
+                System.IO.File.SetAttributes(path, FileAttributes.Normal);
+                System.IO.File.Delete(path);
+            }
+        }
+
+        public bool ExistRelatedFiles(string baseFileFullPath, int protocolType)
+        {
+            return this.GetExistRelatedFiles(baseFileFullPath, protocolType).Count > 0;
+        }
+
         /// <summary>
-        /// Retrieves the object containing the file editors.
+        /// The base file and its related files that exist.
         /// </summary>
-        FileEditorsCollection   Editors { get; }
+        public List<string> GetExistFiles(string baseFileFullPath, int protocolType)
+        {
+            List<string> files = new List<string>();
+            if (System.IO.File.Exists(baseFileFullPath))
+            {
+                files.Add(baseFileFullPath);
+            }
+            files.AddRange(this.GetExistRelatedFiles(baseFileFullPath, protocolType, true));
+            return files;
+        }
+
+        public List<string> GetExistRelatedFiles(string baseFileFullPath, int protocolType)
+        {
+            return this.GetExistRelatedFiles(baseFileFullPath, protocolType, true);
+        }
+
+        public List<string> GetExistRelatedFiles(string baseFileFullPath, int protocolType, bool returnFullPath)
+        {
+            return this.GetRelatedPaths(baseFileFullPath, protocolType)
+                .Where(System.IO.File.Exists)
+                .Select(path => returnFullPath ? path : Path.GetFileName(path))
+                .ToList();
+        }
+
+        public string[] CheckReadOnlyFiles(string baseFileFullPath, int protocolType)
+        {
+            return this.GetExistFiles(baseFileFullPath, protocolType)
+                .Where(path => (System.IO.File.GetAttributes(path) & FileAttributes.ReadOnly) == FileAttributes.ReadOnly)
+                .ToArray();
+        }
+
+        #endregion
+
+        #region Editors
+
         /// <summary>
-        /// Retrieves the object containing the opened files.
+        /// An external editor is valid when its program is found; with repair, an invalid one is
+        /// removed from the editors.
         /// </summary>
-        FilesDictionary         OpenFiles { get; }
+        public bool ValidateEditor(IFileEditor editor, bool repair)
+        {
+            FileExternalEditor external = editor as FileExternalEditor;
+            if (external == null)
+            {
+                return true;
+            }
+            bool valid = System.IO.File.Exists(external.ExpandedPath);
+            if (!valid && repair && this.mEditors.Contains(external.Name))
+            {
+                this.mEditors.Remove(external.Name);
+            }
+            return valid;
+        }
+
+        public void LaunchExternalEditor(FileExternalEditor editor, string arguments = "")
+        {
+            List<string> parameters = new List<string>();
+            if (!string.IsNullOrEmpty(arguments))
+            {
+                parameters.Add(arguments);
+            }
+            editor.Start(editor.ExpandedPath, parameters, editor.WorkDirectory, editor.SingleInstanceAllowed);
+        }
+
+        public bool OpenTextFile(string fileFullPath, DockPanel panel)
+        {
+            if (!this.CheckTextEditor())
+            {
+                return false;
+            }
+            return FileExternalEditor.StartProcess(FileExternalEditor.FindRealPath(TextEditor), fileFullPath);
+        }
+
+        public bool CheckTextEditor()
+        {
+            return System.IO.File.Exists(FileExternalEditor.FindRealPath(TextEditor));
+        }
+
         /// <summary>
-        /// Retrieves the object containing the file comparators.
+        /// The files among these that are open in an editor.
         /// </summary>
-        FileComparatorsCollection Comparators { get; }
+        public IFileProxy[] CheckOpenedFiles(IFileProxy[] files)
+        {
+            return files.Where(file => this.mOpenFiles.Contains(file)).ToArray();
+        }
+
+        public List<IFileEditor> SortEditors(List<IFileEditor> editorsList)
+        {
+            List<IFileEditor> sorted = new List<IFileEditor>(editorsList);
+            sorted.Sort(new EditorsSorter());
+            return sorted;
+        }
+
         /// <summary>
-        /// Gets a value indicating wether the manager is initialized or not.
+        /// Lets every registered editors group repair (or add) its editors.
         /// </summary>
-        bool IsInitialized { get; }
+        public void AddNonDefaultEditors(bool repair)
+        {
+            foreach (IFileEditorsGroup group in this.mGroups.Values)
+            {
+                try
+                {
+                    group.RepairEditors(this);
+                }
+                catch (Exception exception)
+                {
+                    EventLogger.Instance.WriteException(exception);
+                }
+            }
+        }
+
+        #endregion
+
+        #region Types, load and save
+
+        public void Repair(bool onlyEditors)
+        {
+            foreach (IFileEditor editor in this.mEditors.ToList())
+            {
+                this.ValidateEditor(editor, true);
+            }
+            this.AddNonDefaultEditors(true);
+            if (!onlyEditors)
+            {
+                this.RepairTypes();
+            }
+        }
 
         /// <summary>
-		/// Renames existing related files of an existing file.
-		/// </summary>
-		/// <param name="baseFileOldFullPath">Existing file full path (without extension at the end).</param>
-		/// <param name="baseFileNewFullPath">New file full path (without extension at the end).</param>
-		/// <param name="protocolType">Protocol type of file.</param>
-		void	RenameRelatedFiles(string baseFileOldFullPath, string baseFileNewFullPath, int protocolType);
-
-		/// <summary>
-		/// Copies existing related files of an existing file.
-		/// </summary>
-		/// <param name="srcFullPath">Existing file full path (with extension at the end).</param>
-		/// <param name="destFullPath">New file full path (with extension at the end).</param>
-		/// <param name="protocolType">Protocol type of file.</param>
-		void	CopyRelatedFiles(string srcFullPath, string destFullPath, int protocolType);
-
-        /// <summary>
-        /// Copies existing related files of an existing file.
+        /// Restores the file types saved in the settings file.
         /// </summary>
-        /// <param name="srcFullPath">Existing file full path (with extension at the end).</param>
-        /// <param name="destFullPath">New file full path (with extension at the end).</param>
-        /// <param name="protocolType">Protocol type of file.</param>
-        /// <param name="overwrite">Indicates if existing related files should be overwritten</param>
-        /// <param name="showMsg">Indicates if a message should be displayed dupring copy operation.</param>
-        void CopyRelatedFiles(string srcFullPath, string destFullPath, int protocolType, bool overwrite, bool showMsg);
+        public void RepairTypes()
+        {
+            this.mTypes.Clear();
+            XDocument document = this.ReadSettings();
+            if (document != null)
+            {
+                this.LoadTypes(document);
+            }
+        }
 
-		/// <summary>
-		/// Copies existing related log files of an existing file.
-		/// </summary>
-		/// <param name="srcFolder">Source folder.</param>
-		/// <param name="dstFolder">Destination folder.</param>
-		void	CopyRelatedLogFiles(DataFileFolder srcFolder, DataFileFolder dstFolder);
+        public void Initialize(string path)
+        {
+            this.mPath = path;
+            this.Load();
+            this.IsInitialized = true;
+            if (this.Initialized != null)
+            {
+                this.Initialized(this, EventArgs.Empty);
+            }
+        }
 
-		/// <summary>
-		/// Deletes existing related files of an existing file.
-		/// </summary>
-		/// <param name="baseFileFullPath">Existing file full path (no missing components)</param>
-		/// <param name="protocolType">Protocol type of file.</param>
-		void	DeleteRelatedFiles(string baseFileFullPath, int protocolType);
+        public void Load()
+        {
+            XDocument document = this.ReadSettings();
+            if (document == null)
+            {
+                return;
+            }
+            foreach (XElement editor in document.Root.Elements("Editor"))
+            {
+                string name = (string)editor.Attribute("Name");
+                if (!this.mEditors.Contains(name))
+                {
+                    this.mEditors.Add((string)editor.Attribute("Id"), name, (string)editor.Attribute("Path"),
+                        (string)editor.Attribute("Arguments"), (bool?)editor.Attribute("LockStudio") ?? true);
+                }
+            }
+            this.mTypes.Clear();
+            this.LoadTypes(document);
+        }
 
-		/// <summary>
-		/// Checks if file has related files (other than itself).
-		/// </summary>
-		/// <param name="baseFileFullPath">File full path.</param>
-		/// <param name="protocolType">Protocol type of file.</param>
-		/// <returns>True if file has related files (other than itself).</returns>
-		bool	ExistRelatedFiles(string baseFileFullPath, int protocolType);
+        public void Save()
+        {
+            this.Save(true);
+        }
 
-		/// <summary>
-		/// Gets a list with existing file paths of a specified one.
-		/// </summary>
-		/// <param name="baseFileFullPath">Existing file full path (with extension at the end).</param>
-		/// <param name="protocolType">Protocol type of file.</param>
-		/// <returns>A list of file paths (with specified path included).</returns>
-		List<string> GetExistFiles(string baseFileFullPath, int protocolType);
+        public void Save(bool sEvent)
+        {
+            XElement root = new XElement("FilesManager");
+            foreach (FileType type in this.mTypes)
+            {
+                root.Add(new XElement("Type",
+                    new XAttribute("Protocol", type.ProtocolType),
+                    new XAttribute("Name", type.Name),
+                    new XAttribute("Extension", type.Extension),
+                    type.RelatedTypes.Select(related => new XElement("Related",
+                        new XAttribute("Extension", related.RelatedType.Extension),
+                        new XAttribute("Protocol", related.RelatedType.ProtocolType),
+                        new XAttribute("IsRequired", related.IsRequired),
+                        new XAttribute("IsDefault", related.IsDefault))),
+                    type.RelatedEditors.Select(editor => new XElement("Editor", new XAttribute("Name", editor.Name)))));
+            }
+            foreach (FileExternalEditor editor in this.mEditors.OfType<FileExternalEditor>())
+            {
+                root.Add(new XElement("Editor",
+                    new XAttribute("Id", editor.IDName ?? string.Empty),
+                    new XAttribute("Name", editor.Name),
+                    new XAttribute("Path", editor.Path ?? string.Empty),
+                    new XAttribute("Arguments", editor.Arguments ?? string.Empty),
+                    new XAttribute("LockStudio", editor.LockStudio)));
+            }
+            Directory.CreateDirectory(Path.GetDirectoryName(this.SettingsFilePath));
+            new XDocument(root).Save(this.SettingsFilePath);
 
-		/// <summary>
-		/// Gets a list with existing response file paths of a specified one.
-		/// </summary>
-		/// <param name="baseFileFullPath">Existing file full path (with extension at the end).</param>
-		/// <param name="protocolType">Protocol type of file.</param>
-		/// <returns>A list of file paths (with specified path included).</returns>
-		List<string> GetExistRelatedFiles(string baseFileFullPath, int protocolType);
+            if (sEvent && this.Saved != null)
+            {
+                this.Saved(this, EventArgs.Empty);
+            }
+        }
 
         /// <summary>
-        /// Gets a list with existing response file paths of a specified one.
+        /// Adds a file type unless one with this extension and protocol is there; returns the
+        /// type of that extension and protocol.
         /// </summary>
-        /// <param name="baseFileFullPath">Existing file full path (with extension at the end).</param>
-        /// <param name="protocolType">Protocol type of file.</param>
-        /// <param name="returnFullPath">Indicates wether the file paths are returned as a full path or file name</param>
-        /// <returns>A list of file paths (with specified path included).</returns>
-        List<string> GetExistRelatedFiles(string baseFileFullPath, int protocolType, bool returnFullPath);
+        public FileType InstallFileType(string extenstion, int protocolType, string name)
+        {
+            FileType type = this.mTypes.GetFileType(extenstion, protocolType);
+            if (type == null)
+            {
+                type = this.mTypes.Add(protocolType, name, extenstion);
+            }
+            return type;
+        }
 
-        /// <summary>
-        /// Gets a list of file paths that are read-only from a specified file path.
-        /// </summary>
-        /// <param name="baseFileFullPath">Existing file full path (with extension at the end).</param>
-        /// <param name="protocolType">Protocol type of file.</param>
-        /// <returns>A list of read-only file paths.</returns>
-        string[] CheckReadOnlyFiles(string baseFileFullPath, int protocolType);
+        private XDocument ReadSettings()
+        {
+            if (!System.IO.File.Exists(this.SettingsFilePath))
+            {
+                return null;
+            }
+            try
+            {
+                return XDocument.Load(this.SettingsFilePath);
+            }
+            catch (Exception exception)
+            {
+                EventLogger.Instance.WriteException(exception);
+                return null;
+            }
+        }
 
-		/// <summary>
-		/// Validates an editor for a specific file type.
-		/// </summary>
-		/// <param name="editor">Editor to be validated.</param>
-		/// <param name="repair">If true when the editor is invalid it will be repaired.</param>
-		/// <returns>True if the editor if new one was added; otherwise false.</returns>
-		bool	ValidateEditor(IFileEditor editor, bool repair);
+        private void LoadTypes(XDocument document)
+        {
+            foreach (XElement type in document.Root.Elements("Type"))
+            {
+                this.InstallFileType((string)type.Attribute("Extension"), (int)type.Attribute("Protocol"), (string)type.Attribute("Name"));
+            }
+            foreach (XElement type in document.Root.Elements("Type"))
+            {
+                FileType fileType = this.mTypes.GetFileType((string)type.Attribute("Extension"), (int)type.Attribute("Protocol"));
+                foreach (XElement related in type.Elements("Related"))
+                {
+                    FileType relatedType = this.mTypes.GetFileType((string)related.Attribute("Extension"), (int)related.Attribute("Protocol"));
+                    if (relatedType != null && !fileType.ContainsRelatedType(relatedType))
+                    {
+                        fileType.RelatedTypes.Add(new RelatedFileType(relatedType, (bool)related.Attribute("IsRequired"), (bool)related.Attribute("IsDefault")));
+                    }
+                }
+                // The type's editors, by name: the modules' own editors and the external ones loaded.
+                foreach (XElement editor in type.Elements("Editor"))
+                {
+                    string name = (string)editor.Attribute("Name");
+                    if (name != null && this.mEditors.Contains(name) && !fileType.RelatedEditors.Contains(this.mEditors[name]))
+                    {
+                        fileType.RelatedEditors.Add(this.mEditors[name]);
+                    }
+                }
+            }
+        }
 
-        /// <summary>
-		/// Launches an external file editor.
-		/// </summary>
-        /// <param name="editor">External file editor.</param>
-        /// <param name="arguments">Arguments to pass to launching application.</param>
-        void LaunchExternalEditor(FileExternalEditor editor, string arguments = "");
+        #endregion
 
-        /// <summary>
-        /// Editor a text file.
-        /// </summary>
-        /// <param name="fileFullPath">The text file location.</param>
-        /// <param name="panel">The Panel the Editor will use</param>
-        /// <returns>True if the file was editored; otherwise false.</returns>
-        bool OpenTextFile(string fileFullPath, DockPanel panel);
+        #region IEditorsGroupsManager
 
-        /// <summary>
-        /// Checks if there is a suitable editor for opening text files.
-        /// </summary>
-        bool CheckTextEditor();
+        public void RegisterGroup(string name, IFileEditorsGroup editorsGroup)
+        {
+            this.mGroups[name] = editorsGroup;
+        }
 
-		/// <summary>
-		/// Removes from a specific list of files the opened files from the list.
-		/// </summary>
-		/// <param name="files">List of files.</param>
-		/// <returns>List of opened files.</returns>
-        IFileProxy[] CheckOpenedFiles(IFileProxy[] files);
+        public void UnregisterGroup(string name)
+        {
+            this.mGroups.Remove(name);
+        }
 
-        /// <summary>
-        /// Repairs the files manager file types and file editors
-        /// </summary>
-        /// <param name="onlyEditors">Indicates if only editors should be repaired ready when file types were not corrupted.</param>
-        void Repair(bool onlyEditors);
+        public object this[string name]
+        {
+            get
+            {
+                IFileEditorsGroup group;
+                return this.mGroups.TryGetValue(name, out group) ? group : null;
+            }
+        }
 
-		/// <summary>
-		/// Repairs if necessary the file types.
-		/// </summary>
-		void	RepairTypes();
+        public bool Contains(string name)
+        {
+            return this.mGroups.ContainsKey(name);
+        }
 
-		/// <summary>
-		/// Initializes the manager.
-		/// </summary>
-		/// <param name="path">Files manager path.</param>
-		void	Initialize(string path);
-		/// <summary>
-		/// Adds the editors that are not defaults. When repair is true, invalid entries are
-		/// repaired as they are added.
-		/// </summary>
-		void    AddNonDefaultEditors(bool repair);
-    
-		/// <summary>
-		/// Loads the manager file.
-		/// </summary>
-		void Load();
-		/// <summary>
-		/// Saves the manager file.
-		/// </summary>
-		void Save();
-		/// <summary>
-		/// Saves the manager file.
-		/// </summary>
-		void Save(bool sEvent);
-
-		/// <summary>
-		/// Installs a new file type.
-		/// </summary>
-		/// <param name="extenstion">File type extensions.</param>
-		/// <param name="protocolType">File type content.</param>
-		/// <param name="name">Name of the file type (primary).</param>
-		/// <returns>Reference to new installed FileType object.</returns>
-		FileType	InstallFileType(string extenstion, int protocolType, string name);
-		/// <summary>
-		/// Returns the editors in the order the manager presents them.
-		/// </summary>
-		List<IFileEditor> SortEditors(List<IFileEditor> editorsList);
-
-        /// <summary>
-        /// Check ModBus Installation Path
-        /// </summary>
-        string ModbusInstallationPath { get; }
-
-        /// <summary>
-        /// Check Courier Installation Path
-        /// </summary>
-        string CourierInstallationPath { get; }
-
-        /// <summary>
-        /// Check IEC103 Installation Path
-        /// </summary>
-        string IEC103InstallationPath { get; }
-
+        #endregion
     }
-    /// <summary>
-    /// Interface to be implemented by file editors.
-    /// </summary>
-    public interface IFileEditor
-    {
-        /// <summary>
-        /// Gets/sets the editor name.
-        /// </summary>
-        string Name { get; set; }
-        /// <summary>
-        /// Gets a value indicating wether the editor is an external one.
-        /// </summary>
-        bool IsExternal { get; }
-        /// <summary>
-        /// Gets a value indicating wether already opened files can be viewed using this editor or not.
-        /// </summary>
-        bool SingleInstanceAllowed { get; }
-
-        /// <summary>
-        /// Merges files
-        /// </summary>
-        /// <param name="srcFileProxy">Source file (that was modified)</param>
-        /// <param name="dstFileProxy">Destination file (that needs the be merged)</param>
-        /// <returns></returns>
-        bool MergeFiles(IFileProxy srcFileProxy, IFileProxy dstFileProxy);
-        
-        /// <summary>
-        /// Try to open file using FilesManager reference.
-        /// Returned value: True - operation succeded; False - Otherwise.
-        /// </summary>
-        bool OpenFile(IFileProxy fileProxy);
-        /// <summary>
-        /// Try to open file using FilesManager reference and provided panel for displaying the contents.
-        /// Returned value: True- operation succeded; False - Otherwise.
-        /// </summary>
-        bool OpenFile(DockPanel panel, string path);
-        /// <summary>
-        /// Try to open file using FilesManager reference and provided panel for displaying the contents.
-        /// Returned value: True - operation succeded; False - Otherwise.
-        /// </summary>
-        bool OpenFile(DockPanel panel, IFileProxy fileProxy);
-        /// <summary>
-        /// Try to open file using FilesManager reference and provided panel for displaying the contents.
-        /// </summary>
-        /// <param name="panel">Panel to be used by internal editor</param>
-        /// <param name="fileProxy">Target file proxy</param>
-        /// <param name="extension">Extension of the target file proxy</param>
-        /// <returns>Returns True if could open the file, False otherwise</returns>
-        bool OpenFile(DockPanel panel, IFileProxy fileProxy, string extension);
-        /// <summary>
-        /// Try to open file using FilesManager reference and provided panel for displaying the contents.
-        /// Returned value: True - operation succeded; False - Otherwise.
-        /// </summary>
-        bool OpenFileWithParm(DockPanel panel, IFileProxy fileProxy, object parameters);
-        /// <summary>
-        /// Try to open file using FilesManager reference and provided panel for displaying the contents.
-        /// Returned value: True - operation succeded; False - Otherwise.
-        /// </summary>
-        bool OpenFileInLanguage(DockPanel panel, IFileProxy fileProxy, string language);
-        /// <summary>
-        /// Try to open file using FilesManager reference, provided panel for displaying the contents and 
-        /// data model to use to display the proxy.
-        /// Returned value: True - operation succeded; False - Otherwise.
-        /// </summary>
-        bool OpenFileWithDataModel(DockPanel panel, IFileProxy fileProxy, string dataModel);
-    }
-    /// <summary>
-    /// Interface to be implemented by editors users.
-    /// </summary>
-    public interface IInternalEditor
-    {
-		/// <summary>
-		/// Gets/sets editor parameters. 
-		/// </summary>
-		object Parameters { get; set; }
-        /// <summary>
-        /// Gets/sets a reference to a file proxy.
-        /// </summary>
-        IFileProxy FileProxy { get; set; }
-        /// <summary>
-        /// Try to show file using FilesManager reference and provided panel for displaying contents.
-        /// </summary>
-        void Show(DockPanel panel);
-        /// <summary>
-        /// Try to open file using FilesManager reference and provided proxy.
-        /// </summary>
-        void LoadData(IFileProxy proxy);
-    }
-	/// <summary>
-	/// Extends the IInternalEditor interface by including Language property handling.
-	/// </summary>
-	public interface IInternalEditorWithLanguage : IInternalEditor
-	{
-		/// <summary>
-		/// Gets/sets editor language.
-		/// </summary>
-		string Language { get; set; }
-
-		/// <summary>
-		/// Gets/sets editor data model.
-		/// </summary>
-		string DataModel { get; set; }
-
-        /// <summary>
-        /// Indicates if a file can be merged into a document.
-        /// Returned value: True - operation succeded; False - Otherwise.
-        /// </summary>
-        bool MergeFile(IFileProxy proxy);
-    }
-    /// <summary>
-	/// Common interface for all editors using absttract data file (AFileTyped).
-    /// Provides access to linked source file.
-	/// </summary>
-    public interface IInternalTypedFileEditor
-    {
-        /// <summary>
-        /// The typed source file this editor is linked to.
-        /// </summary>
-        AFileTyped TypedFile { get; }
-    }
-
-    /// <summary>
-    /// Common interface for all file comparators classes that uses a document.
-    /// </summary>
-    public interface IFileComparatorDocument
-    {
-        /// <summary>
-        /// Try to show file using FilesManager reference and provided panel for displaying contents.
-        /// </summary>
-        void Show(DockPanel panel);
-        /// <summary>
-        /// Try to open file using FilesManager reference and provided proxy.
-        /// </summary>
-        void LoadData(IFileProxy proxyA, IFileProxy proxyB);
-    }
-    #endregion
 }
