@@ -192,7 +192,7 @@ namespace IEC103DotNetDriver.Bridge
                 theApp.Config.strResLanguage = "English";
                 theApp.Config.wDMLanguage = Parameters.DMTEXT_ENGLISCH;
             }
-            return ((int) 0);
+            return 0;
         }
 
         public static int Iec103LoadFileC(string strFileName)
@@ -385,7 +385,7 @@ namespace IEC103DotNetDriver.Bridge
 
             if (desc.doc.SetUserComment(comment))
             {
-                return ((int) 0);
+                return 0;
             }
             else
             {
@@ -411,7 +411,7 @@ namespace IEC103DotNetDriver.Bridge
             // in the string.
             string strComment = new string(desc.doc.GetUserComment());
             comment = strComment;
-            return ((int) 0);
+            return 0;
         }
 
         public static int Iec103GetFileDeviceInformation(int lFileId, ref string strDataModelVersion,
@@ -440,7 +440,7 @@ namespace IEC103DotNetDriver.Bridge
             strDataModelRevision = NativeMethods.TrimEndNullChar(dmRevision);
             strDeviceType = NativeMethods.TrimEndNullChar(deviceType);
             strManufacturer = NativeMethods.TrimEndNullChar(deviceProducer);
-            return ((int) 0);
+            return 0;
         }
 
         /// <summary>
@@ -450,7 +450,7 @@ namespace IEC103DotNetDriver.Bridge
         {
             if (value)
             {
-                return ((int) 0);
+                return 0;
             }
 
             return ((int) Iec103FileReturn_t.Iec103FILERETURN_UNKNOWN_FAILURE);
@@ -666,7 +666,7 @@ namespace IEC103DotNetDriver.Bridge
 
             int id = getMp(tgGroup, uSettingIdx);
             settingIdPtr = desc.getSettingId((uint)id);
-            return ((int) 0);
+            return 0;
         }
 
         /// <summary>
@@ -1034,7 +1034,7 @@ namespace IEC103DotNetDriver.Bridge
             valueSink.dpText = new Iec103SettingValueStruct_DPText();
 
             model.getTextMPValue(recNum, valueSink.dpText.text);
-            return (int) 0;
+            return 0;
         }
 
         /// <summary>
@@ -1069,7 +1069,7 @@ namespace IEC103DotNetDriver.Bridge
                 valueSink.dpBitStream.bits[i] = item;
             }
 
-            return (int) 0;
+            return 0;
         }
 
         private static int _Iec103GetSettingValueStruct_DPReset(P6DMOD model, int recNum,
@@ -1123,7 +1123,7 @@ namespace IEC103DotNetDriver.Bridge
                 }
             }
 
-            return (int) 0;
+            return 0;
         }
 
         /// <summary>
@@ -1173,7 +1173,7 @@ namespace IEC103DotNetDriver.Bridge
                 pTermTab[i] = model.getLogikVkn(recNum, i) - tabStart;
             }
 
-            return (int) 0;
+            return 0;
         }
 
         public static DPConfigSelectTabItem[] Iec103GetSettingValueStruct_DPLogicOredDetails(P6DMOD model, int recNum)
@@ -1226,7 +1226,7 @@ namespace IEC103DotNetDriver.Bridge
                 }
             }
 
-            return (int) 0;
+            return 0;
         }
 
         public static DPConfigSelectTabItem[] Iec103GetSettingValueStruct_DPLogicTabDetails(
@@ -1286,7 +1286,7 @@ namespace IEC103DotNetDriver.Bridge
             ushort currentValue = NativeMethods.LOWORD(model.getValue(recNum));
             valueSink.dpConfigTab.currIndex = currentValue - tabStart;
 
-            return ((int) 0);
+            return 0;
         }
 
         public static DPConfigSelectTabItem[] Iec103GetSettingValueStruct_DPConfigTabDetails(
@@ -1377,7 +1377,7 @@ namespace IEC103DotNetDriver.Bridge
                 valueSink.dpSelectionTab.currIndex = 0;
             }
 
-            return (int) 0;
+            return 0;
         }
 
         public static char[][] Iec103GetSettingValueStruct_DPSelectionTabDetails(P6DMOD model,
@@ -1446,7 +1446,7 @@ namespace IEC103DotNetDriver.Bridge
                 valueSink.dpAnalog.dValue = model.internToVob(recNum, valueSink.orgValue);
             }
 
-            return (int) 0;
+            return 0;
         }
 
         /// <summary>
@@ -1508,7 +1508,7 @@ namespace IEC103DotNetDriver.Bridge
                 }
             }
 
-            return ((int) 0);
+            return 0;
         }
 
         /// <summary>
@@ -1525,7 +1525,7 @@ namespace IEC103DotNetDriver.Bridge
             {
                 valueSink.mpIPAddr.fields[i] = (byte) model.getValue(recNum + i);
             }
-            return (int) 0;
+            return 0;
         }
 
         /// <summary>
@@ -1542,7 +1542,7 @@ namespace IEC103DotNetDriver.Bridge
             valueSink.mpTime.hour = days/60;
             valueSink.mpTime.minute = days%60;
 
-            return ((int) 0);
+            return 0;
         }
 
         /// <summary>
@@ -1566,7 +1566,7 @@ namespace IEC103DotNetDriver.Bridge
 
             valueSink.mpDate.day = days + 1;
 
-            return ((int) 0);
+            return 0;
         }
 
         public static int Iec103GetSettingValue(Iec103SettingIdByDotNet settingId)
@@ -1874,7 +1874,7 @@ namespace IEC103DotNetDriver.Bridge
                     // edited state is touched.
                     if (!ISDPLogicDiff(value, orgValue))
                     {
-                        return ((int) 0);
+                        return 0;
                     }
 
                     if (forceValueDef)
@@ -1897,7 +1897,7 @@ namespace IEC103DotNetDriver.Bridge
 
                     if (!ISDPLogicOredDiff(value, orgValue))
                     {
-                        return ((int) 0);
+                        return 0;
                     }
 
                     if (forceValueDef)
@@ -1921,7 +1921,7 @@ namespace IEC103DotNetDriver.Bridge
 
                     if (!ISDPLogicDNPDiff(value, orgValue))
                     {
-                        return ((int) 0);
+                        return 0;
                     }
 
                     if (forceValueDef)
@@ -2049,18 +2049,18 @@ namespace IEC103DotNetDriver.Bridge
                 }
             }
 
-            return (int) 0;
+            return 0;
         }
 
-        private static bool IsDPTextDiff(Iec103SettingValueStruct struct1, Iec103SettingValueStruct struct2)
+        private static bool IsDPTextDiff(Iec103SettingValueStruct value, Iec103SettingValueStruct orgValue)
         {
-            if (null == struct1 || null == struct1.dpText || null == struct2 || null == struct2.dpText)
+            if (null == value || null == value.dpText || null == orgValue || null == orgValue.dpText)
             {
                 return true;
             }
 
-            string txt1 = new string(struct1.dpText.text);
-            string txt2 = new string(struct2.dpText.text);
+            string txt1 = new string(value.dpText.text);
+            string txt2 = new string(orgValue.dpText.text);
 
             return string.Compare(txt1, 0, txt2, 0, Parameters.TEXTMPLEN) != 0;
         }
@@ -2078,18 +2078,18 @@ namespace IEC103DotNetDriver.Bridge
                 }
             }
 
-            return (int) 0;
+            return 0;
         }
 
-        private static bool IsDPBitStreamDiff(Iec103SettingValueStruct struct1, Iec103SettingValueStruct struct2)
+        private static bool IsDPBitStreamDiff(Iec103SettingValueStruct value, Iec103SettingValueStruct orgValue)
         {
-            if (null == struct1 || null == struct1.dpBitStream ||
-                null == struct2 || null == struct2.dpBitStream)
+            if (null == value || null == value.dpBitStream ||
+                null == orgValue || null == orgValue.dpBitStream)
             {
                 return true;
             }
 
-            return CalulateDPBitStreamValue(struct1.dpBitStream) != CalulateDPBitStreamValue(struct2.dpBitStream);
+            return CalulateDPBitStreamValue(value.dpBitStream) != CalulateDPBitStreamValue(orgValue.dpBitStream);
         }
 
         /// <summary>
@@ -2133,7 +2133,7 @@ namespace IEC103DotNetDriver.Bridge
 
                 if (idx == value.dpLogicDnp.termCnt)
                 {
-                    return ((int) 0);
+                    return 0;
                 }
             }
 
@@ -2146,22 +2146,22 @@ namespace IEC103DotNetDriver.Bridge
                 model.setLogikTab(recNum, i, offsettedMCLNumber, bOp);
             }
 
-            return (int) 0;
+            return 0;
         }
 
-        private static bool ISDPLogicDNPDiff(Iec103SettingValueStruct struct1, Iec103SettingValueStruct struct2)
+        private static bool ISDPLogicDNPDiff(Iec103SettingValueStruct value, Iec103SettingValueStruct orgValue)
         {
-            if (null == struct1 || null == struct1.dpLogicDnp ||
-                null == struct2 || null == struct2.dpLogicDnp ||
-                struct1.dpLogicDnp.termCnt != struct2.dpLogicDnp.termCnt)
+            if (null == value || null == value.dpLogicDnp ||
+                null == orgValue || null == orgValue.dpLogicDnp ||
+                value.dpLogicDnp.termCnt != orgValue.dpLogicDnp.termCnt)
             {
                 return true;
             }
 
-            for (int i = 0; i < struct1.dpLogicDnp.termCnt; i++)
+            for (int i = 0; i < value.dpLogicDnp.termCnt; i++)
             {
-                if (struct1.dpLogicDnp.termTab[i].index != struct2.dpLogicDnp.termTab[i].index ||
-                    struct1.dpLogicDnp.termTab[i].oper != struct2.dpLogicDnp.termTab[i].oper)
+                if (value.dpLogicDnp.termTab[i].index != orgValue.dpLogicDnp.termTab[i].index ||
+                    value.dpLogicDnp.termTab[i].oper != orgValue.dpLogicDnp.termTab[i].oper)
                 {
                     return true;
                 }
@@ -2224,7 +2224,7 @@ namespace IEC103DotNetDriver.Bridge
 
                 if (idx == value.dpLogicOred.termCnt)
                 {
-                    return ((int) 0);
+                    return 0;
                 }
             }
 
@@ -2235,23 +2235,23 @@ namespace IEC103DotNetDriver.Bridge
                 model.setLogikTab(recNum, i, offsetedMCLNumber, BLogOp.LOP_ODR);
             }
 
-            return ((int) 0);
+            return 0;
         }
 
-        private static bool ISDPLogicOredDiff(Iec103SettingValueStruct struct1, Iec103SettingValueStruct struct2)
+        private static bool ISDPLogicOredDiff(Iec103SettingValueStruct value, Iec103SettingValueStruct orgValue)
         {
-            if (null == struct1 ||
-                null == struct1.dpLogicOred ||
-                null == struct2 ||
-                null == struct2.dpLogicOred ||
-                (struct1.dpLogicOred.termCnt != struct2.dpLogicOred.termCnt))
+            if (null == value ||
+                null == value.dpLogicOred ||
+                null == orgValue ||
+                null == orgValue.dpLogicOred ||
+                (value.dpLogicOred.termCnt != orgValue.dpLogicOred.termCnt))
             {
                 return true;
             }
 
-            for (int i = 0; i < (int) struct1.dpLogicOred.termCnt; i++)
+            for (int i = 0; i < (int) value.dpLogicOred.termCnt; i++)
             {
-                if (struct1.dpLogicOred.termTab[i] != struct2.dpLogicOred.termTab[i])
+                if (value.dpLogicOred.termTab[i] != orgValue.dpLogicOred.termTab[i])
                 {
                     return true;
                 }
@@ -2304,7 +2304,7 @@ namespace IEC103DotNetDriver.Bridge
 
                 if (idx == value.dpLogic.termCnt)
                 {
-                    return ((int) 0);
+                    return 0;
                 }
             }
 
@@ -2321,22 +2321,22 @@ namespace IEC103DotNetDriver.Bridge
                 model.setLogikTab(recNum, i, offsettedMCLNumber, bOp);
             }
 
-            return (int) 0;
+            return 0;
         }
 
-        private static bool ISDPLogicDiff(Iec103SettingValueStruct struct1, Iec103SettingValueStruct struct2)
+        private static bool ISDPLogicDiff(Iec103SettingValueStruct value, Iec103SettingValueStruct orgValue)
         {
-            if (null == struct1 || null == struct1.dpLogic ||
-                null == struct2 || null == struct2.dpLogic ||
-                struct1.dpLogic.termCnt != struct2.dpLogic.termCnt)
+            if (null == value || null == value.dpLogic ||
+                null == orgValue || null == orgValue.dpLogic ||
+                value.dpLogic.termCnt != orgValue.dpLogic.termCnt)
             {
                 return true;
             }
 
-            for (int i = 0; i < struct1.dpLogic.termCnt; i++)
+            for (int i = 0; i < value.dpLogic.termCnt; i++)
             {
-                if (struct1.dpLogic.termTab[i].index != struct2.dpLogic.termTab[i].index ||
-                    struct1.dpLogic.termTab[i].oper != struct2.dpLogic.termTab[i].oper)
+                if (value.dpLogic.termTab[i].index != orgValue.dpLogic.termTab[i].index ||
+                    value.dpLogic.termTab[i].oper != orgValue.dpLogic.termTab[i].oper)
                 {
                     return true;
                 }
@@ -2382,19 +2382,19 @@ namespace IEC103DotNetDriver.Bridge
                 }
             }
 
-            return (int) 0;
+            return 0;
         }
 
-        private static bool IsDPConfigTabDiff(Iec103SettingValueStruct struct1, Iec103SettingValueStruct struct2)
+        private static bool IsDPConfigTabDiff(Iec103SettingValueStruct value, Iec103SettingValueStruct orgValue)
         {
-            if (null == struct1 || null == struct1.dpConfigTab ||
-                null == struct2 || null == struct2.dpConfigTab)
+            if (null == value || null == value.dpConfigTab ||
+                null == orgValue || null == orgValue.dpConfigTab)
             {
                 return true;
             }
 
-            return GetDPConfigTabCurrIndex(struct1.dpConfigTab) !=
-                   GetDPConfigTabCurrIndex(struct2.dpConfigTab);
+            return GetDPConfigTabCurrIndex(value.dpConfigTab) !=
+                   GetDPConfigTabCurrIndex(orgValue.dpConfigTab);
         }
 
         /// <summary>
@@ -2437,7 +2437,7 @@ namespace IEC103DotNetDriver.Bridge
                 // the stored value.
                 if (DTYP.RESET == model.getDPTyp(recNum))
                 {
-                    return ((int) 0);
+                    return 0;
                 }
 
                 if (0 == model.setValue(recNum, offSettedIndex, forceValueDef))
@@ -2447,20 +2447,20 @@ namespace IEC103DotNetDriver.Bridge
                 }
             }
 
-            return ((int) 0);
+            return 0;
         }
 
-        private static bool IsDPSelectionTabDiff(Iec103SettingValueStruct struct1,
-            Iec103SettingValueStruct struct2)
+        private static bool IsDPSelectionTabDiff(Iec103SettingValueStruct value,
+            Iec103SettingValueStruct orgValue)
         {
-            if (null == struct1 || null == struct1.dpSelectionTab ||
-                null == struct2 || null == struct2.dpSelectionTab)
+            if (null == value || null == value.dpSelectionTab ||
+                null == orgValue || null == orgValue.dpSelectionTab)
             {
                 return true;
             }
 
-            return GetDPSelectionTabCurrIndex(struct1.dpSelectionTab) !=
-                   GetDPSelectionTabCurrIndex(struct2.dpSelectionTab);
+            return GetDPSelectionTabCurrIndex(value.dpSelectionTab) !=
+                   GetDPSelectionTabCurrIndex(orgValue.dpSelectionTab);
         }
 
         /// <summary>
@@ -2531,32 +2531,32 @@ namespace IEC103DotNetDriver.Bridge
         /// Two blocked values count as equal whatever their other fields hold. Any other field
         /// difference, including the unit text, counts as a change.
         /// </summary>
-        private static bool IsDPAnalogDiff(Iec103SettingValueStruct struct1, Iec103SettingValueStruct struct2)
+        private static bool IsDPAnalogDiff(Iec103SettingValueStruct value, Iec103SettingValueStruct orgValue)
         {
-            if (null == struct1 || null == struct1.dpAnalog ||
-                null == struct2 || null == struct2.dpAnalog)
+            if (null == value || null == value.dpAnalog ||
+                null == orgValue || null == orgValue.dpAnalog)
             {
                 return true;
             }
 
-            if (struct1.dpAnalog.blocked != struct2.dpAnalog.blocked)
+            if (value.dpAnalog.blocked != orgValue.dpAnalog.blocked)
             {
                 return true;
             }
 
-            if (struct1.dpAnalog.blocked == Iec103Bool_t.Iec103BOOL_TRUE &&
-                struct2.dpAnalog.blocked == Iec103Bool_t.Iec103BOOL_TRUE)
+            if (value.dpAnalog.blocked == Iec103Bool_t.Iec103BOOL_TRUE &&
+                orgValue.dpAnalog.blocked == Iec103Bool_t.Iec103BOOL_TRUE)
             {
                 return false;
             }
 
-            return ((struct1.dpAnalog.canBlock != struct2.dpAnalog.canBlock) ||
-                    (struct1.dpAnalog.dInc != struct2.dpAnalog.dInc)
-                    || (struct1.dpAnalog.dMax != struct2.dpAnalog.dMax)
-                    || (struct1.dpAnalog.dMin != struct2.dpAnalog.dMin)
-                    || (struct1.dpAnalog.dValue != struct2.dpAnalog.dValue)
-                    || (struct1.dpAnalog.prec != struct2.dpAnalog.prec)
-                    || (string.Compare(new string(struct1.dpAnalog.unit), new string(struct2.dpAnalog.unit)) != 0));
+            return ((value.dpAnalog.canBlock != orgValue.dpAnalog.canBlock) ||
+                    (value.dpAnalog.dInc != orgValue.dpAnalog.dInc)
+                    || (value.dpAnalog.dMax != orgValue.dpAnalog.dMax)
+                    || (value.dpAnalog.dMin != orgValue.dpAnalog.dMin)
+                    || (value.dpAnalog.dValue != orgValue.dpAnalog.dValue)
+                    || (value.dpAnalog.prec != orgValue.dpAnalog.prec)
+                    || (string.Compare(new string(value.dpAnalog.unit), new string(orgValue.dpAnalog.unit)) != 0));
         }
 
         private static int _Iec105SetSettingValueStruct_DPAnalogEvent(P6DMOD model, int recNum,
@@ -2584,7 +2584,7 @@ namespace IEC103DotNetDriver.Bridge
                             value.dpAnalog.dInc,
                             value.dpAnalog.prec);
 
-                        if (result != ((int) 0))
+                        if (result != 0)
                         {
                             return -100;
                         }
@@ -2604,7 +2604,7 @@ namespace IEC103DotNetDriver.Bridge
                 }
             }
 
-            return ((int) 0);
+            return 0;
         }
 
         /// <summary>
@@ -2629,7 +2629,7 @@ namespace IEC103DotNetDriver.Bridge
 
                     if (MPIpAddr.FIELD_CNT == idx)
                     {
-                        return ((int) 0);
+                        return 0;
                     }
                 }
 
@@ -2643,20 +2643,20 @@ namespace IEC103DotNetDriver.Bridge
                 }
             }
 
-            return ((int) 0);
+            return 0;
         }
 
-        private static bool IsMPIpAddrDiff(Iec103SettingValueStruct struct1, Iec103SettingValueStruct struct2)
+        private static bool IsMPIpAddrDiff(Iec103SettingValueStruct value, Iec103SettingValueStruct orgValue)
         {
-            if (null == struct1 || null == struct1.mpIPAddr ||
-                null == struct2 || null == struct2.mpIPAddr)
+            if (null == value || null == value.mpIPAddr ||
+                null == orgValue || null == orgValue.mpIPAddr)
             {
                 return true;
             }
 
             // Equals on the field arrays compares references, not contents. The write path below
             // then compares each field with the stored records.
-            return !struct1.mpIPAddr.fields.Equals(struct2.mpIPAddr.fields);
+            return !value.mpIPAddr.fields.Equals(orgValue.mpIPAddr.fields);
         }
 
         private static int _Iec105SetSettingValueStruct_MPTime(P6DMOD model, int recNum,
@@ -2672,18 +2672,18 @@ namespace IEC103DotNetDriver.Bridge
                 }
             }
 
-            return ((int) 0);
+            return 0;
         }
 
-        private static bool IsMPTimeDiff(Iec103SettingValueStruct struct1, Iec103SettingValueStruct struct2)
+        private static bool IsMPTimeDiff(Iec103SettingValueStruct value, Iec103SettingValueStruct orgValue)
         {
-            if (null == struct1 || null == struct1.mpTime ||
-                null == struct2 || null == struct2.mpTime)
+            if (null == value || null == value.mpTime ||
+                null == orgValue || null == orgValue.mpTime)
             {
                 return true;
             }
 
-            return GetMPTimeValue(struct1.mpTime) != GetMPTimeValue(struct2.mpTime);
+            return GetMPTimeValue(value.mpTime) != GetMPTimeValue(orgValue.mpTime);
         }
 
         /// <summary>
@@ -2709,18 +2709,18 @@ namespace IEC103DotNetDriver.Bridge
                 }
             }
 
-            return ((int) 0);
+            return 0;
         }
 
-        private static bool IsMPDateDiff(Iec103SettingValueStruct struct1, Iec103SettingValueStruct struct2)
+        private static bool IsMPDateDiff(Iec103SettingValueStruct value, Iec103SettingValueStruct orgValue)
         {
-            if (null == struct1 || null == struct1.mpDate ||
-                null == struct2 || null == struct2.mpDate)
+            if (null == value || null == value.mpDate ||
+                null == orgValue || null == orgValue.mpDate)
             {
                 return true;
             }
 
-            return GetMPDateValue(struct1.mpDate) != GetMPDateValue(struct2.mpDate);
+            return GetMPDateValue(value.mpDate) != GetMPDateValue(orgValue.mpDate);
         }
 
         /// <summary>
@@ -2741,7 +2741,7 @@ namespace IEC103DotNetDriver.Bridge
             }
 
             settingId.fileDesc.doc.AddSelectedMP((int) settingId.recNum);
-            return ((int) 0);
+            return 0;
         }
 
         public static int Iec103ClearSelection(int lFileId)
@@ -2770,7 +2770,7 @@ namespace IEC103DotNetDriver.Bridge
             }
 
             f.doc.AddSelectedGroup(lGroupId);
-            return ((int) 0);
+            return 0;
         }
 
         public static unsafe int Iec103WriteOnlineSelectedSettings(int lFileId, ProgressPtr progress, int* cancel)
@@ -2834,7 +2834,7 @@ namespace IEC103DotNetDriver.Bridge
             mclFile.Setup(doc);
             mclFile.ReadMclFile(strFileName);
 
-            return ((int) 0);
+            return 0;
         }
 
         public static uint[] GetIdsForRequiredTranslations()
@@ -2908,7 +2908,7 @@ namespace IEC103DotNetDriver.Bridge
             {
                 P6binerz binerz = new P6binerz();
                 return binerz.BinDaterz(fileName, dMod, countryCode) == 0
-                    ? ((int) 0)
+                    ? 0
                     : -1;
             }
             catch (Exception e)
@@ -3008,7 +3008,7 @@ namespace IEC103DotNetDriver.Bridge
             }
 
             *ptrSubSetsNum = nSubSetsNum;
-            return ((int) 0);
+            return 0;
         }
 
 
@@ -3107,7 +3107,7 @@ namespace IEC103DotNetDriver.Bridge
                     if (nPos == idx)
                     {
                         *subSet = nSubSetIdx + 1; /* subset idx found */
-                        return ((int) 0);
+                        return 0;
                     }
 
                     nPos++;
