@@ -2706,7 +2706,6 @@ namespace IEC103DotNetDriver.SR
                         // For both PG89 ranges a -3 result does not reject the value. Range errors
                         // (-1) and step errors (-2) still do.
                         if (m_iProductRange == Parameters.PRODUCTRANGE_PG89_8BIT || m_iProductRange == Parameters.PRODUCTRANGE_PG89)
-                        //siehe Ticket Eingabe-Fehler mit Vob-Checks (97825)
                         //Wenn ProductRange PG89, bzw. Pg89 in 8bit Darstellung arbeitet, werden VOB-Fehler ignoriert.
                         {
                             if (error == -3)

@@ -260,7 +260,7 @@ namespace Studio.Data.Facade.Workers {
             this.mFile = null;
 
             /// <remarks>
-            /// IST-122811. The issue was once caused by exception that could crop up while the connection was being used. While this case was taken care of (no exception will crop up in such cases), there are many other cases when an exception in netcom, or modem or an error with net/serial port will cause similar issues. There is no way to catch all. That is why present call is here so the connection is restricted from further usages whenever any operation with it ends.
+            /// An exception in netcom, or modem or an error with net/serial port can leave the connection in use, and there is no way to catch all. That is why present call is here so the connection is restricted from further usages whenever any operation with it ends.
             /// </remarks>
             RestrictedConnectionsManager.Instance.ModemConn.HangUpButAsk(this.ConnectionProxy);
         }

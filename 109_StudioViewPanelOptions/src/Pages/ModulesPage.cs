@@ -149,7 +149,7 @@ namespace Studio.View.Panel.Options.Pages
             row.SetValues(new object[] { info.AssemblyFile, info.LoadAtStartup, installed, info.Loaded });
             row.Tag = info;
             bool validationResult = info.Validate();
-            // [DPM#761]: Hide StartUp.dll file in the list of panels
+            // Hide StartUp.dll file in the list of panels
             if(info.AssemblyFile.Equals("Studio.View.Panel.Startup.dll",StringComparison.InvariantCultureIgnoreCase))
             {
                 // The hidden row stays in Rows, so Save, the blank-path cleanup and the presenter
