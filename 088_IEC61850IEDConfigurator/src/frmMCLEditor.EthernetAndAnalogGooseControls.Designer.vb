@@ -1,0 +1,59 @@
+Partial Class frmMCLEditor
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents UnmapAllToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents gsePubSepBar As ToolStripSeparator
+    Friend WithEvents ClearConfigurationToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents ClearSelectedConfigurationToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents ClearAllConfigurationToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents btnClearGOOSEPub As Button
+    Friend WithEvents TableLayoutPanel6 As gTLP
+    Friend WithEvents TableLayoutPanel16 As gTLP
+    Friend WithEvents Label34 As Label
+    Friend WithEvents txtEthernetAPName As TextBox
+    Friend WithEvents txtEthernetSubNetwork2 As TextBox
+    Friend WithEvents lblSubNwk2 As Label
+    Friend WithEvents pnlEthernet2 As Panel
+    Friend WithEvents pnlEthernet2VLANs As gTLP
+    Friend WithEvents pnlEthernet2VLANsNames As gTLP
+    Friend WithEvents pnlVLANsEthernet2 As Panel
+    Friend WithEvents lblEthernet2 As Label
+    Friend WithEvents lblEthernet2Tooltip As ToolTip
+    Friend WithEvents pnlEthernet As Panel
+    Friend WithEvents pnlEthernetVLANs As gTLP
+    Friend WithEvents pnlEthernetVLANsNames As gTLP
+    Friend WithEvents pnlVLANsEthernet As Panel
+    Friend WithEvents lblEthernet As Label
+    Friend WithEvents lblEthernetTooltip As ToolTip
+    Friend WithEvents pnlPubInterface As Panel
+    Friend WithEvents pnlOldPubInterface1 As Panel
+    Friend WithEvents pnlOldPubInterface2 As Panel
+    Friend WithEvents pnlLabelsOldPubInterface As gTLP
+    Friend WithEvents lblPubInterfaceEnb As Label
+    Friend WithEvents cmbPubInterfaceEnbInterface As ComboBox
+    Friend WithEvents TableLayoutPanel25 As gTLP
+    Friend WithEvents tlp_BoxPublish_Old_Net_params As gTLP
+    Friend WithEvents gmpAnalogGOOSE As gPanelManager.Controls.gManagedPanel
+    Friend WithEvents cglAnalogGoose As gCollapsableGroupBox.gCollapsableGroupBoxList
+    Friend WithEvents GCollapsableGroupBox22 As gCollapsableGroupBox.gCollapsableGroupBox
+    Friend WithEvents cmbAnIpMultiplier As ComboBox
+    Friend WithEvents Label35 As Label
+    Friend WithEvents GCollapsableGroupBox23 As gCollapsableGroupBox.gCollapsableGroupBox
+    Friend WithEvents GTLP9 As gTLP
+    Friend WithEvents txtAnIpSrcPath As gWatermarkTextBox.WatermarkTextbox
+    Friend WithEvents txtAnIpGosID As TextBox
+    Friend WithEvents Label52 As Label
+    Friend WithEvents numAnIpConfRev As NumericUpDown
+    Friend WithEvents Label53 As Label
+    Friend WithEvents Label54 As Label
+    Friend WithEvents txtAnIpDSRef As TextBox
+    Friend WithEvents Label55 As Label
+    Friend WithEvents btnAnIpQuickPick As Button
+    Friend WithEvents lblAnIpDataIdx As Label
+    Friend WithEvents GCollapsableGroupBox24 As gCollapsableGroupBox.gCollapsableGroupBox
+    Friend WithEvents GTLP10 As gTLP
+    Friend WithEvents macAnIpMACAddr As MyControlLib.MACAddressControl
+    Friend WithEvents Label57 As Label
+    Friend WithEvents Label58 As Label
+
+End Class

@@ -1,0 +1,56 @@
+Partial Class frmMCLEditor
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents lblOldPubInterfaceVlanId As System.Windows.Forms.Label
+    Friend WithEvents lblOldPubInterfaceAppID As System.Windows.Forms.Label
+    Friend WithEvents lblOldPubInterfaceMACAddress As System.Windows.Forms.Label
+    Friend WithEvents txtSNTPSubNetwork As System.Windows.Forms.TextBox
+    Friend WithEvents lblSNTPSubNetwork As System.Windows.Forms.Label
+    Friend WithEvents txtSNTPAPName As System.Windows.Forms.TextBox
+    Friend WithEvents lblSNTPAPName As System.Windows.Forms.Label
+    Friend WithEvents ipcSNTPIPAddress As MyControlLib.IPAddressControl
+    Friend WithEvents lblSNTPIPAddress As System.Windows.Forms.Label
+    Friend WithEvents lblPublishIncrement As System.Windows.Forms.Label
+    Friend WithEvents lblPublishMaxTimeUnits As System.Windows.Forms.Label
+    Friend WithEvents lblPublishMinTimeUnits As System.Windows.Forms.Label
+    Friend WithEvents lblPublishMaxTime As System.Windows.Forms.Label
+    Friend WithEvents lblPublishMinTime As System.Windows.Forms.Label
+    Friend WithEvents mnuMain_Tools As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuMain_Tools_ExportConfigSummary As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents DatasetMenuStrip As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents Dataset_AddNewDataset_MenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Dataset_DeleteFCDA_MenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Dataset_DeleteDataset_MenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents cmbPublishDataset As System.Windows.Forms.ComboBox
+    Friend WithEvents TextBox1 As System.Windows.Forms.TextBox
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents Label7 As System.Windows.Forms.Label
+    Friend WithEvents ComboBox1 As System.Windows.Forms.ComboBox
+    Friend WithEvents Label8 As System.Windows.Forms.Label
+    Friend WithEvents Label9 As System.Windows.Forms.Label
+    Friend WithEvents TextBox2 As System.Windows.Forms.TextBox
+    Friend WithEvents Label10 As System.Windows.Forms.Label
+    Friend WithEvents Label11 As System.Windows.Forms.Label
+    Friend WithEvents TextBox3 As System.Windows.Forms.TextBox
+    Friend WithEvents Label12 As System.Windows.Forms.Label
+    Friend WithEvents MCL_version_textbox As System.Windows.Forms.TextBox
+    Friend WithEvents lblMCL_Version As System.Windows.Forms.Label
+    Friend WithEvents Dataset_ExpandDataset_MenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TableLayoutPanel1 As gTLP
+    Friend WithEvents TableLayoutPanel4 As gTLP
+    Friend WithEvents TableLayoutPanel8 As gTLP
+    Friend WithEvents VI_Goose_QuickPick_button As System.Windows.Forms.Button
+    Friend WithEvents TableLayoutPanel14 As gTLP
+    Friend WithEvents Label18 As System.Windows.Forms.Label
+    Friend WithEvents cmbControl_ctlModel As System.Windows.Forms.ComboBox
+    Friend WithEvents Label20 As System.Windows.Forms.Label
+    Friend WithEvents Label19 As System.Windows.Forms.Label
+    Friend WithEvents TableLayoutPanel15 As gTLP
+    Friend WithEvents lblCtrlDataIdx As Label
+    Friend WithEvents txtControls_GoID As System.Windows.Forms.TextBox
+    Friend WithEvents Label24 As Label
+    Friend WithEvents numControls_ConfigRev As System.Windows.Forms.NumericUpDown
+    Friend WithEvents Label25 As Label
+    Friend WithEvents Label26 As Label
+    Friend WithEvents txtControls_Dataset As TextBox
+End Class
