@@ -73,8 +73,7 @@ namespace SclMng.Helpers
         }
         public static SclMngCmdInputOptions Build(string transformation, string outputPath, bool forceOuptput, string input, string repository, string pluginPath)
         {
-            SclMngCmdInputOptions opt = new SclMngCmdInputOptions(transformation, outputPath, forceOuptput, input, repository, pluginPath);
-            return opt;
+            return new SclMngCmdInputOptions(transformation, outputPath, forceOuptput, input, repository, pluginPath);
         }
     }
 }

@@ -58,7 +58,7 @@ Public Class cGlobalValidation
                 End If
             Else
                 'Displaying reason for XML schema validation failure
-                cApplicationMessageBox.Show(My.Resources.ERROR_VALIDATION_ERROR.Replace("%NUM%", CInt(1)).Replace("%VAL%", My.Resources.VALUE_SCHEMA_VAL) & ControlChars.NewLine & schema_val.Invalidity_reason, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                cApplicationMessageBox.Show(My.Resources.ERROR_VALIDATION_ERROR.Replace("%NUM%", 1).Replace("%VAL%", My.Resources.VALUE_SCHEMA_VAL) & ControlChars.NewLine & schema_val.Invalidity_reason, MessageBoxButtons.OK, MessageBoxIcon.Error)
             End If
         Catch ex As Exception
             ' Every failure is rethrown as a new exception whose message includes the inner

@@ -144,7 +144,7 @@ Public Class cRecentFileListEngine
 
     Private Sub RecentFileList_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim SenderItem As ToolStripMenuItem = CType(sender, ToolStripMenuItem)
-        RaiseEvent RecentFileList_OnClick(CStr(SenderItem.Tag.ToString()))
+        RaiseEvent RecentFileList_OnClick(SenderItem.Tag.ToString())
     End Sub
 
     Private Sub LoadApplicationSettings()

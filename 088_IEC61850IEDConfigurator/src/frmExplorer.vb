@@ -352,8 +352,7 @@ Public Class frmExplorer
 		Next
 	End Sub
 	Public Overloads Function GetFormText() As String
-		Dim retVal As String = Me.Text
-		Return retVal
+		Return Me.Text
 	End Function
 	Private ReadOnly Property MyParentControl() As IMainForm
 		Get

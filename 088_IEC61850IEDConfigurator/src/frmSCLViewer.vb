@@ -82,8 +82,7 @@ Public Class frmSCLViewer
     End Function
 
     Public Function GetFormText() As String
-        Dim RetVal As String = Me.Text
-        Return RetVal
+        Return Me.Text
     End Function
 
     Private ReadOnly Property MyParentControl() As IMainForm

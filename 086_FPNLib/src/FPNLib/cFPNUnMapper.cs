@@ -219,8 +219,7 @@ namespace FPNLib
         private static string ConvertStringArrayToStringJoin(string[] array)
         {
             // Use string Join to concatenate the string elements.
-            string result = string.Join(",", array);
-            return result;
+            return string.Join(",", array);
         }
 
         /// <summary>
