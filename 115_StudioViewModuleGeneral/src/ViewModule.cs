@@ -633,11 +633,11 @@ namespace Studio.View.Module.General
             {
                 if (device.IsLogOn)
                 {
-                    // Only the protocol types 1 and 3 go through the log-off dialog. A logged-on
+                    // Only Courier and IEC 103 devices go through the log-off dialog. A logged-on
                     // device of any other type is deleted without it, and successfullyDeleted then
                     // stays false.
-                    int protocolType = ((IElementProxy<DataDevice>)device).TypedData.ProtocolType;
-                    if (protocolType == 1 || protocolType == 3)
+                    int protocolType = device.TypedData.ProtocolType;
+                    if (protocolType == (int)ProtocolTypeEnum.Courier || protocolType == (int)ProtocolTypeEnum.IEC103)
                     {
                         using (DeleteLoggedOnDeviceDialog dialog = new DeleteLoggedOnDeviceDialog(DeviceConnectionManager, DataFacade, device))
                         {
@@ -1372,7 +1372,7 @@ namespace Studio.View.Module.General
                     {
                         try
                         {
-                            DataFileFolder folder = new DataFileFolder(-1, 21, dlg.ElementName,
+                            DataFileFolder folder = new DataFileFolder(-1, (int)FileFolderEnum.UserDataFolder, dlg.ElementName,
                                 Melrovex.Globalization.LanguageResources.GetString("UserDataFolder"), dlg.ElementDescription, "*.*", proxy.Data);
                             // The folder name on disk is taken from the name entered in the
                             // dialog.

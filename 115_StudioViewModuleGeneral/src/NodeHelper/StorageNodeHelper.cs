@@ -530,7 +530,7 @@ namespace Studio.View.Module.General.NodeHelper
                 bool isLoaded = storageProxy.TypedData.IsLoaded;
                 bool isLogged = storageProxy.TypedData.IsLogged;
                 // This cast assumes that a compatible element also implements IHostStorage.
-                bool isAdministrator = Tools.IsAdministratorLogOn((IHostStorage)proxy.Data);
+                bool isAdministrator = Tools.IsAdministratorLogOn(proxy.Data);
                 bool isElementAccessible = Tools.IsElementAccessible(proxy.Data);
                 bool securityModule = ExtenstionSites.Contains(KnownExtensionSites.PanelAccessControl);
                 bool containsDevices = GetNodesUtils().ContainsDevices(proxy);
@@ -594,9 +594,9 @@ namespace Studio.View.Module.General.NodeHelper
                 // matching devices never shows it. This matters because the helper and its menu
                 // are shared between nodes.
                 mP30SaveInPrintFilesTSMI.Available = false;
-                // Only devices whose DeviceType is 3 make the item visible. When there are none,
+                // Only PX30 devices make the item visible. When there are none,
                 // the block below is skipped and the item stays hidden.
-                var p30devs = proxy.Data.GetAllChildrenByType<DataDevice>().Where(dev => dev.DeviceType == 3);
+                var p30devs = proxy.Data.GetAllChildrenByType<DataDevice>().Where(dev => dev.DeviceType == (int)DeviceTypeEnum.PX30);
                 if (p30devs.Count() > 0)
                 {
                     // Enabled state and tooltip are reset before the debugger-data check.
@@ -612,8 +612,8 @@ namespace Studio.View.Module.General.NodeHelper
                     {
                         var parentFolder = f.Parent as DataFileFolder;
                         return parentFolder != null &&
-                               parentFolder.FolderTypeId == 1 &&
-                               (f.ProtocolType == 3 || f.ProtocolType == 5);
+                               parentFolder.FolderTypeId == (int)FileFolderEnum.Settings &&
+                               (f.ProtocolType == (int)ProtocolTypeEnum.IEC103 || f.ProtocolType == (int)ProtocolTypeEnum.IEC103ExtPlatform);
                     }).Count() > 0;
                     if (!hasP30DebuggerData)
                     {

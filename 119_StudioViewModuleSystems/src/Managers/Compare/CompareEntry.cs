@@ -221,7 +221,7 @@ namespace Studio.View.Module.Systems.Managers.Compare
             // Assumes the element implements IHostStorage; an element without a storage would fail
             // on the cast.
             var tip =
-                $"{LanguageResources.GetString("Location")}: {$"{(element1 as IHostStorage).Storage.Name}{StorageUtils.GetElementStoragePath(element1)}"}{NewLine}";
+                $"{LanguageResources.GetString("Location")}: {$"{element1.Storage.Name}{StorageUtils.GetElementStoragePath(element1)}"}{NewLine}";
 
             if (element1 is DataDevice)
             {
@@ -254,7 +254,7 @@ namespace Studio.View.Module.Systems.Managers.Compare
             string tip = GetToolTip(element1, element2);
             tip += NewLine;
             tip +=
-                $"{LanguageResources.GetString("Location")}_2: {$"{(element2 as IHostStorage).Storage.Name}{StorageUtils.GetElementStoragePath(element2)}"}{NewLine}";
+                $"{LanguageResources.GetString("Location")}_2: {$"{element2.Storage.Name}{StorageUtils.GetElementStoragePath(element2)}"}{NewLine}";
             if (element1 is DataFile && element2 is DataFile)
             {
                 FileProxy leftFile = new FileProxy(element1 as DataFile);
@@ -312,20 +312,20 @@ namespace Studio.View.Module.Systems.Managers.Compare
             {
                 // When the device has no counterpart at the same path, the compared storage is
                 // searched for the same unique device elsewhere to show where it was moved.
-                var matchedDevice = StorageUtils.FindMatchingUniqueDevice(device, (comparedElement as IHostStorage).Storage);
+                var matchedDevice = StorageUtils.FindMatchingUniqueDevice(device, comparedElement.Storage);
                 tip +=
                     $"{LanguageResources.GetString("MatchedIEDLocation")}: {(matchedDevice == null ? $@"{LanguageResources.GetString("NoMatchingIEDFound")}" : $@"{matchedDevice.Storage.Name}{StorageUtils.GetElementStoragePath(matchedDevice)}")}{NewLine}";
             }
             tip += $"{LanguageResources.GetString("ModelNumber")}: {device.PresentedModel}{NewLine}";
             // Serial and software version are labelled by protocol type; other protocol types show
             // only the model number.
-            if (device.ProtocolType == 1)
+            if (device.ProtocolType == (int)ProtocolTypeEnum.Courier)
             {
                 tip += $"{LanguageResources.GetString("SerialNumber")}: {device.Serial}{NewLine}";
                 tip +=
                     $"{LanguageResources.GetString("SoftwareReference")}: {device.DeviceMinorSoftwareVersion}{NewLine}";
             }
-            else if (device.ProtocolType == 3 && device.DeviceType != 12)
+            else if (device.ProtocolType == (int)ProtocolTypeEnum.IEC103 && device.DeviceType != (int)DeviceTypeEnum.S30)
             {
                 tip += $"{LanguageResources.GetString("FNumber")}: {device.Serial}{NewLine}";
                 tip +=

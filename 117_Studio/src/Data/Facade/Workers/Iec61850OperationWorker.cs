@@ -520,7 +520,7 @@ namespace Studio.Data.Facade.Workers
             {
                 ChangeMessage(string.Format("{0}...", LanguageResources.GetString("AddingAFileFolder")));
 
-                fileFolder = new DataFileFolder(-1, 9, string.Empty, string.Empty, string.Empty, "*.mcl", devicePort);
+                fileFolder = new DataFileFolder(-1, (int)FileFolderEnum.IEC61850, string.Empty, string.Empty, string.Empty, "*.mcl", devicePort);
                 mDataFacade.MainContainer.Insert(fileFolder, devicePort);
             }
 			
@@ -620,7 +620,7 @@ namespace Studio.Data.Facade.Workers
             {
                 ChangeMessage(string.Format("{0}...", LanguageResources.GetString("AddingAFileFolder")));
 
-                fileFolder = new DataFileFolder(-1, 9, string.Empty, string.Empty, string.Empty, "*.mcl", (devicePort as IElement));
+                fileFolder = new DataFileFolder(-1, (int)FileFolderEnum.IEC61850, string.Empty, string.Empty, string.Empty, "*.mcl", devicePort);
                 mDataFacade.MainContainer.Insert(fileFolder, devicePort);
             }
 
@@ -642,7 +642,7 @@ namespace Studio.Data.Facade.Workers
             {
                 ChangeMessage(string.Format("{0}...", LanguageResources.GetString("AddingAFileFolder")));
 
-                fileFolder = new DataFileFolder(-1, 14, string.Empty, string.Empty, string.Empty, "*.cid", devicePort);
+                fileFolder = new DataFileFolder(-1, (int)FileFolderEnum.IEC61850Ed2, string.Empty, string.Empty, string.Empty, "*.cid", devicePort);
                 mDataFacade.MainContainer.Insert(fileFolder, devicePort);
             }
 
@@ -765,7 +765,7 @@ namespace Studio.Data.Facade.Workers
 
                         // create the device port
                         ChangeMessage(string.Format("{0}...", LanguageResources.GetString("AddingADevicePort")));
-                        DataDevicePort port = new DataDevicePort(-1, (int)devicetype, true, device as IElement);
+                        DataDevicePort port = new DataDevicePort(-1, (int)devicetype, true, device);
                         mDataFacade.MainContainer.Insert(port, device);
 
                         // analyze the folders

@@ -231,7 +231,7 @@ namespace Studio.View.Module.IEC103.Dialogs.ReadFiles
 
             if (!found)
             {
-                var newFolder = new DataFileFolder(-1, 20, folderName, folderName, string.Empty, "*.*", mDRFolder);
+                var newFolder = new DataFileFolder(-1, (int)FileFolderEnum.Station, folderName, folderName, string.Empty, "*.*", mDRFolder);
                 mDataFacade.MainContainer.Insert(newFolder, mDRFolder);
                 stationFolder = newFolder;
             }

@@ -78,7 +78,7 @@ namespace Studio.View.Module.IEC103.Workers.S30
                 {
                     // The name uses two uppercase hex digits, so station 10 becomes "S0A",
                     // matching the format the list worker reads back.
-                    DataFileFolder folder = new DataFileFolder(-1L, 20, string.Format("S{0:X2}",i), string.Format("S{0:X2}", i), string.Empty, "*.sfd;*.cfg", mParentFolder);
+                    DataFileFolder folder = new DataFileFolder(-1L, (int)FileFolderEnum.Station, string.Format("S{0:X2}",i), string.Format("S{0:X2}", i), string.Empty, "*.sfd;*.cfg", mParentFolder);
                     mDataFacade.MainContainer.Insert(folder, mParentFolder);
                 }
                 else if (this.mOldStationsConfig[i].State == StationFolder.StationState.active && this.mNewStationsConfig[i].State == StationFolder.StationState.notPresent)
