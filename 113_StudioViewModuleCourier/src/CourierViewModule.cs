@@ -713,7 +713,7 @@ namespace Studio.View.Module.Courier
                         // Converts from the data model of the source device to that of the target
                         // device.
                         ConvertCourierSettingsFileWorker convertOper = new ConvertCourierSettingsFileWorker(
-                            (IFileProxy)sourceFileProxy, device.DataModel, dlg.FileName, destDevice.DataModel);
+                            sourceFileProxy, device.DataModel, dlg.FileName, destDevice.DataModel);
 
                         ProgressDialog dlgConvert = ProgressDialog.Create(LanguageResources.GetString("ConvertingFile"),
                             string.Format("{0}...", LanguageResources.GetString("ConvertingFile")),
@@ -1070,8 +1070,7 @@ namespace Studio.View.Module.Courier
             }
             // Returns a full path without extension. CreateFileNameForGroup later appends the
             // group suffix and extension.
-            string fullPath = Path.Combine(path, numberFormat);
-            return fullPath;
+            return Path.Combine(path, numberFormat);
         }
 
 
@@ -1128,7 +1127,7 @@ namespace Studio.View.Module.Courier
 
             // For a node below a device, such as a port or folder, the owning device is found by
             // walking up the tree.
-            device = (DataDevice)selectedElement.Data.GetFirstParentByType<DataDevice>();
+            device = selectedElement.Data.GetFirstParentByType<DataDevice>();
 
             return device;
         }

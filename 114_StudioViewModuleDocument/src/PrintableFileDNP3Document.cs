@@ -346,8 +346,7 @@ namespace Studio.View.Module.Document
         protected virtual string PrintNode(ACourierDNPSetting setting, PrintableTreeNode node)
         {
             #region DNP3 version
-            string printString = String.Format("{0}\t{1}", setting.Name.Trim(), setting.Value.Trim());
-            return printString;
+            return String.Format("{0}\t{1}", setting.Name.Trim(), setting.Value.Trim());
             #endregion
         }
     }

@@ -773,8 +773,7 @@ namespace Studio.View.Module.General.NodeHelper
         /// </summary>
         public virtual bool IsCompatible(IElement element)
         {
-            bool compatible = (element != null) && (element.TypeId.Equals(CompatibleType));
-            return compatible;
+            return (element != null) && (element.TypeId.Equals(CompatibleType));
         }
 
         /// <summary>

@@ -747,8 +747,7 @@ namespace Studio.Tools.CCT.Data
                         // Parsed using the current thread culture. Text that cannot be parsed
                         // gives an empty string.
                         double version = Convert.ToDouble(mVersion);
-                        string value = version.ToString("F1");
-                        return value;
+                        return version.ToString("F1");
                     }
                     catch (Exception)
                     {
