@@ -266,7 +266,7 @@ namespace Framework.MsgBox
 
         public string MBText
         {
-            get { return (string)mTextLabel.Text; }
+            get { return mTextLabel.Text; }
             set { SetMBText(value); }
         }
         private void SetMBText(string value)

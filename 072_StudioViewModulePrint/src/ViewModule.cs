@@ -293,7 +293,7 @@ namespace Studio.View.Module.Print
 
             if (mPageSetupDialog.IsMetric)
             {
-                Margins printerMargins = (Margins)ConvertMillimetersToInch(printableContext.PrintDocument.DefaultPageSettings.Margins);
+                Margins printerMargins = ConvertMillimetersToInch(printableContext.PrintDocument.DefaultPageSettings.Margins);
                 printableContext.PrintDocument.DefaultPageSettings.Margins = printerMargins;
             }
 

@@ -47,7 +47,7 @@ namespace Studio.Infrastructure
 
         public void AddInvoker(Button control)
         {
-            ((Button)control).Click += this.OnControlClick;
+            control.Click += this.OnControlClick;
         }
 
         private void OnControlClick(object sender, EventArgs e)

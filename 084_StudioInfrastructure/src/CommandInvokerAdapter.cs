@@ -54,7 +54,7 @@ namespace Studio.Infrastructure
         /// </summary>
         public void AddInvoker(Button control)
         {
-            ((Button)control).Click += this.OnControlClick;
+            control.Click += this.OnControlClick;
         }
 
         private void OnControlClick(object sender, EventArgs e)

@@ -359,11 +359,11 @@ namespace Studio.View.Module.Connection
             // outside Minimum..Maximum. Example: with the 6..34 range, 40 becomes 6.
             set
             {
-                if ((decimal)value <= boxRelayAddress.Maximum &&
-                    (decimal)value >= boxRelayAddress.Minimum)
+                if (value <= boxRelayAddress.Maximum &&
+                    value >= boxRelayAddress.Minimum)
                 {
-                    boxRelayAddressEth.Value = (decimal)value;
-                    mDeviceAddressModem.Value = (decimal)value;
+                    boxRelayAddressEth.Value = value;
+                    mDeviceAddressModem.Value = value;
                 }
                 else
                 {

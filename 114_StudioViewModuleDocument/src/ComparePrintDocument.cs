@@ -60,7 +60,7 @@ namespace Studio.View.Module.Document
             {
                 // PrintSelection false asks the view for all rows, true for the selection only;
                 // the finally block runs the base setup even when fetching or casting fails.
-                Data = (ICollection<DataGridViewRow>)mView.GetDataForPrint(PrintSelection == false);
+                Data = mView.GetDataForPrint(PrintSelection == false);
             }
             finally
             {

@@ -474,7 +474,7 @@ namespace Studio.View.Module.Document
                 {
                     foreach (RelatedFileType type in fileType.RelatedTypes)
                     {
-                        FileType fileWithEdictors = type.RelatedType as FileType;
+                        FileType fileWithEdictors = type.RelatedType;
                         if (fileWithEdictors != null)
                         {
                             //Find default external editor

@@ -510,7 +510,7 @@ namespace Studio.View.Module.Document
             }
 
             // Non-Courier files only support XLS import, so the format dialog is skipped for them.
-            if (((IProtocolType)fileProxy).ProtocolType != (int)DriverType.Courier)
+            if (fileProxy.ProtocolType != (int)DriverType.Courier)
             {
                 OnSettingsFileImportXls(fileProxy);
                 return;

@@ -327,7 +327,7 @@ namespace Studio.View.Module.Courier.Workers
                     case ISetting.tagDataType.TYPE_VIEW_COMBOBOX:
                         return this.CopyIndexValue(srcSetting, dstSetting);
                     default:
-                        base.ChangeMessage(string.Format("'{0}' {1}: '{2}'.", ((ISettingElement)srcSetting).Name.Trim(), LanguageResources.GetString("TypeNotSupported"), srcSetting.Type));
+                        base.ChangeMessage(string.Format("'{0}' {1}: '{2}'.", srcSetting.Name.Trim(), LanguageResources.GetString("TypeNotSupported"), srcSetting.Type));
                         break;
                 }
             }
@@ -393,7 +393,7 @@ namespace Studio.View.Module.Courier.Workers
                     Dnp3Point masterPoint = masterPoints.FirstOrDefault(x => x.Mpi == pointToCopy.Mpi);
                     if (masterPoint == null)
                     {
-                        base.ChangeMessage("'" + ((ISettingElement)srcSetting).Name.Trim() + "' '" + pointToCopy.Desc.Trim() + "' " +
+                        base.ChangeMessage("'" + srcSetting.Name.Trim() + "' '" + pointToCopy.Desc.Trim() + "' " +
                             LanguageResources.GetString("CellValueCouldNotBeSetTargetNotExist") + ".");
                         notAllMastersCopied = true;
                         continue;
@@ -404,7 +404,7 @@ namespace Studio.View.Module.Courier.Workers
                     Dnp3PointConfigured dnp3PointConfigured = dstDnpSetting.CreatePoint(masterPoint, -1);
                     if (dnp3PointConfigured == null)
                     {
-                        base.ChangeMessage("'" + ((ISettingElement)srcSetting).Name.Trim() + "' '" + pointToCopy.Desc.Trim() + "' " +
+                        base.ChangeMessage("'" + srcSetting.Name.Trim() + "' '" + pointToCopy.Desc.Trim() + "' " +
                             LanguageResources.GetString("ValuePointCouldNotBeCreatedForTarget") + ".");
                         this.mWarning = true;
                         continue;
@@ -454,7 +454,7 @@ namespace Studio.View.Module.Courier.Workers
                     if (!dstSetting.Value.Equals(newValue))
                     {
                         dstSetting.Value = newValue;
-                        base.ChangeMessage("'" + ((ISettingElement)srcSetting).Name.Trim() + "' " + LanguageResources.GetString("ValueReducedTo") + " '" + newValue + "'.", MessageBoxIcon.Exclamation);
+                        base.ChangeMessage("'" + srcSetting.Name.Trim() + "' " + LanguageResources.GetString("ValueReducedTo") + " '" + newValue + "'.", MessageBoxIcon.Exclamation);
                         this.mWarning = true;
                     }
                     return true;
@@ -502,7 +502,7 @@ namespace Studio.View.Module.Courier.Workers
                 if (string.IsNullOrEmpty(presentationValue))
                 {
                     //Source value was out of range of destination settings index range, cannot convert..
-                    base.ChangeMessage("'" + ((ISettingElement)srcSetting).Name.Trim() + "' '" + srcSetting.Value.Trim() + "' " +
+                    base.ChangeMessage("'" + srcSetting.Name.Trim() + "' '" + srcSetting.Value.Trim() + "' " +
                         LanguageResources.GetString("ValueOutOfTargetCellRange") + ".");
                     return false;
                 }

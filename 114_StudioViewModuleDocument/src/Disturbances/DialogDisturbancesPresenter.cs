@@ -181,7 +181,7 @@ namespace Studio.View.Module.Document.Disturbances
 
                 // Status is traced as binary padded to four digits, one digit per flag column,
                 // e.g. status 5 traces as 0b0101.
-                System.Diagnostics.Trace.WriteLine(String.Format("DR id: '{0}', title: '{1}', SOF: '0b{2}'.", dr.ID.ToString(), dr.Title, Convert.ToString((int)dr.Status, 2).PadLeft(4, '0')));
+                System.Diagnostics.Trace.WriteLine(String.Format("DR id: '{0}', title: '{1}', SOF: '0b{2}'.", dr.ID.ToString(), dr.Title, Convert.ToString(dr.Status, 2).PadLeft(4, '0')));
             }
 
             this.ViewInstance.UpdateView(lvi_collection);

@@ -268,7 +268,7 @@ namespace Studio.View.Module.Document.ReadoutDocument
             this.RowsCollection.Clear();
             // Count is taken before the loop; the progress maximum is this number even if the loop
             // breaks early on cancel.
-            double allS = (double)this.Presenter.ReadoutFileWrapper.AllSelectedSettingsSequence.Count;
+            double allS = this.Presenter.ReadoutFileWrapper.AllSelectedSettingsSequence.Count;
             Int32 i = 0;
             foreach (string adress in this.Presenter.ReadoutFileWrapper.AllSelectedSettingsSequence)
             {
@@ -621,7 +621,7 @@ namespace Studio.View.Module.Document.ReadoutDocument
 
         private void OnMeasurementsListKeyUp(object sender, KeyEventArgs e)
         {
-            Keys key = (Keys)e.KeyCode;
+            Keys key = e.KeyCode;
             switch (key)
             {
                 case Keys.Delete:

@@ -306,7 +306,7 @@ namespace Studio.View.Module.Document.SettingsDocumentMenus
             // Extract and Send are hidden inside a template device, while the template tagging
             // items are shown only there. A null parent device is treated as a non-template
             // device.
-            DataDevice device = ((IElementProxy)presenter.FileProxy).Data.GetFirstParentByType<DataDevice>();
+            DataDevice device = presenter.FileProxy.Data.GetFirstParentByType<DataDevice>();
             if (device != null)
             {
                 isTemplateDevice = device.IsTemplate;

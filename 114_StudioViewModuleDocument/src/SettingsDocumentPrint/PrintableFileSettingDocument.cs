@@ -351,8 +351,8 @@ namespace Studio.View.Module.Document.SettingsDocumentPrint
                         // MakeTransparent with no argument keys out the colour of the bitmap's
                         // lower-left pixel.
                         resultImage.MakeTransparent();
-                        Rectangle normalizedRect = new Rectangle(0, 0, (int)(80), (int)(80));
-                        e.GraphicsProxy.Graphics.DrawImage((Image)resultImage, normalizedRect);
+                        Rectangle normalizedRect = new Rectangle(0, 0, 80, 80);
+                        e.GraphicsProxy.Graphics.DrawImage(resultImage, normalizedRect);
                     }
                 }
             }

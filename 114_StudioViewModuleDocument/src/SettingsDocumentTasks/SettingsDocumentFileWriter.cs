@@ -23,7 +23,7 @@ namespace Studio.View.Module.Document.SettingsDocumentTasks
         protected void SaveData(ISettingsDocumentView viewInstance, AFileSetting fileWrapper, MarkAsNonModified markAsSaved)
         {
             // Display the data in read-only mode during saving
-            ((IDocumentView)viewInstance).SetViewState(false, LanguageResources.GetString("Saving"), false);
+            viewInstance.SetViewState(false, LanguageResources.GetString("Saving"), false);
 
             // Write the settings file
             SettingsDocumentWriteToFileWorker worker = new SettingsDocumentWriteToFileWorker(fileWrapper, viewInstance as SettingsDocument, markAsSaved);

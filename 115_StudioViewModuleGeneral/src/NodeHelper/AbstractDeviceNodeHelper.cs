@@ -51,9 +51,9 @@ namespace Studio.View.Module.General.NodeHelper
             if (proxy != null && IsCompatible(proxy.Data))
             {
                 var device = proxy.Data.GetFirstParentByType<DataDevice>();
-                if (device != null && DataFacade.Proxies.Contains(device as IElement))
+                if (device != null && DataFacade.Proxies.Contains(device))
                 {
-                    return (DataFacade.Proxies[device as IElement] as Studio.Data.Library.Device.IDeviceProxy).IsBridgeInitialized;
+                    return (DataFacade.Proxies[device] as Studio.Data.Library.Device.IDeviceProxy).IsBridgeInitialized;
                 }
             }
             return false;

@@ -110,9 +110,9 @@ namespace Studio.View.Module.General.NodeHelper
                 bool isAccessible = Studio.Security.Tools.IsElementAccessible(proxy.Data);
                 bool bridgeIsInitialized = false;
                 var device = proxy.Data.GetFirstParentByType<DataDevice>();
-                if (device != null && DataFacade.Proxies.Contains(device as IElement))
+                if (device != null && DataFacade.Proxies.Contains(device))
                 {
-                    bridgeIsInitialized = (DataFacade.Proxies[device as IElement] as Studio.Data.Library.Device.IDeviceProxy).IsModelSupported;
+                    bridgeIsInitialized = (DataFacade.Proxies[device] as Studio.Data.Library.Device.IDeviceProxy).IsModelSupported;
                 }
 
                 mAddNewFileTSB.Available = isAccessible & bridgeIsInitialized;

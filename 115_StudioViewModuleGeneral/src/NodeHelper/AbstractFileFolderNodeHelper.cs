@@ -59,9 +59,9 @@ namespace Studio.View.Module.General.NodeHelper
             if (proxy != null && IsCompatible(proxy.Data))
             {
                 var device = proxy.Data.GetFirstParentByType<DataDevice>();
-                if (device != null && DataFacade.Proxies.Contains(device as IElement))
+                if (device != null && DataFacade.Proxies.Contains(device))
                 {
-                    return (DataFacade.Proxies[device as IElement] as IDeviceProxy).IsBridgeInitialized;
+                    return (DataFacade.Proxies[device] as IDeviceProxy).IsBridgeInitialized;
                 }
             }
             return false;
@@ -208,7 +208,7 @@ namespace Studio.View.Module.General.NodeHelper
                     {
                         // This indexer is called without a Contains check, unlike
                         // IsBridgeInitialized.
-                        IDeviceProxy deviceProxy = DataFacade.Proxies[device as IElement] as IDeviceProxy;
+                        IDeviceProxy deviceProxy = DataFacade.Proxies[device] as IDeviceProxy;
                         if (deviceProxy != null)
                         {
                             // Both model and type support are needed; if no proxy is found, the

@@ -484,7 +484,7 @@ namespace Studio.View.Module.General.NodeHelper
                 string ext = Path.GetExtension(file.Path).ToLowerInvariant();
 
                 List<IFileEditor> editors = new List<IFileEditor>();
-                UpdateEditorsList(((IElementProxy<DataFile>)file).TypedData.ProtocolType, editors, ext);
+                UpdateEditorsList(file.TypedData.ProtocolType, editors, ext);
 
                 List<System.Windows.Forms.ToolStripMenuItem> internals = new List<System.Windows.Forms.ToolStripMenuItem>();
                 List<System.Windows.Forms.ToolStripMenuItem> externals1 = new List<System.Windows.Forms.ToolStripMenuItem>();
@@ -519,10 +519,10 @@ namespace Studio.View.Module.General.NodeHelper
 
                 // Related files only add entries for external editors, and their captions show the
                 // related file name in brackets.
-                foreach (string relatedPath in FilesManager.GetExistRelatedFiles(file.Path, ((IElementProxy<DataFile>)file).TypedData.ProtocolType))
+                foreach (string relatedPath in FilesManager.GetExistRelatedFiles(file.Path, file.TypedData.ProtocolType))
                 {
                     string relatedPathExt = Path.GetExtension(relatedPath).ToLowerInvariant();
-                    foreach (IFileEditor editor in FilesManager.SortEditors(FilesManager.Types.GetFileType(relatedPathExt, ((IElementProxy<DataFile>)file).TypedData.ProtocolType).RelatedEditors))
+                    foreach (IFileEditor editor in FilesManager.SortEditors(FilesManager.Types.GetFileType(relatedPathExt, file.TypedData.ProtocolType).RelatedEditors))
                     {
                         if (editor.IsExternal)
                         {

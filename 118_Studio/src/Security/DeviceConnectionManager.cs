@@ -248,7 +248,7 @@ namespace Studio.Security
         private DataConnection GetDataConnection(IDeviceProxy deviceProxy)
         {
             DataDevicePort defaultPort =
-                   ((IDeviceProxy)deviceProxy).TypedData.DefaultPort;
+                   deviceProxy.TypedData.DefaultPort;
 
             if (defaultPort == null)
                 return null;
@@ -370,7 +370,7 @@ namespace Studio.Security
 
             foreach (IDeviceProxy tempDeviceProxy in tempLoggedDevicelList)
             {
-                var tempLoggedDevice = ((IElementProxy)tempDeviceProxy).Data as DataDevice;
+                var tempLoggedDevice = tempDeviceProxy.Data as DataDevice;
                 foreach (var device in devices)
                 {
                     if (device.Serial == tempLoggedDevice.Serial)

@@ -110,7 +110,7 @@ namespace Studio.View.Module.Systems.Dialogs
 
                 // This assumes the root data implements IHostStorage; any other type throws
                 // InvalidCastException here.
-                element = ((IHostStorage)this.model.Root.Data.Data).Storage;
+                element = this.model.Root.Data.Data.Storage;
 
                 //get default storage path
                 string storagePath = FileUtilities.GetFileName(General.Utils.FileUtils.GetDefaultDirectory(), element.Name,

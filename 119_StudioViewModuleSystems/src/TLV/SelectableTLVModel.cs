@@ -60,7 +60,7 @@ namespace Studio.View.Module.Systems.TLV
                 return selectedElements;
 
             //drzewo zaznaczeń budowane jest na klonie drzewa, dzięki czemu nie zmieniamy oryginalnego drzewa
-            IElement root = (Root.Data.Data as IElement).DeepClone();
+            IElement root = Root.Data.Data.DeepClone();
             // Walks the node tree and the cloned element tree in step, pruning unchecked branches
             // from the clone and collecting selection roots.
             SelectElements(Root, root, true, selectedElements);
@@ -307,7 +307,7 @@ namespace Studio.View.Module.Systems.TLV
         /// </summary>
         public void ResetElementsActivity(SystemStructureLevelEnum? selectionLevel, TLVElement element)
         {
-            bool isActive = (!selectionLevel.HasValue) ? true : GetElementActivity((element.Data.Data as IElement), selectionLevel.Value);
+            bool isActive = (!selectionLevel.HasValue) ? true : GetElementActivity(element.Data.Data, selectionLevel.Value);
 
             if (element.Data.Data is DataDevice && !isActive)
                 element.IsSelected = System.Windows.Forms.CheckState.Unchecked;

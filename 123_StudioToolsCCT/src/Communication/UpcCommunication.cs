@@ -209,7 +209,7 @@ namespace Studio.Tools.CCT.Communication
 
                                 if (decodedData >= 3)
                                 {
-                                    Object xCyberCellRequest = new c32cs_std_read_cell("Read CS Ed 3 Type", IEDAddressAsByte, (int)0xF4);
+                                    Object xCyberCellRequest = new c32cs_std_read_cell("Read CS Ed 3 Type", IEDAddressAsByte, 0xF4);
                                     ((c32cs.Ic32cs_Request)xCyberCellRequest).Response += deviceCSEd3Type_Response;
                                     C32CsInstance.Add_request(ref xCyberCellRequest);
                                 }
@@ -464,7 +464,7 @@ namespace Studio.Tools.CCT.Communication
         {
             try
             {
-                ((c32cs.Ic32cs_Request)request).Response += new c32cs.Ic32cs_Request.ResponseEventHandler(request_Response);
+                request.Response += new c32cs.Ic32cs_Request.ResponseEventHandler(request_Response);
                 object requestObject = request;
                 C32CsInstance.Add_request(ref requestObject);
                 // Waits without a timeout, so if no response ever arrives, the calling thread
@@ -593,7 +593,7 @@ namespace Studio.Tools.CCT.Communication
             {
                 var request = new c32cs_Block_transfer_domain_supported(DOMAIN_SUPPORT_PROCEDURE_NAME,
                                                                         IEDAddressAsByte,
-                                                                        (UInt32)Convert.ToUInt16(DomainValue));
+                                                                        Convert.ToUInt16(DomainValue));
 
                 CallRequest(request);
             }

@@ -35,7 +35,7 @@ namespace Studio.View.Module.General.TLV.Elements
 			StorageProxy el = this.Data as StorageProxy;
 			if (el != null)
 			{
-				GenericElementProxy<DataStorage> storage = (GenericElementProxy<DataStorage>)el;
+				GenericElementProxy<DataStorage> storage = el;
 				// Loaded with security: black; loaded without: navy; not loaded: grey.
 				ForeColor = (el.Loaded) ? (storage.TypedData.SecurityEnabled) ? Color.Black : Color.Navy : Color.Gray;
 				NodeFont = (el.Loaded) ? BoldViewFont : DefaultViewFont;

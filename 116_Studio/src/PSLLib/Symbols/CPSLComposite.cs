@@ -557,8 +557,8 @@ namespace PSLLib.Symbols
                             {
                                 // The parent composite becomes the link target, and index now
                                 // refers to a port of that parent rather than of this composite.
-                                flipflopInput = parent as CPSLSymbolComponent;
-                                inputComponent = (compNode as CPSLSymbolComponent);
+                                flipflopInput = parent;
+                                inputComponent = compNode;
                                 break;
                             }
                         }

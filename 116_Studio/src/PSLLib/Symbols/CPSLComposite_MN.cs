@@ -23,7 +23,7 @@ namespace PSLLib.Symbols
             m_GatterType = GATE_TYPE.OR;
             m_status = SYMSTATUS.SYMSTATUS_ACTIVE
                 | SYMSTATUS.SYMSTATUS_UNINITIALIZED;
-            m_type = (IOSYMBOL)IOSYMBOL.IOSYMBOLID_MN;
+            m_type = IOSYMBOL.IOSYMBOLID_MN;
             Tag = this;
         }
         #region Overriden virtual functions

@@ -457,7 +457,7 @@ namespace PSLLib.Symbols
             return GetAllLinks().Any(x =>
             {
                 int isOrigin = x.Origin == this ? x.OriginAnchor : x.DestinationAnchor;
-                AnchorPoint currentPort = (AnchorPoint)AnchorPattern.Points[isOrigin];
+                AnchorPoint currentPort = AnchorPattern.Points[isOrigin];
                 return port == currentPort;
             });
         }

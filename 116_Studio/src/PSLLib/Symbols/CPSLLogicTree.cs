@@ -216,7 +216,7 @@ namespace PSLLib.Symbols
                     List<LOG_OPERAND> v1 = new List<LOG_OPERAND>();
                     // The interval end is exclusive, so the copy runs from the bracket opener up
                     // to and including its closer.
-                    for (int i2 = (int) (bracketTermsVec[i1].GetFirstIdx()); i2 < bracketTermsVec[i1].GetLastIdx(); ++i2)
+                    for (int i2 = bracketTermsVec[i1].GetFirstIdx(); i2 < bracketTermsVec[i1].GetLastIdx(); ++i2)
                     {
                         v1.Add(product[i2]);
                     }
@@ -235,7 +235,7 @@ namespace PSLLib.Symbols
                 if (usedPair.GetFirstIdx() != usedPair.GetLastIdx())
                 {
                     List<LOG_OPERAND> v1 = new List<LOG_OPERAND>();
-                    for (int i2 = (int) (usedPair.GetFirstIdx()); i2 < usedPair.GetLastIdx(); ++i2)
+                    for (int i2 = usedPair.GetFirstIdx(); i2 < usedPair.GetLastIdx(); ++i2)
                     {
                         v1.Add(product[i2]);
                     }
@@ -263,12 +263,12 @@ namespace PSLLib.Symbols
                 // later ones are removed.
                 for (int i = bracketTermsVec.Count() - 1; i >= 0; --i)
                 {
-                    product.RemoveRange((int) bracketTermsVec[i].GetFirstIdx(),
-                        (int) bracketTermsVec[i].GetLastIdx() - (int) bracketTermsVec[i].GetFirstIdx());
+                    product.RemoveRange(bracketTermsVec[i].GetFirstIdx(),
+                        bracketTermsVec[i].GetLastIdx() - bracketTermsVec[i].GetFirstIdx());
                 }
                 if (PairDist(usedPair) > 0)
                 {
-                    product.RemoveRange((int) (usedPair.GetFirstIdx()), (int) (usedPair.GetLastIdx() - usedPair.GetFirstIdx()));
+                    product.RemoveRange(usedPair.GetFirstIdx(), usedPair.GetLastIdx() - usedPair.GetFirstIdx());
                 }
             }
             // What is left of buf, terms that are neither factored nor bracketed, becomes direct
@@ -497,7 +497,7 @@ namespace PSLLib.Symbols
                 else
                 {
                     foreach (int k in UniqueIdx(buf, vecORBlocks[i].GetFirstIdx(),
-                                                 (int)(vecORBlocks[i].GetSize())))
+                                                 vecORBlocks[i].GetSize()))
                     {
                         tgt.Add(buf[k]);
                     }
@@ -524,7 +524,7 @@ namespace PSLLib.Symbols
             buf.Clear();
             for (int i = 0; i < vecORBlocks.Count(); ++i)
             {
-                for (int j = (int)vecORBlocks[i].GetFirstIdx(); j < vecORBlocks[i].GetLastIdx(); ++j)
+                for (int j = vecORBlocks[i].GetFirstIdx(); j < vecORBlocks[i].GetLastIdx(); ++j)
                 {
                     buf.Add(tgt[j]);
                 }
@@ -547,7 +547,7 @@ namespace PSLLib.Symbols
             using (IEnumerator<LOG_OPERAND> i = work.Distinct().ToList().GetEnumerator())
                 while (i.MoveNext())
                 {
-                    LOG_OPERAND lop = (LOG_OPERAND)(i.Current);
+                    LOG_OPERAND lop = i.Current;
                     int v2 = buf.FindIndex(s => s.value == lop.value);
                     res.Add(v2);
                 }
@@ -603,7 +603,7 @@ namespace PSLLib.Symbols
                 {
                     // The first call also sorts and normalises each block, so later set operations
                     // see ordered operands.
-                    AdjustBlock(list, (int)(opIntVec[i].GetFirstIdx()), (int)(opIntVec[i].GetLastIdx()), true);
+                    AdjustBlock(list, opIntVec[i].GetFirstIdx(), opIntVec[i].GetLastIdx(), true);
                 }
                 m_isSorted = true;
             }
@@ -682,7 +682,7 @@ namespace PSLLib.Symbols
                 }
                 // Removal goes from the last block to the first, so the indices of earlier blocks
                 // are still valid.
-                buf.RemoveRange((int)(opIntVec[i].GetFirstIdx()), (int)(opIntVec[i].GetLastIdx() - opIntVec[i].GetFirstIdx()));
+                buf.RemoveRange(opIntVec[i].GetFirstIdx(), opIntVec[i].GetLastIdx() - opIntVec[i].GetFirstIdx());
             }
             if (restVec.Count() > initSize)
             {
@@ -748,7 +748,7 @@ namespace PSLLib.Symbols
 
                             lhs.Remove(lv);
                             lhs.Remove(rv);
-                            List<LOG_OPERAND> prod = new List<LOG_OPERAND>((int)CPSLLogicTree.PairDist(lv));
+                            List<LOG_OPERAND> prod = new List<LOG_OPERAND>(CPSLLogicTree.PairDist(lv));
 
                             // res - rv 
                             prod = lv.GetBuffer().Except(rv.GetBuffer()).ToList();
@@ -781,10 +781,10 @@ namespace PSLLib.Symbols
                                         bklast = v.GetFirstIdx();
                                     }
 
-                                    bkidx = (int)(lhs[posArr[currIdx]].GetLastIdx());
+                                    bkidx = lhs[posArr[currIdx]].GetLastIdx();
                                     posArr.RemoveAt(currIdx);
                                     // remove those terms from buffer
-                                    buf.RemoveRange((int)(bklast), (int)((int)bkidx - (int)bklast));
+                                    buf.RemoveRange(bklast, bkidx - bklast);
                                 }
                                 break;
                             }
@@ -966,19 +966,19 @@ namespace PSLLib.Symbols
                 for (int j = 0; j < secondVec.Count(); ++j)
                 {
                     int saveSize = target.Count();
-                    for (int k = (int)(firstVec[i].GetFirstIdx()); k < firstVec[i].GetLastIdx(); ++k)
+                    for (int k = firstVec[i].GetFirstIdx(); k < firstVec[i].GetLastIdx(); ++k)
                     {
                         target.Add(src1[k]);
                     }
 
-                    for (int k = (int)(secondVec[j].GetFirstIdx()); k < secondVec[j].GetLastIdx(); ++k)
+                    for (int k = secondVec[j].GetFirstIdx(); k < secondVec[j].GetLastIdx(); ++k)
                     {
                         target.Add(src2[k]);
                     }
                     // The first operand taken from src2 is switched to AND so the two blocks read
                     // as one product. The src1 operands keep their OR start, so each pair begins a
                     // new term.
-                    target[saveSize + (int)PairDist(firstVec[i])].operation = AND;
+                    target[saveSize + PairDist(firstVec[i])].operation = AND;
                 }
             }
             tgt = target;
@@ -1119,10 +1119,10 @@ namespace PSLLib.Symbols
                 for (; factorIdx > startIdx && (list[factorIdx].operation & AND) > 0; factorIdx--) ;
 
                 // no single implicator e.g (a*b+c)
-                if (factorIdx < (int)(result[0].GetFirstIdx()))
+                if (factorIdx < result[0].GetFirstIdx())
                 {
                     restterm.SetFirstIdx(factorIdx);
-                    restterm.SetLastIdx((int)(result[0].GetFirstIdx()));
+                    restterm.SetLastIdx(result[0].GetFirstIdx());
                 }
             }
             return result.Count();
@@ -1158,7 +1158,7 @@ namespace PSLLib.Symbols
                 if (CheckOpFlag(o, OR)) sb.Append('+');
                 if (CheckOpFlag(o, AND)) sb.Append('*');
                 if (CheckOpFlag(o, BRACKET_OPEN)) sb.Append('(');
-                if (CheckValFlag(o, (uint)Common.INPUT_INVERT_FLAG))
+                if (CheckValFlag(o, Common.INPUT_INVERT_FLAG))
                     sb.Append(String.Format("!{0:X}", o.value & ~Common.INPUT_INVERT_FLAG));
                 else
                     sb.Append(String.Format("{0:X}", o.value));

@@ -42,7 +42,7 @@ namespace PSLLib.Symbols {
             // Routing stays paused while the group and its parts are added, and is resumed before
             // the completeness check.
             this.mDiag.SuspendLinkRouter();
-            this.mDiag.Nodes.Add((DiagramNode)composite);
+            this.mDiag.Nodes.Add(composite);
             composite.CreateRelatedComponents(setting, ref pExtSet, editMode);
             SYMSTATUS symstatus = SYMSTATUS.SYMSTATUS_DEFINED | SYMSTATUS.SYMSTATUS_INCLUSTER | SYMSTATUS.SYMSTATUS_ACTIVE;
             if (!setting.IsEditable)
@@ -79,7 +79,7 @@ namespace PSLLib.Symbols {
             PointF pointF1 = new PointF((float)((double)location.X - (double)rectangleF.Left), (float)((double)location.Y - (double)rectangleF.Top));
             for (int index = 0; index < cSet.Count; ++index) {
                 PointF pointF2 = pointF1;
-                ((DiagramItem)cSet[index]).Move((double)((DiagramItem)cSet[index]).GetBounds().Left + (double)pointF2.X, (double)((DiagramItem)cSet[index]).GetBounds().Top + (double)pointF2.Y);
+                cSet[index].Move((double)cSet[index].GetBounds().Left + (double)pointF2.X, (double)cSet[index].GetBounds().Top + (double)pointF2.Y);
             }
         }
 
@@ -102,14 +102,14 @@ namespace PSLLib.Symbols {
                 if (tag.ValueByIndex.Count<int>() == 0) {
                     CPSLSymbolComponent inputComponent = cpslComposite1N.GetInputComponent(0);
                     CPSLSymbolComponent outputSymbol = cpslComposite1N.GetOutputSymbol();
-                    this.mDiag.Nodes.Remove((DiagramNode)pComp);
+                    this.mDiag.Nodes.Remove(pComp);
                     if (inputComponent != null) {
                         CPSLSymbol cpslSymbol = inputComponent as CPSLSymbol;
                         if (cpslSymbol == null || !cpslSymbol.IsFlipFlopSymbol)
-                            this.mDiag.Nodes.Remove((DiagramNode)inputComponent);
+                            this.mDiag.Nodes.Remove(inputComponent);
                     }
                     if (outputSymbol != null && outputSymbol.GetAddress() == pComp.GetAddress())
-                        this.mDiag.Nodes.Remove((DiagramNode)outputSymbol);
+                        this.mDiag.Nodes.Remove(outputSymbol);
                 }
                 else {
                     CPSLSymbol cpslSymbol;
@@ -130,7 +130,7 @@ namespace PSLLib.Symbols {
                         cpslSymbol.UpdateSymbol(tag.ValueByIndex[0], item);
                     }
                     else {
-                        this.mDiag.Nodes.Remove((DiagramNode)cpslSymbol);
+                        this.mDiag.Nodes.Remove(cpslSymbol);
                     }
                 }
                 cpslComposite1N.CheckCompleteComposite();

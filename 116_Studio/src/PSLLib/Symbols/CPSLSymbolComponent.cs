@@ -310,7 +310,7 @@ namespace PSLLib.Symbols
         protected DiagramNode GetChild(Int32 idx)
         {
             if (idx < 0 || idx >= GetChildCount()) return null;
-            return Container.Children[idx] as DiagramNode;
+            return Container.Children[idx];
         }
         //! Get component that's dependent on a connection (foreign component).
         public CODComponent GetDependentPortOnConnection(CODConnection pConnection)

@@ -323,7 +323,7 @@ namespace Studio.View.Panel.Startup.Panels.VS2010
             catch (Exception ex)
             {
                 // A failure to start Explorer is reported to the user instead of being propagated.
-                MessageBox.Show(ServicesManager.Get<IApplicationController>().GetActiveForm() as Form, ex.Message, @"Error", MessageBoxButtons.OK, MessageBoxIcon.Error);
+                MessageBox.Show(ServicesManager.Get<IApplicationController>().GetActiveForm(), ex.Message, @"Error", MessageBoxButtons.OK, MessageBoxIcon.Error);
             } 
             finally
             {

@@ -45,7 +45,7 @@ namespace Studio.View.Panel.Startup.Panels.VS2010
 
         private void OnRunTool(object sender, EventArgs e)
         {
-            MessageBox.Show(ServicesManager.Get<IApplicationController>().GetActiveForm() as Form, "TODO: starting tool...", "FennoZa S1 V3 TODO");
+            MessageBox.Show(ServicesManager.Get<IApplicationController>().GetActiveForm(), "TODO: starting tool...", "FennoZa S1 V3 TODO");
         }
 
         #region IPage Members

@@ -294,7 +294,7 @@ namespace Studio.View.Module.IEC61850
         {
             // Only the first element of the main container is searched for devices; this throws if
             // that container has no elements.
-            var containerElement = ((AbstractElement)DataFacade.MainContainer.Container).Elements[0];
+            var containerElement = DataFacade.MainContainer.Container.Elements[0];
             // Returns true at the first device whose model id equals any model number the IED
             // supports. With no devices, or no supported model numbers, the result is false.
             foreach (var device in DataFacade.GetDevices(containerElement))

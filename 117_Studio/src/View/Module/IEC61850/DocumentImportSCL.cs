@@ -802,7 +802,7 @@ namespace Studio.View.Module.IEC61850
             {
                 if (frmViewSCLFile.LoadFile())
                 {
-                    frmViewSCLFile.ShowDialog((IWin32Window)this);
+                    frmViewSCLFile.ShowDialog(this);
                 }
             }
         }

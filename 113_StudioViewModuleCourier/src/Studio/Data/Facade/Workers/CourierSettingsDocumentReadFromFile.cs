@@ -68,7 +68,7 @@ namespace Studio.Data.Facade.Workers
             {
                 if (mSettingsFileValidator.Check(ref mWorkStatus))
                 {
-                    res = ((AFileIO)FileSetting).Read();
+                    res = FileSetting.Read();
                     if (res != (int)AFileIO.tagError.ERR_OK)
                     {
                         // A read result of 10 is reported as an aborted operation rather than an
@@ -143,7 +143,7 @@ namespace Studio.Data.Facade.Workers
             
             mViewInstance.SetViewState(mWorkerStatus == 0, mWorkerMessage, true);
             if (mCloseForm)
-                ((Form)mViewInstance).Close();
+                mViewInstance.Close();
             
             // The progress binding is released only after the view has been updated or closed.
             BindSettingsFileWithProgress(false);

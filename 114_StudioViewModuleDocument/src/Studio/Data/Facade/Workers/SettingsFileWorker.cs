@@ -295,7 +295,7 @@ namespace Studio.Data.Facade.Workers
                 // for the view.
                 if (ConnectionProxy != null && ConnectionProxy.IsModemConnection)
                 {
-                    DataFacade.RefreshElement(ConnectionProxy as IElementProxy);
+                    DataFacade.RefreshElement(ConnectionProxy);
                 }
 
                 base.OnDoWork(e);

@@ -126,7 +126,7 @@ namespace Studio.Data.Facade.Workers
             {
                 // Builds a "device\DisturbanceRecords\title" label. mDevice must be a
                 // Model.AbstractElement, or the cast yields null and this throws.
-                deviceInfo = string.Format( "{0}\\{1}\\{2}", (mDevice as Model.AbstractElement).Name, LanguageResources.GetString( "DisturbanceRecords" ), context.Title );
+                deviceInfo = string.Format( "{0}\\{1}\\{2}", mDevice.Name, LanguageResources.GetString( "DisturbanceRecords" ), context.Title );
             }
 
             // The dialog is modal. The comment is applied only when the user confirms, and the

@@ -77,45 +77,45 @@ namespace Studio.Data.Facade.Workers
                                 case "type":
                                     // Int32.Parse throws on a non-numeric value, and the exception
                                     // leaves this method uncaught.
-                                    symbol.type = Int32.Parse((string)val);
+                                    symbol.type = Int32.Parse(val);
                                     break;
                                 case "id":
-                                    symbol.id = Int32.Parse((string)val);
+                                    symbol.id = Int32.Parse(val);
                                     break;
                                 case "address":
-                                    symbol.address = (string)val;
+                                    symbol.address = val;
                                     break;
                                 case "x":
-                                    symbol.x = Int32.Parse((string)val);
+                                    symbol.x = Int32.Parse(val);
                                     break;
                                 case "y":
-                                    symbol.y = Int32.Parse((string)val);
+                                    symbol.y = Int32.Parse(val);
                                     break;
                                 case "h":
-                                    symbol.height = Int32.Parse((string)val);
+                                    symbol.height = Int32.Parse(val);
                                     break;
                                 case "w":
-                                    symbol.width = Int32.Parse((string)val);
+                                    symbol.width = Int32.Parse(val);
                                     break;
                                 case "txt":
-                                    symbol.text = (string)val;
+                                    symbol.text = val;
                                     break;
                                 case "inputs":
-                                    symbol.inputs = Int32.Parse((string)val);
+                                    symbol.inputs = Int32.Parse(val);
                                     break;
                                 case "status":
-                                    symbol.status = Int32.Parse((string)val);
+                                    symbol.status = Int32.Parse(val);
                                     break;
                                 case "index":
-                                    symbol.index = Int32.Parse((string)val);
+                                    symbol.index = Int32.Parse(val);
                                     break;
                                 case "inverted":
                                     // Any positive number counts as inverted; zero or a negative
                                     // number does not.
-                                    symbol.inverted = Int32.Parse((string)val) > 0;
+                                    symbol.inverted = Int32.Parse(val) > 0;
                                     break;
                                 case "link":
-                                    String[] values = ((string)val).Split(';');
+                                    String[] values = val.Split(';');
                                     // A link value needs exactly four ';'-separated parts, for
                                     // example "3;0;7;1" gives source 3 port 0 and destination 7
                                     // port 1. Any other count is skipped silently.

@@ -141,13 +141,13 @@ namespace Studio.View.Module.IEC103
 		{
 			// This guard runs before the Elements[0] lookups below, so an empty container never
 			// causes an out-of-range access.
-			if (((AbstractElement)base.DataFacade.MainContainer.Container).Elements.Count <= 0)
+			if (base.DataFacade.MainContainer.Container.Elements.Count <= 0)
 			{
 				return null;
 			}
-			if (base.DataFacade.Proxies.Contains(((AbstractElement)base.DataFacade.MainContainer.Container).Elements[0]))
+			if (base.DataFacade.Proxies.Contains(base.DataFacade.MainContainer.Container.Elements[0]))
 			{
-				return base.DataFacade.Proxies[((AbstractElement)base.DataFacade.MainContainer.Container).Elements[0]] as StorageProxy;
+				return base.DataFacade.Proxies[base.DataFacade.MainContainer.Container.Elements[0]] as StorageProxy;
 			}
 			return null;
 		}

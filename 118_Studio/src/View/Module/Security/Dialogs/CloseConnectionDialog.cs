@@ -104,7 +104,7 @@ namespace Studio.View.Module.Security.Dialogs
 				{
 					// Each result goes to the panel whose DeviceProxy equals the result's proxy by
 					// Equals; results with no matching panel are ignored.
-					if (!(control as Control is DevicePanel devicePanel) || !((object)devicePanel.DeviceProxy).Equals((object)dataDeviceInfo.DeviceProxy))
+					if (!(control as Control is DevicePanel devicePanel) || !devicePanel.DeviceProxy.Equals(dataDeviceInfo.DeviceProxy))
 					{
 						continue;
 					}

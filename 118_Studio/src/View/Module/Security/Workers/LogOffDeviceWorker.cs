@@ -198,7 +198,7 @@ namespace Studio.View.Module.Security.Workers
 			if (ErrorListWrapper != null)
 			{
 				ErrorListWrapper.FillErrorList();
-				errorFromDriver.AddRange(((List<String>)ErrorListWrapper.Errors).ToArray());
+				errorFromDriver.AddRange(ErrorListWrapper.Errors.ToArray());
 				// Reset so that a device without a connection does not reuse the previous device's
 				// error wrapper.
 				ErrorListWrapper = null;

@@ -72,7 +72,7 @@ namespace Studio.View.Module.Document.SettingsDocumentMenus
             }
 
 
-            List<TreeNodeAdv> nodes = new List<TreeNodeAdv>(((TreeListView)treeListView).SelectedNodes);
+            List<TreeNodeAdv> nodes = new List<TreeNodeAdv>(treeListView.SelectedNodes);
 
             bool selected = nodes.Count > 0;
             bool enabled = false;

@@ -197,7 +197,7 @@ namespace Studio.View.Module.IEC103.Dialogs
             {
                 return;
             }
-            DataModelStruct dms = (DataModelStruct)dmStruct;
+            DataModelStruct dms = dmStruct;
             string sDataModelName = AIec103File.GetDataModelFullName(dms.type, dms.model, dms.lang);
             if (!String.IsNullOrEmpty(sDataModelName))
             {

@@ -106,7 +106,7 @@ namespace Studio.View.Module.IEC103.Workers
                     iSuccessFilesCount++;
                     // The new print file is added under the nearest DataFileFolder ancestor.
                     // Without one the whole run ends here and no final status is set.
-                    var parent = ((AbstractElement)dataFile).GetFirstParentByType<DataFileFolder>();
+                    var parent = dataFile.GetFirstParentByType<DataFileFolder>();
 
                     if (parent == null)
                     {

@@ -123,12 +123,12 @@ namespace Studio.View.Module.IEC103.Dialogs.ManageStation
             }
 
             StringBuilder stringBuilder = new StringBuilder();
-            stringBuilder.AppendLine((string)((IResourceManager)global::Melrovex.Globalization.LanguageResources.Manager).GetString("SomeStationsHaveBeenDeselected"));
-            stringBuilder.AppendLine((string)((IResourceManager)global::Melrovex.Globalization.LanguageResources.Manager).GetString("DoYouWishToRemoveElementsAttached"));
-            stringBuilder.AppendLine((string)((IResourceManager)global::Melrovex.Globalization.LanguageResources.Manager).GetString("IfYouSelectNoStationWillBeGrayedOutNoFilesDeleted"));
+            stringBuilder.AppendLine(global::Melrovex.Globalization.LanguageResources.Manager.GetString("SomeStationsHaveBeenDeselected"));
+            stringBuilder.AppendLine(global::Melrovex.Globalization.LanguageResources.Manager.GetString("DoYouWishToRemoveElementsAttached"));
+            stringBuilder.AppendLine(global::Melrovex.Globalization.LanguageResources.Manager.GetString("IfYouSelectNoStationWillBeGrayedOutNoFilesDeleted"));
 
             // Yes sets notPresent, No keeps the row disabled, and Cancel or closing aborts the OK.
-            var dialogResult = MessageBox.Show(stringBuilder.ToString(), (string)((IResourceManager)global::Melrovex.Globalization.LanguageResources.Manager).GetString("Delete"), MessageBoxButtons.YesNoCancel, MessageBoxIcon.Exclamation);
+            var dialogResult = MessageBox.Show(stringBuilder.ToString(), global::Melrovex.Globalization.LanguageResources.Manager.GetString("Delete"), MessageBoxButtons.YesNoCancel, MessageBoxIcon.Exclamation);
 
             switch (dialogResult)
             {

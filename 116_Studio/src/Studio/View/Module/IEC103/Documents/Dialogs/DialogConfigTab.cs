@@ -62,7 +62,7 @@ namespace Studio.View.Module.IEC103.Documents.Dialogs
 			{
 				// SelectedIndexes holds the item's Idx and indexes the unsorted list, not the row
 				// position in the possibly sorted grid.
-				LogicItem logicItem = (LogicItem)mListPossibleConfigurationsNotSorted[SelectedIndexes[0]];
+				LogicItem logicItem = mListPossibleConfigurationsNotSorted[SelectedIndexes[0]];
 				mTextBoxSelection.Text = logicItem.ToString();
 			}
 			else
@@ -196,7 +196,7 @@ namespace Studio.View.Module.IEC103.Documents.Dialogs
 		{
 			this.mTextBoxSelection = new TextBox();
 			this.SuspendLayout();
-			((Control)this.mPanelMain).Size = new System.Drawing.Size(719, 295);
+			this.mPanelMain.Size = new System.Drawing.Size(719, 295);
 			this.mPanelTop.Size = new System.Drawing.Size(719, 50);
 			// 
 			// mTextBoxSelection
@@ -214,7 +214,7 @@ namespace Studio.View.Module.IEC103.Documents.Dialogs
 			this.ClientSize = new System.Drawing.Size(719, 375);
 			this.Name = "DialogConfigTab";
 			this.ResumeLayout(false);
-			((DataGridView)this.mListBoxPossibleConfig).MultiSelect = false;
+			this.mListBoxPossibleConfig.MultiSelect = false;
 		}
 	}
 }

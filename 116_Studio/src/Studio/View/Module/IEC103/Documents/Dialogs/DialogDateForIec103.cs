@@ -62,7 +62,7 @@ namespace Studio.View.Module.IEC103.Documents.Dialogs
 				// MinDateTime is set before parsing so the conversion uses the picker's lower
 				// bound.
 				Iec103Utilities.MinDateTime = dateTimePicker.MinDate;
-				dateTimePicker.Value = (DateTime)Iec103Utilities.Iec103StringDateToDotNETDataTime(value);
+				dateTimePicker.Value = Iec103Utilities.Iec103StringDateToDotNETDataTime(value);
 			}
 		}
 
@@ -77,12 +77,12 @@ namespace Studio.View.Module.IEC103.Documents.Dialogs
 
 		private void InitializeComponent()
 		{
-			((Control)this.mPanelMain).SuspendLayout();
+			this.mPanelMain.SuspendLayout();
 			this.SuspendLayout();
 			// 
 			// mPanelMain
 			// 
-			((Control)this.mPanelMain).Size = new System.Drawing.Size(394, 128);
+			this.mPanelMain.Size = new System.Drawing.Size(394, 128);
 			// 
 			// DialogDateForIec103
 			// 
@@ -91,7 +91,7 @@ namespace Studio.View.Module.IEC103.Documents.Dialogs
 			this.ClientSize = new System.Drawing.Size(394, 208);
 			this.Name = "DialogDateForIec103";
 			this.Text = "DialogDateForIec103";
-			((Control)this.mPanelMain).ResumeLayout(false);
+			this.mPanelMain.ResumeLayout(false);
 			this.ResumeLayout(false);
 		}
 	}

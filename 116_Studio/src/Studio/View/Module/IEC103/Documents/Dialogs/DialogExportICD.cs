@@ -84,14 +84,14 @@ namespace Studio.View.Module.IEC103.Documents.Dialogs
 			this.mTableLayoutPanel = new TableLayoutPanel();
 			this.mComboBoxModelsICD = new ComboBox();
 			this.mCBConfig = new CheckBox();
-			((Control)this.mPanelMain).SuspendLayout();
+			this.mPanelMain.SuspendLayout();
 			this.mTableLayoutPanel.SuspendLayout();
 			this.SuspendLayout();
 			// 
 			// mPanelMain
 			// 
-			((Control)this.mPanelMain).Controls.Add(this.mTableLayoutPanel);
-			((Control)this.mPanelMain).Size = new System.Drawing.Size(394, 173);
+			this.mPanelMain.Controls.Add(this.mTableLayoutPanel);
+			this.mPanelMain.Size = new System.Drawing.Size(394, 173);
 			// 
 			// mTableLayoutPanel
 			// 
@@ -139,7 +139,7 @@ namespace Studio.View.Module.IEC103.Documents.Dialogs
 			this.AutoScaleDimensions = new System.Drawing.SizeF(6F, 15F);
 			this.ClientSize = new System.Drawing.Size(394, 253);
 			this.Name = "DialogExportICD";
-			((Control)this.mPanelMain).ResumeLayout(false);
+			this.mPanelMain.ResumeLayout(false);
 			this.mTableLayoutPanel.ResumeLayout(false);
 			this.mTableLayoutPanel.PerformLayout();
 			this.ResumeLayout(false);

@@ -453,7 +453,7 @@ namespace Studio.View.Module.IEC103.Documents.MenuText
         /// <returns>True, if the Menu Text document file is changed.</returns>
         private bool ChangeOpenedFile()
         {
-            var clonedFile = ((ICloneable)FileProxy.Data).Clone() as DataFile;
+            var clonedFile = FileProxy.Data.Clone() as DataFile;
 
             if (clonedFile == null)
             {
