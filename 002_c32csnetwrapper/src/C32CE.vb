@@ -132,6 +132,8 @@ Public Class ceStdValue
                     Encoded_value(DATA_OFFSET + iChar) = Asc(cCharString(iChar))
                 End If
             Next iChar
+        Catch ex As OverflowException
+            Throw
         Catch ex As Exception
 
         End Try
@@ -381,7 +383,7 @@ Public Class ceDateTime
         Courier_data_and_time(3) = (Local_time >> 8) And &HFF
         Courier_data_and_time(4) = (The_date.Minute And &H3F)
         Courier_data_and_time(5) = (The_date.Hour And &H1F) Or Result_hour_DST
-        Courier_data_and_time(6) = (The_date.Day And &H1F) Or (The_date.DayOfWeek And &HD0)
+        Courier_data_and_time(6) = (The_date.Day And &H1F) Or ((CInt(The_date.DayOfWeek) << 5) And &HE0)
         Courier_data_and_time(7) = (The_date.Month And &HF)
         ' The year is stored as an offset from 2000 in one byte.
         Courier_data_and_time(8) = ((The_date.Year - 2000) And &HFF)
@@ -401,7 +403,7 @@ Public Class ceDateTime
         Courier_data_and_time(3) = (Local_time >> 8) And &HFF
         Courier_data_and_time(4) = (The_date.Minute And &H3F)
         Courier_data_and_time(5) = (The_date.Hour And &H1F)
-        Courier_data_and_time(6) = (The_date.Day And &H1F) Or (The_date.DayOfWeek And &HD0)
+        Courier_data_and_time(6) = (The_date.Day And &H1F) Or ((CInt(The_date.DayOfWeek) << 5) And &HE0)
         Courier_data_and_time(7) = (The_date.Month And &HF)
         Courier_data_and_time(8) = ((The_date.Year - 2000) And &HFF)
 
