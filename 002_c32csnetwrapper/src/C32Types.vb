@@ -389,7 +389,7 @@ Public Class cdStdValue
         Dim Decoded_Values As New ArrayList
 
         'Decode milliseconds and seconds, minutes, hours, day, month
-        ms_min_hr_dy_mnth(3) = ((Courier_value(3) << 8)) + ((Courier_value(2)))
+        ms_min_hr_dy_mnth(3) = ((CInt(Courier_value(3)) << 8)) + ((Courier_value(2)))
         ' For values up to 999 plain integer division also gives 0, so the IIf does not change
         ' the result.
         ms_min_hr_dy_mnth(2) = IIf(ms_min_hr_dy_mnth(3) > 999, ms_min_hr_dy_mnth(3) \ 1000, 0)
