@@ -403,15 +403,15 @@ Public MustInherit Class c32cs_records
             If TypeOf (Value) Is Double Then
                 ' Convert double to a character string.
                 Dim cChar_value() As [Char] = ("A" & DirectCast(Value, Double).ToString("0.00000000000000")).Trim("0"c).Trim("A"c).ToCharArray()
-                ' Scan through character string until the first non-digit is found
-                ' and replace it with the decimal point.
+                ' Scan through character string until the first non-digit other than a
+                ' minus sign is found and replace it with the decimal point.
                 Dim lLoop As Integer
                 ' The "A" prefix stops Trim("0"c) from removing the leading zero, and is then
                 ' trimmed itself. The first non-digit, the culture's decimal separator, is
                 ' replaced by ".". Example: 0.25 gives "0.25000000000000", trimmed to "0.25",
                 ' while 5.0 gives "5.".
                 For lLoop = 0 To cChar_value.Length - 1
-                    If Char.IsDigit(cChar_value(lLoop)) = False Then
+                    If Char.IsDigit(cChar_value(lLoop)) = False AndAlso cChar_value(lLoop) <> "-"c Then
                         cChar_value(lLoop) = ("."c)
                         Exit For
                     End If
