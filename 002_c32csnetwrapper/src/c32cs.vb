@@ -351,11 +351,17 @@ Public Class c32cs
                         request = CType(mCurrent_req, Ic32cs_Request)
                         request.Execute(mEngine)
 
-                        ' A reconfiguration during Execute has already cleared the list, so
-                        ' RemoveAt(0) would fail. The request is then neither removed nor counted.
-                        If Not mConfiguring Then
+                        ' A reconfiguration during Execute has already cleared the list, and new
+                        ' entries may follow it. The request is then neither removed nor counted.
+                        Dim removed As Boolean = False
+                        SyncLock mRequests
+                            If mRequests.Count > 0 AndAlso mRequests.Item(0) Is mCurrent_req Then
+                                mRequests.RemoveAt(0)
+                                removed = True
+                            End If
+                        End SyncLock
+                        If removed Then
 
-                            mRequests.RemoveAt(0)
                             mCurrent_req = Nothing
                             Process_statistics(0, 0, 1, 0)
 
@@ -365,10 +371,16 @@ Public Class c32cs
 
                         ' The list may have been cleared meanwhile. Only a request still at the
                         ' head is logged, dropped and counted as failed.
-                        If mRequests.Count > 0 Then
+                        Dim dropped As Boolean = False
+                        SyncLock mRequests
+                            If mRequests.Count > 0 AndAlso mRequests.Item(0) Is mCurrent_req Then
+                                mRequests.RemoveAt(0)
+                                dropped = True
+                            End If
+                        End SyncLock
+                        If dropped Then
 
-                            RaiseEvent Log_message(mName, "Req. Name: " & CType(mRequests.Item(0), Ic32cs_Request).Name & vbNewLine & "Raised Exception: " & ex.Message, True)
-                            mRequests.RemoveAt(0)
+                            RaiseEvent Log_message(mName, "Req. Name: " & CType(mCurrent_req, Ic32cs_Request).Name & vbNewLine & "Raised Exception: " & ex.Message, True)
                             mCurrent_req = Nothing
                             Process_statistics(0, 0, 0, 1)
 
@@ -408,10 +420,13 @@ Public Class c32cs
         End If
         mBusy = True
         AddHandler Request.Response, AddressOf Request_Handler_Response
-        Request.Execute(mEngine)
-        RemoveHandler Request.Response, AddressOf Request_Handler_Response
+        Try
+            Request.Execute(mEngine)
+        Finally
+            RemoveHandler Request.Response, AddressOf Request_Handler_Response
+            mBusy = False
+        End Try
         AdditionalReturnData = m_RespData.Clone
-        mBusy = False
         Return m_RespResult
     End Function
 
@@ -434,7 +449,9 @@ Public Class c32cs
 
         If mRunning Then
 
-            mRequests.Add(pOwner)
+            SyncLock mRequests
+                mRequests.Add(pOwner)
+            End SyncLock
             Process_statistics(1, 0, 0, 0)
             mNew_msg_evt.Set()
 
@@ -564,10 +581,12 @@ Public Class c32cs
 
     Private Sub Process_statistics(Optional ByVal Increment_queued As Long = 0, Optional ByVal Increment_aborted As Long = 0, Optional ByVal Increment_processed As Long = 0, Optional ByVal Increment_failed As Long = 0)
 
-        mStats.Messages_queued += Increment_queued
-        mStats.Messages_aborted += Increment_aborted
-        mStats.Messages_processed += Increment_processed
-        mStats.Messages_failed += Increment_failed
+        SyncLock mRequests
+            mStats.Messages_queued += Increment_queued
+            mStats.Messages_aborted += Increment_aborted
+            mStats.Messages_processed += Increment_processed
+            mStats.Messages_failed += Increment_failed
+        End SyncLock
 
         ' The event is raised on the calling thread: the worker for execution results, the caller
         ' for Add_request and Abort_request. UI handlers must marshal to their own thread.
@@ -581,23 +600,25 @@ Public Class c32cs
         ' here are not counted as aborted.
         mConfiguring = True
 
-        mRequests.Clear()
+        Try
+            mRequests.Clear()
 
-        mBusy_hold_off = Busy_hold_off
-        mBusy_count = Busy_count
-        mReset_resp_tm = Reset_resp_tm
-        mResponse_tm = Response_tm
-        mTry_count = Try_count
-        mTx_delay_tm = Tx_delay_tm
-        mGlobal_tx_tm = Global_tx_tm
+            mBusy_hold_off = Busy_hold_off
+            mBusy_count = Busy_count
+            mReset_resp_tm = Reset_resp_tm
+            mResponse_tm = Response_tm
+            mTry_count = Try_count
+            mTx_delay_tm = Tx_delay_tm
+            mGlobal_tx_tm = Global_tx_tm
 
-        If mEngine.SetTransactionManagementValues(mBusy_hold_off, mBusy_count, mReset_resp_tm, mResponse_tm, mTry_count, mTx_delay_tm, mGlobal_tx_tm) <> 0 Then
+            If mEngine.SetTransactionManagementValues(mBusy_hold_off, mBusy_count, mReset_resp_tm, mResponse_tm, mTry_count, mTx_delay_tm, mGlobal_tx_tm) <> 0 Then
 
-            Throw New Exception("C32CS Instance '" & mName & "' Failed to set transaction values...")
+                Throw New Exception("C32CS Instance '" & mName & "' Failed to set transaction values...")
 
-        End If
-
-        mConfiguring = False
+            End If
+        Finally
+            mConfiguring = False
+        End Try
 
     End Sub
 
@@ -608,14 +629,20 @@ Public Class c32cs
 
         mConfiguring = True
 
-        mRequests.Clear()
-        ' Configure_Ethernet is always called with auto-open True, so the port reopens at once,
-        ' and mSuspend is left unchanged.
-        mEngine.CloseComms()
+        Try
+            mRequests.Clear()
+            ' The worker finishes its current request before the port closes.
+            Do While mTaskBased AndAlso mBusy AndAlso Thread.CurrentThread IsNot mTask
+                Thread.Sleep(1)
+            Loop
+            ' Configure_Ethernet is always called with auto-open True, so the port reopens at once,
+            ' and mSuspend is left unchanged.
+            mEngine.CloseComms()
 
-        Configure_Ethernet(pRPC_Tunnelling_dll, pIP_Address, pBay_address, pDevice_address, True)
-
-        mConfiguring = False
+            Configure_Ethernet(pRPC_Tunnelling_dll, pIP_Address, pBay_address, pDevice_address, True)
+        Finally
+            mConfiguring = False
+        End Try
 
     End Sub
 
@@ -627,14 +654,20 @@ Public Class c32cs
 
         mConfiguring = True
 
-        mRequests.Clear()
-        ' Configure_Serial is always called with auto-open True, so the port reopens at once, and
-        ' mSuspend is left unchanged.
-        mEngine.CloseComms()
+        Try
+            mRequests.Clear()
+            ' The worker finishes its current request before the port closes.
+            Do While mTaskBased AndAlso mBusy AndAlso Thread.CurrentThread IsNot mTask
+                Thread.Sleep(1)
+            Loop
+            ' Configure_Serial is always called with auto-open True, so the port reopens at once, and
+            ' mSuspend is left unchanged.
+            mEngine.CloseComms()
 
-        Configure_Serial(pComm_port, pBaud_rate, pParity, pData_bits, pStop_bits, True)
-
-        mConfiguring = False
+            Configure_Serial(pComm_port, pBaud_rate, pParity, pData_bits, pStop_bits, True)
+        Finally
+            mConfiguring = False
+        End Try
 
     End Sub
 
