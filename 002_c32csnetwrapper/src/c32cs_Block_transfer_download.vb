@@ -386,6 +386,9 @@ Public Class c32cs_Block_transfer_download
         End Try
 
         ' Check preamble is correct
+        If file_contents.Length < 37 Then
+            Return False
+        End If
         If Ascii_encoding.GetString(file_contents, 0, 12) <> "APP: Courier" Then
             Return False
         End If
@@ -420,6 +423,9 @@ Public Class c32cs_Block_transfer_download
         Dim files_data As Integer
         carriage_return += 1    ' point to the EOF instead of the header carriage return
         files_data = file_contents.GetUpperBound(0) - carriage_return
+        If files_data < -1 Then
+            Return False
+        End If
         ReDim mFile_data(files_data)
         For loop_data = 0 To files_data
             ' Here we don't copy the header & footer data
@@ -444,7 +450,7 @@ Public Class c32cs_Block_transfer_download
     ' Extracts the binary domain and sub-domain from the header and returns with them
     ' in the referenced parameters.  Returns with true for success; otherwise false.
     Private Function Extract_domains_from_header(ByVal Header As String, ByRef Domain As UInt32, ByRef Sub_domain As UInt32) As Boolean
-        Dim Domain_string As String = Text.RegularExpressions.Regex.Match(Header, "DOMAIN: [0-9]+").Value
+        Dim Domain_string As String = Text.RegularExpressions.Regex.Match(Header, "\bDOMAIN: [0-9]+").Value
         Dim Sub_domain_string As String = Text.RegularExpressions.Regex.Match(Header, "SUBDOMAIN: [0-9]+").Value
         If String.IsNullOrEmpty(Domain_string) Or String.IsNullOrEmpty(Sub_domain_string) Then
             Return False
@@ -462,7 +468,7 @@ Public Class c32cs_Block_transfer_download
         ' Extract the string of the form: "VERSION: v.r"
         Version_string = Text.RegularExpressions.Regex.Match(Header, "VERSION: [0-9.]+").Value
 
-        If String.IsNullOrEmpty(Version_string) Then
+        If String.IsNullOrEmpty(Version_string) OrElse Not Text.RegularExpressions.Regex.IsMatch(Version_string, "(?<=\.)[0-9]+") Then
             Return False
         Else
             ' Convert to binary values matching to 256 * version + revision
