@@ -43,7 +43,7 @@ Public Class c32cs_Block_transfer_upload
         mFile = File
         mDomain = Domain
         mSub_domain = Sub_domain
-        mMode = Transfer_mode.Generic
+        mMode = Mode
         mModel_number = String.Empty
         ' Nothing on a UInt32 is zero, so the version stays 0 until Execute reads it.
         mVersion = Nothing
@@ -199,6 +199,7 @@ Public Class c32cs_Block_transfer_upload
         Dim stdvalue As New cdStdValue  'Value to write.. use the standard default
         Dim error_string As String = String.Empty   'Error string for data response
         Dim data As c32cs_data = New c32cs_data  'String data response
+        Dim xfer_initialised As Boolean = False 'Block transfer engine memory allocated
 
         '
         'Increment progress
@@ -241,6 +242,7 @@ Public Class c32cs_Block_transfer_upload
 
             mSuccess = xfer_initialise(pEngine, _
                                        mAddress)
+            xfer_initialised = mSuccess
 
         End If
         '
@@ -404,7 +406,7 @@ Public Class c32cs_Block_transfer_upload
 
         '
         'Free DL up the 'engine memory allocated for block transfer ! no Return code
-        If mSuccess Then
+        If xfer_initialised Then
 
             xfer_dispose()
 
