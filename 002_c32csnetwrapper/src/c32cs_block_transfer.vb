@@ -233,6 +233,7 @@ Public MustInherit Class c32cs_block_transfer
             result = EnterPassword(mEngine, mAddress, password)
             If result > 1 Then
               If result <> 18 Then
+                loop_ = True
                 Continue While
               Else
                 loop_ = False
