@@ -255,6 +255,7 @@ Partial Public Class c32cs_extract_DistRec
 
                             If li > 1 Then
                                 If li <> 18 Then
+                                    blnCont = True
                                     Continue While
                                     'This was a thrid attempt (Minimum no of logins exceeded)
                                 Else
@@ -377,6 +378,7 @@ Partial Public Class c32cs_extract_DistRec
                             'If the first password attempt 
                             If li > 1 Then
                                 If li <> 18 Then
+                                    blnCont = True
                                     Continue While
                                     'This was a thrid attempt (Minimum no of logins exceeded)
                                 Else
