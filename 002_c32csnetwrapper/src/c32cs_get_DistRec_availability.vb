@@ -97,8 +97,8 @@ Public Class c32cs_get_DistRec_availability : Inherits c32cs_records
                             Exit Do
                         End If
                     End If
-                    ' Unlocked or already unlocked ends the loop with that code.
-                    status = True
+                    ' Unlocked or already unlocked goes round again to ask for availability.
+                    status = False
 
                 Case Else
                     Exit Do
