@@ -520,6 +520,7 @@ Public MustInherit Class c32cs_settings_transfer
                         End Select
                     Else
                         Try_again_write = False
+                        mSettings_last_c32_code = mData_status
                     End If
                 Else
                     Try_again_write = False
