@@ -104,6 +104,8 @@ Public Class c32cs_std_read_cell_limits
 
         While loop_flag = True
             loop_flag = False
+            val_limits.Clear()
+            result_list.Clear()
             ''Setting
             mSuccess = Read_cell_limits(pEngine, mAddress, mCell_ref, val_limits)
             response.c32cs_response_code = mLast_Status
