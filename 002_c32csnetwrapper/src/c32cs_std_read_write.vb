@@ -238,7 +238,7 @@ Public MustInherit Class c32cs_std_read_write
                             Exit Function
                         End If
 
-                        salt.Remove(0, selectedUsername.Length)
+                        salt.Remove(0, selectedUsername.TrimEnd.Length)
 
                         ' The length byte of the &HE5 value comes from salt.Length after this
                         ' call, not from the constant 16.
@@ -392,6 +392,7 @@ Public MustInherit Class c32cs_std_read_write
                 ' Username i sits at row 33 + i (&H21 + i) of the CS column. For example, column
                 ' &H25 with i = 2 gives &H2523.
                 Read_cell_value(pEngine, relayAddress, (CInt(cyberSecurityColumnRef) << 8) Or (33 + CUShort(i)), Cell_data)
+                Return_code = mLast_Status
                 If (Return_code = 0 AndAlso (Cell_data IsNot Nothing)) Then
                     Dim Cell_value As New cdStdValue
                     availableUsers(i) = Cell_value.Decode_value(Cell_data)
@@ -541,12 +542,12 @@ Public MustInherit Class c32cs_std_read_write
 
                 Dim actualCell(-1) As Byte
 
-                ' ReDim takes an upper bound, so the array has AvailableUsernameCount + 1 slots.
-                ' The loop reads rows 33 through 33 + count, and every one of them must read back
-                ' or the login stops with 18. For example, a count of 3 reads rows &H21 to &H24.
-                ReDim AvailableUsernames(AvailableUsernameCount)
+                ' ReDim takes an upper bound, so the array has AvailableUsernameCount slots.
+                ' The loop reads rows 33 through 33 + count - 1, and every one of them must read back
+                ' or the login stops with 18. For example, a count of 3 reads rows &H21 to &H23.
+                ReDim AvailableUsernames(AvailableUsernameCount - 1)
 
-                For i As Integer = 0 To AvailableUsernameCount
+                For i As Integer = 0 To AvailableUsernameCount - 1
 
                     Read_cell_value(pEngine, RelayAddress, (CInt(cyberSecurityColumnRef) << 8) Or (33 + CUShort(i)), actualCell)
                     Return_code2 = mLast_Status
@@ -601,7 +602,7 @@ Public MustInherit Class c32cs_std_read_write
                             GoTo evil
                         End If
 
-                        salt.Remove(0, AvailableUsernames(SelectedUsernameIndex).Length)
+                        salt.Remove(0, AvailableUsernames(SelectedUsernameIndex).TrimEnd.Length)
 
                         If (.cs_crypto_generateRandomAlphaString(salt, 16) <> 0) Then
                             EnterCyberSecurityBrickIntegratedLoginAndPassword = 18
@@ -1075,7 +1076,7 @@ evil:
     End Function
 
     '************************************************************************************************************************
-    Private Function GetSettingTransferCellValue(ByRef pEngine As C32, ByVal relayAddress As Byte, ByVal value As UInt16) As Long
+    Private Function GetSettingTransferCellValue(ByRef pEngine As C32, ByVal relayAddress As Byte, ByRef value As UInt16) As Long
 
         Dim Cell_data() As Byte
 
@@ -1741,25 +1742,25 @@ evil:
         Public Function cs_crypto_sha256_dll(ByVal Data As System.Text.StringBuilder, ByVal DataSize As UInteger, ByVal hashedstring As System.Text.StringBuilder) As UInteger
             ' The 64-bit DLL is required in a 64-bit process; loading the 32-bit one there fails.
             If (Environment.Is64BitProcess) Then
-                _cs_crypto_sha256_dll64(Data, DataSize, hashedstring)
+                Return _cs_crypto_sha256_dll64(Data, DataSize, hashedstring)
             Else
-                _cs_crypto_sha256_dll(Data, DataSize, hashedstring)
+                Return _cs_crypto_sha256_dll(Data, DataSize, hashedstring)
             End If
         End Function
 
         Public Function cs_crypto_sha256_with_salt_dll(ByVal Data As System.Text.StringBuilder, ByVal DataSize As UInteger, ByVal salt As System.Text.StringBuilder, ByVal hashedstring As System.Text.StringBuilder) As UInteger
             If (Environment.Is64BitProcess) Then
-                _cs_crypto_sha256_with_salt_dll64(Data, DataSize, salt, hashedstring)
+                Return _cs_crypto_sha256_with_salt_dll64(Data, DataSize, salt, hashedstring)
             Else
-                _cs_crypto_sha256_with_salt_dll(Data, DataSize, salt, hashedstring)
+                Return _cs_crypto_sha256_with_salt_dll(Data, DataSize, salt, hashedstring)
             End If
         End Function
 
         Public Function cs_crypto_generateRandomAlphaString(ByVal RandomStringBuffer As System.Text.StringBuilder, ByVal Size As UInteger) As UInteger
             If (Environment.Is64BitProcess) Then
-                _cs_crypto_generateRandomAlphaString64(RandomStringBuffer, Size)
+                Return _cs_crypto_generateRandomAlphaString64(RandomStringBuffer, Size)
             Else
-                _cs_crypto_generateRandomAlphaString(RandomStringBuffer, Size)
+                Return _cs_crypto_generateRandomAlphaString(RandomStringBuffer, Size)
             End If
         End Function
     End Class
