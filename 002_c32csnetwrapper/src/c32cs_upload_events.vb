@@ -88,9 +88,9 @@ Public Class c32cs_upload_events : Inherits c32cs_records
             ' The range is inclusive. If the highest record is below the lowest, nothing is read,
             ' mSuccess stays True and an empty list is returned.
             For rec_idx = min_rec_no To max_rec_no
-                ' Reports the record number itself, not its offset from min_rec_no, against a
-                ' total of max_rec_no - min_rec_no.
-                Dim e As New c32cs_progress_data("Uploading event records...", rec_idx, max_rec_no - min_rec_no)
+                ' Reports the offset from min_rec_no against the number of records in the
+                ' inclusive range.
+                Dim e As New c32cs_progress_data("Uploading event records...", rec_idx - min_rec_no, max_rec_no - min_rec_no + 1)
                 RaiseEvent Progress(Me, e)
                 ' Selects the record. This write comes before the reads of the event cells for
                 ' that record.
