@@ -43,7 +43,7 @@ Public Structure MessageBoxResult
 
     Public Sub New(ValueAsBoolean As Boolean)
         Me.ValueAsBoolean = ValueAsBoolean
-        Me.ValueAsDialogResult = Result2DialogResult(Me.ValueAsString)
+        Me.ValueAsDialogResult = If(ValueAsBoolean, DialogResult.OK, DialogResult.Cancel)
     End Sub
 
     Public Sub New(ValueAsDialogResult As DialogResult)
