@@ -143,16 +143,24 @@ Friend Class frmUser_Input
                                           ProfessionalColors.ToolStripPanelGradientEnd, Drawing2D.LinearGradientMode.Vertical)
 
       gFrb.FillRectangle(linearGradientBrush_for_form, rtFormBounds)
+      linearGradientBrush_for_form.Dispose()
       gFrb.Dispose()
 
       gBp.FillRectangle(linearGradientBrush_for_panel_buttons, rtPnlButtonsBounds)
-      gBp.DrawLine(New Pen(ProfessionalColors.SeparatorDark), 0, 0, rtPnlButtonsBounds.Width, 0)
+      linearGradientBrush_for_panel_buttons.Dispose()
+      Using separatorPen As Pen = New Pen(ProfessionalColors.SeparatorDark)
+        gBp.DrawLine(separatorPen, 0, 0, rtPnlButtonsBounds.Width, 0)
+      End Using
       gBp.Dispose()
 
+      Dim oldPnlButtonsImage As Image = pnlButtons.BackgroundImage
       pnlButtons.BackgroundImage = bmpPnlButtons
+      If (oldPnlButtonsImage IsNot Nothing) Then oldPnlButtonsImage.Dispose()
       pnlButtons.BackgroundImageLayout = ImageLayout.Stretch
 
+      Dim oldFormImage As Image = BackgroundImage
       BackgroundImage = bmpForm
+      If (oldFormImage IsNot Nothing) Then oldFormImage.Dispose()
       BackgroundImageLayout = ImageLayout.Stretch
 
       Prompt_Label.BackColor = Color.Transparent
