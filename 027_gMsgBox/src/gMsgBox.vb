@@ -441,13 +441,21 @@ Friend Class gMsgBox
 
             gr1.FillRectangle(br1, pb1bounds)
             gr1.Dispose()
+            br1.Dispose()
             gr2.FillRectangle(br2, pb2bounds)
-            gr2.DrawLine(New Pen(ProfessionalColors.SeparatorDark), 0, 0, pb2bounds.Width, 0)
+            Using sepPen As New Pen(ProfessionalColors.SeparatorDark)
+                gr2.DrawLine(sepPen, 0, 0, pb2bounds.Width, 0)
+            End Using
             gr2.Dispose()
+            br2.Dispose()
 
+            Dim oldImg2 As Image = Me.pnlButtons.BackgroundImage
             Me.pnlButtons.BackgroundImage = pb2
+            If oldImg2 IsNot Nothing Then oldImg2.Dispose()
             Me.pnlButtons.BackgroundImageLayout = ImageLayout.Stretch
+            Dim oldImg1 As Image = Me.BackgroundImage
             Me.BackgroundImage = pb1
+            If oldImg1 IsNot Nothing Then oldImg1.Dispose()
             Me.BackgroundImageLayout = ImageLayout.Stretch
             Me.messageText.BackColor = Color.Transparent
             Me.pnlForm.BackColor = Color.Transparent
