@@ -370,15 +370,23 @@ Friend Class gMsgBoxWithLog
 
             g1.FillRectangle(gr1, rect1)
             g1.Dispose()
+            gr1.Dispose()
 
             g3.FillRectangle(gr3, rect2)
-            g3.DrawLine(New Pen(ProfessionalColors.SeparatorDark), 0, 0, rect2.Width, 0)
+            Using sepPen As New Pen(ProfessionalColors.SeparatorDark)
+                g3.DrawLine(sepPen, 0, 0, rect2.Width, 0)
+            End Using
             g3.Dispose()
+            gr3.Dispose()
 
+            Dim oldT As Image = pnlButtons.BackgroundImage
             pnlButtons.BackgroundImage = bmpT
+            If oldT IsNot Nothing Then oldT.Dispose()
             pnlButtons.BackgroundImageLayout = ImageLayout.Stretch
 
+            Dim oldP As Image = Me.BackgroundImage
             Me.BackgroundImage = bmpP
+            If oldP IsNot Nothing Then oldP.Dispose()
             Me.BackgroundImageLayout = ImageLayout.Stretch
             messageText.BackColor = Color.Transparent
             pnlForm.BackColor = Color.Transparent
