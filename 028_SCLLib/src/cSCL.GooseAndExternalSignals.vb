@@ -171,11 +171,10 @@ Partial Public Class cSCL
                 _Navigator3 = _xNavigator.SelectSingleNode("../..", m_NamepaceManager)
                 .LDName.Inst = _Navigator3.GetAttribute("inst", "")
 
-                ' CDbl runs even when the data set is present, because And does not
-                ' short-circuit. A confRev that is absent or not numeric reaches CDbl as "" or
-                ' text and fails the conversion. A block with confRev 1 and no data set is
-                ' reported with ConfRev "0".
-                If CDbl(.ConfRev) = 1 And String.IsNullOrEmpty(.DataSet) Then
+                ' A confRev that is absent or not numeric is left as it is. A block with
+                ' confRev 1 and no data set is reported with ConfRev "0".
+                Dim _confRevValue As Double
+                If Double.TryParse(.ConfRev, _confRevValue) AndAlso _confRevValue = 1 AndAlso String.IsNullOrEmpty(.DataSet) Then
                     .ConfRev = CStr(0)
                 End If
             End With
@@ -236,9 +235,10 @@ Partial Public Class cSCL
                 _Navigator3 = _xNavigator.SelectSingleNode("../..", m_NamepaceManager)
                 .LDName.Inst = _Navigator3.GetAttribute("inst", "")
 
-                ' The same confRev rule applies here: the value must be numeric, and 1 with no
-                ' data set becomes "0".
-                If CDbl(.ConfRev) = 1 And String.IsNullOrEmpty(.DataSet) Then
+                ' The same confRev rule applies here: a non-numeric value is left as it is, and
+                ' 1 with no data set becomes "0".
+                Dim _confRevValue As Double
+                If Double.TryParse(.ConfRev, _confRevValue) AndAlso _confRevValue = 1 AndAlso String.IsNullOrEmpty(.DataSet) Then
                     .ConfRev = CStr(0)
                 End If
             End With
