@@ -220,6 +220,9 @@ Partial Public Class cSCL
                      m_NamepaceManager)
                     If (DONodeTypeRefNode IsNot Nothing) Then
                         DOTypeRef = DONodeTypeRefNode.Value
+                    Else
+                        DOTypeNode = Nothing
+                        Exit For
                     End If
 
                     're-evaluate the DO Type for the new SDO name
@@ -419,6 +422,7 @@ Partial Public Class cSCL
                     Else
                         ElementBasicType = String.Empty
                         StructType = String.Empty
+                        Exit For
                     End If
                 End If
             Next
