@@ -194,11 +194,14 @@ Partial Public Class cSCL
         End Try
         '
         ' Read the document and validate it
-        Do While m_ValidatingReader.Read()
-        Loop
-        '
-        ' close the reader
-        m_ValidatingReader.Close()
+        Try
+            Do While m_ValidatingReader.Read()
+            Loop
+        Finally
+            '
+            ' close the reader
+            m_ValidatingReader.Close()
+        End Try
     End Sub
     ''' <summary>
     ''' Invoked if validation fails
