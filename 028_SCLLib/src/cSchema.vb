@@ -103,8 +103,8 @@ Public Class cSchema
                 zipper = New ZipFile(SCLBank, Nothing)
                 zipper.Password = SCL_BANK_PW
             Catch ex As Exception
-                ' A missing header, or a failure while decoding, gives this message even if the
-                ' zip itself could open.
+                ' A failure on a file without the header, or while decoding, gives this
+                ' message.
                 If Not fileEncrypted Then
                     Throw New Exception("SCL Bank could not be decrypted")
                 Else
@@ -203,18 +203,20 @@ Public Class cSchema
         Dim files As ZipEntry() = FindSchemaFilesInBank(srcSubfolder)
 
         For Each file As ZipEntry In files
-            Dim unzipper As ICSharpCode.SharpZipLib.Zip.Compression.Streams.InflaterInputStream = zipper.GetInputStream(file)
-            Dim destStream As FileStream = New FileStream(Path.Combine(destFolder, Path.GetFileName(file.Name)), FileMode.Create)
-            ' Dim buf(2048) gives 2049 bytes. A read of 0 ends the loop after a harmless empty
-            ' write.
-            Dim buf(2048) As Byte
-            Dim blen As Integer = 0
-            Do
-                blen = unzipper.Read(buf, 0, buf.Length)
-                destStream.Write(buf, 0, blen)
-            Loop Until blen = 0
-            destStream.Flush()
-            destStream.Close()
+            Using unzipper As ICSharpCode.SharpZipLib.Zip.Compression.Streams.InflaterInputStream = zipper.GetInputStream(file)
+                Using destStream As FileStream = New FileStream(Path.Combine(destFolder, Path.GetFileName(file.Name)), FileMode.Create)
+                    ' Dim buf(2048) gives 2049 bytes. A read of 0 ends the loop after a harmless empty
+                    ' write.
+                    Dim buf(2048) As Byte
+                    Dim blen As Integer = 0
+                    Do
+                        blen = unzipper.Read(buf, 0, buf.Length)
+                        destStream.Write(buf, 0, blen)
+                    Loop Until blen = 0
+                    destStream.Flush()
+                    destStream.Close()
+                End Using
+            End Using
         Next
 
     End Sub
@@ -235,20 +237,21 @@ Public Class cSchema
         ElseIf edition = 2 Then
             binPath = Path.Combine(schemaPath, cSchema.SCL_SCHEMA_BANK_FILE_ED2)
         End If
-        Dim schema As New cSchema(binPath)
-        schema.OpenBank()
+        Using schema As New cSchema(binPath)
+            schema.OpenBank()
 
-        Dim LatestSchemaVersion As String = schema.LatestSchemaVersion
-        If String.IsNullOrEmpty(LatestSchemaVersion) Then
-            LatestSchemaVersion = cSchema.SCHEMA_VERSION_UNKNOWN
-        Else
-            ' Then extract latest version
-            latestJaguarSchema = PathUtils.GetUniqueTempFolder
-            Directory.CreateDirectory(latestJaguarSchema)
-            schema.Extract(LatestSchemaVersion, latestJaguarSchema)
-        End If
-        ' Closing re-encodes the copy; the original bank file is never written here.
-        schema.CloseBank()
+            Dim LatestSchemaVersion As String = schema.LatestSchemaVersion
+            If String.IsNullOrEmpty(LatestSchemaVersion) Then
+                LatestSchemaVersion = cSchema.SCHEMA_VERSION_UNKNOWN
+            Else
+                ' Then extract latest version
+                latestJaguarSchema = PathUtils.GetUniqueTempFolder
+                Directory.CreateDirectory(latestJaguarSchema)
+                schema.Extract(LatestSchemaVersion, latestJaguarSchema)
+            End If
+            ' Closing re-encodes the copy; the original bank file is never written here.
+            schema.CloseBank()
+        End Using
 
         Return latestJaguarSchema
     End Function
@@ -517,6 +520,9 @@ Public Class cSchema
 
             Return True
         Else
+            sourceFile.Close()
+            destFile.Close()
+            File.Delete(newDBFile)
             Return False ' not encrypted
         End If
     End Function
