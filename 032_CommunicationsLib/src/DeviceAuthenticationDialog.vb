@@ -669,6 +669,7 @@ Partial Public Class DeviceAuthenticationDialog
     Private Sub mButtonOK_Click(sender As Object, e As EventArgs) Handles mButtonOK.Click
         ' If authentication level is admin (0), then CurrentUsername value will be empty, therefore this if won't be entered
         If Not Me.AuthenticationMode = CommunicationStatusTypes.eCsAuthenticationMode.eCsAuthenticationModeNoValue AndAlso
+            Not Me.DefaultPasswordAllowed AndAlso
             Me.defaultUsernames.FindIndex(Function(n) n.Equals(Me.CurrentUsername)) >= 0 AndAlso
             String.Compare(mPasswordBox.Text.Trim(), "AAAA") = 0 Then
 
