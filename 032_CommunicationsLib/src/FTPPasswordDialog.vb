@@ -65,6 +65,7 @@ Public Class FTPPasswordDialog
         g.FillRectangle(gradientBrush, R)
         Me.BackgroundImage = myBmp
         g.Dispose()
+        gradientBrush.Dispose()
 
         ' The form starts fully transparent; the Shown handler starts the fade-in timer.
         Me.Opacity = 0.0
@@ -91,6 +92,7 @@ Public Class FTPPasswordDialog
             ' draw your gradient
             Dim myBrush As Drawing2D.LinearGradientBrush = New Drawing2D.LinearGradientBrush(e.ToolStrip.ClientRectangle, ProfessionalColors.ToolStripGradientBegin, ProfessionalColors.ToolStripGradientEnd, 90.0!, True)
             e.Graphics.FillRectangle(myBrush, e.AffectedBounds)
+            myBrush.Dispose()
         End Sub
 
         Protected Overrides Sub OnRenderButtonBackground(e As ToolStripItemRenderEventArgs)
@@ -107,6 +109,7 @@ Public Class FTPPasswordDialog
             Dim borderPen As Pen = New Pen(ProfessionalColors.ToolStripBorder)
             If borderPen IsNot Nothing Then
                 g.DrawRectangle(borderPen, MyDrawRectangle)
+                borderPen.Dispose()
             End If
         End Sub
 
