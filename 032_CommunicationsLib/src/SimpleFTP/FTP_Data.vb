@@ -62,11 +62,11 @@ Namespace SimpleFTP
         Public Sub New(ByVal Hostname As String)
             Me.m_Host = Hostname
 
-            ' Only the first address returned by DNS is tried, on an IPv4 socket.
+            ' Only the first address returned by DNS is tried, on a socket of its address family.
             Dim IPEntry As IPHostEntry = Dns.GetHostEntry(Hostname)
             Dim IP As IPAddress = IPEntry.AddressList(0)
             Me.m_Host_EP = New IPEndPoint(IP, FTP_PORT)
-            Me.m_Socket = New Socket(AddressFamily.InterNetwork, SocketType.Stream, ProtocolType.Tcp)
+            Me.m_Socket = New Socket(IP.AddressFamily, SocketType.Stream, ProtocolType.Tcp)
 
             ' Waits at most 1000 ms for the connect. On timeout the constructor returns without
             ' error and m_Initialised stays False, so later calls throw "Not connected to host."
@@ -86,10 +86,14 @@ Namespace SimpleFTP
         End Sub
 
         ''' <summary>
-        ''' Only clears the flag, which makes later calls throw as not connected.
+        ''' Closes the control connection and clears the flag, which makes later calls throw as
+        ''' not connected.
         ''' </summary>
         Public Sub Dispose()
             Me.m_Initialised = False
+            If Me.m_SocketWriter IsNot Nothing Then Me.m_SocketWriter.Close()
+            If Me.m_SocketReader IsNot Nothing Then Me.m_SocketReader.Close()
+            Me.m_Socket.Close()
         End Sub
 #End Region
 
@@ -147,7 +151,12 @@ Namespace SimpleFTP
 
             ' PASV has to come before LIST so the server sends the listing over this socket.
             Me.m_DataSocket = Me.Create_passive_data_socket()
-            Me.Send_cmd_and_validate_response("LIST", dir_valid_resp_opening)
+            Try
+                Me.Send_cmd_and_validate_response("LIST", dir_valid_resp_opening)
+            Catch
+                Me.m_DataSocket.Close()
+                Throw
+            End Try
             ' A 550 reply carries no data, so nothing is read and the caller gets Nothing.
             If Not Me.m_Last_Response.ReplyCode.Equals("550") Then
                 Dim DataStream As New NetworkStream(Me.m_DataSocket, True)
@@ -171,6 +180,7 @@ Namespace SimpleFTP
                 Me.m_Last_Response = Me.Validate_response(Me.Read_reply(), dir_valid_resp_closing)
                 Return DirectCast(dirinfo.ToArray(GetType(String)), String())
             End If
+            Me.m_DataSocket.Close()
             Return Nothing
         End Function
 
@@ -184,7 +194,12 @@ Namespace SimpleFTP
 
             Me.m_DataSocket = Me.Create_passive_data_socket()
 
-            Me.Send_cmd_and_validate_response("NLST", New String() {"125", "150", "550"})
+            Try
+                Me.Send_cmd_and_validate_response("NLST", New String() {"125", "150", "550"})
+            Catch
+                Me.m_DataSocket.Close()
+                Throw
+            End Try
             If Not Me.m_Last_Response.ReplyCode.Equals("550") Then
                 Dim dataStream As New NetworkStream(Me.m_DataSocket, True)
                 Dim dataReader As New StreamReader(dataStream)
@@ -205,6 +220,7 @@ Namespace SimpleFTP
 
                 Return DirectCast(dirList.ToArray(GetType(String)), String())
             End If
+            Me.m_DataSocket.Close()
             Return Nothing
         End Function
 
@@ -234,7 +250,12 @@ Namespace SimpleFTP
             Me.m_DataSocket = Me.Create_passive_data_socket()
             Dim opening_param As String = "RETR " & Remote_filename
 
-            Me.Send_cmd_and_validate_response(opening_param, New String() {"125", "150"})
+            Try
+                Me.Send_cmd_and_validate_response(opening_param, New String() {"125", "150"})
+            Catch
+                Me.m_DataSocket.Close()
+                Throw
+            End Try
 
             'Create local file to recieve data and setup readers/writers.
             Dim L_file As New FileInfo(Local_filename)
@@ -320,62 +341,68 @@ Namespace SimpleFTP
             ' sent to the server.
             Dim L_file As New FileStream(Local_filename, FileMode.Open, FileAccess.Read)
             Dim DataStream As NetworkStream
-            Me.m_DataSocket = Me.Create_passive_data_socket()
-            ' Append selects APPE, otherwise STOR replaces the remote file.
-            Dim opening_param As String = String.Concat(IIf(Append = False, "STOR ", "APPE "), Remote_filename)
+            Try
+                Me.m_DataSocket = Me.Create_passive_data_socket()
+                ' Append selects APPE, otherwise STOR replaces the remote file.
+                Dim opening_param As String = String.Concat(IIf(Append = False, "STOR ", "APPE "), Remote_filename)
 
-            Me.Send_cmd_and_validate_response(opening_param, New String() {"125", "150"})
+                Me.Send_cmd_and_validate_response(opening_param, New String() {"125", "150"})
 
-            DataStream = New NetworkStream(Me.m_DataSocket, True)
-            If Me.m_TransferMode = Transfer_mode.BINARY Then
-                'Setup readers and write for binary transfer
-                Dim File_Reader As New BufferedStream(L_file)
-                Dim FTP_DataWriter As New BinaryWriter(DataStream)
+                DataStream = New NetworkStream(Me.m_DataSocket, True)
+                If Me.m_TransferMode = Transfer_mode.BINARY Then
+                    'Setup readers and write for binary transfer
+                    Dim File_Reader As New BufferedStream(L_file)
+                    Dim FTP_DataWriter As New BinaryWriter(DataStream)
 
-                'Setup and initialise data transfer variables
-                Dim bytes(512) As Byte
-                ' The buffer above holds 513 bytes because VB array bounds are inclusive.
-                Dim bytes_read As Integer = 1
+                    'Setup and initialise data transfer variables
+                    Dim bytes(512) As Byte
+                    ' The buffer above holds 513 bytes because VB array bounds are inclusive.
+                    Dim bytes_read As Integer = 1
 
-                While bytes_read > 0
-                    bytes_read = File_Reader.Read(bytes, 0, bytes.Length)
-                    If bytes_read > 0 Then
-                        FTP_DataWriter.Write(bytes, 0, bytes_read)
-                    End If
-                End While
+                    While bytes_read > 0
+                        bytes_read = File_Reader.Read(bytes, 0, bytes.Length)
+                        If bytes_read > 0 Then
+                            FTP_DataWriter.Write(bytes, 0, bytes_read)
+                        End If
+                    End While
 
-                ' Closing the writer next closes the data socket. The server treats that as end of
-                ' file and only then sends the completion reply read below.
-                FTP_DataWriter.Flush()
+                    ' Closing the writer next closes the data socket. The server treats that as end
+                    ' of file and only then sends the completion reply read below.
+                    FTP_DataWriter.Flush()
 
-                'Clean up objects
-                FTP_DataWriter.Close()
-                File_Reader.Close()
-            Else
-                'Setup readers and write for ASCII transfer
-                Dim File_Reader As New StreamReader(L_file)
-                Dim FTP_DataWriter As New StreamWriter(DataStream)
+                    'Clean up objects
+                    FTP_DataWriter.Close()
+                    File_Reader.Close()
+                Else
+                    'Setup readers and write for ASCII transfer
+                    Dim File_Reader As New StreamReader(L_file)
+                    Dim FTP_DataWriter As New StreamWriter(DataStream)
 
-                'Setup and initialise data transfer variables
-                Dim line As String
+                    'Setup and initialise data transfer variables
+                    Dim line As String
 
-                ' Every line is sent with CRLF regardless of the local line ending. Empty lines
-                ' are skipped, so blank lines never reach the server.
-                While Not File_Reader.EndOfStream
-                    line = File_Reader.ReadLine()
+                    ' Every line is sent with CRLF regardless of the local line ending, blank lines
+                    ' included.
+                    While Not File_Reader.EndOfStream
+                        line = File_Reader.ReadLine()
 
-                    If Not String.IsNullOrEmpty(line) Then
-                        FTP_DataWriter.Write(line)
-                        FTP_DataWriter.Write(ChrW(13) + ChrW(10)) ' equivalent to \r\n.
-                    End If
-                End While
+                        If line IsNot Nothing Then
+                            FTP_DataWriter.Write(line)
+                            FTP_DataWriter.Write(ChrW(13) + ChrW(10)) ' equivalent to \r\n.
+                        End If
+                    End While
 
-                FTP_DataWriter.Flush()
+                    FTP_DataWriter.Flush()
 
-                'Clean up objects
-                FTP_DataWriter.Close()
-                File_Reader.Close()
-            End If
+                    'Clean up objects
+                    FTP_DataWriter.Close()
+                    File_Reader.Close()
+                End If
+            Catch
+                L_file.Close()
+                If Me.m_DataSocket IsNot Nothing Then Me.m_DataSocket.Close()
+                Throw
+            End Try
 
             Me.Validate_response(Me.Read_reply(), New String() {"226", "250"})
         End Sub
@@ -565,10 +592,10 @@ Namespace SimpleFTP
 
                     If String.IsNullOrEmpty([line]) Then Me.Throw_unexpected_null_reply()
 
-                    ' The block ends at a line with the same code and a '-' as its fourth
+                    ' The block ends at a line with the same code and a space as its fourth
                     ' character. Its text after the code is appended with no separator; every
                     ' other line is appended after a space.
-                    If [line].Length > 3 AndAlso [line].Substring(0, 3).Equals(rComplete) AndAlso [line].IndexOf("-"c) = 3 Then
+                    If [line].Length > 3 AndAlso [line].Substring(0, 3).Equals(rComplete) AndAlso [line](3) = " "c Then
                         FtpReply.Append([line].Substring(3))
                         fin = True
                     Else
@@ -649,8 +676,7 @@ Namespace SimpleFTP
                     pasv_conn(3)
             Dim DataSocketPort As Integer = Convert.ToInt32(pasv_conn(4)) * 256 + Convert.ToInt32(pasv_conn(5))
 
-            Dim IpEntry As IPHostEntry = Dns.GetHostEntry(host)
-            Dim DataSocketEndPoint As New IPEndPoint(IpEntry.AddressList(0), DataSocketPort)
+            Dim DataSocketEndPoint As New IPEndPoint(IPAddress.Parse(host), DataSocketPort)
             Dim dataSocket As New Socket(AddressFamily.InterNetwork, SocketType.Stream, ProtocolType.Tcp)
 
             ' Blocking connect with no timeout set.
