@@ -66,20 +66,22 @@ Public Class cReadBankDetails
         ' Counts every response, including failed ones; the fourth response ends the chain.
         m_BankDetailCounter += 1
 
-        ' Only a failed response with code 18 is treated as an abort; any other result goes on to
-        ' decode the data and continue the chain.
+        ' Only a failed response with code 18 is treated as an abort; any other failed response
+        ' ends the chain with not-available values, and a successful one continues the chain.
         If pResult = False AndAlso pData.c32cs_response_code = 18 Then
             m_IsAborted = True
             gMsgBox.MessageBox.Show(My.Resources.Resources.ERROR_BANK_DETAILS_FAIL & My.Resources.Resources.OperationAborted, My.Resources.Resources.ERROR_BANK_TITLE, gMsgBox.Buttons.OK, gMsgBox.InfoIcon.Warning, gMsgBox.ButtonsLayout.Lines)
         End If
 
+        Dim ReadFailed As Boolean = m_IsAborted OrElse pResult = False
+
         Select Case pOwner.Name
 
             Case "ActiveSCLFileID"
 
-                ' On abort, this key and every later key are filled with not-available, so the
+                ' On failure, this key and every later key are filled with not-available, so the
                 ' dictionary still holds all four entries when the command finishes.
-                If m_IsAborted Then
+                If ReadFailed Then
                     m_BankDetails.Add(cCommsCommand.DATA_TYPE.ACTIVE_SCLID, My.Resources.Resources.VALUE_NOT_AVAILABLE)
                     m_BankDetails.Add(cCommsCommand.DATA_TYPE.ACTIVE_SCLVERSION, My.Resources.Resources.VALUE_NOT_AVAILABLE)
                     m_BankDetails.Add(cCommsCommand.DATA_TYPE.INACTIVE_SCLID, My.Resources.Resources.VALUE_NOT_AVAILABLE)
@@ -92,7 +94,7 @@ Public Class cReadBankDetails
                 End If
 
             Case "ActiveSCLFileVersion"
-                If m_IsAborted Then
+                If ReadFailed Then
                     m_BankDetails.Add(cCommsCommand.DATA_TYPE.ACTIVE_SCLVERSION, My.Resources.Resources.VALUE_NOT_AVAILABLE)
                     m_BankDetails.Add(cCommsCommand.DATA_TYPE.INACTIVE_SCLID, My.Resources.Resources.VALUE_NOT_AVAILABLE)
                     m_BankDetails.Add(cCommsCommand.DATA_TYPE.INACTIVE_SCLVERSION, My.Resources.Resources.VALUE_NOT_AVAILABLE)
@@ -104,7 +106,7 @@ Public Class cReadBankDetails
                 End If
 
             Case "InActiveSCLFileID"
-                If m_IsAborted Then
+                If ReadFailed Then
                     m_BankDetails.Add(cCommsCommand.DATA_TYPE.INACTIVE_SCLID, My.Resources.Resources.VALUE_NOT_AVAILABLE)
                     m_BankDetails.Add(cCommsCommand.DATA_TYPE.INACTIVE_SCLVERSION, My.Resources.Resources.VALUE_NOT_AVAILABLE)
                 Else
@@ -116,7 +118,7 @@ Public Class cReadBankDetails
                 End If
 
             Case "InActiveSCLFileVersion"
-                If m_IsAborted Then
+                If ReadFailed Then
                     m_BankDetails.Add(cCommsCommand.DATA_TYPE.INACTIVE_SCLVERSION, My.Resources.Resources.VALUE_NOT_AVAILABLE)
                 Else
                     m_BankDetails.Add(CType(3, cCommsCommand.DATA_TYPE), CStr(Value.Decode_value(pData.Data)))
@@ -124,11 +126,11 @@ Public Class cReadBankDetails
 
         End Select
 
-        ' Reset so the same object can run the chain again; an abort finishes at once, without
+        ' Reset so the same object can run the chain again; a failed read finishes at once, without
         ' waiting for four responses.
-        If m_BankDetailCounter >= 4 Or m_IsAborted Then
+        If m_BankDetailCounter >= 4 Or ReadFailed Then
             m_BankDetailCounter = 0
-            CommandFinished(Not m_IsAborted)
+            CommandFinished(Not ReadFailed)
         End If
     End Sub
 #End Region 'Read Bank Details Courier
@@ -351,10 +353,12 @@ Public Class cReadMCLVersion
                 Else
                     m_MajorVerison = 0
                     m_MinorVersion = 0
-                    CommandFinished(False)
                 End If
             End If
         Next
+        m_MajorVerison = 0
+        m_MinorVersion = 0
+        CommandFinished(False)
     End Sub
     Private Sub ChDir_to_MCL_Banks()
         Dim CurrentDir As String = m_FTPInstance.Pwd
