@@ -868,10 +868,10 @@ Public Class cCS103
     ''' <summary>
     ''' Queues the job and returns True at once; the outcome only arrives through pCallbackFct,
     ''' on the queue thread. Addr is converted to the Integer Address field when the job is
-    ''' queued. Only the login-required handler set at this moment is captured into the job.
+    ''' queued. The login handlers set at this moment are captured into the job.
     ''' </summary>
     Public Function GetActiveBankDetails(ByVal Addr As Long, ByRef pCallbackFct As dBankDetails_delegate) As Boolean
-        Dim Params As New cBankParams With {.Address = Addr, .CallbackFct = pCallbackFct, .LoginRequiredFct = Me.loginRequiredFct}
+        Dim Params As New cBankParams With {.Address = Addr, .CallbackFct = pCallbackFct, .LoginRequiredFct = Me.loginRequiredFct, .LoginAcceptedFct = Me.loginAcceptedFct, .LoginCancelledFct = Me.loginCancelledFct}
         Dim task As New dTaskFct(AddressOf task_ActiveBankDetails)
         Queue_work_item(task, Params)
 
@@ -882,7 +882,7 @@ Public Class cCS103
     ''' Same queueing rules as GetActiveBankDetails, for the inactive bank.
     ''' </summary>
     Public Function GetInactiveBankDetails(ByVal Addr As Long, ByRef pCallbackFct As dBankDetails_delegate) As Boolean
-        Dim Params As New cBankParams With {.Address = Addr, .CallbackFct = pCallbackFct, .LoginRequiredFct = Me.loginRequiredFct}
+        Dim Params As New cBankParams With {.Address = Addr, .CallbackFct = pCallbackFct, .LoginRequiredFct = Me.loginRequiredFct, .LoginAcceptedFct = Me.loginAcceptedFct, .LoginCancelledFct = Me.loginCancelledFct}
         Dim task As New dTaskFct(AddressOf task_InActiveBankDetails)
         Queue_work_item(task, Params)
 
@@ -894,7 +894,7 @@ Public Class cCS103
     ''' a SwitchBankResult.
     ''' </summary>
     Public Function SwitchBanks(ByVal Addr As Long, ByRef pCallbackFct As dSwitch_delegate) As Boolean
-        Dim Params As New cSwitchParams With {.Address = Addr, .CallbackFct = pCallbackFct, .LoginRequiredFct = Me.loginRequiredFct}
+        Dim Params As New cSwitchParams With {.Address = Addr, .CallbackFct = pCallbackFct, .LoginRequiredFct = Me.loginRequiredFct, .LoginAcceptedFct = Me.loginAcceptedFct, .LoginCancelledFct = Me.loginCancelledFct}
         Dim task As New dTaskFct(AddressOf task_SwitchBanks)
         Queue_work_item(task, Params)
 
@@ -906,7 +906,7 @@ Public Class cCS103
     ''' report.
     ''' </summary>
     Public Function UploadActiveBank(ByVal Addr As Long, ByVal Filename As String, ByRef pCallbackFct As dTransfer_delegate) As Boolean
-        Dim Params As New cTransferParams With {.Address = Addr, .Filename = Filename, .CallbackFct = pCallbackFct, .LoginRequiredFct = Me.loginRequiredFct}
+        Dim Params As New cTransferParams With {.Address = Addr, .Filename = Filename, .CallbackFct = pCallbackFct, .LoginRequiredFct = Me.loginRequiredFct, .LoginAcceptedFct = Me.loginAcceptedFct, .LoginCancelledFct = Me.loginCancelledFct}
         Dim task As New dTaskFct(AddressOf task_UploadActiveBank)
         Queue_work_item(task, Params)
 
@@ -918,7 +918,7 @@ Public Class cCS103
     ''' worker.
     ''' </summary>
     Public Function UploadActiveBank(ByVal Addr As Long, ByVal Filename As String, ByRef pCallbackFct As dTransfer_delegate, ByRef pProgressFct As dProgress_delegate) As Boolean
-        Dim Params As New cTransferParams With {.Address = Addr, .Filename = Filename, .CallbackFct = pCallbackFct, .ProgressFct = pProgressFct, .LoginRequiredFct = Me.loginRequiredFct}
+        Dim Params As New cTransferParams With {.Address = Addr, .Filename = Filename, .CallbackFct = pCallbackFct, .ProgressFct = pProgressFct, .LoginRequiredFct = Me.loginRequiredFct, .LoginAcceptedFct = Me.loginAcceptedFct, .LoginCancelledFct = Me.loginCancelledFct}
         Dim task As New dTaskFct(AddressOf task_UploadActiveBank)
         Queue_work_item(task, Params)
 
@@ -926,7 +926,7 @@ Public Class cCS103
     End Function
 
     Public Function UploadInactiveBank(ByVal Addr As Long, ByVal Filename As String, ByRef pCallbackFct As dTransfer_delegate) As Boolean
-        Dim Params As New cTransferParams With {.Address = Addr, .Filename = Filename, .CallbackFct = pCallbackFct, .LoginRequiredFct = Me.loginRequiredFct}
+        Dim Params As New cTransferParams With {.Address = Addr, .Filename = Filename, .CallbackFct = pCallbackFct, .LoginRequiredFct = Me.loginRequiredFct, .LoginAcceptedFct = Me.loginAcceptedFct, .LoginCancelledFct = Me.loginCancelledFct}
         Dim task As New dTaskFct(AddressOf task_UploadInactiveBank)
         Queue_work_item(task, Params)
 
@@ -934,7 +934,7 @@ Public Class cCS103
     End Function
 
     Public Function UploadInactiveBank(ByVal Addr As Long, ByVal Filename As String, ByRef pCallbackFct As dTransfer_delegate, ByRef pProgressFct As dProgress_delegate) As Boolean
-        Dim Params As New cTransferParams With {.Address = Addr, .Filename = Filename, .CallbackFct = pCallbackFct, .ProgressFct = pProgressFct, .LoginRequiredFct = Me.loginRequiredFct}
+        Dim Params As New cTransferParams With {.Address = Addr, .Filename = Filename, .CallbackFct = pCallbackFct, .ProgressFct = pProgressFct, .LoginRequiredFct = Me.loginRequiredFct, .LoginAcceptedFct = Me.loginAcceptedFct, .LoginCancelledFct = Me.loginCancelledFct}
         Dim task As New dTaskFct(AddressOf task_UploadInactiveBank)
         Queue_work_item(task, Params)
 
@@ -942,7 +942,7 @@ Public Class cCS103
     End Function
 
     Public Function IdentifyRelay(ByVal Addr As Long, ByRef pCallbackFct As dIdentify_delegate) As Boolean
-        Dim Params As New cIdParams With {.Address = Addr, .CallbackFct = pCallbackFct, .LoginRequiredFct = Me.loginRequiredFct}
+        Dim Params As New cIdParams With {.Address = Addr, .CallbackFct = pCallbackFct, .LoginRequiredFct = Me.loginRequiredFct, .LoginAcceptedFct = Me.loginAcceptedFct, .LoginCancelledFct = Me.loginCancelledFct}
         Dim task As New dTaskFct(AddressOf task_Identify)
         Queue_work_item(task, Params)
 
@@ -950,7 +950,7 @@ Public Class cCS103
     End Function
 
     Public Function GetSoftwareVersion(ByVal Addr As Long, ByRef pCallbackFct As dGetSoftwareVersion_delegate) As Boolean
-        Dim Params As New cGetSVParams With {.Address = Addr, .CallbackFct = pCallbackFct, .LoginRequiredFct = Me.loginRequiredFct}
+        Dim Params As New cGetSVParams With {.Address = Addr, .CallbackFct = pCallbackFct, .LoginRequiredFct = Me.loginRequiredFct, .LoginAcceptedFct = Me.loginAcceptedFct, .LoginCancelledFct = Me.loginCancelledFct}
         Dim task As New dTaskFct(AddressOf task_GetSoftwareVersion)
         Queue_work_item(task, Params)
 
@@ -958,7 +958,7 @@ Public Class cCS103
     End Function
 
     Public Function IsIECGroupEnabled(ByVal Addr As Long, ByRef pCallbackFct As dIsIECGroupEnabled_delegate) As Boolean
-        Dim Params As New cIsIECGroupEnabledParams With {.Address = Addr, .CallbackFct = pCallbackFct, .LoginRequiredFct = Me.loginRequiredFct}
+        Dim Params As New cIsIECGroupEnabledParams With {.Address = Addr, .CallbackFct = pCallbackFct, .LoginRequiredFct = Me.loginRequiredFct, .LoginAcceptedFct = Me.loginAcceptedFct, .LoginCancelledFct = Me.loginCancelledFct}
         Dim task As New dTaskFct(AddressOf task_IsIECGroupEnabled)
         Queue_work_item(task, Params)
 
@@ -966,7 +966,7 @@ Public Class cCS103
     End Function
 
     Public Function IsGeneralEnableUserEnabled(ByVal Addr As Long, ByRef pCallbackFct As dIsGeneralEnableUserEnabled_delegate) As Boolean
-        Dim Params As New cIsGeneralEnableUserEnabledParams With {.Address = Addr, .CallbackFct = pCallbackFct, .LoginRequiredFct = Me.loginRequiredFct}
+        Dim Params As New cIsGeneralEnableUserEnabledParams With {.Address = Addr, .CallbackFct = pCallbackFct, .LoginRequiredFct = Me.loginRequiredFct, .LoginAcceptedFct = Me.loginAcceptedFct, .LoginCancelledFct = Me.loginCancelledFct}
         Dim task As New dTaskFct(AddressOf task_IsGeneralEnableUserEnabled)
         Queue_work_item(task, Params)
 
@@ -974,7 +974,7 @@ Public Class cCS103
     End Function
 
     Public Function GetDeviceMode(ByVal Addr As Long, ByRef pCallbackFct As dGetDeviceMode_delegate) As Boolean
-        Dim Params As New cGetDeviceModeParams With {.Address = Addr, .CallbackFct = pCallbackFct, .LoginRequiredFct = Me.loginRequiredFct}
+        Dim Params As New cGetDeviceModeParams With {.Address = Addr, .CallbackFct = pCallbackFct, .LoginRequiredFct = Me.loginRequiredFct, .LoginAcceptedFct = Me.loginAcceptedFct, .LoginCancelledFct = Me.loginCancelledFct}
         Dim task As New dTaskFct(AddressOf task_GetDeviceMode)
         Queue_work_item(task, Params)
 
@@ -986,7 +986,7 @@ Public Class cCS103
     ''' report.
     ''' </summary>
     Public Function DownloadConfiguration(ByVal Addr As Long, ByVal Filename As String, ByRef pCallbackFct As dTransfer_delegate) As Boolean
-        Dim Params As New cTransferParams With {.Address = Addr, .Filename = Filename, .CallbackFct = pCallbackFct, .LoginRequiredFct = Me.loginRequiredFct}
+        Dim Params As New cTransferParams With {.Address = Addr, .Filename = Filename, .CallbackFct = pCallbackFct, .LoginRequiredFct = Me.loginRequiredFct, .LoginAcceptedFct = Me.loginAcceptedFct, .LoginCancelledFct = Me.loginCancelledFct}
         Dim task As New dTaskFct(AddressOf task_Download)
         Queue_work_item(task, Params)
 
@@ -994,7 +994,7 @@ Public Class cCS103
     End Function
 
     Public Function DownloadConfiguration(ByVal Addr As Long, ByVal Filename As String, ByRef pCallbackFct As dTransfer_delegate, ByRef pProgressFct As dProgress_delegate) As Boolean
-        Dim Params As New cTransferParams With {.Address = Addr, .Filename = Filename, .CallbackFct = pCallbackFct, .ProgressFct = pProgressFct, .LoginRequiredFct = Me.loginRequiredFct}
+        Dim Params As New cTransferParams With {.Address = Addr, .Filename = Filename, .CallbackFct = pCallbackFct, .ProgressFct = pProgressFct, .LoginRequiredFct = Me.loginRequiredFct, .LoginAcceptedFct = Me.loginAcceptedFct, .LoginCancelledFct = Me.loginCancelledFct}
         Dim task As New dTaskFct(AddressOf task_Download)
         Queue_work_item(task, Params)
 
@@ -1006,7 +1006,7 @@ Public Class cCS103
     ''' read returned.
     ''' </summary>
     Public Function GetMCLVersion(ByVal Addr As Long, ByRef pCallbackFct As dVersion_delegate) As Boolean
-        Dim Params As New cVerParams With {.Address = Addr, .CallbackFct = pCallbackFct, .LoginRequiredFct = Me.loginRequiredFct}
+        Dim Params As New cVerParams With {.Address = Addr, .CallbackFct = pCallbackFct, .LoginRequiredFct = Me.loginRequiredFct, .LoginAcceptedFct = Me.loginAcceptedFct, .LoginCancelledFct = Me.loginCancelledFct}
         Dim task As New dTaskFct(AddressOf task_Version)
         Queue_work_item(task, Params)
 
@@ -1030,7 +1030,9 @@ Public Class cCS103
     Private Sub Queue_work_item(ByRef WorkFct As dTaskFct, ByRef Params As Object)
         Dim item As New cQitem() With {.TaskFunction = WorkFct, .TaskData = Params}
 
-        m_Queue.Add(item)
+        SyncLock m_Queue
+            m_Queue.Add(item)
+        End SyncLock
     End Sub
 
     'The main object task that handles work in the queue
@@ -1062,7 +1064,9 @@ Public Class cCS103
                         ' controls.
                         item.TaskFunction.Invoke(item.TaskData)
                         System.Windows.Forms.Application.DoEvents()
-                        m_Queue.RemoveAt(0)
+                        SyncLock m_Queue
+                            m_Queue.RemoveAt(0)
+                        End SyncLock
                     End If
                 End If
             End If
@@ -1087,9 +1091,9 @@ Public Class cCS103
         m_Busy = True
 
         Dim Res As eResult = eResult.Failure_general
+        Dim worker As System.ComponentModel.BackgroundWorker = Nothing
 
         Try
-            Dim worker As System.ComponentModel.BackgroundWorker = Nothing
 
             SyncLock SyncObject
                 If CancelOperationFlag Then
@@ -1137,7 +1141,9 @@ Public Class cCS103
 
             ' Cleared after the callback, so IsBusy still reads True while the callback runs.
             m_Busy = False
-            CurrentOperationWorker = Nothing
+            SyncLock SyncObject
+                If CurrentOperationWorker Is worker Then CurrentOperationWorker = Nothing
+            End SyncLock
         End Try
     End Sub
 
@@ -1160,9 +1166,9 @@ Public Class cCS103
         Dim bankVer As String = String.Empty
         Dim Res As eResult = eResult.Failure_general
 
+        Dim worker As System.ComponentModel.BackgroundWorker = Nothing
         Try
             Dim filesInfo As Array = Nothing
-            Dim worker As System.ComponentModel.BackgroundWorker = Nothing
 
             SyncLock SyncObject
                 ' The flag is checked and the worker published under the same lock that
@@ -1237,7 +1243,9 @@ Public Class cCS103
             End If
 
             m_Busy = False
-            CurrentOperationWorker = Nothing
+            SyncLock SyncObject
+                If CurrentOperationWorker Is worker Then CurrentOperationWorker = Nothing
+            End SyncLock
         End Try
     End Sub
 
@@ -1256,9 +1264,9 @@ Public Class cCS103
         Dim bankVer As String = String.Empty
         Dim Res As eResult = eResult.Failure_general
 
+        Dim worker As System.ComponentModel.BackgroundWorker = Nothing
         Try
             Dim filesInfo As Array = Nothing
-            Dim worker As System.ComponentModel.BackgroundWorker = Nothing
 
             SyncLock SyncObject
                 If CancelOperationFlag Then
@@ -1310,7 +1318,9 @@ Public Class cCS103
             End If
 
             m_Busy = False
-            CurrentOperationWorker = Nothing
+            SyncLock SyncObject
+                If CurrentOperationWorker Is worker Then CurrentOperationWorker = Nothing
+            End SyncLock
         End Try
     End Sub
 
@@ -1387,9 +1397,8 @@ Public Class cCS103
     Private Function func_ActiveBankDetails(addr As Integer, ByRef FileVer As String, ByRef FileID As String)
         Dim Res As eResult = eResult.Failure_general
         Dim callCounter As Integer = 1
+        Dim worker As System.ComponentModel.BackgroundWorker = Nothing
         Try
-
-            Dim worker As System.ComponentModel.BackgroundWorker = Nothing
 
             SyncLock SyncObject
                 If CancelOperationFlag Then
@@ -1444,7 +1453,9 @@ Public Class cCS103
         Catch ex As Exception
             Return (ProcessException(ex))
         Finally
-            CurrentOperationWorker = Nothing
+            SyncLock SyncObject
+                If CurrentOperationWorker Is worker Then CurrentOperationWorker = Nothing
+            End SyncLock
         End Try
         Return (Res)
     End Function
@@ -1456,9 +1467,9 @@ Public Class cCS103
     Private Function func_InActiveBankDetails(addr As Integer, ByRef FileVer As String, ByRef FileID As String)
         Dim Res As eResult = eResult.Failure_general
         Dim callCounter As Integer = 1
+        Dim worker As System.ComponentModel.BackgroundWorker = Nothing
         Try
             Dim filesInfo As Array = Nothing
-            Dim worker As System.ComponentModel.BackgroundWorker = Nothing
 
             SyncLock SyncObject
                 If CancelOperationFlag Then
@@ -1505,7 +1516,9 @@ Public Class cCS103
             Return (ProcessException(ex))
 
         Finally
-            CurrentOperationWorker = Nothing
+            SyncLock SyncObject
+                If CurrentOperationWorker Is worker Then CurrentOperationWorker = Nothing
+            End SyncLock
         End Try
 
         Return (Res)
@@ -1540,8 +1553,8 @@ Public Class cCS103
 
         Dim Res As eResult = eResult.Failure_general
 
+        Dim worker As System.ComponentModel.BackgroundWorker = Nothing
         Try
-            Dim worker As System.ComponentModel.BackgroundWorker = Nothing
 
             SyncLock SyncObject
                 If CancelOperationFlag Then
@@ -1592,7 +1605,9 @@ Public Class cCS103
 
             m_UploadProgFct = Nothing
             m_Busy = False
-            CurrentOperationWorker = Nothing
+            SyncLock SyncObject
+                If CurrentOperationWorker Is worker Then CurrentOperationWorker = Nothing
+            End SyncLock
         End Try
     End Sub
 
@@ -1611,8 +1626,8 @@ Public Class cCS103
 
         Dim Res As eResult = eResult.Failure_general
 
+        Dim worker As System.ComponentModel.BackgroundWorker = Nothing
         Try
-            Dim worker As System.ComponentModel.BackgroundWorker = Nothing
 
             SyncLock SyncObject
                 If CancelOperationFlag Then
@@ -1661,7 +1676,9 @@ Public Class cCS103
 
             m_UploadProgFct = Nothing
             m_Busy = False
-            CurrentOperationWorker = Nothing
+            SyncLock SyncObject
+                If CurrentOperationWorker Is worker Then CurrentOperationWorker = Nothing
+            End SyncLock
         End Try
     End Sub
 
@@ -1698,8 +1715,8 @@ Public Class cCS103
         Dim Res As eResult = eResult.Failure_general
         Dim Ident As String = String.Empty
 
+        Dim worker As System.ComponentModel.BackgroundWorker = Nothing
         Try
-            Dim worker As System.ComponentModel.BackgroundWorker = Nothing
 
             SyncLock SyncObject
                 If CancelOperationFlag Then
@@ -1737,7 +1754,9 @@ Public Class cCS103
             End If
 
             m_Busy = False
-            CurrentOperationWorker = Nothing
+            SyncLock SyncObject
+                If CurrentOperationWorker Is worker Then CurrentOperationWorker = Nothing
+            End SyncLock
         End Try
     End Sub
 
@@ -1756,8 +1775,8 @@ Public Class cCS103
         Dim Res As eResult = eResult.Failure_general
         Dim Ident As String = String.Empty
 
+        Dim worker As System.ComponentModel.BackgroundWorker = Nothing
         Try
-            Dim worker As System.ComponentModel.BackgroundWorker = Nothing
 
             SyncLock SyncObject
                 If CancelOperationFlag Then
@@ -1805,7 +1824,9 @@ Public Class cCS103
             End If
 
             m_Busy = False
-            CurrentOperationWorker = Nothing
+            SyncLock SyncObject
+                If CurrentOperationWorker Is worker Then CurrentOperationWorker = Nothing
+            End SyncLock
         End Try
     End Sub
 
@@ -1824,8 +1845,8 @@ Public Class cCS103
         ' Result. Callers must check Result before trusting the flag.
         Dim isEnabled As Boolean = False
 
+        Dim worker As System.ComponentModel.BackgroundWorker = Nothing
         Try
-            Dim worker As System.ComponentModel.BackgroundWorker = Nothing
 
             SyncLock SyncObject
                 If CancelOperationFlag Then
@@ -1863,7 +1884,9 @@ Public Class cCS103
             End If
 
             m_Busy = False
-            CurrentOperationWorker = Nothing
+            SyncLock SyncObject
+                If CurrentOperationWorker Is worker Then CurrentOperationWorker = Nothing
+            End SyncLock
         End Try
     End Sub
 
@@ -1881,8 +1904,8 @@ Public Class cCS103
         ' Same rule as for the IEC group flag: False is also what a failed read reports.
         Dim isEnabled As Boolean = False
 
+        Dim worker As System.ComponentModel.BackgroundWorker = Nothing
         Try
-            Dim worker As System.ComponentModel.BackgroundWorker = Nothing
 
             SyncLock SyncObject
                 If CancelOperationFlag Then
@@ -1920,7 +1943,9 @@ Public Class cCS103
             End If
 
             m_Busy = False
-            CurrentOperationWorker = Nothing
+            SyncLock SyncObject
+                If CurrentOperationWorker Is worker Then CurrentOperationWorker = Nothing
+            End SyncLock
         End Try
     End Sub
 
@@ -1938,8 +1963,8 @@ Public Class cCS103
         ' -1 marks the mode as not read; the Finally block turns it into Unknown.
         Dim deviceMode As Integer = -1
 
+        Dim worker As System.ComponentModel.BackgroundWorker = Nothing
         Try
-            Dim worker As System.ComponentModel.BackgroundWorker = Nothing
 
             SyncLock SyncObject
                 If CancelOperationFlag Then
@@ -1989,7 +2014,9 @@ Public Class cCS103
             End If
 
             m_Busy = False
-            CurrentOperationWorker = Nothing
+            SyncLock SyncObject
+                If CurrentOperationWorker Is worker Then CurrentOperationWorker = Nothing
+            End SyncLock
         End Try
     End Sub
 
@@ -2010,8 +2037,8 @@ Public Class cCS103
 
         Dim Res As eResult = eResult.Failure_general
 
+        Dim worker As System.ComponentModel.BackgroundWorker = Nothing
         Try
-            Dim worker As System.ComponentModel.BackgroundWorker = Nothing
 
             SyncLock SyncObject
                 If CancelOperationFlag Then
@@ -2064,7 +2091,9 @@ Public Class cCS103
 
             m_DownloadProgFct = Nothing
             m_Busy = False
-            CurrentOperationWorker = Nothing
+            SyncLock SyncObject
+                If CurrentOperationWorker Is worker Then CurrentOperationWorker = Nothing
+            End SyncLock
         End Try
     End Sub
 
@@ -2091,8 +2120,8 @@ Public Class cCS103
         Dim Res As eResult = eResult.Failure_general
         Dim Ver As String = String.Empty
 
+        Dim worker As System.ComponentModel.BackgroundWorker = Nothing
         Try
-            Dim worker As System.ComponentModel.BackgroundWorker = Nothing
 
             SyncLock SyncObject
                 If CancelOperationFlag Then
@@ -2106,6 +2135,7 @@ Public Class cCS103
 
             TeldiagKlassen.P30MCLKlass.setLoginRequiredHandler(AddressOf Params.GetLoginAndPassword)
             TeldiagKlassen.P30MCLKlass.setLoginConfirmationHandler(AddressOf Params.LoginAccepted)
+            TeldiagKlassen.P30MCLKlass.setLoginCancelledHandler(AddressOf Params.LoginCancelled)
 
             If Me.m_ConnectionType = ConnectionTypeEnum.SerialConnection Then
                 ' This call gets neither the worker nor event arguments, so CancelAsync from
@@ -2140,7 +2170,9 @@ Public Class cCS103
             End If
 
             m_Busy = False
-            CurrentOperationWorker = Nothing
+            SyncLock SyncObject
+                If CurrentOperationWorker Is worker Then CurrentOperationWorker = Nothing
+            End SyncLock
         End Try
     End Sub
 
