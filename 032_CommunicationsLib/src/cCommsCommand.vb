@@ -86,6 +86,7 @@ Public Class cCommsCommand
     '
     Private Shared m_SharedCourierCount As Integer = 0
     Private Shared m_SharedCourierInstance As cCourierInstance
+    Private m_JoinedSharedCourier As Boolean = False
 
     ''' <summary>
     ''' Same reference counting scheme as the Courier session, using CreateIEC103Instance and
@@ -424,9 +425,8 @@ Public Class cCommsCommand
             '
             ' Check if the toggle went through, if it did then notify that IED needs to be restarted
             '
-            Restart_device(Switch_Bank_Operation.Result)
-
             m_OperationResult = True
+            Restart_device(Switch_Bank_Operation.Result)
         End If
     End Sub
 
@@ -450,7 +450,7 @@ Public Class cCommsCommand
             apw = ProgressStatusDialog.Create(My.Resources.STATE_UPLOAD_IN_PROGRESS, Upload_Operation)
             apw.Start()
 
-            m_OperationResult = True
+            m_OperationResult = Upload_Operation.Result
         End If
     End Sub
 
@@ -713,6 +713,7 @@ Public Class cCommsCommand
         ' The count is incremented even when creation produced no usable session. Each successful
         ' call must be matched by one Dispose, through ReleaseC32CSInstance.
         m_SharedCourierCount = m_SharedCourierCount + 1
+        m_JoinedSharedCourier = True
     End Sub
 
     Private Function Courier_UsernameAndPasswordAccepted(modelNumber As String) As Int32
@@ -1029,6 +1030,10 @@ Public Class cCommsCommand
                 End If
 
             Catch
+                Try
+                    m_FTP_Client.Logout()
+                Catch
+                End Try
                 Threading.Thread.Sleep(5000)
 
                 Unsuccessful_retries = Unsuccessful_retries + 1
@@ -1195,9 +1200,10 @@ Public Class cCommsCommand
             m_SharedIEC103Count = m_SharedIEC103Count - 1
 
             If m_SharedIEC103Count = 0 Then
-                If (Not m_SharedIEC103Instance.IEC103Instance Is Nothing) Then m_SharedIEC103Instance.IEC103Instance.SetLoginAcceptedHandler(AddressOf IEC103_LoginAccepted)
-                If (Not m_SharedIEC103Instance.IEC103Instance Is Nothing) Then m_SharedIEC103Instance.IEC103Instance.SetLoginRequiredHandler(AddressOf IEC103_LoginRequired)
+                If (Not m_SharedIEC103Instance.IEC103Instance Is Nothing) Then m_SharedIEC103Instance.IEC103Instance.SetLoginAcceptedHandler(Nothing)
+                If (Not m_SharedIEC103Instance.IEC103Instance Is Nothing) Then m_SharedIEC103Instance.IEC103Instance.SetLoginRequiredHandler(Nothing)
                 m_SharedIEC103Instance.Dispose()
+                m_SharedIEC103Instance = Nothing
                 m_SharedIEC103Count = 0
             End If
         End If
@@ -1499,7 +1505,8 @@ Public Class cCommsCommand
         If Not Me.disposedValue Then
             If disposing Then
                 Try
-                    If m_ProductType = PRODUCT_TYPE.Px40 Then
+                    If m_ProductType = PRODUCT_TYPE.Px40 AndAlso m_JoinedSharedCourier Then
+                        m_JoinedSharedCourier = False
                         ReleaseC32CSInstance()
                     End If
 
