@@ -55,6 +55,7 @@ Public Class cGetDeviceAddress
             m_AddressValid = True
         End If
         frmAddr.Close()
+        frmAddr.Dispose()
     End Sub
 
 End Class
