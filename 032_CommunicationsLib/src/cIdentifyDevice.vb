@@ -118,7 +118,7 @@ Public Class cIdentifyDevice
 
         Dim Returnedval As String = IIf(valid_iid, Id, String.Empty)
 
-        ' An abort sets m_IsAborted but leaves m_Err unchanged.
+        ' An abort sets m_IsAborted and sets m_Err to the aborted message.
         If Not valid_iid Then
             If Result = cCS103.eResult.Failure_Device_not_ready Then
                 Me.m_Err = My.Resources.ERROR_DEV_NOT_READY
@@ -127,7 +127,7 @@ Public Class cIdentifyDevice
             ElseIf Result = cCS103.eResult.Failure_initialisation Then
                 Me.m_Err = My.Resources.ERROR_FAILED_COMMS_INITIALISATION
             ElseIf Result = cCS103.eResult.Operation_aborted Then
-                Result = CInt(My.Resources.OperationAborted)
+                Me.m_Err = My.Resources.OperationAborted
                 Me.m_IsAborted = True
             Else : Me.m_Err = My.Resources.ERROR_NO_DEVICE_CONNECTION
             End If
