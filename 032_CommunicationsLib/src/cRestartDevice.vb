@@ -71,12 +71,21 @@ Public Class cRestartDevice
 
         ' The original username is saved before switching to user "C", so the reconnect afterwards
         ' uses the caller's credentials again.
-        mFTPInstance.User("C", m_Password)
-        mFTPInstance.ChDir("..\UPLOAD") 'go to special directory
-        Dim temp_file As String = System.IO.Path.GetTempFileName
-        ' The upload of an empty temp file named restart.now is what asks the device to restart.
-        ' The local temp file is deleted straight after.
-        mFTPInstance.PutFile(temp_file, "restart.now", False)
+        Dim temp_file As String = Nothing
+        Try
+            mFTPInstance.User("C", m_Password)
+            mFTPInstance.ChDir("..\UPLOAD") 'go to special directory
+            temp_file = System.IO.Path.GetTempFileName
+            ' The upload of an empty temp file named restart.now is what asks the device to restart.
+            ' The local temp file is deleted straight after.
+            mFTPInstance.PutFile(temp_file, "restart.now", False)
+        Catch
+            If temp_file IsNot Nothing Then System.IO.File.Delete(temp_file)
+            m_IsAborted = False
+            RaiseEvent BankToggled(CBool(Result))
+            Me.CommandFinished(False)
+            Return
+        End Try
         System.IO.File.Delete(temp_file)
         ' Waits up to 60 s in one-second steps so an abort is noticed within about a second.
         For count As Integer = 1 To 60 '-- The wait for device to restart
