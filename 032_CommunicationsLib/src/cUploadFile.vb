@@ -176,8 +176,8 @@ Public Class cUploadFile
 #Region "FTP"
 
     Private Function Upload_file_FTP() As Boolean
-        ' Errors stays True unless an exception is caught, and it is passed to CommandFinished as
-        ' the success value.
+        ' Errors is True only when the bank was fetched without an exception, and it is passed to
+        ' CommandFinished as the success value.
         Dim Errors As Boolean = True
 
         Dim ActiveBankDir As String
@@ -185,15 +185,19 @@ Public Class cUploadFile
         Try
             mFTPInstance.ChDir_to_MCL_Banks()
             Dim FtpMCLs() As String = mFTPInstance.DirShort("")
+            Errors = False
             For Each File As String In FtpMCLs
-                ' The bank is fetched only when a listing entry matches its name exactly,
-                ' including case. With no match nothing is fetched and the command still reports
-                ' success.
-                If File.Equals(ActiveBankDir) = True Then
-                    mFTPInstance.GetFile(ActiveBankDir, mFileName)
+                ' The bank is fetched when a listing entry matches its name, ignoring case.
+                ' With no match nothing is fetched and the command reports failure.
+                If String.Equals(File, ActiveBankDir, StringComparison.OrdinalIgnoreCase) Then
+                    mFTPInstance.GetFile(File, mFileName)
+                    Errors = True
                     Exit For
                 End If
             Next
+            If Not Errors Then
+                Show_MessageBox(My.Resources.ERROR_UPLOAD_FAILED & My.Resources.ERROR_UPLOAD_FAILURE, My.Resources.ERROR_UPLOAD_TITLE, gMsgBox.InfoIcon.Error)
+            End If
 
         Catch
             Errors = False
