@@ -116,6 +116,7 @@ Public Class frmAddress
         Dim r As RectangleF = New RectangleF(0, 0, Me.Size.Width, Me.Size.Height)
         Dim LgBrush As LinearGradientBrush = New LinearGradientBrush(r, ProfessionalColors.RaftingContainerGradientEnd, Color.White, LinearGradientMode.Vertical)
         G_Vista.FillRectangle(LgBrush, r)
+        LgBrush.Dispose()
 
         Me.BackgroundImage = VistaBG
         G_Vista.Dispose()
@@ -231,7 +232,9 @@ Public Class frmAddress
             MyBase.OnRenderToolStripBackground(e)
 
             With e.Graphics
-                .FillRectangle(New Drawing2D.LinearGradientBrush(e.ToolStrip.ClientRectangle, ProfessionalColors.ToolStripGradientBegin, ProfessionalColors.ToolStripGradientEnd, 90, True), e.AffectedBounds)
+                Using BgBrush As New Drawing2D.LinearGradientBrush(e.ToolStrip.ClientRectangle, ProfessionalColors.ToolStripGradientBegin, ProfessionalColors.ToolStripGradientEnd, 90, True)
+                    .FillRectangle(BgBrush, e.AffectedBounds)
+                End Using
             End With
 
         End Sub
@@ -251,6 +254,7 @@ Public Class frmAddress
 
             If Not p Is Nothing Then
                 g.DrawRectangle(p, r)
+                p.Dispose()
             End If
 
         End Sub
