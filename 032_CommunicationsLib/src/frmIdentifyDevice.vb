@@ -201,6 +201,7 @@ Public Class frmIdentifyDevice
             New LinearGradientBrush(r, ProfessionalColors.RaftingContainerGradientEnd, Color.White, _
                                     LinearGradientMode.Vertical)
         g.FillRectangle(brush, r)
+        brush.Dispose()
         ' The bitmap stays in use as the form's background, so only the Graphics is disposed here.
         Me.BackgroundImage = bmp
 
@@ -336,12 +337,13 @@ Public Class frmIdentifyDevice
             MyBase.OnRenderToolStripBackground(e)
 
             ' Paint gradient for the full width of the toolstrip
-            e.Graphics.FillRectangle(New LinearGradientBrush(e.ToolStrip.ClientRectangle,
-                                                             ProfessionalColors.ToolStripGradientBegin,
-                                                             ProfessionalColors.ToolStripGradientEnd,
-                                                             90.0F,
-                                                             True),
-                                     e.AffectedBounds)
+            Using brush As New LinearGradientBrush(e.ToolStrip.ClientRectangle,
+                                                   ProfessionalColors.ToolStripGradientBegin,
+                                                   ProfessionalColors.ToolStripGradientEnd,
+                                                   90.0F,
+                                                   True)
+                e.Graphics.FillRectangle(brush, e.AffectedBounds)
+            End Using
         End Sub
 
         Protected Overrides Sub OnRenderButtonBackground(
@@ -361,6 +363,7 @@ Public Class frmIdentifyDevice
 
             If borderPen IsNot Nothing Then
                 g.DrawRectangle(borderPen, bounds)
+                borderPen.Dispose()
             End If
         End Sub
     End Class
