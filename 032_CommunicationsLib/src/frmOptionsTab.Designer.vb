@@ -422,7 +422,7 @@ Partial Class frmOptionsTab
         'numDefaultAddress_103
         '
         resources.ApplyResources(Me.numDefaultAddress_103, "numDefaultAddress_103")
-        Me.numDefaultAddress_103.Maximum = New Decimal(New Integer() {256, 0, 0, 0})
+        Me.numDefaultAddress_103.Maximum = New Decimal(New Integer() {255, 0, 0, 0})
         Me.numDefaultAddress_103.Minimum = New Decimal(New Integer() {1, 0, 0, 0})
         Me.numDefaultAddress_103.Name = "numDefaultAddress_103"
         Me.MyHelpProvider.SetShowHelp(Me.numDefaultAddress_103, CType(resources.GetObject("numDefaultAddress_103.ShowHelp"), Boolean))

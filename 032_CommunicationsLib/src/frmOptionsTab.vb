@@ -474,7 +474,7 @@ Public Class frmOptionsTab
     Private Sub Save_settings_Courier()
 
         My.Settings.UseDefaultAddress_Courier = Me.chkUseDefaultAddress_Serial.Checked
-        ' The designer limits this to 1 to 254. The 103 address allows 1 to 256.
+        ' The designer limits this to 1 to 254. The 103 address allows 1 to 255.
         My.Settings.DefaultAddress_Courier = Me.numDefaultAddress_Serial.Value
 
         ' The configuration base is saved whatever the group type, but it is only read back when
