@@ -512,7 +512,7 @@ Public Class frmOptionsTab
 
     Private Sub Save_settings_103()
 
-        My.Settings.Options_ComPort_103 = Me.cmbPorts103.SelectedItem
+        If Me.cmbPorts103.SelectedItem IsNot Nothing Then My.Settings.Options_ComPort_103 = Me.cmbPorts103.SelectedItem
         My.Settings.Options_BaudRate_103 = Me.cmbBaudRate103.SelectedItem
         ' A parity must be selected here, because Enum.Parse throws when given Nothing. The list
         ' holds Parity names, so any selected entry parses.
