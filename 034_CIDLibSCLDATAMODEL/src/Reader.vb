@@ -22,9 +22,11 @@ Public Class Reader(Of T)
             ' DTDs and external references named in the file are not fetched.
             tr.XmlResolver = Nothing
 
-            m_SCL_data = CType(SCL_Schema.Deserialize(tr), T)
-
-            tr.Close()
+            Try
+                m_SCL_data = CType(SCL_Schema.Deserialize(tr), T)
+            Finally
+                tr.Close()
+            End Try
 
 
         Catch ex As System.Exception
