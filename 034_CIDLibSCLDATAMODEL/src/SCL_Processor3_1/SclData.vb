@@ -327,7 +327,7 @@ Namespace SCL_Processor3_1
       End Set
     End Property
         
-    <System.Xml.Serialization.XmlElementAttribute("sFunction", Namespace:="http://www.iec.ch/61850/2003/SCL")>  _
+    <System.Xml.Serialization.XmlElementAttribute("Function", Namespace:="http://www.iec.ch/61850/2003/SCL")>  _
     Public Property sFunction() As tFunction()
       Get
         Return Me.p_element_function
