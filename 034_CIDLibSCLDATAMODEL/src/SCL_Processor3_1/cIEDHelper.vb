@@ -108,11 +108,13 @@ Namespace SCL_Processor3_1
 
             For Each item In Datasets
 
-                For Each fcda In item.FCDA
-                    With fcda
-                        FindAndReplace(.LdInst, OldName, NewName)
-                    End With
-                Next
+                If item.FCDA IsNot Nothing Then
+                    For Each fcda In item.FCDA
+                        With fcda
+                            FindAndReplace(.LdInst, OldName, NewName)
+                        End With
+                    Next
+                End If
 
             Next
         End Sub
@@ -133,15 +135,14 @@ Namespace SCL_Processor3_1
             For Each LCB In LCBs
                 With LCB
                     FindAndReplace(.LogName, OldName, NewName)
-                    FindAndReplace(.DatSet, OldName, NewName)
                 End With
             Next
         End Sub
 
         ''' <summary>
-        ''' StartsWith also matches longer names, and Replace then substitutes every occurrence, not
-        ''' only the leading one. For example, with IED1 renamed to P, IED10_IED1 becomes P0_P. A
-        ''' Nothing Item throws inside the Try and is left unchanged.
+        ''' StartsWith also matches longer names, and only that leading part is replaced. For
+        ''' example, with IED1 renamed to P, IED10_IED1 becomes P0_IED1. A Nothing Item throws
+        ''' inside the Try and is left unchanged.
         ''' </summary>
         Private Shared Sub FindAndReplace(ByRef Item As String, StartsWithStr As String, ReplacementStr As String)
 
@@ -151,7 +152,7 @@ Namespace SCL_Processor3_1
 
                     ' When the argument is a property, Visual Basic copies this value back through
                     ' its setter after the call.
-                    Item = Item.Replace(StartsWithStr, ReplacementStr)
+                    Item = ReplacementStr & Item.Substring(StartsWithStr.Length)
 
                 End If
 
