@@ -37,9 +37,9 @@ Partial Public Class cSCLExport3_1
                 Dim ln0 As Object = FindLogicalNode(ied, refs(0), refs(1))
                 If ln0 Is Nothing Then Continue For
 
-                ' A node of any other type ends the loop over all remaining services.
+                ' A node of any other type is skipped; the remaining services are still patched.
                 If Not ln0.GetType() Is lnLN0Type Then
-                    Exit For
+                    Continue For
                 End If
 
                 If ln0.GSEControl IsNot Nothing Then
