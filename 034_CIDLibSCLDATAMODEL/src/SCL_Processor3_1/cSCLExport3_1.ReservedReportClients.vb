@@ -63,13 +63,16 @@ Partial Public Class cSCLExport3_1
       End If
 
       ' create a ClientLN entry for each client that's referenced in SCL.RptEnabled.Private, but not in SCL.RptEnabled.ClientLN
-      If xSuffix <> MCLRCB.RptEnabled_ed2.Max AndAlso xSuffix < MCLRCB.RptEnabled_ed2.Max Then
+      If MCLRCB.RptEnabled_ed2.Max > 0 Then
         ' SCL.RptEnabled.Private does not contain an element "IP of Reserved Client.y" for each y between 1 and _PvtClientToRemove ;
         ' resp. MCL.RptEnabled_ed2.ReportClients.Count > SCL.RptEnabled.Private." IP of Reserved Client.x" for x = 1..._PvtClientToRemove range
-        For i As UInt32 = CUInt(xSuffix + 1) To MCLRCB.RptEnabled_ed2.Max
-          ' After the loop, xSuffix holds the suffix of the last matching element visited. Clients
-          ' from that suffix plus one up to Max get three new Private entries each.
-          AddReportClientElemsPx40(Of SCLType)(SCLRCB, MCLRCB, i)
+        For i As UInt32 = 1 To MCLRCB.RptEnabled_ed2.Max
+          ' Every client from 1 up to Max that has no "IP of Reserved Client.x" entry yet
+          ' gets three new Private entries.
+          If Array.FindIndex(Of tPrivate)(CType(SCLRCB.RptEnabled.Private, tPrivate()), _
+                               Function(m) m IsNot Nothing AndAlso CStr(m.Type) = "IP of Reserved Client." + i.ToString()) < 0 Then
+            AddReportClientElemsPx40(Of SCLType)(SCLRCB, MCLRCB, i)
+          End If
           xSuffix = xSuffix + 1
         Next
       End If
@@ -176,16 +179,16 @@ Partial Public Class cSCLExport3_1
 
     ' check whether an artifact of previous SCL version exists
     If Array.FindIndex(Of tPrivate)(CType(SCLRCB.RptEnabled.Private, tPrivate()), _
-                         Function(m) CStr(m.Type) = CStr(_SCLPrivateValue1.Type)) < 0 Then
+                         Function(m) m IsNot Nothing AndAlso CStr(m.Type) = CStr(_SCLPrivateValue1.Type)) < 0 Then
       ' If an entry with the same Type already exists, the new slot stays Nothing.
       SCLRCB.RptEnabled.Private(SCLPrivateLength) = _nccc.Create_copy(_SCLPrivateValue1)
     End If
     If Array.FindIndex(Of tPrivate)(CType(SCLRCB.RptEnabled.Private, tPrivate()), _
-                         Function(m) CStr(m.Type) = CStr(_SCLPrivateValue2.Type)) < 0 Then
+                         Function(m) m IsNot Nothing AndAlso CStr(m.Type) = CStr(_SCLPrivateValue2.Type)) < 0 Then
       SCLRCB.RptEnabled.Private(SCLPrivateLength + 1) = _nccc.Create_copy(_SCLPrivateValue2)
     End If
     If Array.FindIndex(Of tPrivate)(CType(SCLRCB.RptEnabled.Private, tPrivate()), _
-                         Function(m) CStr(m.Type) = CStr(_SCLPrivateValue3.Type)) < 0 Then
+                         Function(m) m IsNot Nothing AndAlso CStr(m.Type) = CStr(_SCLPrivateValue3.Type)) < 0 Then
       SCLRCB.RptEnabled.Private(SCLPrivateLength + 2) = _nccc.Create_copy(_SCLPrivateValue3)
     End If
   End Sub
