@@ -41,7 +41,7 @@ Namespace SCL_Processor3_1
 
             If PrivateFound Then
 
-                If PrivElement.Elements IsNot Nothing Then
+                If PrivElement.Elements IsNot Nothing AndAlso PrivElement.Elements.Length > 0 Then
 
 
                     Dim ElemCount = PrivElement.Elements.Length - 1
@@ -51,16 +51,17 @@ Namespace SCL_Processor3_1
                     Dim Increm As UInt16 = ElementIDX + 1
                     ElementIDX = 0
                     While ElementIDX <= NBEl
-                        If PrivElement.Elements(ElementIDX).LocalName = "ReservedClients" Then
+                        If PrivElement.Elements(ElementIDX) IsNot Nothing AndAlso PrivElement.Elements(ElementIDX).LocalName = "ReservedClients" Then
                             If PrivElement.Elements(ElementIDX).NamespaceURI = "http://www.jaldemex.com/FennoZa/XMLSchema" Then
                                 ' If this element is the only one, the array shrinks to length 0.
-                                ' Otherwise its slot is set to Nothing and the array length stays
-                                ' the same.
+                                ' Otherwise the later elements move down one slot and the array
+                                ' shrinks by one.
                                 If ElemCount = 0 Then
                                     Array.Resize(PrivElement.Elements, 0)
 
                                 Else
-                                    PrivElement.Elements(ElementIDX) = Nothing
+                                    Array.Copy(PrivElement.Elements, CInt(ElementIDX) + 1, PrivElement.Elements, CInt(ElementIDX), CInt(ElemCount) - CInt(ElementIDX))
+                                    Array.Resize(PrivElement.Elements, CInt(ElemCount))
 
                                 End If
                                 ' Only the first matching element is cleared.
