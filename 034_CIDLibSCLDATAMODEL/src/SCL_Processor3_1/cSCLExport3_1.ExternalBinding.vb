@@ -162,6 +162,7 @@ Partial Public Class cSCLExport3_1
                                         .doName = DaSplit(0)
                                         If DoSplit > 1 Then
                                             .doName &= "." & DaSplit(1)
+                                            .daName = String.Empty
 
 
                                             For IntCounter = 2 To DoSplit
@@ -233,12 +234,11 @@ Partial Public Class cSCLExport3_1
                                             ' example, 16384 becomes "4000" and 255 becomes
                                             ' "00FF".
                                             SCL_Private.Text = String.Format("{0}:{1}:{2}:{3}", MCL.SampleValueSubscribing.MUDefinitions(MUFoundIndex).MacAddress, Hex(MCL.SampleValueSubscribing.MUDefinitions(MUFoundIndex).ApplicationId).PadLeft(4, "0"), MCL.SampleValueSubscribing.MUDefinitions(MUFoundIndex).ConfigurationRevision.ToString, MCL.SampleValueSubscribing.MUDefinitions(MUFoundIndex).SMVIdentifier)
+                                            ' The index advances only on MU definitions.
+                                            ' MUDefinitions is therefore matched in the order of
+                                            ' the MU definition Privates.
+                                            MUFoundIndex += 1
                                         End If
-                                        ' The index advances on every Private, not only on MU
-                                        ' definitions. MUDefinitions is therefore matched by
-                                        ' position among all Privates and must have at least that
-                                        ' many entries.
-                                        MUFoundIndex += 1
                                     Next
                                 End If
                                 If IsNothing(SCBLN0.Inputs.ExtRef) = False Then
