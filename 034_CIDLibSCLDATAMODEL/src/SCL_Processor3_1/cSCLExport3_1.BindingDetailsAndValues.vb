@@ -132,7 +132,7 @@ Namespace SCL_Processor3_1
                 BndNameArrIdx = CType(BndNameArrIdxNum + 1s, UShort)
             End While
             ' When the last key is the upper bound there is nothing left to reset.
-            If Not BndNameArrIdxNum = BndNameUppBnd Then
+            If BndNameArrIdx <= BndNameUppBnd Then
                 Call Reset(Of SCLType)(pvtTextSColList, BndNameArrIdx, BndNameUppBnd, MatchPattern, ResetValue, Nothing, Nothing)
             End If
             PvtText = String.Join(",", pvtTextSColList)
@@ -174,7 +174,7 @@ Namespace SCL_Processor3_1
                 End If
                 BndNameArrIdx = CType(BndNameArrIdxNum + 1s, UShort)
             End While
-            If Not BndNameArrIdxNum = BndNameUppBnd Then
+            If BndNameArrIdx <= BndNameUppBnd Then
                 Call Reset(Of SCLType)(pvtTextSColList, BndNameArrIdx, BndNameUppBnd, MatchPattern, ResetValue, SortedDataObjs, ExtBndNameValue)
             End If
             PvtText = String.Join(",", pvtTextSColList)
