@@ -25,18 +25,20 @@ Namespace SCL_Processor3_1
 
             If iedServer IsNot Nothing Then
                 'remove all datasets
-                For Each ld As Object In iedServer.LDevice
-                    If ld.LN0.Dataset IsNot Nothing Then
-                        ' Every existing dataset is cleared to zero length before rebuilding. If
-                        ' datasets are not configurable, the server keeps none.
-                        Array.Resize(ld.LN0.Dataset, 0)
-                    End If
-                    For Each ln As Object In ld.LN
-                        If ln.Dataset IsNot Nothing Then
-                            Array.Resize(ln.Dataset, 0)
+                If MCL.Dataset.Are_configurable Then
+                    For Each ld As Object In iedServer.LDevice
+                        If ld.LN0.Dataset IsNot Nothing Then
+                            ' Every existing dataset is cleared to zero length before rebuilding. If
+                            ' datasets are not configurable, the existing ones are kept.
+                            Array.Resize(ld.LN0.Dataset, 0)
                         End If
+                        For Each ln As Object In ld.LN
+                            If ln.Dataset IsNot Nothing Then
+                                Array.Resize(ln.Dataset, 0)
+                            End If
+                        Next
                     Next
-                Next
+                End If
                 If MCL.Dataset.Are_configurable AndAlso MCL.Dataset.Definitions.Length > 0 Then
                     'now create datasets
                     Dim cpr As New Cloner
