@@ -97,11 +97,13 @@ Public Class cIEDHelper
         If Not Datasets Is Nothing Then
             For Each DS As tDataSet In Datasets
                 'Within FCDA, ldInst stores the LD name
-                For Each FCDA As tFCDA In DS.FCDA
-                    With FCDA
-                        FindAndReplace(.LdInst, OldName, NewName)
-                    End With
-                Next
+                If Not DS.FCDA Is Nothing Then
+                    For Each FCDA As tFCDA In DS.FCDA
+                        With FCDA
+                            FindAndReplace(.LdInst, OldName, NewName)
+                        End With
+                    Next
+                End If
             Next
         End If
     End Sub
@@ -138,7 +140,7 @@ Public Class cIEDHelper
             ' A value counts as a reference when it begins with the old name. For example, Item
             ' "IED1LD0" with old "IED1" and new "P2" becomes "P2LD0".
             If Item.StartsWith(StartsWithStr) Then
-                Item = Item.Replace(StartsWithStr, ReplacementStr)
+                Item = ReplacementStr & Item.Substring(StartsWithStr.Length)
             End If
         Catch ex As Exception
         End Try
