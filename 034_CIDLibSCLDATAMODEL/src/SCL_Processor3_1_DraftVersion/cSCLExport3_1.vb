@@ -336,7 +336,7 @@ Namespace SCL_Processor3_1_DraftVersion
 
                     If Not LN0.GetType Is LN0Type Then
                         '* Looking in an LN that is not LN0 - gSECONTROL cannot be here
-                        Exit For
+                        Continue For
                     End If
 
                     '*Change the element data
@@ -659,6 +659,7 @@ Namespace SCL_Processor3_1_DraftVersion
                                                 '*Multiple daName here is handled as .DA1.DA2... instead of $DA1.DA2.. 
                                                 .DoName &= "." & DO_DA(1)
 
+                                                .DaName = String.Empty
                                                 For Arr_ix As Integer = 2 To DAcount
                                                     .DaName &= (IIf(String.IsNullOrEmpty(.DaName), "", ".")) & DO_DA(Arr_ix)
                                                 Next
@@ -841,7 +842,7 @@ Namespace SCL_Processor3_1_DraftVersion
             End While
 
             '*Reset All Bnds mapped between last RealBndname+1 and HighBound
-            If Not RealBndNameIX = BndNameUppBnd Then
+            If LastResetIX <= BndNameUppBnd Then
                 Call Reset(Of SCLType)(PvtTextArr, LastResetIX, BndNameUppBnd, MatchPattern, ResetValue)
             End If
 
@@ -892,7 +893,7 @@ Namespace SCL_Processor3_1_DraftVersion
             End While
 
             '*Reset All Bnds mapped between last RealBndname+1 and HighBound
-            If Not RealBndNameIX = BndNameUppBnd Then
+            If LastResetIX <= BndNameUppBnd Then
                 Call Reset(Of SCLType)(PvtTextArr, LastResetIX, BndNameUppBnd, MatchPattern, ResetValue, MappedDO, ExtBndNameValue)
             End If
 
