@@ -70,7 +70,7 @@ Namespace SCL_Processor3_1_DraftVersion
         <XmlEnum("Gy")>
         <UIEnumElementDisplayText("Grays")>
         AbsorbedDose_Gray
-        <XmlEnum("q")>
+        <XmlEnum("Bq")>
         <UIEnumElementDisplayText("Becquerel")>
         Activity_Becquerel
         <XmlEnum("°C")>
