@@ -53,11 +53,12 @@ Public Class Writer(Of T)
             settings.IndentChars = "  "
             settings.NewLineChars = vbCrLf
 
-            Dim tw As Xml.XmlWriter = Xml.XmlWriter.Create(m_Filename, settings)
+            Using tw As Xml.XmlWriter = Xml.XmlWriter.Create(m_Filename, settings)
 
-            SCL_Schema.Serialize(tw, m_SCL_data)
+                SCL_Schema.Serialize(tw, m_SCL_data)
 
-            tw.Close()
+                tw.Close()
+            End Using
 
 
         Catch ex As System.Exception
