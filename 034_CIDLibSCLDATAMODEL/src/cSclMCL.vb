@@ -359,8 +359,8 @@ Public MustInherit Class cSclMCL
                                             .prefix = Path.LN.Prefix
                                             .lnClass = Path.LN.lnClass
                                             .lnInst = Path.LN.Inst
-                                            .fc = GetFCEnumeratedValue(objs(2))
                                             If objs.Length >= 3 Then
+                                                .fc = GetFCEnumeratedValue(objs(2))
                                                 Path.FC = objs(2)
                                                 For i As Integer = 3 To objs.Length - 1
                                                     Path.DOName &= IIf(String.IsNullOrEmpty(Path.DOName), "", ".") & objs(i)
@@ -528,9 +528,9 @@ Public MustInherit Class cSclMCL
                 Dim locs() As String = service.SCL_ControlBlock_Location.Split(CChar("\"))
                 Dim ptrLN As Object = FindLogicalNode(ptrServer, locs(0), locs(1))
                 If Not ptrLN Is Nothing Then
-                    ' GSEControl exists only on LN0. This Exit For leaves the loop over
-                    ' services, so the services after it are not patched.
-                    If ptrLN.GetType IsNot tLN0Type Then Exit For
+                    ' GSEControl exists only on LN0, so a service located on any other
+                    ' node is skipped and the next service is processed.
+                    If ptrLN.GetType IsNot tLN0Type Then Continue For
                     If Not ptrLN.GSEControl Is Nothing Then
                         For Each cb In ptrLN.GSEControl
                             If Object.Equals(cb.Name, service.ControlBlock_Name) Then
@@ -564,10 +564,10 @@ Public MustInherit Class cSclMCL
                 For Each rcb As MCLLib.cReport_Control_Block In MCL.ReportControlBlock.Definitions
                     Dim ptrLN As Object = FindLogicalNode(ptrServer, rcb.LD_inst, rcb.LN_inst)
                     If Not ptrLN Is Nothing AndAlso Not ptrLN.ReportControl Is Nothing Then
-                        For Each r In ptrLN.ReportControls
+                        For Each r In ptrLN.ReportControl
                             If Object.Equals(r.Name, rcb.Name) Then
                                 r.confRev = rcb.ConfRev
-                                r.DataSetName = rcb.Dataset.Substring(rcb.Dataset.LastIndexOf("$") + 1)
+                                r.datSet = rcb.Dataset.Substring(rcb.Dataset.LastIndexOf("$") + 1)
                                 r.rptID = rcb.Report_id
                                 ' BufTime and IntgPd are written only when they have a value.
                                 ' The other fields are always overwritten.
@@ -759,6 +759,7 @@ Public MustInherit Class cSclMCL
         If Obj.GetType Is tDOIType Or Obj.GetType Is tSDIType Then
             If Object.Equals(Obj.Name, ObjectNames(0)) Then
                 'Strip off the first name as this obviously matches
+                ObjectNames = CType(ObjectNames.Clone(), String())
                 Array.Reverse(ObjectNames)
                 Array.Resize(ObjectNames, ObjectNames.Length - 1)
                 Array.Reverse(ObjectNames)
