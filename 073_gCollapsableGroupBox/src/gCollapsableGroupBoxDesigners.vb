@@ -39,6 +39,14 @@ Public Class gCollapsableGroupBoxDesigner
 
     End Sub
 
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing AndAlso m_borderPen IsNot Nothing Then
+            m_borderPen.Dispose()
+            m_borderPen = Nothing
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
 End Class
 
 
@@ -75,6 +83,14 @@ Public Class gCollapsableGroupBoxListDesigner
         ' paint a dashed border around the container at design time
         e.Graphics.DrawRectangle(Me.m_borderPen, 0, 0, Me.m_control.Width - 2, Me.m_control.Height - 2)
 
+    End Sub
+
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing AndAlso m_borderPen IsNot Nothing Then
+            m_borderPen.Dispose()
+            m_borderPen = Nothing
+        End If
+        MyBase.Dispose(disposing)
     End Sub
 
 End Class
