@@ -734,6 +734,7 @@ Public Class gCollapsableGroupBox
                     e.Graphics.DrawLine(outline_pen, Me.Width - 1, Me.CaptionHeight, Me.Width - 1, Me.Height)
                     'draw bottom
                     e.Graphics.DrawLine(outline_pen, 0, Me.Height - 1, Me.Width - 1, Me.Height - 1)
+                    outline_pen.Dispose()
 
 
                 End If
@@ -769,6 +770,7 @@ Public Class gCollapsableGroupBox
                 End If
                 e.Graphics.SmoothingMode = SmoothingMode.HighSpeed
                 e.Graphics.FillRectangle(LGB, bounds)
+                LGB.Dispose()
 
             End If
         End If
@@ -1238,9 +1240,9 @@ Public Class gCollapsableGroupBox
         If Me.m_CaptionCurveRadius > 0 Then
             gpCaption.AddArc(Me.Width - (Me.m_CaptionCurveRadius * 2) - 1, CrnOff, Me.m_CaptionCurveRadius * 2, Me.m_CaptionCurveRadius * 2, 270, 90)
         End If
-        gpCaption.AddLine(Me.Width, Me.m_CaptionCurveRadius - CrnOff, Me.Width, Me.CaptionHeight)
+        gpCaption.AddLine(Me.Width, Me.m_CaptionCurveRadius + CrnOff, Me.Width, Me.CaptionHeight)
         gpCaption.AddLine(Me.Width, Me.CaptionHeight, 0, Me.CaptionHeight)
-        gpCaption.AddLine(0, Me.CaptionHeight, 0, Me.m_CaptionCurveRadius - CrnOff)
+        gpCaption.AddLine(0, Me.CaptionHeight, 0, Me.m_CaptionCurveRadius + CrnOff)
         If Me.m_CaptionCurveRadius > 0 Then
             gpCaption.AddArc(0, CrnOff, Me.m_CaptionCurveRadius * 2, Me.m_CaptionCurveRadius * 2, 180, 90)
         End If
@@ -1252,7 +1254,7 @@ Public Class gCollapsableGroupBox
             lgbCaption = New LinearGradientBrush(rCaption, Color.WhiteSmoke, ProfessionalColors.ImageMarginGradientMiddle, LinearGradientMode.Horizontal)
         End If
         g.FillPath(lgbCaption, gpCaption)
-        If Me.m_Draw_border Then ControlPaint.DrawBorder3D(g, New Rectangle(0, Me.CaptionHeight, Me.Width, Me.Height), Me.m_BorderStyle)
+        If Me.m_Draw_border Then ControlPaint.DrawBorder3D(g, New Rectangle(0, Me.CaptionHeight, Me.Width, Me.Height - Me.CaptionHeight), Me.m_BorderStyle)
         If Not Me.Image Is Nothing Then
             ' Text is pushed right by the image width plus 2 px. A 16 px image makes the
             ' offset 20, which puts the text at x = 30.
