@@ -194,9 +194,9 @@ Partial Public Class gCollapsableGroupBoxList
 
         Me.BackColor = Me.m_BgColorDark
 
-        ' The key counter continues from the number of boxes already registered, e.g. 3 boxes
-        ' added in InitializeComponent hold keys 0 to 2, so the next key is 3.
-        Me.m_NextControlKey = Me.m_ControlList.Count
+        ' The key counter never drops below the number of boxes already registered, e.g. 3 boxes
+        ' added in InitializeComponent hold keys 0 to 2, so the next key is at least 3.
+        Me.m_NextControlKey = Math.Max(Me.m_NextControlKey, Me.m_ControlList.Count)
 
         AutoSize_last_GroupBox(Nothing)
 
@@ -226,12 +226,13 @@ Partial Public Class gCollapsableGroupBoxList
                                                         LinearGradientMode.Vertical)
             Else
                 titlegradient = New LinearGradientBrush(titlerect, _
-                                                        Color.White, _
-                                                        Color.White, _
+                                                        Me.m_TitleColorBegin, _
+                                                        Me.m_TitleColorEnd, _
                                                         LinearGradientMode.Vertical)
             End If
 
             e.Graphics.FillRectangle(titlegradient, titlerect)
+            titlegradient.Dispose()
 
             Dim format As StringFormat = New StringFormat()
 
@@ -245,7 +246,10 @@ Partial Public Class gCollapsableGroupBoxList
                 drawFont = Me.Font
             End If
 
-            e.Graphics.DrawString(Me.m_Title, drawFont, New SolidBrush(Me.ForeColor), titlerect, format)
+            Using textbrush As New SolidBrush(Me.ForeColor)
+                e.Graphics.DrawString(Me.m_Title, drawFont, textbrush, titlerect, format)
+            End Using
+            format.Dispose()
 
         End If
 
@@ -259,7 +263,7 @@ Partial Public Class gCollapsableGroupBoxList
 
         If Me.Bounds.Width > 0 AndAlso _
            Me.Bounds.Height > 0 Then
-            bgrect = Me.Bounds
+            bgrect = New Rectangle(Point.Empty, Me.Bounds.Size)
         Else
             bgrect = Me.DisplayRectangle
         End If
@@ -281,6 +285,7 @@ Partial Public Class gCollapsableGroupBoxList
         End If
 
         e.Graphics.FillRectangle(bgbrush, bgrect)
+        bgbrush.Dispose()
 
     End Sub
 
