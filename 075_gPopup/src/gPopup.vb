@@ -369,7 +369,7 @@ Public Class gPopup
             Dim screen_bounds As Rectangle
 
             screen_bounds = Screen.FromControl(m_Popup.m_Parent).WorkingArea
-            If m_Normal_Popup_pos.X + Me.Width > screen_bounds.Right Then
+            If m_Normal_Popup_pos.X + m_PopupSize.Width > screen_bounds.Right Then
                 ' The placement values are bit flags, and a nonzero And counts as True here.
                 ' If the popup runs past the right edge of the working area, its Right bit is
                 ' swapped for Left. For example, BottomRight (10) becomes 8 Or 1 = BottomLeft
@@ -385,7 +385,7 @@ Public Class gPopup
                         enumPlacement.Right
                 End If
             End If
-            If m_Normal_Popup_pos.Y + Me.Height > screen_bounds.Bottom Then
+            If m_Normal_Popup_pos.Y + m_PopupSize.Height > screen_bounds.Bottom Then
                 If m_Popup_placement And enumPlacement.Bottom Then
                     ' And binds tighter than Or, so this is (placement without Bottom) Or Top.
                     ' For example, BottomLeft 9 becomes 1 Or 4 = TopLeft 5.
@@ -465,6 +465,7 @@ Public Class gPopup
         Protected Overrides Sub Dispose(ByVal disposing As Boolean)
             If disposing Then
                 If Not m_Animation_timer Is Nothing Then m_Animation_timer.Dispose()
+                If Not m_Fade_timer Is Nothing Then m_Fade_timer.Dispose()
             End If
 
             MyBase.Dispose(disposing)
@@ -489,8 +490,10 @@ Public Class gPopup
         Protected Overrides Sub OnPaintBackground(ByVal e As PaintEventArgs)
             ' Only the border is drawn; the docked control covers the rest, and the padding
             ' exposes this one-pixel frame.
-            e.Graphics.DrawRectangle(New Pen(m_Popup.m_BorderColor), _
-                                    0, 0, Me.Width - 1, Me.Height - 1)
+            Using border_pen As New Pen(m_Popup.m_BorderColor)
+                e.Graphics.DrawRectangle(border_pen, _
+                                        0, 0, Me.Width - 1, Me.Height - 1)
+            End Using
         End Sub
 
         Protected Overrides Sub OnLoad(ByVal e As System.EventArgs)
@@ -617,7 +620,8 @@ Public Class gPopup
         End Sub
 
         Private Sub Fade_animator(ByVal sender As Object, ByVal e As System.EventArgs)
-            ' The fade timer can still tick after the form has been closed and disposed.
+            ' The fade timer can still tick after the form has been closed, until it is disposed
+            ' with the form.
             If Not Me.IsDisposed Then
                 ' increase opacity by 15% each cycle
                 Me.Opacity += 0.15
