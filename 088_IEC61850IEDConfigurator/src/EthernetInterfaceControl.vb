@@ -154,6 +154,7 @@ Public Class EthernetInterfaceControl
                 ' existing rows.
                 If mPortAssignmentCheckboxes Is Nothing OrElse mPortAssignmentCheckboxes.Length = 0 Then
                     nextRow = Me.tableLayoutPanelContainer.RowCount
+                    mPortAssignmentCheckboxesStartRow = nextRow
                 Else
 
                     ' Remove old controls
