@@ -59,6 +59,7 @@ Namespace My
 
 
                 Init.InitClass.UnInit()
+                System.Environment.Exit(1)
                 Return
             End If
 
