@@ -37,7 +37,7 @@ Public Class NumericUpDownEx
 
     If (m_Manual) Then
 
-      Dim curVal As Single = 0
+      Dim curVal As Decimal = 0
 
       Dim sText As String = MyBase.Text
 
@@ -47,11 +47,11 @@ Public Class NumericUpDownEx
         ' is then clamped.
         If (Not String.IsNullOrEmpty(m_Unit)) AndAlso (MyBase.Text.ToString.EndsWith(m_Unit)) Then
 
-          curVal = CType(MyBase.Text.ToString.Substring(0, MyBase.Text.ToString.IndexOf(m_Unit)), Single)
+          curVal = CType(MyBase.Text.ToString.Substring(0, MyBase.Text.ToString.IndexOf(m_Unit)), Decimal)
 
         Else
 
-          curVal = CType(MyBase.Text.ToString(), Single)
+          curVal = CType(MyBase.Text.ToString(), Decimal)
 
         End If
 
@@ -60,25 +60,25 @@ Public Class NumericUpDownEx
 
       ' The limit message is shown once per typed entry, because limit_change is cleared here.
       If (Me.limit_change) Then
-        If (curVal > CType(MyBase.Maximum, Single)) Then
+        If (curVal > MyBase.Maximum) Then
           Me.limit_change = False
           cApplicationMessageBox.Show(String.Format("{0} {1}.", My.Resources.TheValueEnteredIsAboveTheLimit, Convert.ToString(MyBase.Maximum)), MessageBoxButtons.OK, MessageBoxIcon.Information)
         End If
-        If (curVal < CType(MyBase.Minimum, Single)) Then
+        If (curVal < MyBase.Minimum) Then
           Me.limit_change = False
           cApplicationMessageBox.Show(String.Format("{0} {1}.", My.Resources.TheValueEnteredIsBelowTheLimit, Convert.ToString(MyBase.Minimum)), MessageBoxButtons.OK, MessageBoxIcon.Information)
         End If
       End If
 
-      If (curVal > CType(MyBase.Maximum, Single)) Then
-        curVal = CType(MyBase.Maximum, Single)
+      If (curVal > MyBase.Maximum) Then
+        curVal = MyBase.Maximum
       End If
 
-      If (curVal < CType(MyBase.Minimum, Single)) Then
-        curVal = CType(MyBase.Minimum, Single)
+      If (curVal < MyBase.Minimum) Then
+        curVal = MyBase.Minimum
       End If
 
-      MyBase.Value = CType(curVal, Decimal)
+      MyBase.Value = curVal
       m_Manual = False
     End If
     ' The unit is put back after every update, typed or not.
