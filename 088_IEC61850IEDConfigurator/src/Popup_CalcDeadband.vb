@@ -69,7 +69,7 @@ Public Class Popup_CalcDeadband
             Try
 
                 'Update absolute value
-                numAbs.Value = CDec(m_Deadband / (100000! / lDiff))
+                numAbs.Value = CDec(value / (100000! / lDiff))
 
             Catch
             End Try
@@ -163,6 +163,7 @@ Public Class Popup_CalcDeadband
         g.FillRectangle(b, r)
         Me.BackgroundImage = backBuf
         g.Dispose()
+        b.Dispose()
 
         ' The designer text "*" is cleared; the label only anchors the error icon for an invalid
         ' range.
