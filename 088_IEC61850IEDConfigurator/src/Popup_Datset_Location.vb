@@ -33,6 +33,7 @@ Public Class Popup_Datset_Location
 
         Dim LGBrush As System.Drawing.Drawing2D.LinearGradientBrush = New System.Drawing.Drawing2D.LinearGradientBrush(Background, ProfessionalColors.ToolStripGradientEnd, ProfessionalColors.ToolStripGradientBegin, System.Drawing.Drawing2D.LinearGradientMode.ForwardDiagonal)
         TheGBuffer.FillRectangle(LGBrush, Background)
+        LGBrush.Dispose()
         Me.BackgroundImage = ThisImage
         TheGBuffer.Dispose()
     End Sub
@@ -53,6 +54,10 @@ Public Class Popup_Datset_Location
         ' Set is enabled only for nodes with no children, so an LD or IED node with no children
         ' also qualifies.
         AcceptButton.Enabled = e.Node.GetNodeCount(True) = 0
+    End Sub
+
+    Private Sub tvDataModel_AfterSelect(sender As Object, e As TreeViewEventArgs) Handles tvDataModel.AfterSelect
+        If e.Action = TreeViewAction.ByKeyboard Then AcceptButton.Enabled = e.Node.GetNodeCount(True) = 0
     End Sub
 
     Public Sub New(IED As SCLLib.cIEDIdentification, SCL_file As String)
