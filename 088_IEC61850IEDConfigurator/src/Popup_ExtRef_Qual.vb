@@ -32,6 +32,7 @@ Public Class Popup_ExtRef_Qual
         gfx.FillRectangle(gBrush, rect)
         Me.BackgroundImage = tmp_bmp
 
+        gBrush.Dispose()
         gfx.Dispose()
 
 
