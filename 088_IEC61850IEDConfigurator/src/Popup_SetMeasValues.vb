@@ -150,6 +150,7 @@ Public Class Popup_SetMeasValues
         gr.FillRectangle(linGrBrush, bgRect)
         Me.BackgroundImage = BG
         gr.Dispose()
+        linGrBrush.Dispose()
         'end        background
     End Sub
 
@@ -224,11 +225,13 @@ Public Class Popup_SetMeasValues
     Private Sub Multiplier_SelectedIndexChanged(sender As System.Object, e As System.EventArgs) Handles cbxUnits.SelectedIndexChanged
         If Me.cbxUnits.Enabled AndAlso Me.cbxUnits.SelectedItem IsNot Nothing Then
             Me.numMin.Units = String.Empty
-            Me.numMin.Units = String.Empty
+            Me.numMax.Units = String.Empty
             ' Safe to use here because the list is only enabled after a non-null Multipliers was
             ' set.
             Dim i As Integer = Me.m_MultiplierEnum.GetOrdinal(Me.cbxUnits.SelectedItem.ToString)
             Dim Unit As String = Me.m_MultiplierEnum.GetTag(i)
+            Me.numMin.Units = Unit
+            Me.numMax.Units = Unit
             Dim iFrom As Integer = 0 - i ' to get it all back to the basic units
             Dim iLast As Integer = 0
             If Not String.IsNullOrEmpty(Me.m_LastMultiplier) Then
