@@ -197,9 +197,9 @@ Public Class ReportControlBlockView
         ReadScratchPadForTriggerOptions(report.Trigger_options)
         ReadScratchPadForOptionalFields(report.Option_fields)
         ' This must follow ReadScratchPadForTriggerOptions because that call sets PeriodCheckBox.
-        ' If the box was already unchecked, no CheckedChanged fires, so the integrity period is
-        ' disabled and zeroed here explicitly.
-        If PeriodCheckBox.Checked = False Then
+        ' If the report defines the period trigger option and the box was already unchecked, no
+        ' CheckedChanged fires, so the integrity period is disabled and zeroed here explicitly.
+        If report.Trigger_options IsNot Nothing AndAlso report.Trigger_options.Integrity_period.HasValue AndAlso PeriodCheckBox.Checked = False Then
             IntegrityPeriodNumericUpDown.Enabled = False
             IntegrityPeriodNumericUpDown.Value = Decimal.Zero
         End If
@@ -1199,10 +1199,10 @@ Public Class ReportControlBlockView
 
         If Not mainContainer.IsBlockChangeMarker Then
             If Not Dataset_previous_value.Equals(DatasetReferenceComboBox.Text) Then
-                ' The revision wraps to 1 only when it already sits at its maximum, which is the
+                ' The revision wraps to 1 when raising it would pass its maximum, which is the
                 ' UInt32 limit set in the designer. Any other value is simply raised by the
                 ' increment.
-                If ConfigurationRevisionNumericUpDown.Value >= ConfigurationRevisionNumericUpDown.Maximum And Numeric_increment > 0 Then
+                If ConfigurationRevisionNumericUpDown.Value + Numeric_increment > ConfigurationRevisionNumericUpDown.Maximum And Numeric_increment > 0 Then
                     ConfigurationRevisionNumericUpDown.Value = 1
                 Else
                     ConfigurationRevisionNumericUpDown.Value += Numeric_increment
