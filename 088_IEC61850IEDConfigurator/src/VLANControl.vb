@@ -139,6 +139,7 @@ Public Class VLANControl
                 ' The first assignment puts the checkboxes below the four designer rows, starting
                 ' at row 4.
                 newRow = tableLayoutPanelContainer.RowCount
+                mPortAssignmentCheckboxesStartRow = newRow
             Else
                 'Remove existing checkboxes first
                 For Each p As CheckBox In mPortAssignmentCheckboxes
