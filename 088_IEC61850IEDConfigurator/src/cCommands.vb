@@ -233,6 +233,9 @@ Public Class cMCLEditorFromSCDFile
                         ' This replaces any warning stored above, and OpenedMCLEditor stays unset,
                         ' so callers see no editor.
                         OpenMCLEditorMessage = String.Format("{0}.", My.Resources.REQ10_CouldNotFindMatchingTemplateFile)
+                        If m_OpenInBackground Then
+                            theMCLEditor.Close()
+                        End If
                     Else
                         OpenedMCLEditor = theMCLEditor
                     End If
