@@ -170,6 +170,7 @@ Public Class cDownloadConfiguration
       AddHandler Comms.AllowDeviceRestart, AddressOf AllowDeviceRestart
       AddHandler Comms.DeviceRestarted, AddressOf DeviceRestarted
       m_Device_restart_req = False
+      m_Device_restarted = False
       Comms.Execute()
       If m_BankSwitchResult Then
         ResultantMessage &= " " & My.Resources.STATUS_ACTIVE_BANK_CHANGED
@@ -443,13 +444,13 @@ Public Class cDownloadConfiguration
     Finally
       If IO.File.Exists(tempFile) = True Then
         IO.File.Delete(tempFile)
-        ' Back to the .tmp name created by GetTempFileName. It is deleted only if the .CID file
-        ' existed.
-        tempFile = IO.Path.ChangeExtension(tempFile, ".tmp")
-        If IO.File.Exists(tempFile) = True Then
-          'Delete the created binary file as it contains interleaved MCL/SCL data
-          IO.File.Delete(tempFile)
-        End If
+      End If
+      ' Back to the .tmp name created by GetTempFileName. It is deleted whether or not the .CID
+      ' file existed.
+      tempFile = IO.Path.ChangeExtension(tempFile, ".tmp")
+      If IO.File.Exists(tempFile) = True Then
+        'Delete the created binary file as it contains interleaved MCL/SCL data
+        IO.File.Delete(tempFile)
       End If
       m_ParentForm.ResetStatus()
     End Try
