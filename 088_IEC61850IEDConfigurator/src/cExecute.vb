@@ -584,6 +584,9 @@ Public Class cOpenFile
                         Try
                             ' Each version is extracted into a fresh temporary folder, because
                             ' scl.xsd has the same name in every version.
+                            If Not String.IsNullOrEmpty(tmpFolder) AndAlso Directory.Exists(tmpFolder) Then
+                                Directory.Delete(tmpFolder, True)
+                            End If
                             tmpFolder = GetUniqueTempFolder()
                             Directory.CreateDirectory(tmpFolder)
 
@@ -610,7 +613,7 @@ Public Class cOpenFile
 
                     myBank.CloseBank()
 
-                    m_Result = Not validated
+                    m_Result = Not validated AndAlso Not String.IsNullOrEmpty(verInBank)
 
                 Catch ex As Exception
                     ' Only the message of the inner exception is passed on to the caller.
