@@ -75,16 +75,22 @@ Public Class cMCLValidation
         ' the calls below.
         Dim ResultFilename As String = Path.GetTempFileName
         OpenOutputFile(ResultFilename, ValidationTitle)
+        Try
 
-        Validate_IED(IED, SCL_template, MCL)
-        Validate_Ethernet_config(IED, SCL_template, MCL)
-        Validate_SNTP(IED, SCL_template, MCL)
-        Validate_GOOSE_Publishing(IED, SCL_template, MCL)
-        Validate_External_binding(IED, SCL_template, MCL)
-        Validate_Dataset_definitions(IED, SCL_template, MCL)
-        Validate_RCB_config(IED, SCL_template, MCL)
-        Validate_Control_Objects(IED, SCL_template, MCL)
-        Validate_Measurements(IED, SCL_template, MCL)
+            Validate_IED(IED, SCL_template, MCL)
+            Validate_Ethernet_config(IED, SCL_template, MCL)
+            Validate_SNTP(IED, SCL_template, MCL)
+            Validate_GOOSE_Publishing(IED, SCL_template, MCL)
+            Validate_External_binding(IED, SCL_template, MCL)
+            Validate_Dataset_definitions(IED, SCL_template, MCL)
+            Validate_RCB_config(IED, SCL_template, MCL)
+            Validate_Control_Objects(IED, SCL_template, MCL)
+            Validate_Measurements(IED, SCL_template, MCL)
+        Catch
+            m_ResultXmlWriter.Close()
+            File.Delete(ResultFilename)
+            Throw
+        End Try
 
         FinaliseOutputFile()
 
@@ -202,9 +208,9 @@ Public Class cMCLValidation
 
                         ' 0.1 × bytes is the size as a percentage of 1000 bytes, the value of
                         ' DATA_SET_MAX_GOOSE_SIZE. The GOOSE check compares the result against
-                        ' 100. Example: 850 bytes gives 85. CInt rounds halves to even, so 1005
-                        ' bytes gives 100 and is not flagged.
-                        nGOOSESize_in_bytes = CInt(0.1 * nDSSize_in_bytes)
+                        ' 100. Example: 850 bytes gives 85. The value is rounded up, so 1001
+                        ' bytes gives 101 and is flagged.
+                        nGOOSESize_in_bytes = (nDSSize_in_bytes + 9) \ 10
                         ' The raw byte total goes back to the caller only when a dataset matched;
                         ' otherwise pSize_in_bytes is left as it was.
                         pSize_in_bytes = nDSSize_in_bytes
@@ -278,7 +284,7 @@ Public Class cMCLValidation
         End If
 
         If Not cRegExpressions.IsAlphaNumeric(MCL.IEDDetails.IEDName, True) Then AddLog(mType.ERROR, VALIDATION_IED_NAME_CONTAINS_INVALID_CHAR)
-        If Not cRegExpressions.IsAlpha(MCL.IEDDetails.IEDName.Chars(0)) Then AddLog(mType.ERROR, VALIDATION_IED_NAME_STARTS_WITH_INVALID_CHAR)
+        If Not String.IsNullOrEmpty(MCL.IEDDetails.IEDName) AndAlso Not cRegExpressions.IsAlpha(MCL.IEDDetails.IEDName.Chars(0)) Then AddLog(mType.ERROR, VALIDATION_IED_NAME_STARTS_WITH_INVALID_CHAR)
 
         ' Compared in upper case, so any casing of TEMPLATE is rejected.
         If String.Equals(MCL.IEDDetails.IEDName.ToUpper, "TEMPLATE") Then AddLog(mType.ERROR, VALIDATION_IED_IS_TEMPLATE)
@@ -804,7 +810,9 @@ Public Class cMCLValidation
                             If MCL.CommunicationsConfig.VLANsEth2Configs IsNot Nothing AndAlso MCL.CommunicationsConfig.VLANsEth2Configs.Length > 0 Then
                                 NotOnLocalNetworkPort2 = Check_If_SNTP_In_VLAN_Range(SNTP_Binary_IP_address, MCL.CommunicationsConfig.VLANsEth2Configs)
                             Else
-                                If Binary_Gateway_address2 = 0 AndAlso isRejuvenated AndAlso NotOnLocalNetworkPort1 Then
+                                If Not isRejuvenated Then
+                                    NotOnLocalNetworkPort2 = True
+                                ElseIf Binary_Gateway_address2 = 0 AndAlso NotOnLocalNetworkPort1 Then
                                     NotOnLocalNetworkPort2 = ((SNTP_Binary_IP_address And Binary_Subnet_address2) <> (Binary_IP_address2 And Binary_Subnet_address2))
                                 Else
                                     NotOnLocalNetworkPort2 = False
@@ -1229,7 +1237,7 @@ Public Class cMCLValidation
                         AddLog(mType.ERROR, msg)
                     End If
 
-                    If Not cRegExpressions.IsAlpha(MCLDS.Name.Chars(0)) Then
+                    If MCLDS.Name.Length > 0 AndAlso Not cRegExpressions.IsAlpha(MCLDS.Name.Chars(0)) Then
                         AddLog(mType.ERROR, MCLDS.SCL_Name & " - " & VALIDATION_DS_NAME_STARTS_WITH_INVALID_CHAR.Replace("%DS%", MCLDS.Name))
                     End If
 
@@ -1859,9 +1867,10 @@ Public Class cMCLValidation
 
             Return 64 - max
         Catch ex As Exception
-            ' After the message box the function ends without a Return, so it yields 0 and any
-            ' non-empty IED name is then reported as too long.
+            ' After the message box the limit for a template without LD instances longer than 7
+            ' characters is returned.
             cApplicationMessageBox.Show(ERROR_FATAL_OPEN_CONFIGURED_SCL, MessageBoxButtons.OK, MessageBoxIcon.Hand)
+            Return 64 - 7
 
         End Try
     End Function
