@@ -324,6 +324,9 @@ Public Class cSaveConfiguration
                 Else
                     ' Clearing the names lets the caller detect the failure through an empty
                     ' SavedFilename.
+                    If Not String.IsNullOrEmpty(CType(MySCL_Report_v3_1, cSclMCL).ErrorMessage) Then
+                        Me.ErrorMessage = CType(MySCL_Report_v3_1, cSclMCL).ErrorMessage
+                    End If
                     m_SavedFilename = String.Empty
                     m_ShortFilename = String.Empty
                     Return
