@@ -79,16 +79,19 @@ Public Class cUploadConfiguration
                 Dim oBinaryReader As BinaryReader = Nothing
 
                 Strm = New FileStream(strDownloadConfigurationFilename, FileMode.Open, FileAccess.Read, FileShare.Read)
+                Try
 
-                'Check FW version delay reading the file
-                If (Not objMCB.DecodeProtocolHeader(strDownloadConfigurationFilename, oBinaryReader, objMCL, ObjIedIdent)) Then
-                    Call gMsgBox.MessageBox.Show("Connected device is not matching the IED Configurator edition. Please check the edition in IED Configurator!", "Error", gMsgBox.Buttons.OK, gMsgBox.InfoIcon.Error, gMsgBox.ButtonsLayout.HorizontalOrientation)
+                    'Check FW version delay reading the file
+                    If (Not objMCB.DecodeProtocolHeader(strDownloadConfigurationFilename, oBinaryReader, objMCL, ObjIedIdent)) Then
+                        Call gMsgBox.MessageBox.Show("Connected device is not matching the IED Configurator edition. Please check the edition in IED Configurator!", "Error", gMsgBox.Buttons.OK, gMsgBox.InfoIcon.Error, gMsgBox.ButtonsLayout.HorizontalOrientation)
+                        Strm.Close()
+                        ' Exit Sub still runs the Finally block, so the temporary files are
+                        ' deleted and the cursor is reset on this path too.
+                        Exit Sub
+                    End If
+                Finally
                     Strm.Close()
-                    ' Exit Sub still runs the Finally block, so the temporary files are
-                    ' deleted and the cursor is reset on this path too.
-                    Exit Sub
-                End If
-                Strm.Close()
+                End Try
             End If
 
             ' When the upload reports failure, no editor is opened, but cleanup still runs.
