@@ -103,6 +103,7 @@ Public Class ctlAnalogChannelParameters
                 width = newWidth
             End If
         Next
+        g.Dispose()
 
         comboBox.DropDownWidth = width
     End Sub
