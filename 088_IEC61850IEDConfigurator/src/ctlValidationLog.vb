@@ -353,7 +353,10 @@ Public Class ctlValidationLog
 
         'Exports all the log including hidden Category
         Dim OutputText As New RichTextBox
-        OutputText.SelectionFont = New Font("Arial", 12, FontStyle.Bold)
+        Dim TitleFont As New Font("Arial", 12, FontStyle.Bold)
+        Dim SectionFont As New Font("Arial", 8, FontStyle.Underline)
+        Dim EntryFont As New Font("Arial", 8, FontStyle.Regular)
+        OutputText.SelectionFont = TitleFont
         OutputText.SelectionColor = Color.Black
         OutputText.SelectedText = ControlChars.NewLine + Get_SingleNode_value(m_xNav, "./Exceptions/@Name") + ControlChars.NewLine
 
@@ -362,7 +365,7 @@ Public Class ctlValidationLog
         If xNodeIter.Count > 0 Then
 
             For Each xNav As XPathNavigator In xNodeIter
-                OutputText.SelectionFont = New Font("Arial", 8, FontStyle.Underline)
+                OutputText.SelectionFont = SectionFont
                 OutputText.SelectionColor = Color.Black
                 OutputText.SelectionBullet = False
                 OutputText.SelectedText = ControlChars.NewLine + Get_SingleNode_value(xNav, "./@Title") + ControlChars.NewLine + ControlChars.NewLine
@@ -373,7 +376,7 @@ Public Class ctlValidationLog
 
                     Dim Tmp1 As String = String.Empty
 
-                    OutputText.SelectionFont = New Font("Arial", 8, FontStyle.Regular)
+                    OutputText.SelectionFont = EntryFont
                     OutputText.SelectionColor = Color.Black
                     OutputText.SelectionBullet = True
                     OutputText.BulletIndent = 20
@@ -416,7 +419,7 @@ Public Class ctlValidationLog
             Next
 
         Else
-            OutputText.SelectionFont = New Font("Arial", 8, FontStyle.Regular)
+            OutputText.SelectionFont = EntryFont
             OutputText.SelectionColor = Color.Black
             OutputText.SelectedText = ControlChars.NewLine + My.Resources.VALIDATION_NO_EXCEPTIONS_FOUND + ControlChars.NewLine + ControlChars.NewLine
         End If
@@ -442,6 +445,10 @@ Public Class ctlValidationLog
             cApplicationMessageBox.Show(My.Resources.ERROR_FILE_CREATION_FAILED, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         End Try
 
+        OutputText.Dispose()
+        TitleFont.Dispose()
+        SectionFont.Dispose()
+        EntryFont.Dispose()
         OutputText = Nothing
 
     End Sub
