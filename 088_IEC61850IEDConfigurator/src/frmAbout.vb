@@ -40,6 +40,8 @@ Public NotInheritable Class frmAbout
     (ByVal pszPath As String, ByVal dwFileAttributes As Integer, _
       ByRef psfi As SHFILEINFO, ByVal ByValcbFileInfo As Integer, _
       ByVal uFlags As Integer) As Integer
+
+    Private Declare Function DestroyIcon Lib "user32" (ByVal hIcon As IntPtr) As Integer
     ''' <summary>
     ''' Extract the icon for the associated file path
     ''' </summary>
@@ -54,7 +56,12 @@ Public NotInheritable Class frmAbout
         uFlags = SHGFI_ICON
         SHGetFileInfo(File, 0, sfi, cbFileInfo, uFlags)
 
-        Return Icon.FromHandle(sfi.hIcon)
+        Dim ico As Icon
+        Using tmp As Icon = Icon.FromHandle(sfi.hIcon)
+            ico = CType(tmp.Clone(), Icon)
+        End Using
+        DestroyIcon(sfi.hIcon)
+        Return ico
     End Function
 
     Private Sub AboutForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -84,7 +91,7 @@ Public NotInheritable Class frmAbout
         End If
         ' Load the registered owner information
         If Not ReleaseVersion.RegisteredOwner = "?" Then
-            lblRegisteredOwner.Text = ReleaseVersion.RegisteredOwner
+            lblRegisteredOwner.Text = ReleaseVersion.RegisteredOwner.Replace("&", "&&")
         End If
         ' Must run after lblAppVersion is set, since it appends to that text.
         Configure_engineer_mode()

@@ -8,6 +8,7 @@
    control's client area; a form's client window sits in the X window that carries its title and
    that the window manager frames. FindWindow hands back that titled window, and every call here
    takes either: a window whose parent is a top-level window stands for that window. */
+#include <dlfcn.h>
 #include <errno.h>
 #include <pthread.h>
 #include <stdint.h>
@@ -450,3 +451,14 @@ int TranslateMessage(const void *lpMsg) { return 0; }
 /* Hands the message to its window's procedure and gives its answer; no window procedure runs
    here: 0. */
 intptr_t DispatchMessageA(const void *lpMsg) { return 0; }
+
+/* Frees an icon handle. The icons handed out here (the shell32 stand-in's) are libgdiplus images:
+   the image is disposed. Nonzero when it was. */
+int DestroyIcon(void *hIcon)
+{
+    void *gdiplus = dlopen("libgdiplus.so.0", RTLD_LAZY);
+    if (gdiplus == NULL || hIcon == NULL)
+        return 0;
+    int (*dispose)(void *) = (int (*)(void *))dlsym(gdiplus, "GdipDisposeImage");
+    return dispose != NULL && dispose(hIcon) == 0;
+}
