@@ -106,6 +106,7 @@ Public Class frmDatasetPicker
         ' The Stretch layout scales this image when the form is resized.
         Me.BackgroundImage = NewImage
         gDest.Dispose()
+        myBrush.Dispose()
     End Sub
 
     Private Sub frmDatasetPicker_Shown(sender As Object, e As EventArgs) Handles Me.Shown
@@ -130,9 +131,9 @@ Public Class frmDatasetPicker
             Dim SelNodeRef As String = Convert_to_ObjRef(e.Node)
             If Not lstSummary.Items.Contains(SelNodeRef) Then lstSummary.Items.Add(SelNodeRef)
             Dim addCount As UInteger = GetSelectedDACount(e.Node)
-            ' Keys are object references. Dictionary.Add throws ArgumentException if the reference
-            ' is already a key.
-            m_FcdaToDAMapList.Add(SelNodeRef, addCount)
+            ' Keys are object references. Assigning through the indexer replaces the entry if the
+            ' reference is already a key.
+            m_FcdaToDAMapList(SelNodeRef) = addCount
             AddButton.Enabled = lstSummary.Items.Count > 0
             ' This reflects only the most recently checked node.
             m_FC_Selected = e.Node.ImageKey.Equals(IMG_FC)
@@ -211,7 +212,12 @@ Public Class frmDatasetPicker
         Dim TVNode As TreeNode = Find_ObjRef_TreeNode(tvModel.Nodes, lstSummary.SelectedItem)
         ' Unchecking raises BeforeCheck, which removes the reference from the list and the map. A
         ' reference whose node is not built yet is not found.
-        If TVNode IsNot Nothing Then TVNode.Checked = False
+        If TVNode IsNot Nothing Then
+            ' A preselected reference may belong to an unchecked node, so it is checked first and
+            ' then unchecked.
+            If Not TVNode.Checked Then TVNode.Checked = True
+            TVNode.Checked = False
+        End If
     End Sub
 
     Private Sub lstSummary_MouseDown(sender As Object, e As MouseEventArgs) Handles lstSummary.MouseDown
