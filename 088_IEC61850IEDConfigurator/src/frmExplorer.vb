@@ -211,20 +211,22 @@ Public Class frmExplorer
 			' With nothing selected, no folder dialog is shown.
 			If LIEDs.Count = 0 Then Exit Sub ' Nothing else to do, just exit this sub immediately
 
-			Dim FBD_Wrapper As New System.Windows.Forms.FolderBrowserDialog
-			FBD_Wrapper.RootFolder = System.Environment.SpecialFolder.Desktop
-			FBD_Wrapper.ShowNewFolderButton = True
-			' Empty on first use. Afterwards it reopens at the last folder chosen.
-			FBD_Wrapper.SelectedPath = m_LastSelectedDirectory
-			If FBD_Wrapper.ShowDialog() <> DialogResult.OK Then Exit Sub	' Nothing else to do, just exit this sub immediately
+			Using FBD_Wrapper As New System.Windows.Forms.FolderBrowserDialog
+				FBD_Wrapper.RootFolder = System.Environment.SpecialFolder.Desktop
+				FBD_Wrapper.ShowNewFolderButton = True
+				' Empty on first use. Afterwards it reopens at the last folder chosen.
+				FBD_Wrapper.SelectedPath = m_LastSelectedDirectory
+				If FBD_Wrapper.ShowDialog() <> DialogResult.OK Then Exit Sub	' Nothing else to do, just exit this sub immediately
 
-			m_LastSelectedDirectory = FBD_Wrapper.SelectedPath	' Save location for further possible use of FolderBrowserDialog
+				m_LastSelectedDirectory = FBD_Wrapper.SelectedPath	' Save location for further possible use of FolderBrowserDialog
 
-			' Instantiate the worker class passing the list of devices to genrate IID/CID files for.
-			Dim Worker As New cGenerateConfigurationWorker(LIEDs, FBD_Wrapper.SelectedPath, Me.OriginalSCDFileFolder, Me.MyParentControl, DirectCast(Me.Tag, String), Me.m_SCL_Schema_ver, Me.m_SchemaErr)
-			' Now show the generic progress form passing to it the Worker instance created in the previos line of code.
-			Dim ProgressDlg As Form = ProgressDialog.Create(My.Resources.REQ10_GenerateConfiguration, My.Resources.REQ10_GenerateConfiguration, Worker)
-			ProgressDlg.ShowDialog(Me.MyParentControl)	' This is a MODAL form -- call is not returned until form is closed.
+				' Instantiate the worker class passing the list of devices to genrate IID/CID files for.
+				Dim Worker As New cGenerateConfigurationWorker(LIEDs, FBD_Wrapper.SelectedPath, Me.OriginalSCDFileFolder, Me.MyParentControl, DirectCast(Me.Tag, String), Me.m_SCL_Schema_ver, Me.m_SchemaErr)
+				' Now show the generic progress form passing to it the Worker instance created in the previos line of code.
+				Using ProgressDlg As Form = ProgressDialog.Create(My.Resources.REQ10_GenerateConfiguration, My.Resources.REQ10_GenerateConfiguration, Worker)
+					ProgressDlg.ShowDialog(Me.MyParentControl)	' This is a MODAL form -- call is not returned until form is closed.
+				End Using
+			End Using
 
 		Catch ex As Exception
 			cApplicationMessageBox.Show(ex.Message & ControlChars.CrLf & My.Resources.ERROR_OPERATION_TERMINATED, MessageBoxButtons.OK, MessageBoxIcon.Error)
