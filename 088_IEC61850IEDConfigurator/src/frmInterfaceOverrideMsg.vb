@@ -14,7 +14,7 @@ Public Class frmInterfaceOverrideMsg
 
         ' The system information icon is stretched to fit the 40x40 picture box.
         Me.InformationPictureBox.Image = System.Drawing.SystemIcons.Information.ToBitmap()
-        MainLabel.Text = $"{My.Resources.GCBCanBePublishedOnOneInterfaceOnly}:"
+        MainLabel.Text &= Environment.NewLine & $"{My.Resources.GCBCanBePublishedOnOneInterfaceOnly}:"
         AdditionalLabel.Text = $"{My.Resources.ChangesInTheFileStructure}."
     End Sub
 
