@@ -147,7 +147,7 @@ Partial Public Class frmMCLEditor
                             For Each CurrentVLANControlCtrl As VLANControl In pnlEthernet2VLANs.Controls
                                 ' FindElementInVLANs is an overload function
                                 Dim aVLANControlCtrl() As VLANControl = FindElementInVLANs(CurrentVLANControlCtrl, iMatchItem, pnlEthernet2VLANs.Controls, VLANComparator)
-                                If Not (aVLANControlCtrl Is Nothing) AndAlso aVLANControlCtrl.Length > 1 Then
+                                If Not (aVLANControlCtrl Is Nothing) Then
                                     ' Is Not empty treats only the first ethernet interface, so it must be done here
                                     bError = True
 
