@@ -652,7 +652,10 @@ Partial Public Class frmMCLEditor
                 ElseIf tn.Nodes.Count > 0 Then
                     Dim TN_found As Boolean = False
                     Find_and_select_MCL_TreeNode(tn, Search_string, TN_found)
-                    If TN_found Then Exit Sub
+                    If TN_found Then
+                        Found = True
+                        Exit Sub
+                    End If
                 End If
             Next
         End If
