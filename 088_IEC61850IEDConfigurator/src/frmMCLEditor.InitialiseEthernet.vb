@@ -272,20 +272,22 @@ Partial Public Class frmMCLEditor
             'presentation to give  a tooltip and sometimes even text
             'Purpose => To give user more simplified and concise info about each of these port
             'Ethernet1
-            For Each portAP As cPortAssignmentPresent In m_MCLDataScratchPad.CommunicationsConfig.PortAssignmentPresentations
-                Dim newLabel As New Label
-                newLabel.AutoSize = True
-                newLabel.Margin = New Padding(0)
-                newLabel.Padding = New Padding(0)
-                ' For example, a presentation named A with detail B produces the label text "A
-                ' (B):".
-                newLabel.Text = String.Format("{0} ({1}):", portAP.Name, portAP.CommDetail)
-                newLabel.Anchor = AnchorStyles.Top Or AnchorStyles.Right
-                ' TableLayoutPanel.Controls.Add takes the column first, then the row.
-                Me.pnlEthernetFieldsLabels.Controls.Add(newLabel, 0, labelIndexCounter)
-                PortAssignmentLabels.Add(newLabel)
-                labelIndexCounter += 1
+            If m_MCLDataScratchPad.CommunicationsConfig.PortAssignmentPresentations IsNot Nothing Then
+                For Each portAP As cPortAssignmentPresent In m_MCLDataScratchPad.CommunicationsConfig.PortAssignmentPresentations
+                    Dim newLabel As New Label
+                    newLabel.AutoSize = True
+                    newLabel.Margin = New Padding(0)
+                    newLabel.Padding = New Padding(0)
+                    ' For example, a presentation named A with detail B produces the label text "A
+                    ' (B):".
+                    newLabel.Text = String.Format("{0} ({1}):", portAP.Name, portAP.CommDetail)
+                    newLabel.Anchor = AnchorStyles.Top Or AnchorStyles.Right
+                    ' TableLayoutPanel.Controls.Add takes the column first, then the row.
+                    Me.pnlEthernetFieldsLabels.Controls.Add(newLabel, 0, labelIndexCounter)
+                    PortAssignmentLabels.Add(newLabel)
+                    labelIndexCounter += 1
             Next
+            End If
             Me.portAssignmentsLabels = PortAssignmentLabels.ToArray
 
             'EMPTY Label to occupy frame for last remaining cell in the table layout panel
@@ -675,6 +677,7 @@ Partial Public Class frmMCLEditor
     ''' </summary>
     Private Function getListOfPortAssignmentCheckboxes(ByVal portsAssigned() As Integer) As List(Of CheckBox)
         getListOfPortAssignmentCheckboxes = New List(Of CheckBox)
+        If m_MCLDataScratchPad.CommunicationsConfig.PortAssignmentPresentations Is Nothing Then Exit Function
         For Each portAP As cPortAssignmentPresent In m_MCLDataScratchPad.CommunicationsConfig.PortAssignmentPresentations
             Dim chkPortAssignment As New CheckBox
             ' The result depends on the port assignment option's state at the moment of the call,
