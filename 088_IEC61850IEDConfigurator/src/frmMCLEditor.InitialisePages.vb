@@ -193,11 +193,11 @@ Partial Public Class frmMCLEditor
     End Sub
 
     ''' <summary>
-    ''' Exits before the unmapped list is read. Unmapped signals and the three selection lists are
-    ''' therefore only filled when at least one mapped signal exists.
+    ''' Exits only when there are neither mapped nor unmapped signals. The three selection lists
+    ''' are therefore filled when at least one signal exists.
     ''' </summary>
     Private Sub Initialise_ExternalBinding(ByRef IED_Node As TreeNode)
-        If m_MCLDataScratchPad.ExternalBinding.Mapped_signals.Length = 0 Then Exit Sub
+        If m_MCLDataScratchPad.ExternalBinding.Mapped_signals.Length = 0 AndAlso m_MCLDataScratchPad.ExternalBinding.Unmapped_signals.Length = 0 Then Exit Sub
 
         Dim Version_Obj As New cMCL_version_validator(m_MCLDataScratchPad.Version)
 
@@ -261,9 +261,9 @@ Partial Public Class frmMCLEditor
         Next
 
         'Add nodes
-        If Not GOOSESubscribingMapped.Nodes.Count = 0 Then
-            ' The summary joins the tree only when it has mapped children. Its tag becomes the
-            ' combined summary when unmapped signals also exist.
+        If Not GOOSESubscribingMapped.Nodes.Count = 0 OrElse Not m_MCLDataScratchPad.ExternalBinding.Unmapped_signals.Length = 0 Then
+            ' The summary joins the tree when it has mapped children or unmapped signals exist.
+            ' Its tag becomes the combined summary when unmapped signals also exist.
             GOOSESubscribingMapped.Tag = gmpGOOSESubscribe_Summary
             If m_MCLDataScratchPad.ExternalBinding.Unmapped_signals.Length = 0 Then
                 ExternalReferenceSummary.Tag = gmpGOOSESubscribe_Summary
