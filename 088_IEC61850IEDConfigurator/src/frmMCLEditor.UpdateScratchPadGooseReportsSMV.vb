@@ -32,7 +32,7 @@ Partial Public Class frmMCLEditor
                 ' DirectCast needs the combo's SelectedValue to be a boxed Integer, or it throws.
                 IED_edition = DirectCast(Me.cmbPubInterfaceEnbInterface.SelectedValue, Integer)
 
-                ' Cases 0 to 2 copy the same control values into both address sets and differ only
+                ' Cases 0 to 3 copy the same control values into both address sets and differ only
                 ' in the two publish flags. Any other value, or no selection at all, leaves the
                 ' interface fields unchanged.
                 Select Case IED_edition
@@ -78,11 +78,14 @@ Partial Public Class frmMCLEditor
                         ReadNumberValue(Me.numPubInterfaceVlanId, Service_entry.VLANIdentifier2)
                         ReadNumberValue(Me.numPubInterfaceVlanPriority, Service_entry.VLANPriority2)
 
-                    ' Case 3 writes only the second address set. The first set keeps whatever
-                    ' values it already held.
                     Case 3 'interface 1 and 2
                         Service_entry.bPublishIx1 = True
                         Service_entry.bPublishIx2 = True
+
+                        Service_entry.MACAddress = Me.macPubInterfaceMACAddress.Text
+                        ReadNumberValue(Me.numPubInterfaceAppID, Service_entry.AppID)
+                        ReadNumberValue(Me.numPubInterfaceVlanId, Service_entry.VLANIdentifier)
+                        ReadNumberValue(Me.numPubInterfaceVlanPriority, Service_entry.VLANPriority)
 
                         Service_entry.MACAddress2 = Me.macPubInterfaceMACAddress.Text
                         ReadNumberValue(Me.numPubInterfaceAppID, Service_entry.AppID2)
