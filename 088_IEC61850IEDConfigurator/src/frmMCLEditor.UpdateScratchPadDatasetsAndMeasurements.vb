@@ -125,12 +125,12 @@ Partial Public Class frmMCLEditor
         Next
         ' The location is split on either slash, and the first two parts are used, so "LD1/LLN0"
         ' gives LD_inst "LD1" and LN_inst "LLN0". Text with no separator has no second part and
-        ' throws IndexOutOfRangeException.
+        ' gives an empty LN_inst.
         Dim Location() As String = txtDatset_Location.Text.Split(New Char() {"/"c, "\"c})
         With FoundDataset
             .Name = txtDatSet_Name.Text
             .LD_inst = Location(0)
-            .LN_inst = Location(1)
+            .LN_inst = If(Location.Length > 1, Location(1), String.Empty)
             ' With an empty list view the upper bound is -1, which gives an empty array. Preserved
             ' entries are overwritten by the loop below, so the list view order becomes the FCDA
             ' order.
@@ -333,7 +333,7 @@ Partial Public Class frmMCLEditor
                 Dim TempVal As Integer = 0
                 ' When the combo Tag holds an enum table, the ordinal comes from the item
                 ' description. Otherwise the number before the first "-" is used. A failed parse
-                ' is swallowed, and 0 is written.
+                ' is swallowed, and the stored multiplier is kept.
                 If (cmbMeas_Multiplier.Tag IsNot Nothing) Then
                     Dim TempEnum As cConf_DA.cEnumValues = TryCast(cmbMeas_Multiplier.Tag, cConf_DA.cEnumValues)
                     TempVal = TempEnum.GetOrdinal(cmbMeas_Multiplier.SelectedItem.ToString)
@@ -342,6 +342,7 @@ Partial Public Class frmMCLEditor
                         NewUInt32Val = Convert.ToUInt32(cmbMeas_Multiplier.SelectedItem.ToString.Split(CChar("-"))(0))
                         TempVal = NewUInt32Val
                     Catch
+                        Exit Sub
                     End Try
                 End If
 
