@@ -111,6 +111,7 @@ Partial Public Class frmMCLEditor
             sFilename = String.Empty
         End If
 
+        oNewMCL.Dispose()
         Return sFilename
     End Function
 
