@@ -114,7 +114,7 @@ Partial Public Class frmMCLEditor
                         Dim SaveCmd As New cSaveConfiguration(MyParentControl, TempSFName, cSaveConfiguration.SAVEACTION.SAVE, m_MCLDataScratchPad, m_IED, MyParentControl.TheRecentFileList, My.Resources.VALUE_SAVE & " " & "'" & Me.Text & "' " & My.Resources.VALUE_AS_DOTS, m_Associated_ICD_file)
                         SaveCmd.Execute()
                         ' An empty SavedFilename means the save did not complete. The change
-                        ' marker then stays set, but the form still closes.
+                        ' marker then stays set and the close is cancelled.
                         If Not String.IsNullOrEmpty(SaveCmd.SavedFilename) Then
                             SetDataChangeMarkerState(False)
                             m_SavedFilename = SaveCmd.SavedFilename
@@ -124,6 +124,8 @@ Partial Public Class frmMCLEditor
                                 ' file, recursively, and only after the save reported a filename.
                                 System.IO.Directory.Delete(IO.Path.GetDirectoryName(SaveDirPath), True)
                             End If
+                        Else
+                            e.Cancel = True
                         End If
                     End If
                 ElseIf Response = Windows.Forms.DialogResult.Cancel Then
@@ -276,12 +278,16 @@ Partial Public Class frmMCLEditor
                 Dim p As New Pen(Selected_border)
                 e.Graphics.FillRectangle(br, ItemRect)
                 e.Graphics.DrawRectangle(p, ItemRect)
+                br.Dispose()
+                p.Dispose()
             Else
                 ' The gradient spans the full e.Bounds while only ItemRect is filled.
                 Dim br As Drawing2D.LinearGradientBrush = New Drawing2D.LinearGradientBrush(e.Bounds, Normal_fill1, Normal_fill2, Drawing2D.LinearGradientMode.Vertical)
                 Dim p As New Pen(Normal_border)
                 e.Graphics.FillRectangle(br, ItemRect)
                 e.Graphics.DrawLine(p, 0, ItemRect.Bottom, ItemRect.Width, ItemRect.Bottom)
+                br.Dispose()
+                p.Dispose()
             End If
 
             If e.Node.Nodes.Count > 0 Then
@@ -292,6 +298,7 @@ Partial Public Class frmMCLEditor
                 ' height of 13 gives Top+10-6 = Top+4.
                 Dim WritePoint As Point = New Point(ItemRect.Left + Xpoint, CInt(ItemRect.Top + ItemRect.Height \ 2 - Plus_minus_height \ 2))
                 e.Graphics.DrawString(txtPlusMinus, fWriteFont, SystemBrushes.ControlText, WritePoint)
+                fWriteFont.Dispose()
             End If
 
             ' The check image is drawn only for checked leaf nodes below level 1, and only when
