@@ -61,6 +61,7 @@ Partial Public Class frmMCLEditor
                  AndAlso (String.IsNullOrEmpty(Me.m_SourceFilename) = False) Then
                 oldFname = Me.m_SavedFilename
                 Me.m_SavedFilename = m_SourceFilename
+                targetPath = Me.m_SavedFilename
                 Me.m_SourceFilename = String.Empty
 
             End If
@@ -353,17 +354,20 @@ Partial Public Class frmMCLEditor
 
             If Not String.IsNullOrEmpty(targetPath) Then
                 Me.MyParentControl.Refresh()
-                ' Non-Edition1 data goes through SCLExportHelper. The Finally block restores the
-                ' cursor and close state, but not the menu items.
+                ' Non-Edition1 data goes through SCLExportHelper. The menu items are enabled again
+                ' whether or not it succeeds; the outer Finally restores the cursor and close state.
                 If (m_MCLDataScratchPad.IEC_Ed <> MCLLib.IEC_Edition.Edition_1) Then
                     MyParentControl.SetWaitCursor(True)
                     Me.Export_IEDMenuStrip.Enabled = False
                     Me.mnuMain_Tools_ExportConfigSCL.Enabled = False
                     MyParentControl.SetCanClose(False)
 
-                    SCLExportHelper(Me.m_MCLDataScratchPad, targetPath)
-                    Me.Export_IEDMenuStrip.Enabled = True
-                    Me.mnuMain_Tools_ExportConfigSCL.Enabled = True
+                    Try
+                        SCLExportHelper(Me.m_MCLDataScratchPad, targetPath)
+                    Finally
+                        Me.Export_IEDMenuStrip.Enabled = True
+                        Me.mnuMain_Tools_ExportConfigSCL.Enabled = True
+                    End Try
                 Else
                     Dim filteredData As cMCLData = New cMCLData
                     Call New cMCLFilter().FilterMCLData(Me.m_MCLDataScratchPad, filteredData)
