@@ -213,6 +213,8 @@ Partial Public Class frmMCLEditor
                 ethInterface2Control.VLANMode = True
 
                 'Shift into VLAN mode
+                pnlEthernetVLANs.Visible = True
+                pnlEthernet2VLANs.Visible = True
                 pnlEthernetVLANsNames.Visible = True
                 pnlEthernet2VLANsNames.Visible = True
 
