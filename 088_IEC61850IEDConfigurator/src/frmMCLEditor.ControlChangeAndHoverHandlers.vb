@@ -112,9 +112,9 @@ Partial Public Class frmMCLEditor
                         ' selected node text to leave the control block name.
                         Dim CB_Name As String = ReplaceLastOccurrence(tvPages.SelectedNode.Text, PB_GOOSE_PUBLISHING_DISTINCT, "")
 
-                        For Each T_CB In m_MCLDataScratchPad.Publishing.Services
-                            ' Exit For leaves T_CB on the service whose GCB name matches.
-                            If String.Equals(T_CB.GCBName, CB_Name) Then Exit For
+                        For Each Svc As cService In m_MCLDataScratchPad.Publishing.Services
+                            ' T_CB is set only to the service whose GCB name matches.
+                            If String.Equals(Svc.GCBName, CB_Name) Then T_CB = Svc : Exit For
                         Next
                         ' Should the pre-configured dataset have been replaced, show the warning message
                         Dim defaultDatasetName As String = m_MCLDataScratchPad.IEDDetails.IEDName & "System/LLN0$HighPerformGOOSE"
@@ -132,9 +132,9 @@ Partial Public Class frmMCLEditor
                 End If
 
                 ' Edition 1 adds 1 per dataset change and later editions add 10000. For example,
-                ' 20001 becomes 30001 in edition 2, and 5 becomes 6 in edition 1. A value already
-                ' at the control's maximum wraps to 1 instead.
-                If numPublishConfigRev.Value >= numPublishConfigRev.Maximum And Inc_conf_REV > 0 Then
+                ' 20001 becomes 30001 in edition 2, and 5 becomes 6 in edition 1. A value
+                ' that would pass the control's maximum wraps to 1 instead.
+                If numPublishConfigRev.Value + Inc_conf_REV > numPublishConfigRev.Maximum And Inc_conf_REV > 0 Then
                     numPublishConfigRev.Value = 1
                 Else
                     numPublishConfigRev.Value += Inc_conf_REV
@@ -576,8 +576,8 @@ Partial Public Class frmMCLEditor
 
                     '================================================================================================
                     ' Renaming text on the node
-                    tvPages.SelectedNode.Text = tvPages.SelectedNode.Text.Replace(m_LastDatSetName, txtDatSet_Name.Text)
-                    cglDataset.Title = cglDataset.Title.Replace(m_LastDatSetName, txtDatSet_Name.Text)
+                    tvPages.SelectedNode.Text = ReplaceLastName(tvPages.SelectedNode.Text, m_LastDatSetName, txtDatSet_Name.Text)
+                    cglDataset.Title = ReplaceLastName(cglDataset.Title, m_LastDatSetName, txtDatSet_Name.Text)
 
                     ' Finds any publishing control block associated with this dataset and updates their fields
                     Refresh_ControlBlock_Dataset_selection(DatSetName, NewDatSetName)
@@ -589,6 +589,13 @@ Partial Public Class frmMCLEditor
             End If
         End If
     End Sub
+
+    ' Replaces only the last occurrence of strFrom in str with strTo
+    Private Function ReplaceLastName(ByVal str As String, ByVal strFrom As String, ByVal strTo As String) As String
+        Dim pos As Integer = str.LastIndexOf(strFrom)
+        If pos < 0 Then Return str
+        Return str.Substring(0, pos) & strTo & str.Substring(pos + strFrom.Length)
+    End Function
 
     Private Sub txtDatSet_Name_KeyPress(sender As Object, e As System.EventArgs) _
        Handles txtDatSet_Name.TextChanged
