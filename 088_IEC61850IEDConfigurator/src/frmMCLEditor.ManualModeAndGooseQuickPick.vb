@@ -126,10 +126,10 @@ Partial Public Class frmMCLEditor
                     Dim index = m_GoID_current_value.LastIndexOf("$")
                     If index >= 0 Then
                         ' Example: GoID "LD0/LLN0$GO$gcb01" with old name "gcb01" and new name
-                        ' "gcbA" becomes "LD0/LLN0$GO$gcbA". The old name is cut from just after
-                        ' the last "$" and the new name is appended. The GoID is left alone when
+                        ' "gcbA" becomes "LD0/LLN0$GO$gcbA". The old name is cut from the end
+                        ' of the GoID and the new name is appended. The GoID is left alone when
                         ' it doesn't end with the old name or has no "$".
-                        m_gcb.GoID = m_GoID_current_value.Remove(index + 1, m_Original_GooseID_substring.Length) + m_gcb_name
+                        m_gcb.GoID = m_GoID_current_value.Remove(m_GoID_current_value.Length - m_Original_GooseID_substring.Length) + m_gcb_name
                         txtPublishGoID.Text = m_gcb.GoID
                     End If
                 End If
@@ -498,8 +498,10 @@ Partial Public Class frmMCLEditor
                     ' exception is swallowed, and Finally then shows the stored version again.
                     ' Example: "2.5" gives major 2 and minor 5, and any further dot-separated
                     ' parts are ignored.
-                    m_MCLDataScratchPad.Version.Major_version = CType(Convert.ToByte(ver_str(0)), MCL_Version)
-                    m_MCLDataScratchPad.Version.Minor_version = Convert.ToByte(ver_str(1))
+                    Dim m_Major As MCL_Version = CType(Convert.ToByte(ver_str(0)), MCL_Version)
+                    Dim m_Minor As Byte = Convert.ToByte(ver_str(1))
+                    m_MCLDataScratchPad.Version.Major_version = m_Major
+                    m_MCLDataScratchPad.Version.Minor_version = m_Minor
 
                 Catch ex As Exception
 
