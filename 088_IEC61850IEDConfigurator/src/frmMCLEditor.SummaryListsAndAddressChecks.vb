@@ -374,6 +374,7 @@ Partial Public Class frmMCLEditor
                 Dim configAny As Boolean = CalculateSelectedConfigurationUsed(lv_X)
                 Dim configAll As Boolean = CalculateAllConfigurationsUsed(lv_X)
 
+                Me.OpenSummaryMenuItem.Enabled = If(lv_X.SelectedItems.Count > 0, True, False)
                 Me.ClearSelectedConfigurationToolStripMenuItem.Enabled = configAny
                 Me.ClearAllConfigurationToolStripMenuItem.Enabled = configAll
 
