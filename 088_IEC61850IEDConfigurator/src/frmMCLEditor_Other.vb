@@ -277,15 +277,16 @@ Partial Public Class frmMCLEditor
 
                 Dim Item As New ListViewItem(Meas.SCL_Name, nImage)
 
-                ' Missing min or max values are shown as not specified; the deadband value is not
-                ' checked for Nothing.
+                ' Missing min, max or deadband values are shown as not specified.
                 If Not Meas.Range_min.Value Is Nothing _
                 Then min_text &= Meas.Range_min.Value.ToString & sMultiplier _
                 Else min_text &= My.Resources.VALUE_NOT_SPECIFIED
                 If Not Meas.Range_max.Value Is Nothing _
                 Then max_text &= Meas.Range_max.Value.ToString & sMultiplier _
                 Else max_text &= My.Resources.VALUE_NOT_SPECIFIED
-                deadband_text &= Meas.Deadband.Value.ToString
+                If Not Meas.Deadband.Value Is Nothing _
+                Then deadband_text &= Meas.Deadband.Value.ToString _
+                Else deadband_text &= My.Resources.VALUE_NOT_SPECIFIED
 
                 Item.SubItems.Add(min_text, SystemColors.GrayText, SystemColors.Window, lvMeas_Summary.Font)
                 Item.SubItems.Add(max_text, SystemColors.GrayText, SystemColors.Window, lvMeas_Summary.Font)
