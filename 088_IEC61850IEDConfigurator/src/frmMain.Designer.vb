@@ -408,7 +408,7 @@ Partial Class frmMain
         Me.Controls.Add(Me.mnuMain)
         Me.DoubleBuffered = True
         MyBase.IsMdiContainer = True
-        Me.MainMenuStrip = Me.MainMenuStrip
+        Me.MainMenuStrip = Me.mnuMain
         Me.Name = "frmMain"
         Me.tbrToolBar.ResumeLayout(False)
         Me.tbrToolBar.PerformLayout()
