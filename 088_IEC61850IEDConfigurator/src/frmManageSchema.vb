@@ -243,8 +243,8 @@ Public Class frmManageSchema
 
         Dim Scl_bank_path As String = System.IO.Path.Combine(Application.StartupPath, "Schemas")
 
-        Dim scl_bank As String = IO.Path.Combine(Scl_bank_path, "SCL_Bank.bin")
-        ' The chosen file is compared with SCL_Bank.bin in the Schemas folder as a path string,
+        Dim scl_bank As String = IO.Path.Combine(Scl_bank_path, If(m_SelectedEdition = 1, "SCL_Bank.bin", "SCL_Bank_Ed2.bin"))
+        ' The chosen file is compared with the open bank file in the Schemas folder as a path string,
         ' ignoring case.
         If scl_bank.ToUpper.Equals(selected_file.ToUpper) Then
             cApplicationMessageBox.Show(My.Resources.ERROR_FATAL_CANT_MERGE_SCL_BANK, MessageBoxButtons.OK, MessageBoxIcon.Warning) 'Cant merge with SCL_BANK
@@ -254,33 +254,40 @@ Public Class frmManageSchema
         'Pass faulty schemas to user
         Dim MergeFailed As New ArrayList
 
-        Dim Temp_dest As String
-        ' Any exception ends the merge without a message; versions added before it stay in the
-        ' bank, and the failures collected so far are still listed below.
+        Dim Temp_dest As String = Nothing
+        ' Any exception ends the merge with an error message and removes its temp folder; versions
+        ' added before it stay in the bank, and the failures collected so far are still listed below.
         Try
             'Open chosen file and inspect for new schemas
             Dim Temp_Bank As New cSchema(selected_file)
             Temp_Bank.OpenBank()
-            ' Each version that is not installed yet is extracted into a folder named after it
-            ' under Schemas, added to the bank, and the folder deleted again. Versions already
-            ' installed are only listed as failed merges.
-            For Each Schema In Temp_Bank.SchemaVersions
-                'Check the selected file against the SCL Bank to see if the same schema version is installed, if not install otherwise pass error
-                If Not m_BankManager.SchemaExists(Schema) Then
-                    Temp_dest = IO.Path.Combine(Scl_bank_path, Schema)
-                    MkDir(Temp_dest)
-                    Temp_Bank.Extract(Schema, Temp_dest)
-                    m_BankManager.AddToBank(Temp_dest)
-                    Display_SCL_Bank_details(True)
-                    My.Computer.FileSystem.DeleteDirectory(Temp_dest, FileIO.DeleteDirectoryOption.DeleteAllContents)
-                Else
-                    'Add to bad SCL Bank merge list
-                    MergeFailed.Add(Schema)
-                End If
-            Next
-            Temp_Bank.CloseBank()
+            Try
+                ' Each version that is not installed yet is extracted into a folder named after it
+                ' under Schemas, added to the bank, and the folder deleted again. Versions already
+                ' installed are only listed as failed merges.
+                For Each Schema In Temp_Bank.SchemaVersions
+                    'Check the selected file against the SCL Bank to see if the same schema version is installed, if not install otherwise pass error
+                    If Not m_BankManager.SchemaExists(Schema) Then
+                        Temp_dest = IO.Path.Combine(Scl_bank_path, Schema)
+                        MkDir(Temp_dest)
+                        Temp_Bank.Extract(Schema, Temp_dest)
+                        m_BankManager.AddToBank(Temp_dest)
+                        Display_SCL_Bank_details(True)
+                        My.Computer.FileSystem.DeleteDirectory(Temp_dest, FileIO.DeleteDirectoryOption.DeleteAllContents)
+                    Else
+                        'Add to bad SCL Bank merge list
+                        MergeFailed.Add(Schema)
+                    End If
+                Next
+            Finally
+                Temp_Bank.CloseBank()
+            End Try
 
-        Catch
+        Catch ex As Exception
+            If Not String.IsNullOrEmpty(Temp_dest) AndAlso IO.Directory.Exists(Temp_dest) Then
+                My.Computer.FileSystem.DeleteDirectory(Temp_dest, FileIO.DeleteDirectoryOption.DeleteAllContents)
+            End If
+            cApplicationMessageBox.Show(ex.Message, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
         'Display any bad merges to the user
@@ -466,9 +473,11 @@ Public Class frmManageSchema
             MyBase.OnRenderToolStripBackground(e)
             ' The brush spans the whole client rectangle so the vertical gradient stays
             ' continuous, while only AffectedBounds is filled.
-            e.Graphics.FillRectangle(New Drawing2D.LinearGradientBrush(e.ToolStrip.ClientRectangle, _
+            Using brush As New Drawing2D.LinearGradientBrush(e.ToolStrip.ClientRectangle, _
                                         ProfessionalColors.ToolStripGradientBegin, _
-                                        ProfessionalColors.ToolStripGradientEnd, 90, True), e.AffectedBounds)
+                                        ProfessionalColors.ToolStripGradientEnd, 90, True)
+                e.Graphics.FillRectangle(brush, e.AffectedBounds)
+            End Using
         End Sub
 
         ''''' This Override so that the buttons don't have rounded borders
@@ -481,10 +490,11 @@ Public Class frmManageSchema
             'Modify the rectangle itself
             Dim r2 As New Rectangle(0, 0, (e.Item.Width - 1) * r, (e.Item.Height - 1) * r)
 
-            Dim p As Pen = New Pen(ProfessionalColors.ToolStripBorder)
-            If Not p Is Nothing Then
-                g.DrawRectangle(p, r2)
-            End If
+            Using p As Pen = New Pen(ProfessionalColors.ToolStripBorder)
+                If Not p Is Nothing Then
+                    g.DrawRectangle(p, r2)
+                End If
+            End Using
 
         End Sub
     End Class
