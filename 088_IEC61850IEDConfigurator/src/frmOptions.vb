@@ -342,6 +342,7 @@ Public Class frmOptions
 
     iGraph.FillRectangle(BackgroundBrush, rect)
     iGraph.Dispose()
+    BackgroundBrush.Dispose()
 
     Return tmpImg
   End Function
@@ -590,8 +591,8 @@ Public Class frmOptions
       })
   }
   ''' <summary>
-  ''' Each Value must equal the matching PbusApEnum value. A PbusAp with no value is matched to an
-  ''' option whose Value is Nothing.
+  ''' Each Value must equal the matching PbusApEnum value. A PbusAp with no value is matched to the
+  ''' "Not used" option (PbusApEnum.None).
   ''' </summary>
   Private PbusOptions As New List(Of ComboBoxTransformationItem) From {
       (New ComboBoxTransformationItem() With {
@@ -655,7 +656,7 @@ Public Class frmOptions
     If (ApTrans.PbusAp.HasValue) Then
       ProcessBusComboBox.SelectedItem = PbusOptions.Where(Function(x) CBool(x.Value = ApTrans.PbusAp.Value)).[Select](Function(x) x).Single()
     Else
-      ProcessBusComboBox.SelectedItem = PbusOptions.Where(Function(x) (Not x.Value.HasValue)).[Select](Function(x) x).Single()
+      ProcessBusComboBox.SelectedItem = PbusOptions.Where(Function(x) CBool(x.Value = SclMngPx34xApTransformation.PbusApEnum.None)).[Select](Function(x) x).Single()
     End If
 
     OtherParametersTextBox.Text = ApTrans.OtherParameters
@@ -683,7 +684,9 @@ Public Class frmOptions
       MyBase.OnRenderToolStripBackground(e)
 
       ' paint gradient
-      e.Graphics.FillRectangle(New LinearGradientBrush(e.ToolStrip.ClientRectangle, ProfessionalColors.ToolStripGradientBegin, ProfessionalColors.ToolStripGradientEnd, 90.0F, True), e.AffectedBounds)
+      Using GradientBrush As New LinearGradientBrush(e.ToolStrip.ClientRectangle, ProfessionalColors.ToolStripGradientBegin, ProfessionalColors.ToolStripGradientEnd, 90.0F, True)
+        e.Graphics.FillRectangle(GradientBrush, e.AffectedBounds)
+      End Using
 
     End Sub
 
@@ -703,6 +706,7 @@ Public Class frmOptions
       If p IsNot Nothing Then
         g.DrawRectangle(p, borderRect)
       End If
+      p.Dispose()
     End Sub
   End Class
   ''' <summary>
