@@ -29,7 +29,7 @@ Public Class frmSCLViewer
             StartPosn = rtfViewer.SelectionStart
             ' Starting one past the current selection moves to the next match instead of finding
             ' the same one again.
-            If StartPosn > 0 Then StartPosn = StartPosn + 1
+            If StartPosn > 0 OrElse rtfViewer.SelectionLength > 0 Then StartPosn = StartPosn + 1
             If StartPosn >= rtfViewer.TextLength Then StartPosn = 0
 
             Dim FoundPosn As Integer = rtfViewer.Find(FindToolStripTextBox.Text, StartPosn, RichTextBoxFinds.None)
