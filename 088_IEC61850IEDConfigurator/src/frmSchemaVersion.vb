@@ -8,7 +8,7 @@ Public Class frmSchemaVersion
     Private Sub OK_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OK_Button.Click
         ' With no ValueMember set, SelectedValue is the chosen string itself; an empty list leaves
         ' it Nothing.
-        SchemaVersion = CBVersionList.SelectedValue.ToString
+        SchemaVersion = Convert.ToString(CBVersionList.SelectedValue)
         Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.Close()
     End Sub
