@@ -153,9 +153,13 @@ Public Class frmValidationLog
         ' Exceptions
         Dim xItr As XPathNodeIterator = m_xNav.Select("./Exceptions/Section/@Title")
         If Not (xItr Is Nothing) Then
+            Dim Seen_titles As New ArrayList
             For Each xNav As XPathNavigator In xItr
-                Process_log_section(xNav.Value)
-                Me.Filter_ToolStripComboBox.Items.Add(xNav.Value)
+                If Not Seen_titles.Contains(xNav.Value) Then
+                    Seen_titles.Add(xNav.Value)
+                    Process_log_section(xNav.Value)
+                    Me.Filter_ToolStripComboBox.Items.Add(xNav.Value)
+                End If
             Next
         End If
 
@@ -315,80 +319,81 @@ Public Class frmValidationLog
 
     Private Sub Export_log(ByVal DestinationFilename As String)
         ' Prepare to output log
-        Dim rtb As New RichTextBox()
+        Using TitleFont As New Font("Arial", 12, FontStyle.Bold), SectionFont As New Font("Arial", 8, FontStyle.Underline),
+              EntryFont As New Font("Arial", 8, FontStyle.Regular), rtb As New RichTextBox()
 
-        ' Root element
-        rtb.SelectionFont = New Font("Arial", 12, FontStyle.Bold)
-        rtb.SelectionColor = Color.Black
-        ' The export covers the whole report and ignores the current type and category filters.
-        rtb.SelectedText = ControlChars.NewLine & Get_SingleNode_value(m_xNav, "./Exceptions/@Name") & ControlChars.NewLine
-
-        Dim xItr As XPathNodeIterator = m_xNav.Select("./Exceptions/Section")
-
-        ' Count does not advance the iterator, so the loop below still starts at the first
-        ' section.
-        If (xItr.Count > 0) Then
-            For Each ModuleNav As XPathNavigator In xItr
-                rtb.SelectionFont = New Font("Arial", 8, FontStyle.Underline)
-                rtb.SelectionColor = Color.Black
-                rtb.SelectionBullet = False
-                rtb.SelectedText = ControlChars.NewLine & Get_SingleNode_value(ModuleNav, "./@Title") & ControlChars.NewLine & ControlChars.NewLine
-
-                ' Process exceptions
-                Dim xSectionItr As XPathNodeIterator = ModuleNav.Select("Exception")
-
-                For Each ExceptionNav As XPathNavigator In xSectionItr
-                    Dim Category As String = String.Empty
-
-                    rtb.SelectionFont = New Font("Arial", 8, FontStyle.Regular)
-                    rtb.SelectionColor = Color.Black
-                    ' The bullet is turned on for each exception line and cleared afterwards, so
-                    ' section titles are not bulleted.
-                    rtb.SelectionBullet = True
-                    rtb.BulletIndent = 20
-
-                    ' An unknown category leaves the prefix empty and the text black.
-                    Select Case ExceptionNav.GetAttribute("Category", String.Empty).ToString
-                        Case "ERROR"
-                            Category = My.Resources.VALUE_ERROR : rtb.SelectionColor = Color.Red
-                        Case "INFORMATION"
-                            Category = My.Resources.VALUE_INFORMATION : rtb.SelectionColor = Color.Blue
-                        Case "WARNING"
-                            Category = My.Resources.VALUE_WARNING : rtb.SelectionColor = Color.OrangeRed
-                    End Select
-
-                    ' Get exception
-                    Dim DescriptionNav As XPathNavigator = ExceptionNav.SelectSingleNode("Description")
-                    rtb.SelectedText = Category & ": " & DescriptionNav.Value & ControlChars.NewLine
-
-                    ' End bullet
-                    rtb.SelectionBullet = False
-                Next
-            Next
-
-        Else
-            ' No exceptions
-            rtb.SelectionFont = New Font("Arial", 8, FontStyle.Regular)
+            ' Root element
+            rtb.SelectionFont = TitleFont
             rtb.SelectionColor = Color.Black
-            rtb.SelectedText = ControlChars.NewLine & My.Resources.VALIDATION_NO_EXCEPTIONS_FOUND & ControlChars.NewLine & ControlChars.NewLine
-        End If
+            ' The export covers the whole report and ignores the current type and category filters.
+            rtb.SelectedText = ControlChars.NewLine & Get_SingleNode_value(m_xNav, "./Exceptions/@Name") & ControlChars.NewLine
 
-        ' Save log
-        Dim fExtension As String = System.IO.Path.GetExtension(DestinationFilename).ToUpperInvariant
+            Dim xItr As XPathNodeIterator = m_xNav.Select("./Exceptions/Section")
 
-        ' Select filetype
-        Select Case fExtension
-            Case ".RTF"
-                rtb.SaveFile(DestinationFilename, RichTextBoxStreamType.RichText)
-            Case ".TXT"
-                rtb.SaveFile(DestinationFilename, RichTextBoxStreamType.PlainText)
-            ' Any extension other than .rtf is written as plain text.
-            Case Else
-                rtb.SaveFile(DestinationFilename, RichTextBoxStreamType.PlainText)
-        End Select
+            ' Count does not advance the iterator, so the loop below still starts at the first
+            ' section.
+            If (xItr.Count > 0) Then
+                For Each ModuleNav As XPathNavigator In xItr
+                    rtb.SelectionFont = SectionFont
+                    rtb.SelectionColor = Color.Black
+                    rtb.SelectionBullet = False
+                    rtb.SelectedText = ControlChars.NewLine & Get_SingleNode_value(ModuleNav, "./@Title") & ControlChars.NewLine & ControlChars.NewLine
 
-        ' Close document
-        rtb = Nothing
+                    ' Process exceptions
+                    Dim xSectionItr As XPathNodeIterator = ModuleNav.Select("Exception")
+
+                    For Each ExceptionNav As XPathNavigator In xSectionItr
+                        Dim Category As String = String.Empty
+
+                        rtb.SelectionFont = EntryFont
+                        rtb.SelectionColor = Color.Black
+                        ' The bullet is turned on for each exception line and cleared afterwards, so
+                        ' section titles are not bulleted.
+                        rtb.SelectionBullet = True
+                        rtb.BulletIndent = 20
+
+                        ' An unknown category leaves the prefix empty and the text black.
+                        Select Case ExceptionNav.GetAttribute("Category", String.Empty).ToString
+                            Case "ERROR"
+                                Category = My.Resources.VALUE_ERROR : rtb.SelectionColor = Color.Red
+                            Case "INFORMATION"
+                                Category = My.Resources.VALUE_INFORMATION : rtb.SelectionColor = Color.Blue
+                            Case "WARNING"
+                                Category = My.Resources.VALUE_WARNING : rtb.SelectionColor = Color.OrangeRed
+                        End Select
+
+                        ' Get exception
+                        Dim DescriptionNav As XPathNavigator = ExceptionNav.SelectSingleNode("Description")
+                        rtb.SelectedText = Category & ": " & DescriptionNav.Value & ControlChars.NewLine
+
+                        ' End bullet
+                        rtb.SelectionBullet = False
+                    Next
+                Next
+
+            Else
+                ' No exceptions
+                rtb.SelectionFont = EntryFont
+                rtb.SelectionColor = Color.Black
+                rtb.SelectedText = ControlChars.NewLine & My.Resources.VALIDATION_NO_EXCEPTIONS_FOUND & ControlChars.NewLine & ControlChars.NewLine
+            End If
+
+            ' Save log
+            Dim fExtension As String = System.IO.Path.GetExtension(DestinationFilename).ToUpperInvariant
+
+            ' Select filetype
+            Select Case fExtension
+                Case ".RTF"
+                    rtb.SaveFile(DestinationFilename, RichTextBoxStreamType.RichText)
+                Case ".TXT"
+                    rtb.SaveFile(DestinationFilename, RichTextBoxStreamType.PlainText)
+                ' Any extension other than .rtf is written as plain text.
+                Case Else
+                    rtb.SaveFile(DestinationFilename, RichTextBoxStreamType.PlainText)
+            End Select
+
+            ' Close document
+        End Using
     End Sub
 
     Private Sub Register_controls_help_keyword(ByRef Parent As Object, ByVal HelpKeyword As String)
