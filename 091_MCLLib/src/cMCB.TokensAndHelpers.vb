@@ -578,9 +578,9 @@ Public Partial Class cMCB
     End Sub
     Private Sub WriteDataElementVariableSizedNumber(ByVal bWriter As BinaryWriter, ByVal Value As Int32)
 
-        ' Positive values use the unsigned form. Zero and negative values use signed widths: 0 and
-        ' -1 take 1 byte, -200 takes 2 and -40000 takes 4.
-        If Value > 0 Then
+        ' Values from 1 to 127 use the unsigned form. Other values use signed widths: 0, -1 and 127
+        ' take 1 byte, 200 and -200 take 2, and 40000 and -40000 take 4.
+        If Value > 0 AndAlso Value <= SByte.MaxValue Then
             WriteDataElementVariableSizedNumber(bWriter, System.Convert.ToUInt32(Value))
             Exit Sub
         End If
@@ -588,10 +588,10 @@ Public Partial Class cMCB
         Dim byte_size As UInt16
         Dim Packed_value As Object
 
-        If Value >= SByte.MinValue Then
+        If Value >= SByte.MinValue AndAlso Value <= SByte.MaxValue Then
             Packed_value = CType(Value, SByte)
             byte_size = 1
-        ElseIf Value >= Int16.MinValue Then
+        ElseIf Value >= Int16.MinValue AndAlso Value <= Int16.MaxValue Then
             Packed_value = CType(Value, Int16)
             byte_size = 2
         Else
@@ -731,7 +731,7 @@ Public Partial Class cMCB
 
         For Each model As String In IED.ModelNumbers
             If model.IndexOf("(") <> -1 Then
-                model = model.Substring(0, model.IndexOf("(") - 1)
+                model = model.Substring(0, model.IndexOf("(")).TrimEnd()
             End If
             ' Example: "AB*" becomes "AB?", then is padded to "AB?????????????" (15 characters).
             model = model.Replace("*", "?")
