@@ -60,6 +60,7 @@ Partial Public Class cMCB
         Dim packingfs As FileStream = Nothing
         Dim bWriter As BinaryWriter = Nothing
         Dim packingWriter As BinaryWriter = Nothing
+        Dim tmpUnpacked As String = Nothing
 
 
         Dim oValidator As New cMCL_version_validator(MCLObject)
@@ -75,7 +76,7 @@ Partial Public Class cMCB
             End If
 
             ' Get a temp file that packing algorithm will use... 
-            Dim tmpUnpacked As String = Path.GetTempFileName()
+            tmpUnpacked = Path.GetTempFileName()
 
             ' BinaryWrite used to build file...
             fs = New FileStream(OutputFile, FileMode.Create, FileAccess.ReadWrite, FileShare.Read)
@@ -157,6 +158,15 @@ Partial Public Class cMCB
             End If
             If Not fs Is Nothing Then
                 fs.Close()
+            End If
+            If Not packingWriter Is Nothing Then
+                packingWriter.Close()
+            End If
+            If Not packingfs Is Nothing Then
+                packingfs.Close()
+            End If
+            If File.Exists(tmpUnpacked) Then
+                File.Delete(tmpUnpacked)
             End If
         End Try
         Return bSuccess
@@ -273,12 +283,6 @@ Partial Public Class cMCB
                                     bCh = br.ReadByte
                                 End While
 
-                            Catch ex As Exception
-                                unpackingbw.Close()
-                                unpackingfs.Close()
-                                Throw ex
-                            End Try
-
                             ' at this point we are at the end of header...followed by data that needs to be unpacked..
                             Dim bDataToBeUnpacked() As Byte = br.ReadBytes(CInt(fs.Length - fs.Position - 1))
                             Dim bUnpackedBytes() As Byte = New Byte() {}
@@ -292,6 +296,12 @@ Partial Public Class cMCB
                             ' bytes passed to the unpacker. Writing it again here gives the group
                             ' loop below its end marker.
                             WriteFileFooterToken(unpackingbw)
+
+                            Catch ex As Exception
+                                unpackingbw.Close()
+                                unpackingfs.Close()
+                                Throw ex
+                            End Try
 
                             ' The temp writer must be closed before the file is reopened for
                             ' reading. The original reader is closed too, because fs and br are
@@ -459,15 +469,18 @@ Partial Public Class cMCB
         ' this check. The Courier branch then consumes the text header from bReader. The plain
         ' branch consumes nothing, so Decode_MCB_Header reads from offset 0.
         Dim tpf As New Microsoft.VisualBasic.FileIO.TextFieldParser(Filename)
-        If String.Equals(tpf.PeekChars("APP: Courier".Length), "APP: Courier") Then
-            ' not sure this will hold true for all IEDS...so we need another class...
-            bReturn = DecodeCourierProtocolHeader(bReader, MCLObject, IED)
-        ElseIf String.Equals(tpf.PeekChars("MCL".Length), "MCL") Then
-            ' file header is 3 characters mcl followed by two byte values for version.
-            ' Custom code assumes purely mcb file...(does not include courier info, etc) 
-            bReturn = True
-        End If
-        tpf.Close()
+        Try
+            If String.Equals(tpf.PeekChars("APP: Courier".Length), "APP: Courier") Then
+                ' not sure this will hold true for all IEDS...so we need another class...
+                bReturn = DecodeCourierProtocolHeader(bReader, MCLObject, IED)
+            ElseIf String.Equals(tpf.PeekChars("MCL".Length), "MCL") Then
+                ' file header is 3 characters mcl followed by two byte values for version.
+                ' Custom code assumes purely mcb file...(does not include courier info, etc) 
+                bReturn = True
+            End If
+        Finally
+            tpf.Close()
+        End Try
         Return bReturn
     End Function
 
@@ -531,11 +544,15 @@ Partial Public Class cMCB
             Return False
         End If
 
-        ' A 1.0 file leaves the three flags as they are. A 1.1 file or any 2.x file sets them
+        ' A 1.0 file sets the three flags False. A 1.1 file or any 2.x file sets them
         ' True, and the group decoders copy them into the decoded object.
         If MCLObject.Version.Major_version = MCL_Version.V1_x Then
             If MCLObject.Version.Minor_version >= 1 Then
                 Allow_V1_1_features()
+            Else
+                m_Configurable_dataset_allowed = False
+                m_Configurable_RCBs_allowed = False
+                m_Configurable_GCB_dataset_allowed = False
             End If
         ElseIf MCLObject.Version.Major_version = MCL_Version.V2_x Then
             Allow_V1_1_features()
