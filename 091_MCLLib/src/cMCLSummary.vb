@@ -620,7 +620,7 @@ Public Class cMCLSummary
                             sCommsSummary &= $"{TXT_INTERFACE} 2 ({xVLANConfig.VLANName}): {xVLANConfig.IPAddress}/{xVLANConfig.SubNetMask}, "
                             nIndex += 1
                         Next
-                        sCommsSummary = sCommsSummary.TrimEnd(Chr(44))
+                        sCommsSummary = sCommsSummary.TrimEnd(Chr(32), Chr(44))
                     Else
                         sCommsSummary &= $"{TXT_INTERFACE} 2: {m_Data.CommunicationsConfig.AddrEth2.IPAddress}/{m_Data.CommunicationsConfig.AddrEth2.SubNetMask} "
                     End If
