@@ -257,7 +257,7 @@ Public Class cPacker
         Loop
 
         '   Write the last prefix to the packed buffer.
-        Write_packed_byte_to_bit_buffer(Prefix_byte)
+        If Prefix_byte <> DATA_INVALID_INT Then Write_packed_byte_to_bit_buffer(Prefix_byte)
 
         '   Write more data to the packed buffer so it can get filled with a few previous packed bytes.
         '   Otherwise, the final packed bytes might not be put in the output stream 
@@ -290,8 +290,9 @@ Public Class cPacker
         '   The first code is used to prime the decoder. 
         '   It is always a single byte decodeable to give the initial prefix code.
         Old_code = Read_packed_byte_from_bit_buffer()
-        ' Pack_input_data always writes a raw byte (0 to 255) first, since its table is empty at
-        ' that point, so CByte does not overflow on its output.
+        ' Pack_input_data writes a raw byte (0 to 255) first, since its table is empty at
+        ' that point, or only the end marker for empty input, so CByte does not overflow on its output.
+        If Old_code = m_Max_element_value Then Exit Sub
         Unpacked_char = CByte(Old_code)
 
         Write_byte(Unpacked_char)
