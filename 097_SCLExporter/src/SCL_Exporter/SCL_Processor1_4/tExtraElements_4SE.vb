@@ -333,7 +333,7 @@ Namespace SCL_Exporter.SCL_Processor1_4
         <System.Xml.Serialization.XmlIgnoreAttribute()>
         Public DataIndexSpecified As Boolean = False
 
-        <System.Xml.Serialization.XmlAttributeAttribute("AccessControl", DataType:="normalizedString")>
+        <System.Xml.Serialization.XmlAttributeAttribute("accessControl", DataType:="normalizedString")>
         Public Property AccessControl() As String
             Set(value As String)
                 AccessControlSpecified = Not String.IsNullOrEmpty(value)
