@@ -45,10 +45,10 @@ Public Enum tPreDefinedBasicTypes
     <System.Xml.Serialization.XmlEnumAttribute("Enum"), UIEnumElementDisplayText("Enumeration")> Enumeration
 
     ''' <summary>
-    ''' Mixed-case tokens such as DbPos and Tcmd must keep their exact casing, because matching on
+    ''' Mixed-case tokens such as Dbpos and Tcmd must keep their exact casing, because matching on
     ''' read is case-sensitive.
     ''' </summary>
-    <System.Xml.Serialization.XmlEnumAttribute("DbPos"), UIEnumElementDisplayText("Double Point Position")> DoublePointPosition
+    <System.Xml.Serialization.XmlEnumAttribute("Dbpos"), UIEnumElementDisplayText("Double Point Position")> DoublePointPosition
 
     <System.Xml.Serialization.XmlEnumAttribute("Tcmd"), UIEnumElementDisplayText("Trip Command")> TripCommand
 
