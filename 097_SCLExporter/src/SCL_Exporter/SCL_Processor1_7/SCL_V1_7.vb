@@ -1118,7 +1118,7 @@ Namespace SCL_Exporter.SCL_Processor1_7
 
         Private m_AccessControl As String = String.Empty
 
-        <XmlAttribute("AccessControl", DataType:="normalizedString")>
+        <XmlAttribute("accessControl", DataType:="normalizedString")>
         Public Property AccessControl() As String
             Get
                 Return m_AccessControl
