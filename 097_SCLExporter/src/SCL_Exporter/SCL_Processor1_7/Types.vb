@@ -357,7 +357,7 @@ Namespace SCL_Exporter.SCL_Processor1_4
         <XmlEnum("VA")>
         <UIEnumElementDisplayText("VA")>
         ApparentPower_VoltAmpere
-        <XmlEnum("W")>
+        <XmlEnum("Watts")>
         <UIEnumElementDisplayText("W")>
         RealPower_Watts
         <XmlEnum("VAr")>
@@ -367,10 +367,10 @@ Namespace SCL_Exporter.SCL_Processor1_4
         <UIEnumElementDisplayText("theta")>
         PhaseAngle_Degrees
         ''' <summary>
-        ''' The XML spelling starts with an upper-case C and the display text with a lower-case c.
+        ''' The XML spelling and the display text both start with a lower-case c.
         ''' Only the XmlEnum value is read or written.
         ''' </summary>
-        <XmlEnum("Cos(theta)")>
+        <XmlEnum("cos(theta)")>
         <UIEnumElementDisplayText("cos(theta)")>
         PowerFactor_Dimensionless
         <XmlEnum("Vs")>
