@@ -181,8 +181,8 @@ Partial Public Class frmMain
                                             .LogicalNodePrefix = new_path.LN.Prefix
                                             .LogicalNodeClass = new_path.LN.lnClass
                                             .LogicalNodeInstance = new_path.LN.Inst
-                                            .FunctionalConstraint = Get_FC_Enumerated_value(FCDA(2))
                                             If FCDA.Length >= 3 Then
+                                                .FunctionalConstraint = Get_FC_Enumerated_value(FCDA(2))
                                                 'There are 3 parts to the Domain Objects:
                                                 '   <DO>, <DO>[.<DO>]* and <DO>[.<DO>]*[<Attribute>].
                                                 'Assume that there is only 1 domain object.
@@ -211,6 +211,11 @@ Partial Public Class frmMain
                                     End If
                                     objectIndex += 1 'Increment to the next object.
                                 Next
+                                If objectIndex < .FCDAs.Length Then
+                                    Dim filled_fcdas As Array = Array.CreateInstance(fcda_type, objectIndex)
+                                    Array.Copy(.FCDAs, filled_fcdas, objectIndex)
+                                    .FCDAs = filled_fcdas
+                                End If
                             End If
                         End With
 
