@@ -76,6 +76,7 @@ Partial Public Class frmMain
         Dim Object_names As String() = Name.Split(".")
         Dim Obj As Object = Nothing
 
+        If LN.DOIs Is Nothing Then Return Nothing
         For Each DOI As Object In LN.DOIs
             Obj = Scan_for_DAI(Of SCL_Type)(DOI, Object_names)
             If Obj IsNot Nothing Then Return Obj
@@ -98,6 +99,7 @@ Partial Public Class frmMain
         If (Obj.GetType Is Type_DOI) Or (Obj.GetType Is Type_SDI) Then
             If Equals(Obj.Name, Object_names(0)) Then
                 'Resize array Object_names
+                Object_names = CType(Object_names.Clone(), String())
                 Array.Reverse(Object_names)
                 Array.Resize(Object_names, Object_names.Length - 1)
                 Array.Reverse(Object_names)
