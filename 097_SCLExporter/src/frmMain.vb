@@ -182,6 +182,13 @@ Partial Public Class frmMain
                     Trace.WriteLine(ex.ToString)
                 End Try
             End If
+        Else
+            Try
+                File.Delete(m_PathToLogFile)
+            Catch ex As Exception
+                Trace.WriteLine("Cannot delete the file " & m_PathToLogFile & ":")
+                Trace.WriteLine(ex.ToString)
+            End Try
         End If
 
         ' The application exits after every run, whatever the outcome.
@@ -231,6 +238,7 @@ Partial Public Class frmMain
         'Possible here to create a gradient from top to bottom or from left to right direction
         Dim lgBrush As New System.Drawing.Drawing2D.LinearGradientBrush(rect, ProfessionalColors.ToolStripGradientBegin, ProfessionalColors.ToolStripGradientEnd, System.Drawing.Drawing2D.LinearGradientMode.Vertical)
         g.FillRectangle(lgBrush, rect)
+        lgBrush.Dispose()
         g.Dispose()
 
         'Set the form's background
@@ -327,6 +335,8 @@ Partial Public Class frmMain
         Catch ex As Exception
 
             Set_sub_status(My.Resources.SUB_STATUS_ERROR)
+            m_LogStream.WriteLine(ex.ToString)
+            m_AnyLogWarnings = True
             Threading.Thread.Sleep(500)
 
         End Try
