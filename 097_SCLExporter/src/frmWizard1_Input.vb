@@ -15,10 +15,12 @@ Public Class frmWizard1_Input
         Protected Overrides Sub OnRenderToolStripBackground(ByVal e As System.Windows.Forms.ToolStripRenderEventArgs)
             MyBase.OnRenderToolStripBackground(e)
             'Draw the background
-            e.Graphics.FillRectangle(New LinearGradientBrush(e.ToolStrip.ClientRectangle,
+            Using brush As New LinearGradientBrush(e.ToolStrip.ClientRectangle,
                     ProfessionalColors.ToolStripGradientBegin,
                     ProfessionalColors.ToolStripGradientEnd,
-                    90.0F, True), e.AffectedBounds)
+                    90.0F, True)
+                e.Graphics.FillRectangle(brush, e.AffectedBounds)
+            End Using
         End Sub
 
         Protected Overrides Sub OnRenderButtonBackground(ByVal e As ToolStripItemRenderEventArgs)
@@ -33,10 +35,11 @@ Public Class frmWizard1_Input
             ' rectangle ending on its last pixel column and row.
             Dim r As New Rectangle(0, 0, (e.Item.Width - 1) * borderSize, (e.Item.Height - 1) * borderSize)
 
-            Dim p As New Pen(ProfessionalColors.ToolStripBorder)
-            If p IsNot Nothing Then
-                g.DrawRectangle(p, r)
-            End If
+            Using p As New Pen(ProfessionalColors.ToolStripBorder)
+                If p IsNot Nothing Then
+                    g.DrawRectangle(p, r)
+                End If
+            End Using
         End Sub
 
     End Class
@@ -70,7 +73,7 @@ Public Class frmWizard1_Input
                 Dim ICDTemplateFile = Find_template_icd(fileDialog.FileName)
                 ' Find_template_icd returns String.Empty, never Nothing, when no template matches,
                 ' so Equals can be called on it; both sides of And are always evaluated.
-                If Not ICDTemplateFile.Equals(lblICDFile.Text) And Not String.IsNullOrEmpty(ICDTemplateFile) Then
+                If Not ICDTemplateFile.Equals(Me.ICDFile) And Not String.IsNullOrEmpty(ICDTemplateFile) Then
                     Dim Decision As gMsgBox.MessageBoxResult = gMsgBox.MessageBoxResult.No
                     If ValidateFileEntry(lblICDFile) Then
                         Decision = gMsgBox.MessageBox.Show(My.Resources.DIALOG_CHANGE_ICD,
@@ -164,9 +167,9 @@ Public Class frmWizard1_Input
             ICD_File = Find_template_icd(MCL_File)
             If Not String.IsNullOrEmpty(ICD_File) Then SetFile(lblICDFile, ICD_File)
         End If
-        ' Overrides whatever ValidateForm set while the checkbox and name were being filled, and
-        ' looks only at the MCL and ICD arguments, including a suggested ICD.
-        Next_ToolStripButton.Enabled = Not String.IsNullOrEmpty(MCL_File) And Not String.IsNullOrEmpty(ICD_File)
+        ' Runs after the checkbox and name are filled, so Next reflects every entry, including
+        ' a suggested ICD.
+        ValidateForm()
     End Sub
     Public ReadOnly Property Cancelled As Boolean
         Get
