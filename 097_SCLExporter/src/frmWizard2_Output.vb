@@ -22,7 +22,9 @@ Public Class frmWizard2_Output
 
         Protected Overrides Sub OnRenderToolStripBackground(e As ToolStripRenderEventArgs)
             MyBase.OnRenderToolStripBackground(e)
-            e.Graphics.FillRectangle(New LinearGradientBrush(e.ToolStrip.ClientRectangle, ProfessionalColors.ToolStripGradientBegin, ProfessionalColors.ToolStripGradientEnd, 90.0F, True), e.AffectedBounds)
+            Using brush As New LinearGradientBrush(e.ToolStrip.ClientRectangle, ProfessionalColors.ToolStripGradientBegin, ProfessionalColors.ToolStripGradientEnd, 90.0F, True)
+                e.Graphics.FillRectangle(brush, e.AffectedBounds)
+            End Using
         End Sub
 
         Protected Overrides Sub OnRenderButtonBackground(e As ToolStripItemRenderEventArgs)
@@ -221,7 +223,11 @@ Public Class frmWizard2_Output
     End Function
 
     Public Sub ValidateForm()
-        Next_ToolStripButton.Enabled = ValidateFileEntry(lblSCLFile)
+        Next_ToolStripButton.Enabled = ValidateFileEntry(lblSCLFile) AndAlso (Not cmbSchema.SelectedItem Is Nothing)
+    End Sub
+
+    Private Sub cmbSchema_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbSchema.SelectedIndexChanged
+        ValidateForm()
     End Sub
 
 
