@@ -719,10 +719,10 @@ Partial Public Class cSCL
             End If
 
             ' Spaces, brackets and any other characters except letters, digits, dots and commas
-            ' are removed first, and a name is then taken only when a comma follows it. For
-            ' example "[Sig1], [Sig2] " becomes "Sig1,Sig2" and yields only Sig1, so the last
-            ' entry counts only if the list ends with a comma.
-            nDoNameMatches = Regex.Matches(Regex.Replace(lnode.Value, "[^A-Za-z0-9.,]", ""), "[A-Za-z0-9.]+(?=,)")
+            ' are removed first, and a name is then taken when a comma or the end of the text
+            ' follows it. For example "[Sig1], [Sig2] " becomes "Sig1,Sig2" and yields Sig1 and
+            ' Sig2, whether or not the list ends with a comma.
+            nDoNameMatches = Regex.Matches(Regex.Replace(lnode.Value, "[^A-Za-z0-9.,]", ""), "[A-Za-z0-9.]+(?=,|$)")
             ' The array grows by this node's match count on every pass. nSignalIndex is never
             ' reset, so signals from each LN0 and LN private are appended after the ones from
             ' earlier nodes.
