@@ -119,9 +119,9 @@ Partial Public Class cSCL
         DOI = LN.SelectSingleNode(AppendNamespace("./DOI[@name=""" & Ref & """]"), m_NamepaceManager)
         If DOI IsNot Nothing Then
             DAI = DOI.SelectSingleNode(AppendNamespace("./DAI[@name=""setSrcRef""]"), m_NamepaceManager)
-            ExtRef.DsRef = DAI.Value
+            If DAI IsNot Nothing Then ExtRef.DsRef = DAI.Value
             DAI = DOI.SelectSingleNode(AppendNamespace("./DAI[@name=""setSrcCB""]"), m_NamepaceManager)
-            ExtRef.GooseID = DAI.Value
+            If DAI IsNot Nothing Then ExtRef.GooseID = DAI.Value
         End If
 
         'Transducer retrieval
@@ -133,10 +133,10 @@ Partial Public Class cSCL
         End If
 
         valueDAI = SDI.SelectSingleNode(AppendNamespace("./DAI[@name=""multiplier""]"), m_NamepaceManager)
-        ExtRef.Multiplier = valueDAI.Value
+        If valueDAI IsNot Nothing Then ExtRef.Multiplier = valueDAI.Value
 
         valueDAI = SDI.SelectSingleNode(AppendNamespace("./DAI[@name=""SIUnit""]"), m_NamepaceManager)
-        ExtRef.SIUnit = valueDAI.Value
+        If valueDAI IsNot Nothing Then ExtRef.SIUnit = valueDAI.Value
 
     End Sub
     ''' <returns>Array of External signal in IED name and AP name</returns>
@@ -358,9 +358,9 @@ Partial Public Class cSCL
 
     Private Function Get_InternalAddress_WithBackSlash(ExtRefValue As String) As String
         Dim toks() As String = ExtRefValue.Split(".")
-        ' Tokens after the fourth are dropped, so "A.B.C.D.E" gives "A\B\C.D". Two tokens or fewer
+        ' Tokens after the fourth are dropped, so "A.B.C.D.E" gives "A\B\C.D". Three tokens or fewer
         ' come back unchanged.
-        If toks.Length > 2 Then
+        If toks.Length > 3 Then
             Return toks(0) & "\" & toks(1) & "\" & toks(2) & "." & toks(3)
         Else
             Return ExtRefValue
