@@ -124,6 +124,9 @@ Partial Public Class cSCL
 
                         DOType = SDONode.Value
 
+                    Else
+                        DoTypeNode = Nothing
+                        Exit For
                     End If
                     DoTypeNode = m_Navigator.SelectSingleNode(AppendNamespace("./SCL/DataTypeTemplates/DOType[@id=""" & DOType & """]"), m_NamepaceManager)
                 End If
@@ -152,6 +155,8 @@ Partial Public Class cSCL
                     If DATypenode IsNot Nothing Then
                         BDANode = DATypenode.SelectSingleNode(AppendNamespace("./BDA[@name=""" & daparts(i) & """]"), m_NamepaceManager)
                         DANode = BDANode
+                    Else
+                        DANode = Nothing
                     End If
 
                 End If
@@ -288,6 +293,7 @@ Partial Public Class cSCL
                     Else
                         BasicDataType = String.Empty
                         StructType = String.Empty
+                        Exit For
                     End If
                 End If
             Next
