@@ -121,7 +121,7 @@ Partial Public Class cSCL
                 Dim tmp As String = LogicalNNav.GetAttribute("desc", "")
                 If Not String.IsNullOrEmpty(tmp) Then res = tmp
             End If
-        Else
+        ElseIf LogicalNNav IsNot Nothing Then
             Dim DOXpath As String = "./DOI[@name=""" & ObjRef.DOName & """]/"
             Dim DO_desc_nav As XPath.XPathNavigator = LogicalNNav.SelectSingleNode(AppendNamespace(DOXpath & "@desc"), m_NamepaceManager)
             Dim DO_Desc As String = String.Empty
@@ -179,7 +179,7 @@ Partial Public Class cSCL
                 Dim tmp As String = LogicalNNav.GetAttribute("desc", "")
                 If Not String.IsNullOrEmpty(tmp) Then res = tmp
             End If
-        Else
+        ElseIf LogicalNNav IsNot Nothing Then
             Dim DOXpath As String = "./DOI[@name=""" & ObjRef.DOName & """]/"
             If Not String.IsNullOrEmpty(ObjRef.DAName) Then
                 ' extract the DAI's value
@@ -220,6 +220,7 @@ Partial Public Class cSCL
                 ' a DOName counts a whole data object, and otherwise the whole functional
                 ' constraint is counted.
                 For Each FCDA As cPath In DSDef.FCDA_elements
+                    If res = -1 Then res = 0
                     If Not String.IsNullOrEmpty(FCDA.DAName) Then
                         res += ASN1.Get_ASN1_byte_count_for_DA(FCDA)
                     ElseIf Not String.IsNullOrEmpty(FCDA.DOName) Then
@@ -312,7 +313,7 @@ Partial Public Class cSCL
                               "Server/LDevice//SDI[@name=""" & strNameSDI & """]/Private[@type=""" + strType + """ ]"
         Dim iter As System.Xml.XPath.XPathNodeIterator = m_Navigator.Select(AppendNamespace(XPath), m_NamepaceManager)
 
-        Array.Resize(MeasurementsLimitList, iter.Count + 1)
+        Array.Resize(MeasurementsLimitList, iter.Count)
 
         While iter.MoveNext()
             Dim iGrandDaddy As XPath.XPathNavigator = iter.Current
@@ -328,7 +329,6 @@ Partial Public Class cSCL
                     Dim strArray() As String = Split(iGrandDaddy.Value, ",")
                     For Each item In strArray
                         If (item.Contains("min:")) Then
-                            Position = Position + 1
                             .MinLimit = item.Substring(4).Trim()
                         ElseIf (item.Contains("max:")) Then
                             .MaxLimit = item.Substring(4).Trim()
@@ -357,6 +357,7 @@ Partial Public Class cSCL
                 Loop
                 .Name = Name
             End With
+            Position = Position + 1
         End While
         GetMeasurementsLimit = MeasurementsLimitList
     End Function
