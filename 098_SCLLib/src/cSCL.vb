@@ -86,11 +86,13 @@ Partial Public Class cSCL
         End Try
 
         'read entire file
-        While m_ValidatingReader.Read
+        Try
+            While m_ValidatingReader.Read
 
-        End While
-
-        m_ValidatingReader.Close()
+            End While
+        Finally
+            m_ValidatingReader.Close()
+        End Try
 
 
     End Sub
@@ -98,7 +100,7 @@ Partial Public Class cSCL
 
     ''' <summary>
     ''' Throwing here aborts the Read loop in Validate on the first reported error. The shared
-    ''' reader is closed first so the file is not left open. The loop is outside the Try, so this
+    ''' reader is closed first so the file is not left open. The loop's Try has no Catch, so this
     ''' message reaches the caller unwrapped.
     ''' </summary>
     Private Shared Sub ValidationCallBack(ByVal sender As Object, ByVal e As ValidationEventArgs)
