@@ -173,7 +173,7 @@ Partial Public Class cSCL
                         End If
                     Else
                         'found a DA
-                        If String.Equals(Attr.id.FC, Filter_FC) Then
+                        If String.Equals(Attr.id.FC, Filter_FC) AndAlso String.Equals(sub_Attr.id.FC, Filter_FC) Then
                             DA_of_required_FC_found = True
                         End If
                     End If
