@@ -489,7 +489,7 @@ Public Class frmOptionsTab
         My.Settings.TryCount_Courier = Me.numTryCount.Value
         My.Settings.TransmitDelay_Courier = Me.numTransmitDelayTime.Value
         My.Settings.GlobalTransmit_Courier = Me.numGlobalTransmitTime.Value
-        My.Settings.ComPort_Courier = Me.cmbPorts.Text
+        If Me.cmbPorts.SelectedItem IsNot Nothing Then My.Settings.ComPort_Courier = Me.cmbPorts.Text
         My.Settings.BaudRate_Courier = Me.cmbBaudRate.Text
         My.Settings.Frame_Courier = Me.cmbFrameType.Text
 
