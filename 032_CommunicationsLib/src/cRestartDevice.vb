@@ -126,6 +126,7 @@ Public Class cRestartDevice
                     mFTPInstance.Logout()
                 End If
             Catch
+                mFTPInstance.Dispose()
                 Threading.Thread.Sleep(5000)
                 If m_IsAborted Then Exit While
                 FailureCount += 1
