@@ -125,6 +125,19 @@ Public Class CommsCommandTests
     End Sub
 
     <Fact>
+    Public Sub UploadFailsWhenTheDeviceHasNoSuchBank()
+        File.WriteAllText(m_Device.Bank("relay.icd"), "<SCL />")
+
+        Using comms As cCommsCommand = Connect()
+            comms.Operation = cCommsCommand.eOperation.UPLOAD
+            comms.UploadBufferSource = cCommsCommand.eUploadBufferSource.ACTIVE
+            comms.Filename = Path.Combine(m_Local, "uploaded.cid")
+            comms.Execute()
+            Assert.False(comms.OperationResult)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub SwitchingBanksSwapsTheBankFilesWithoutARestartWhenTheUserDeclinesIt()
         File.WriteAllText(m_Device.Bank("relay.icd"), "<SCL />")
         File.Copy(Mcb("Feeder", "2.A"), m_Device.Bank("ACTIVE.CID"))
@@ -143,6 +156,23 @@ Public Class CommsCommandTests
             Assert.Equal("Feeder", comms.BankDetails(cCommsCommand.DATA_TYPE.INACTIVE_SCLID))
         End Using
         Assert.Equal({True}, toggled)
+    End Sub
+
+    <Fact>
+    Public Sub SwitchingBanksFailsWhenTheDeviceRefusesTheRestart()
+        File.WriteAllText(m_Device.Bank("relay.icd"), "<SCL />")
+        File.Copy(Mcb("Feeder", "2.A"), m_Device.Bank("ACTIVE.CID"))
+        File.Copy(Mcb("Bay", "3.B"), m_Device.Bank("INACTIVE.CID"))
+        Dim toggled As New List(Of Boolean)
+
+        Using comms As cCommsCommand = Connect()
+            AddHandler comms.AllowDeviceRestart, Sub(ByRef allow As Boolean) allow = True
+            AddHandler comms.BankToggled, Sub(result) toggled.Add(result)
+            comms.Operation = cCommsCommand.eOperation.SWITCH_BANK
+            comms.Execute()
+            Assert.False(comms.OperationResult)
+        End Using
+        Assert.Single(toggled)
     End Sub
 
     <Fact>
