@@ -237,7 +237,7 @@ UIEnumElementDisplayText("Lux")> _
         ApparentPower_VoltAmpere
 
         ''' <remarks/>
-        <System.Xml.Serialization.XmlEnumAttribute("W"), _
+        <System.Xml.Serialization.XmlEnumAttribute("Watts"), _
      UIEnumElementDisplayText("W")> _
         RealPower_Watts
 
@@ -252,7 +252,7 @@ UIEnumElementDisplayText("Lux")> _
         PhaseAngle_Degrees
 
         ''' <remarks/>
-        <System.Xml.Serialization.XmlEnumAttribute("Cos(theta)"), _
+        <System.Xml.Serialization.XmlEnumAttribute("cos(theta)"), _
      UIEnumElementDisplayText("cos(theta)")> _
         PowerFactor_Dimensionless
 
