@@ -173,7 +173,7 @@ Namespace SCL_Exporter.SCL_Processor1_7
         <XmlEnum("Enum")>
         <UIEnumElementDisplayText("Enumeration")>
         Enumeration
-        <XmlEnum("DbPos")>
+        <XmlEnum("Dbpos")>
         <UIEnumElementDisplayText("Double Point Position")>
         DoublePointPosition
         <XmlEnum("Tcmd")>
