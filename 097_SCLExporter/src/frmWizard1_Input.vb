@@ -218,6 +218,7 @@ Public Class frmWizard1_Input
         Dim gradientRect As New RectangleF(0F, 0F, Me.Size.Width, Me.Size.Height)
         Dim myBrush As New System.Drawing.Drawing2D.LinearGradientBrush(gradientRect, ProfessionalColors.RaftingContainerGradientEnd, Color.White, Drawing2D.LinearGradientMode.Vertical)
         g.FillRectangle(myBrush, gradientRect)
+        myBrush.Dispose()
         Me.BackgroundImage = bm
         g.Dispose()
 

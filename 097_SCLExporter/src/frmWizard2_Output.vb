@@ -185,6 +185,7 @@ Public Class frmWizard2_Output
         Dim r As New RectangleF(0, 0, Me.Size.Width, Me.Size.Height)
         Dim b As New LinearGradientBrush(r, System.Windows.Forms.ProfessionalColors.RaftingContainerGradientEnd, Color.White, LinearGradientMode.Vertical)
         g.FillRectangle(b, r)
+        b.Dispose()
         Me.BackgroundImage = img
         g.Dispose()
 
