@@ -1167,6 +1167,7 @@ Public Class gCollapsableGroupBox
         Dim aPen As Pen = New Pen(Me.m_PaneOutlineColor)
         g.DrawPath(aPen, Line_path)
         g.DrawPath(aPen, Empty_line)
+        aPen.Dispose()
 
     End Sub
 
@@ -1227,6 +1228,7 @@ Public Class gCollapsableGroupBox
             If stopX - startX < 8 Then startX = stopX - 8
         End If
         g.DrawLine(aPen, startX, startY, stopX, stopY)
+        aPen.Dispose()
     End Sub
     Private Sub Draw_caption_normal_style(ByVal g As Graphics, ByVal Caption_color As Color)
 
@@ -1254,6 +1256,7 @@ Public Class gCollapsableGroupBox
             lgbCaption = New LinearGradientBrush(rCaption, Color.WhiteSmoke, ProfessionalColors.ImageMarginGradientMiddle, LinearGradientMode.Horizontal)
         End If
         g.FillPath(lgbCaption, gpCaption)
+        lgbCaption.Dispose()
         If Me.m_Draw_border Then ControlPaint.DrawBorder3D(g, New Rectangle(0, Me.CaptionHeight, Me.Width, Me.Height - Me.CaptionHeight), Me.m_BorderStyle)
         If Not Me.Image Is Nothing Then
             ' Text is pushed right by the image width plus 2 px. A 16 px image makes the
@@ -1360,6 +1363,7 @@ Public Class gCollapsableGroupBox
         ' only the horizontal bar remains, which makes a minus.
         If Not Me.Expanded Then g.DrawLine(box_pen, CInt(x + Width / 2), y + border, CInt(x + Width / 2), y + sqr_width - border)
         g.DrawLine(box_pen, x + border, CInt(y + sqr_width / 2), x + Width - border, CInt(y + sqr_width / 2))
+        box_pen.Dispose()
         Return Width
     End Function
     ''' <summary>
