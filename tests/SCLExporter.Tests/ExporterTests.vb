@@ -11,6 +11,7 @@ Public Class ExporterTests
     Implements IDisposable
 
     Private ReadOnly m_Folder As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
+    Private ReadOnly m_Temp As String = Path.Combine(m_Folder, "temp")
 
     Private Const ICD As String =
 "<?xml version=""1.0"" encoding=""utf-8""?>
@@ -71,7 +72,7 @@ Public Class ExporterTests
 </SCL>"
 
     Public Sub New()
-        Directory.CreateDirectory(m_Folder)
+        Directory.CreateDirectory(m_Temp)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -93,12 +94,18 @@ Public Class ExporterTests
         Return mcl
     End Function
 
-    ''' <summary>Runs the exporter (through Mono where the tests run on it) and waits for it to end.</summary>
-    Private Shared Sub Run_exporter(ParamArray Args() As String)
+    ''' <summary>
+    ''' Runs the exporter (through Mono where the tests run on it) with the test's own temporary
+    ''' folder, and waits for it to end.
+    ''' </summary>
+    Private Sub Run_exporter(ParamArray Args() As String)
         Dim exe As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SCL_Exporter.exe")
         Dim arguments As String = String.Join(" ", Args.Select(Function(a) """" & a & """"))
         Dim start As New ProcessStartInfo(exe, arguments) With {.UseShellExecute = False}
         If Type.GetType("Mono.Runtime") IsNot Nothing Then start = New ProcessStartInfo("mono", """" & exe & """ " & arguments) With {.UseShellExecute = False}
+        For Each name As String In {"TMPDIR", "TMP", "TEMP"}
+            start.EnvironmentVariables(name) = m_Temp
+        Next
         Using p As Process = Process.Start(start)
             Assert.True(p.WaitForExit(60000), "SCL_Exporter.exe did not end")
         End Using
@@ -130,6 +137,19 @@ Public Class ExporterTests
         Assert.Equal("FEEDER1", doc.SelectSingleNode("/s:SCL/s:IED/@name", m).Value)
         Assert.Equal("FEEDER1", doc.SelectSingleNode("//s:ConnectedAP/@iedName", m).Value)
         Assert.Equal("10.0.0.7", doc.SelectSingleNode("//s:ConnectedAP/s:Address/s:P[@type='IP']", m).InnerText)
+    End Sub
+
+    ''' <summary>The log of a run that logged no warning is deleted at its end.</summary>
+    <Fact>
+    Public Sub RunWithoutWarningsLeavesNoLogFile()
+        Dim icdFile As String = Nothing
+        Dim mcl As String = Write_inputs(icdFile)
+        Dim scl As String = Path.Combine(m_Folder, "feeder1.scd")
+
+        Run_exporter("-MCL:" & mcl, "-ICD:" & icdFile, "-SCL:" & scl, "-HIDE")
+
+        Assert.True(File.Exists(scl), "no SCL file written")
+        Assert.Empty(Directory.GetFiles(m_Temp))
     End Sub
 
     ''' <summary>

@@ -47,6 +47,10 @@ Public Class WizardTests
         End Using
     End Sub
 
+    Private Shared Function Next_button(ByVal page As Form) As ToolStripItem
+        Return DirectCast(page.Controls.Find("Wizard_ToolStrip", True).Single(), ToolStrip).Items("Next_ToolStripButton")
+    End Function
+
     Private Function Write(ByVal name As String, ByVal content As String) As String
         Dim file As String = Path.Combine(m_Folder, name)
         System.IO.File.WriteAllText(file, content)
@@ -88,6 +92,25 @@ Public Class WizardTests
             Show_and_press_next(page1)
             Assert.Equal(1, m_Shown.Count)
             Assert.True(page1.Cancelled)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Next waits for every entry a page asks for: the IED name once the client LNs are to be
+    ''' exported, and on page 2 a schema of the list.
+    ''' </summary>
+    <Fact>
+    Public Sub NextWaitsForTheIedNameAndTheSchema()
+        Using page1 As New frmWizard1_Input(Write("feeder1.mcl", ""), Write("p443.icd", ""), Write("station.scd", ""), String.Empty)
+            Assert.False(Next_button(page1).Enabled)
+        End Using
+
+        ' page 2 is given a schema that is not in its list
+        Using page2 As New frmWizard2_Output(New ArrayList From {"V1.4", "V1.7"}, Path.Combine(m_Folder, "feeder1.scd"), "V2.0")
+            page2.ValidateForm()
+            Assert.False(Next_button(page2).Enabled)
+            DirectCast(page2.Controls.Find("cmbSchema", True).Single(), ComboBox).SelectedItem = "V1.7"
+            Assert.True(Next_button(page2).Enabled)
         End Using
     End Sub
 End Class
