@@ -216,10 +216,10 @@ Partial Public Class cSCLExport3_1
 
                             Dim SCBLN0 As Object = SCBLocation
 
-                            ' This is Exit For, not Continue. The first control block that is not
-                            ' in an LN0 ends processing for all the remaining services.
+                            ' A control block that is not in an LN0 is skipped; the remaining
+                            ' services are still processed.
                             If SCBLN0.GetType IsNot objLN0 Then
-                                Exit For
+                                Continue For
                             End If
 
                             Dim MUFoundIndex As Integer = 0
