@@ -1001,10 +1001,10 @@ Namespace SCL_Processor3_1_DraftVersion
                 '   if there is a dataset element for the LN0, it will get removed here.
                 '   This bug was sort of incompatible with the idea ""any editing on teh FCDA's goes into the goose datasets w/o restrictions.
                 '
-                If LLN0.Dataset IsNot Nothing Then Array.Resize(LLN0.Dataset, 0)
+                If MCL.Dataset.Are_configurable AndAlso LLN0.Dataset IsNot Nothing Then Array.Resize(LLN0.Dataset, 0)
 
                 ' Datasets are written only when the MCL marks them configurable and has
-                ' definitions. Otherwise LLN0 is left with no datasets.
+                ' definitions. Datasets that are not configurable are kept as they are.
                 If MCL.Dataset.Are_configurable AndAlso MCL.Dataset.Definitions.Length > 0 Then
 
                     Dim ClonedCopyNewDataSet As New Cloner()
