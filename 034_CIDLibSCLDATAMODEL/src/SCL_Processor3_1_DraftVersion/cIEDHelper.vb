@@ -122,10 +122,7 @@ Public Class cIEDHelper
         If Not LCBs Is Nothing Then
             For Each LCB As tLogControl In LCBs
                 With LCB
-                    ' Both the log name and the dataset reference of each log control are
-                    ' rewritten.
                     FindAndReplace(.LogName, OldName, NewName)
-                    FindAndReplace(.DatSet, OldName, NewName)
                 End With
             Next
         End If
