@@ -393,7 +393,10 @@ Public Partial Class frmManageIED
             SetControlBusyState(True)
 
             'ok lets extract the ICD file
-            m_Local_ICD_filename = Path.ChangeExtension(Path.GetTempFileName, "ICD")
+            m_Local_ICD_filename = Path.GetTempFileName
+            ' The empty .tmp file GetTempFileName creates is deleted; only its name is kept.
+            File.Delete(m_Local_ICD_filename)
+            m_Local_ICD_filename = Path.ChangeExtension(m_Local_ICD_filename, "ICD")
             ' File.Delete does not throw for an absent file. This clears any leftover file with
             ' the .ICD name, e.g. "tmp1A2B.tmp" gives "tmp1A2B.ICD".
             File.Delete(m_Local_ICD_filename)
