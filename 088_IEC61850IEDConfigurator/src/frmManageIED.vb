@@ -599,9 +599,11 @@ Public Partial Class frmManageIED
 
             MyBase.OnRenderToolStripBackground(e)
 
-            e.Graphics.FillRectangle(New Drawing2D.LinearGradientBrush _
+            Using brush As New Drawing2D.LinearGradientBrush _
                 (e.ToolStrip.ClientRectangle, ProfessionalColors.ToolStripGradientBegin, _
-                ProfessionalColors.ToolStripGradientEnd, 90.0F, True), e.AffectedBounds)
+                ProfessionalColors.ToolStripGradientEnd, 90.0F, True)
+                e.Graphics.FillRectangle(brush, e.AffectedBounds)
+            End Using
 
         End Sub
 
@@ -616,10 +618,11 @@ Public Partial Class frmManageIED
             ' Width and height are reduced by one because DrawRectangle covers one extra pixel. An
             ' 82x28 button gives an 81x27 rectangle spanning pixels 0 to 81 and 0 to 27.
             Dim rc As Rectangle = New Rectangle(0, 0, (e.Item.Width - 1) * Ac, (e.Item.Height - 1) * Ac)
-            Dim PenBorder As Pen = New Pen(ProfessionalColors.ToolStripBorder)
-            If PenBorder IsNot Nothing Then
-                g.DrawRectangle(PenBorder, rc)
-            End If
+            Using PenBorder As Pen = New Pen(ProfessionalColors.ToolStripBorder)
+                If PenBorder IsNot Nothing Then
+                    g.DrawRectangle(PenBorder, rc)
+                End If
+            End Using
 
         End Sub
 
