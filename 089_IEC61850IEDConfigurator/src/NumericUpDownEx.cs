@@ -52,18 +52,18 @@ namespace IEC61850_IED_Configurator
             {
                 // Text that can't be parsed leaves tn at 0, which is then clamped into range like
                 // any other value.
-                float tn = 0f;
+                decimal tn = 0m;
                 try
                 {
                     if (!string.IsNullOrEmpty(m_Unit) && this.Text.EndsWith(m_Unit))
                     {
                         // The unit suffix is cut off before parsing. Without this, "5 kV" would
                         // fail to convert.
-                        tn = Conversions.ToSingle(this.Text.Substring(0, this.Text.IndexOf(m_Unit)));
+                        tn = Conversions.ToDecimal(this.Text.Substring(0, this.Text.IndexOf(m_Unit)));
                     }
                     else
                     {
-                        tn = Conversions.ToSingle(this.Text);
+                        tn = Conversions.ToDecimal(this.Text);
                     }
                 }
                 catch
@@ -74,13 +74,13 @@ namespace IEC61850_IED_Configurator
                 // one message box.
                 if (limit_change)
                 {
-                    if (tn > (float)this.Maximum)
+                    if (tn > this.Maximum)
                     {
                         limit_change = false;
                         cApplicationMessageBox.Show(IEC61850_IED_Configurator.My.Resources.TheValueEnteredIsAboveTheLimit + " " + Convert.ToString(this.Maximum) + ".", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
                     }
 
-                    if (tn < (float)this.Minimum)
+                    if (tn < this.Minimum)
                     {
                         limit_change = false;
                         cApplicationMessageBox.Show(IEC61850_IED_Configurator.My.Resources.TheValueEnteredIsBelowTheLimit + " " + Convert.ToString(this.Minimum) + ".", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
@@ -89,20 +89,18 @@ namespace IEC61850_IED_Configurator
 
                 // The value is clamped after the warning, so the user is told the limit and the
                 // control shows the clamped value.
-                if (tn > (float)this.Maximum)
+                if (tn > this.Maximum)
                 {
-                    tn = (float)this.Maximum;
+                    tn = this.Maximum;
                 }
 
 
-                if (tn < (float)this.Minimum)
+                if (tn < this.Minimum)
                 {
-                    tn = (float)this.Minimum;
+                    tn = this.Minimum;
                 }
                 
-                    // Decimal conversion goes through float, so values with more than about 7
-                    // significant digits lose precision.
-                    this.Value = (decimal)tn;
+                    this.Value = tn;
                     m_Manual = false;
                 }
                 this.Text = this.Value.ToString() + m_Unit;
