@@ -72,7 +72,7 @@ Namespace SCL_Exporter.SCL_Processor1_7
         AbsorbedDose_Gray
 
         ''' <remarks/>
-        <System.Xml.Serialization.XmlEnumAttribute("q"), _
+        <System.Xml.Serialization.XmlEnumAttribute("Bq"), _
    UIEnumElementDisplayText("Becquerel")> _
         Activity_Becquerel
 

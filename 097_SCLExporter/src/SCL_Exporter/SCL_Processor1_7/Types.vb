@@ -254,7 +254,7 @@ Namespace SCL_Exporter.SCL_Processor1_4
         <XmlEnum("Gy")>
         <UIEnumElementDisplayText("Grays")>
         AbsorbedDose_Gray
-        <XmlEnum("q")>
+        <XmlEnum("Bq")>
         <UIEnumElementDisplayText("Becquerel")>
         Activity_Becquerel
         ''' <summary>
