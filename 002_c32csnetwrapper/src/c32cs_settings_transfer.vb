@@ -516,6 +516,7 @@ Public MustInherit Class c32cs_settings_transfer
                             Case ERR_BAD_PASSWORD
                                 Try_again_write = False
                             Case Else
+                                Try_again_write = True
                                 Continue While
                         End Select
                     Else
