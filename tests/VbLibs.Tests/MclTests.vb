@@ -1,3 +1,4 @@
+Imports System.Linq
 Imports MCLLib
 Imports Xunit
 
@@ -35,5 +36,22 @@ Public Class MclTests
         Assert.True(codec.DecodeMCLFromMCB(mcb, decoded, decodedIed), codec.ErrorMessage)
         Assert.Equal("TEMPLATE", decoded.IEDDetails.IEDName)
         Assert.Equal("192.168.1.10", decoded.CommunicationsConfig.Addresses.IPAddress)
+    End Sub
+
+    <Fact>
+    Public Sub SignedValueAbove127SurvivesTheMcbRoundTrip()
+        Dim icd As String = m_Files.Write("p443.icd", TestFolder.ICD)
+        Dim ied As SCLLib.cIEDIdentification = New SCLLib.cSCL(icd).GenerateIEDSummary()(0)
+        Dim model As cMCLData = New cMCL(icd).GenerateMCLFromSCL(ied)
+        model.Configurable_DA.Definitions = {New cConf_DA With {.DA_LD = "LD0", .DA_LN = "LLN0", .DA_FC = "CF",
+                                                                .Name = "Mod.stVal", .Datatype = enumBaseDataType.INT32, .Value = 200}}
+
+        Dim mcb As String = m_Files.Write("p443.mcl", "")
+        Dim codec As New cMCB() With {.ShowMessages = False}
+        Assert.True(codec.EncodeMCLToMCB(model, ied, mcb), codec.ErrorMessage)
+
+        Dim decoded As New cMCLData()
+        Assert.True(codec.DecodeMCLFromMCB(mcb, decoded, New SCLLib.cIEDIdentification()), codec.ErrorMessage)
+        Assert.Equal(200, CInt(decoded.Configurable_DA.Definitions.Single(Function(d) d.Name = "Mod.stVal").Value))
     End Sub
 End Class
