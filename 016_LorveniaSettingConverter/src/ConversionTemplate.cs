@@ -1306,14 +1306,12 @@ namespace Lorvenia.SettingConverter
 		{
 			var valueProperty = variable.GetScalarProperty("Value");
 			var valueOperandElement = ExpressionFactory.ToXml(ns, valueProperty.Scalar);
-			var variableElem = new System.Xml.Linq.XElement(ConversionTemplateNames.Variable,
+			return new System.Xml.Linq.XElement(ConversionTemplateNames.Variable,
 				new System.Xml.Linq.XElement(ConversionTemplateNames.Id, variable.ValueId.ToString()),
 				new System.Xml.Linq.XElement(ConversionTemplateNames.Name, variable.Name),
 				valueOperandElement,
 				(!string.IsNullOrEmpty(variable.Notes)) ? new System.Xml.Linq.XElement(ConversionTemplateNames.Notes, variable.Notes) : null
 			);
-
-			return variableElem;
 		}
 
 		public static System.Xml.Linq.XElement ToXml(System.Xml.Linq.XNamespace ns, SettingRuleSet ruleSet)
@@ -1325,7 +1323,7 @@ namespace Lorvenia.SettingConverter
 				subsetElements.Add(subsetElement);
 			}
 
-			var setting = new System.Xml.Linq.XElement(ConversionTemplateNames.Setting,
+			return new System.Xml.Linq.XElement(ConversionTemplateNames.Setting,
 				new System.Xml.Linq.XElement(ConversionTemplateNames.Id, ruleSet.Id.ToString()),
 				new System.Xml.Linq.XElement(ConversionTemplateNames.FullName,
 											 (ruleSet.Setting != null) ? ruleSet.Setting.FullDisplayName : ruleSet.FullName),
@@ -1334,8 +1332,6 @@ namespace Lorvenia.SettingConverter
 					subsetElements),
 				(!string.IsNullOrEmpty(ruleSet.Notes)) ? new System.Xml.Linq.XElement(ConversionTemplateNames.Notes, ruleSet.Notes) : null
 			);
-
-			return setting;
 		}
 
 		/// <summary>
@@ -1413,7 +1409,7 @@ namespace Lorvenia.SettingConverter
 				subsetElements.Add(subsetElement);
 			}
 
-			var matrix = new System.Xml.Linq.XElement(ConversionTemplateNames.Matrix,
+			return new System.Xml.Linq.XElement(ConversionTemplateNames.Matrix,
 				new System.Xml.Linq.XElement(ConversionTemplateNames.Id, ruleSet.Id.ToString()),
 				new System.Xml.Linq.XElement(ConversionTemplateNames.FullName,
 											 (ruleSet.Matrix != null) ? ruleSet.Matrix.FullDisplayName : ruleSet.FullName),
@@ -1422,8 +1418,6 @@ namespace Lorvenia.SettingConverter
 					subsetElements),
 				(!string.IsNullOrEmpty(ruleSet.Notes)) ? new System.Xml.Linq.XElement(ConversionTemplateNames.Notes, ruleSet.Notes) : null
 			);
-
-			return matrix;
 		}
 
 		/// <summary>

@@ -264,8 +264,7 @@ namespace Lorvenia.MVVM.ViewModels
             {
                 // Only Input and Output are required; ConnectionType, including Undefined, never
                 // blocks confirmation.
-                var result = !string.IsNullOrWhiteSpace(Input) && !string.IsNullOrWhiteSpace(Output);
-                return result;
+                return !string.IsNullOrWhiteSpace(Input) && !string.IsNullOrWhiteSpace(Output);
             }
         }
 

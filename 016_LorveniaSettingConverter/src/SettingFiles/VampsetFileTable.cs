@@ -147,9 +147,7 @@ namespace Lorvenia.SettingConverter.SettingFiles
             // can write into every row without running past the array.
             int maxValues = Columns.Max(x => x.Header.GetVectorProperty("Value")?.Values.Count ?? 0);
 
-            int rowCount = Math.Max(maxCells, maxValues);
-
-            return rowCount;
+            return Math.Max(maxCells, maxValues);
         }
 
         public string DumpNames()

@@ -38,8 +38,7 @@ namespace Lorvenia.Data.Extensions
 			else
 			{
 				view.MoveCurrentToFirst();
-				T current = view.CurrentItem as T;
-				return current;
+				return view.CurrentItem as T;
 			}
 		}
 		/// <summary>
@@ -54,8 +53,7 @@ namespace Lorvenia.Data.Extensions
 			else
 			{
 				view.MoveCurrentToLast();
-				T current = view.CurrentItem as T;
-				return current;
+				return view.CurrentItem as T;
 			}
 		}
 	}

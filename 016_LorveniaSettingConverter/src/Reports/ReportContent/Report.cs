@@ -252,22 +252,20 @@ namespace Lorvenia.SettingConverter.Reports.ReportContent
 
 		public static SettingReportEntry CreateEmptySettingReportEntry(ReportEntryType entryType)
 		{
-			SettingReportEntry emptyEntry = new SettingReportEntry(entryType, string.Empty,
+			return new SettingReportEntry(entryType, string.Empty,
 						string.Empty, string.Empty, SettingReportEntryResultType.Unknown, string.Empty, string.Empty,
 							string.Empty, string.Empty, string.Empty, string.Empty, string.Empty, string.Empty,
 								SettingRuleStatus.NotEvaluated.ToString(), string.Empty, string.Empty, string.Empty, string.Empty,
 									string.Empty, string.Empty, string.Empty);
-			return emptyEntry;
 		}
 
 		public static MatrixReportEntry CreateEmptyMatrixReportEntry(ReportEntryType entryType)
 		{
-			MatrixReportEntry emptyEntry = new MatrixReportEntry(entryType, string.Empty, string.Empty,
+			return new MatrixReportEntry(entryType, string.Empty, string.Empty,
 						string.Empty, MatrixReportEntryResultType.Unknown, string.Empty, string.Empty,
 							string.Empty, string.Empty, string.Empty, string.Empty, string.Empty,
 								MatrixRuleStatus.NotEvaluated.ToString(), string.Empty, string.Empty, string.Empty, string.Empty,
 									string.Empty, string.Empty, string.Empty, string.Empty, string.Empty, string.Empty);
-			return emptyEntry;
 		}
 
 		/// <summary>

@@ -162,8 +162,7 @@ namespace Lorvenia.SettingConverter.Rules.Operands
                 }
                 case OperandValueType.Text:
                 {
-                    string operandValue = string.Format(Consts.Globals.InternalFormatProvider, RuleConsts.ValueStringFormat, valueString);
-                    return operandValue;
+                    return string.Format(Consts.Globals.InternalFormatProvider, RuleConsts.ValueStringFormat, valueString);
                 }
                 case OperandValueType.Double:
                 default:
@@ -171,8 +170,7 @@ namespace Lorvenia.SettingConverter.Rules.Operands
                     // A number is written with its unit only when the unit is not empty.
                     if (Unit.IsEmpty() == false)
                     {
-                        string operandValue = string.Format(Consts.Globals.InternalFormatProvider, RuleConsts.ValueWithUnitFormat, valueString, Unit.ToString());
-                        return operandValue;
+                        return string.Format(Consts.Globals.InternalFormatProvider, RuleConsts.ValueWithUnitFormat, valueString, Unit.ToString());
                     }
                     else
                     {

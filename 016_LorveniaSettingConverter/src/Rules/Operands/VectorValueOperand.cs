@@ -236,8 +236,7 @@ namespace Lorvenia.SettingConverter.Rules.Operands
         public override string ToFormattedString(OperandFormat format)
         {
             string valueString = GetValueString();
-            string operandValue = String.Format(Consts.Globals.InternalFormatProvider, RuleConsts.ValueStringFormat, valueString);
-            return operandValue;
+            return String.Format(Consts.Globals.InternalFormatProvider, RuleConsts.ValueStringFormat, valueString);
         }
     }
 }

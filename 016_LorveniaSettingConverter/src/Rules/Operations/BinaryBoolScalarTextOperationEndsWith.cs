@@ -37,9 +37,7 @@ namespace Lorvenia.SettingConverter.Rules.Operations
 
             // Case and culture rules of the current culture apply, so the result can differ
             // between machines for non-ASCII text.
-            bool result = value1.EndsWith(value2);
-
-            return result;
+            return value1.EndsWith(value2);
         }
 
         #endregion IBoolScalarOperand methods
@@ -48,9 +46,7 @@ namespace Lorvenia.SettingConverter.Rules.Operations
 
         public override string ToFormattedString(OperandFormat format)
         {
-            string result = string.Format(Globals.InternalFormatProvider, RuleConsts.EndsWithFormat, Operand1.ToFormattedString(format), Operand2.ToFormattedString(format));
-
-            return result;
+            return string.Format(Globals.InternalFormatProvider, RuleConsts.EndsWithFormat, Operand1.ToFormattedString(format), Operand2.ToFormattedString(format));
         }
 
         #endregion IOperand methods

@@ -37,9 +37,7 @@ namespace Lorvenia.SettingConverter.Rules.Operations
 
             // The static Regex.IsMatch keeps recently used patterns in its cache, so repeated
             // evaluation of the same pattern does not rebuild it every time.
-            bool result = System.Text.RegularExpressions.Regex.IsMatch(value1, value2);
-
-            return result;
+            return System.Text.RegularExpressions.Regex.IsMatch(value1, value2);
         }
 
         #endregion IBoolScalarOperand methods
@@ -48,9 +46,7 @@ namespace Lorvenia.SettingConverter.Rules.Operations
 
         public override string ToFormattedString(OperandFormat format)
         {
-            string result = string.Format(Globals.InternalFormatProvider, RuleConsts.MatchesRegexFormat, Operand1.ToFormattedString(format), Operand2.ToFormattedString(format));
-
-            return result;
+            return string.Format(Globals.InternalFormatProvider, RuleConsts.MatchesRegexFormat, Operand1.ToFormattedString(format), Operand2.ToFormattedString(format));
         }
 
         #endregion IOperand methods

@@ -39,9 +39,7 @@ namespace Lorvenia.SettingConverter.Rules.Operations
 
             // Comparison follows the current culture, so "abc" starts with "" and "ab", but case
             // still matters.
-            bool result = value1.StartsWith(value2);
-
-            return result;
+            return value1.StartsWith(value2);
         }
 
         #endregion IBoolScalarOperand methods
@@ -50,9 +48,7 @@ namespace Lorvenia.SettingConverter.Rules.Operations
 
         public override string ToFormattedString(OperandFormat format)
         {
-            string result = string.Format(Globals.InternalFormatProvider, RuleConsts.StartsWithFormat, Operand1.ToFormattedString(format), Operand2.ToFormattedString(format));
-
-            return result;
+            return string.Format(Globals.InternalFormatProvider, RuleConsts.StartsWithFormat, Operand1.ToFormattedString(format), Operand2.ToFormattedString(format));
         }
 
         #endregion IOperand methods

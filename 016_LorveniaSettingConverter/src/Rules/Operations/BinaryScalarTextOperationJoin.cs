@@ -55,9 +55,7 @@ namespace Lorvenia.SettingConverter.Rules.Operations
             // b, c with separator "-" give "a-b-c". An empty vector gives an empty string.
             IReadOnlyCollection<string> values = Operand1.GetValues();
 
-            string result = string.Join(Operand2.GetValue(), values);
-
-            return result;
+            return string.Join(Operand2.GetValue(), values);
         }
 
         /// <summary>
@@ -65,9 +63,7 @@ namespace Lorvenia.SettingConverter.Rules.Operations
         /// </summary>
         public override string GetValue(IUnit unit)
         {
-            string result = GetValue();
-
-            return result;
+            return GetValue();
         }
 
         #endregion IScalarOperand methods
@@ -76,9 +72,7 @@ namespace Lorvenia.SettingConverter.Rules.Operations
 
         public override string ToFormattedString(OperandFormat format)
         {
-            string result = string.Format(Globals.InternalFormatProvider, RuleConsts.JoinFormat, Operand1.ToFormattedString(format), Operand2.ToFormattedString(format));
-
-            return result;
+            return string.Format(Globals.InternalFormatProvider, RuleConsts.JoinFormat, Operand1.ToFormattedString(format), Operand2.ToFormattedString(format));
         }
 
         #endregion IOperand methods

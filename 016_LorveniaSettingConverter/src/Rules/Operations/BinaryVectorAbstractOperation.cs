@@ -56,9 +56,7 @@ namespace Lorvenia.SettingConverter.Rules.Operations
                 throw new ExpressionException(ExpressionExceptionType.IndexOutOfRangeException, string.Format(Globals.ErrorMessageFormatProvider, Resources.IndexOutOfRange, index, items.Count));
             }
 
-            string result = items[index];
-
-            return result;
+            return items[index];
         }
 
         /// <summary>
@@ -93,9 +91,7 @@ namespace Lorvenia.SettingConverter.Rules.Operations
         public virtual bool Contains(string value)
         {
             // A linear, case-sensitive search over freshly computed items.
-            bool result = GetItems().Contains(value);
-
-            return result;
+            return GetItems().Contains(value);
         }
 
         #endregion IVectorOperand methods

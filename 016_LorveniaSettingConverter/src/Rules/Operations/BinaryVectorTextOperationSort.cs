@@ -61,9 +61,7 @@ namespace Lorvenia.SettingConverter.Rules.Operations
 
             // OrderBy is a stable sort, so values the comparer ranks as equal keep their original
             // relative order.
-            List<string> result = values1.OrderBy(x => x, comparer).ToList();
-
-            return result;
+            return values1.OrderBy(x => x, comparer).ToList();
         }
 
         #endregion IVectorOperand methods
@@ -72,9 +70,7 @@ namespace Lorvenia.SettingConverter.Rules.Operations
 
         public override string ToFormattedString(OperandFormat format)
         {
-            string result = string.Format(Globals.InternalFormatProvider, RuleConsts.SortFormat, Operand1.ToFormattedString(format), Operand2.ToFormattedString(format));
-
-            return result;
+            return string.Format(Globals.InternalFormatProvider, RuleConsts.SortFormat, Operand1.ToFormattedString(format), Operand2.ToFormattedString(format));
         }
 
         #endregion IOperand methods

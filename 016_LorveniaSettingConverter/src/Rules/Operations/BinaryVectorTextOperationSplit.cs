@@ -58,9 +58,7 @@ namespace Lorvenia.SettingConverter.Rules.Operations
 
             // The whole second value is one multi-character separator, and empty pieces are
             // dropped. Example: "a,,b," split by "," gives a and b, not four items.
-            List<string> result = value1.Split(new[] { value2 }, System.StringSplitOptions.RemoveEmptyEntries).ToList();
-
-            return result;
+            return value1.Split(new[] { value2 }, System.StringSplitOptions.RemoveEmptyEntries).ToList();
         }
 
         #endregion IVectorOperand methods
@@ -69,9 +67,7 @@ namespace Lorvenia.SettingConverter.Rules.Operations
 
         public override string ToFormattedString(OperandFormat format)
         {
-            string result = string.Format(Globals.InternalFormatProvider, RuleConsts.SplitFormat, Operand1.ToFormattedString(format), Operand2.ToFormattedString(format));
-
-            return result;
+            return string.Format(Globals.InternalFormatProvider, RuleConsts.SplitFormat, Operand1.ToFormattedString(format), Operand2.ToFormattedString(format));
         }
 
         #endregion IOperand methods
