@@ -601,9 +601,7 @@ namespace Studio.Iec61850Bridge
                 retVal = false;
             }
             
-            int result = retVal == true ? CommonsLib.HelperClasses.cConstants.SUCCESS : CommonsLib.HelperClasses.cConstants.FAILURE;
-
-            return result;
+            return retVal == true ? CommonsLib.HelperClasses.cConstants.SUCCESS : CommonsLib.HelperClasses.cConstants.FAILURE;
         }
 
         // Escapes embedded quotes and trailing backslashes so a value stays inside its quoted argument.

@@ -46,9 +46,8 @@ namespace SclMng.Core
         {
             // The name is the only attribute set; every other attribute and all children are added
             // later through the typed API or the setters.
-            XElement elem = new XElement(SclDef.ns_scl + SclDef.SCL_E_DAI,
+            return new XElement(SclDef.ns_scl + SclDef.SCL_E_DAI,
                 new XAttribute(SclDef.SCL_A_name, name));
-            return elem;
         }
         #endregion
 

@@ -141,8 +141,7 @@ namespace SclMng.Core
         {
             // Returns null both when there is no Text and when there is more than one, so a
             // duplicate Text cannot be told apart from a missing one.
-            var itemElement = this.Texts.Count == 1 ? this.Texts.First() as Text : null;
-            return itemElement;
+            return this.Texts.Count == 1 ? this.Texts.First() as Text : null;
         }
         /// <summary>
         /// Récupérer les éléments Private dans la liste des Private.

@@ -50,9 +50,8 @@ namespace SclMng.Core
         public static XElement Create(string name)
         {
             // Only the name attribute is set; every other attribute and child is added afterwards.
-            XElement elem = new XElement(SclDef.ns_scl + SclDef.SCL_E_DOI,
+            return new XElement(SclDef.ns_scl + SclDef.SCL_E_DOI,
                 new XAttribute(SclDef.SCL_A_name, name));
-            return elem;
         }
         #endregion
         #region Create and Add child object

@@ -149,8 +149,7 @@ namespace SclMng.Core
         public Text GetText()
         {
             // A single Text is expected; zero or several both give null.
-            var itemElement = this.Texts.Count == 1 ? this.Texts.First() as Text : null;
-            return itemElement;
+            return this.Texts.Count == 1 ? this.Texts.First() as Text : null;
         }
         /// <summary>
         /// Récupérer les éléments Private dans la liste des Private.

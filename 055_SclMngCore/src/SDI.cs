@@ -33,9 +33,8 @@ namespace SclMng.Core
         /// </summary>
         public static XElement Create(string name)
         {
-            XElement xDesc = new XElement(SclDef.ns_scl + SclDef.SCL_E_SDI,
+            return new XElement(SclDef.ns_scl + SclDef.SCL_E_SDI,
                 new XAttribute(SclDef.SCL_A_name, name));
-            return xDesc;
         }
 
         public DAI AddDAI(string name, DAI reference = null, SclPosition positionReference = SclPosition.After)

@@ -57,8 +57,7 @@ namespace SclMng.Core
         //***** Parent 
         public Services GetServices() 
         { 
-            Services item = GetParent() as Services; 
-            return item; 
+            return GetParent() as Services; 
         } 
 
 
@@ -447,8 +446,7 @@ namespace SclMng.Core
         //***** Parent 
         public Services GetServices() 
         { 
-            Services item = GetParent() as Services; 
-            return item; 
+            return GetParent() as Services; 
         } 
 
 

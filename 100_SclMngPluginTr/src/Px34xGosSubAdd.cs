@@ -157,10 +157,7 @@ namespace SclMng.Plugin.Tr
 
             // The arguments must stay in the order nbInd, DO list, lnType to match the {0}, {1}
             // and {2} slots in xmlLNodeType.
-            string s = String.Format(xmlLNodeType, nbInd, sb.ToString(), lnType);
-
-           
-            return s;
+            return String.Format(xmlLNodeType, nbInd, sb.ToString(), lnType);
         }
 
         private void AddLNodeType(DataTypeTemplates dtt, SclElement parentSElement, uint  nbInd, string lnType)

@@ -261,8 +261,7 @@ namespace FPNLib
                 fpnData.OutIEDNameSpace = cIedHelper.GetNameSpace(fpnData.OutXMLObj);
             // Returns the first Private element whose type matches exactly, or null. Every Private
             // element in the document needs a type attribute, otherwise Value throws.
-            var pvtElem = sclDoc.Descendants(fpnData.OutIEDNameSpace + "Private").Where(p => p.Attribute("type").Value == str).FirstOrDefault();
-            return pvtElem;
+            return sclDoc.Descendants(fpnData.OutIEDNameSpace + "Private").Where(p => p.Attribute("type").Value == str).FirstOrDefault();
         }
 
         /// <summary>
