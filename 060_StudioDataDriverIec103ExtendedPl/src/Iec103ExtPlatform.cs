@@ -702,9 +702,7 @@ namespace Studio.Data.Driver.Iec103.ExtendedPlatform
                 conversionMessages.Clear();
             }
 
-            int retValue = Iec103ExtPlatformCALVITECPrepFilesDll.iDLLP30CALVITECPrepDwnldFiles_open();
-
-            return retValue;
+            return Iec103ExtPlatformCALVITECPrepFilesDll.iDLLP30CALVITECPrepDwnldFiles_open();
         }
 
         /// <summary>
@@ -717,9 +715,7 @@ namespace Studio.Data.Driver.Iec103.ExtendedPlatform
                 conversionMessages.Clear();
             }
 
-            int retValue = Iec103ExtPlatformCALVITECPrepFilesDll.iDLLP30CALVITECPrepDwnldFiles_close();
-
-            return retValue;
+            return Iec103ExtPlatformCALVITECPrepFilesDll.iDLLP30CALVITECPrepDwnldFiles_close();
         }
 
         /// <summary>

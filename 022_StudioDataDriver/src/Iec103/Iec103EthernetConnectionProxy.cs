@@ -273,8 +273,7 @@ namespace Studio.Data.Driver.Iec103
             // returned.
             if (IsSecureConnection)
             {
-                IntPtr globalHandle = new IntPtr(AIec103FileDll.Iec103GetConnectionTunnelHandle());
-                return globalHandle;
+                return new IntPtr(AIec103FileDll.Iec103GetConnectionTunnelHandle());
             }
             
             return System.IntPtr.Zero;

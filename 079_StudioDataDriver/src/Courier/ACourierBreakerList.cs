@@ -160,8 +160,7 @@ namespace Studio.Data.Driver.Courier
             }
             // Copies the native text up to its terminating null char into a managed string, so the
             // result does not depend on the native buffer afterwards.
-            string tmps = new string(breakerText);
-            return tmps;
+            return new string(breakerText);
         }
     }
 }

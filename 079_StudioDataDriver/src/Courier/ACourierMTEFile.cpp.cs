@@ -307,8 +307,7 @@ public class ACourierMTEFile : AFileTyped
 	[return: MarshalAs(UnmanagedType.U1)]
 	public override bool IsOpened()
 	{
-		bool _ = ((FileId >= 0) ? true : false);
-		return _;
+		return ((FileId >= 0) ? true : false);
 	}
 
 

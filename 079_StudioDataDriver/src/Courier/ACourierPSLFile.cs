@@ -337,13 +337,11 @@ namespace Studio.Data.Driver.Courier
 					this.ReCreateCOMStaf();
 					if (Driver.Courier.ACourierPSLFile.mConnParameters == null)
 					{
-						int result = -1;
-						return result;
+						return -1;
 					}
 					if (Driver.Courier.ACourierPSLFile.mPSLEdFileOpsEx2 == null)
 					{
-						int result = -1;
-						return result;
+						return -1;
 					}
 					// Port types 1-4 pass 0 in the slot after TryCount, and types 6-8 pass 2. Any
 					// other port type is rejected before a call is made.
@@ -494,8 +492,7 @@ namespace Studio.Data.Driver.Courier
 							break;
 						default:
 						{
-							int result = -1;
-							return result;
+							return -1;
 						}
 					}
 				}
@@ -519,8 +516,7 @@ namespace Studio.Data.Driver.Courier
 						ex);
 					System.Diagnostics.Debug.WriteLine(
 						ex.ToString());
-					int result = -1;
-					return result;
+					return -1;
 				}
 			}
 			finally
@@ -530,8 +526,7 @@ namespace Studio.Data.Driver.Courier
 			}
 			System.Diagnostics.Debug.WriteLine(
 				string.Concat("Studio::Data::Driver::Courier::ACourierPSLFile::Download(): ", "Operation success."));
-			int successResult = 0;
-			return successResult;
+			return 0;
 		}
 
 		/// <summary>

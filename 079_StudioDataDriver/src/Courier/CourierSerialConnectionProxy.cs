@@ -465,8 +465,7 @@ namespace Studio.Data.Driver.Courier
 		/// </summary>
 		public override Int32 Setup()
 		{
-			Int32 nInitStatus = (SetupParamsCourier() << 3) + SetupParamsDNP();
-			return nInitStatus;
+			return (SetupParamsCourier() << 3) + SetupParamsDNP();
 		}
 
 		[return: MarshalAs(UnmanagedType.U1)]

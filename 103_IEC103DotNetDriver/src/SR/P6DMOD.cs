@@ -4509,8 +4509,7 @@ namespace IEC103DotNetDriver.SR
                         szTempBuf[n] = '\0';
                     }
                     while (n > 0);
-                    string temp = new string(szTempBuf);
-                    return temp;
+                    return new string(szTempBuf);
                 }
                 else
                 {
@@ -4563,8 +4562,7 @@ namespace IEC103DotNetDriver.SR
                         szTempBuf[n] = '\0';
                     }
                     while (n > 0);
-                    string temp = new string(szTempBuf);
-                    return temp;
+                    return new string(szTempBuf);
                 }
                 else
                 {
@@ -4616,8 +4614,7 @@ namespace IEC103DotNetDriver.SR
                     szTempBuf[n] = '\0';
                 }
                 while (n > 0);
-                string temp = new string(szTempBuf);
-                return temp;
+                return new string(szTempBuf);
             }
 
             return "";

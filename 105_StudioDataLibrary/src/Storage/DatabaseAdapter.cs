@@ -503,9 +503,7 @@ namespace Studio.Data.Library.Storage
                 return true;
             }
 
-            bool returnValue = ContainsRecurrence(element, Storage);
-
-            return returnValue;
+            return ContainsRecurrence(element, Storage);
         }
 
         public bool ContainsName(IElement element, IElement parent)

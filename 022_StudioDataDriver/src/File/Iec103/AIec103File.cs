@@ -143,8 +143,7 @@ namespace Studio.Data.Driver.File.Iec103
         /// </summary>
         public static string GetDataModelFullNameWithoutScan(string model)
         {
-            string strModelFullName = Path.Combine(GetDataModelDir(), model);
-            return (strModelFullName);
+            return Path.Combine(GetDataModelDir(), model);
         }
 
         /// <summary>
@@ -925,8 +924,7 @@ namespace Studio.Data.Driver.File.Iec103
 
         protected virtual int ClearSelectionByBridge()
         {
-            int performStatus = AIec103FileDll.Iec103ClearSettingsSelection(FileId);
-            return (performStatus);
+            return AIec103FileDll.Iec103ClearSettingsSelection(FileId);
         }
 
         /// <summary>

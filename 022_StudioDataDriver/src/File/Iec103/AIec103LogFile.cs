@@ -153,8 +153,7 @@ namespace Studio.Data.Driver.File.Iec103
         public override bool IsOpened()
         {
             // This only checks that the file object exists, not that the native file is open.
-            bool isOpened = (m_pFile != null);
-            return isOpened;
+            return (m_pFile != null);
         }
 
         /// <summary>

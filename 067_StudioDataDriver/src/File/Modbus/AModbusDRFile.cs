@@ -254,9 +254,7 @@ namespace Studio.Data.Driver.File.Modbus
         /// </summary>
         public override bool IsOpened()
         {
-            bool bIsOpened = (FileId < 0) ? false : true;
-
-            return bIsOpened;
+            return (FileId < 0) ? false : true;
         }
 
         public int FileId

@@ -326,8 +326,7 @@ namespace Studio.Data.Driver.File.Modbus
         {
             // Any non-negative FileId counts as open, including 0.
             Int32 iRetVal = (this.FileId >= 0 ? 1 : 0);
-            Boolean bRetVal = (iRetVal != 0);
-            return bRetVal;
+            return (iRetVal != 0);
         }
         #region EventFile overrided properties
         public override IList EventsCollection

@@ -185,8 +185,7 @@ namespace Studio.Data.Driver.Command.Courier
         [return: MarshalAs(UnmanagedType.U1)]
 		public override bool Close()
         {
-            bool flag = true;
-            return flag;
+            return true;
         }
 
         [return: MarshalAs(UnmanagedType.U1)]
