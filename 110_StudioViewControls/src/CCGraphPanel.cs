@@ -179,8 +179,7 @@ namespace Studio.View.Controls
         {
             int x = (int)(c.Re + 0.5);
             int y = (int)(c.Im + 0.5);
-            Point point = new Point(x, y);
-            return point;
+            return new Point(x, y);
         }
 
         /// <summary>

@@ -272,20 +272,17 @@ namespace Studio.View.Controls
         {
             // Text area: 5 pixels left inset, reaching up to the button area, 1 pixel short of the
             // bottom so the border stays visible.
-            Rectangle rect = new Rectangle(5, 0, (this.ClientSize.Width - this.ButtonWidth - 5), this.ClientSize.Height - 1);
-            return rect;
+            return new Rectangle(5, 0, (this.ClientSize.Width - this.ButtonWidth - 5), this.ClientSize.Height - 1);
         }
 
         private Rectangle GetIconRectangle()
         {
             // The button area is the rightmost ButtonWidth pixels; width and height are one less
             // so an outline drawn in it stays inside the client area.
-            Rectangle rect = new Rectangle(this.ClientSize.Width - this.ButtonWidth,
+            return new Rectangle(this.ClientSize.Width - this.ButtonWidth,
                                            0, 
                                            this.ButtonWidth - 1, 
                                            this.ClientSize.Height - 1);
-
-            return rect;
         }
 
         private void DrawButtonBackground(Graphics graph)

@@ -182,9 +182,7 @@ namespace Studio.View.Module.Document
       {
         // The document counts as modified when either the header comment differs from the file or
         // any model item carries a modify flag. Both sources are checked on every read.
-        bool modified = mHeaderAnalyser.CheckHeader(mFileWrapper) || mSettingsDocumentModel.IsModified;
-
-        return modified;
+        return mHeaderAnalyser.CheckHeader(mFileWrapper) || mSettingsDocumentModel.IsModified;
       }
 
       // Setting true only marks the view. Setting false also wipes every modify flag in the model,

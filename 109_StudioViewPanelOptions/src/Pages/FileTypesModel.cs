@@ -85,8 +85,7 @@ namespace Studio.View.Panel.Options.Pages
                 foreach (var type in mPresenter.FilesManager.Types)
                 {
                     if (!items.Exists((FileTypeItem item) => {
-                        var ret = item.Data.Extension.Equals(type.Extension, StringComparison.OrdinalIgnoreCase) && item.Data.ProtocolType == type.ProtocolType;
-                        return ret;
+                        return item.Data.Extension.Equals(type.Extension, StringComparison.OrdinalIgnoreCase) && item.Data.ProtocolType == type.ProtocolType;
                     }))
                     {
                         // Items are deduplicated by extension (case-insensitive) plus protocol, so
@@ -101,7 +100,7 @@ namespace Studio.View.Panel.Options.Pages
                 // The whole type list is rebuilt on every expansion and then filtered to this
                 // group, so the cost grows with the total number of types, not with the size of
                 // the group.
-                var list = items.FindAll((FileTypeItem item) => { var ret = (item.Data.ProtocolType == (int)protocol.Tag); return ret; });
+                var list = items.FindAll((FileTypeItem item) => { return (item.Data.ProtocolType == (int)protocol.Tag); });
                 list.Sort(new FileTypeComparer());
                 return list;
             }

@@ -397,9 +397,7 @@ namespace Studio.Tools.CCT.Communication
 
     private cCommsOperation.PRODUCT_TYPE Get_IED_type()
     {
-      cCommsOperation.PRODUCT_TYPE iedType = cCommsOperation.PRODUCT_TYPE.NOT_DEFINED;
-
-      return iedType;
+      return cCommsOperation.PRODUCT_TYPE.NOT_DEFINED;
     }
 
     private cCourierInstance CourierInstance { get; set; }

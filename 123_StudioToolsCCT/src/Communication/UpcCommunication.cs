@@ -133,9 +133,7 @@ namespace Studio.Tools.CCT.Communication
 
         public eResponseCode ChangeDomainRecordValue()
         {
-            eResponseCode code = ChangeCellValue(DOMAIN_ADDRESS, DomainValue);
-
-            return code;
+            return ChangeCellValue(DOMAIN_ADDRESS, DomainValue);
         }
         #endregion
 

@@ -12,8 +12,7 @@ namespace gWatermarkTextBox.My
         {
             get
             {
-                MySettings mySettings = defaultInstance;
-                return mySettings;
+                return defaultInstance;
             }
         }
     }

@@ -132,10 +132,8 @@ namespace Studio.Tools.CCT.Data.FileOperations
 
             // The X text plus separator is left-aligned in 12 columns after four spaces, e.g. "
             // 0,5, " becomes "    0.5, ".
-            string resLine = replaceCoordFormats(String.Format("    {0,-12}", (cp.X.ToString() + CORD_SEPARATOR)), 0) 
+            return replaceCoordFormats(String.Format("    {0,-12}", (cp.X.ToString() + CORD_SEPARATOR)), 0) 
                              + replaceCoordFormats(cp.Y.ToString(), 1);
-
-            return resLine;
         }
 
         public int SaveCurve(Curve cv)
