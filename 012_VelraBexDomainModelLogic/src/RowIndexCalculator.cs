@@ -437,8 +437,7 @@ namespace VelraBex.DomainModel.Logic
             {
               return null;
             }
-            var newRow = maxRowIndex + 1;
-            return newRow;
+            return maxRowIndex + 1;
           }
 
           return 0;

@@ -553,9 +553,7 @@ namespace DataModel.G5
             // 1.3 gives Math.Round(2.6) = 3, which is 1.5. Math.Round rounds halves to even, so
             // 0.25 gives Math.Round(0.5) = 0, which is 0.
             var steps = Math.Round((value - this.m_RangeMinimum) / _rangeStep);
-            var rounded = m_RangeMinimum + steps * _rangeStep;
-           
-            return rounded;
+            return m_RangeMinimum + steps * _rangeStep;
         }
 
         public void ClearValue()

@@ -79,8 +79,7 @@ namespace TORVATRA.Driver.Common
                 Name = filename,
                 Parent = new BoxRequestEntity() { Id = parentDirFolderID, Type = BoxType.folder }
             };
-            var folder = client.FoldersManager.CreateAsync(folderParam).GetAwaiter().GetResult();
-            return folder;
+            return client.FoldersManager.CreateAsync(folderParam).GetAwaiter().GetResult();
         }
 
         public BoxFolder CreateFolderInFolderWithId(string parentFolderId, string filename)
@@ -90,8 +89,7 @@ namespace TORVATRA.Driver.Common
                 Name = filename,
                 Parent = new BoxRequestEntity() { Id = parentFolderId, Type = BoxType.folder }
             };
-            var folder = client.FoldersManager.CreateAsync(folderParam).GetAwaiter().GetResult();
-            return folder;
+            return client.FoldersManager.CreateAsync(folderParam).GetAwaiter().GetResult();
         }
 
         public BoxFile UploadFileInFolderWithId(string parentFolderId, string pathToFileToSend)

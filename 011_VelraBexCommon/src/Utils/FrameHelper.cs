@@ -81,8 +81,7 @@ namespace VelraBex.Common.Utils
 
             if (match.Success)
             {
-                var errorMessage = match.Groups["errorMessage"].Value;
-                return errorMessage;
+                return match.Groups["errorMessage"].Value;
             }
             
             return string.Empty;

@@ -17,8 +17,7 @@ namespace VelraBex.Common.Utils
             {
                 return string.Empty;
             }
-            var version = managementObject["Version"] as string;
-            return version;
+            return managementObject["Version"] as string;
 
             }
             catch (Exception)

@@ -121,8 +121,7 @@ namespace DataModel.G5.Matrix
                 }
                 // Results accumulate across runs, so the last entry for the key is the most recent
                 // one.
-                var result = resultCollection.LastOrDefault(x => x.Item1 == key)?.Item2;
-                return result;
+                return resultCollection.LastOrDefault(x => x.Item1 == key)?.Item2;
             }
         }
 

@@ -12,8 +12,7 @@ namespace VelraBex.Common.Common.Utils
             using (var fs = fileInfo.OpenRead())
             {
                 var crc = new CRC32();
-                var hash = crc.GetCrc32(fs);
-                return hash;
+                return crc.GetCrc32(fs);
             }
         }
     }
