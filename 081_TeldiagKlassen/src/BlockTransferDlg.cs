@@ -227,8 +227,7 @@ internal partial class BlockTransferDlg : IDisposable
 				KommProcPtr.CloseCom();
 				TelegrammPruefType telegrammPruefType = KommProcPtr.GetEmpfTeleAuswertung();
 				EmpfTeleAuswertung = telegrammPruefType;
-				int wert = telegrammPruefType.Wert;
-				return wert;
+				return telegrammPruefType.Wert;
 			}
 			KommProcPtr.CloseCom();
 			throw new AccessViolationException("MP: " + AdrHi + "." + AdrLo + " Function group not configured or not available");

@@ -605,8 +605,7 @@ public partial class KommProzedurType : TelegrammType
             lastSuccessfulLoginDate = GetEmpfTeleAuswertung().strText.Trim();
         }
 
-        int lastLoginDetailsGotten = (isLastSuccessfulLoginTimeGotten == 0 && isLastSuccessfulLoginDateGotten == 0) ? TRUE : FALSE;
-        return lastLoginDetailsGotten;
+        return (isLastSuccessfulLoginTimeGotten == 0 && isLastSuccessfulLoginDateGotten == 0) ? TRUE : FALSE;
     }
 
     private int GetLastFailedLoginDetails(ref int failedLoginCnt, ref string lastFailedLoginTime, ref string lastFailedLoginDate)
@@ -627,8 +626,7 @@ public partial class KommProzedurType : TelegrammType
             lastFailedLoginDate = GetEmpfTeleAuswertung().strText.Trim();
         }
 
-        int lastFailedLoginDetailsGotten = (isFailedLoginCntGotten >= 0 && isFailedLoginCntGotten != 800 && isFailedLoginCntGotten != 801 && isLastFailedLoginTimeGotten == 0 && isLastFailedLoginDateGotten == 0) ? TRUE : FALSE;
-        return lastFailedLoginDetailsGotten;
+        return (isFailedLoginCntGotten >= 0 && isFailedLoginCntGotten != 800 && isFailedLoginCntGotten != 801 && isLastFailedLoginTimeGotten == 0 && isLastFailedLoginDateGotten == 0) ? TRUE : FALSE;
     }
 
     /// <summary>
@@ -656,9 +654,7 @@ public partial class KommProzedurType : TelegrammType
     private int GetSignatureKeysSupport(ref int signatureKeys)
     {
         signatureKeys = 0;
-        int result = ReadNumeric(MPA_HIGH_DM_CS, MPA_LOW_DM_CS_SIGNATURE_KEYS_SUPPORT, ref signatureKeys);
-
-        return result;
+        return ReadNumeric(MPA_HIGH_DM_CS, MPA_LOW_DM_CS_SIGNATURE_KEYS_SUPPORT, ref signatureKeys);
     }
 
     private static bool TelegrammPasstInPuffer(byte[] quelle, byte[] ziel, int offset)

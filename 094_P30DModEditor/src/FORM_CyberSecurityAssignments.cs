@@ -1618,9 +1618,8 @@ namespace P30DModEditor
         private DialogResult queryMsg(string msg)
         {
             MyMsgBox queryResetAll = new MyMsgBox(m_frmParent);
-            DialogResult bDialogResult = queryResetAll.Show(msg, LocRM.GetString("MSG_Undo"),
+            return queryResetAll.Show(msg, LocRM.GetString("MSG_Undo"),
                                         MessageBoxIcon.Warning, MessageBoxButtons.OKCancel);
-            return bDialogResult;
         }
 #endregion ***************************************************
 #region ********* progress bar

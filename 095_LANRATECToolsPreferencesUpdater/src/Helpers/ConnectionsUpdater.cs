@@ -921,20 +921,17 @@ namespace LANRATEC.Tools.PreferencesUpdater.Helpers
         /// </summary>
         private static bool IsOrgDefaultConnectionsFilePresent()
         {
-            bool toReturn = File.Exists(TemplateDefaultConnectionsFilePath);
-            return toReturn;
+            return File.Exists(TemplateDefaultConnectionsFilePath);
         }
 
         private static bool IsOrgPredefinedConnectionsFilePresent()
         {
-            bool toReturn = File.Exists(TemplatePredefinedConnectionsFilePath);
-            return toReturn;
+            return File.Exists(TemplatePredefinedConnectionsFilePath);
         }
 
         private static bool IsOrgScanNetworkConnectionsFilePresent()
         {
-            bool toReturn = File.Exists(TemplateScanNetworkConnectionsFilePath);
-            return toReturn;
+            return File.Exists(TemplateScanNetworkConnectionsFilePath);
         }
 
         #endregion private methods

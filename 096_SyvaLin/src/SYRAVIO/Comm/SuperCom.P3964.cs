@@ -445,9 +445,7 @@ namespace SYRAVIO.Comm
         // The native result is not checked; the event word is returned as the call left it.
         RS_GetADSAPIConfig(Com, ref Local_Config);
 
-        int Event_3964 = Local_Config.dwEvents;
-
-        return Event_3964;
+        return Local_Config.dwEvents;
       }
 
       //--------------------------------------

@@ -137,37 +137,27 @@ namespace SyvaLin.GeneralUtilities
 
         public Int32 isValidDataModelFile(string strDModFile)
         {
-            Int32 iRet = -999;
-
-            return iRet;
+            return -999;
         }
 
         public Int32 isValidBayTemplateFile(string strDModFile)
         {
-            Int32 iRet = -999;
-
-            return iRet;
+            return -999;
         }
 
         public Int32 isValidCharacterSetFile(string strDModFile)
         {
-            Int32 iRet = -999;
-
-            return iRet;
+            return -999;
         }
 
         public Int32 isValidMacroFile(string strDModFile)
         {
-            Int32 iRet = -999;
-
-            return iRet;
+            return -999;
         }
 
         public Int32 isValidSettingsFile(string strDModFile)
         {
-            Int32 iRet = -999;
-
-            return iRet;
+            return -999;
         }
 
         // create new device header for DataModelFile using devices HTI information  (copied from Device type and Software versions) 

@@ -840,9 +840,7 @@ namespace Syncfusion.Windows.Forms.Diagram.Scheme_Editor
             // neighbour. The result can therefore be negative. Example: 2.7 gives -0.3.
             Int32 i32PosXIntPart = Convert.ToInt32(sValue);
 
-            float sDecimalPart = sValue - Convert.ToSingle(i32PosXIntPart);
-
-            return sDecimalPart;
+            return sValue - Convert.ToSingle(i32PosXIntPart);
         }
 
         private float GetNearestGridPosX(float sPosX)
