@@ -1,4 +1,5 @@
 Imports System.IO
+Imports CommonsLib.SclMngWrapper
 Imports IEC61850_IED_Configurator
 Imports MCLLib
 Imports Xunit
@@ -19,8 +20,8 @@ Public Class EditorTests
     End Sub
 
     ''' <summary>Opens the file as File > Open does and returns the editor it shows.</summary>
-    Private Function OpenEditor(ByVal file As String) As frmMCLEditor
-        Call New cOpenFile(m_Main, file, String.Empty, m_Main.TheRecentFileList).Execute()
+    Private Function OpenEditor(ByVal file As String, Optional ByVal publicFile As String = "") As frmMCLEditor
+        Call New cOpenFile(m_Main, file, publicFile, m_Main.TheRecentFileList).Execute()
         Dim editor As frmMCLEditor = m_Main.MdiChildren.OfType(Of frmMCLEditor)().Single()
         editor.ErrorMsgs = New List(Of String)
         Return editor
@@ -34,7 +35,7 @@ Public Class EditorTests
         tree.SelectedNode = tree.Nodes(0).Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = text)
     End Sub
 
-    Private Shared Function Field(ByVal editor As frmMCLEditor, ByVal name As String) As Control
+    Private Shared Function Field(ByVal editor As Form, ByVal name As String) As Control
         Return editor.Controls.Find(name, True).Single()
     End Function
 
@@ -56,6 +57,24 @@ Public Class EditorTests
 
             Assert.True(editor.SaveConfiguration(cid), String.Join(Environment.NewLine, editor.ErrorMsgs))
             Assert.False(editor.Text.EndsWith("  *"))
+            Assert.Equal("BAY7", New SCLLib.cSCL(cid).GetSCLHeaderData().HeaderID)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SavesACidOpenedFromACopyToItsOwnFile()
+        Using closer As New DialogCloser(m_Main)
+            m_Main.Show()
+            m_Main.SetIECEdition(2)
+            Dim cid As String = Path.Combine(m_Files.Folder, "ied1.cid")
+            Directory.CreateDirectory(Path.Combine(m_Files.Folder, "copy"))
+            Dim copy As String = m_Files.Write(Path.Combine("copy", "ied1.cid"), TestFolder.CID)
+
+            Dim editor As frmMCLEditor = OpenEditor(copy, cid)
+            SelectPage(editor, "IED details")
+            Field(editor, "txtSubstationID").Text = "BAY7"
+
+            Assert.True(editor.SaveConfiguration(cid), String.Join(Environment.NewLine, editor.ErrorMsgs))
             Assert.Equal("BAY7", New SCLLib.cSCL(cid).GetSCLHeaderData().HeaderID)
         End Using
     End Sub
@@ -251,5 +270,42 @@ Public Class EditorTests
 
             Assert.Equal(errorsOfTheTemplate + 1, log.ValErrCount)
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub ListsEachEntryOfALogWhoseSectionsShareATitleOnce()
+        Dim logFile As String = m_Files.Write("log.xml",
+            "<Exceptions Name=""Validation""><Summary><Errors>2</Errors></Summary>" &
+            "<Section Title=""Datasets""><Exception Category=""ERROR""><Description>DS1</Description></Exception></Section>" &
+            "<Section Title=""Datasets""><Exception Category=""ERROR""><Description>DS2</Description></Exception></Section></Exceptions>")
+        m_Main.Show()
+        Using log As New frmValidationLog("Validation") With {.MdiParent = m_Main}
+            log.PerformPreProcessing(logFile)
+            log.Show()
+
+            Assert.Equal(2, DirectCast(Field(log, "lvEntries"), ListView).Items.Count)
+        End Using
+    End Sub
+
+    <Theory>
+    <InlineData("34.100:1.0,34.101:1.0,34.1:1.0:SbusAp=NoRed#PbusAp=None")>
+    <InlineData("34.100:1.0,34.101:1.0,34.1:1.0:SbusAp=NoRed")>
+    Public Sub ShowsAnUnusedProcessBusAccessPointInTheOptions(ByVal chain As String)
+        Dim userChain As String = SclMngTransformationsConfig.GetUserTransformations()
+        SclMngTransformationsConfig.SetUserTransformations(chain)
+        Dim processBus As String = Nothing
+        Try
+            Using closer As New DialogCloser(m_Main), programs As New ProgramFolder(m_Files.Folder),
+                  options As New frmOptions(False, m_Main.TheRecentFileList)
+                closer.Answers(GetType(frmOptions).FullName) = Sub(f As Form)
+                                                                   processBus = Field(f, "ProcessBusComboBox").Text
+                                                                   f.Close()
+                                                               End Sub
+                options.ShowDialog(m_Main)
+            End Using
+            Assert.Equal("Not used", processBus)
+        Finally
+            SclMngTransformationsConfig.SetUserTransformations(userChain)
+        End Try
     End Sub
 End Class
