@@ -277,6 +277,8 @@ Partial Public Class cSCL
                         DANode = DATypeNode.SelectSingleNode(
                                         AppendNamespace("./BDA[@name=""" & DANames(DANameIndex) & """]"),
                                         m_NamepaceManager)
+                    Else
+                        DANode = Nothing
                     End If
                 End If
             Next
