@@ -294,10 +294,10 @@ Partial Public Class cSCL
 
             Dim _matches As MatchCollection
             ' Everything except letters, digits, dots and commas is removed, then each token
-            ' followed by a comma is taken. " Ind1.stVal, Ind2.stVal," becomes
-            ' "Ind1.stVal,Ind2.stVal,", which yields two names. A last name with no trailing
-            ' comma is not returned.
-            _matches = Regex.Matches(Regex.Replace(_signalNode.Value, "[^A-Za-z0-9.,]", ""), "[A-Za-z0-9.]+(?=,)")
+            ' followed by a comma or the end of the text is taken. " Ind1.stVal, Ind2.stVal"
+            ' becomes "Ind1.stVal,Ind2.stVal", which yields two names, with or without a
+            ' trailing comma.
+            _matches = Regex.Matches(Regex.Replace(_signalNode.Value, "[^A-Za-z0-9.,]", ""), "[A-Za-z0-9.]+(?=,|$)")
 
             ' Grows the array by this node's match count, so _index stays a valid slot across
             ' all nodes.
