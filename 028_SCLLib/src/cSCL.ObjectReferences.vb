@@ -218,7 +218,7 @@ Partial Public Class cSCL
             LNode = m_Navigator.SelectSingleNode(AppendNamespace(startstring & restofstring), m_NamepaceManager)
         End If
         'DoName required
-        If String.IsNullOrEmpty(ObjRef.DOName) Then
+        If String.IsNullOrEmpty(ObjRef.DOName) OrElse LNode Is Nothing Then
             If LNode IsNot Nothing Then
                 Dim val = LNode.GetAttribute("desc", "")
                 If Not String.IsNullOrEmpty(val) Then
@@ -229,7 +229,6 @@ Partial Public Class cSCL
         End If
 
         startstring = "./DOI[@name=""" & ObjRef.DOName & """]/"
-        ' From here on the LN must exist, because LNode is used without a check.
         Dim dOIdescNode As XPathNavigator = LNode.SelectSingleNode(AppendNamespace(startstring & "@desc"), m_NamepaceManager)
         Dim dOIdesc As String = String.Empty
         If dOIdescNode IsNot Nothing Then
@@ -336,8 +335,8 @@ Partial Public Class cSCL
             End If
             ' The trailing "/" is removed so the path ends on the DOI or DAI element itself.
             If startstring.EndsWith("/") Then startstring = startstring.Remove(startstring.Length - 1)
-            ' A DOName requires the LN to exist, because LNode is used without a check.
-            DayVal = LNode.SelectSingleNode(AppendNamespace(startstring), m_NamepaceManager)
+            ' Nothing is returned when the LN is not found.
+            If LNode IsNot Nothing Then DayVal = LNode.SelectSingleNode(AppendNamespace(startstring), m_NamepaceManager)
         End If
         Return DayVal
     End Function
@@ -604,18 +603,14 @@ Partial Public Class cSCL
         Dim sXpathNodeIterator As XPathNodeIterator = m_Navigator.Select(AppendNamespace(sXpathSearchStr), m_NamepaceManager)
 
         ' Count walks a clone of the iterator, so the MoveNext loop below still starts at the
-        ' first match. The array gets one slot more than there are matches, and any slot never
-        ' filled stays Nothing.
-        Array.Resize(measurementsLimits, sXpathNodeIterator.Count + 1)
+        ' first match. The array gets one slot per match.
+        Array.Resize(measurementsLimits, sXpathNodeIterator.Count)
 
         While sXpathNodeIterator.MoveNext
             temNod = sXpathNodeIterator.Current
             nodename = String.Empty
             'Add element
             measurementsLimits(ct) = New MeasurementsLimit
-            ' With fixes its target element when the block is entered, so the ct += 1 below does
-            ' not move the later .MaxLimit and .Name writes to the next slot. They still land on
-            ' the element created in this pass.
             With measurementsLimits(ct)
                 If temNod IsNot Nothing Then
                     ' Each token is expected to start with its key, since Substring(4) drops the
@@ -624,9 +619,6 @@ Partial Public Class cSCL
                     Dim minmaxvalues = Split(temNod.Value, ",")
                     For Each t In minmaxvalues
                         If t.Contains("min:") Then
-                            ' ct advances only when a "min:" token is seen. An entry without one
-                            ' leaves ct unchanged, and the next match writes into the same slot.
-                            ct += 1
                             .MinLimit = t.Substring(4).Trim()
                         ElseIf t.Contains("max:") Then
                             .MaxLimit = t.Substring(4).Trim()
@@ -664,6 +656,7 @@ Partial Public Class cSCL
                 Loop
                 .Name = nodename
             End With
+            ct += 1
         End While
         Return measurementsLimits
     End Function
