@@ -194,7 +194,7 @@ Partial Public Class cSCL
 
         ''' <summary>
         ''' Returns 0 for a leaf. A container adds two bytes when a nested container reports a size,
-        ''' or when it has a leaf child and its own FC equals Filter_FC. Nested sizes are added on
+        ''' or when its own FC and that of a leaf child equal Filter_FC. Nested sizes are added on
         ''' top. Example: a struct holding one struct with a matching leaf gives 2 + 2 = 4.
         ''' </summary>
         Private Function Calculate_DO_structure_size(ByVal Attr As cLogicalNode_contents, ByVal Filter_FC As String) As Integer
@@ -215,7 +215,7 @@ Partial Public Class cSCL
                         intTotalBytes += intContainerSize
                         boolContainerIncluded = True
                     End If
-                ElseIf String.Equals(Attr.id.FC, Filter_FC) Then
+                ElseIf String.Equals(Attr.id.FC, Filter_FC) AndAlso String.Equals(node.id.FC, Filter_FC) Then
                     boolContainerIncluded = True
                 End If
 
