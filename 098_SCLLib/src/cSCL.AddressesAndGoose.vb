@@ -588,7 +588,8 @@ Partial Public Class cSCL
                 'fix for #98993
                 'GCBs created from an IID file without a confRev value default to confRev = 1.
                 'Where such a GCB has no data set, confRev is reset to 0.
-                If .ConfRev = 1 And String.IsNullOrEmpty(.DataSet) Then
+                Dim nConfRevValue As Double
+                If Double.TryParse(.ConfRev, nConfRevValue) AndAlso nConfRevValue = 1 AndAlso String.IsNullOrEmpty(.DataSet) Then
                     .ConfRev = CStr(0)
                 End If
             End With
@@ -656,7 +657,8 @@ Partial Public Class cSCL
                 .LDName.Inst = nLDeviceNode.GetAttribute("inst", "")
 
                 'fix for #98993 (see comment in ExtractGooseControlBlocks for explanation)
-                If .ConfRev = 1 And String.IsNullOrEmpty(.DataSet) Then
+                Dim nConfRevValue As Double
+                If Double.TryParse(.ConfRev, nConfRevValue) AndAlso nConfRevValue = 1 AndAlso String.IsNullOrEmpty(.DataSet) Then
                     .ConfRev = CStr(0)
                 End If
             End With
