@@ -41,6 +41,42 @@ Public Class SclFileTests
   </DataTypeTemplates>
 </SCL>"
 
+    ' Optional parts left out: a GSEControl without confRev, a signal list without a trailing comma,
+    ' a rangeC limit without a min part.
+    Private Const MODEL_FILE As String =
+"<?xml version=""1.0"" encoding=""utf-8""?>
+<SCL xmlns=""http://www.iec.ch/61850/2003/SCL"">
+  <IED name=""IED1"">
+    <AccessPoint name=""AP1"">
+      <Server>
+        <LDevice inst=""LD0"">
+          <LN0 lnClass=""LLN0"" inst="""" lnType=""LLN0_T"">
+            <DataSet name=""DS1"">
+              <FCDA ldInst=""LD0"" prefix="""" lnClass=""GGIO"" lnInst=""1"" fc=""ST"" />
+              <FCDA ldInst=""LD0"" prefix="""" lnClass=""GGIO"" lnInst=""1"" doName=""Ind1"" fc=""MX"" />
+            </DataSet>
+            <GSEControl name=""GCB1"" appID=""G1"" />
+          </LN0>
+          <LN lnClass=""GGIO"" inst=""1"" lnType=""GGIO_T"" prefix="""">
+            <Private type=""FennoZa-BindableSignals"">Ind1, Ind2</Private>
+          </LN>
+          <LN lnClass=""MMXU"" inst=""1"" lnType=""MMXU_T"" prefix="""">
+            <DOI name=""TotW""><SDI name=""rangeC""><Private type=""ConfigurableAttributes"">max:40</Private></SDI></DOI>
+            <DOI name=""TotVAr""><SDI name=""rangeC""><Private type=""ConfigurableAttributes"">min:-5,max:10</Private></SDI></DOI>
+          </LN>
+        </LDevice>
+      </Server>
+    </AccessPoint>
+  </IED>
+  <DataTypeTemplates>
+    <LNodeType id=""LLN0_T"" lnClass=""LLN0""><DO name=""Mod"" type=""INC_T"" /></LNodeType>
+    <LNodeType id=""GGIO_T"" lnClass=""GGIO""><DO name=""Ind1"" type=""SPS_T"" /><DO name=""Ind2"" type=""SPS_T"" /></LNodeType>
+    <LNodeType id=""MMXU_T"" lnClass=""MMXU"" />
+    <DOType id=""INC_T"" cdc=""INC""><DA name=""stVal"" bType=""INT32"" fc=""ST"" /></DOType>
+    <DOType id=""SPS_T"" cdc=""SPS""><DA name=""stVal"" bType=""BOOLEAN"" fc=""ST"" /><DA name=""q"" bType=""Quality"" fc=""ST"" /></DOType>
+  </DataTypeTemplates>
+</SCL>"
+
     Public Sub New()
         Directory.CreateDirectory(m_Folder)
     End Sub
@@ -96,5 +132,68 @@ Public Class SclFileTests
 
         Dim latest As String = cSchema.ExtractLatestSchema(2, m_Folder)
         Assert.Contains("V03.1-2011.02.22", File.ReadAllText(Path.Combine(latest, cSchema.SCL_SCHEMA_FILE)))
+    End Sub
+
+    <Fact>
+    Public Sub SchemaBankWithoutHeaderOpens()
+        ' A plain zip without the bank header.
+        Dim versionFolder As String = Path.Combine(m_Folder, "V1.7")
+        Directory.CreateDirectory(versionFolder)
+        File.WriteAllText(Path.Combine(versionFolder, cSchema.SCL_SCHEMA_FILE), "<schema/>")
+        Dim bankFile As String = Path.Combine(m_Folder, cSchema.SCL_SCHEMA_BANK_FILE)
+        Call New ICSharpCode.SharpZipLib.Zip.FastZip().CreateZip(bankFile, m_Folder, True, "\.xsd$")
+
+        Using bank As New cSchema(bankFile)
+            bank.OpenBank()
+            Assert.Equal({"V1.7"}, bank.SchemaVersions)
+        End Using
+    End Sub
+
+    Private Function OpenModel() As cSCL
+        Dim sclFile As String = Path.Combine(m_Folder, "model.cid")
+        File.WriteAllText(sclFile, MODEL_FILE)
+        Return New cSCL(sclFile)
+    End Function
+
+    Private Shared Function GgioPath(ByVal doName As String, ByVal daName As String) As cPath
+        Dim signal As New cPath With {.DOName = doName, .DAName = daName}
+        signal.LD.Inst = "LD0"
+        signal.LN.lnClass = "GGIO"
+        signal.LN.Inst = "1"
+        Return signal
+    End Function
+
+    <Fact>
+    Public Sub ReadsOptionalPartsLeftOut()
+        Dim scl As cSCL = OpenModel()
+
+        Assert.Equal("GCB1", Assert.Single(scl.ExtractGooseControlBlocks("IED1", "AP1")).Name)
+        Assert.Equal({"Ind1", "Ind2"}, scl.IEDSupportedExternalSignals("IED1", "AP1").Select(Function(s) s.ExtRef.InternalAddress))
+
+        Dim limits As MeasurementsLimit() = scl.GetMeasurementsLimit("IED1", "AP1")
+        Assert.Equal({"LD0\MMXU1\TotW", "LD0\MMXU1\TotVAr"}, limits.Select(Function(l) l.Name))
+        Assert.Equal("40", limits(0).MaxLimit)
+        Assert.Equal("-5", limits(1).MinLimit)
+    End Sub
+
+    <Fact>
+    Public Sub UnknownPathsResolveToNothing()
+        Dim scl As cSCL = OpenModel()
+
+        Dim stVal As System.Xml.XPath.XPathNavigator = scl.GetDataTypeTemplate("IED1", "AP1", GgioPath("Ind1", "stVal"))
+        Assert.Equal("stVal", stVal.GetAttribute("name", ""))
+        Assert.Null(scl.GetDataTypeTemplate("IED1", "AP1", GgioPath("Ind1", "stVal.x")))
+        Assert.Equal("", scl.GetDataElementType("IED1", GgioPath("Ind1", "x.stVal")))
+
+        Dim missingLN As cPath = GgioPath("Ind1", "stVal")
+        missingLN.LN.Inst = "9"
+        Assert.Equal("", scl.Get_ObjectReference_description("IED1", "AP1", missingLN))
+        Assert.Equal("", scl.Get_ObjectReference_value("IED1", "AP1", missingLN))
+    End Sub
+
+    <Fact>
+    Public Sub DatasetSizeCountsOnlyDataOfTheFunctionalConstraint()
+        ' GGIO1.ST: two DOs of 2 bytes each holding stVal (3) and q (5). Ind1.MX holds nothing.
+        Assert.Equal(20, OpenModel().Calculate_approximate_dataset_size("IED1", "AP1", "LD0", "LLN0", "DS1"))
     End Sub
 End Class
