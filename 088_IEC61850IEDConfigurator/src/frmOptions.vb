@@ -583,11 +583,11 @@ Public Class frmOptions
   Private SbusOptions As New List(Of ComboBoxTransformationItem) From {
       (New ComboBoxTransformationItem() With {
           .Text = "Single physical port",
-          .Value = 0
+          .Value = SclMngPx34xApTransformation.SbusApEnum.NoRed
       }),
       (New ComboBoxTransformationItem() With {
           .Text = "Redundant physical ports",
-          .Value = 1
+          .Value = SclMngPx34xApTransformation.SbusApEnum.Red
       })
   }
   ''' <summary>
@@ -597,15 +597,15 @@ Public Class frmOptions
   Private PbusOptions As New List(Of ComboBoxTransformationItem) From {
       (New ComboBoxTransformationItem() With {
           .Text = "Single physical port",
-          .Value = 0
+          .Value = SclMngPx34xApTransformation.PbusApEnum.NoRed
       }),
       (New ComboBoxTransformationItem() With {
           .Text = "Redundant physical ports",
-          .Value = 1
+          .Value = SclMngPx34xApTransformation.PbusApEnum.Red
       }),
       (New ComboBoxTransformationItem() With {
           .Text = "Not used",
-          .Value = 2
+          .Value = SclMngPx34xApTransformation.PbusApEnum.None
       })
   }
 
