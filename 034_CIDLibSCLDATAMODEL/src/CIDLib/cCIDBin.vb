@@ -139,9 +139,9 @@ Namespace Global.CIDLib
             mystring += "FORMAT: 1.0" + vbLf
 
             For Each strModel As String In IED.ModelNumbers
-                ' Cuts from the character before "(", so "ABC (x)" becomes "ABC".
+                ' Cuts at "(" and trims the spaces before it, so "ABC (x)" becomes "ABC".
                 If strModel.IndexOf("(") <> -1 Then
-                    strModel = strModel.Substring(0, strModel.IndexOf("(") - 1)
+                    strModel = strModel.Substring(0, strModel.IndexOf("(")).TrimEnd()
                 End If
                 strModel = strModel.Replace("*", "?")
                 ' Pads to at least 15 characters with '?', so "ABC" becomes "ABC" plus twelve '?'.
