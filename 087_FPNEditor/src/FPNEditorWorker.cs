@@ -89,7 +89,7 @@ namespace FPN_Editor
 					}
 					catch (Exception ex)
 					{
-						Status = BackgroundOperationStatus.SuccessWithWarning;
+						Status = BackgroundOperationStatus.Error;
 						ChangeMessage(string.Format("{0}: {1}.", IEC61850_IED_Configurator.My.Resources.Status_Error, ex.ToString()));
                         OnFpnProgressChanged(100);
                     }
@@ -215,7 +215,7 @@ namespace FPN_Editor
 					}
 					catch (Exception ex)
 					{
-						Status = BackgroundOperationStatus.SuccessWithWarning;
+						Status = BackgroundOperationStatus.Error;
 						ChangeMessage(string.Format("{0}: {1}.", IEC61850_IED_Configurator.My.Resources.Status_Error, ex.ToString()));
                         OnFpnProgressChanged(100);
                     }

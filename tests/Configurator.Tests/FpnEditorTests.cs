@@ -154,6 +154,54 @@ namespace Configurator.Tests
             Assert.Contains(reopened.VirtualIedUnbufferedRcbs, x => x.Name == "rcb1");
         }
 
+        [Fact]
+        public void UnmappingADoiPutsBackTheVirtualDoiWithoutPrivatesAndKeepsTheVirtualFile()
+        {
+            // The virtual PTOC1's Op carries a Private of its own and one on its DAI.
+            string scd = Path.Combine(mFolder, "station.scd");
+            string icd = Path.Combine(mFolder, "relay.icd");
+            File.WriteAllText(scd, Scl(Ied("VIRT1", "VirtualRelay", "PROT", 1).Replace(@"lnType=""PTOC_T"" prefix="""" />",
+                @"lnType=""PTOC_T"" prefix=""""><DOI name=""Op""><Private type=""Note"">a</Private><DAI name=""general""><Private type=""Note"">b</Private></DAI></DOI></LN>")));
+            File.WriteAllText(icd, Scl(Ied("TEMPLATE", "P14D", "System", 2)));
+
+            string schema = Path.Combine(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Schemas"), "scl.xsd");
+            cFPNEngine engine = new cFPNEngine(icd, scd, schema);
+            string error = string.Empty;
+            Assert.True(engine.SetVirtIED("VIRT1", ref error), error);
+            cFPNMapNode physical = null, virtualIed = null, output = null;
+            engine.GetMapperData(ref physical, ref virtualIed, ref output, engine.GetPhysicalDeviceType());
+            cFPNMapNode op = FindNode(virtualIed, ":PTOC:1/Op");
+            engine.MapNode(op, FindNode(physical, ":PTOC:1/Op"));
+            engine.UnMap(op.ElementPath, FPNNodeType.DOI);
+
+            string project = Path.Combine(mFolder, "bay1.fpn");
+            engine.SaveProject(project);
+            string content = Path.Combine(mFolder, "content");
+            new ICSharpCode.SharpZipLib.Zip.FastZip().ExtractZip(project, content, null);
+            XNamespace ns = "http://www.iec.ch/61850/2003/SCL";
+            XElement outOp = XDocument.Load(Path.Combine(content, "Output.xml")).Descendants(ns + "DOI").Single(x => (string)x.Attribute("name") == "Op");
+            Assert.Empty(outOp.DescendantsAndSelf().Elements(ns + "Private"));
+            XElement virtOp = XDocument.Load(Path.Combine(content, "station.scd")).Descendants(ns + "DOI").Single(x => (string)x.Attribute("name") == "Op");
+            Assert.Equal(2, virtOp.Descendants(ns + "Private").Count());
+        }
+
+        [Fact]
+        public void ChangeIedWorkerFailsWhenTheDeviceDescriptionCannotBeRead()
+        {
+            string scd = Path.Combine(mFolder, "station.scd");
+            string icd = Path.Combine(mFolder, "relay.icd");
+            File.WriteAllText(scd, Scl(Ied("VIRT1", "VirtualRelay", "PROT", 1)));
+            File.WriteAllText(icd, "not a device description");
+
+            string schemas = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Schemas");
+            using (FpnChangeIEDWorker worker = new FpnChangeIEDWorker(scd, "VIRT1", icd, null, schemas))
+            {
+                worker.RunWorkerAsync();
+                Assert.True(System.Threading.SpinWait.SpinUntil(() => worker.IsCompleted, 60000));
+                Assert.Equal(CommonsLib.BackgroundOperation.BackgroundOperationStatus.Error, worker.Status);
+            }
+        }
+
         private static cFPNMapNode FindNode(cFPNMapNode node, string pathEnd)
         {
             if (node.ElementPath != null && node.ElementPath.EndsWith(pathEnd))

@@ -40,10 +40,11 @@ namespace FPNLib
             var outElem = GetNodeToUnmap(nodePath, nodeType, outParser);
             var virtElem = GetNodeToUnmap(nodePath, nodeType, virtParser);
 
-            // The virtual element is cleaned before it may be moved into the output below, so no
-            // mapping markers travel with it.
+            // A copy of the virtual element is cleaned before it may be moved into the output below,
+            // so no mapping markers travel with it and the virtual file keeps its own.
             if (virtElem != null)
             {
+                virtElem = new XElement(virtElem);
                 // The output namespace is read lazily once and cached on the shared data object;
                 // UNMapGoose also relies on it being set.
                 if (fpnData.OutIEDNameSpace == null)
@@ -51,7 +52,7 @@ namespace FPNLib
                     fpnData.OutIEDNameSpace = cIedHelper.GetNameSpace(fpnData.OutXMLObj);
                 }
                 //removes the private elements indicating that the node is mapped from physical.
-                virtElem.Descendants().Elements(fpnData.OutIEDNameSpace + "Private").Remove();
+                virtElem.DescendantsAndSelf().Elements(fpnData.OutIEDNameSpace + "Private").Remove();
             }
 
             // A path that does not resolve in the output is an error, even when it exists in the
