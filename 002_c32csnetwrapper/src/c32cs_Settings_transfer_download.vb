@@ -167,7 +167,9 @@ Public Class c32cs_Settings_transfer_download
                         i += 1
                     End While
                 End If
-                If mSuccess = False Then
+                ' lStd_value is set only once the model number was read, so a file that failed to
+                ' load or a failed read stays a general error below.
+                If mSuccess = False AndAlso lStd_value IsNot Nothing Then
                     'unsupported model
                     lResults.Error_number = c32cs_data.c32cs_data_ERROR.ERR_UNSUPPORTED_MODEL
                     lResults.Error_description = My.Resources.C32CS_ENG_MODEL_NOT_SUPPORTED_IN_BIN_FILE
