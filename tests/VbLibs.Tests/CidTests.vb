@@ -71,6 +71,22 @@ Public Class CidTests
         Assert.Contains("<Private type=""IP of Reserved Client.2"">0.0.0.0</Private>", written)
     End Sub
 
+    ''' <summary>A re-export: the ICD already holds the ExtRef that an earlier export wrote.</summary>
+    <Fact>
+    Public Sub AnEdition2ExportRewritesTheAttributeOfAnExistingExtRef()
+        Dim icd As String = m_Files.Write("p443.icd", File.ReadAllText(Edition2Icd()).Replace("prefix="""" />",
+            "prefix=""""><Inputs><ExtRef intAddr=""In1"" iedName=""IED2"" ldInst=""LD0"" lnClass=""GGIO"" lnInst=""1"" doName=""A.B"" daName=""C.D"" /></Inputs></LN>"))
+        Dim model As MCLLib.cMCLData = New MCLLib.cMCL(icd).GenerateMCLFromSCLEd2(New SCLLib.cSCL(icd).GenerateIEDSummary()(0))
+        model.ExternalBinding.Mapped_signals = {New MCLLib.cSignal With {.SrcPath = "IED2\LD0\GGIO1\A.B.C.D", .GoID = "IED2LD0/LLN0$GO$GCB1", .GoName = "GCB1",
+                                                                       .DestPath_LD = "LD0", .DestPath_LN = "GGIO1", .DestPath_DA = "In1", .DataType = MCLLib.enumGSEBaseType.Boolean}}
+        Dim cid As String = Path.Combine(m_Files.Folder, "feeder1.cid")
+
+        Dim exporter As New SCL_DATA_MODEL.SCL_Processor3_1.cSCLExport3_1 With {.ShowMessages = False}
+        Assert.True(exporter.EncodeMCLDataIntoSCL(Of SCL_DATA_MODEL.SCL_Processor3_1.SCL)(model, icd, cid), exporter.ErrorMessage)
+
+        Assert.Contains("doName=""A.B"" daName=""C.D""", File.ReadAllText(cid))
+    End Sub
+
     <Fact>
     Public Sub TheDraftSchemaExportPatchesReportBlocksAndKeepsFixedDatasets()
         Dim icd As String = Edition2Icd()
