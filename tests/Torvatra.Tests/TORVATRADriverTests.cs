@@ -2,8 +2,12 @@ using System;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
+using System.Net;
+using System.Net.Sockets;
 using System.Xml.Linq;
 using TORVATRA.Driver.Common;
+using TORVATRA.Driver.Drivers;
+using TORVATRA.Driver.Exceptions;
 using TORVATRA.Driver.Interface;
 using TORVATRA.Driver.ServiceClasses;
 using TORVATRA.Driver.ServiceSharedClasses;
@@ -69,6 +73,29 @@ namespace Torvatra.Tests
             mService.Succeeds(mService.Facade.RemoveDataModels(Language, new List<IModelFile> { english }, new List<IModelFile>()));
 
             Assert.Equal(new[] { "fr" }, Installed("P148").AvalibleLanguagesAsReadOnlyStrings);
+        }
+
+        [Fact]
+        public void AnAccessCheckRefusedAsBusyLeavesTheRunningCheckItsOperation()
+        {
+            // A server that takes the connection and never answers keeps the first check running.
+            TcpListener silent = new TcpListener(IPAddress.Loopback, 0);
+            silent.Start();
+            try
+            {
+                string url = "http://127.0.0.1:" + ((IPEndPoint)silent.LocalEndpoint).Port + "/";
+                AuthData anonymous = new StdAuthData(TORVATRAAuth.AnonymousUser, string.Empty);
+                RemoteAccessDriver driver = RemoteAccessDriver.Instance(new OperationStatusMonitor());
+                OperationDescription running = new OperationDescription { OperationId = "running" };
+                driver.StartCheckAccessToRemote(running, url, anonymous);
+
+                Assert.Throws<SourceDriverException>(() => driver.StartCheckAccessToRemote(new OperationDescription { OperationId = "refused" }, url, anonymous));
+                Assert.Same(running, driver.CurrentOperation);
+            }
+            finally
+            {
+                silent.Stop();
+            }
         }
 
         private IType Installed(string name)

@@ -55,17 +55,17 @@ namespace TORVATRA.Driver.Drivers
         public event EventHandler<OperationEventArgs> EndSettingAccessCredentials;
 
         /// <summary>
-        /// CurrentOperation is assigned before the busy check, so a rejected call still replaces
-        /// the operation that a running worker reports progress against.
+        /// CurrentOperation is assigned after the busy check, so a rejected call leaves the
+        /// operation that a running worker reports progress against.
         /// </summary>
         public void StartCheckAccessToRemote(OperationDescription operationDescription, string remotePath)
         {
-            CurrentOperation = operationDescription;
-
             lock (thisLock)
             {
                 if (_checkAccessWorker != null && _checkAccessWorker.IsBusy)
                     throw new SourceDriverException("Worker is busy!");
+
+                CurrentOperation = operationDescription;
 
                 _checkAccessWorker = new CheckAccessWorker(remotePath);
                 _checkAccessWorker.RunWorkerCompleted +=
@@ -89,12 +89,12 @@ namespace TORVATRA.Driver.Drivers
         /// </summary>
         public void StartCheckAccessToRemote(OperationDescription operationDescription, string path, AuthData authData)
         {
-            CurrentOperation = operationDescription;
-
             lock (thisLock)
             {
                 if (_checkAccessWorker != null && _checkAccessWorker.IsBusy)
                     throw new SourceDriverException("Worker is busy!");
+
+                CurrentOperation = operationDescription;
 
                 _checkAccessWorker = new CheckAccessWorker(path, authData);
                 _checkAccessWorker.RunWorkerCompleted +=
@@ -201,12 +201,12 @@ namespace TORVATRA.Driver.Drivers
         /// </summary>
         public void StartSetServiceCredentials(OperationDescription operationDescription, string remotePath, RemoteCredential credential)
         {
-            CurrentOperation = operationDescription;
-
             lock (thisLock)
             {
                 if (_setAccessWorker != null && _setAccessWorker.IsBusy)
                     throw new SourceDriverException("Worker is busy!");
+
+                CurrentOperation = operationDescription;
 
                 _setAccessWorker = new SetAccessCredentialsWorker(remotePath, credential);
                 _setAccessWorker.RunWorkerCompleted +=
