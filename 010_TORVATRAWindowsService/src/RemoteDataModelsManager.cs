@@ -171,10 +171,10 @@ namespace TORVATRA.WindowsService
                     return string.Empty;
 
 
-                SetLanguge( language );
-
                 bool mustReloadIndex = ( !string.IsNullOrEmpty( LanguageResources.Language )
                                          && !LanguageResources.Language.Equals( language, StringComparison.InvariantCulture ) ) ;
+
+                SetLanguge( language );
 
                 operationId = mOperationStatusMonitor.CreateOperation(OperationType.GetLocalIndex);
 
