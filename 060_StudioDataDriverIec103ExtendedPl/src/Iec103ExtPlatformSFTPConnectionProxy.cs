@@ -251,14 +251,13 @@ namespace Studio.Data.Driver.Iec103.ExtendedPlatform
 		{
 			if (IsConnectionOpened)
 			{
-				// The flag is cleared only when the platform still reports Established. If the
-				// link has dropped by other means, IsConnectionOpened stays true and Close still
-				// returns true.
+				// The platform is disconnected only when it still reports Established. If the
+				// link has dropped by other means, only the flag is cleared.
 				if (Iec103ExtPlatform.SFTPGetConnectionState() == (int)ExtendedPlatformConnectionState.Established)
 				{
 					Iec103ExtPlatform.SFTPDisconnect();
-					mIsConnectionOpened = false;
 				}
+				mIsConnectionOpened = false;
 			}
 
 			return true;

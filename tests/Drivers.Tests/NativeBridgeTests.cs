@@ -199,6 +199,32 @@ namespace Drivers.Tests
         }
 
         /// <summary>
+        /// An SFTP link the proxy had open and that dropped (the platform no longer reports it
+        /// established) counts as closed once Close is called, so the next Open connects again.
+        /// </summary>
+        [Fact]
+        public void ExtendedPlatformSftpLinkThatDroppedIsClosed()
+        {
+            StartDriver("Studio.Data.Driver.Iec103.ExtendedPlatform");
+            var proxy = new OpenedSftpProxy();
+            Assert.NotEqual(2, Iec103ExtPlatform.SFTPGetConnectionState());
+
+            Assert.True(proxy.Close());
+            Assert.False(proxy.IsConnectionOpened);
+        }
+
+        /// <summary>
+        /// A proxy whose Open found the link established.
+        /// </summary>
+        private class OpenedSftpProxy : Iec103ExtPlatformSFTPConnectionProxy
+        {
+            public OpenedSftpProxy() : base(new DataSFTPExtPlatformConnection(null))
+            {
+                mIsConnectionOpened = true;
+            }
+        }
+
+        /// <summary>
         /// The Modbus driver starts its bridge and offers its features; its serial link loads the
         /// communication libraries, then finds no device; a settings file, in a format of the
         /// bridge, can't be opened.
