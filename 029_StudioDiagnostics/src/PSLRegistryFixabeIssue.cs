@@ -90,6 +90,12 @@ namespace Studio.Diagnostics
 
         public override bool Detect()
         {
+            // Not installed: the constructor's Error stands and is reported.
+            if (components.Count == 0)
+            {
+                return true;
+            }
+
             try
             {
                 // Reset first so a run with no failing component reports Correct even after an
@@ -122,6 +128,12 @@ namespace Studio.Diagnostics
 
         public override bool Fix()
         {
+            // Not installed: nothing can be registered, so the constructor's Error stands.
+            if (components.Count == 0)
+            {
+                return false;
+            }
+
             try
             {
                 this.Status = IssueStatus.RepairNeed;

@@ -89,6 +89,19 @@ namespace Foundation.Tests
         }
 
         [Fact]
+        public void WithoutTheInstallPathTheIssueReportsItAndIsNotFixed()
+        {
+            SetValue(Registry.LocalMachine, Melrovex.Registry.AppRegistry.RegistryKeyName, "Path", string.Empty);
+            PSLRegistryFixabeIssue issue = new PSLRegistryFixabeIssue();
+
+            Assert.True(issue.Detect());
+            Assert.Equal(IssueStatus.Error, issue.Status);
+            Assert.False(issue.Fix());
+            Assert.Equal("Tortenor Studio is not installed.", issue.Message);
+            Assert.Equal(-1, RunRegistryFixer("fix"));
+        }
+
+        [Fact]
         public void RegistryFixerFixesTheRegistration()
         {
             Assert.True(new PSLRegistryFixabeIssue().Detect());
