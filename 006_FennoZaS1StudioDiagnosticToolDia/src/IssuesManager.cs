@@ -89,11 +89,12 @@ namespace FennoZa.S1.Studio.DiagnosticTool.Diagnostics
                 }
             }
 
+            int progress = 0;
             foreach (IFixableIssue issue in mIssueQueue)
             {
-                int progress = 0;
                 if (issue.Status == IssueStatus.RepairNeed)
                 {
+                    progress++;
                     if (issue.Fix() == false)
                     {
                         // When a registry issue cannot fix itself, the separate registry tool runs
@@ -109,7 +110,7 @@ namespace FennoZa.S1.Studio.DiagnosticTool.Diagnostics
 
                 if (this.ProgressChanged != null)
                 {
-                    this.ProgressChanged(this, new ProgressEventArgs(++progress, numberOfElements));
+                    this.ProgressChanged(this, new ProgressEventArgs(progress, numberOfElements));
                 }
 
             }

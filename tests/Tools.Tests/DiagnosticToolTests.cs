@@ -53,6 +53,28 @@ namespace Tools.Tests
         }
 
         [Fact]
+        public void RepairReportsTheProgressOfEachRepairedIssue()
+        {
+            IssuesManager manager = new IssuesManager();
+            manager.AddIssue(new FakeIssue(IssueStatus.RepairNeed));
+            manager.AddIssue(new FakeIssue(IssueStatus.Correct));
+            manager.AddIssue(new FakeIssue(IssueStatus.RepairNeed));
+            var progress = new System.Collections.Generic.List<string>();
+            manager.ProgressChanged += (sender, e) => progress.Add(e.Value + "/" + e.Max);
+
+            manager.Repair();
+
+            Assert.Equal(new[] { "1/2", "1/2", "2/2" }, progress);
+        }
+
+        private sealed class FakeIssue : AbstractFixableIssue
+        {
+            public FakeIssue(IssueStatus status) : base("Fake", "Fake issue") { Status = status; }
+            public override bool Detect() { return Status == IssueStatus.RepairNeed; }
+            public override bool Fix() { Status = IssueStatus.Fixed; return true; }
+        }
+
+        [Fact]
         public void InquiryCollectsTheAnswersAndTheSystemInformationIntoItsReport()
         {
             Directory.SetCurrentDirectory(AppDomain.CurrentDomain.BaseDirectory);
