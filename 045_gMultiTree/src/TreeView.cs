@@ -77,6 +77,9 @@ namespace gMultiTree
 				get {return m_Multi_mode;}
 				set
 				{
+					// Highlight is cleared in the mode it was made in, before the new mode is
+					// stored; Clear_node_highlight does nothing in None mode.
+					DeselectNodes();
 					m_Multi_mode = value;
 					// Checkboxes are shown only in state mode; leaving it hides them.
 					CheckBoxes = (value == MultiSelectionMode.With_StateHighlighting);
@@ -84,9 +87,6 @@ namespace gMultiTree
 					switch (value)
 					{
 						case MultiSelectionMode.None:
-							// Highlight is cleared before the list is emptied, since DeselectNodes
-							// walks the list.
-							DeselectNodes();
 							m_SelectedNodes.Clear();
 							break;
 						case MultiSelectionMode.With_FontHighlighting:

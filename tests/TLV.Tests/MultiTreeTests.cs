@@ -1,3 +1,5 @@
+using System.Collections;
+using System.Drawing;
 using System.Linq;
 using System.Windows.Forms;
 using Xunit;
@@ -23,6 +25,20 @@ namespace TLV.Tests
             tree.PressCtrlA();
 
             Assert.Equal(new[] { "IED1" }, tree.SelectedNodes.Cast<TreeNode>().Select(n => n.Text));
+        }
+
+        [Fact]
+        public void SwitchingToNoModeClearsTheHighlight()
+        {
+            var tree = new Tree { MultiSelectMode = MultiTree.MultiSelectionMode.With_FontHighlighting, SelectedNodeFontColor = Color.Red };
+            TreeNode node = tree.Nodes.Add("IED1");
+            tree.SelectedNodes = new ArrayList { node };
+            Assert.Equal(Color.Red, node.ForeColor);
+
+            tree.MultiSelectMode = MultiTree.MultiSelectionMode.None;
+
+            Assert.Equal(tree.ForeColor, node.ForeColor);
+            Assert.Empty(tree.SelectedNodes);
         }
     }
 }
