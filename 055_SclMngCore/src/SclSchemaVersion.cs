@@ -203,7 +203,7 @@ namespace SclMng.Core
             {
                 ret = true;
             }
-            else if (vercomp > 0)
+            else if (vercomp < 0)
             {
                 ret = false;
             }
@@ -220,7 +220,7 @@ namespace SclMng.Core
             {
                 ret = true;
             }
-            else if (vercomp < 0)
+            else if (vercomp > 0)
             {
                 ret = false;
             }
