@@ -433,9 +433,11 @@ namespace CsDMod
         // The version field begins right after the 12-character prefix "Daten-Rev:  ". It is read
         // as the next 6 characters, indexes 12 to 17.
         int preText = "Daten-Rev:  ".Length;
-        // The input must be at least 18 characters long, otherwise Substring throws
-        // ArgumentOutOfRangeException. Callers reach this through getDeviceInfo, so an empty or
-        // short device info line makes that getter throw.
+        // A line shorter than 18 characters holds no version field and is returned unchanged.
+        if (deviceInfo.Length < preText + 6)
+        {
+          return deviceInfo;
+        }
         string fromDev = deviceInfo.Substring(preText,6);
 
         // The original line is returned unless the integer branch below builds a replacement.

@@ -77,5 +77,16 @@ namespace MelbeZo.Tests
 
             assertTestModel(strSwapped);
         }
+
+        [Fact]
+        public void ReadsTheDeviceInfoOfAnEmptyHeader()
+        {
+            dataModel.TFileHeader header = new dataModel.TFileHeader();
+            header.setDeviceInfo("Daten-Rev:");
+
+            Assert.Equal("Daten-Rev:", header.getDeviceInfo());
+            header.clear();
+            Assert.Equal("", header.getDeviceInfo());
+        }
     }
 }
