@@ -95,7 +95,7 @@ namespace VelraBex.Services
 
                 PrepareDestinationViewToCopy(destinationVepsetGroup);
                 var sourceItemsToCopy = GetItemsToCopy(source, sourceGroup, sourceMenuViewByName);
-                var destinationItemsToCopy = GetItemsToCopy(destination, destinationVepsetGroup, sourceMenuViewByName);
+                var destinationItemsToCopy = GetItemsToCopy(destination, destinationVepsetGroup, destination.FindMenu(sourceGroup.VS_Parameter.ItemName));
                 CopyTaskStatus resultStatus = CopyTaskStatus.Ok;
                 var result = Copy(destination, taskHandler, messageLogger, copyOperationType, sourceItemsToCopy.ToArray(),
                     matrixIndices);

@@ -6,6 +6,7 @@ using DataModel.G5;
 using RelayCom.VepsetStack;
 using VelraBex.Common;
 using VelraBex.Common.Common;
+using VelraBex.Common.Common.Utils;
 using VelraBex.Infrastructure.Enums;
 using VelraBex.Infrastructure.Enums.Comparison;
 using VelraBex.Services.Domain.Comparison;
@@ -99,6 +100,39 @@ namespace VelraBex.Tests
             Assert.Equal("1.20", destination.FindDBItem("IPickUp").GetUserValue(0));
             Assert.Equal("Off", destination.FindDBItem("Mode").GetUserValue(0));
             Assert.Contains(logger.Messages, m => m.Type == TaskTreeItemType.Info);
+        }
+
+        private static ParameterDB Logic(string name, params string[] outputs)
+        {
+            var db = new ParameterDB(new Device(name));
+            var view = db.AddMenu("VS_Logic", "Logic", ParameterFlag.LogmatElement).VS_DBItem;
+            foreach (var output in outputs)
+            {
+                db.AddItem(view, output, output, RangeType.None, null, 0, 2, DBItem.ItemType.matrix).SetDeviceValue(1, "1", false);
+            }
+
+            return db;
+        }
+
+        [Fact]
+        public void CopyLogicClearsTheConnectionOfOutputsOnlyTheDestinationHas()
+        {
+            var source = Logic("A", "OMC_LMatrix1");
+            var destination = Logic("B", "OMC_LMatrix1", "OMC_LMatrix2");
+
+            var status = IoC.Resolve<IDeviceService>().CopyToAnotherView(source, destination, source.FindPGroup("VS_Logic"),
+                new SingleTaskHandler(destination.Device, false), new MessageLogger(), CopyOperationType.Defineval);
+
+            Assert.Equal(CopyTaskStatus.Ok, status);
+            Assert.Equal("1", destination.FindDBItem("OMC_LMatrix1").GetUserValue(1));
+            Assert.Equal("0", destination.FindDBItem("OMC_LMatrix2").GetUserValue(1));
+        }
+
+        [Fact]
+        public void ValueArraysOfDifferentCountsAreChanged()
+        {
+            Assert.True(ParameterValuesHelper.CheckChangesIgnoreCase(new[] { "a", "b" }, new[] { "A" }));
+            Assert.False(ParameterValuesHelper.CheckChangesIgnoreCase(new[] { "a", "b" }, new[] { "A", "B" }));
         }
 
         [Fact]

@@ -205,12 +205,12 @@ namespace VelraBex.Common.Common.Utils
         }
 
         /// <summary>
-        /// Arrays of different lengths return false, meaning no change, and blanks are not removed
-        /// before comparing.
+        /// Arrays of different lengths count as changed, and blanks are not removed before
+        /// comparing.
         /// </summary>
         public static bool CheckChangesIgnoreCase(string[] parameterModelPrimaryLeftValue, string[] parameterModelPrimaryRightValue)
         {
-            bool result = false;
+            bool result = parameterModelPrimaryLeftValue.Length != parameterModelPrimaryRightValue.Length;
             if (parameterModelPrimaryLeftValue.Length == parameterModelPrimaryRightValue.Length)
             {
                 for (int i = 0; i < parameterModelPrimaryLeftValue.Length; i++)
