@@ -1,6 +1,8 @@
 using Lorvenia.SettingConverter.Interface.Rules.Operands;
 using Lorvenia.SettingConverter.Rules;
+using Lorvenia.SettingConverter.Rules.Operands;
 using Lorvenia.SettingConverter.Rules.Parser;
+using Lorvenia.SettingConverter.Rules.Units;
 using Lorvenia.SettingConverter.SettingFiles;
 using Xunit;
 
@@ -32,6 +34,16 @@ namespace Lorvenia.Tests
             var condition = (IBoolScalarOperand)parser.ParseConditionExpression(expression);
 
             Assert.Equal(expected, condition.GetBoolValue());
+        }
+
+        [Fact]
+        public void MapEntryIsReadInAUnit()
+        {
+            var map = new MapValueOperand();
+            map.Values["Pickup"] = "1500";
+            var at = (IScalarOperand)ExpressionFactory.CreateBinaryOperation(OperandType.AtKey, map, ExpressionFactory.CreateValue("Pickup"));
+
+            Assert.Equal("1500", at.GetValue(new Unit()));
         }
 
         [Theory]

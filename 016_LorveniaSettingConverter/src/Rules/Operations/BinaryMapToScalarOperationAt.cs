@@ -68,6 +68,33 @@ namespace Lorvenia.SettingConverter.Rules.Operations
         }
 
         /// <summary>
+        ///     Return the looked-up value as int.
+        /// </summary>
+        /// <returns>int Value.</returns>
+        public override int GetIntValue()
+        {
+            return ExpressionFactory.ConvertToInt(GetValue());
+        }
+
+        /// <summary>
+        ///     Return the looked-up value as uint.
+        /// </summary>
+        /// <returns>uint Value.</returns>
+        public override uint GetUIntValue()
+        {
+            return ExpressionFactory.ConvertToUInt(GetValue());
+        }
+
+        /// <summary>
+        ///     Return the looked-up value as double.
+        /// </summary>
+        /// <returns>double Value.</returns>
+        public override double GetDoubleValue()
+        {
+            return ExpressionFactory.ConvertToDouble(GetValue());
+        }
+
+        /// <summary>
         ///     To string.
         /// </summary>
         /// <param name="format">Operand format.</param>
