@@ -149,7 +149,13 @@ Public Partial Class frmManageIED
         ' events during the call.
         Comms.Operation = CommunicationsLib.cCommsCommand.eOperation.SWITCH_BANK
         'NB The following call is synchronous
-        Comms.Execute()
+        Try
+            Comms.Execute()
+        Catch ex As Exception
+            cApplicationMessageBox.Show(ex.Message + vbNewLine + My.Resources.ERROR_OPERATION_TERMINATED, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            SetControlBusyState(False)
+            Exit Sub
+        End Try
 
         ' This is set by ActiveBankChanged during Execute: to its Result, or to False after a
         ' restart without comms. On True, UpdateBankData clears the busy state; otherwise

@@ -308,4 +308,31 @@ Public Class EditorTests
             SclMngTransformationsConfig.SetUserTransformations(userChain)
         End Try
     End Sub
+
+    ''' <summary>A device link whose every command fails, as when the connection drops.</summary>
+    Private NotInheritable Class DroppedLink
+        Inherits CommunicationsLib.cCommsCommand
+
+        Public Sub New()
+            MyBase.New(CommunicationsLib.cCommsCommand.FILE_TYPE.Ed2CCID)
+        End Sub
+
+        Public Overrides Sub Execute()
+            Throw New IOException("The connection was dropped")
+        End Sub
+    End Class
+
+    <Fact>
+    Public Sub FreesTheBankWindowWhenTheSwitchFails()
+        Using closer As New DialogCloser(m_Main), manage As New frmManageIED() With {.MdiParent = m_Main}
+            m_Main.Show()
+            manage.GetType().GetField("Comms", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(manage, New DroppedLink())
+            manage.Show()
+
+            DirectCast(Field(manage, "Wizard_ToolStrip"), ToolStrip).Items("Switch_banksToolStripButton").PerformClick()
+            manage.Close()
+
+            Assert.True(manage.IsDisposed, String.Join(Environment.NewLine, closer.Texts))
+        End Using
+    End Sub
 End Class
