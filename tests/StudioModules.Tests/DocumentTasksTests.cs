@@ -5,7 +5,10 @@ using System.Windows.Forms;
 using Studio.Data.Library.File;
 using Studio.Data.Model.Configuration;
 using Studio.View.Module.Document;
+using Studio.View.Module.Document.SettingsDocumentControlEvents;
 using Studio.View.Module.Document.SettingsDocumentTasks;
+using Studio.View.Module.Document.SettingsDocumentToolbars;
+using Studio.View.Module.Document.SettingsDocumentTreeListViews;
 using Studio.View.Module.Document.SettingsDocumentWorkers.Enums;
 using Studio.View.Module.Document.SettingsDocumentWorkers.Validators;
 using Xunit;
@@ -56,6 +59,29 @@ namespace StudioModules.Tests
                 () => closes = new SettingsDocumentAskToSaveExternal().TrySave(ExternalFile("/tmp/Feeder A.k3v")));
 
             Assert.False(closes);
+        }
+
+        private class BarePresenter : SettingsDocumentPresenter
+        {
+            public BarePresenter() : base(null, new SettingsDocumentModel(new Studio.View.Module.Documents.SettingsDocumentFormatters.SettingsDocumentFormatter()),
+                new Studio.View.Module.Document.SettingsDocumentClipboards.SettingsDocumentClipboard(), null) { }
+        }
+
+        [Fact]
+        public void SelectionCleared_DisablesCopy()
+        {
+            TestEnvironment.Init();
+            var presenter = new BarePresenter { FileProxy = ExternalFile("/tmp/Feeder A.k3v") };
+            var common = new SettingsDocumentCommonEvents(presenter);
+            var tree = new SettingsDocumentTreeListView();
+            tree.ToolStrip = new SettingsDocumentToolbar(new SettingsDocumentToolbarEvents(presenter, common), presenter.SettingsDocumentModel.Filters);
+            // as a row selected before left it
+            tree.ToolStrip.SetCopyEnabled(true);
+
+            new SettingsDocumentTreeListViewEvents(presenter, common).OnSelectionChanged(tree, System.EventArgs.Empty);
+
+            var copy = (ToolStripButton)typeof(SettingsDocumentToolbar).GetField("mTSBCopy", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic).GetValue(tree.ToolStrip);
+            Assert.False(copy.Enabled);
         }
     }
 }

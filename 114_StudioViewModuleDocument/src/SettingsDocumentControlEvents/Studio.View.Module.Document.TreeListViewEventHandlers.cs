@@ -184,13 +184,6 @@ namespace Studio.View.Module.Document.SettingsDocumentControlEvents
                 return;
             }
 
-            // With no selected node the copy and paste state is left as it was, and the subclass
-            // hook is not called.
-            if (gridView.SelectedNode == null)
-            {
-                return;
-            }
-
             if (gridView.ToolStrip != null)
             {
                 bool hasSelect = (gridView.SelectedNodes.Count > 0);
