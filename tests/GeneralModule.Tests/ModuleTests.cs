@@ -170,6 +170,33 @@ namespace GeneralModule.Tests
             }
         }
 
+        [Fact]
+        public void PrintableTree_AChildTallerThanThePage_PrintsItsRestOnTheNextPage()
+        {
+            using (var page = new System.Drawing.Bitmap(300, 100))
+            using (var graphics = System.Drawing.Graphics.FromImage(page))
+            {
+                Melrovex.Print.Utills.PrintContext.GraphicsProxy = new Melrovex.Print.Utills.GraphicsProxy(graphics);
+                Melrovex.Print.Utills.PrintContext.PageSettings = new System.Drawing.Printing.PageSettings();
+                var tree = new Studio.View.Module.General.TLV.Printing.PrintableTLVControl();
+                var image = new Melrovex.Print.Components.PrintableImage(new System.Drawing.Bitmap(50, 150));
+                tree.Nodes.Add(new Studio.View.Module.General.TLV.Printing.PrintableTLVElement(image));
+                // the print library's own tree, which the document modules print with
+                var libraryTree = new Melrovex.Print.Components.PrintableTreeView();
+                var libraryImage = new Melrovex.Print.Components.PrintableImage(new System.Drawing.Bitmap(50, 150));
+                libraryTree.Nodes.Add(new Melrovex.Print.Components.PrintableTreeNode(libraryImage));
+
+                foreach (var printed in new[] { new { Tree = (Melrovex.Print.Components.IPrintComponent)tree, Image = image }, new { Tree = (Melrovex.Print.Components.IPrintComponent)libraryTree, Image = libraryImage } })
+                {
+                    printed.Tree.Render(new System.Drawing.Size(300, 100));
+                    Assert.Equal(Melrovex.Print.Components.ComponentPrintState.PrintingInProgress, printed.Image.State);
+                    printed.Tree.Render(new System.Drawing.Size(300, 100));
+                    Assert.Equal(Melrovex.Print.Components.ComponentPrintState.Printed, printed.Image.State);
+                }
+                Melrovex.Print.Utills.PrintContext.Clear();
+            }
+        }
+
         /// <summary>A device's command control as a driver loads it: properties and two commands.</summary>
         private class RecordingCommandControl : Studio.Data.Library.Device.Command.AbstractCommandControl
         {

@@ -63,14 +63,14 @@ namespace Melrovex.Print.Components
         #region Methods
 
         /// <summary>
-        /// A node counts as printed once neither its content nor any descendant is still
-        /// NotPrinted; in-progress content counts as printed here.
+        /// A node counts as printed once its content is printed and no descendant is still
+        /// NotPrinted.
         /// </summary>
         public ComponentPrintState State
         {
             get
             {
-                if(mContent != null && mContent.State == ComponentPrintState.NotPrinted)
+                if(mContent != null && mContent.State != ComponentPrintState.Printed)
 					{
 						return ComponentPrintState.NotPrinted;
 					}

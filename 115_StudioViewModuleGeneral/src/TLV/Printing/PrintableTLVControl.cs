@@ -257,7 +257,7 @@ namespace Studio.View.Module.General.TLV.Printing
         {
             get
             {
-                if (mContent != null && mContent.State == ComponentPrintState.NotPrinted)
+                if (mContent != null && mContent.State != ComponentPrintState.Printed)
                     return ComponentPrintState.NotPrinted;
                 foreach (PrintableTLVElement child in mNodes)
                 {
