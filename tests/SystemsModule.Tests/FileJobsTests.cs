@@ -6,6 +6,7 @@ using Studio.Data.Library;
 using Studio.Data.Model;
 using Studio.Data.Model.Configuration;
 using Studio.Infrastructure;
+using Studio.View.Module.IEC103.Workers.S30;
 using WinFormsUI.Docking;
 using Xunit;
 
@@ -261,6 +262,39 @@ namespace SystemsModule.Tests
                 finally
                 {
                     TestEnvironment.Files.Editors.Remove(editor);
+                }
+            }
+        }
+
+        private static StationFolder[] ReadStations(DataFileFolder folder)
+        {
+            using (S30StationListWorker worker = new S30StationListWorker(folder))
+            {
+                TestEnvironment.Run(worker);
+                return worker.readResultList;
+            }
+        }
+
+        /// <summary>
+        /// Manage stations (the IEC 103 module's list and update workers) on a relay's folder: a
+        /// station not present made disabled, then not present again, reads back so each time.
+        /// </summary>
+        [Fact]
+        public void ManageStations_NotPresentToDisabledAndBack_ReadsBackTheNewState()
+        {
+            using (SystemFixture system = new SystemFixture())
+            {
+                DataFileFolder folder = SystemFixture.SettingsFolder(system.AddIec103Device(system.AddBay("North", "110kV", "Feeder 1"), "Relay A"));
+                foreach (StationFolder.StationState state in new[] { StationFolder.StationState.disabled, StationFolder.StationState.notPresent })
+                {
+                    StationFolder[] read = ReadStations(folder);
+                    StationFolder[] changed = read.Select(s => new StationFolder(s.Name, s.Name == "S05" ? state : s.State)).ToArray();
+                    using (S30StationFoldersUpdateWorker worker = new S30StationFoldersUpdateWorker(TestEnvironment.Facade, folder, read, changed))
+                    {
+                        string messages = TestEnvironment.Run(worker);
+                        Assert.True(worker.Succeeded, messages);
+                    }
+                    Assert.Equal(state, ReadStations(folder)[5].State);
                 }
             }
         }

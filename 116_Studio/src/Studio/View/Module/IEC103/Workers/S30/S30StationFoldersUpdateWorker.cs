@@ -60,8 +60,8 @@ namespace Studio.View.Module.IEC103.Workers.S30
                 allStationFolders[stationIndex] = folder;
             }
 
-            // Only four transitions act; unchanged states, notPresent to disabled and disabled to
-            // notPresent leave the folders untouched.
+            // Unchanged states leave the folders untouched; a station made present gets a folder
+            // (inactive when disabled) and a station made notPresent loses its folder.
             for (int i = 0; i < this.mOldStationsConfig.Length; i++)
             {
                 if (this.mOldStationsConfig[i].State == StationFolder.StationState.active && this.mNewStationsConfig[i].State == StationFolder.StationState.disabled)
@@ -74,14 +74,14 @@ namespace Studio.View.Module.IEC103.Workers.S30
                     allStationFolders[i].IsActive = true;
                     mDataFacade.MainContainer.Update(allStationFolders[i], allStationFolders[i]);
                 }
-                else if (this.mOldStationsConfig[i].State == StationFolder.StationState.notPresent && this.mNewStationsConfig[i].State == StationFolder.StationState.active)
+                else if (this.mOldStationsConfig[i].State == StationFolder.StationState.notPresent && this.mNewStationsConfig[i].State != StationFolder.StationState.notPresent)
                 {
                     // The name uses two uppercase hex digits, so station 10 becomes "S0A",
                     // matching the format the list worker reads back.
-                    DataFileFolder folder = new DataFileFolder(-1L, (int)FileFolderEnum.Station, string.Format("S{0:X2}",i), string.Format("S{0:X2}", i), string.Empty, "*.sfd;*.cfg", mParentFolder);
+                    DataFileFolder folder = new DataFileFolder(-1L, (int)FileFolderEnum.Station, string.Format("S{0:X2}",i), string.Format("S{0:X2}", i), string.Empty, "*.sfd;*.cfg", this.mNewStationsConfig[i].State == StationFolder.StationState.active, mParentFolder);
                     mDataFacade.MainContainer.Insert(folder, mParentFolder);
                 }
-                else if (this.mOldStationsConfig[i].State == StationFolder.StationState.active && this.mNewStationsConfig[i].State == StationFolder.StationState.notPresent)
+                else if (this.mOldStationsConfig[i].State != StationFolder.StationState.notPresent && this.mNewStationsConfig[i].State == StationFolder.StationState.notPresent)
                 {
                     // The folder is removed through the container rather than just marked, so a
                     // later read reports the station as notPresent.
