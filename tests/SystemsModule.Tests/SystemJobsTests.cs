@@ -188,6 +188,25 @@ namespace SystemsModule.Tests
             }
         }
 
+        /// <summary>
+        /// The synchronize dialog's tree sorter: a station folder and a record file of one
+        /// disturbance record folder come out folder first whichever is listed first.
+        /// </summary>
+        [Fact]
+        public void SyncTreeSorter_FolderAndFile_SortAlikeInEitherOrder()
+        {
+            DataFileFolder records = new DataFileFolder(-1, (int)FileFolderEnum.DR, string.Empty, "DR", string.Empty, "*.*", null);
+            IElement[] elements = { new DataFileFolder(-1, (int)FileFolderEnum.Station, "S05", "S05", string.Empty, "*.*", records), new DataFile("A0001.cfg", records) };
+            List<TLVElement> nodes = elements.Select(e => new TLVElement(null, e.Name) { Tag = new CompareEntry(e, new EmptyElement(), null) }).ToList();
+            List<TLVElement> reversed = Enumerable.Reverse(nodes).ToList();
+
+            nodes.Sort(new TLVSyncElementSorter());
+            reversed.Sort(new TLVSyncElementSorter());
+
+            Assert.Equal(new[] { "S05", "A0001.cfg" }, nodes.Select(n => n.Name));
+            Assert.Equal(new[] { "S05", "A0001.cfg" }, reversed.Select(n => n.Name));
+        }
+
         [Fact]
         public void ExportFiles_CopiesTheChosenFilesUnderTheirPlaceInTheSystem()
         {

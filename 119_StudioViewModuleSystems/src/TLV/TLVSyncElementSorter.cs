@@ -20,9 +20,9 @@ namespace Studio.View.Module.Systems.TLV
             IElement elementOne = (entryOne.MainElement is EmptyElement) ? entryOne.ComparedElement : entryOne.MainElement;
             IElement elementTwo = (entryTwo.MainElement is EmptyElement) ? entryTwo.ComparedElement : entryTwo.MainElement;
 
-            // Only x's type is checked; a folder against a non-folder is handled inside
-            // CompareFolders.
-            if (elementOne is DataFileFolder || elementOne is DataConnectionFolder)
+            // A folder on either side is handled inside CompareFolders, so both argument orders
+            // agree.
+            if (elementOne is DataFileFolder || elementOne is DataConnectionFolder || elementTwo is DataFileFolder || elementTwo is DataConnectionFolder)
             {
                 return CompareFolders(elementOne, elementTwo);
             }
