@@ -1107,7 +1107,7 @@ namespace P30DModEditor
         /// <summary>
         /// Compares the chosen CS object with the model's value for that parameter. A difference
         /// sets the change symbol, the "X" mark and the pending dictionary value; choosing the
-        /// model value again clears the symbol and the mark.
+        /// model value again clears the symbol and the mark and sets the pending value back.
         /// </summary>
         private void dgvCSAforParameters_CellValueChanged(object sender, DataGridViewCellEventArgs e)
         {
@@ -1149,6 +1149,10 @@ namespace P30DModEditor
                         {
                             m_DModGUI.resetChangeSymbol(dgvCSAforParameters, e.RowIndex);
                             m_lstCSObjParamChanged[e.RowIndex] = "";
+                            TMPCSObject tmpCSObject = m_DictMPCSObjects[iMPIdx];
+                            tmpCSObject.strCSObject = combo.Value.ToString();
+                            tmpCSObject.bValueAssigned = false;
+                            m_DictMPCSObjects[iMPIdx] = tmpCSObject;
                         }
                     }
                 }
@@ -1731,6 +1735,10 @@ namespace P30DModEditor
             dgvCSAforParameters.Rows[iCurrentRow].Cells[cbcCspObjectMP.Index].Value = strCSObject;
             m_DModGUI.resetChangeSymbol(dgvCSAforParameters, iCurrentRow);
             m_lstCSObjParamChanged[iCurrentRow] = "";
+            TMPCSObject tmpCSObject = m_DictMPCSObjects[idxParam];
+            tmpCSObject.strCSObject = strCSObject.Trim();
+            tmpCSObject.bValueAssigned = false;
+            m_DictMPCSObjects[idxParam] = tmpCSObject;
         }
         private void btnRestoreAll_Click_TestVariante(object sender, EventArgs e)
         {
@@ -1779,6 +1787,11 @@ namespace P30DModEditor
             row.Cells[cbcCspObjectMP.Index].Value = strCSObject;
             m_DModGUI.resetChangeSymbol(dgvCSAforParameters, iRow);
             m_lstCSObjParamChanged[iRow] = "";
+            // The pending value follows the reset, so saveParameterObjects keeps the model value.
+            TMPCSObject tmpCSObject = m_DictMPCSObjects[idxParam];
+            tmpCSObject.strCSObject = strCSObject.Trim();
+            tmpCSObject.bValueAssigned = false;
+            m_DictMPCSObjects[idxParam] = tmpCSObject;
         }
 
         private void btnRestoreDefault_Click(object sender, EventArgs e)
@@ -2298,6 +2311,10 @@ namespace P30DModEditor
                         {
                             m_DModGUI.resetChangeSymbol(dgvMPAObjects, e.RowIndex);
                             m_lstCSObjParamChanged[e.RowIndex] = "";
+                            TMPCSObject tmpCSObject = m_DictMPCSObjects[iMPIdx];
+                            tmpCSObject.strCSObject = combo.Value.ToString();
+                            tmpCSObject.bValueAssigned = false;
+                            m_DictMPCSObjects[iMPIdx] = tmpCSObject;
                         }
                     }
                 }

@@ -159,6 +159,42 @@ namespace MelbeZo.Tests
             Assert.Equal(250, gui.getDModLink().getValue(1));
         }
 
+        // set as the grid's dirty-state handler does when the user edits a CS object cell
+        private static readonly FieldInfo edit = typeof(FORM_CyberSecurityAssignments).GetField("m_bOnEditAssignChangeSymbol", BindingFlags.Instance | BindingFlags.NonPublic);
+
+        [Fact]
+        public void ResetRowIsWhatTheDialogSavesOnClose()
+        {
+            CDModGUI gui = new CDModGUI();
+            gui.setDModFile(DModFileBuilder.Write(m_strDir, "gpx63002.660"));
+            gui.AllowFreeDModName();
+            Assert.Equal(0, gui.openDModFile());
+            dataModel dmod = gui.getDModLink();
+            var before = new[] { dmod.getCsMPAccessObject(0).AccessObject, dmod.getCsMPAccessObject(1).AccessObject, dmod.getCsMPAccessObject(2).AccessObject };
+
+            using (Form parent = new Form())
+            using (FORM_CyberSecurityAssignments cs = new FORM_CyberSecurityAssignments(dmod, gui, parent, "DejaVu Sans", true, true))
+            {
+                DataGridView dgv = (DataGridView)field(cs, "dgvCSAforParameters");
+                int iCombo = ((DataGridViewColumn)field(cs, "cbcCspObjectMP")).Index;
+                // the user picks another CS object in the first three rows, then resets the first
+                // (reset all does this for each row), restores the selected second and picks the
+                // third's own value again
+                for (int i = 0; i < 3; i++)
+                {
+                    edit.SetValue(cs, true);
+                    dgv.Rows[i].Cells[iCombo].Value = dmod.getCSObjectName((int)before[i] == 1 ? 2 : 1).Trim();
+                }
+                cs.resetCSAforParametersRow(dgv.Rows[0], 0);
+                dgv.CurrentCell = dgv.Rows[1].Cells[iCombo];
+                call(cs, "btnRestoreSelection_Click", null, EventArgs.Empty);
+                edit.SetValue(cs, true);
+                dgv.Rows[2].Cells[iCombo].Value = dmod.getCSObjectName((int)before[2]).Trim();
+                call(cs, "saveParameterObjects");
+            }
+            Assert.Equal(before, new[] { dmod.getCsMPAccessObject(0).AccessObject, dmod.getCsMPAccessObject(1).AccessObject, dmod.getCsMPAccessObject(2).AccessObject });
+        }
+
         [System.Runtime.InteropServices.DllImport("__Internal")]
         private static extern int mono_runtime_set_main_args(int argc, string[] argv);
 
