@@ -273,6 +273,19 @@ namespace Facade.Tests
         }
 
         [Fact]
+        public void AnsweringNoToDeletingAFolderLeavesItsReadOnlyFilesReadOnly()
+        {
+            DataFacade facade = LoadDrivers();
+            System.IO.File.SetAttributes(settingsProxy.Path, FileAttributes.ReadOnly);
+            var delete = new DeleteElementWorker(facade, new Studio.Data.Facade.FilesManagement.FilesManager(), facade.CreateProxy(settingsProxy.Data.Parent));
+            delete.WaitingForUserChoice += (s, e) => delete.ChoiceResult = DialogResult.No;
+            Run(delete);
+
+            Assert.True(delete.Canceled, delete.Message);
+            Assert.Equal(FileAttributes.ReadOnly, System.IO.File.GetAttributes(settingsProxy.Path) & FileAttributes.ReadOnly);
+        }
+
+        [Fact]
         public void RecentSystemsAreSavedAndReadBack()
         {
             string system = Path.Combine(folder, "Plant.mdb");

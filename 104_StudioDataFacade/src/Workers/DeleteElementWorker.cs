@@ -33,6 +33,8 @@ namespace Studio.Data.Facade.Workers
         private IDataFacade mDataFacade;
         private IFilesManager mFilesManager;
         private IElementProxy mNewSelection;
+        // Files the folder check made writable, set read-only again when the user keeps them.
+        private readonly List<string> mReadOnlyFiles = new List<string>();
 
         #endregion
 
@@ -191,6 +193,7 @@ namespace Studio.Data.Facade.Workers
                 ChangeMessage(string.Format("{0}: {1}", LanguageResources.GetString("UserChoice"), LanguageResources.GetString("No")));
                 // Saying No counts as success but marks the run as cancelled, so the selection
                 // stays as it is.
+                RestoreReadOnlyAttributes(mReadOnlyFiles);
                 Cancel();
                 Succeeded = true;
             }
@@ -235,7 +238,7 @@ namespace Studio.Data.Facade.Workers
                 if (lFolder != null)
                 {
                     string lFilePath = FileSystemAdapter.GetPath(lFolder);
-                    if (Directory.Exists(lFilePath) && IsDirectoryOpen(lFilePath))
+                    if (Directory.Exists(lFilePath) && IsDirectoryOpen(lFilePath, mReadOnlyFiles))
                     {
                         ChangeMessage(string.Format(LanguageResources.GetString("DirectoryIsBeingUsed"), lFilePath));
                         return false;
@@ -254,7 +257,7 @@ namespace Studio.Data.Facade.Workers
         /// </summary>
         /// <param name="dirPath">The directory to be checked.</param>
         /// <returns>True if the file couldn't be accessed, otherwise, False.</returns>
-        private static bool IsDirectoryOpen(string dirPath)
+        private static bool IsDirectoryOpen(string dirPath, List<string> readOnlyFiles)
         {
             try
             {
@@ -273,7 +276,7 @@ namespace Studio.Data.Facade.Workers
                 // when the roots match; otherwise a copy and delete test is used.
                 if (lFirstDir.Root.Name.Equals(lSecondDir.Root.Name, StringComparison.InvariantCultureIgnoreCase))
                 {
-                    RemoveReadOnlyAttributes(dirPath);
+                    RemoveReadOnlyAttributes(dirPath, readOnlyFiles);
                     // If the first move works but the second fails, the folder is left in the temp
                     // location.
                     Directory.Move(dirPath, lDestinyFolderName);
@@ -281,7 +284,7 @@ namespace Studio.Data.Facade.Workers
                 }
                 else
                 {
-                    return IsDirectoryOpenExt(dirPath, lDestinyFolderName);
+                    return IsDirectoryOpenExt(dirPath, lDestinyFolderName, readOnlyFiles);
                 }
             }
             catch (PathTooLongException)
@@ -300,9 +303,9 @@ namespace Studio.Data.Facade.Workers
             return false;
         }
 
-        private static bool IsDirectoryOpenExt(string dirPath, string tmpDirPath)
+        private static bool IsDirectoryOpenExt(string dirPath, string tmpDirPath, List<string> readOnlyFiles)
         {
-            RemoveReadOnlyAttributes(dirPath);        
+            RemoveReadOnlyAttributes(dirPath, readOnlyFiles);        
             // The contents are backed up before the delete, and the finally block copies them back
             // whatever happens.
             CopyFolder(dirPath, tmpDirPath);
@@ -530,7 +533,7 @@ namespace Studio.Data.Facade.Workers
             }        
         }
 
-        private static void RemoveReadOnlyAttributes(string path)
+        private static void RemoveReadOnlyAttributes(string path, List<string> readOnlyFiles)
         {
             string[] files = Directory.GetFiles(path);
             foreach (var file in files)
@@ -539,13 +542,26 @@ namespace Studio.Data.Facade.Workers
                 if ((lAttributes & FileAttributes.ReadOnly) == FileAttributes.ReadOnly)
                 {
                     System.IO.File.SetAttributes(file, lAttributes & ~FileAttributes.ReadOnly);
+                    readOnlyFiles.Add(file);
                 }
             }
 
             string[] lSubDirs = Directory.GetDirectories(path);
             foreach (var subDir in lSubDirs)
             {
-                RemoveReadOnlyAttributes(subDir);
+                RemoveReadOnlyAttributes(subDir, readOnlyFiles);
+            }
+        }
+
+        private static void RestoreReadOnlyAttributes(List<string> readOnlyFiles)
+        {
+            foreach (var file in readOnlyFiles)
+            {
+                // A file is missing only when the folder could not be moved back.
+                if (System.IO.File.Exists(file))
+                {
+                    System.IO.File.SetAttributes(file, System.IO.File.GetAttributes(file) | FileAttributes.ReadOnly);
+                }
             }
         }
         public int Compare(DataDevice x, DataDevice y)
