@@ -112,6 +112,16 @@ namespace StudioData.Tests
             Assert.False(Links(other).Elements.IsCompatible(link));
         }
 
+        [Fact]
+        public void ModelIdThatEqualsTheModelFollowsANewModel()
+        {
+            var device = new DataDevice(-1, (int)ProtocolTypeEnum.Courier, "Relay", "", "P14", "P141", "P141", "", "", "", "", "", "", "", null);
+
+            device.Model = "P142";
+
+            Assert.Equal("P142", device.ModelId);
+        }
+
         [Theory]
         [InlineData("model.001", DataFileType.DataModelFile)]
         [InlineData("Logic.BTC", DataFileType.BtcFile)]

@@ -121,7 +121,6 @@ namespace Studio.Data.Model.Configuration
             get { return mModel; }
             set
             {
-                mModel = value;
                 // With no id yet, or an id still equal to the old model, the id follows the new
                 // model; the protocol rules below can then overwrite it.
                 if (string.IsNullOrEmpty(mModelId) || (mModel == mModelId))
@@ -129,6 +128,7 @@ namespace Studio.Data.Model.Configuration
                 {
                     mModelId = value;
                 }
+                mModel = value;
 
                 if (mProtocolType == IEC103Protocol.IEC103) //IEC-103
                 {
