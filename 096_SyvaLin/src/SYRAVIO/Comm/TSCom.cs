@@ -767,7 +767,7 @@ namespace SYRAVIO.Comm
             {
                 get
                 {
-                    if (m_scom.PortOpen && m_scom.InBufferCount < m_scom.InBufferSize)
+                    if (m_scom.PortOpen && m_scom.OutBufferCount < m_scom.OutBufferSize)
                         return true;
                     return false;
                 }
