@@ -71,7 +71,7 @@ Public Class cMCLSummary_XML
                 m_OutputXmlWriter.WriteAttributeString("class", ClassVal)
                 m_OutputXmlWriter.WriteAttributeString("type", "IP")
                 m_OutputXmlWriter.WriteStartElement("IP")
-                m_OutputXmlWriter.WriteElementString("IPAddress", MCLData.CommunicationsConfig.Addresses.IPAddress)
+                m_OutputXmlWriter.WriteElementString("IPAddress", SNTPServer.IPAddress)
                 m_OutputXmlWriter.WriteEndElement() 'IP
                 m_OutputXmlWriter.WriteEndElement() 'SNTPServer
                 ClassVal += 1
@@ -322,7 +322,7 @@ Public Class cMCLSummary_XML
                 m_OutputXmlWriter.WriteAttributeString("class", ClassVal)
                 m_OutputXmlWriter.WriteAttributeString("type", "IP")
                 m_OutputXmlWriter.WriteStartElement("IP")
-                m_OutputXmlWriter.WriteElementString("IPAddress", MCLData.CommunicationsConfig.Addresses.IPAddress)
+                m_OutputXmlWriter.WriteElementString("IPAddress", SNTPServer.IPAddress)
                 m_OutputXmlWriter.WriteEndElement() 'IP
                 m_OutputXmlWriter.WriteEndElement() 'SNTPServer
                 ClassVal += 1

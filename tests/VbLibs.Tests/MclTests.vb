@@ -54,4 +54,18 @@ Public Class MclTests
         Assert.True(codec.DecodeMCLFromMCB(mcb, decoded, New SCLLib.cIEDIdentification()), codec.ErrorMessage)
         Assert.Equal(200, CInt(decoded.Configurable_DA.Definitions.Single(Function(d) d.Name = "Mod.stVal").Value))
     End Sub
+
+    <Fact>
+    Public Sub SummaryWritesEachSntpServersOwnAddress()
+        Dim icd As String = m_Files.Write("p443.icd", TestFolder.ICD)
+        Dim ied As SCLLib.cIEDIdentification = New SCLLib.cSCL(icd).GenerateIEDSummary()(0)
+        Dim model As cMCLData = New cMCL(icd).GenerateMCLFromSCL(ied)
+        model.SNTPConfig.SNTPServers = {New cSNTPServer With {.IPAddress = "10.0.0.5"}}
+
+        Dim summary As String = m_Files.Write("summary.xml", "")
+        Call New cMCLSummary_XML().Execute(ied, model, summary)
+
+        Dim address = System.Xml.Linq.XDocument.Load(summary).Descendants("SNTPServer").Single().Element("IP").Element("IPAddress")
+        Assert.Equal("10.0.0.5", address.Value)
+    End Sub
 End Class
