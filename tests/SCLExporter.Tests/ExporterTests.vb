@@ -1,6 +1,7 @@
 Imports System.IO
 Imports System.Xml
 Imports MCLLib
+Imports SCL_Exporter.SCL_Exporter.SCL_Processor1_7
 Imports Xunit
 
 ''' <summary>
@@ -185,5 +186,23 @@ Public Class ExporterTests
 
         Dim doc As XmlDocument = Read_scl(scl)
         Assert.Equal("FEEDER1", doc.SelectSingleNode("/s:SCL/s:IED/@name", Ns(doc)).Value)
+    End Sub
+
+    ''' <summary>
+    ''' Renaming the IED swaps only the leading old name of a reference, and in an association only
+    ''' that very name.
+    ''' </summary>
+    <Fact>
+    Public Sub RenamingTheIedLeavesOtherNamesAlone()
+        Dim server As New tServer With {
+            .Associations = {New tAssociation With {.IEDName = "IED10"}},
+            .LogicalDevices = {New tLDevice With {.Instance = "IED1_LD_IED1", .LN0 = New LN0()}}}
+        Dim ied As New tIED With {.Name = "IED1",
+            .AccessPoints = {New tAccessPoint With {.Items = {server}}}}
+
+        IED_Helper.Rename_device(ied, "FEEDER1")
+
+        Assert.Equal("FEEDER1_LD_IED1", server.LogicalDevices(0).Instance)
+        Assert.Equal("IED10", server.Associations(0).IEDName)
     End Sub
 End Class

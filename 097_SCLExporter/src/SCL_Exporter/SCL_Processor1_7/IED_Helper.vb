@@ -65,7 +65,9 @@ Public Class IED_Helper
                                                   ByVal New_name As String)
         If pAssoc Is Nothing Then Exit Sub
         For Each Assoc In pAssoc
-            Check_and_replace(Assoc.IEDName, Old_name, New_name)
+            ' IEDName holds a whole device name, so only that very name is renamed; "IED10" stays
+            ' when "IED1" is renamed.
+            If Assoc.IEDName = Old_name Then Assoc.IEDName = New_name
         Next
     End Sub
 
@@ -110,13 +112,13 @@ Public Class IED_Helper
     End Sub
 
     ''' <summary>
-    ''' Item changes only when it starts with Starts_with_str, but Replace then swaps every
-    ''' occurrence, not just the prefix. Renaming "IED1" to "X" turns "IED1_LD_IED1" into "X_LD_X".
-    ''' It also turns "IED10" into "X0", because the prefix test does not stop at a name boundary.
+    ''' Item changes only when it starts with Starts_with_str, and only that prefix is swapped.
+    ''' Renaming "IED1" to "X" turns "IED1_LD_IED1" into "X_LD_IED1". It also turns "IED10" into
+    ''' "X0", because the prefix test does not stop at a name boundary.
     ''' Item must not be Nothing.
     ''' </summary>
     Private Shared Sub Check_and_replace(ByRef Item As String, ByVal Starts_with_str As String, ByVal Replacement_str As String)
-        If Item.StartsWith(Starts_with_str) Then Item = Item.Replace(Starts_with_str, Replacement_str)
+        If Item.StartsWith(Starts_with_str) Then Item = Replacement_str & Item.Substring(Starts_with_str.Length)
     End Sub
 #End Region
 
