@@ -190,7 +190,8 @@ Public Class frmWizard1_Input
     End Property
     Public ReadOnly Property SCLFileWithClientLNs As String
         Get
-            Return CStr(lblSclFile.Tag)
+            ' The file counts only while the client LNs are to be exported.
+            Return If(ExportClientLNsCheckBox.Checked, CStr(lblSclFile.Tag), String.Empty)
         End Get
     End Property
     Public ReadOnly Property IedName As String
@@ -302,8 +303,8 @@ Public Class frmWizard1_Input
     End Sub
 
     ''' <summary>
-    ''' Unchecking only hides the controls; lblSclFile.Tag keeps any chosen path, and Next still
-    ''' checks it.
+    ''' Unchecking only hides the controls; lblSclFile.Tag keeps any chosen path for a later
+    ''' checking, but SCLFileWithClientLNs gives no file while unchecked.
     ''' </summary>
     Private Sub ExportClientLNsCheckBox_CheckedChanged(sender As Object, e As EventArgs) Handles ExportClientLNsCheckBox.CheckedChanged
         lblIedNameDesc.Visible = ExportClientLNsCheckBox.Checked

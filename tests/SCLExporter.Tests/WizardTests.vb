@@ -113,4 +113,26 @@ Public Class WizardTests
             Assert.True(Next_button(page2).Enabled)
         End Using
     End Sub
+
+    ''' <summary>
+    ''' With the client-LN export unchecked, the file chosen before is neither checked by Next nor
+    ''' handed on.
+    ''' </summary>
+    <Fact>
+    Public Sub UncheckingTheClientLnExportDropsItsFile()
+        Dim clients As String = Write("station.scd",
+"<?xml version=""1.0"" encoding=""utf-8""?>
+<SCL xmlns=""http://www.iec.ch/61850/2003/SCL"">
+  <Header id=""Test"" />
+  <IED name=""FEEDER1"" type=""P443"" manufacturer=""Zallanex"" />
+</SCL>")
+
+        Using page1 As New frmWizard1_Input(Write("feeder1.mcl", ""), Write("p443.icd", ""), clients, String.Empty)
+            DirectCast(page1.Controls.Find("ExportClientLNsCheckBox", True).Single(), CheckBox).Checked = False
+            Show_and_press_next(page1)
+            Assert.Empty(m_Shown)
+            Assert.False(page1.Cancelled)
+            Assert.Equal(String.Empty, page1.SCLFileWithClientLNs)
+        End Using
+    End Sub
 End Class
