@@ -6,6 +6,7 @@ using Studio.Data.Library;
 using Studio.Data.Model;
 using Studio.Data.Model.Configuration;
 using Studio.Infrastructure;
+using Studio.View.Module.General.TLV;
 using Studio.View.Module.IEC103.Workers.S30;
 using WinFormsUI.Docking;
 using Xunit;
@@ -296,6 +297,32 @@ namespace SystemsModule.Tests
                     }
                     Assert.Equal(state, ReadStations(folder)[5].State);
                 }
+            }
+        }
+
+        /// <summary>
+        /// The explorer's tree sorter: a station folder and a file of one relay folder come out
+        /// folder first whichever is listed first.
+        /// </summary>
+        [Fact]
+        public void TreeSorter_FolderAndFile_SortAlikeInEitherOrder()
+        {
+            using (SystemFixture system = new SystemFixture())
+            {
+                DataFile file = SystemFixture.AddSettingsFile(system.AddIec103Device(system.AddBay("North", "110kV", "Feeder 1"), "Relay A"), "Feeder A.k3v");
+                DataFileFolder station = new DataFileFolder(-1, (int)FileFolderEnum.Station, "S05", "S05", string.Empty, "*.*", file.Parent);
+                SystemFixture.Container.Insert(station, file.Parent);
+                TLVModel model = new TLVModel(system.General.NodeHelpers);
+                model.Insert(system.Storage);
+                // The station folder's node as its node helper makes it from its proxy.
+                TLVElement[] nodes = { new Studio.View.Module.IEC103.TLV.Elements.IEC103S30StationFolderTLVElement(new Studio.Data.Driver.Iec103.Iec103S30StationFolderProxy(station)), model.FindNodeInFlatList(file) };
+                TLVElement[] reversed = Enumerable.Reverse(nodes).ToArray();
+
+                Array.Sort(nodes, new TLVElementSorter());
+                Array.Sort(reversed, new TLVElementSorter());
+
+                Assert.Equal(new IElement[] { station, file }, nodes.Select(n => n.Data.Data));
+                Assert.Equal(new IElement[] { station, file }, reversed.Select(n => n.Data.Data));
             }
         }
     }

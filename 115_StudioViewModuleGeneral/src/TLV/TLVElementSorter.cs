@@ -27,8 +27,9 @@ namespace Studio.View.Module.General.TLV
             {
                 return TLVElementSorter.CompareDevices(x, y);
             }
-            // We need to sort the FileFolders by its name property.
-            else if (x is FileFolderTLVElement || x is ConnectionsFolderTLVElement)
+            // We need to sort the FileFolders by its name property. A folder on either side goes to
+            // CompareFolders, so both argument orders agree.
+            else if (x is FileFolderTLVElement || x is ConnectionsFolderTLVElement || y is FileFolderTLVElement || y is ConnectionsFolderTLVElement)
             {
                 return TLVElementSorter.CompareFolders(x, y);
             }
