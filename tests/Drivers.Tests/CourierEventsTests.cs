@@ -63,6 +63,22 @@ namespace Drivers.Tests
         }
 
         [Fact]
+        public void TextsWithSemicolonsComeBackFromCsvWhole()
+        {
+            ACourierEventFile file = MakeEvents();
+            ACourierEvent written = file.EventsCollection.Cast<ACourierEvent>().First();
+            written.HeaderText = "Trip; stage 2";
+            written.Details = "I>1; I>2";
+            Assert.True(new ACourierEvents2CSV(file) { FilePath = mDir, FileName = "events.csv" }.Export());
+
+            ACourierEventFile read = new ACourierEventFile();
+            Assert.True(new ACourierEvents2CSV(read) { FilePath = mDir, FileName = "events.csv" }.Import());
+            ACourierEvent first = read.EventsCollection.Cast<ACourierEvent>().First();
+            Assert.Equal(new object[] { "Trip; stage 2", "Feeder 7", "P141", 11, "Alarm", "I>1; I>2" },
+                new object[] { first.HeaderText, first.PlantReference, first.Model, first.Column, first.Type, first.Details });
+        }
+
+        [Fact]
         public void EventsGoToXml()
         {
             ACourierEvents2XML xml = new ACourierEvents2XML(MakeEvents()) { FilePath = mDir, FileName = "events.xml" };

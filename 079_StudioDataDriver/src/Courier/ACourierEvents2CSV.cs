@@ -5,6 +5,7 @@ using System.Diagnostics;
 using Studio.Data.Driver.File;
 using System.Collections;
 using System.Runtime.InteropServices;
+using System.Text;
 
 
 namespace Studio.Data.Driver.Courier
@@ -71,15 +72,15 @@ namespace Studio.Data.Driver.Courier
 					ACourierEvent courierEvent = (ACourierEvent)enumerator.Current;
 					try
 					{
-						// Field order must match the indexes in Import. Fields are not escaped, so
-						// a ';' inside any text field shifts all later columns when read back.
-						mStreamWriter.Write(courierEvent.TimeStamp);
+						// Field order must match the indexes in Import. A text field holding ';' is
+						// quoted, so it is read back as one field.
+						mStreamWriter.Write(Quote(courierEvent.TimeStamp));
 						mStreamWriter.Write(";");
-						mStreamWriter.Write(courierEvent.HeaderText);
+						mStreamWriter.Write(Quote(courierEvent.HeaderText));
 						mStreamWriter.Write(";");
-						mStreamWriter.Write(courierEvent.PlantReference);
+						mStreamWriter.Write(Quote(courierEvent.PlantReference));
 						mStreamWriter.Write(";");
-						mStreamWriter.Write(courierEvent.Model);
+						mStreamWriter.Write(Quote(courierEvent.Model));
 						mStreamWriter.Write(";");
 						mStreamWriter.Write(courierEvent.Address.ToString());
 						mStreamWriter.Write(";");
@@ -91,12 +92,12 @@ namespace Studio.Data.Driver.Courier
 						mStreamWriter.Write(";");
 						mStreamWriter.Write(courierEvent.ExtensionType.ToString());
 						mStreamWriter.Write(";");
-						mStreamWriter.Write(courierEvent.Type);
+						mStreamWriter.Write(Quote(courierEvent.Type));
 						mStreamWriter.Write(";");
 						// Newlines become '#' to keep one event per line; a literal '#' in details
 						// becomes a newline on import. A null Details throws here and stops the
 						// export with false.
-						mStreamWriter.Write(courierEvent.Details.Replace('\n', '#'));
+						mStreamWriter.Write(Quote(courierEvent.Details.Replace('\n', '#')));
 						mStreamWriter.Write("\n");
 					} 
 					catch(Exception ex) 
@@ -155,7 +156,7 @@ namespace Studio.Data.Driver.Courier
 					}
 					else
 					{
-						line_arr = line.Split (new char[]{';'});
+						line_arr = SplitLine(line);
 					}
 					//--------------------------------------------------------------
 					// fill member data 
@@ -207,6 +208,53 @@ namespace Studio.Data.Driver.Courier
 			}
 
 			return defaultValue;
+		}
+
+		/// <summary>
+		/// A text holding ';', or starting with '"', is written in quotes with its quotes doubled;
+		/// any other text is written as it is.
+		/// </summary>
+		private static string Quote(string text)
+		{
+			if ((null == text) || ((text.IndexOf(';') < 0) && !text.StartsWith("\"")))
+			{
+				return text;
+			}
+			return "\"" + text.Replace("\"", "\"\"") + "\"";
+		}
+
+		/// <summary>
+		/// Splits a line at each ';' outside quotes; a field starting with '"' runs to its closing
+		/// quote, and a doubled quote inside it stands for one.
+		/// </summary>
+		private static string[] SplitLine(string line)
+		{
+			List<string> fields = new List<string>();
+			StringBuilder field = new StringBuilder();
+			bool quoted = false;
+			for (int i = 0; i < line.Length; i++)
+			{
+				if (quoted && (line[i] == '"') && (i + 1 < line.Length) && (line[i + 1] == '"'))
+				{
+					field.Append('"');
+					i++;
+				}
+				else if ((line[i] == '"') && (quoted || (field.Length == 0)))
+				{
+					quoted = !quoted;
+				}
+				else if ((line[i] == ';') && !quoted)
+				{
+					fields.Add(field.ToString());
+					field.Length = 0;
+				}
+				else
+				{
+					field.Append(line[i]);
+				}
+			}
+			fields.Add(field.ToString());
+			return fields.ToArray();
 		}
 		#endregion
 	}
