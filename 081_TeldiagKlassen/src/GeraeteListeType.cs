@@ -26,4 +26,12 @@ public class GeraeteListeType
 	public string BauzustandName;
 	public string BinDatenmodellName;
 	public string Dateipfad;
+
+	/// <summary>
+	/// A selected device is a copy, so filling its names leaves the list entry as it was.
+	/// </summary>
+	public GeraeteListeType Kopie()
+	{
+		return (GeraeteListeType)MemberwiseClone();
+	}
 }

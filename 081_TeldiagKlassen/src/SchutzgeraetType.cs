@@ -5,7 +5,7 @@ using System.Runtime.InteropServices;
 
 /// <summary>
 /// Holds the device-type list and the currently selected device; each Suche method replaces
-/// Schutzgeraet with the matching list entry.
+/// Schutzgeraet with a copy of the matching list entry.
 /// </summary>
 public partial class SchutzgeraetType : IDisposable
 {
@@ -216,7 +216,7 @@ public partial class SchutzgeraetType : IDisposable
 		{
 			if (GeraeteListe[index].Name.CompareTo(Schutzgeraet.Name) == 0)
 			{
-				Schutzgeraet = GeraeteListe[index];
+				Schutzgeraet = GeraeteListe[index].Kopie();
 				return 0;
 			}
 			index++;
@@ -231,7 +231,7 @@ public partial class SchutzgeraetType : IDisposable
 		{
 			if (GeraeteListe[index].Kennung.CompareTo(Schutzgeraet.Kennung) == 0)
 			{
-				Schutzgeraet = GeraeteListe[index];
+				Schutzgeraet = GeraeteListe[index].Kopie();
 				return 0;
 			}
 			index++;
@@ -310,7 +310,7 @@ public partial class SchutzgeraetType : IDisposable
 				}
 				if (flag)
 				{
-					Schutzgeraet = GeraeteListe[index];
+					Schutzgeraet = GeraeteListe[index].Kopie();
 					return 0;
 				}
 			}

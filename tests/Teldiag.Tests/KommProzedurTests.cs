@@ -163,4 +163,33 @@ namespace Teldiag.Tests
             Assert.Equal(data, memory.Skip(40).Take(30).ToArray());
         }
     }
+
+    /// <summary>
+    /// The device-type searches of SchutzgeraetType over a list the test fills.
+    /// </summary>
+    public class SchutzgeraetTests
+    {
+        private class Geraete : SchutzgeraetType
+        {
+            public Geraete(params string[] nameUndKennung)
+            {
+                GeraeteListe = nameUndKennung.Select(g => new GeraeteListeType { Name = g.Split(' ')[0], Kennung = g.Split(' ')[1] }).ToArray();
+                SchutzgeraeteAnzahl = GeraeteListe.Length;
+                Schutzgeraet = new GeraeteListeType();
+            }
+        }
+
+        [Fact]
+        public void ASearchByFileNameLeavesTheDeviceFoundBeforeInTheList()
+        {
+            Geraete geraete = new Geraete("12345 K1", "67890 K2");
+            string pfad = System.IO.Path.GetTempPath();
+
+            Assert.Equal(0, geraete.SucheMitDateiname(System.IO.Path.Combine(pfad, "P67890XX.123")));
+            Assert.Equal(0, geraete.SucheMitDateiname(System.IO.Path.Combine(pfad, "P12345XX.123")));
+            Assert.Equal(0, geraete.SucheMitDateiname(System.IO.Path.Combine(pfad, "P67890XX.123")));
+
+            Assert.Equal("K2", geraete.Kennung());
+        }
+    }
 }
