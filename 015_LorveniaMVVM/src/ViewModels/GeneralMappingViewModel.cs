@@ -486,8 +486,6 @@ namespace Lorvenia.MVVM.ViewModels
             }
 
             _xmlService.Save(toSave, tempFile);
-            IsModified = false;
-            CurrentPath = filepath;
 
             List<ZipServiceFilename> paths = new List<ZipServiceFilename>
             {
@@ -529,6 +527,8 @@ namespace Lorvenia.MVVM.ViewModels
                 Output = filepath,
                 PathsInclude = paths
             });
+            IsModified = false;
+            CurrentPath = filepath;
 
             File.Delete(tempFile);
 
