@@ -169,11 +169,12 @@ namespace Lorvenia.MVVM.ViewModels
 
         /// <summary>
         /// OK does nothing while no usable parameter is selected. This includes a disabled one,
-        /// because IsParameterSelected reports its Enabled flag.
+        /// because IsParameterSelected reports its Enabled flag, and one with no property
+        /// selected, whose name ReturnValue reads.
         /// </summary>
         private void OkCommandHandler(IClosable obj)
         {
-            if (IsParameterSelected)
+            if (IsParameterSelected && (IsAdvancedConditionSelected || SettingSelectedProperty != null))
             {
                 Canceled = false;
                 base.Close(obj);
