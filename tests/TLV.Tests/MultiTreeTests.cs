@@ -41,4 +41,26 @@ namespace TLV.Tests
             Assert.Empty(tree.SelectedNodes);
         }
     }
+
+    public class WatermarkTextboxTests
+    {
+        [Fact]
+        public void TextSetFromCodeLeavesTheFocusWhereItIs()
+        {
+            using (Form form = new Form())
+            {
+                var other = new TextBox();
+                var box = new gWatermarkTextBox.WatermarkTextbox { Watermark = "Filter", Top = 30 };
+                form.Controls.Add(other);
+                form.Controls.Add(box);
+                form.Show();
+                other.Focus();
+
+                box.Text = "IED1";
+
+                Assert.True(other.Focused);
+                Assert.Empty(box.Controls);
+            }
+        }
+    }
 }

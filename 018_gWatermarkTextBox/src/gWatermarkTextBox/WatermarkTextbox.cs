@@ -138,9 +138,12 @@ namespace gWatermarkTextBox
             if (this.m_Clear_watermark_on_focus)
             {
                 Label clickedLabel = (Label)sender;
-                // Removing the label also calls Focus, which raises OnGotFocus; that finds no
-                // child left, so nothing is removed twice.
+                // The label is removed before Focus raises OnGotFocus; that finds no child left,
+                // so nothing is removed twice.
                 this.Remove_watermark(ref clickedLabel);
+
+                // Give underlying textbox focus
+                this.Focus();
             }
             else
             {
@@ -205,9 +208,6 @@ namespace gWatermarkTextBox
 
             // Remove from textbox control list
             this.Controls.Remove(Watermark);
-
-            // Give underlying textbox focus
-            this.Focus();
         }
 
         /// <summary>
