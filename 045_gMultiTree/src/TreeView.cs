@@ -172,11 +172,12 @@ namespace gMultiTree
 				{
 					// A node reached here with Ctrl held and not yet in the list is added unless a
 					// handler cancels; if it is already in the list, the click acts as a toggle
-					// and removes it.
+					// and removes it. With other nodes selected, OnBeforeSelect has offered it to
+					// the handlers already.
 					if (!(m_SelectedNodes.Contains(e.Node)))
 					{
 						Multiselect_node_EventArgs After_node = new Multiselect_node_EventArgs(e.Node);
-						if ((Multiselect_Node_addedEvent != null))
+						if ((Multiselect_Node_addedEvent != null) && (m_SelectedNodes.Count == 0))
 						{
 							
 							Multiselect_Node_addedEvent((this), ref After_node);

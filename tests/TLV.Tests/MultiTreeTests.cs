@@ -1,6 +1,7 @@
 using System.Collections;
 using System.Drawing;
 using System.Linq;
+using System.Reflection;
 using System.Windows.Forms;
 using Xunit;
 using MultiTree = gMultiTree.gMultiTree.TreeView;
@@ -12,6 +13,15 @@ namespace TLV.Tests
         private class Tree : MultiTree
         {
             public void PressCtrlA() => OnKeyUp(new KeyEventArgs(Keys.Control | Keys.A));
+
+            /// <summary>Selects the node with Ctrl held, as Mono's X11 keyboard records the key for ModifierKeys.</summary>
+            public void CtrlSelect(TreeNode node)
+            {
+                object keyboard = typeof(Control).Assembly.GetType("System.Windows.Forms.XplatUIX11").GetField("Keyboard", BindingFlags.NonPublic | BindingFlags.Static).GetValue(null);
+                byte[] keys = (byte[])keyboard.GetType().GetField("key_state_table", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(keyboard);
+                keys[(int)Keys.ControlKey] = 0x80;
+                try { SelectedNode = node; } finally { keys[(int)Keys.ControlKey] = 0; }
+            }
         }
 
         [Fact]
@@ -25,6 +35,22 @@ namespace TLV.Tests
             tree.PressCtrlA();
 
             Assert.Equal(new[] { "IED1" }, tree.SelectedNodes.Cast<TreeNode>().Select(n => n.Text));
+        }
+
+        [Fact]
+        public void CtrlClickOffersTheNodeToTheHandlersOnce()
+        {
+            var tree = new Tree { MultiSelectMode = MultiTree.MultiSelectionMode.With_FontHighlighting };
+            tree.CreateControl();
+            TreeNode bay = tree.Nodes.Add("Bay 1"), ied = tree.Nodes.Add("IED1");
+            tree.SelectedNode = bay;
+            int offers = 0;
+            tree.Multiselect_Node_added += (object s, ref MultiTree.Multiselect_node_EventArgs e) => offers++;
+
+            tree.CtrlSelect(ied);
+
+            Assert.Equal(1, offers);
+            Assert.Equal(new[] { bay, ied }, tree.SelectedNodes.Cast<TreeNode>());
         }
 
         [Fact]
