@@ -1,6 +1,7 @@
 ''' <summary>
 ''' Every field starts as Nothing rather than empty, so callers must check for Nothing before use.
 ''' </summary>
+<Serializable>
 Public Class cIEDName
     Public ApRef As String = Nothing
     Public LdInst As String = Nothing

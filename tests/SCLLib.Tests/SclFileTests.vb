@@ -111,6 +111,16 @@ Public Class SclFileTests
     End Sub
 
     <Fact>
+    Public Sub GooseControlBlockWithIedNameCopiesByBinarySerialization()
+        Dim goose As New cGooseControlBlock With {.Name = "GCB1", .IEDName = New cIEDName With {.Value = "IED2"}}
+        Dim stream As New MemoryStream()
+        Dim formatter As New Runtime.Serialization.Formatters.Binary.BinaryFormatter()
+        formatter.Serialize(stream, goose)
+        stream.Seek(0, SeekOrigin.Begin)
+        Assert.Equal("IED2", DirectCast(formatter.Deserialize(stream), cGooseControlBlock).IEDName.Value)
+    End Sub
+
+    <Fact>
     Public Sub SchemaBankGivesItsLatestSchema()
         ' A bank with two versions named as the program names them: the newest by number is the one extracted.
         Dim bankFile As String = Path.Combine(m_Folder & cSchema.SCHEMAS_PATH, cSchema.SCL_SCHEMA_BANK_FILE_ED2)
