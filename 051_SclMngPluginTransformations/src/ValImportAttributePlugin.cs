@@ -56,9 +56,9 @@ namespace SclMng.Plugin.Transformations
             {
                 SclRoot root = ied.GetSCL().GetRoot();
                 // Only Private elements of type "FennoZa-ConfigurableAttributes" are read, from
-                // anywhere in the SCL document. Each one's text is a comma-separated list of
+                // anywhere in the given IED. Each one's text is a comma-separated list of
                 // dotted paths below the element that holds the Private.
-                var privates = (from el in ied.GetSCL().GetXElement().Descendants(SclDef.ns_scl + SclDef.SCL_E_Private)
+                var privates = (from el in ied.GetXElement().Descendants(SclDef.ns_scl + SclDef.SCL_E_Private)
                                 where (string)el.Attribute("type") == "FennoZa-ConfigurableAttributes"
                                 select el
                                );
@@ -84,8 +84,8 @@ namespace SclMng.Plugin.Transformations
                             // under the DOI.
                             var sdiList = valList.GetRange(1, valList.Count - 2);
                             // DOIs are looked up among the Private's siblings, so the Private must
-                            // sit inside the LN that owns them. When no DOI matches, the entry is
-                            // skipped.
+                            // sit inside the LN that owns them. When no DOI, or no DAI, matches,
+                            // the entry is skipped.
                             var el1 = priv.Parent.Elements(SclDef.ns_scl + "DOI").Where(el => (string)el.Attribute("name") == doi);
                             if (el1.Count() > 0)
                             {
@@ -101,10 +101,12 @@ namespace SclMng.Plugin.Transformations
                                 }
                                 el1 = found.Elements(SclDef.ns_scl + "DAI").Where(el => (string)el.Attribute("name") == dai);
                                 if (el1.Count() > 0)
+                                {
                                     found = el1.First();
-                                // Each call takes a new change-set number, so every listed value
-                                // is recorded as its own change.
-                                found.AAddOrChange(root.GetSclChangeSetValue(), root.IncSclChangeSetNo(), "valImport", "true");
+                                    // Each call takes a new change-set number, so every listed value
+                                    // is recorded as its own change.
+                                    found.AAddOrChange(root.GetSclChangeSetValue(), root.IncSclChangeSetNo(), "valImport", "true");
+                                }
                             }
                         }
                     }

@@ -89,6 +89,46 @@ namespace SclMng.Tests
             Assert.Equal("0.0.0.0", (string)address.Elements(Scl + "P").Single(p => (string)p.Attribute("type") == "IP-GATEWAY"));
         }
 
+        /// <summary><see cref="SclFiles.Ied"/> made by another maker (so Px34xDAIvalImport takes it), its GGIO listing the given configurable attributes.</summary>
+        private static string ConfigurableIed(string list)
+        {
+            return SclFiles.Ied.Replace(@"manufacturer=""Zallanex""", @"manufacturer=""Other""").Replace(@"<LN lnClass=""GGIO"" inst=""1"" lnType=""GGIO_T"" prefix="""" />",
+                @"<LN lnClass=""GGIO"" inst=""1"" lnType=""GGIO_T"" prefix=""""><Private type=""FennoZa-ConfigurableAttributes"">" + list + @"</Private><DOI name=""Ind1""><DAI name=""stVal"" /></DOI></LN>");
+        }
+
+        [Fact]
+        public void TrValImportMarksTheDaisOfTheIedItAppliesToOnly()
+        {
+            // IED1 (Zallanex P443, range Px4x) is left out by Px34xDAIvalImport, IED2 is taken; both list Ind1.stVal.
+            string scl = ConfigurableIed("Ind1.stVal");
+            int start = scl.IndexOf("  <IED ");
+            string ied2 = scl.Substring(start, scl.IndexOf("  <DataTypeTemplates>") - start);
+            string ied1 = ied2.Replace(@"name=""IED1"" type=""P443"" manufacturer=""Other""", @"name=""IED1"" type=""P443"" manufacturer=""Zallanex""");
+            string input = SclFiles.Write(folder, "station.scd", scl.Replace(ied2, ied1 + ied2.Replace(@"name=""IED1""", @"name=""IED2""")));
+            string outputFolder = Path.Combine(folder, "out");
+            Directory.CreateDirectory(outputFolder);
+
+            Assert.Equal(0, Run(out _, "tr", input, "-T", "Px34xDAIvalImport", "-o", outputFolder, "-r", folder, "-p", PluginsFolder));
+
+            XDocument result = XDocument.Load(Path.Combine(outputFolder, "station.scd"));
+            Assert.Equal(new[] { null, "true" }, result.Descendants(Scl + "DAI").Select(dai => (string)dai.Attribute("valImport")));
+        }
+
+        [Fact]
+        public void TrValImportLeavesTheDoiAloneWhenAListedDaiIsMissing()
+        {
+            // Ind1 holds no DAI q.
+            string input = SclFiles.Write(folder, "ied1.cid", ConfigurableIed("Ind1.stVal,Ind1.q"));
+            string outputFolder = Path.Combine(folder, "out");
+            Directory.CreateDirectory(outputFolder);
+
+            Assert.Equal(0, Run(out _, "tr", input, "-T", "Px34xDAIvalImport", "-o", outputFolder, "-r", folder, "-p", PluginsFolder));
+
+            XElement doi = XDocument.Load(Path.Combine(outputFolder, "ied1.cid")).Descendants(Scl + "DOI").Single();
+            Assert.Null(doi.Attribute("valImport"));
+            Assert.Equal("true", (string)doi.Element(Scl + "DAI").Attribute("valImport"));
+        }
+
         [Fact]
         public void TrLeavesAnEdition1IedWithoutMclVersionAlone()
         {
