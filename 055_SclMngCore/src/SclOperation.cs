@@ -105,7 +105,7 @@ namespace SclMng.Core
                     {
                         key = String.Format("{0}={1}", SclDef.SCL_A_type, sibling.Attributes(SclDef.SCL_A_type).First().Value);
                     }
-                    else if (sibling.Attributes(SclDef.SCL_A_apName).Count() > 0)
+                    else if ((sibling.Attributes(SclDef.SCL_A_apName).Count() > 0) && (sibling.Attributes(SclDef.SCL_A_iedName).Count() == 0))
                     {
                         key = String.Format("{0}={1}", SclDef.SCL_A_apName, sibling.Attributes(SclDef.SCL_A_apName).First().Value);
                     }

@@ -1,3 +1,5 @@
+using System.Linq;
+using System.Xml.Linq;
 using SclMng.Core;
 using Xunit;
 
@@ -16,6 +18,17 @@ namespace SclMng.Tests
             Assert.True(ed1 <= ed2);
             Assert.False(ed2 <= ed1);
             Assert.True(ed1 >= SclSchemaVersion.Build("2003"));
+        }
+    }
+
+    public class SclOperationTests
+    {
+        [Fact]
+        public void SiblingsSharingApNameAreTellApartByIedName()
+        {
+            XElement subNetwork = XElement.Parse(@"<SubNetwork name=""NET1""><ConnectedAP iedName=""IED1"" apName=""AP1"" /><ConnectedAP iedName=""IED2"" apName=""AP1"" /></SubNetwork>");
+
+            Assert.Equal("/SubNetwork/ConnectedAP[iedName=IED2&&apName=AP1]", subNetwork.Elements().Last().GetAbsoluteXPath());
         }
     }
 }
