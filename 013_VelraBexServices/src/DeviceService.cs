@@ -87,6 +87,7 @@ namespace VelraBex.Services
                 {
                     taskHandler.AddMessage(string.Format(Resources.message_CannotCopyReadOnlyView,
                         destinationVepsetGroup.VS_Parameter.TranslatedDescription), Priority.Error);
+                    return CopyTaskStatus.Error;
                 }
 
                 Dictionary<int, HashSet<int>> matrixIndices = null;

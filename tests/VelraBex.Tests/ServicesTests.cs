@@ -150,6 +150,21 @@ namespace VelraBex.Tests
         }
 
         [Fact]
+        public void CopyToReadOnlyViewIsAnErrorAndKeepsItsValues()
+        {
+            var source = Relay("A", "1.20", "Off");
+            var destination = Relay("B", "1.50", "On");
+            destination.FindDBItem("IPickUp").Parameter.IsReadOnly = true;
+            destination.FindDBItem("Mode").Parameter.IsReadOnly = true;
+
+            var status = IoC.Resolve<IDeviceService>().CopyToAnotherView(source, destination, source.FindPGroup("VS_Protection"),
+                new SingleTaskHandler(destination.Device, false), new MessageLogger(), CopyOperationType.Defineval);
+
+            Assert.Equal(CopyTaskStatus.Error, status);
+            Assert.Equal("1.50", destination.FindDBItem("IPickUp").GetUserValue(0));
+        }
+
+        [Fact]
         public void ConvertKeepsValuesTheTargetCannotTake()
         {
             var source = TestSetup.Configuration("A", "VS_Protection",
