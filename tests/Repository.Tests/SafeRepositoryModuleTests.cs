@@ -2,10 +2,16 @@ using System;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
+using System.Net;
+using System.Threading.Tasks;
 using System.Windows.Forms;
+using Framework.SR.Services.WebAPI.SafeRepositoryConfiguration;
 using GeneralModule.Tests;
 using Melrovex.Globalization;
+using RestSharp;
 using SafeRepository.Server;
+using SR.Client.Contracts.Utils;
+using SR.ClientAPI.Services;
 using Studio.Data.Facade.FilesManagement;
 using Studio.Data.Facade.SafeRepository;
 using Studio.Data.Library;
@@ -118,6 +124,28 @@ namespace Repository.Tests
                 Assert.Equal(new[] { "west.evt" }, relay.Listed);
                 Assert.Equal("west.evt content", File.ReadAllText(Path.Combine(FileUtilities.GetFullPath(relay.Events), "west.evt")));
             }
+        }
+
+        [Fact]
+        public void CommunityCreate_SendsTheWholeNameOfTheCommunity()
+        {
+            // The client is made as the program makes it, on the address the configuration names.
+            string url = SafeRepositoryConfiguration.Configuration.SafeRepositoryWebApiUrl;
+            string received = null;
+            using (HttpListener listener = new HttpListener())
+            {
+                listener.Prefixes.Add("http://127.0.0.1:" + Port + "/");
+                listener.Start();
+                Task answered = listener.GetContextAsync().ContinueWith(t =>
+                {
+                    received = t.Result.Request.QueryString["name"];
+                    t.Result.Response.Close();
+                });
+                new CommunityClient(new SafeRepositoryRestClient(url, () => new Parameter[0], null)).Create("R&D #2 + tests");
+                Assert.True(answered.Wait(5000));
+            }
+
+            Assert.Equal("R&D #2 + tests", received);
         }
 
         /// <summary>

@@ -22,9 +22,8 @@ namespace SR.ClientAPI.Services
 
         public CommunityResult Create(string name)
         {
-            // The name goes into the query string as is, so characters such as '&', '#' or '+' in
-            // it change the request.
-            var qry = GetServiceUrl("?name=" + name);
+            // The name is URL-encoded before it is added to the query.
+            var qry = GetServiceUrl("?name=" + WebUtility.UrlEncode(name));
             var response = Client.ExecuteRequest(qry, null, Method.POST);
             return Client.GetResult<CommunityResult>(response);
         }
