@@ -278,8 +278,7 @@ namespace TORVATRA.Configuration
                     // keep the values read from the file.
                     list[i].AuthObject = authObj;
                     // Replace the old data about a given DM Server with new auth parameters
-                    Write(list);
-                    return true;
+                    return Write(list);
                 }
                 else
                 {
@@ -293,52 +292,54 @@ namespace TORVATRA.Configuration
         /// Writes specified sources of DM Server's into a file.
         /// </summary>
         /// <param name="sources">List of DM Server's sources.</param>
-        public static void Write(List<DMsServer> sources)
+        public static bool Write(List<DMsServer> sources)
         {
             // The XML is built in memory first, because the file holds the encrypted form of the
             // whole document rather than XML written incrementally.
             StringWriter buffer = new StringWriter();
-            
-            // Opening the StreamWriter truncates or creates the file before any XML is produced.
-            using (StreamWriter fileStorage = new StreamWriter(Path))
+            StreamWriter fileStorage = null;
+
+            try
             {
-                try
-                {
-                    XmlTextWriter writer = new XmlTextWriter(buffer);
-                    XmlDocument data = new XmlDocument();
-                    writer.WriteStartDocument();
+                XmlTextWriter writer = new XmlTextWriter(buffer);
+                XmlDocument data = new XmlDocument();
+                writer.WriteStartDocument();
 
-                    // Open configuration section
-                    writer.WriteStartElement(XmlConfigNodeType.Sources);
-                    writer.WriteAttributeString(XmlConfigNodeType.Version, FileVersion);
+                // Open configuration section
+                writer.WriteStartElement(XmlConfigNodeType.Sources);
+                writer.WriteAttributeString(XmlConfigNodeType.Version, FileVersion);
 
-                    // Write all data about DM Server's
-                    foreach (DMsServer item in sources)
-                    {
-                        item.WriteToXml(writer);
-                    }
-                                       
-                    writer.WriteEndDocument();
-                    string textPlain = buffer.ToString();
-                    // The entire document is encrypted as one string, and Read decrypts it with
-                    // the same method. Both sides must keep using the same EncryptionMethod or
-                    // existing files become unreadable.
-                    string textEncrypted = Rijndael.Encrypt(textPlain, Rijndael.EncryptionMethod.AESProvider);
-                    fileStorage.Write(textEncrypted);                    
-                }
-                catch (Exception ex)
+                // Write all data about DM Server's
+                foreach (DMsServer item in sources)
                 {
-                    // Errors are only logged at Debug level. The method returns normally and the
-                    // caller is not told that the write failed.
-                    Logger.TORVATRALog.Debug(ex.ToString());
+                    item.WriteToXml(writer);
                 }
-                finally
+                                   
+                writer.WriteEndDocument();
+                string textPlain = buffer.ToString();
+                // The entire document is encrypted as one string, and Read decrypts it with
+                // the same method. Both sides must keep using the same EncryptionMethod or
+                // existing files become unreadable.
+                string textEncrypted = Rijndael.Encrypt(textPlain, Rijndael.EncryptionMethod.AESProvider);
+                // Opening the StreamWriter truncates or creates the file, so it is opened only
+                // once the encrypted text is ready.
+                fileStorage = new StreamWriter(Path);
+                fileStorage.Write(textEncrypted);                    
+                return true;
+            }
+            catch (Exception ex)
+            {
+                // Errors are only logged at Debug level; the caller is told by the result that
+                // the write failed.
+                Logger.TORVATRALog.Debug(ex.ToString());
+                return false;
+            }
+            finally
+            {
+                // Close file stream
+                if (null != fileStorage)
                 {
-                    // Close file stream
-                    if (null != fileStorage)
-                    {
-                        fileStorage.Close();
-                    }
+                    fileStorage.Close();
                 }
             }
         }
