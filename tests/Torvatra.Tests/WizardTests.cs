@@ -50,6 +50,16 @@ namespace Torvatra.Tests
         }
 
         [Fact]
+        public void TheModelReportsTheListingItStartedWithFinished()
+        {
+            // The wizard lists the installed models at its start; the run ends once that listing has ended.
+            RunWizard(wizard => WaitForPage(wizard, "Welcome"));
+
+            Assert.True(TORVATRAModel.Instance().InstallationFinished);
+            Assert.True(TORVATRAModel.Instance().UpdateFinished);
+        }
+
+        [Fact]
         public void IndexesAFolderThroughTheWizard()
         {
             string tree = Path.Combine(mService.Root, Guid.NewGuid().ToString("N"));

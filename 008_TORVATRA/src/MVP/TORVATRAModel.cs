@@ -650,7 +650,7 @@ namespace TORVATRA.MVP
         {
             get
             {
-                return mTORVATRAOperations.IsOperationRunning();
+                return !mTORVATRAOperations.IsOperationRunning();
             }
         }
 
@@ -658,7 +658,7 @@ namespace TORVATRA.MVP
         {
             get
             {
-                return mTORVATRAOperations.IsOperationRunning();
+                return !mTORVATRAOperations.IsOperationRunning();
             }
         }
 
@@ -666,7 +666,7 @@ namespace TORVATRA.MVP
         {
             get
             {
-                return mTORVATRAOperations.IsOperationRunning();
+                return !mTORVATRAOperations.IsOperationRunning();
             }
         }
 
