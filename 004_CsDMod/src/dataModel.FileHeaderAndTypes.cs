@@ -440,7 +440,7 @@ namespace CsDMod
         }
         string fromDev = deviceInfo.Substring(preText,6);
 
-        // The original line is returned unless the integer branch below builds a replacement.
+        // The original line is returned unless a branch below builds a replacement.
         string sRet = deviceInfo;
 
 
@@ -461,8 +461,10 @@ namespace CsDMod
           }
           else
           {
+            // Example: field "V640  " becomes "640.00", the three characters from its first "6"
+            // with ".00", so the field keeps its six characters.
             string changeVal = fromDev.Substring(fromDev.IndexOf("6"), 3);
-            deviceInfo.Replace(changeVal, fromDev + ".00");
+            sRet = deviceInfo.Replace(fromDev, changeVal + ".00");
           }
 
 

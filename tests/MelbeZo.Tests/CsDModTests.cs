@@ -88,5 +88,14 @@ namespace MelbeZo.Tests
             header.clear();
             Assert.Equal("", header.getDeviceInfo());
         }
+
+        [Fact]
+        public void ReadsALetteredVersionFieldAsItsNumberDotZeroZero()
+        {
+            dataModel.TFileHeader header = new dataModel.TFileHeader();
+            header.setDeviceInfo("Daten-Rev:  V640    Klasse:   0001 0002");
+
+            Assert.Equal("Daten-Rev:  640.00  Klasse:   0001 0002", header.getDeviceInfo());
+        }
     }
 }
