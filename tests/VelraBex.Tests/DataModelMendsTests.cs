@@ -7,13 +7,14 @@ using DataModel.G5;
 using DataModel.ISaGRAF.Models;
 using DataModel.iec61850;
 using VelraBex.Infrastructure.Enums;
+using VelraBex.Infrastructure.Services;
 using Xunit;
 
 namespace VelraBex.Tests
 {
     /// <summary>
     /// DataModel (005): the device's connection events, a value binder following its parameter,
-    /// SCL data types, and the logic workbench's solution file.
+    /// SCL data types, and the logic workbench's solution file, PXF archive and configuration.
     /// </summary>
     public class DataModelMendsTests
     {
@@ -88,6 +89,54 @@ namespace VelraBex.Tests
             {
                 Assert.Equal(Path.Combine(folder, "Demo", "Demo"), solution.NestedProjDirectoryPath);
             }
+        }
+
+        private class FailingArchive : IArchiveIsagrafCreator
+        {
+            public bool Compress(string sourcePath, string destinationPath) => false;
+
+            public void Decompress(string sourceFileName, string targetDirectory)
+            {
+            }
+        }
+
+        [Fact]
+        public void PxfIsNotReportedCreatedWhenTheArchiveFails()
+        {
+            TestSetup.RegisterContainer();
+            var folder = TestSetup.TempFolder();
+            var resource = Path.Combine(folder, "Demo", "Demo", "DemoCFG1", "AdvancedLogic");
+            Directory.CreateDirectory(resource);
+            File.WriteAllLines(Path.Combine(folder, "Demo.isasln"), new[]
+            {
+                "Project(\"{307ED3E6-E129-41A2-9BBC-33854E83E5F9}\") = (\"Demo\", \"Demo/Demo.acfproj\", \"{307ED3E6-E129-41A2-9BBC-33854E83E5F9}\")",
+            });
+            File.WriteAllText(Path.Combine(folder, "Demo", "Demo.acfproj"), "<Project />");
+            File.WriteAllText(Path.Combine(folder, "Demo", "Demo", "Summary.xml"), "<Summary />");
+            File.WriteAllText(Path.Combine(folder, "Demo", "Demo", "DemoCFG1", "DemoCFG1_NetworkConf.xtc"), "");
+            foreach (var name in new[] { "AdvancedLogic_Conf.xtc", "AdvancedLogic_SymbolsTarget.xtc", "DwlOrder.txt", "Compile.ics" })
+            {
+                File.WriteAllText(Path.Combine(resource, name), "COMPILED");
+            }
+
+            using (var solution = new ISaGRAFSolution(null, folder))
+            {
+                Assert.NotNull(solution.Config);
+                Assert.False(new PXFCreator(TestSetup.TempFolder(), solution).CreatePXF(new FailingArchive()));
+            }
+        }
+
+        [Fact]
+        public void ConfigurationWithAnUnreadableResourceFileFailsToLoad()
+        {
+            TestSetup.RegisterContainer();
+            var folder = TestSetup.TempFolder();
+            var configuration = Path.Combine(folder, "DemoCFG1.isaxml");
+            File.WriteAllText(configuration, "<Configuration Name=\"DemoCFG1\"><Resource Name=\"AdvancedLogic\" /></Configuration>");
+            Directory.CreateDirectory(Path.Combine(folder, "AdvancedLogic"));
+            File.WriteAllText(Path.Combine(folder, "AdvancedLogic", "AdvancedLogic.isaxml"), "<Resource Name=");
+
+            Assert.Throws<InvalidOperationException>(() => new PxfConfiguration(configuration));
         }
     }
 }

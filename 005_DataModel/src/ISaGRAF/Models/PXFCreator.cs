@@ -188,12 +188,11 @@ namespace DataModel.ISaGRAF.Models
 
                 if (archiveIsagrafCreator.Compress(baseFolderPath, pxfFilePath))
                 {
-                    // The staging folder is removed only after a successful compress; true is
-                    // returned either way.
+                    // The staging folder is removed only after a successful compress, and only
+                    // then is true returned.
                     Directory.Delete(pxfPath, true);
+                    return true;
                 }
-
-                return true;
             }
             catch (Exception ex)
             {

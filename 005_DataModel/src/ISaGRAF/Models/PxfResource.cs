@@ -7,8 +7,8 @@ using System.Xml.Serialization;
 namespace DataModel.ISaGRAF.Models
 {
     /// <summary>
-    /// Parse errors are only logged, leaving ResourceFileContent null; CopyTo then throws on that
-    /// null.
+    /// Read and parse errors are logged and passed on, so no resource is built without its
+    /// content.
     /// </summary>
     public class PxfResource
     {
@@ -78,6 +78,7 @@ namespace DataModel.ISaGRAF.Models
             catch (System.Exception e)
             {
                 EPLogger.Current.Debug(VelraBex.Infrastructure.Enums.LogPrefix.General, "Error occurred when parsing XML file", e);
+                throw;
             }
         }
 
