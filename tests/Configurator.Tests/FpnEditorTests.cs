@@ -155,6 +155,40 @@ namespace Configurator.Tests
         }
 
         [Fact]
+        public void CompatibilitySummaryFailsWhenThePhysicalIedCannotBeRead()
+        {
+            // The physical PTOCs lack their lnType, so its LNs cannot be counted by type.
+            string scd = Path.Combine(mFolder, "station.scd");
+            string icd = Path.Combine(mFolder, "relay.icd");
+            File.WriteAllText(scd, Scl(Ied("VIRT1", "VirtualRelay", "PROT", 1)));
+            File.WriteAllText(icd, Scl(Ied("TEMPLATE", "P14D", "System", 2).Replace(@" lnType=""PTOC_T""", "")));
+
+            string schema = Path.Combine(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Schemas"), "scl.xsd");
+            cFPNEngine engine = new cFPNEngine(icd, scd, schema);
+            string error = string.Empty;
+            Assert.True(engine.SetVirtIED("VIRT1", ref error), error);
+
+            Assert.ThrowsAny<Exception>(() => engine.CompatibilitySummary);
+        }
+
+        [Fact]
+        public void CompareViewFillsWithoutASummaryAskedFirst()
+        {
+            string scd = Path.Combine(mFolder, "station.scd");
+            string icd = Path.Combine(mFolder, "relay.icd");
+            File.WriteAllText(scd, Scl(Ied("VIRT1", "VirtualRelay", "PROT", 1)));
+            File.WriteAllText(icd, Scl(Ied("TEMPLATE", "P14D", "System", 2)));
+
+            string schema = Path.Combine(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Schemas"), "scl.xsd");
+            cFPNEngine engine = new cFPNEngine(icd, scd, schema);
+            string error = string.Empty;
+            Assert.True(engine.SetVirtIED("VIRT1", ref error), error);
+
+            engine.FillComareViewDetails();
+            Assert.Contains(engine.VirtualIedCompareNodes, x => x.Name == "PTOC");
+        }
+
+        [Fact]
         public void UnmappingADoiPutsBackTheVirtualDoiWithoutPrivatesAndKeepsTheVirtualFile()
         {
             // The virtual PTOC1's Op carries a Private of its own and one on its DAI.

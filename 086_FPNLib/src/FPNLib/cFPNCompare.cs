@@ -104,7 +104,8 @@ namespace FPNLib
             }
             catch (Exception)
             {
-                // ignored
+                // A description that fails to load or parse is no summary; the caller reports it.
+                throw;
             }
 
             return compatibilitySummary;

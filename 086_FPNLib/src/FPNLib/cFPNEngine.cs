@@ -1822,7 +1822,7 @@ namespace FPNLib
 
         public void FillComareViewDetails()
         {
-            fpnCompare.FillComareViewDetails();
+            fpnCompare.ReFillCompareViewDetails();
         }
 
         /// <summary>
