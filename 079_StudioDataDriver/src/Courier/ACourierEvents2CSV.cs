@@ -5,7 +5,7 @@ using System.Diagnostics;
 using Studio.Data.Driver.File;
 using System.Collections;
 using System.Runtime.InteropServices;
-using System.Text;
+using Microsoft.VisualBasic.FileIO;
 
 
 namespace Studio.Data.Driver.Courier
@@ -156,7 +156,12 @@ namespace Studio.Data.Driver.Courier
 					}
 					else
 					{
-						line_arr = SplitLine(line);
+						// A field in quotes is read as one field, with its doubled quotes as one.
+						using (TextFieldParser fields = new TextFieldParser(new StringReader(line)) { HasFieldsEnclosedInQuotes = true, TrimWhiteSpace = false })
+						{
+							fields.SetDelimiters(";");
+							line_arr = fields.ReadFields();
+						}
 					}
 					//--------------------------------------------------------------
 					// fill member data 
@@ -221,40 +226,6 @@ namespace Studio.Data.Driver.Courier
 				return text;
 			}
 			return "\"" + text.Replace("\"", "\"\"") + "\"";
-		}
-
-		/// <summary>
-		/// Splits a line at each ';' outside quotes; a field starting with '"' runs to its closing
-		/// quote, and a doubled quote inside it stands for one.
-		/// </summary>
-		private static string[] SplitLine(string line)
-		{
-			List<string> fields = new List<string>();
-			StringBuilder field = new StringBuilder();
-			bool quoted = false;
-			for (int i = 0; i < line.Length; i++)
-			{
-				if (quoted && (line[i] == '"') && (i + 1 < line.Length) && (line[i + 1] == '"'))
-				{
-					field.Append('"');
-					i++;
-				}
-				else if ((line[i] == '"') && (quoted || (field.Length == 0)))
-				{
-					quoted = !quoted;
-				}
-				else if ((line[i] == ';') && !quoted)
-				{
-					fields.Add(field.ToString());
-					field.Length = 0;
-				}
-				else
-				{
-					field.Append(line[i]);
-				}
-			}
-			fields.Add(field.ToString());
-			return fields.ToArray();
 		}
 		#endregion
 	}
