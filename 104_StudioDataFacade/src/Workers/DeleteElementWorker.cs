@@ -277,10 +277,18 @@ namespace Studio.Data.Facade.Workers
                 if (lFirstDir.Root.Name.Equals(lSecondDir.Root.Name, StringComparison.InvariantCultureIgnoreCase))
                 {
                     RemoveReadOnlyAttributes(dirPath, readOnlyFiles);
-                    // If the first move works but the second fails, the folder is left in the temp
-                    // location.
+                    // If the first move works but the second fails, the contents are copied back
+                    // from the temp location.
                     Directory.Move(dirPath, lDestinyFolderName);
-                    Directory.Move(lDestinyFolderName, dirPath);
+                    try
+                    {
+                        Directory.Move(lDestinyFolderName, dirPath);
+                    }
+                    catch
+                    {
+                        CopyFolder(lDestinyFolderName, dirPath);
+                        throw;
+                    }
                 }
                 else
                 {
@@ -424,7 +432,16 @@ namespace Studio.Data.Facade.Workers
                 
                 // Moving the file out and back detects holds that still allow Append.
                 System.IO.File.Move(filePath, lTempFolder);
-                System.IO.File.Move(lTempFolder, filePath);
+                try
+                {
+                    System.IO.File.Move(lTempFolder, filePath);
+                }
+                catch
+                {
+                    // The file could not be moved back, so it is copied back from the temp location.
+                    System.IO.File.Copy(lTempFolder, filePath, true);
+                    throw;
+                }
             }
             catch (PathTooLongException)
             {
