@@ -118,8 +118,8 @@ namespace Studio.Data.Facade.Workers
                 return;
             }
 
-            // Stays empty unless a conversion was started; the finally block uses it to decide
-            // whether to swap the converted file in.
+            // Stays empty unless a conversion was started; the finally block uses it and Succeeded
+            // to decide whether to swap the converted file in.
             var tmp = String.Empty;
 
             try
@@ -150,9 +150,8 @@ namespace Studio.Data.Facade.Workers
                         ChangeMessage(String.Format("{0}...", LanguageResources.GetString("ConvertingMclFile")));
 
                         var outputErrors = String.Empty;
-                        // GetTempFileName creates an empty file, so tmp is set before conversion
-                        // and the finally block will move it over the original even when
-                        // conversion fails.
+                        // GetTempFileName creates an empty file, so tmp is set before conversion;
+                        // the finally block moves it over the original only when the run succeeded.
                         tmp = Path.GetTempFileName();
 
                         var retCode = mFile.ConvertMclFile(idTemplate, tmp, ref outputErrors);
@@ -196,11 +195,21 @@ namespace Studio.Data.Facade.Workers
                             {
                                 // The studio stays locked while the log is open in its default
                                 // viewer; WaitForExit blocks this worker until that viewer closes.
+                                // A viewer that was already running starts no process, so there is
+                                // nothing to wait for.
                                 CommandManager.GetCommand(CommandDefinitions.LockStudioSimple).Execute();
-                                var proc = new Process { StartInfo = new ProcessStartInfo { UseShellExecute = true, FileName = output } };
-                                proc.Start();
-                                proc.WaitForExit();
-                                CommandManager.GetCommand(CommandDefinitions.UnlockStudio).Execute();
+                                try
+                                {
+                                    var proc = new Process { StartInfo = new ProcessStartInfo { UseShellExecute = true, FileName = output } };
+                                    if (proc.Start())
+                                    {
+                                        proc.WaitForExit();
+                                    }
+                                }
+                                finally
+                                {
+                                    CommandManager.GetCommand(CommandDefinitions.UnlockStudio).Execute();
+                                }
                             }
                         }
                     }
@@ -240,7 +249,7 @@ namespace Studio.Data.Facade.Workers
 
                 // Deleting first is needed because File.Move throws when the target exists; if the
                 // move then fails, the original is already gone.
-                if (!String.IsNullOrEmpty(tmp))
+                if (!String.IsNullOrEmpty(tmp) && Succeeded)
                 {
                     try
                     {
