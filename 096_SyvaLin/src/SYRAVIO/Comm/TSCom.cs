@@ -2000,7 +2000,7 @@ namespace SYRAVIO.Comm
             }
             set 
             {
-                m_InputMode = InputMode.comInputModeBinary;
+                m_InputMode = value;
             }
         }
 
