@@ -92,6 +92,7 @@ namespace IEC103DotNetDriver.SR
                         break;
                 }
                 msg = msg + "\n" + msg2;
+                AddErrorMsg(msg);
             }
 
             return res;
@@ -159,6 +160,7 @@ namespace IEC103DotNetDriver.SR
                         break;
                 }
                 msg = msg + "\n" + msg2;
+                AddErrorMsg(msg);
             }
 
             // The hide-service flag is passed to the model only after a successful read.

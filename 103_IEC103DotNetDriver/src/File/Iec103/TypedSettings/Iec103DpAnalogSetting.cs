@@ -202,9 +202,14 @@ namespace IEC103DotNetDriver.File.Iec103.TypedSettings
                 // Removes the unit text from the input, so "5.0A" with unit "A" is parsed as 5.0.
                 unit = newValue.Replace(unit, String.Empty);
             }
-            // Invariant culture means only '.' works as the decimal point; a failed parse writes
-            // 0.
-            double.TryParse(unit, NumberStyles.Any, CultureInfo.InvariantCulture, out valueStruct.dValue);             
+            // Invariant culture, with a comma read as the decimal point as the value dialog reads
+            // it; a value that doesn't parse leaves the setting as it was.
+            double dValue;
+            if (!double.TryParse(unit.Replace(',', '.'), NumberStyles.Any, CultureInfo.InvariantCulture, out dValue))
+            {
+                return;
+            }
+            valueStruct.dValue = dValue;
             WriteValueStructure();
         }
 
