@@ -261,6 +261,14 @@ namespace MelbeZo.Tests
             main.Close();
         }
 
+        [Fact]
+        public void CtInfoTableOfTheLiveViewIsNoSchemeModeLabel()
+        {
+            // the live view adds one such table per feeder, named as InitFdrGrpCtInfoListControls does
+            ControlNode ctInfo = new ControlNode(new ListView(), new RectangleF(0, 0, 100, 40)) { Name = "CTInfo1" };
+            Assert.Equal(Diagram_Wrapper.teNodeType.CTInfoNode, Diagram_Wrapper.DW.GetNodeType(ctInfo));
+        }
+
         /// <summary>
         /// Live view of a saved scheme: the device at 127.0.0.1 doesn't answer the Courier engine, so the
         /// program says so and stays in the live mode without polling.

@@ -84,7 +84,7 @@ namespace Diagram_Wrapper
                 {
                     if (node is ControlNode)
                     {
-                        return teNodeType.SchemeModeNode;
+                        return teNodeType.CTInfoNode;
                     }
                 }
             }
