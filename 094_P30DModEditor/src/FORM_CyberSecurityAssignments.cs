@@ -1873,6 +1873,7 @@ namespace P30DModEditor
                 {
                     return iRowIndex;
                 }
+                iRowIndex = -1;
             }
             foreach(DataGridViewRow dgvrow in dgvCSAforParameters.Rows)
             {
@@ -2291,7 +2292,9 @@ namespace P30DModEditor
                 // address list contains mp address
                 string strMPAddr = dgvMPAObjects.Rows[e.RowIndex].Cells[tbcCspMPAddress.Index].Value.ToString();
                 int iMPIdx = checkMPIndex(strMPAddr, e.RowIndex);
-                if (iMPIdx >= 0)
+                // The change list follows the parameter-list rows, not the rows of this grid.
+                int iParamRow = getRowIndexInDgvCSAforParameters(iMPIdx);
+                if (iMPIdx >= 0 && m_DictMPCSObjects.ContainsKey(iMPIdx))
                 {
                     dataModel.CRecMPAccessObject csMpAccessObject = m_DMod.getCsMPAccessObject(iMPIdx);
                     m_bMPAccessObjectChanged = (csMpAccessObject.AccessObject != m_DMod.getEnumAccessObject(combo.Value.ToString()));
@@ -2301,7 +2304,7 @@ namespace P30DModEditor
                         if (m_bMPAccessObjectChanged)
                         {
                             m_DModGUI.assignChangeSymbol(dgvMPAObjects, e.RowIndex);
-                            m_lstCSObjParamChanged[e.RowIndex] = "X";
+                            m_lstCSObjParamChanged[iParamRow] = "X";
                             TMPCSObject tmpCSObject = m_DictMPCSObjects[iMPIdx];
                             tmpCSObject.strCSObject = combo.Value.ToString();
                             tmpCSObject.bValueAssigned = true;
@@ -2310,7 +2313,7 @@ namespace P30DModEditor
                         else
                         {
                             m_DModGUI.resetChangeSymbol(dgvMPAObjects, e.RowIndex);
-                            m_lstCSObjParamChanged[e.RowIndex] = "";
+                            m_lstCSObjParamChanged[iParamRow] = "";
                             TMPCSObject tmpCSObject = m_DictMPCSObjects[iMPIdx];
                             tmpCSObject.strCSObject = combo.Value.ToString();
                             tmpCSObject.bValueAssigned = false;

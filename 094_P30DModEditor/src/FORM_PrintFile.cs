@@ -88,9 +88,9 @@ namespace P30DModEditor
             m_strTargetPath = _strTargetPath;
             m_strOrgPath = _strTargetPath;
 
-            // This uses the parameters, not the fields, so a null target path or null file name
-            // makes Path.Combine throw.
-            tbPrintFile.Text = Path.Combine(m_strTargetPath, fileName);
+            // The base name is the field, so a null or empty file name gives the "*" fallback; a
+            // null target path makes Path.Combine throw.
+            tbPrintFile.Text = Path.Combine(m_strTargetPath, this.fileName);
 
             // If the Excel button was unchecked, this fires its CheckedChanged handler, which
             // already rewrites the text to end in ".xls".
@@ -504,9 +504,9 @@ namespace P30DModEditor
 
 
         /// <summary>
-        /// Splits at the last dot and keeps the dot with the extension: "a.b.xls" gives "a.b" and
-        /// ".xls". With no dot the input comes back unchanged and the extension is "". Null input
-        /// throws.
+        /// Splits at the last dot of the file name and keeps the dot with the extension: "a.b.xls"
+        /// gives "a.b" and ".xls". With no dot after the last folder separator the input comes back
+        /// unchanged and the extension is "". Null input throws.
         /// </summary>
         private string stripExtension(string _strFileSpec, out string _strExt)
         {
@@ -515,7 +515,7 @@ namespace P30DModEditor
             int iDotPos = _strFileSpec.LastIndexOf('.');
             string strWithoutExt = "";
 
-            if (iDotPos >= 0)
+            if (iDotPos > _strFileSpec.LastIndexOfAny(new char[] { '\\', '/' }))
             {
                 strWithoutExt = _strFileSpec.Substring(0, iDotPos);
                 _strExt = _strFileSpec.Substring(iDotPos, _strFileSpec.Length - iDotPos);

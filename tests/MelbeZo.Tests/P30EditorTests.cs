@@ -195,6 +195,45 @@ namespace MelbeZo.Tests
             Assert.Equal(before, new[] { dmod.getCsMPAccessObject(0).AccessObject, dmod.getCsMPAccessObject(1).AccessObject, dmod.getCsMPAccessObject(2).AccessObject });
         }
 
+        [Fact]
+        public void CsObjectChangedInTheTreeGridMarksItsOwnParameterRow()
+        {
+            CDModGUI gui = new CDModGUI();
+            gui.setDModFile(DModFileBuilder.Write(m_strDir, "gpx63002.660"));
+            gui.AllowFreeDModName();
+            Assert.Equal(0, gui.openDModFile());
+            gui.bDevelopmentSupport = true;
+            dataModel dmod = gui.getDModLink();
+
+            using (Form parent = new Form())
+            using (FORM_CyberSecurityAssignments cs = new FORM_CyberSecurityAssignments(dmod, gui, parent, "DejaVu Sans", true, true))
+            {
+                // a menu node whose first parameter is record 2 shows it in the tree grid's first row
+                DataGridView tree = (DataGridView)field(cs, "dgvMPAObjects");
+                tree.Rows.Clear();
+                tree.Rows.Add();
+                cs.createAndAssignCellValues(dmod, 2, tree, 0);
+                typeof(FORM_CyberSecurityAssignments).GetField("m_bOnEditAssignChangeSymbolMPTree", BindingFlags.Instance | BindingFlags.NonPublic).SetValue(cs, true);
+                tree.Rows[0].Cells[((DataGridViewColumn)field(cs, "cbcCspObjectMPTree")).Index].Value
+                    = dmod.getCSObjectName((int)dmod.getCsMPAccessObject(2).AccessObject == 1 ? 2 : 1).Trim();
+
+                Assert.Equal(new[] { "", "", "X" }, ((System.Collections.Generic.List<string>)field(cs, "m_lstCSObjParamChanged")).ToArray());
+            }
+        }
+
+        [Fact]
+        public void PrintDialogWithoutAFileNameOffersTheFallbackNameInTheFolder()
+        {
+            string strFolder = Path.Combine(m_strDir, "models.v2");
+            foreach (string strName in new[] { null, "" })
+            {
+                using (FORM_PrintFile dlg = new FORM_PrintFile(strFolder, strFolder, strName, false, null))
+                {
+                    Assert.Equal(Path.Combine(strFolder, "*.xls"), ((TextBox)field(dlg, "tbPrintFile")).Text);
+                }
+            }
+        }
+
         [System.Runtime.InteropServices.DllImport("__Internal")]
         private static extern int mono_runtime_set_main_args(int argc, string[] argv);
 
