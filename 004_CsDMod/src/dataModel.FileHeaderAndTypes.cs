@@ -445,12 +445,11 @@ namespace CsDMod
 
 
         // A version counts as valid when it has a dot followed by text that parses as an int.
-        // Anything else falls through to the ".00" repair.
-        if (CheckDeviceInfo(fromDev) == false)          //not valid version number
+        // Anything else with at least 3 characters falls through to the ".00" repair.
+        if (CheckDeviceInfo(fromDev) == false && fromDev.Trim().Length >= 3)          //not valid version number
         {                                                 // check for version.00
           int tval = 0;
-          // Takes the first three characters of the trimmed field. If the trimmed field is shorter
-          // than 3 characters, Substring throws.
+          // Takes the first three characters of the trimmed field.
           string strToChange = fromDev.Trim().Substring(0, 3);
           if ((int.TryParse(strToChange, out tval)) == true)
           {
@@ -459,10 +458,11 @@ namespace CsDMod
             // only the one at index 12.
             sRet = deviceInfo.Replace(fromDev, strToChange + ".00");
           }
-          else
+          else if (fromDev.IndexOf("6") >= 0 && fromDev.IndexOf("6") <= fromDev.Length - 3)
           {
             // Example: field "V640  " becomes "640.00", the three characters from its first "6"
-            // with ".00", so the field keeps its six characters.
+            // with ".00", so the field keeps its six characters. A field without a "6" that two
+            // more characters follow is left as it is.
             string changeVal = fromDev.Substring(fromDev.IndexOf("6"), 3);
             sRet = deviceInfo.Replace(fromDev, changeVal + ".00");
           }

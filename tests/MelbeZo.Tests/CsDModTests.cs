@@ -97,5 +97,16 @@ namespace MelbeZo.Tests
 
             Assert.Equal("Daten-Rev:  640.00  Klasse:   0001 0002", header.getDeviceInfo());
         }
+
+        [Fact]
+        public void LeavesALetteredVersionFieldWithoutASixAsItIs()
+        {
+            dataModel.TFileHeader header = new dataModel.TFileHeader();
+            header.setDeviceInfo("Daten-Rev:  V1A   Klasse:   0001 0002");
+
+            Assert.Equal("Daten-Rev:  V1A   Klasse:   0001 0002", header.getDeviceInfo());
+            header.setDeviceInfo("Daten-Rev:  V1    Klasse:   0001 0002");
+            Assert.Equal("Daten-Rev:  V1    Klasse:   0001 0002", header.getDeviceInfo());
+        }
     }
 }
