@@ -57,6 +57,17 @@ namespace Tools.Tests
             Assert.Contains("Usage:", output);
         }
 
+        [Fact]
+        public void ABackupWithoutItsConfigurationFileFails()
+        {
+            string root = Tool.NewFolder();
+            File.Copy(Path.Combine(System.AppDomain.CurrentDomain.BaseDirectory, Exe), Path.Combine(root, Exe));
+            string output;
+
+            Assert.Equal(Tool.Code(-3), Tool.Run(Path.Combine(root, Exe), new[] { "-Action=BACKUP", "-WorkDir=" + root, "-AssemblyVersion=3.2.0.0", "-FileVersion=3.2.0.1", "-Publisher=Zallanex Electric" }, out output));
+            Assert.Contains("Unable to load configuration file.", output);
+        }
+
         private static string[] Args(string action, string[] from, params string[] more)
         {
             List<string> args = new List<string> { action };

@@ -15,8 +15,8 @@ namespace LANRATEC.Tools.PreferencesUpdater.Actions
         /// </summary>
         public bool Run()
         {
-            // call run action
-            return OnRunAction();
+            // call run action, unless the set-up of the action failed
+            return !SetupFailed && OnRunAction();
         }
 
         #endregion
@@ -51,6 +51,11 @@ namespace LANRATEC.Tools.PreferencesUpdater.Actions
         /// created with.
         /// </summary>
         protected CommandLineHelper CommandLine { get; private set; }
+
+        /// <summary>
+        /// Set by a derived constructor whose set-up failed; Run then returns false.
+        /// </summary>
+        protected bool SetupFailed { get; set; }
 
         #endregion
     }

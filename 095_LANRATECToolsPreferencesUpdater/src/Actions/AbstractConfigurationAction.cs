@@ -13,11 +13,12 @@ namespace LANRATEC.Tools.PreferencesUpdater.Actions
             : base(conf)
         {
             Config = Configuration.Instance;
-            // A failure here only logs and returns; the object is still built, so Run goes ahead
-            // with whatever state Config has.
+            // A failure here logs and marks the set-up as failed, so Run returns false without
+            // running the action.
             if (!Config.Loaded)
             {
                 ProgramLog.Error("Unable to load configuration file.");
+                SetupFailed = true;
                 return;
             }
             // Applies version, publisher, user and work dir from the command line to the shared
@@ -25,6 +26,7 @@ namespace LANRATEC.Tools.PreferencesUpdater.Actions
             if (!Config.ProcessCommandLineParams(CommandLine))
             {
                 ProgramLog.Error("Unable to process command line params.");
+                SetupFailed = true;
                 return;
             }
         }
