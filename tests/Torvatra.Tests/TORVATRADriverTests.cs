@@ -98,6 +98,43 @@ namespace Torvatra.Tests
             }
         }
 
+        [Fact]
+        public void ACredentialUpdateStartedDuringAnAccessCheckLeavesTheCheckItsAccessRights()
+        {
+            // The server refuses both requests, once both runs have started.
+            TcpListener server = new TcpListener(IPAddress.Loopback, 0);
+            server.Start();
+            try
+            {
+                string url = "http://127.0.0.1:" + ((IPEndPoint)server.LocalEndpoint).Port + "/";
+                AuthData anonymous = new StdAuthData(TORVATRAAuth.AnonymousUser, string.Empty);
+                OperationStatusMonitor monitor = new OperationStatusMonitor();
+                string check = monitor.CreateOperation(Melrovex.Common.OperationType.CheckAccessToRemotePath);
+                string update = monitor.CreateOperation(Melrovex.Common.OperationType.CheckAccessToRemotePath);
+                RemoteAccessDriver driver = RemoteAccessDriver.Instance(monitor);
+                System.Threading.ManualResetEvent checkedAccess = new System.Threading.ManualResetEvent(false);
+                driver.AccessChecked += (s, e) => checkedAccess.Set();
+                driver.StartCheckAccessToRemote(new OperationDescription { OperationId = check }, url, anonymous);
+                driver.StartSetServiceCredentials(new OperationDescription { OperationId = update }, url, new RemoteCredential { AuthObject = anonymous });
+
+                for (int i = 0; i < 2; i++)
+                    using (TcpClient client = server.AcceptTcpClient())
+                    using (StreamReader reader = new StreamReader(client.GetStream()))
+                    {
+                        while (!string.IsNullOrEmpty(reader.ReadLine())) { }
+                        byte[] answer = System.Text.Encoding.ASCII.GetBytes("HTTP/1.0 401 Unauthorized\r\nContent-Length: 0\r\n\r\n");
+                        client.GetStream().Write(answer, 0, answer.Length);
+                    }
+
+                Assert.True(checkedAccess.WaitOne(20000));
+                Assert.False(monitor.GetAccessRights(check));
+            }
+            finally
+            {
+                server.Stop();
+            }
+        }
+
         private IType Installed(string name)
         {
             mService.Succeeds(mService.Facade.GetLocalIndex(Language));

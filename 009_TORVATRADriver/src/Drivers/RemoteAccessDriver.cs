@@ -39,6 +39,14 @@ namespace TORVATRA.Driver.Drivers
 
         private SetAccessCredentialsWorker _setAccessWorker;
 
+        /// <summary>
+        /// The operation each worker reports against, so a check and a credential update that run
+        /// at the same time keep their own.
+        /// </summary>
+        private OperationDescription _checkOperation;
+
+        private OperationDescription _setOperation;
+
         #endregion
 
         public static RemoteAccessDriver Instance(OperationStatusMonitor statusMonitor)
@@ -55,7 +63,7 @@ namespace TORVATRA.Driver.Drivers
         public event EventHandler<OperationEventArgs> EndSettingAccessCredentials;
 
         /// <summary>
-        /// CurrentOperation is assigned after the busy check, so a rejected call leaves the
+        /// The operations are assigned after the busy check, so a rejected call leaves the
         /// operation that a running worker reports progress against.
         /// </summary>
         public void StartCheckAccessToRemote(OperationDescription operationDescription, string remotePath)
@@ -65,7 +73,7 @@ namespace TORVATRA.Driver.Drivers
                 if (_checkAccessWorker != null && _checkAccessWorker.IsBusy)
                     throw new SourceDriverException("Worker is busy!");
 
-                CurrentOperation = operationDescription;
+                CurrentOperation = _checkOperation = operationDescription;
 
                 _checkAccessWorker = new CheckAccessWorker(remotePath);
                 _checkAccessWorker.RunWorkerCompleted +=
@@ -94,7 +102,7 @@ namespace TORVATRA.Driver.Drivers
                 if (_checkAccessWorker != null && _checkAccessWorker.IsBusy)
                     throw new SourceDriverException("Worker is busy!");
 
-                CurrentOperation = operationDescription;
+                CurrentOperation = _checkOperation = operationDescription;
 
                 _checkAccessWorker = new CheckAccessWorker(path, authData);
                 _checkAccessWorker.RunWorkerCompleted +=
@@ -154,7 +162,7 @@ namespace TORVATRA.Driver.Drivers
                 // the bool result is passed separately as the second event value.
                 if (_checkAccessWorker != null)
                 {
-                    mOperationStatusMonitor.SetAccessRights(CurrentOperation.OperationId,
+                    mOperationStatusMonitor.SetAccessRights(_checkOperation.OperationId,
                         _checkAccessWorker.HasAccess);
                     ea = new OperationEventArgs(_checkAccessWorker.HasAccess, accept);
                 }
@@ -172,27 +180,28 @@ namespace TORVATRA.Driver.Drivers
                 }
 
                 // Force set 100% if needed
-                if (CurrentOperation.EndProgress == 100)
+                if (_checkOperation.EndProgress == 100)
                 {
                     // Progress is forced to 100 only when the operation is meant to end at 100; an
                     // operation that ends lower keeps its last reported value.
-                    mOperationStatusMonitor.SetProgress(CurrentOperation.OperationId, 100);
+                    mOperationStatusMonitor.SetProgress(_checkOperation.OperationId, 100);
                 }
             }
         }
 
 
         /// <summary>
-        /// Shared by both workers, so progress and messages always go to whichever operation was
-        /// set last.
+        /// Shared by both workers; progress and messages go to the operation of the worker that
+        /// reports them.
         /// </summary>
         private void OnAnyWorkerProgressChange(object sender, ProgressChangedEventArgs e)
         {
-            mOperationStatusMonitor.SetProgress(CurrentOperation.OperationId, e.ProgressPercentage);
+            var operation = sender is SetAccessCredentialsWorker ? _setOperation : _checkOperation;
+            mOperationStatusMonitor.SetProgress(operation.OperationId, e.ProgressPercentage);
             // Every progress report also adds its UserState to the monitor as an important
             // message.
             var msg = new ServiceMessage(e.UserState, ServiceMessageImportance.Important);
-            mOperationStatusMonitor.AddMessage(CurrentOperation.OperationId, msg);
+            mOperationStatusMonitor.AddMessage(operation.OperationId, msg);
         }
 
         /// <summary>
@@ -206,7 +215,7 @@ namespace TORVATRA.Driver.Drivers
                 if (_setAccessWorker != null && _setAccessWorker.IsBusy)
                     throw new SourceDriverException("Worker is busy!");
 
-                CurrentOperation = operationDescription;
+                CurrentOperation = _setOperation = operationDescription;
 
                 _setAccessWorker = new SetAccessCredentialsWorker(remotePath, credential);
                 _setAccessWorker.RunWorkerCompleted +=
@@ -260,7 +269,7 @@ namespace TORVATRA.Driver.Drivers
                 // the worker's bool result passed separately.
                 if (_setAccessWorker != null)
                 {
-                    mOperationStatusMonitor.SetAccessRights(CurrentOperation.OperationId,
+                    mOperationStatusMonitor.SetAccessRights(_setOperation.OperationId,
                         _setAccessWorker.IsCredentialAccept);
                     ea = new OperationEventArgs(_setAccessWorker.IsCredentialAccept , accept);
                 }
@@ -276,9 +285,9 @@ namespace TORVATRA.Driver.Drivers
                 }
 
                 // Force set 100% if needed
-                if (CurrentOperation.EndProgress == 100)
+                if (_setOperation.EndProgress == 100)
                 {
-                    mOperationStatusMonitor.SetProgress(CurrentOperation.OperationId, 100);
+                    mOperationStatusMonitor.SetProgress(_setOperation.OperationId, 100);
                 }
             }
         }
