@@ -202,28 +202,23 @@ namespace SclMng.Plugin.Tr
         private void AddDOType(DataTypeTemplates dtt, SclElement parentSElement)
         {
             // load XmlDocument
-            XDocument doc = XDocument.Parse(xmlDOType1);
+            XDocument doc = XDocument.Parse(xmlDOType);
             //Find LNodeType with max ind
             DOType doTypeParent = dtt.GetDOTypes().Last(); // use First of Last as the order is reversed
-            // First() and Last() both throw on an empty sequence. The templates need at least one
-            // DAType, DOType and LNodeType.
-            DAType daType = dtt.GetDATypes().First();    // use First of Last as the order is reversed
-            LNodeType lNodeTypeParent = dtt.GetLNodeTypes().Last(); // use First of Last as the order is reversed
+            // Last() throws on an empty sequence. The templates need at least one DOType.
 
             List<SclElement> sclElements = SclMng.Core.DOType.LoadAndCreateList(doc.Root, parentSElement);
             //reverse sclElements so that the last doTypeParent comes first
             sclElements.Reverse();
             foreach (SclElement sclElement in sclElements)
             {
-                // Each loaded DOType is inserted three times: after the last DOType, after the
-                // last LNodeType, and first relative to the first DAType.
-                dtt.AddDOType(sclElement.GetXElement(), doTypeParent, SclElement.SclPosition.SELEM_POSITION_AFTER, null);
-                // Ajout : Mettre a jour le LNodeType
+                string newId = (string)sclElement.GetXElement().Attribute("id");
+                if (dtt.GetDOTypes().Any(t => (string)t.GetXElement().Attribute("id") == newId))
                 {
-                    dtt.AddDOType(sclElement.GetXElement(), null, SclElement.SclPosition.SELEM_POSITION_AFTER, lNodeTypeParent);
-                    // Add DA in DA and BDA
-                    dtt.AddDOType(sclElement.GetXElement(), null, SclElement.SclPosition.SELEM_POSITION_FIRST, daType);
+                    continue;
                 }
+                // Each loaded DOType the templates lack is inserted once, after the last DOType.
+                dtt.AddDOType(sclElement.GetXElement(), doTypeParent, SclElement.SclPosition.SELEM_POSITION_AFTER, null);
                 // Inccrement modification count to enable save
                 SclRoot_.IncSclChangeSetNo();
             }
@@ -244,8 +239,9 @@ namespace SclMng.Plugin.Tr
             // This detached element is used only as the parent for loading the generated LNodeType
             // list. It is not part of the SCL tree.
             SclElement GSE_Al = new SclElement(SclElementMng.CreateSclElemMng(null), null, null, null, false, null, SclElement.SclPosition.SELEM_POSITION_AFTER);
-            // The LNodeType is sized from the IED's maximum VI count. It is added before the
-            // subscription is written, so the new type exists when SetGooseSubcribing runs.
+            // The DOTypes and the LNodeType, sized from the IED's maximum VI count, are added
+            // before the subscription is written, so the new types exist when SetGooseSubcribing runs.
+            AddDOType(dtt, GSE_Al);
             AddLNodeType(dtt, GSE_Al, GooseSubcribing_Px34x.GetMaxVI(ied), paramLN.LNclass);
             return ied34x.SetGooseSubcribing(paramLdInst, paramLN, paramVIDef);
         }

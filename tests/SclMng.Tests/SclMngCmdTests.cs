@@ -89,6 +89,19 @@ namespace SclMng.Tests
             Assert.Equal("0.0.0.0", (string)address.Elements(Scl + "P").Single(p => (string)p.Attribute("type") == "IP-GATEWAY"));
         }
 
+        [Fact]
+        public void TrGosSubAddAddsTheDataObjectTypesItsLogicalNodeTypeUses()
+        {
+            string input = SclFiles.Write(folder, "ied1.cid", SclFiles.Ied.Replace(@" version=""2007"" revision=""B""", ""));
+            string outputFolder = Path.Combine(folder, "out");
+            Directory.CreateDirectory(outputFolder);
+
+            Assert.Equal(0, Run(out _, "tr", input, "-T", "Px34xAddGosSub:1.0:LDeviceInst=LD0", "-o", outputFolder, "-r", folder, "-p", PluginsFolder));
+
+            XElement templates = XDocument.Load(Path.Combine(outputFolder, "ied1.cid")).Descendants(Scl + "DataTypeTemplates").Single();
+            Assert.All(templates.Descendants(Scl + "DO"), d => Assert.Single(templates.Elements(Scl + "DOType"), t => (string)t.Attribute("id") == (string)d.Attribute("type")));
+        }
+
         /// <summary><see cref="SclFiles.Ied"/> made by another maker (so Px34xDAIvalImport takes it), its GGIO listing the given configurable attributes.</summary>
         private static string ConfigurableIed(string list)
         {
