@@ -99,7 +99,8 @@ Public Class cValidateBanks
     End Function
 
     ''' <summary>
-    ''' Upload errors are swallowed, so a bank that fails to upload is not reported to the caller.
+    ''' An error finding the ICD file, encoding the blank bank or uploading it is passed on, so
+    ''' the validation fails.
     ''' </summary>
     Private Sub Send_blank_MCL_bank(ByVal BankFileName As String)
         Try
@@ -110,11 +111,11 @@ Public Class cValidateBanks
             ' Only the major version comes from the ICD file name. The minor version is replaced
             ' by the latest known for that major.
             MCL_version.Minor_version = MCL_Instance.LatestMinorRevision(MCL_version.Major_version)
-            MCL_Instance.EncodeBlankMCB(Temp_file, MCL_version)
+            If Not MCL_Instance.EncodeBlankMCB(Temp_file, MCL_version) Then Throw New IO.IOException(MCL_Instance.ErrorMessage)
             mFTPInstance.PutFile(Temp_file, BankFileName, False)
             System.IO.File.Delete(Temp_file)
         Catch
-
+            Throw
         End Try
     End Sub
 

@@ -199,6 +199,18 @@ Public Class CommsCommandTests
     End Sub
 
     <Fact>
+    Public Sub ValidatingBanksFailsWhenTheIcdNameGivesNoMclVersionForTheBlankBank()
+        File.WriteAllText(m_Device.Bank("relay.icd"), "<SCL />")
+
+        Using comms As cCommsCommand = Connect()
+            comms.Operation = cCommsCommand.eOperation.VALIDATE_BANKS
+            comms.Execute()
+            Assert.False(comms.OperationResult)
+        End Using
+        Assert.False(File.Exists(m_Device.Bank("ACTIVE.CID")))
+    End Sub
+
+    <Fact>
     Public Sub ValidatingBanksFailsWhenTheDeviceCannotListThem()
         File.WriteAllText(m_Device.Bank("relay_v1p1.icd"), "<SCL />")
 
