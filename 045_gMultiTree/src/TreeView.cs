@@ -126,7 +126,7 @@ namespace gMultiTree
 					// added handlers, as a click does, and adds those they don't cancel.
 					if (e.Control && (e.KeyCode == Keys.A))
 					{
-						Select_all_nodes(Nodes);
+						Select_all_nodes(Nodes, false);
 					}
 				}
 			}
@@ -359,8 +359,8 @@ namespace gMultiTree
 				}
 			}
 			/// <summary>
-			/// Do_not_select is true only for the top-level call; nested calls with false repaint
-			/// the list after each child collection.
+			/// Do_not_select is false only for the top-level call, which repaints the list once all
+			/// nodes are added; nested calls with true don't repaint.
 			/// </summary>
 			private void Select_all_nodes(TreeNodeCollection Parent_nodes, bool Do_not_select = true)
 			{
@@ -380,7 +380,7 @@ namespace gMultiTree
 					}
 					if ((Node.Nodes.Count > 0))
 					{
-						Select_all_nodes(Node.Nodes, false);
+						Select_all_nodes(Node.Nodes, true);
 					}
 				}
 				if ((!Do_not_select))

@@ -38,6 +38,17 @@ namespace TLV.Tests
         }
 
         [Fact]
+        public void CtrlAHighlightsARootNodeWithoutChildren()
+        {
+            var tree = new Tree { MultiSelectMode = MultiTree.MultiSelectionMode.With_FontHighlighting, SelectedNodeFontColor = Color.Red };
+            TreeNode node = tree.Nodes.Add("IED1");
+
+            tree.PressCtrlA();
+
+            Assert.Equal(Color.Red, node.ForeColor);
+        }
+
+        [Fact]
         public void CtrlClickOffersTheNodeToTheHandlersOnce()
         {
             var tree = new Tree { MultiSelectMode = MultiTree.MultiSelectionMode.With_FontHighlighting };
