@@ -167,8 +167,8 @@ Public Partial Class frmManageIED
     End Sub
 
     Private Sub ExtractICD_ToolStripButton_Click(sender As Object, e As EventArgs) Handles ExtractICD_ToolStripButton.Click
-        ' Only SecurityException is caught below; other exceptions from File.Copy are not handled
-        ' here.
+        ' SecurityException is shown as a privileges error; any other failure of File.Copy, such as
+        ' a read-only or locked target, is shown as an error.
         Try
             Dim Newfilename As String = String.Empty
             Using dlg As New SaveFileDialog
@@ -196,6 +196,8 @@ Public Partial Class frmManageIED
 
         Catch ex As SecurityException
             cApplicationMessageBox.Show(My.Resources.ERROR_INCORRECT_PRIVILEGES + vbCrLf + ex.Message, MessageBoxButtons.OK, MessageBoxIcon.Information)
+        Catch ex As Exception
+            cApplicationMessageBox.Show(ex.Message + vbNewLine + My.Resources.ERROR_OPERATION_TERMINATED, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 

@@ -335,4 +335,20 @@ Public Class EditorTests
             Assert.True(manage.IsDisposed, String.Join(Environment.NewLine, closer.Texts))
         End Using
     End Sub
+
+    <Fact>
+    Public Sub ReportsAnExtractedIcdThatCannotBeSavedWhereChosen()
+        m_Main.SetIECEdition(2)
+        Using closer As New DialogCloser(m_Main), manage As New frmManageIED() With {.MdiParent = m_Main}
+            m_Main.Show()
+            manage.GetType().GetField("m_Local_ICD_filename", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(manage, m_Files.Write("relay.icd", TestFolder.ICD))
+            manage.Show()
+            ' a folder no file can be written to
+            closer.Answers(DialogCloser.FileDialogForm) = DialogCloser.SaveAs("/proc/relay.icd")
+
+            DirectCast(Field(manage, "Wizard_ToolStrip"), ToolStrip).Items("ExtractICD_ToolStripButton").PerformClick()
+
+            Assert.Single(closer.Texts)
+        End Using
+    End Sub
 End Class
