@@ -205,4 +205,17 @@ Public Class ExporterTests
         Assert.Equal("FEEDER1_LD_IED1", server.LogicalDevices(0).Instance)
         Assert.Equal("IED10", server.Associations(0).IEDName)
     End Sub
+
+    ''' <summary>A report control read without its optional rptID is passed over by the rename.</summary>
+    <Fact>
+    Public Sub RenamingTheIedPassesOverAReportControlWithoutId()
+        Dim server As New tServer With {
+            .LogicalDevices = {New tLDevice With {.Instance = "IED1LD", .LN0 = New LN0 With {.ReportControls = {New tReportControl()}}}}}
+        Dim ied As New tIED With {.Name = "IED1",
+            .AccessPoints = {New tAccessPoint With {.Items = {server}}}}
+
+        IED_Helper.Rename_device(ied, "FEEDER1")
+
+        Assert.Equal("FEEDER1LD", server.LogicalDevices(0).Instance)
+    End Sub
 End Class

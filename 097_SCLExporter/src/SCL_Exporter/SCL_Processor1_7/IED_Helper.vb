@@ -115,10 +115,10 @@ Public Class IED_Helper
     ''' Item changes only when it starts with Starts_with_str, and only that prefix is swapped.
     ''' Renaming "IED1" to "X" turns "IED1_LD_IED1" into "X_LD_IED1". It also turns "IED10" into
     ''' "X0", because the prefix test does not stop at a name boundary.
-    ''' Item must not be Nothing.
+    ''' An Item that is Nothing, such as an absent rptID, is left as it is.
     ''' </summary>
     Private Shared Sub Check_and_replace(ByRef Item As String, ByVal Starts_with_str As String, ByVal Replacement_str As String)
-        If Item.StartsWith(Starts_with_str) Then Item = Replacement_str & Item.Substring(Starts_with_str.Length)
+        If Item IsNot Nothing AndAlso Item.StartsWith(Starts_with_str) Then Item = Replacement_str & Item.Substring(Starts_with_str.Length)
     End Sub
 #End Region
 
